@@ -1,0 +1,157 @@
+using System;
+using System.Reflection;
+using System.IO;
+
+namespace GALRIRIX.GARTARO.WebForms.Helpers
+{
+    /// <summary>
+    /// Locations of the HTML forms shipped next to the executable.
+    /// </summary>
+    public static class PathHelper
+    {
+
+        public static string ApplicationPath {
+            get {
+                // This is the folder of the assembly, not the working directory, so the result
+                // does not change with how the program is launched.
+                return Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location);
+            }
+        }
+
+        public static string Index
+        {
+            get
+            {
+                return Path.Combine(FormsPath, "index.html");
+            }
+        }
+
+
+        public static string AssemblyIndex
+        {
+            get
+            {
+                // Path.Combine never returns empty here, so the IsNullOrEmpty branch below is
+                // never taken.
+                string path = Path.Combine(FormsPath, "Assembly/index.html");
+
+                return string.IsNullOrEmpty(path) ? string.Empty : path;
+            }
+        }
+
+        public static string RegistryIndex
+        {
+            get
+            {
+                string path = Path.Combine(FormsPath, "Registry\\index.html");
+
+                return string.IsNullOrEmpty(path) ? string.Empty : path;
+            }
+        }
+
+
+
+
+        public static string FAIndexPath 
+        { 
+            get 
+            {
+                string path = Path.Combine(FormsPath, "FA/index.html");
+
+                return string.IsNullOrEmpty(path) ? string.Empty : path;   
+            } 
+        }
+
+        public static string BankruptcyPetitionPhysicalPath
+        {
+
+            get
+            {
+                // This form sits under html, not under html/Forms as the others do.
+                return Path.Combine(HtmlPath, "Bankrot/index.html");
+            }
+        }
+
+        public static string HtmlPath
+        {
+
+            get
+            {
+                return Path.Combine(ApplicationPath, "html");
+            }
+        }
+
+        public static string FormsPath
+        {
+
+            get
+            {
+                return Path.Combine(ApplicationPath, "html/Forms");
+            }
+        }
+
+        public static string IndexHtmlPath
+        {
+
+            get
+            {
+                string path = Path.Combine(ApplicationPath, "index.html");
+
+                return string.IsNullOrEmpty(path) ? string.Empty : path;
+            }
+        }
+
+        public static string GetHtmlPath(string htmlPath)
+        {
+            // A rooted htmlPath replaces ApplicationPath completely, as Path.Combine does.
+            return Path.Combine(ApplicationPath, htmlPath);
+        }
+
+        public static string CreateProcedureHtmlPath
+        {
+            get
+            {
+                string path = Path.Combine(FormsPath, "screateprocedure/createprocedureform.html");
+
+
+
+                return string.IsNullOrEmpty(path) ? string.Empty : path;
+            }
+        }
+
+        public static string CreateProcedureFinishHtmlPath
+        {
+            get
+            {
+                string path = Path.Combine(FormsPath, "screateprocedure/procedureCreateFinish.html");
+
+
+
+                return string.IsNullOrEmpty(path) ? string.Empty : path;
+            }
+        }
+
+        public static string PacketRequestHtmlPath
+        {
+            get
+            {
+                string path = Path.Combine(FormsPath, "srequest/srequestView.html");
+
+                return string.IsNullOrEmpty(path) ? string.Empty : path;
+            }
+        }
+
+        public static string BiddingHtmlPath
+        {
+            get
+            {
+                string path = Path.Combine(FormsPath, "Biddings/index.html");
+
+                return string.IsNullOrEmpty(path) ? string.Empty : path;
+            }
+        }
+
+
+      
+    }
+}

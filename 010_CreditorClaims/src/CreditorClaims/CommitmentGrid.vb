@@ -1,0 +1,29 @@
+Imports GALRIRIX.GARTARO.Data.BO
+Imports GALRIRIX.GARTARO.Common.CS.UI.Grids
+
+Namespace CreditorClaims
+Public Class CommitmentGrid
+    Inherits GridPageBase
+
+    Private fm_OnType As Boolean
+
+    Public Sub New(Optional ByVal on_type As Boolean = False)
+        Title = "Виды обязательств"
+        IsCreateNewObject = True
+        fm_OnType = on_type
+        Columns = {
+                     New ColumnInfo("commitment_name", "Обязательство", 100, True, True, GridColumnTypes.Text, Xceed.Grid.SortDirection.Ascending, 0)
+                 }
+    End Sub
+
+    Public Overrides Function LoadData() As DataTable
+        LoadDeptorId()
+        Return CommitmentBO.GetAll().Commitment
+    End Function
+
+
+    Public Overrides Function CreateDialogNewObject() As System.Windows.Forms.Form
+        Return New NewKindDialog("C", fm_OnType)
+    End Function
+End Class
+End Namespace

@@ -1,0 +1,457 @@
+Imports GALRIRIX.GARTARO.Data.CreditorRegistryDS
+Imports GALRIRIX.GARTARO.UIBase.UI
+Imports GALRIRIX.GARTARO.Common.Util
+Imports GALRIRIX.GARTARO.UIBase
+Imports GALRIRIX.GARTARO.Data
+Imports GALRIRIX.GARTARO.Common
+Imports GALRIRIX.GARTARO.DataUtils
+Imports GALRIRIX.GARTARO.Data.BO
+Imports GALRIRIX.GARTARO.CreditorRegistry.Models
+Imports GALRIRIX.GARTARO.Analytics.Serialization
+Imports GALRIRIX.GARTARO.Common.Validation
+Imports GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Creditor
+Imports GARTARO.UserPermission
+Imports GARTARO.Common.CS
+Imports Interop.Datamart
+
+Namespace CreditorClaims
+Partial Public Class CreditorClaimForm2
+    Inherits Form
+    Implements IExternalCreditor
+
+#Region "Изменение записи (закладка Основные)"
+
+    ''' <summary>
+    ''' Проверка изменений перед сохранением
+    ''' </summary>
+    ''' <param name="et_ArbitrMenu">Исходная строка реестра.</param>
+    Private Function DescribeChanges(et_ArbitrMenu As CreditorClaimRow, m_actions As String) As String
+        Dim s As String = String.Empty
+        'кредитор
+        If et_ArbitrMenu._name.Equals(linkCreditor.txtText.Text) Then
+            s &= "Требование кредитора " & et_ArbitrMenu._name
+        Else
+            s &=
+                "Изменили кредитора: " & et_ArbitrMenu._name &
+                " на " & linkCreditor.txtText.Text
+            _hasChanges2 = True
+        End If
+        'дата возникновения
+        If Not et_ArbitrMenu.Isclaim_dateNull AndAlso
+           Not et_ArbitrMenu.claim_date.ToShortDateString.Equals(mtbClaimDate.Text) Then
+            s &=
+                ", изменили дату возникновения: " & et_ArbitrMenu.claim_date.ToShortDateString &
+                " на " & mtbClaimDate.Text
+            _hasChanges2 = True
+        ElseIf et_ArbitrMenu.Isclaim_dateNull AndAlso
+            ValidationContext.DateIsValid(mtbClaimDate) Then
+            s &=
+                ", изменили дату возникновения на " & mtbClaimDate.Text
+            _hasChanges2 = True
+        End If
+        'дата получение требования
+        If Not et_ArbitrMenu.Isreceipt_dateNull AndAlso
+           Not et_ArbitrMenu.receipt_date.ToShortDateString.Equals(mtbReceiptDate.Text) Then
+            s &=
+                ", изменили дату получения требования: " & et_ArbitrMenu.receipt_date.ToShortDateString &
+                " на " & mtbReceiptDate.Text
+            _hasChanges2 = True
+        ElseIf et_ArbitrMenu.Isreceipt_dateNull AndAlso
+            ValidationContext.DateIsValid(mtbReceiptDate) Then
+            s &=
+                ", изменили дату получения требования на " & mtbReceiptDate.Text
+            _hasChanges2 = True
+        End If
+        'сумма включения
+        Dim m_claimSum As Decimal = ParseAmount(txtClaimSumRub.GetValue, txtClaimSumKop.Text)
+        If et_ArbitrMenu.claim_sum <> m_claimSum Then
+            s &=
+                ", изменили сумму требования: " & et_ArbitrMenu.claim_sum &
+                " на " & m_claimSum
+            _hasChanges2 = True
+        End If
+        'основание включения
+        If Not et_ArbitrMenu.reason.Equals(m_actions) Then
+            s &=
+                ", изменили основание включения: " & et_ArbitrMenu.reason &
+                " на " & m_actions
+            _hasChanges2 = True
+        End If
+        'дата включения
+        If et_ArbitrMenu.Isdate_inNull AndAlso
+           ValidationContext.DateIsValid(mtbDateIn) Then
+            s &=
+                ", изменили дату включения на " & mtbDateIn.Text
+            _hasChanges2 = True
+        ElseIf Not et_ArbitrMenu.Isdate_inNull AndAlso
+           Not et_ArbitrMenu.date_in.ToShortDateString.Equals(mtbDateIn.Text) Then
+            s &=
+                ", изменили дату включения: " & et_ArbitrMenu.date_in.ToShortDateString &
+                " на " & mtbDateIn.Text
+            _hasChanges2 = True
+        End If
+        'основание возникновения
+        Dim grant As String = BuildDocumentText()
+        If Not et_ArbitrMenu.claim.Equals(grant) Then
+            s &=
+                ", изменили основание возникновения: " & et_ArbitrMenu.claim &
+                " на " & grant
+            _hasChanges2 = True
+        End If
+        'основание исключения
+        If Not et_ArbitrMenu.exclude_reason.Equals(txtExcludeReason.Text) Then
+            s &=
+                ", изменили основание исключения: " & et_ArbitrMenu.exclude_reason &
+                " на " & txtExcludeReason.Text
+            _hasChanges2 = True
+        End If
+        'дата исключения
+        If et_ArbitrMenu.Isexclude_dateNull AndAlso
+           ValidationContext.DateIsValid(mtbExcludeDate) Then
+            s &=
+                ", изменили дату исключения на " & mtbExcludeDate.Text
+            _hasChanges2 = True
+        ElseIf Not et_ArbitrMenu.Isexclude_dateNull AndAlso
+          Not et_ArbitrMenu.exclude_date.ToShortDateString.Equals(mtbExcludeDate.Text) Then
+            s &=
+                ", изменили дату исключения: " & et_ArbitrMenu.exclude_date.ToShortDateString &
+                " на " & mtbExcludeDate.Text
+            _hasChanges2 = True
+        End If
+        'дата внесения в архив
+        If et_ArbitrMenu.Issave_changed_dateNull AndAlso
+           ValidationContext.DateIsValid(mtbSaveChangedDate) Then
+            s &=
+                ", изменили дату внесения в архив на " & mtbSaveChangedDate.Text
+            _hasChanges2 = True
+        ElseIf Not et_ArbitrMenu.Issave_changed_dateNull AndAlso
+          Not et_ArbitrMenu.save_changed_date.ToShortDateString.Equals(mtbSaveChangedDate.Text) Then
+            s &=
+                ", изменили дату внесения в архив: " & et_ArbitrMenu.save_changed_date.ToShortDateString &
+                " на " & mtbSaveChangedDate.Text
+            _hasChanges2 = True
+        End If
+        Return s
+    End Function
+
+    ''' <summary>
+    ''' Сравнение АПУ с формой
+    ''' </summary>
+    ''' <param name="et_ArbitrMenu">Исходная строка реестра.</param>
+    Private Function IsClaimUnchanged(et_ArbitrMenu As CreditorClaimRow, m_actions As String) As Boolean
+        Dim f As String = Util.FormatCurrency(et_ArbitrMenu.claim_sum)
+        Dim m_claimSum As String = Util.FormatCurrency(ParseAmount(txtClaimSumRub.GetValue, txtClaimSumKop.Text))
+        If (et_ArbitrMenu.Isclaim_noNull OrElse
+            et_ArbitrMenu.claim_no = CLng(txtClaimNo.Text)) AndAlso
+           et_ArbitrMenu.include = cbInclude.Checked AndAlso
+           (et_ArbitrMenu.Isclaim_dateNull OrElse
+           Not ValidationContext.DateIsValid(mtbClaimDate) OrElse
+            CDate(et_ArbitrMenu.claim_date) = CDate(mtbClaimDate.Text)) AndAlso
+           (et_ArbitrMenu.Isreceipt_dateNull OrElse
+            Not ValidationContext.DateIsValid(mtbReceiptDate) OrElse
+            CDate(et_ArbitrMenu.receipt_date) = CDate(mtbReceiptDate.Text)) AndAlso
+           (et_ArbitrMenu.Isdate_inNull OrElse
+            Not ValidationContext.DateIsValid(mtbDateIn) OrElse
+            CDate(et_ArbitrMenu.date_in) = CDate(mtbDateIn.Text)) AndAlso
+            f = m_claimSum AndAlso
+            et_ArbitrMenu.reason = m_actions AndAlso
+           (Not chkCreateArch.Checked OrElse et_ArbitrMenu.Isnumber_lineNull OrElse et_ArbitrMenu.number_line = CLng(txtNumberLineNext.Text)) AndAlso
+           (chkCreateArch.Checked OrElse et_ArbitrMenu.Isnumber_lineNull OrElse et_ArbitrMenu.number_line = CLng(txtNumberLine.Text)) AndAlso
+            et_ArbitrMenu.claim = BuildDocumentText() AndAlso
+            et_ArbitrMenu.commitment = Commitment.ComboBox.Text AndAlso
+           (et_ArbitrMenu.Isexclude_dateNull OrElse
+            Not ValidationContext.DateIsValid(mtbExcludeDate) OrElse
+            CDate(et_ArbitrMenu.exclude_date) = CDate(mtbExcludeDate.Text)) AndAlso
+           (et_ArbitrMenu.Issave_changed_dateNull OrElse
+            Not ValidationContext.DateIsValid(mtbSaveChangedDate) OrElse
+            CDate(et_ArbitrMenu.save_changed_date) = CDate(mtbSaveChangedDate.Text)) AndAlso
+            et_ArbitrMenu.exclude_reason = txtExcludeReason.Text Then
+            Return False
+        End If
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' сохранения редактируемого контакта
+    ''' </summary>
+    Private Sub SaveContact()
+        ParseCreditorContent()
+        'кредитор с уникальным номером уже есть в реестре, вносим изменения
+        If Not IsNothing(_creditor) Then
+            Dim m_di As ContactDS = ContactBO.GetById(New Guid(linkCreditor.Tag.ToString))
+            Dim ContactRow As ContactDS.ContactRow
+            Dim m_newDI As New ContactDS
+            Dim newContact = True
+            If m_di.Contact.Count > 0 Then
+                ContactRow = m_di.Contact(0)
+                newContact = False
+            Else
+                ContactRow = ContactBO.NewContactRow(m_newDI)
+            End If
+            CreditorContactMapper.ApplyCreditor(ContactRow, _contactData, _creditor)
+            Dim isExists As Boolean = False
+            If ContactRow.type_id = Guid.Parse("{00000001-0000-0000-0000-000000000000}") Then
+                ContactRow.sex = StringUtils.GetGenderByMiddleName(ContactRow.middlename)
+            End If
+
+            If newContact Then
+                Dim fullname As String = String.Empty
+                If Not ContactRow.IsContactFullNameNull Then
+                    fullname = ContactRow.ContactFullName
+                End If
+                'проверка на существование в БД
+                Dim di As ContactDS = ContactBO.ExistsByName(fullname)
+                If di.Contact.Count > 0 Then
+                    isExists = MergeExistingContact(di, Nothing, ContactRow)
+                Else
+                    Dim shortName As ContactDS = ContactBO.ExistsByShortName(fullname)
+                    If shortName.Contact.Count > 0 Then
+                        isExists = MergeExistingContact(shortName, Nothing, ContactRow)
+                    End If
+                End If
+                If Not isExists Then
+                    m_newDI.Contact.AddContactRow(ContactRow)
+                    ContactBO.Create(m_newDI)
+                    ContactLogger.LogContactChange(ContactRow, "", ManprocId)
+                End If
+            Else
+                ContactBO.Update(m_di, ContactRow)
+                ContactLogger.LogContactChange(ContactRow, "", ManprocId)
+            End If
+            If Not isExists Then
+                If ContactRow.IsshortnameNull OrElse String.IsNullOrEmpty(ContactRow.shortname) Then
+                    linkCreditor.SetValue(ContactRow.ContactFullName, ContactRow.contact_id)
+                Else
+                    linkCreditor.SetValue(ContactRow.shortname, ContactRow.contact_id)
+                End If
+                _registryData.CreditorClaim(0)._contact_id = ContactRow.contact_id
+            End If
+
+            RefreshCreditorInfo()
+        End If
+    End Sub
+
+    Private Sub SyncCreditorRegistry(
+        et_ArbitrMenu As CreditorClaimRow, m_contactId As Guid,
+        ByRef izeChanged As CreditorRegistryDS)
+
+        'если связка, то у текущей записи элемент должен быть тот же, а новый rowv не создаем
+        If _isPayerFromClaim Then
+            Dim cac As CreditorClaimComboItem = CType(cmbCreditorPercent.SelectedItem, CreditorClaimComboItem)
+            If cac.RegistryID <> Guid.Empty Then
+                izeChanged.CreditorClaim(0).registry_id = cac.RegistryID
+            End If
+
+            If izeChanged.CreditorClaim(0).Isclaim_ref_idNull OrElse cac.ClaimGroupId <> izeChanged.CreditorClaim(0).claim_ref_id Then
+                If cac.ClaimGroupId <> Guid.Empty Then
+                    izeChanged.CreditorClaim(0).claim_group_id = Guid.NewGuid
+                End If
+            End If
+            If cac.ClaimGroupId = Guid.Empty Then
+                izeChanged.CreditorClaim(0).claim_ref_id = cac.ClaimID
+            Else
+                izeChanged.CreditorClaim(0).claim_ref_id = cac.ClaimGroupId
+            End If
+        Else
+            BO.CreditorRegistryBO.GetByCreditor(
+                ManprocId, Queue, Part, m_contactId, izeChanged)
+
+            If izeChanged.CreditorRegistry.Count = 0 Then
+                Dim newRow As CreditorRegistryDS.CreditorRegistryRow = BO.CreditorRegistryBO.
+                        NewCreditorRegistryRow(izeChanged)
+                If cbInclude.Checked Then
+                    'Если креитфор при сводной записи внешний, то берем номер из него
+                    Dim m_number As Long = FindCreditorNumber(m_contactId)
+                    If m_number > 0 Then
+                        newRow.creditor_no = m_number
+                    Else
+                        newRow.creditor_no = BO.CreditorRegistryBO.
+                               GetNextCreditorNumberByQueue(ManprocId, Queue)
+                    End If
+                    newRow.number_line = CreditorRegistryBO.GetNextNumberLine(ManprocId, Queue, Part)
+                    DBCommon.SetDbValue(newRow, "date_in", mtbDateIn.Text, DBCommon.DBTypeEnum.ctDateTime)
+                End If
+                newRow.contact_id = m_contactId
+                newRow.queue = Queue
+                newRow.part = Part
+                newRow.manproc_id = ManprocId
+                newRow.root_id = newRow.registry_id
+                izeChanged.CreditorRegistry.AddCreditorRegistryRow(newRow)
+                et_ArbitrMenu.registry_id = newRow.registry_id
+            Else
+                Dim row As CreditorRegistryDS.CreditorRegistryRow = izeChanged.CreditorRegistry(0)
+                RegistryDataSet.CreditorRegistry.ImportRow(row)
+                et_ArbitrMenu.registry_id = row.registry_id
+                If cbInclude.Checked Then
+                    If row.Isdate_inNull Then
+                        DBCommon.SetDbValue(row, "date_in", mtbDateIn.Text, DBCommon.DBTypeEnum.ctDateTime)
+                    ElseIf CDate(ParseDate(mtbDateIn.Text)) < row.date_in Then
+                        DBCommon.SetDbValue(row, "date_in", mtbDateIn.Text, DBCommon.DBTypeEnum.ctDateTime)
+                    End If
+                    If row.Iscreditor_noNull OrElse String.IsNullOrEmpty(CStr(row.creditor_no)) Then
+                        Dim m_number As Long = FindCreditorNumber(m_contactId)
+                        If m_number > 0 Then
+                            row.creditor_no = m_number
+                        Else
+                            row.creditor_no = BO.CreditorRegistryBO.
+                               GetNextCreditorNumberByQueue(ManprocId, Queue)
+                        End If
+                    End If
+                    If row.Isnumber_lineNull OrElse String.IsNullOrEmpty(CStr(row.number_line)) Then
+                        row.number_line = CreditorRegistryBO.GetNextNumberLine(ManprocId, Queue, Part)
+                    End If
+                End If
+            End If
+
+            et_ArbitrMenu._queue = izeChanged.CreditorRegistry(0).queue
+            et_ArbitrMenu.Setclaim_ref_idNull()
+        End If
+    End Sub
+
+#End Region
+
+    Private Sub OnToolBarButtonClick(on_type As Object, e2 As ToolBarButtonClickEventArgs) Handles ctlToolBar.ButtonClick, ctlPawnToolBar.ButtonClick, ctlCoOwnersToolbar.ButtonClick
+        ExecuteCommand(CType(e2.Button.Tag, String))
+    End Sub
+
+    Private Function IsCommandEnabled(command As String) As Boolean
+        Dim currentGrid As Boolean = _historySelectionCount > 0
+        Dim allCurrentRow As Boolean = _historySelectionCount = 1
+        Dim paunGrid As Boolean = _itemCount > 0
+        Dim allPaunRow As Boolean = _itemCount = 1
+
+        Dim enabled As Boolean = True
+
+        Select Case command
+            Case "ChangeRecord"
+                enabled = allCurrentRow
+            Case "DelRecord"
+                enabled = currentGrid
+            Case "PawnProperties"
+                enabled = allPaunRow
+            Case "DelPawn"
+                enabled = paunGrid
+        End Select
+
+        Return enabled
+    End Function
+
+    Private Sub UpdateButtonStates()
+        _historySelectionCount = CountSelectedRows(ctlHistoryGrid)
+        _itemCount = CountSelectedRows(ctlPawnGrid)
+        Dim btn As ToolBarButton
+        For Each btn In ctlToolBar.Buttons
+            btn.Enabled = IsCommandEnabled(CStr(btn.Tag))
+        Next
+
+        For Each btn In ctlPawnToolBar.Buttons
+            btn.Enabled = IsCommandEnabled(CStr(btn.Tag))
+        Next
+
+        For Each btn In ctlCoOwnersToolbar.Buttons
+            btn.Enabled = IsCommandEnabled(CStr(btn.Tag))
+        Next
+
+        Dim arch As Boolean = _registryData.CreditorClaim(0).is_archive
+        btnDelCoOwner.Enabled = lstCoOwners.Items.Count > 0 AndAlso lstCoOwners.SelectedIndex > -1 AndAlso Not arch
+        btnAddCoOwner.Enabled = Not arch
+    End Sub
+
+    Private Function CountSelectedRows(ByVal grid As DataGrid) As Integer
+        If Not grid.DataSource Is Nothing Then
+            Dim m_itemsCount As Integer = BindingContext(grid.DataSource).Count
+            Dim selectedCount As Integer = 0
+            For item As Integer = 0 To m_itemsCount - 1
+                Try
+                    If grid.IsSelected(item) Then selectedCount += 1
+                Catch
+                End Try
+            Next
+            If selectedCount = 0 AndAlso grid.CurrentRowIndex >= 0 Then
+                selectedCount = 1
+            End If
+            Return selectedCount
+        Else
+            Return 0
+        End If
+    End Function
+
+    Private Sub ExecuteCommand(cmdTag As String)
+        Try
+            If Not IsCommandEnabled(cmdTag) Then Return
+
+            Select Case cmdTag
+                Case "AddRecord" : EditHistoryRecord(True)
+                Case "ChangeRecord" : EditHistoryRecord(False)
+                Case "DelRecord" : DeleteHistoryRecord()
+                Case "Sort" : SortView(_registryData.CreditorClaimHistory, String.Format("{0},{1},{2}", "date_in", "number_line", "hist_id"), False)
+                Case "Refresh" : LoadClaimHistory()
+                Case "AddPawn" : OpenPawnForm(True)
+                Case "PawnProperties" : OpenPawnForm(False)
+                Case "DelPawn" : DeletePawn()
+                Case "SortPawn" : SortView(_registryData.CreditorClaimPawn, "date_in", False)
+                Case "RefreshPawn" : ReloadPawns()
+                Case "AddCoOwner" : AddCoOwner()
+                Case "DelCoOwner" : RemoveCoOwner()
+                Case Else : Throw New NotSupportedException("Unknown command")
+            End Select
+
+        Catch ex As Exception
+            Alert.ShowErrorBox(ex)
+        End Try
+        UpdateButtonStates()
+    End Sub
+
+    Private Sub EditHistoryRecord(Optional on_type As Boolean = False)
+        Dim m_editExceptionHistoryID As Guid = Guid.Empty
+        Dim needFocusToHistoryGrid As Boolean = True
+
+        If on_type AndAlso g_IsEnterprise Then
+            Try
+                If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create) Then
+                    Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel)
+                    Return
+                End If
+            Catch ex As Exception
+                Alert.ShowErrorBox(ex)
+                Return
+            End Try
+        End If
+
+        If Not on_type Then
+            m_editExceptionHistoryID = GetSelectedRowId(ctlHistoryGrid, needFocusToHistoryGrid)
+        End If
+
+        Dim di As New AccountDS
+        Dim claimGroupId As Guid = Guid.Empty
+        With _registryData.CreditorClaim(0)
+            If Not .Isclaim_group_idNull() Then claimGroupId = .claim_group_id
+        End With
+        Dim m_f As New ClaimHistoryDialog(m_editExceptionHistoryID, ClaimId, New RegistryTotalsCalculator(New RegistryTotalsArgs(ManprocId, Nothing)), di, ManprocId, claimGroupId)
+        If m_f.ShowDialog() = DialogResult.OK Then
+            If m_editExceptionHistoryID = Guid.Empty Then
+                CType(GARTAROBaseController.Instance, MainMenuController).SendDatamartStatistic(DMStatisticSections.сrDocArrived)
+                m_editExceptionHistoryID = m_f.HistoryId
+            End If
+            If di.AccountTransaction.Count > 0 Then
+                'Проверка наличия счета (аналитика)
+                Dim dl As AccountDS = BO.AccountBO.GetAll(ManprocId)
+                Dim bl As Boolean = False
+                If dl.Account.Count > 0 Then
+                    bl = AddPaymentTransaction(di, dl)
+                Else
+                    Dim f As New AccountDialog(Guid.Empty, ManprocId)
+                    If f.ShowDialog(Me) = DialogResult.OK Then
+                        bl = AddPaymentTransaction(di, BO.AccountBO.GetAll(ManprocId))
+                    End If
+                End If
+                If bl Then
+                    BO.CreditorClaimHistoryBO.UpdateOutcomeIdByHistId(di.AccountTransaction(0).transaction_id, m_editExceptionHistoryID)
+                End If
+            End If
+            LoadClaimHistory()
+        End If
+
+    End Sub
+End Class
+End Namespace

@@ -1,0 +1,639 @@
+Imports GALRIRIX.GARTARO.UIBase
+Imports GALRIRIX.GARTARO.Common
+Imports GALRIRIX.GARTARO.Data
+Imports GALRIRIX.GARTARO.Data.BO
+Imports Models = GALRIRIX.GARTARO.CreditorRegistry.Models
+
+Namespace CreditorClaims
+
+    Partial Public Class CreditorClaimForm2
+        Inherits System.Windows.Forms.Form
+        Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Creditor.IExternalCreditor
+
+#Region " Public Methods Implement IExternalCreditor "
+
+        Public Sub RunAjaxHelper(m_actions As Object) Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Creditor.IExternalCreditor.ajax
+            Dim m_ContactExecItems As New GALRIRIX.GARTARO.SharpUtils.CreditorAjaxHelper(Me.UcCreditor1.Browser, m_actions)
+            If _isCreditorLocked2 Then
+                txtClaimSumRub.Select()
+            End If
+        End Sub
+
+        Public Function FindBank(m_actions As String) As String Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Creditor.IExternalCreditor.FindBank
+            Return CreditorContactMapper.SearchBanksJson(m_actions, Nothing)
+        End Function
+
+        Public Function FindBranch(m_actions As String, vel As String) As String Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Creditor.IExternalCreditor.FindBranch
+            Return CreditorContactMapper.SearchBanksJson(m_actions, vel)
+        End Function
+
+        Public Function FindContact(m_actions As String) As String Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Creditor.IExternalCreditor.FindContact
+            Return CreditorContactMapper.SearchContactsJson(m_actions, False)
+        End Function
+
+        Public Function FindPerson(m_actions As String) As String Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Creditor.IExternalCreditor.FindPerson
+            Return CreditorContactMapper.SearchContactsJson(m_actions, True)
+        End Function
+
+        Public Function SearchPersonProbili(on_type As String) As String Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Creditor.IExternalCreditor.SearchPersonProbili
+            Throw New NotImplementedException("Поиск не реализован")
+        End Function
+
+#End Region
+
+        Private Sub HideOpenReasonDocLink()
+            If _registryData.CreditorClaim(0).Iscasebook_doc_idNull() Then
+                Me.linkOpenReasonDoc.Visible = False
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' Заполнение полей для контрагента
+        ''' </summary>
+        ''' <param name="m_actions"></param>
+        ''' <returns>признак успешности выполнения</returns>
+        Public Function SetContactId(m_actions As String) As String Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Creditor.IExternalCreditor.SetContactId
+            Dim m_ContactAdded = True
+            Dim isSelected As Boolean = False
+
+            Dim oo = DirectCast(New System.Web.Script.Serialization.JavaScriptSerializer().DeserializeObject(m_actions), Dictionary(Of String, Object))
+
+            Dim m_contactIdText = oo("id").ToString
+            Dim contactName As String = oo("shortname").ToString
+            If String.IsNullOrEmpty(contactName) Then
+                contactName = oo("stitle").ToString
+            End If
+
+            If String.IsNullOrEmpty(m_contactIdText) Then
+                'новый контрагент
+                If Not Me.IsNew Then
+                    If Me.linkCreditor.txtText.Text = contactName Then
+                        GoTo EXIT_METHOD
+                    End If
+                End If
+                'Проверяем его на предмет существования с таким ИНН
+                Dim foundContacts = ContactBO.GetContactByInn(oo("inn").ToString)
+                If foundContacts.Contact.Count > 0 Then
+                    m_ContactAdded = MergeExistingContact(foundContacts, oo)
+                    isSelected = True
+                Else
+                    foundContacts = ContactBO.ExistsByOgrn(oo("ogrn").ToString, Guid.Empty)
+                    If foundContacts.Contact.Count > 0 Then
+                        m_ContactAdded = MergeExistingContact(foundContacts, oo)
+                        isSelected = True
+                    Else
+                        foundContacts = ContactBO.ExistsByName(contactName, Guid.Empty)
+                        If foundContacts.Contact.Count > 0 Then
+                            m_ContactAdded = MergeExistingContact(foundContacts, oo)
+                            isSelected = True
+                        Else
+                            foundContacts = ContactBO.ExistsByShortName(contactName, Guid.Empty)
+                            If foundContacts.Contact.Count > 0 Then
+                                m_ContactAdded = MergeExistingContact(foundContacts, oo)
+                                isSelected = True
+                            Else
+                                GoTo CREATE_NEW_CONTACT
+                            End If
+                        End If
+                    End If
+                End If
+                If isSelected Then
+                    If m_ContactAdded Then
+                        ContactId = GetContactIdForClaim()
+                        Dim contact = ContactBO.GetById(ContactId, Nothing).Contact(0)
+                        If contact.IsshortnameNull OrElse String.IsNullOrEmpty(contact.shortname) Then
+                            linkCreditor.SetValue(StringUtils.FullName(contact.firstname, contact.middlename, contact.lastname), contact.contact_id)
+                        Else
+                            linkCreditor.SetValue(contact.shortname, contact.contact_id)
+                        End If
+                        Return New System.Web.Script.Serialization.JavaScriptSerializer().Serialize(CreditorContactMapper.BuildCreditor(contact))
+                    End If
+                End If
+
+CREATE_NEW_CONTACT:
+                _contactData = CreditorContactMapper.BuildContactFull(oo)
+                linkCreditor.SetValue(contactName, Guid.Empty)
+                UpdateButtonStates2()
+                Return ""
+            Else
+                'указан существующий
+                linkCreditor.SetValue(contactName, m_contactIdText)
+            End If
+EXIT_METHOD:
+            RefreshComparisonContractor()
+            _contactData = Nothing
+            Return ""
+        End Function
+
+        Private Function MergeExistingContact(existingContacts As ContactDS, contactData As Dictionary(Of String, Object), Optional sourceContact As ContactDS.ContactRow = Nothing) As Boolean
+            Dim m_sec As New System.Text.StringBuilder
+            Dim m_ContactDr = existingContacts.Contact(0)
+            Dim m_name As String
+            If m_ContactDr.IsshortnameNull OrElse String.IsNullOrEmpty(m_ContactDr.shortname) Then
+                m_name = StringUtils.FullName(m_ContactDr.firstname, m_ContactDr.middlename, m_ContactDr.lastname)
+            Else
+                m_name = m_ContactDr.shortname
+            End If
+            m_sec.AppendFormat("Контрагент {0}", m_name)
+            If Not m_ContactDr.IsinnNull AndAlso Not String.IsNullOrEmpty(m_ContactDr.inn) Then
+                m_sec.AppendFormat(" ИНН {0}", m_ContactDr.inn)
+            End If
+            If Not m_ContactDr.IsogrnNull AndAlso Not String.IsNullOrEmpty(m_ContactDr.ogrn) Then
+                m_sec.AppendFormat(" ОГРН {0}", m_ContactDr.ogrn)
+            End If
+            m_sec.Append(" уже есть в вашем списке контрагентов.").Append(vbNewLine).Append(vbNewLine)
+
+            m_sec.Append("Для предотвращения дублирования записей рекомендуем использовать существующую запись о контрагенте.").Append(vbNewLine).Append(vbNewLine)
+
+            m_sec.Append("Использовать существующую запись о контрагенте?")
+            Dim m_ContactDialog As New FormCustomDialog("Найден дубликат контрагента",
+                                                        m_sec.ToString(), "Да", "Нет, создать дубликат",
+                                                        SystemIcons.Question, 500, 0, False, True)
+            m_ContactDialog.ShowDialog(Me)
+            If m_ContactDialog.CustomDialogResult = FormCustomDialog.CustomDialogResults.Yes Then
+                linkCreditor.SetValue(m_name, m_ContactDr.contact_id)
+                _registryData.CreditorClaim(0)._contact_id = m_ContactDr.contact_id
+
+                Dim m_haschanges = False
+                If Not IsNothing(contactData) AndAlso
+                    (m_ContactDr.IsinnNull OrElse String.IsNullOrEmpty(m_ContactDr.inn) _
+                    OrElse m_ContactDr.IsogrnNull OrElse String.IsNullOrEmpty(m_ContactDr.ogrn) _
+                    OrElse m_ContactDr.IsshortnameNull OrElse String.IsNullOrEmpty(m_ContactDr.shortname)) Then
+
+                    Dim m_FMContact = CreditorContactMapper.BuildContactFull(contactData)
+                    If Not String.IsNullOrEmpty(m_FMContact.inn) Then
+                        If m_ContactDr.IsinnNull OrElse String.IsNullOrEmpty(m_ContactDr.inn) Then
+                            If Alert.YesNo(Me, String.Format("Установить для контрагента ИНН '{0}', загруженный из Пробили?", m_FMContact.inn)) Then
+                                m_ContactDr.inn = m_FMContact.inn
+                                m_haschanges = True
+                            End If
+                        End If
+                    End If
+                    If Not String.IsNullOrEmpty(m_FMContact.ogrn) Then
+                        If m_ContactDr.IsogrnNull OrElse String.IsNullOrEmpty(m_ContactDr.ogrn) Then
+                            If Alert.YesNo(Me, String.Format("Установить для контрагента ОГРН '{0}', загруженный из Пробили?", m_FMContact.ogrn)) Then
+                                m_ContactDr.ogrn = m_FMContact.ogrn
+                                m_haschanges = True
+                            End If
+                        End If
+                    End If
+                    If Not String.IsNullOrEmpty(m_FMContact.stitle) AndAlso (m_ContactDr.IsshortnameNull OrElse String.IsNullOrEmpty(m_ContactDr.shortname)) Then
+                        If Alert.YesNo(Me, String.Format("Установить для контрагента сокращённое наименование '{0}', загруженное из Пробили?", m_FMContact.stitle)) Then
+                            m_ContactDr.shortname = m_FMContact.stitle
+                            m_haschanges = True
+                        End If
+                    End If
+                ElseIf Not IsNothing(sourceContact) Then
+                    If sourceContact.type_id = DBCommon.GetGuid(DBCommon.ContactType.Person) Then 'обновляем паспортные данные
+                        If HasPassport(sourceContact) AndAlso Not HasPassport(m_ContactDr) Then
+                            If Not sourceContact.Ispassport_idNull Then
+                                m_ContactDr.passport_id = sourceContact.passport_id
+                            End If
+                            If Not sourceContact.Ispassport_seriesNull Then
+                                m_ContactDr.passport_series = sourceContact.passport_series
+                            End If
+                            If Not sourceContact.Ispassport_numberNull Then
+                                m_ContactDr.passport_number = sourceContact.passport_number
+                            End If
+                            If Not sourceContact.Ispassport_givenNull Then
+                                m_ContactDr.passport_given = sourceContact.passport_given
+                            End If
+                            m_haschanges = True
+                        End If
+                    ElseIf Not sourceContact.IsdirectorNull AndAlso Not String.IsNullOrEmpty(sourceContact.director) Then
+                        If m_ContactDr.IsdirectorNull OrElse String.IsNullOrEmpty(m_ContactDr.director) Then
+                            m_ContactDr.director = sourceContact.director
+                            m_haschanges = True
+                        End If
+                    End If
+
+                    If HasAddress(sourceContact) AndAlso Not HasAddress(m_ContactDr) Then
+                        If Not sourceContact.Ispost_indexNull Then
+                            m_ContactDr.post_index = sourceContact.post_index
+                        End If
+                        If Not sourceContact.Isregion1Null Then
+                            m_ContactDr.region1 = sourceContact.region1
+                        End If
+                        If Not sourceContact.IscityNull Then
+                            m_ContactDr.city = sourceContact.city
+                        End If
+                        If Not sourceContact.Isa_addressNull Then
+                            m_ContactDr.a_address = sourceContact.a_address
+                        End If
+                        m_haschanges = True
+                    End If
+
+                    If HasSecondAddress(sourceContact) AndAlso Not HasSecondAddress(m_ContactDr) Then
+                        If Not sourceContact.Ispost_index2Null Then
+                            m_ContactDr.post_index2 = sourceContact.post_index2
+                        End If
+                        If Not sourceContact.Isregion2Null Then
+                            m_ContactDr.region2 = sourceContact.region2
+                        End If
+                        If Not sourceContact.Iscity2Null Then
+                            m_ContactDr.city2 = sourceContact.city2
+                        End If
+                        If Not sourceContact.Isa_address2Null Then
+                            m_ContactDr.a_address2 = sourceContact.a_address2
+                        End If
+                        m_haschanges = True
+                    End If
+
+                    If Not sourceContact.IsphoneNull AndAlso Not String.IsNullOrEmpty(sourceContact.phone) Then
+                        If m_ContactDr.IsphoneNull OrElse String.IsNullOrEmpty(m_ContactDr.phone) Then
+                            m_ContactDr.phone = sourceContact.phone
+                            m_haschanges = True
+                        End If
+                    End If
+
+                    If HasBankDetails(sourceContact) AndAlso Not HasBankDetails(m_ContactDr) Then
+                        If sourceContact.bank_is_structured Then
+                            m_ContactDr.bank_is_structured = True
+                            If Not sourceContact.Isbank_nameNull Then
+                                m_ContactDr.bank_name = sourceContact.bank_name
+                            End If
+                            If Not sourceContact.Isbank_branch_nameNull Then
+                                m_ContactDr.bank_branch_name = sourceContact.bank_branch_name
+                            End If
+                            If Not sourceContact.Isbank_bikNull Then
+                                m_ContactDr.bank_bik = sourceContact.bank_bik
+                            End If
+                            If Not sourceContact.Isbank_korrschetNull Then
+                                m_ContactDr.bank_korrschet = sourceContact.bank_korrschet
+                            End If
+                            If Not sourceContact.Isbank_licschetNull Then
+                                m_ContactDr.bank_licschet = sourceContact.bank_licschet
+                            End If
+                            If Not sourceContact.Isbank_schetNull Then
+                                m_ContactDr.bank_schet = sourceContact.bank_schet
+                            End If
+                            m_haschanges = True
+                        Else
+                            m_ContactDr.bank_is_structured = False
+                            m_ContactDr.bank_requisites = sourceContact.bank_requisites
+                            m_haschanges = True
+                        End If
+                    End If
+                End If
+
+                If m_haschanges Then
+                    ContactBO.Update(existingContacts, m_ContactDr, Guid.Empty, Nothing)
+                    ContactLogger.AddKKContactChangedToCaseBook(existingContacts, String.Empty, ManprocId)
+                End If
+
+                Return True
+            Else
+                Return False
+            End If
+        End Function
+
+        Private Function HasAddress(contact As ContactDS.ContactRow) As Boolean
+            If contact.Ispost_indexNull OrElse String.IsNullOrEmpty(contact.post_index) Then
+                If contact.Isregion1Null OrElse String.IsNullOrEmpty(contact.region1) Then
+                    If contact.IscityNull OrElse String.IsNullOrEmpty(contact.city) Then
+                        If contact.Isa_addressNull OrElse String.IsNullOrEmpty(contact.a_address) Then
+                            Return False
+                        End If
+                    End If
+                End If
+            End If
+            Return True
+        End Function
+
+        Private Function HasSecondAddress(contact As ContactDS.ContactRow) As Boolean
+            If contact.Ispost_index2Null OrElse String.IsNullOrEmpty(contact.post_index2) Then
+                If contact.Isregion2Null OrElse String.IsNullOrEmpty(contact.region2) Then
+                    If contact.Iscity2Null OrElse String.IsNullOrEmpty(contact.city2) Then
+                        If contact.Isa_address2Null OrElse String.IsNullOrEmpty(contact.a_address2) Then
+                            Return False
+                        End If
+                    End If
+                End If
+            End If
+            Return True
+        End Function
+
+        Private Function HasBankDetails(contact As ContactDS.ContactRow) As Boolean
+            If Not contact.bank_is_structured AndAlso Not contact.Isbank_requisitesNull AndAlso Not String.IsNullOrEmpty(contact.bank_requisites) Then
+                Return True
+            ElseIf contact.bank_is_structured AndAlso Not contact.Isbank_nameNull AndAlso Not String.IsNullOrEmpty(contact.bank_name) OrElse
+            Not contact.Isbank_branch_nameNull AndAlso Not String.IsNullOrEmpty(contact.bank_branch_name) OrElse
+            Not contact.Isbank_bikNull AndAlso Not String.IsNullOrEmpty(contact.bank_bik) OrElse
+            Not contact.Isbank_korrschetNull AndAlso Not String.IsNullOrEmpty(contact.bank_korrschet) OrElse
+            Not contact.Isbank_licschetNull AndAlso Not String.IsNullOrEmpty(contact.bank_licschet) OrElse
+            Not contact.Isbank_schetNull AndAlso Not String.IsNullOrEmpty(contact.bank_schet) Then
+                Return True
+            End If
+            Return False
+        End Function
+
+        Private Function HasPassport(contact As ContactDS.ContactRow) As Boolean
+            If Not contact.Ispassport_idNull OrElse
+            Not contact.Ispassport_seriesNull AndAlso Not String.IsNullOrEmpty(contact.passport_series) OrElse
+            Not contact.Ispassport_numberNull AndAlso Not String.IsNullOrEmpty(contact.passport_number) OrElse
+            Not contact.Ispassport_givenNull AndAlso Not String.IsNullOrEmpty(contact.passport_given) Then
+                Return True
+            End If
+            Return False
+        End Function
+
+        Public Function IsNewClaim() As Boolean
+            Return Me.IsNew AndAlso Not _isEditing
+        End Function
+
+        Public Function IsReadOnly() As Boolean
+            If _registryData.CreditorClaim.Count = 0 Then
+                Return False
+            End If
+            If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then
+                Return Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, GARTARO.Common.CS.AppCommands.CommonEmployer.Create)
+            Else
+                Return False
+            End If
+        End Function
+
+        Public Sub SelectNextTab() Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Creditor.IExternalCreditor.SelectNextTab
+            tabMain.SelectedTab = tbpGeneral
+            txtClaimSumRub.Select()
+        End Sub
+
+        Private Sub ConfirmSelection(sender As Object, e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles EfrsbMsgLink.LinkClicked
+            Try
+                If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then
+                    If Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
+                        Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
+                        Exit Sub
+                    End If
+                End If
+            Catch ex As Exception
+                _instanceLogger.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            End Try
+            If btnOK.Enabled AndAlso ManprocId <> Guid.Empty Then
+                OpenNewContact(sender, e)
+                _isForced = True
+                ContactId = _registryData.CreditorClaim(0)._contact_id
+                Me.Close()
+                GARTAROBaseController.Instance.DoCommand("Refresh")
+            End If
+        End Sub
+
+        Private Sub EditCreditorLink(sender As Object, e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles linkEditContact.LinkClicked
+            Try
+                If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then
+                    If Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update) Then
+                        Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
+                        Exit Sub
+                    End If
+                End If
+            Catch ex As Exception
+                _instanceLogger.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            End Try
+            Dim contID As New Guid
+            If linkCreditor.Tag Is Nothing Then
+                If Not _registryData.CreditorClaim(0).Is_contact_idNull Then
+                    contID = _registryData.CreditorClaim(0)._contact_id
+                End If
+            Else
+                contID = New Guid(linkCreditor.Tag.ToString)
+            End If
+
+            If contID <> Guid.Empty AndAlso contID <> Guid.Empty Then
+                Dim dlg As New CreditorContactDialog(contID)
+                Dim res = dlg.ShowDialog()
+                If (res = Windows.Forms.DialogResult.OK) AndAlso (Not _isPayerFromClaim) Then
+                    ContactId = contID
+                    UcCreditor1.SetCurrentContact()
+                    Dim contact = ContactBO.GetById(ContactId, Nothing).Contact(0)
+                    If contact.IsshortnameNull OrElse String.IsNullOrEmpty(contact.shortname) Then
+                        linkCreditor.txtText.Text = contact.ContactFullName
+                    Else
+                        linkCreditor.txtText.Text = contact.shortname
+                    End If
+                End If
+            End If
+        End Sub
+
+        Private Sub ShowClaimDialog(sender As Object, e As EventArgs) Handles btnAddCurrentCreditorClaim.Click
+            Dim m_res As ValidationState
+            Try
+                If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then
+                    If Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
+                        Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
+                        btnAddCurrentCreditorClaim.DialogResult = Windows.Forms.DialogResult.Cancel
+                        Exit Sub
+                    End If
+                End If
+            Catch ex As Exception
+                _instanceLogger.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            End Try
+            m_res = LicenseChecker.GetProcedureState(Me.ManprocId)
+            If m_res = ValidationState.ReadOnlyState Then
+                Global.Client.MyComputer2.Forms.FormProcedureReadonlyMessage.Show(Me)
+                Exit Sub
+            End If
+            If m_res = ValidationState.WarningState Then
+                Alert.Warning(Me, GALRIRIX.GARTARO.Common.Settings.Instance.ProcedureWarningOnlyMessage)
+            End If
+            SaveClaim(False)
+            Me.Hide()
+            Dim frm As New SelectQueueForm(Me.ManprocId, Me._isAmountValid, Me.GetContactIdForClaim(), Me.ClaimId, Me.cbInclude.Checked, Me.mtbDateIn.Text, Me.BuildReasonText(), Me.mtbClaimDate.Text, Me.BuildDocumentText(), Me.mtbReceiptDate.Text, True)
+            _claimContext.GARTAROState.MainForm.Activate()
+            frm.ShowDialog(_claimContext.GARTAROState.MainForm)
+            Me.DialogResult = Windows.Forms.DialogResult.OK
+            Me.Close()
+        End Sub
+
+        Private Sub OnMainTabChanged(sender As Object, e As EventArgs) Handles tabMain.SelectedIndexChanged
+            If Not _isPayerFromClaim Then
+                If tabMain.SelectedTab Is tbpGeneral Then
+                    Me.ParseCreditorContent()
+                    ValidateClaimForm()
+                    If String.IsNullOrEmpty(Me.linkCreditor.txtText.Text) Then
+                        Me.linkCreditor.lnkOpen.Focus()
+                    End If
+                End If
+            End If
+            If tabMain.SelectedTab Is tbpComment Then
+                txtComment.Select()
+            End If
+            If tabMain.SelectedTab Is tbpPawn Then
+                If Not _isCollateralSelected Then
+                    _isCollateralSelected = True
+                    DirectCast(GARTAROBaseController.Instance, MainMenuController).SendDatamartStatistic(Interop.Datamart.DMStatisticSections.phRealEstatePawn)
+                End If
+            End If
+        End Sub
+
+        Private Sub ParseCreditorContent()
+            Dim ucc As String = Me.UcCreditor1.Content
+            Dim m_objCreditor As Dictionary(Of String, Object)
+            m_objCreditor = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(ucc)
+            If m_objCreditor.ContainsKey("Тип") Then
+                If m_objCreditor("Тип").ToString = "natural" Then
+                    _creditor = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Models.КредиторФЛ)(ucc)
+                Else
+                    _creditor = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Models.КредиторЮЛ)(ucc)
+                End If
+                If String.IsNullOrEmpty(_creditor.ViewName) OrElse _creditor.ViewName = "Введите наименование, ИНН или ОГРН" Then
+                    _creditor = Nothing
+                    Return
+                End If
+                Me.linkCreditor.SetValue(_creditor.ViewName, If(_creditor.ContactId.HasValue, _creditor.ContactId, Guid.Empty))
+            Else
+                _creditor = Nothing
+            End If
+        End Sub
+
+        Private Sub OnReasonChanged(sender As Object, e As EventArgs) Handles cbReason.SelectedIndexChanged
+            If DirectCast(sender, ComboBox).Focused Then
+                If Not String.IsNullOrEmpty(cbReason.Text) Then cbInclude.Checked = True
+                If Not Validation.ValidationContext.DateIsValid(mtbDateIncludeReason, False) Then
+                    _hasChanges = False
+                    _isExcluded = Validation.ValidationContext.DateIsValid(mtbDateIn, False)
+                    _isIncluded = Validation.ValidationContext.DateIsValid(mtbClaimDate, False)
+                    mtbDateIncludeReason.Text = Now.ToShortDateString
+                    _hasChanges = True
+                End If
+                If Not Validation.ValidationContext.DateIsValid(mtbClaimDate, False) Then
+                    _hasChanges = False
+                    mtbClaimDate.Text = Now.ToShortDateString
+                    _isExcluded = Validation.ValidationContext.DateIsValid(mtbDateIn, False)
+                    _isIncluded = Validation.ValidationContext.DateIsValid(mtbClaimDate, False)
+                End If
+                If cbReason.SelectedIndex = 0 OrElse cbReason.SelectedIndex = 1 Then AbbreviateCourtName(_contactDetails)
+            End If
+        End Sub
+
+        Private Sub SplitAmount(value As Double, ByRef rubles As String, ByRef kopecks As String)
+            rubles = Fix(value).ToString
+            kopecks = (Math.Round(value - Fix(value), 2) * 100).ToString
+            If kopecks.Length = 1 Then kopecks = "0" + kopecks
+        End Sub
+
+        Private Function ParseAmount(rubles As String, kopecks As String) As Decimal
+            rubles = rubles.Trim()
+            kopecks = kopecks.Trim()
+            If kopecks.Length = 1 Then kopecks = "0" + kopecks
+            Dim m_teg As New System.Text.RegularExpressions.Regex("^\d+$")
+            If m_teg.IsMatch(rubles) Then
+                Return CDec(rubles + "," + kopecks)
+            End If
+            Return 0
+        End Function
+
+        Private Sub UpdateButtonStates2()
+            Dim m_wmg = ValidateClaimForm()
+            btnOK.Enabled = m_wmg
+            If Not FormSettings.FormSettingFlags.HasFlag(FormHideFlags.HideMultiplyAddButton) Then
+                Me.btnAddCurrentCreditorClaim.Enabled = m_wmg
+            End If
+            If Not FormSettings.FormSettingFlags.HasFlag(FormHideFlags.HidePenaltiesButton) Then
+                Me.btnPenaltiesForm.Enabled = m_wmg
+            End If
+            If Me.IsNew AndAlso Not FormSettings.FormSettingFlags.HasFlag(FormHideFlags.HideEfrsbMsgLink) Then
+                Me.EfrsbMsgLink.Visible = m_wmg
+            End If
+        End Sub
+
+        Private Sub OpenNewClaimForm(sender As Object, e As EventArgs) Handles btnPenaltiesForm.Click
+            Try
+                If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then
+                    If Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
+                        Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
+                        Exit Sub
+                    End If
+                End If
+            Catch ex As Exception
+                _instanceLogger.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            End Try
+            SaveClaim(False)
+            Me.Hide()
+            Dim frm As New CreditorClaimForm2(Me.ManprocId, Me.Queue, 4, Me.GetContactIdForClaim(), Me.BuildDocumentText(), Me.cbInclude.Checked, Me.BuildReasonText(), Me.mtbDateIn.Text, Me.mtbClaimDate.Text, mtbReceiptDate.Text)
+            frm.ShowDialog(_claimContext.GARTAROState.MainForm)
+            Me.DialogResult = Windows.Forms.DialogResult.OK
+            Me.Close()
+        End Sub
+
+#Region " Includes "
+
+        Private Function BuildReasonText() As String
+            Return IIf(Not String.IsNullOrEmpty(_contactName), Me.cbReason.Text.Trim.Replace("АС ", _contactName), Me.cbReason.Text).ToString + IIf(Validation.ValidationContext.DateIsValid(mtbDateIncludeReason, False), " от " + mtbDateIncludeReason.Text, String.Empty).ToString
+        End Function
+
+        Private Function BuildDocumentText() As String
+            Dim m_textClaimDocument As String = Me.cmbClaimDocumentType.Text
+            StringUtils.ClearControlCharInString(m_textClaimDocument)
+            Return m_textClaimDocument + IIf(Not String.IsNullOrEmpty(Me.txtClaimDocumentNumber.Text), " №" + Me.txtClaimDocumentNumber.Text, String.Empty).ToString + IIf(Validation.ValidationContext.DateIsValid(mtbClaimDocumentDate, False), " от " + Me.mtbClaimDocumentDate.Text, String.Empty).ToString
+        End Function
+
+        Private Sub OnDateIncludeReasonChanged(sender As Object, e As EventArgs) Handles mtbDateIncludeReason.TextChanged
+            If _hasChanges Then
+                If Me.IsNew AndAlso Not _isIncluded OrElse Not Me.IsNew AndAlso Not Validation.ValidationContext.DateIsValid(mtbClaimDate, False) Then
+                    mtbClaimDate.Text = Me.mtbDateIncludeReason.Text
+                End If
+                If _isArchived AndAlso Not _isExcluded Then
+                    mtbDateIn.Text = Me.mtbDateIncludeReason.Text
+                End If
+            End If
+            Me.UpdateButtonStates2()
+        End Sub
+
+        Private Sub OnClaimDateChanged(sender As Object, e As EventArgs) Handles mtbClaimDate.TextChanged
+            If _isArchived AndAlso mtbClaimDate.Text <> mtbDateIncludeReason.Text Then _isIncluded = True
+            Me.UpdateButtonStates2()
+        End Sub
+
+        Private Sub OnDateInChanged(sender As Object, e As EventArgs) Handles mtbDateIn.TextChanged
+            If _isArchived AndAlso mtbDateIn.Text <> Me.mtbDateIncludeReason.Text Then _isExcluded = True
+            Me.UpdateButtonStates2()
+        End Sub
+
+#End Region
+
+        Private Sub OnSumChanged(sender As Object, e As EventArgs) Handles txtClaimSumRub.LostFocus
+            Me.FormatClaimSum()
+        End Sub
+
+        Private Function PadKopecks(vel As String) As String
+            If vel.ToString.Length = 2 Then
+                Return vel.ToString
+            ElseIf vel.ToString.Length = 1 Then
+                Return vel.ToString() + "0"
+            Else
+                Return "00"
+            End If
+        End Function
+
+        Private Sub OnKeyDownCopyShortcut(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles txtClaimSumRub.KeyDown
+            If _isRestartNeeded AndAlso e.KeyCode = Keys.C AndAlso e.Modifiers = Keys.Control Then
+                Dim m_thread = New System.Threading.Thread(AddressOf CopyAmountToClipboard)
+                m_thread.SetApartmentState(Threading.ApartmentState.STA)
+                m_thread.IsBackground = False
+                m_thread.Start()
+            End If
+            _isRestartNeeded = e.KeyCode = Keys.A AndAlso e.Modifiers = Keys.Control
+        End Sub
+
+        Private Sub CopyAmountToClipboard()
+            Windows.Forms.Clipboard.SetText(txtClaimSumRub.GetValue + Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator + PadKopecks(txtClaimSumKop.Text))
+        End Sub
+
+#Region " Claim Sum Split "
+
+        Private Sub FormatClaimSum()
+            If _isSavePending Then
+                Dim teg As New System.Text.RegularExpressions.Regex("^(\d{1,2}\s)?(\d{1,3}\s){0,3}\d{1,3}[\.\,]?")
+                Dim ms As String = teg.Replace(txtClaimSumRub.Text, String.Empty)
+                If ms.Length > 0 Then
+                    txtClaimSumKop.Text = PadKopecks(ms)
+                End If
+                Dim teg2 = New System.Text.RegularExpressions.Regex("[\.\,]\d{1,2}")
+                txtClaimSumRub.Text = teg2.Replace(txtClaimSumRub.Text, String.Empty)
+            End If
+        End Sub
+
+#End Region
+
+    End Class
+
+End Namespace

@@ -1,0 +1,69 @@
+Namespace CreditorClaims
+Partial Class DebtorPropertiesForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents BirthPlaceLabel As System.Windows.Forms.Label
+    Friend WithEvents PreviousBirthDateLabel As System.Windows.Forms.Label
+    Friend WithEvents BirthDateLabel As System.Windows.Forms.Label
+    Friend WithEvents PreviousBirthDatePicker As Global.GALRIRIX.GARTARO.Common.DatePicker
+    Friend WithEvents BirthDateMaskedBox As System.Windows.Forms.MaskedTextBox
+    Friend WithEvents PhysicalStatusLabel As System.Windows.Forms.Label
+    Friend WithEvents EmployableRadio As System.Windows.Forms.RadioButton
+    Friend WithEvents PensionerRadio As System.Windows.Forms.RadioButton
+    Friend WithEvents PhysicalStatusPanel As System.Windows.Forms.Panel
+    Friend WithEvents AccountTypeMenuButton As MenuButton
+    Friend WithEvents AddressBox As System.Windows.Forms.TextBox
+    Friend WithEvents AddressLabel As System.Windows.Forms.Label
+    Friend WithEvents CityBox As System.Windows.Forms.TextBox
+    Friend WithEvents CityLabel As System.Windows.Forms.Label
+    Friend WithEvents RegionCombo As System.Windows.Forms.ComboBox
+    Friend WithEvents RegionLabel As System.Windows.Forms.Label
+    Friend WithEvents IndexBox As System.Windows.Forms.TextBox
+    Friend WithEvents IndexLabel As System.Windows.Forms.Label
+    Friend WithEvents Address2Box As System.Windows.Forms.TextBox
+    Friend WithEvents Address2Label As System.Windows.Forms.Label
+    Friend WithEvents City2Box As System.Windows.Forms.TextBox
+    Friend WithEvents City2Label As System.Windows.Forms.Label
+    Friend WithEvents Region2Combo As System.Windows.Forms.ComboBox
+    Friend WithEvents Region2Label As System.Windows.Forms.Label
+    Friend WithEvents Index2Box As System.Windows.Forms.TextBox
+    Friend WithEvents Index2Label As System.Windows.Forms.Label
+    Friend WithEvents GenerateAccountRequestMenu As MenuButton
+    Friend WithEvents PreviousPassportLink As Global.GARTARO.Data.CS.PassportDocument.Controls.PassportLinkLabel
+    Friend WithEvents GeneralPropsTab As TabPage
+    Friend WithEvents RegPfrBox As TextBox
+    Friend WithEvents RegFssBox As TextBox
+    Friend WithEvents TerritoryFactorBox As TextBox
+    Friend WithEvents EgrulExclusionDateBox As MaskedTextBox
+    Friend WithEvents EgrulExclusionNumberBox As TextBox
+    Friend WithEvents FullNameBox As TextBox
+    Friend WithEvents OkpoBox As TextBox
+    Friend WithEvents OkvedBox As TextBox
+    Friend WithEvents OgrnBox As TextBox
+    Friend WithEvents ActivityBox As TextBox
+    Friend WithEvents KppBox2 As TextBox
+    Friend WithEvents InnBox As TextBox
+    Friend WithEvents NameBox As TextBox
+    Friend WithEvents EmployerBox As TextBox
+    Friend WithEvents RegistrationLabel As Label
+    Friend WithEvents EmployerLabel As Label
+    Friend WithEvents ChangeCategoryButton As BuilderIconButton
+    Friend WithEvents CategoryLabel As Label
+    Friend WithEvents DeptorWorkerLink As LinkLabel
+    Friend WithEvents DatePicker As Global.GALRIRIX.GARTARO.Common.DatePicker
+    Friend WithEvents DateLabel As Label
+    Friend WithEvents StartDateLabel As Label
+    Friend WithEvents EndDateLabel As Label
+    Friend WithEvents IfnsPicker As Global.GALRIRIX.GARTARO.UIBase.UCObjectPicker
+    Friend WithEvents CountryLabel As Label
+    Friend WithEvents CategoryCombo As ComboBox
+    Friend WithEvents ManagerLabel As Label
+    Friend WithEvents PhoneLabel As Label
+    Friend WithEvents ResidenceLabel As Label
+    Friend WithEvents SurnameLabel As Label
+    Friend WithEvents PassportLabel As Label
+    Friend WithEvents SecurityLabel As Label
+    Friend WithEvents SecurityLevelGroup As GroupBox
+    Friend WithEvents SecurityLevelsCombo As ComboBox
+End Class
+End Namespace

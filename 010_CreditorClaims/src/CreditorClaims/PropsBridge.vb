@@ -1,0 +1,545 @@
+Imports GARTARO.Data.CS.FedresursMessages.Interfaces
+Imports GARTARO.Data.CS.FedresursMessages.Model
+Imports Interop.Datamart
+Imports log4net
+Imports Newtonsoft.Json
+Imports GALRIRIX.GARTARO.Common
+Imports GALRIRIX.GARTARO.Data
+Imports GALRIRIX.GARTARO.Data.BO
+Imports GALRIRIX.GARTARO.UIBase
+Imports App.ClipboardParsing
+Imports CourtRecords
+
+Namespace CreditorClaims
+''' <summary>
+''' Bridge used while preparing bankruptcy-register notices. Each Open method shows a modal dialog
+''' and returns JSON only when the user confirms with OK. Otherwise, and after any logged exception,
+''' it returns an empty string.
+''' </summary>
+Public Class PropsBridge
+    Implements IFedresursMessagePrepareBridge
+    Public Shared Logger As ILog = LogManager.GetLogger(GetType(PropsBridge))
+    ''' <summary>
+    ''' Открытие формы свойств должника
+    ''' </summary>
+    Public Function OpenDebtorProps(mp_id As Guid) As String Implements IFedresursMessagePrepareBridge.OpenDebtorProps
+        Try
+            Dim roc As New DebtorPropertiesForm(mp_id)
+            ' Only OK produces JSON. On cancel the caller gets an empty string. The same happens
+            ' after any exception, such as a missing procedure row, which is logged rather than
+            ' rethrown.
+            If roc.ShowDialog() = DialogResult.OK Then
+                Dim proc As String = DBCommon.GetShortCurrentProcedureName(DBCommon.GetProcedureType(ManagerProcedureBO.GetByManProcId(mp_id).ManagerProcedure(0).procedure_id))
+                Return JsonConvert.SerializeObject(New DebtorInfo2(Of GARTARO.Data.CS.FedresursMessages.Model.Debtor)(GetModelDebtor(roc.DebtorRow, proc)))
+            End If
+        Catch ex As Exception
+            Logger.ErrorFormat("Ошибка при открытии формы свойств должника: {0}", ex)
+        End Try
+        Return String.Empty
+    End Function
+
+    Public Function OpenDebtorProps(mp_id As Guid, izeChanged As String) As String Implements IFedresursMessagePrepareBridge.OpenDebtorProps
+        Try
+            Dim roc As New DebtorPropertiesForm(mp_id, izeChanged)
+            If roc.ShowDialog() = DialogResult.OK Then
+                ' The izeChanged argument only reaches the form. The model is built from the
+                ' procedure type stored for mp_id, read after the dialog closes.
+                Dim proc As String = DBCommon.GetShortCurrentProcedureName(DBCommon.GetProcedureType(ManagerProcedureBO.GetByManProcId(mp_id).ManagerProcedure(0).procedure_id))
+                Return JsonConvert.SerializeObject(New DebtorInfo2(Of GARTARO.Data.CS.FedresursMessages.Model.Debtor)(GetModelDebtor(roc.DebtorRow, proc)))
+            End If
+        Catch ex As Exception
+            Logger.ErrorFormat("Ошибка при открытии формы свойств должника: {0}", ex)
+        End Try
+        Return String.Empty
+    End Function
+
+    ''' <summary>
+    ''' Формирование модели данных должника
+    ''' </summary>
+    Private Function GetModelDebtor(et_ArbitrMenu As GALRIRIX.GARTARO.Data.DeptorDS.DeptorRow, izeChanged As String) As GARTARO.Data.CS.FedresursMessages.Model.Debtor
+        ' Null Ogrn, Inn and Snils columns leave those model fields unset. The izeChanged argument
+        ' is the short procedure name and decides which personal-debtor fields are filled.
+        Dim mod_Debtor As New GARTARO.Data.CS.FedresursMessages.Model.Debtor()
+
+        If Not et_ArbitrMenu.IsogrnNull Then
+            mod_Debtor.Ogrn = et_ArbitrMenu.ogrn
+        End If
+
+        If Not et_ArbitrMenu.IsinnNull Then
+            mod_Debtor.Inn = et_ArbitrMenu.inn
+        End If
+
+
+        If Not et_ArbitrMenu.IssnilsNull Then
+            mod_Debtor.Snils = et_ArbitrMenu.snils
+        End If
+
+        Dim indexDeb As String = String.Empty
+        Dim region1Deb As String = String.Empty
+        Dim cityDeb As String = String.Empty
+        Dim addressDeb As String = String.Empty
+
+        If Not et_ArbitrMenu.Ispost_indexNull Then
+            indexDeb = et_ArbitrMenu.post_index
+        End If
+
+        If Not et_ArbitrMenu.Isregion1Null Then
+            region1Deb = et_ArbitrMenu.region1
+        End If
+
+        If Not et_ArbitrMenu.IscityNull Then
+            cityDeb = et_ArbitrMenu.city
+        End If
+
+        If Not et_ArbitrMenu.Isa_addressNull Then
+            addressDeb = et_ArbitrMenu.a_address
+        End If
+
+        ' The code passed in here is the short procedure name, not the public overload's argument.
+        ' Only РД and РИ take the split address with the region2 fallback and set IsAddressFact.
+        ' Other codes get the joined address and leave IsAddressFact at the model's default.
+        If ((izeChanged = "РД") OrElse (izeChanged = "РИ")) Then
+            ' When index, region, city and street are all empty, region2 becomes the whole address
+            ' and is marked as actual. If region2 is also null, the address is an empty string.
+            If (((String.IsNullOrEmpty(indexDeb)) And (String.IsNullOrEmpty(region1Deb))) And (String.IsNullOrEmpty(cityDeb))) And (String.IsNullOrEmpty(addressDeb)) Then
+                If et_ArbitrMenu.Isregion2Null Then
+                    mod_Debtor.Address = String.Empty
+                Else
+                    mod_Debtor.Address = et_ArbitrMenu.region2
+                End If
+                mod_Debtor.IsAddressFact = True
+            Else
+                mod_Debtor.Address = StringUtils.GetFullAddress(indexDeb, region1Deb, cityDeb, addressDeb)
+                mod_Debtor.IsAddressFact = False
+            End If
+        Else
+            mod_Debtor.Address = StringUtils.GetFullAddress(indexDeb, region1Deb, cityDeb, addressDeb)
+        End If
+
+        Dim lastNameDeb As String
+        Dim firstNameDeb As String
+        Dim middleNameDeb As String
+        If ((izeChanged = "РД") OrElse (izeChanged = "РИ")) Then
+            lastNameDeb = String.Empty
+            firstNameDeb = String.Empty
+            middleNameDeb = String.Empty
+            If Not et_ArbitrMenu.Islast_nameNull Then
+                lastNameDeb = et_ArbitrMenu.last_name
+            End If
+
+            If Not et_ArbitrMenu.Isfirst_nameNull Then
+                firstNameDeb = et_ArbitrMenu.first_name
+            End If
+
+            If Not et_ArbitrMenu.Ismiddle_nameNull Then
+                middleNameDeb = et_ArbitrMenu.middle_name
+            End If
+            mod_Debtor.Title = StringUtils.FullName(firstNameDeb, middleNameDeb, lastNameDeb)
+        Else
+            mod_Debtor.Title = String.Empty
+        End If
+        Select Case izeChanged
+            Case "РД"
+                If String.IsNullOrEmpty(mod_Debtor.Title) Then
+                    mod_Debtor.TitleRodPadezh = String.Empty
+                Else
+                    ' The name is declined using the inverse of the row's sex flag. Compare
+                    ' GetModelManager, where a False flag gives the feminine ending.
+                    mod_Debtor.TitleRodPadezh = ExclusionWordsName.GetFIOToPadezh(mod_Debtor.Title, Padezh.Rod, Not et_ArbitrMenu.sex)
+                End If
+            Case "РИ"
+                If String.IsNullOrEmpty(mod_Debtor.Title) Then
+                    mod_Debtor.TitleRodPadezh = String.Empty
+                Else
+                    ' For РИ the nominative form, not the genitive, is stored in TitleRodPadezh.
+                    mod_Debtor.TitleRodPadezh = ExclusionWordsName.GetFIOToPadezh(mod_Debtor.Title, Padezh.Immenitelniy, Not et_ArbitrMenu.sex)
+                End If
+            ' Other procedure codes use the name column instead of the split name. Title and
+            ' TitleRodPadezh both get the same genitive form.
+            Case Else
+                If et_ArbitrMenu.IsnameNull Then
+                    mod_Debtor.Title = String.Empty
+                    mod_Debtor.TitleRodPadezh = String.Empty
+                Else
+                    mod_Debtor.Title = StringUtils.GetTextToPadezh(et_ArbitrMenu.name, Padezh.Rod)
+                    mod_Debtor.TitleRodPadezh = StringUtils.GetTextToPadezh(et_ArbitrMenu.name, Padezh.Rod)
+                End If
+        End Select
+
+
+        Dim listPreviousFIODeb As String = String.Empty
+        ' Starts empty, so debtors outside РД and РИ, and those with a null or empty previous-name
+        ' list, always get an empty string.
+        mod_Debtor.PreviousNames = String.Empty
+        If ((izeChanged = "РД") OrElse (izeChanged = "РИ")) Then
+            If Not et_ArbitrMenu.Isprevious_fio_listNull Then
+                If Not String.IsNullOrEmpty(et_ArbitrMenu.previous_fio_list) Then
+                    listPreviousFIODeb = BO.Deptor.PreviousFIOFormulation.GetFullFormulation(et_ArbitrMenu, True)
+                    If Not String.IsNullOrEmpty(listPreviousFIODeb) Then
+                        mod_Debtor.PreviousNames = listPreviousFIODeb
+                    End If
+                End If
+            End If
+        End If
+
+        ' Birth data is filled only for РД and РИ, and a null column there leaves the field at the
+        ' model default. Other codes get explicit empty strings.
+        If ((izeChanged = "РД") OrElse (izeChanged = "РИ")) Then
+            If Not et_ArbitrMenu.Isdate_birthNull Then
+                mod_Debtor.BirthDate = et_ArbitrMenu.date_birth.ToShortDateString
+            End If
+            If Not et_ArbitrMenu.Isplace_birthNull Then
+                mod_Debtor.BirthPlace = et_ArbitrMenu.place_birth
+            End If
+        Else
+            mod_Debtor.BirthDate = String.Empty
+            mod_Debtor.BirthPlace = String.Empty
+        End If
+
+        Return mod_Debtor
+    End Function
+
+
+    ''' <summary>
+    ''' Открытие формы свойств арбитражного управляющего
+    ''' </summary>
+    Public Function OpenManagerProps(mp_id As Guid) As String Implements IFedresursMessagePrepareBridge.OpenManagerProps
+        Try
+            ' The procedure row is read once, before the dialog. The procedure type below comes
+            ' from this row, while the manager data comes from the form's row after editing.
+            Dim ManagerPropsRow As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow = ManagerProcedureBO.GetByManProcId(mp_id).ManagerProcedure(0)
+            Dim man_id As Guid = ManagerPropsRow.manager_id
+
+            Dim aMP As New ManagerEditForm(man_id, False)
+            If aMP.ShowDialog() = DialogResult.OK Then
+                Dim proc As String = DBCommon.GetShortCurrentProcedureName(DBCommon.GetProcedureType(ManagerPropsRow.procedure_id))
+
+                ' Both the manager and SRO models receive the short procedure name, but only
+                ' GetModelManager uses it.
+                Dim mod_ArbitrMenu As GARTARO.Data.CS.FedresursMessages.Model.Manager = GetModelManager(aMP.ManagerPropsRow, proc)
+                Dim sroMod_ArbitrMenu As ManagerSRO = GetModelManagerSRO(aMP.ManagerPropsRow, proc)
+                Return JsonConvert.SerializeObject(New ManagerInfo(Of GARTARO.Data.CS.FedresursMessages.Model.Manager, ManagerSRO)(mod_ArbitrMenu, sroMod_ArbitrMenu))
+            End If
+        Catch ex As Exception
+            Logger.ErrorFormat("Ошибка при открытии формы свойств арбитражного управляющего: {0}", ex)
+        End Try
+        Return String.Empty
+    End Function
+    Public Function OpenManagerProps(mp_id As Guid, izeChanged As String) As String Implements IFedresursMessagePrepareBridge.OpenManagerProps
+        Try
+            Dim ManagerPropsRow As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow = ManagerProcedureBO.GetByManProcId(mp_id).ManagerProcedure(0)
+            Dim man_id As Guid = ManagerPropsRow.manager_id
+
+            Dim aMP As New ManagerEditForm(man_id, izeChanged)
+            If aMP.ShowDialog() = DialogResult.OK Then
+                Dim proc As String = DBCommon.GetShortCurrentProcedureName(DBCommon.GetProcedureType(ManagerPropsRow.procedure_id))
+
+                Dim mod_ArbitrMenu As GARTARO.Data.CS.FedresursMessages.Model.Manager = GetModelManager(aMP.ManagerPropsRow, proc)
+                Dim sroMod_ArbitrMenu As ManagerSRO = GetModelManagerSRO(aMP.ManagerPropsRow, proc)
+                Return JsonConvert.SerializeObject(New ManagerInfo(Of GARTARO.Data.CS.FedresursMessages.Model.Manager, ManagerSRO)(mod_ArbitrMenu, sroMod_ArbitrMenu))
+            End If
+        Catch ex As Exception
+            Logger.ErrorFormat("Ошибка при открытии формы свойств арбитражного управляющего: {0}", ex)
+        End Try
+        Return String.Empty
+    End Function
+
+    Private Function GetModelManager(et_ArbitrMenu As GALRIRIX.GARTARO.Data.ManagerDS.ManagerRow, izeChanged As String) As GARTARO.Data.CS.FedresursMessages.Model.Manager
+        Dim mod_ArbitrMenu As New GARTARO.Data.CS.FedresursMessages.Model.Manager()
+
+        Dim lastNameArb As String = String.Empty
+        Dim firstNameArb As String = String.Empty
+        Dim middleNameArb As String = String.Empty
+
+        If Not et_ArbitrMenu.IslastnameNull Then
+            lastNameArb = et_ArbitrMenu.lastname
+        End If
+
+        If Not et_ArbitrMenu.IsfirstnameNull Then
+            firstNameArb = et_ArbitrMenu.firstname
+        End If
+
+        If Not et_ArbitrMenu.IsmiddlenameNull Then
+            middleNameArb = et_ArbitrMenu.middlename
+        End If
+
+        ' FullName takes first, middle and last name in that order. Null parts have already become
+        ' empty strings.
+        mod_ArbitrMenu.FullName = StringUtils.FullName(firstNameArb, middleNameArb, lastNameArb)
+
+        If Not et_ArbitrMenu.IsinnNull Then
+            mod_ArbitrMenu.Inn = et_ArbitrMenu.inn
+        End If
+
+        ' Unlike the debtor's SNILS, the manager's goes through FormatSnils. A null value gives an
+        ' empty string.
+        If et_ArbitrMenu.IssnilsNull Then
+            mod_ArbitrMenu.Snils = String.Empty
+        Else
+            mod_ArbitrMenu.Snils = StringUtils.FormatSnils(et_ArbitrMenu.snils)
+        End If
+
+        Select Case izeChanged
+
+            ' Case Else gives the same role text as КП and ОД.
+            Case "Н", "ВУ"
+
+                mod_ArbitrMenu.Role = "Временным управляющим утвержден"
+
+            Case "КП", "ОД"
+
+                mod_ArbitrMenu.Role = "Конкурсным управляющим утвержден"
+
+            Case "РД", "РИ"
+
+                mod_ArbitrMenu.Role = "Финансовым управляющим утвержден"
+
+            Case Else
+
+                mod_ArbitrMenu.Role = "Конкурсным управляющим утвержден"
+        End Select
+
+        ' A False sex flag adds "а", so "Временным управляющим утвержден" becomes "Временным
+        ' управляющим утверждена ". Both branches end the role with one space.
+        If Not et_ArbitrMenu.sex Then
+            mod_ArbitrMenu.Role += "а "
+        Else
+            mod_ArbitrMenu.Role += " "
+        End If
+
+
+        ' A non-null c_address replaces the composed address entirely.
+        If et_ArbitrMenu.Isc_addressNull Then
+            mod_ArbitrMenu.PostAddress = StringUtils.GetFullAddress(et_ArbitrMenu.a_index, et_ArbitrMenu.a_region, et_ArbitrMenu.a_city, et_ArbitrMenu.a_address)
+        Else
+            mod_ArbitrMenu.PostAddress = et_ArbitrMenu.c_address
+        End If
+        Return mod_ArbitrMenu
+    End Function
+
+    Private Function GetModelManagerSRO(et_ArbitrMenu As GALRIRIX.GARTARO.Data.ManagerDS.ManagerRow, izeChanged As String) As GARTARO.Data.CS.FedresursMessages.Model.ManagerSRO
+        Dim mod_ArbitrMenuSRO As New GARTARO.Data.CS.FedresursMessages.Model.ManagerSRO()
+
+        If Not et_ArbitrMenu.IsshortsroNull Then
+            ' When shortsro is null, falls back to the SRO name in memberof, declined by
+            ' ManagerBO.
+            mod_ArbitrMenuSRO.Title = StringUtils.GetTextToPadezh(CType(et_ArbitrMenu, DataRow)("shortsro").ToString, Padezh.Rod)
+        Else
+            mod_ArbitrMenuSRO.Title = BO.ManagerBO.GetSroNameToPadezh(CType(et_ArbitrMenu, DataRow)("memberof").ToString, Padezh.Rod)
+        End If
+
+        If Not et_ArbitrMenu.Issro_innNull Then
+            mod_ArbitrMenuSRO.Inn = et_ArbitrMenu.sro_inn
+        Else
+            mod_ArbitrMenuSRO.Inn = String.Empty
+        End If
+
+        If Not et_ArbitrMenu.Issro_ogrnNull Then
+            mod_ArbitrMenuSRO.Ogrn = et_ArbitrMenu.sro_ogrn
+        Else
+            mod_ArbitrMenuSRO.Ogrn = String.Empty
+        End If
+
+        If Not et_ArbitrMenu.Issro_addressNull Then
+            mod_ArbitrMenuSRO.Address = et_ArbitrMenu.sro_address
+        Else
+            mod_ArbitrMenuSRO.Address = String.Empty
+        End If
+        Return mod_ArbitrMenuSRO
+    End Function
+
+    ''' <summary>
+    ''' Every part of the message is built from the form's procedure row after OK, so it reflects
+    ''' the edits made in the dialog.
+    ''' </summary>
+    Public Function OpenManagerProcedureProps(mp_id As Guid, izeChanged As String) As String Implements IFedresursMessagePrepareBridge.OpenManagerProcedureProps
+        Try
+            Dim newWE As New ManagerProcedureForm(mp_id, izeChanged)
+            If newWE.ShowDialog() = DialogResult.OK Then
+                Dim et_ArbitrMenu As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow = newWE.ManagerProcedurePropsRow
+                Dim mod_MessageCommon As GARTARO.Data.CS.FedresursMessages.Model.Message = GetModelMessageCommon(et_ArbitrMenu)
+                Dim mod_Procedure As GARTARO.Data.CS.FedresursMessages.Model.Procedure = GetModelProcedure(et_ArbitrMenu)
+                Dim mod_CourtCaseNumber As String = GetModelCourtCaseNumber(et_ArbitrMenu)
+                Dim mod_Court As GARTARO.Data.CS.FedresursMessages.Model.Court = GetModelCourt(et_ArbitrMenu)
+                Dim mod_BeginFoundation As BeginFoundation = GetModelBeginFoundation(et_ArbitrMenu)
+                Dim mod_AssignFoundation As AssignFoundation = GetModelAssignFoundation(et_ArbitrMenu)
+                Dim mod_RegistryClose As RegistryClose = GetModelRegistryClose(et_ArbitrMenu)
+                Dim mod_NextSession As NextSession = GetModelNextSession(et_ArbitrMenu)
+
+                Return JsonConvert.SerializeObject(
+                        New MessageData() With {.Message = mod_MessageCommon,
+                            .Procedure = mod_Procedure,
+                            .CourtCaseNumber = mod_CourtCaseNumber,
+                            .Court = mod_Court,
+                            .BeginFoundation = mod_BeginFoundation,
+                            .AssignFoundation = mod_AssignFoundation,
+                            .RegistryClose = mod_RegistryClose,
+                            .NextSession = mod_NextSession
+                            })
+            End If
+        Catch ex As Exception
+            Logger.ErrorFormat("Ошибка при открытии формы свойств процедуры: {0}", ex)
+        End Try
+        Return String.Empty
+    End Function
+
+    Public Function OpenCourtContactProps(mp_id As Guid, izeChanged As String) As String Implements IFedresursMessagePrepareBridge.OpenCourtContactProps
+        Try
+            Dim mpdr As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow = ManagerProcedureBO.GetByManProcId(mp_id).ManagerProcedure(0)
+            ' Without a court contact there is nothing to edit. The dialog is not shown, and the
+            ' empty string means no data.
+            If mpdr.Iscontact_idNull Then
+                Logger.ErrorFormat("Не указан идентификатор контрагента суда в процедуре, идентификатор: {0}", mp_id)
+                Return String.Empty
+            End If
+            Dim frm As New CreditorContactDialog(mpdr.contact_id, izeChanged)
+
+            If frm.ShowDialog() = DialogResult.OK Then
+                ' GetModelCourt loads the contact by id when it is called, so it sees what is
+                ' stored after the dialog closes rather than data read before it.
+                Return JsonConvert.SerializeObject(New CourtInfo(Of GARTARO.Data.CS.FedresursMessages.Model.Court)(GetModelCourt(mpdr)))
+            End If
+        Catch ex As Exception
+            Logger.ErrorFormat("Ошибка при открытии формы контрагента суда: {0}", ex)
+        End Try
+        Return String.Empty
+    End Function
+#Region "GetModelProcedure"
+    'Основные функции, которые предоставляют информацию для соответсвующих свойств json модели Procedure
+
+    ''' <summary>
+    ''' Формирует модель свойств общаяя информация процедуры (MessageCommon)
+    ''' </summary>
+    Private Function GetModelMessageCommon(et_ArbitrMenu As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow) As GARTARO.Data.CS.FedresursMessages.Model.Message
+        Dim mod_MessageCommon As New GARTARO.Data.CS.FedresursMessages.Model.Message()
+        mod_MessageCommon.MessageNumber = et_ArbitrMenu.fedresurs_number
+        mod_MessageCommon.EditedText = String.Empty
+        mod_MessageCommon.IsPublished = String.IsNullOrEmpty(mod_MessageCommon.MessageNumber)
+        ' Every message built here has the fixed type "arbitralDecree".
+        mod_MessageCommon.MessageType = "arbitralDecree"
+        If et_ArbitrMenu.Isfedresurs_dateNull Then
+            mod_MessageCommon.PublishDate = String.Empty
+        Else
+            ' ToShortDateString formats with the current culture, so the dates in the JSON follow
+            ' the user's regional settings.
+            mod_MessageCommon.PublishDate = et_ArbitrMenu.fedresurs_date.ToShortDateString
+        End If
+        Return mod_MessageCommon
+    End Function
+
+    ''' <summary>
+    ''' Тип процедуры, в рамках которой опубликовывается сообщение (Procedure)
+    ''' </summary>
+    Private Function GetModelProcedure(et_ArbitrMenu As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow) As GARTARO.Data.CS.FedresursMessages.Model.Procedure
+        Dim mod_Procedure As New GARTARO.Data.CS.FedresursMessages.Model.Procedure
+        mod_Procedure.ProcedureType = DBCommon.GetShortCurrentProcedureName(DBCommon.GetProcedureType(et_ArbitrMenu.procedure_id))
+        Return mod_Procedure
+    End Function
+
+    ''' <summary>
+    ''' Номер судебного дела (CourtCaseNumber)
+    ''' </summary>
+    Private Function GetModelCourtCaseNumber(et_ArbitrMenu As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow) As String
+        Return et_ArbitrMenu.verdict_def_id
+    End Function
+
+    ''' <summary>
+    ''' Суд, принявший решение (Court)
+    ''' </summary>
+    Private Function GetModelCourt(et_ArbitrMenu As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow) As GARTARO.Data.CS.FedresursMessages.Model.Court
+        Dim mod_Court As New GARTARO.Data.CS.FedresursMessages.Model.Court()
+        Dim ContactCourt As GALRIRIX.GARTARO.Data.ContactDS.ContactRow = ContactBO.GetById(et_ArbitrMenu.contact_id, Nothing).Contact(0)
+        If Not ContactCourt.IslastnameNull Then
+            mod_Court.Title = ContactCourt.lastname
+            mod_Court.TitleRodPadezh = StringUtils.GetTextToPadezh(ContactCourt.lastname, Padezh.Rod)
+        Else
+            mod_Court.Title = String.Empty
+            mod_Court.TitleRodPadezh = String.Empty
+        End If
+        ' The index is passed empty, so the court address is built without it.
+        mod_Court.AddressWithoutIndex = StringUtils.Address(String.Empty, ContactCourt.region1, ContactCourt.city, ContactCourt.a_address, StringUtils.AddressForm.StringForm)
+        Return mod_Court
+    End Function
+
+    ''' <summary>
+    ''' Свойства этапа «Начало производства» (BeginFoundation)
+    ''' </summary>
+    Private Function GetModelBeginFoundation(et_ArbitrMenu As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow) As GARTARO.Data.CS.FedresursMessages.Model.BeginFoundation
+        Dim mod_BeginFoundation As New GARTARO.Data.CS.FedresursMessages.Model.BeginFoundation
+        mod_BeginFoundation.IsDefinition = et_ArbitrMenu.beginFoundation
+        If et_ArbitrMenu.Isprocedure_startNull Then
+            mod_BeginFoundation.DocDate = String.Empty
+        Else
+            mod_BeginFoundation.DocDate = et_ArbitrMenu.procedure_start.ToShortDateString
+        End If
+        If et_ArbitrMenu.Isproc_start_resoluteNull Then
+            mod_BeginFoundation.ResoluteDate = String.Empty
+        Else
+            mod_BeginFoundation.ResoluteDate = et_ArbitrMenu.proc_start_resolute.ToShortDateString
+        End If
+        Return mod_BeginFoundation
+    End Function
+
+    ''' <summary>
+    ''' Свойства этапа «Назначение управляющего» (AssignFoundation)
+    ''' </summary>
+    Private Function GetModelAssignFoundation(et_ArbitrMenu As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow) As GARTARO.Data.CS.FedresursMessages.Model.AssignFoundation
+        Dim mod_AssignFoundation As New GARTARO.Data.CS.FedresursMessages.Model.AssignFoundation
+        mod_AssignFoundation.AsBeginFoundation = et_ArbitrMenu.appointFoundation
+        If et_ArbitrMenu.Isassigned_manager_dateNull Then
+            mod_AssignFoundation.DocDate = String.Empty
+        Else
+            mod_AssignFoundation.DocDate = et_ArbitrMenu.assigned_manager_date.ToShortDateString
+        End If
+        If et_ArbitrMenu.Isassigned_manager_resoluteNull Then
+            mod_AssignFoundation.ResoluteDate = String.Empty
+        Else
+            mod_AssignFoundation.ResoluteDate = et_ArbitrMenu.assigned_manager_resolute.ToShortDateString
+        End If
+        Return mod_AssignFoundation
+    End Function
+
+    ''' <summary>
+    ''' Свойства этапа «Закрытие реестра» (RegistryClose)
+    ''' </summary>
+    Private Function GetModelRegistryClose(et_ArbitrMenu As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow) As GARTARO.Data.CS.FedresursMessages.Model.RegistryClose
+        Dim mod_RegistryClose As New GARTARO.Data.CS.FedresursMessages.Model.RegistryClose()
+        If Not et_ArbitrMenu.Isregistryclose_dateNull Then
+            mod_RegistryClose.Date = et_ArbitrMenu.registryclose_date.ToShortDateString
+        Else
+            mod_RegistryClose.Date = String.Empty
+        End If
+        Return mod_RegistryClose
+    End Function
+
+    ''' <summary>
+    ''' Информация о перенесении судебного заседания (NextSession)
+    ''' </summary>
+    Private Function GetModelNextSession(et_ArbitrMenu As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow) As GARTARO.Data.CS.FedresursMessages.Model.NextSession
+        Dim mod_NextSession As New GARTARO.Data.CS.FedresursMessages.Model.NextSession()
+        If Not et_ArbitrMenu.Isnext_session_dateNull Then
+            mod_NextSession.Date = et_ArbitrMenu.next_session_date.ToShortDateString
+            mod_NextSession.Hours = et_ArbitrMenu.next_session_date.Hour.ToString
+            mod_NextSession.Min = et_ArbitrMenu.next_session_date.Minute.ToString
+
+            ' Pads to two digits: a session at 9:05 gives Hours "09" and Min "05", while 14:30
+            ' stays "14" and "30". Without a session date, Date, Hours and Min keep the model's
+            ' defaults.
+            If mod_NextSession.Hours.Length = 1 Then
+                mod_NextSession.Hours = "0" + mod_NextSession.Hours
+            End If
+            If mod_NextSession.Min.Length = 1 Then
+                mod_NextSession.Min = "0" + mod_NextSession.Min
+            End If
+        End If
+        Return mod_NextSession
+    End Function
+#End Region
+
+    Public Sub SendDatamartStatistic(sec As DMStatisticSections) Implements IFedresursMessagePrepareBridge.SendDatamartStatistic
+        ' Requires GARTAROBaseController.Instance to be a MainMenuController. Otherwise the cast
+        ' throws, and unlike the Open methods, nothing here catches it.
+        CType(GARTAROBaseController.Instance, MainMenuController).SendDatamartStatistic(sec)
+    End Sub
+End Class
+End Namespace

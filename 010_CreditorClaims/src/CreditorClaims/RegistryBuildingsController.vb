@@ -1,0 +1,285 @@
+Imports System.IO
+Imports GALRIRIX.GARTARO.Data.ManagerProc
+Imports GALRIRIX.GARTARO.Data.Analytes
+Imports GALRIRIX.GARTARO.Reports
+Imports GALRIRIX.GARTARO.Common
+Imports GARTARO.UserPermission
+
+Imports GARTARO.NumeratorSysDATE
+Imports log4net
+
+Namespace CreditorClaims
+    ''' <summary>
+    ''' Command keys shared by the controllers. RegistryBuildingActions repeats these strings as
+    ''' literals rather than using the constants. Renaming one therefore means changing both places,
+    ''' or the action no longer reaches its handler.
+    ''' </summary>
+    Public NotInheritable Class CommandNames2
+        Public Const AddBuildingCommand As String = "NewRegistryBuilding"
+        Public Const ShowBuildingPropsCommand As String = "ShowRegistryBuildingProps"
+        Public Const DeleteBuildingCommand As String = "DeleteRegistryBuilding"
+        Public Const PrintBuildingsCommand As String = "PrintRegistryBuildings"
+
+        Public Const ShowArchiveCommand As String = "ShowArch"
+        Public Const HideArchiveCommand As String = "HideArch"
+
+        Public Const ImportClipboardCommand As String = "ImportFromClipboard"
+        Public Const OpenTemplateCommand As String = "OpenImportTemplate"
+
+
+        Public Const ShowClaimPropsCommand As String = "ClaimProps"
+        Public Const DeleteClaimCommand As String = "DelClaim"
+        Public Const CloneClaimCommand As String = "CloneClaim"
+        Public Const AddClaimCommand As String = "NewClaim"
+        Public Const MoveClaimCommand As String = "MoveClaim"
+        Public Const SetClaimGroupCommand As String = "SetClaimGroup"
+
+        Public Const ShowCreditorPropsCommand As String = "CreditorProps"
+        Public Const DeleteCreditorCommand As String = "DelCreditor"
+        Public Const ShowCreditorCardCommand As String = "CreditorCard"
+
+        Public Const MassRepayClaimsCommand As String = "MassRepaymentClaims"
+        Public Const RepaySelectedClaimsCommand As String = "RepaymentSelectedClaims"
+        Public Const RepayClaimsByBuildingCommand As String = "RepaymentClaimsByBuilding"
+
+    End Class
+
+	''' <summary>
+	''' Base controller for the construction-object registry views. It handles printing and the
+	''' archive toggle and passes every other command to ControllerBase2.
+	''' </summary>
+	Public Class RegistryBuildingsController
+        Inherits ControllerBase2
+        Private logger As ILog = LogManager.GetLogger("RegistryBuildingsController")
+        Private Shared _registryBuildingsControllerInstance As RegistryBuildingsController = Nothing
+		Public Sub New(ByVal et_ArbitrMenu As GALRIRIX.GARTARO.UIBase.IView)
+            MyBase.New(et_ArbitrMenu)
+            ' Every constructor, including a derived controller's, overwrites the shared instance.
+            ' It therefore holds whichever controller was built last.
+            _registryBuildingsControllerInstance = Me
+        End Sub
+
+        Public Shared Property RegistryBuildingsControllerInstance() As RegistryBuildingsController
+            Get
+                Return _registryBuildingsControllerInstance
+            End Get
+            Set(ByVal Value As RegistryBuildingsController)
+                _registryBuildingsControllerInstance = Value
+            End Set
+        End Property
+
+        Public Shared Sub CreateInstance(ByVal et_ArbitrMenu As GALRIRIX.GARTARO.UIBase.IView)
+            _registryBuildingsControllerInstance = New RegistryBuildingsController(et_ArbitrMenu)
+        End Sub
+
+        ''' <summary>
+        ''' Every command listed here needs the debtor to be a builder debtor. The archive pair is
+        ''' enabled opposite to ARegistryBShowArch, so exactly one of the two is available at a
+        ''' time.
+        ''' </summary>
+        Public Overrides Function EnabledCommand(ByVal Command As String) As Boolean
+            Dim isBuilderDeptor As Boolean = MyBase.GARTAROState.IsBuilderDeptor
+
+            Select Case Command
+                Case CommandNames2.ShowArchiveCommand
+                    Return isBuilderDeptor AndAlso Not CType(Settings.Instance, Settings).ARegistryBShowArch
+                Case CommandNames2.HideArchiveCommand
+                    Return isBuilderDeptor AndAlso CType(Settings.Instance, Settings).ARegistryBShowArch
+                Case CommandNames2.PrintBuildingsCommand, _
+                    "GridSettingsMenu", _
+                    CommandNames2.ImportClipboardCommand, _
+                    CommandNames2.OpenTemplateCommand
+                    Return isBuilderDeptor
+
+            End Select
+            Return MyBase.EnabledCommand(Command)
+        End Function
+        ''' <summary>
+        ''' The three section entries are radio items, checked by exact match with GARTAROState.MenuKey.
+        ''' For the archive pair, the checked item is the one EnabledCommand disables.
+        ''' </summary>
+        Public Overrides Function CheckedCommand(ByVal Command As String) As Boolean
+            Select Case Command
+                Case "RegistryObjectBuildingsSection"
+                    Return (GARTAROState.MenuKey = "RegistryObjectBuildingsSection")
+                Case "RegistryClaimBuildingsSection"
+                    Return (GARTAROState.MenuKey = "RegistryClaimBuildingsSection")
+                Case "RegistryCreditorBuildingsSection"
+                    Return (GARTAROState.MenuKey = "RegistryCreditorBuildingsSection")
+                Case CommandNames2.ShowArchiveCommand
+                    Return CType(Settings.Instance, Settings).ARegistryBShowArch
+                Case CommandNames2.HideArchiveCommand
+                    Return Not CType(Settings.Instance, Settings).ARegistryBShowArch
+                Case Else
+                    Return MyBase.CheckedCommand(Command)
+            End Select
+        End Function
+        Public Overrides Sub DoCommand(ByVal Command As String)
+            ' Disabled commands return silently. Exceptions are shown and not rethrown, and the
+            ' cursor is reset in Finally even when one occurs.
+            If Not EnabledCommand(Command) Then Return
+            GAppContext.Instance.MainForm.Cursor = Cursors.WaitCursor
+            Try
+                Select Case Command
+                    Case CommandNames2.PrintBuildingsCommand
+                        Me.PrintRegistryBuildings()
+                    Case Else
+                        MyBase.DoCommand(Command)
+                End Select
+
+            Catch ex As Exception
+                Alert.ShowErrorBox(ex)
+            Finally
+                GAppContext.Instance.MainForm.Cursor = Cursors.Default
+            End Try
+        End Sub
+
+        ''' <summary>
+        ''' Returns an empty array, not Nothing, so callers get no panel entries.
+        ''' </summary>
+        Public Shared ReadOnly Property PanelActions() As MenuEntry()
+            Get
+                Return New MenuEntry() {}
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property PrintActions() As GALRIRIX.GARTARO.UIBase.Action()
+            Get
+                Return New GALRIRIX.GARTARO.UIBase.Action() {ControllerBase2.PrintActionSet.Print}
+            End Get
+        End Property
+
+        Private Sub PrintRegistryBuildings()
+            ' In enterprise mode, printing requires the Create operation for the user's project
+            ' group.
+            Try
+                If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then
+                    Dim appRole As PermissionChecker.ApplicationRole = PermissionChecker.ApplicationRole.fao
+                    If Not PermissionChecker.IsOperationAvailable(appRole, GARTAROState.ProjectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
+                        Alert.Warning(GARTAROState.MainForm, PermissionChecker.NotEnoughEmplAccessLevel())
+                        Return
+                    End If
+                End If
+            Catch ex As Exception
+                logger.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            End Try
+
+            Dim idlg As New RegistryBuildingParamsForm(GARTAROState.ManProcId)
+            ' Nothing is built or written when the dialog is cancelled.
+            If idlg.ShowDialog(GARTAROState.MainForm) = DialogResult.OK Then
+                Dim rbc As New RegistryBuildingsContext( _
+                    GARTAROState.ManProcId, _
+                    idlg.RegistryDate, _
+                    idlg.IsOldHolder, _
+                    idlg.OldHolderName, _
+                    idlg.CreditorID)
+
+                If idlg.SaveInFM Then
+                    ' IIf is an ordinary function, so both arguments are evaluated.
+                    ' GetBuildingRegistryExtractFileName is called even when rbc.IsExtract is
+                    ' False, and its result is then discarded.
+                    Dim defaultFileName As String = CType(IIf(rbc.IsExtract, Documents.GetBuildingRegistryExtractFileName(rbc.CreditorName, True), _
+                     "Реестр требований о передаче жилых помещений.doc"), String)
+                    ' SelectFileName receives the extension separately as "doc", so it is removed
+                    ' here. Replace drops every ".doc" in the name, not only a trailing one.
+                    defaultFileName = Util.NormalizeFileName(defaultFileName).Replace(".doc", "")
+                    Dim newFileName As String = Nothing
+                    'в ФМ  Создаем файл
+                    If GALRIRIX.GARTARO.FM.CommonFM.SelectFileName(GALRIRIX.GARTARO.FM.ApplicationId.fas, GARTAROState.ProcedureID, GARTAROState.DebtorID, Guid.Empty, _
+                                            defaultFileName & "_" & Path.GetRandomFileName(), _
+                                            newFileName, _
+                                            String.Empty, "doc") Then
+                        ' Only ApplicationException becomes a warning here. Other errors from
+                        ' generation propagate to the error box in DoCommand.
+                        Try
+                            Documents.TheInstance.GenerateRegistryBuilding(rbc, newFileName)
+                        Catch ex As ApplicationException
+                            logger.Error(ex)
+                            Alert.Warning(Nothing, ex.Message)
+                        End Try
+                    End If
+
+                Else
+                    ' This fallback name has no extension, because ".doc" is appended when the
+                    ' path is built below.
+                    Dim defaultFileName As String = CType(IIf(rbc.IsExtract, Documents.GetBuildingRegistryExtractFileName(rbc.CreditorName, False), _
+                     "Реестр требований о передаче жилых помещений"), String)
+
+                    defaultFileName = Util.NormalizeFileName(defaultFileName)
+                    ' GetRandomFileName gives an 8.3 name such as "abcdefgh.ijk", so repeated
+                    ' prints do not share a file. The result looks like "<name>_abcdefgh.ijk.doc"
+                    ' inside TempFolder.
+                    Dim newFileName As String = System.IO.Path.Combine(Settings.Instance.TempFolder, defaultFileName & "_" & Path.GetRandomFileName() & ".doc")
+                    Try
+                        Documents.TheInstance.GenerateRegistryBuilding(rbc, newFileName)
+                    Catch ex As ApplicationException
+                        logger.Error(ex)
+                        Alert.Warning(Nothing, ex.Message)
+                    End Try
+                End If
+
+            End If
+        End Sub
+        Protected Sub EnableArchive()
+            ' The setting is stored before Refresh so the reload reads the new value. DoCommand is
+            ' overridable, so in a derived controller the refresh goes through that controller's
+            ' DoCommand.
+            Settings.Instance.ARegistryBShowArch = True
+            DoCommand("Refresh")
+
+        End Sub
+        Protected Sub DisableArchive()
+            Settings.Instance.ARegistryBShowArch = False
+            DoCommand("Refresh")
+        End Sub
+
+        ''' <summary>
+        ''' Shared action objects reused by several views. ShowArchive, HideArchive,
+        ''' ImportFromClipboard and OpenImportTemplate appear in both "Ещё" menus as the same
+        ''' instances.
+        ''' </summary>
+        Public Class RegistryBuildingActions
+            Public Shared AddBuilding As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("NewRegistryBuilding", "Добавить объект", "TAddButton.png") With {.IsAdd = True, .IsVisibleText = True}
+            Public Shared ShowBuildingProps As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("ShowRegistryBuildingProps", "Свойства", "TOpenInfo.png")
+            Public Shared DeleteBuilding As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("DeleteRegistryBuilding", "Удалить", "TDelete.png") With {.IsVisibleText = True}
+            ''' <summary>
+            ''' ShowArchive and HideArchive form a radio pair whose checked state comes from
+            ''' CheckedCommand.
+            ''' </summary>
+            Public Shared ShowArchive As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("ShowArch", "Показывать архивные записи", String.Empty, GALRIRIX.GARTARO.UIBase.ActionTypes.Radio)
+            Public Shared HideArchive As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("HideArch", "Скрывать архивные записи", String.Empty, GALRIRIX.GARTARO.UIBase.ActionTypes.Radio)
+            Public Shared ImportFromClipboard As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("ImportFromClipboard", "Импорт требований из буфера обмена", String.Empty)
+            Public Shared OpenImportTemplate As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("OpenImportTemplate", "Открыть образец файла для импорта", String.Empty)
+            Public Shared AddClaim As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("NewClaim", "Зарегистрировать требование", "TAddButton.png") With {.IsAdd = True, .IsVisibleText = True}
+            Public Shared RepaySelectedClaims As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("RepaymentSelectedClaims", "Выбранные из списка", String.Empty)
+            Public Shared RepayClaimsByBuilding As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("RepaymentClaimsByBuilding", "По выбранному объекту строительства", String.Empty)
+            ''' <summary>
+            ''' Uses the same command key as RepaySelectedClaims with a different caption, so both
+            ''' run the same handler.
+            ''' </summary>
+            Public Shared RepayClaims As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("RepaymentSelectedClaims", "Погасить требования", String.Empty)
+            Public Shared ShowClaimProps As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("ClaimProps", "Свойства", "TOpenInfo.png")
+            Public Shared DeleteClaim As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("DelClaim", "Удалить", "TDelete.png") With {.IsVisibleText = True}
+            Public Shared CloneClaim As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("CloneClaim", "Клонировать", "TCopy.png") With {.IsVisibleText = True}
+            Public Shared MoveClaim As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("MoveClaim", "Перенести требование в реестр требований кредиторов", String.Empty)
+            Public Shared SetClaimGroup As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("SetClaimGroup", "Сделать совместным требованием", String.Empty)
+            Public Shared ShowCreditorProps As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("CreditorProps", "Свойства", "TOpenInfo.png")
+            Public Shared DeleteCreditor As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("DelCreditor", "Удалить", "TDelete.png") With {.IsVisibleText = True}
+            Public Shared ShowCreditorCard As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("CreditorCard", "Карта кредитора", String.Empty)
+            Public Shared BuildingsSection As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("RegistryObjectBuildingsSection", "Список по объектам строительства", "builders_list.png", GALRIRIX.GARTARO.UIBase.ActionTypes.Radio)
+            Public Shared ClaimsSection As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("RegistryClaimBuildingsSection", "Список по требованиям", "claim-list.png", GALRIRIX.GARTARO.UIBase.ActionTypes.Radio)
+            Public Shared CreditorsSection As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("RegistryCreditorBuildingsSection", "Список по кредиторам", "creditor-list.png", GALRIRIX.GARTARO.UIBase.ActionTypes.Radio)
+            Public Shared PrintRegistry As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("PrintRegistryBuildings", "Печать реестра", "TPrint.png") With {.IsVisibleText = True}
+            ''' <summary>
+            ''' Shared field initializers run in declaration order, so every action in these arrays
+            ''' must be declared above them, or the arrays would hold Nothing. Both menus use the
+            ''' command key "OtherMenu".
+            ''' </summary>
+            Public Shared OtherClaimMenu As GALRIRIX.GARTARO.UIBase.ActionToolbar = New GALRIRIX.GARTARO.UIBase.ActionToolbar("OtherMenu", "Ещё", String.Empty, GALRIRIX.GARTARO.UIBase.ActionTypes.Menu, _
+                                       New GALRIRIX.GARTARO.UIBase.Action() {ShowArchive, HideArchive, MoveClaim, ImportFromClipboard, OpenImportTemplate}) With {.IsVisibleText = True}
+            Public Shared OtherCreditorMenu As GALRIRIX.GARTARO.UIBase.ActionToolbar = New GALRIRIX.GARTARO.UIBase.ActionToolbar("OtherMenu", "Ещё", String.Empty, GALRIRIX.GARTARO.UIBase.ActionTypes.Menu, _
+                                       New GALRIRIX.GARTARO.UIBase.Action() {ShowArchive, HideArchive, ShowCreditorCard, ImportFromClipboard, OpenImportTemplate}) With {.IsVisibleText = True}
+        End Class
+
+    End Class
+End Namespace

@@ -1,0 +1,9 @@
+Namespace CreditorClaims
+Partial Class RegistryClaimContentView
+
+    Private Sub InitializeComponent()
+        Me.Name = "RegistryClaimContentView"
+    End Sub
+
+End Class
+End Namespace

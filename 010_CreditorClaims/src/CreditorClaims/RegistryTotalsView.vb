@@ -1,0 +1,279 @@
+Imports GALRIRIX.GARTARO.Data
+Imports GALRIRIX.GARTARO.Common
+Imports GALRIRIX.GARTARO.Common.CS
+Imports GALRIRIX.GARTARO.UIBase
+Imports Interop.Datamart
+
+Namespace CreditorClaims
+''' <summary>
+''' Totals and legend panel below the claims grid. Rows are built from Left-docked controls, and
+''' WinForms places the last added Left-docked control leftmost, so each row is added right to left.
+''' </summary>
+Public Class RegistryTotalsView
+
+	Inherits GridSectionControl
+
+	Private ReadOnly Property ContentViewState2 As RegistryQueueBase
+		Get
+			Return State
+		End Get
+	End Property
+
+	Sub New()
+		pnlBodyBottom.Visible = True
+		initialization = True
+	End Sub
+
+	Private Shared initialization As Boolean
+	Private Shared tooltip_text As String = String.Empty
+
+	Public Overrides Sub LoadInterface(grid_for_sum As Boolean)
+		MyBase.LoadInterface(grid_for_sum)
+		ShowTotals()
+	End Sub
+
+	Private Sub ShowTotals()
+		SuspendLayout()
+		pnlBodyBottom.Controls.Clear()
+
+		' The queue named "Всего:" carries the grand totals. Without it only the legend is shown.
+		Dim iTotal As QueueItem = ContentViewState2.DataQueues.FirstOrDefault(Function(i) i.Name = "Всего:")
+		If iTotal IsNot Nothing Then
+			AddTotalsRow(pnlBodyBottom, iTotal.Sum, iTotal.Cancel, iTotal.Percent, iTotal.Rest, iTotal.RestPercent, ViewUtils.GetCopyAllGroupText(ContentViewGrid.Grid.Groups))
+		End If
+		' The legend is added after the totals row and docks to the bottom of the panel.
+		BuildLegend(pnlBodyBottom)
+		ResumeLayout()
+	End Sub
+
+	''' <summary>
+	''' Mirrors a queue filter onto the sibling registry grid. This happens only when the current
+	''' filter is a queue one ("очеред" or "за реестром") and the sibling has no filter or a queue
+	''' filter. Other filters on the sibling are never overwritten.
+	''' </summary>
+	Public Overrides Sub OnSettingsSaved()
+		' Any grid name other than "RegistryClaim grid" maps to "RegistryClaim grid".
+		Dim avaiableGridName As String = IIf(GridName = "RegistryClaim grid", "RegistryCreditor grid", "RegistryClaim grid")
+		Dim currentGridSetting = USettings.UserSettings.Instance.GetSafeSectionSettings(GridName, CreditorClaims.GartaroState.fat)
+		Dim avaiableGridSetting = USettings.UserSettings.Instance.GetSafeSectionSettings(avaiableGridName, CreditorClaims.GartaroState.fat)
+		If ContentViewState.CurrentFilter IsNot Nothing AndAlso currentGridSetting.Filter IsNot Nothing Then
+			If (currentGridSetting.Filter.Name.Contains("очеред") OrElse currentGridSetting.Filter.Name.Contains("за реестром")) AndAlso (avaiableGridSetting.Filter Is Nothing OrElse avaiableGridSetting.Filter.Name.Contains("очеред") OrElse avaiableGridSetting.Filter.Name.Contains("за реестром")) Then
+				' The sibling's old filter settings are deleted before they are replaced.
+				If avaiableGridSetting.Filter IsNot Nothing Then
+					USettings.UserSettings.Instance.DeleteFilterSettings(avaiableGridSetting.Filter.Key)
+				End If
+				Dim avaiableFilter = USettings.UserSettings.Instance.GetSafeFilterSettings(avaiableGridName, ContentViewState.CurrentFilter.Name, CreditorClaims.GartaroState.fat)
+				avaiableGridSetting.Filter = avaiableFilter
+				avaiableGridSetting.Filter.FilterParams.Clear()
+				Dim i As Integer = 0
+				For Each FilterParamSettings As USettings.FilterParamSettings In currentGridSetting.Filter.FilterParams
+					' Only the first two parameters are copied. Any further ones are dropped from
+					' the sibling.
+					If i >= 2 Then Exit For
+					Dim AvailableFilterParamSettings = avaiableGridSetting.Filter.AddFilterParamSettings(FilterParamSettings.Id)
+					AvailableFilterParamSettings.CompareVariant = FilterParamSettings.CompareVariant
+					AvailableFilterParamSettings.Value2ToCompare = FilterParamSettings.Value2ToCompare
+					AvailableFilterParamSettings.ValueToCompare = FilterParamSettings.ValueToCompare
+					i += 1
+				Next
+			End If
+		End If
+	End Sub
+
+	Protected Overrides Sub OnBeforeDataLoad()
+		ContentViewGrid.Grid.Columns(DefaultGroupColumn).DataComparer = New QueueOrderComparer(GARTAROState.IsBuilderDeptor)
+	End Sub
+
+	Public Class QueueOrderComparer
+		Implements IComparer
+
+		Private ableProjectGroup As Boolean = False
+
+		Public Sub New(ableProjectGroup As Boolean)
+			Me.ableProjectGroup = ableProjectGroup
+		End Sub
+
+		Private _creditorQueueNames As ArrayList
+		''' <summary>
+		''' Builds the group names in legal queue order: 1, 2, 10.1–10.4, 3.1–3.4, 41, 42,
+		''' 43.1–43.4, 44.1–44.4, 50.1–50.4. The list index is the sort key. It is built once per
+		''' comparer, so ableProjectGroup is fixed by the constructor.
+		''' </summary>
+		Private Function GetCreditorQueueNames(ableProjectGroup As Boolean) As ArrayList
+			If _creditorQueueNames Is Nothing Then
+
+				Dim cqn As New ArrayList
+				cqn.Add(StringUtils.CreditorQueueName2(1, 1, ableProjectGroup))
+				cqn.Add(StringUtils.CreditorQueueName2(2, 1, ableProjectGroup))
+				cqn.Add(StringUtils.CreditorQueueName2(10, 1, ableProjectGroup))
+				cqn.Add(StringUtils.CreditorQueueName2(10, 2, ableProjectGroup))
+				cqn.Add(StringUtils.CreditorQueueName2(10, 3, ableProjectGroup))
+				cqn.Add(StringUtils.CreditorQueueName2(10, 4, ableProjectGroup))
+				cqn.Add(StringUtils.CreditorQueueName2(3, 1, ableProjectGroup))
+				cqn.Add(StringUtils.CreditorQueueName2(3, 2, ableProjectGroup))
+				cqn.Add(StringUtils.CreditorQueueName2(3, 3, ableProjectGroup))
+				cqn.Add(StringUtils.CreditorQueueName2(3, 4, ableProjectGroup))
+				cqn.Add(StringUtils.CreditorQueueName2(41, 1, ableProjectGroup))
+				cqn.Add(StringUtils.CreditorQueueName2(42, 1, ableProjectGroup))
+				cqn.Add(StringUtils.CreditorQueueName2(43, 1, ableProjectGroup))
+				cqn.Add(StringUtils.CreditorQueueName2(43, 2, ableProjectGroup))
+				cqn.Add(StringUtils.CreditorQueueName2(43, 3, ableProjectGroup))
+				cqn.Add(StringUtils.CreditorQueueName2(43, 4, ableProjectGroup))
+				cqn.Add(StringUtils.CreditorQueueName2(44, 1, ableProjectGroup))
+				cqn.Add(StringUtils.CreditorQueueName2(44, 2, ableProjectGroup))
+				cqn.Add(StringUtils.CreditorQueueName2(44, 3, ableProjectGroup))
+				cqn.Add(StringUtils.CreditorQueueName2(44, 4, ableProjectGroup))
+				Dim newOrder As Integer = 50
+				' 50 fits in a Byte, so CByte cannot overflow here.
+				cqn.Add(StringUtils.CreditorQueueName2(CByte(newOrder), 1, ableProjectGroup))
+				cqn.Add(StringUtils.CreditorQueueName2(CByte(newOrder), 2, ableProjectGroup))
+				cqn.Add(StringUtils.CreditorQueueName2(CByte(newOrder), 3, ableProjectGroup))
+				cqn.Add(StringUtils.CreditorQueueName2(CByte(newOrder), 4, ableProjectGroup))
+				_creditorQueueNames = cqn
+
+			End If
+			Return _creditorQueueNames
+
+		End Function
+
+
+		Public Function Compare(et_ArbitrMenu As Object, mpc_Price As Object) As Integer Implements IComparer.Compare
+			Dim l As ArrayList = GetCreditorQueueNames(ableProjectGroup)
+			' When both names are known, list position decides the order.
+			If l.Contains(et_ArbitrMenu) AndAlso l.Contains(mpc_Price) Then
+				Return l.IndexOf(et_ArbitrMenu).CompareTo(l.IndexOf(mpc_Price))
+			ElseIf (et_ArbitrMenu.ToString.IndexOf(" – ") <> -1) And (mpc_Price.ToString.IndexOf(" – ") <> -1) Then
+				Dim et_ArbitrMenu_key As String = et_ArbitrMenu.ToString.Substring(0, et_ArbitrMenu.ToString.IndexOf(" – "))
+				Dim mpc_Price_key As String = mpc_Price.ToString.Substring(0, mpc_Price.ToString.IndexOf(" – "))
+				If l.Contains(et_ArbitrMenu_key) AndAlso l.Contains(mpc_Price_key) Then
+					Return l.IndexOf(et_ArbitrMenu_key).CompareTo(l.IndexOf(mpc_Price_key))
+				End If
+			End If
+			' Unknown names, or a known name paired with an unknown one, fall back to
+			' culture-aware string comparison.
+			Return String.Compare(CStr(et_ArbitrMenu), CStr(mpc_Price))
+		End Function
+
+	End Class
+
+	Public Shared Sub ShellOpen(m_actions As String)
+		Try
+			WinAPIWrapper.ShellExecute(m_actions)
+		Catch ex As Exception
+			Throw ex
+		End Try
+	End Sub
+
+
+	Public Shared Sub AddLegendItem(on_type As Panel, m As Image, m_actions As String)
+		Dim lHint As Label = New Label() With {.Text = m_actions, .Dock = DockStyle.Left, .Font = New Font("Segoe UI", 9), .ForeColor = System.Drawing.Color.FromArgb(109, 109, 138), .TextAlign = ContentAlignment.MiddleLeft, .Padding = New Padding(0, 0, 6, 0)}
+		lHint.Width = lHint.PreferredSize.Width
+		on_type.Controls.Add(lHint)
+		If on_type.Height < lHint.PreferredSize.Height Then
+			on_type.Height = lHint.PreferredSize.Height
+		End If
+		Dim lImage As New PictureBox() With {.Image = m, .Dock = DockStyle.Left, .SizeMode = PictureBoxSizeMode.CenterImage}
+		lImage.Width = lImage.PreferredSize.Width
+		on_type.Controls.Add(lImage)
+		If on_type.Height < lImage.PreferredSize.Height Then
+			on_type.Height = lImage.PreferredSize.Height
+		End If
+	End Sub
+
+	''' <summary>
+	''' vel is the total, m the repaid sum, m_actions its percent, by the outstanding sum, [do] its
+	''' percent. id is the group text that "Скопировать всё" copies. The totals line is appended to
+	''' it after a line break.
+	''' </summary>
+	Public Shared Sub AddTotalsRow(on_type As Panel, vel As Decimal, m As Decimal, m_actions As Decimal, by As Decimal, [do] As Decimal, id As String)
+		' Shared, so the last row built supplies the hover text for every row's labels.
+		tooltip_text = String.Format("Итого: {0} руб., погашено {1} руб. ({2}%)", vel.ToString("n"), m.ToString("n"), StringUtils.GetPercentString(m_actions))
+		id += vbCrLf & String.Format("Итого: {0} руб., погашено {1} руб. ({2}), не погашено {3} руб. ({4})", vel.ToString("n"), m.ToString("n"), StringUtils.GetPercentString(m_actions), by.ToString("n"), StringUtils.GetPercentString([do]))
+		Dim lblValue As Label
+		Dim pbImage As PictureBox
+		Dim lnkLabel As LinkLabel
+		Dim lblColor = System.Drawing.Color.FromArgb(199, 77, 76)
+
+		lnkLabel = ViewUtils.GetNewLinkLabel("Скопировать всё", DockStyle.Left, Nothing, lblColor, lblColor, lblColor, 0, ContentAlignment.MiddleLeft, id)
+		' Each click handler here both copies a value and sends the statistics event, so one click
+		' does both.
+		AddHandler lnkLabel.Click, AddressOf ViewUtils.CopySum_Click
+		AddHandler lnkLabel.DoubleClick, AddressOf ViewUtils.LinkLabel_DoubleClick
+		AddHandler lnkLabel.Click, AddressOf OpenStatistics
+		on_type.Controls.Add(lnkLabel)
+
+		pbImage = ViewUtils.GetNewPictureBox(IconList.GetImage("copy_icon_red.png"), Cursors.Hand, DockStyle.Left, by.ToString("n"), 0, New Padding(2, 0, 2, 0))
+		AddHandler pbImage.Click, AddressOf ViewUtils.CopySum_Click
+		AddHandler pbImage.MouseHover, AddressOf ViewUtils.CopySum_MouseHover
+		AddHandler pbImage.Click, AddressOf OpenStatistics
+		on_type.Controls.Add(pbImage)
+
+		lblValue = ViewUtils.GetNewLable(")", DockStyle.Left, Nothing, ContentAlignment.MiddleLeft)
+		on_type.Controls.Add(lblValue)
+
+		lblValue = ViewUtils.GetNewLable(StringUtils.GetPercentString([do]), DockStyle.Left, Nothing, ContentAlignment.MiddleLeft, True)
+		on_type.Controls.Add(lblValue)
+
+		lblValue = ViewUtils.GetNewLable(String.Format(", не погашено {0} руб. (", by.ToString("n")), DockStyle.Left, Nothing, ContentAlignment.MiddleLeft)
+		on_type.Controls.Add(lblValue)
+
+		pbImage = ViewUtils.GetNewPictureBox(IconList.GetImage("copy_icon_red.png"), Cursors.Hand, DockStyle.Left, m.ToString("n"), 0, New Padding(2, 0, 2, 0))
+		AddHandler pbImage.Click, AddressOf ViewUtils.CopySum_Click
+		AddHandler pbImage.MouseHover, AddressOf ViewUtils.CopySum_MouseHover
+		AddHandler pbImage.Click, AddressOf OpenStatistics
+		on_type.Controls.Add(pbImage)
+
+		lblValue = ViewUtils.GetNewLable(")", DockStyle.Left, Nothing, ContentAlignment.MiddleLeft)
+		on_type.Controls.Add(lblValue)
+
+		lblValue = ViewUtils.GetNewLable(StringUtils.GetPercentString(m_actions), DockStyle.Left, Nothing, ContentAlignment.MiddleLeft, True)
+		AddHandler lblValue.MouseHover, AddressOf ShowTooltip
+		on_type.Controls.Add(lblValue)
+
+		lblValue = ViewUtils.GetNewLable(String.Format(", погашено {0} руб. (", m.ToString("n")), DockStyle.Left, Nothing, ContentAlignment.MiddleLeft)
+		AddHandler lblValue.MouseHover, AddressOf ShowTooltip
+		on_type.Controls.Add(lblValue)
+
+		pbImage = ViewUtils.GetNewPictureBox(IconList.GetImage("copy_icon_red.png"), Cursors.Hand, DockStyle.Left, vel.ToString("n"), 0, New Padding(2, 0, 2, 0))
+		AddHandler pbImage.Click, AddressOf ViewUtils.CopySum_Click
+		AddHandler pbImage.MouseHover, AddressOf ViewUtils.CopySum_MouseHover
+		AddHandler pbImage.Click, AddressOf OpenStatistics
+		on_type.Controls.Add(pbImage)
+
+		lblValue = ViewUtils.GetNewLable(String.Format("Итого: {0} руб.", vel.ToString("n")), DockStyle.Left, New Font("Segoe UI", 13.25F, FontStyle.Bold), ContentAlignment.MiddleLeft)
+		AddHandler lblValue.MouseHover, AddressOf ShowTooltip
+		on_type.Controls.Add(lblValue)
+	End Sub
+
+	Private Shared Sub OpenStatistics(ableProjectGroup As Control, on_type As EventArgs)
+		DirectCast(GARTAROBaseController.Instance, MainMenuController).SendDatamartStatistic(CType(238, DMStatisticSections))
+	End Sub
+
+	''' <summary>
+	''' The legend panel starts at height 0 and grows to its tallest item. Items end up in reverse
+	''' order, with each icon left of its label.
+	''' </summary>
+	Public Shared Sub BuildLegend(on_type As Panel)
+		Dim new_user_msages As Panel = New Panel With {.Dock = DockStyle.Bottom, .Height = 0, .Padding = New Padding(0, 0, 0, 3)}
+		AddLegendItem(new_user_msages, IconList.GetImage("moved.png"), " – перенесенное")
+		AddLegendItem(new_user_msages, IconList.GetImage("deleted.png"), " – исключенное")
+		AddLegendItem(new_user_msages, IconList.GetImage("stoped.png"), " – невключенное")
+		AddLegendItem(new_user_msages, IconList.GetImage("archive.png"), " – архивное")
+		AddLegendItem(new_user_msages, IconList.GetImage("linked.png"), " – совместное")
+
+		' The flag is set by the constructor and cleared here. The bottom panel therefore grows by
+		' the legend height only once per view, not on every ShowTotals reload.
+		If initialization Then
+			on_type.Height += new_user_msages.Height
+			initialization = False
+		End If
+		on_type.Controls.Add(new_user_msages)
+	End Sub
+
+	Private Shared Sub ShowTooltip(on_type As Label, [as] As EventArgs)
+		Dim m_tooltip As New ToolTip()
+		m_tooltip.SetToolTip(on_type, tooltip_text)
+	End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,63 @@
+Imports GALRIRIX.GARTARO.UIBase
+
+Namespace CreditorClaims
+
+    Public Class ViewModeHost
+        Inherits s8
+
+        Protected Overrides ReadOnly Property CurrentState() As GridViewState
+            Get
+                Return New ViewModeState(Me)
+            End Get
+        End Property
+
+    End Class
+
+    Public Class ViewModeState
+        Inherits U8
+
+        Public Sub New(ByVal et_ArbitrMenu As IView)
+            MyBase.New(et_ArbitrMenu, False)
+        End Sub
+
+    End Class
+
+    Public Class ViewModeForm
+        Inherits ContactLogger
+
+        Public Sub New(ByVal et_ArbitrMenu As IView)
+            MyBase.New(et_ArbitrMenu)
+        End Sub
+
+    End Class
+
+    Public Class EditModeHost
+        Inherits s8
+
+        Protected Overrides ReadOnly Property CurrentState() As GridViewState
+            Get
+                Return New EditModeState(Me)
+            End Get
+        End Property
+
+    End Class
+
+    Public Class EditModeState
+        Inherits U8
+
+        Public Sub New(ByVal et_ArbitrMenu As IView)
+            MyBase.New(et_ArbitrMenu, True)
+        End Sub
+
+    End Class
+
+    Public Class EditModeForm
+        Inherits ContactLogger
+
+        Public Sub New(ByVal et_ArbitrMenu As IView)
+            MyBase.New(et_ArbitrMenu)
+        End Sub
+
+    End Class
+
+End Namespace

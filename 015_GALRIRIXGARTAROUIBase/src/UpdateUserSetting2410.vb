@@ -1,0 +1,84 @@
+Imports GALRIRIX.Common.UI.Grids
+
+''' <summary>
+''' Settings changes for 2.4.1.0. Adds canvote at position 1 to the RegistryClaim grid and
+''' shifts include and the entries after it one place along.
+''' </summary>
+Public Class UpdateUserSetting2410
+    Inherits BaseUpdateUserSettings
+
+    Sub New()
+        m_Log = log4net.LogManager.GetLogger(GetType(GALRIRIX.GARTARO.UIBase.UpdateUserSetting2410))
+        m_version = New Version(2, 4, 1, 0)
+    End Sub
+
+    Public Overloads Overrides Function GetAddColumn(ByVal GridName As String, ByVal visibale As Boolean) As Hashtable
+        Dim ColumnList As Hashtable
+        Dim CollumnInfoList As ArrayList
+        CollumnInfoList = New ArrayList
+        Select Case GridName
+            Case "RegistryClaim grid"
+                CollumnInfoList.Add( _
+                New GALRIRIX.Common.UI.Grids.ColumnInfo(1, _
+                "canvote", "Голосующее", 50, True, True, GALRIRIX.Common.UI.Grids.GridColumnTypes.Bool))
+        End Select
+        ColumnList = MakeHashtable(CollumnInfoList)
+        Return ColumnList
+    End Function
+
+    Public Overloads Overrides Function GetUpdateColumn(ByVal GridName As String) As Hashtable
+
+        Dim CollumnInfoList As ArrayList
+        CollumnInfoList = New ArrayList
+        Return MakeHashtable(CollumnInfoList)
+    End Function
+
+    ''' <summary>
+    ''' RegistryClaim gets only the index shift and skips the base Update.
+    ''' </summary>
+    Public Overrides Sub Update(ByVal GridName As String)
+        Select Case GridName
+            Case "RegistryClaim grid"
+                UpdateFildName("include", GridName)
+            Case Else
+                MyBase.Update(GridName)
+
+        End Select
+    End Sub
+
+    ''' <summary>
+    ''' From the first include entry onward, every entry's visibleIndex goes up by one, in
+    ''' document order. find is never reset, so entries of later layouts matched by the prefix
+    ''' are shifted too. Example: include at 3 with following entries at 4 and 5 becomes 4, 5,
+    ''' 6.
+    ''' </summary>
+    Private Sub UpdateFildName(ByVal Name As String, ByVal GridName As String)
+
+        Dim nodes As Xml.XmlNodeList
+        Dim node As Xml.XmlNode
+        Dim FildNode As Xml.XmlNode
+        Dim VisibleIndexNode As Xml.XmlNode
+        Dim find As Boolean
+
+        nodes = Me.GetSectionColumnSettings(GridName)
+        For Each node In nodes
+            FildNode = Me.GetChildColumNode(node, "field")
+            If find OrElse FildNode.InnerText = Name Then
+                find = True
+                VisibleIndexNode = Me.GetChildColumNode(node, "visibleIndex")
+                ' CInt throws on empty or non-numeric text. The sum is written back as its
+                ' decimal string.
+                VisibleIndexNode.InnerText = CInt(VisibleIndexNode.InnerText) + 1
+
+            End If
+
+        Next
+    End Sub
+
+
+    Public Overrides Function GetDeleteColumn(ByVal GridName As String) As System.Collections.Specialized.StringCollection
+        Dim DeleteColumnNames As System.Collections.Specialized.StringCollection
+        DeleteColumnNames = New System.Collections.Specialized.StringCollection()
+        Return DeleteColumnNames
+    End Function
+End Class

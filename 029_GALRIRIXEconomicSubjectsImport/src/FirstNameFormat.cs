@@ -1,0 +1,42 @@
+using System;
+using GALRIRIX.Economic.Import;
+
+namespace GALRIRIX.Economic.Subjects.Import
+{
+    /// <summary>
+    /// Caption and code for the first-name column; its target kind follows the form's current
+    /// person mode.
+    /// </summary>
+    public class FirstNameFormat : ICellParser 
+    {
+        public static ICellParser Instance = new FirstNameFormat();
+
+        public const string _name = "Имя";
+
+        public char Id
+        {
+            get { return 'f'; }
+        }
+
+        public string Name
+        {
+            get
+            {
+                return _name;
+            }
+            set
+            {;}
+        }
+
+        public string Type
+        {
+            get
+            {
+                // The kind is re-read on each access, so it changes when the form switches between
+                // natural and legal persons.
+                if (ParsersForColumnForm.IsNaturalPerson) return "NaturalPerson";
+                return "LegalPerson";
+            }
+        }
+    }
+}

@@ -1,0 +1,42 @@
+using System;
+using GALRIRIX.Economic.Import;
+
+namespace GALRIRIX.Economic.Subjects.Import
+{
+    /// <summary>
+    /// Caption and code for the middle-name column; its target kind follows the form's current
+    /// person mode.
+    /// </summary>
+    public class MiddleNameFormat : ICellParser 
+    {
+        public static ICellParser Instance = new MiddleNameFormat();
+
+        public const string _name = "Отчество";
+
+        public char Id
+        {
+            get { return 'm'; }
+        }
+
+        public string Name
+        {
+            get
+            {
+                return _name;
+            }
+            set
+            {;}
+        }
+
+        public string Type
+        {
+            get
+            {
+                // The kind is re-read on each access, so it changes when the form switches between
+                // natural and legal persons.
+                if (ParsersForColumnForm.IsNaturalPerson) return "NaturalPerson";
+                return "LegalPerson";
+            }
+        }
+    }
+}

@@ -238,7 +238,7 @@ Namespace GALRIRIX.GARTARO.Interop
                 contract.contractor.inn = Data.DBCommon.StringDBValue(row, "inn", Data.DBCommon.DBTypeEnum.Access)
                 contract.amount = row.amount
                 ' A regularity of 0 maps to Public; every other value maps to Private.
-                contract.regularity = IIf(row.regularity = 0, SROExpert.Client.Contract.RegularityEnum.Public, SROExpert.Client.Contract.RegularityEnum.Private)
+                contract.regularity = IIf(row.regularity = 0, SROExpert.Client.Contract.RegularityEnum.LUMPSUM, SROExpert.Client.Contract.RegularityEnum.MONTHLY)
                 contract.requisites = row.contract
                 contract.foundigSource = row.founding_source
                 contract.subject = row.description

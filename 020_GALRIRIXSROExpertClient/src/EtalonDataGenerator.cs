@@ -147,8 +147,8 @@ namespace GALRIRIX.SROExpert.Client
             egs.mainIndexesDates[1] = proc.finishDate.AddYears(-1).AddDays(57);
 
             egs.Clear();
-            egs.AddDebt(idxHistory);
-            egs.AddMassa(indexHistory);
+            egs.AddDebtIndexes(idxHistory);
+            egs.AddBaseIndexes(indexHistory);
             incarcon.stateInfo = egs;    
 		    
             return proc;
@@ -225,8 +225,8 @@ namespace GALRIRIX.SROExpert.Client
 
             EconomicState eci = proc.deptor.stateInfo;
             eci.Clear();
-            eci.AddDebt(idxHistory);
-            eci.AddMassa(Randomize(scale));
+            eci.AddDebtIndexes(idxHistory);
+            eci.AddBaseIndexes(Randomize(scale));
             dep.stateInfo = eci;
             dep.regInfo = proc.deptor.regInfo;
 

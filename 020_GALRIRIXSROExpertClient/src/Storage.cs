@@ -7,7 +7,7 @@ using System.Xml.Serialization;
 using log4net;
 using ICSharpCode.SharpZipLib;
 using ICSharpCode.SharpZipLib.Zip;
-using ICSharpCode.SharpZipLib.Checksums;
+using ICSharpCode.SharpZipLib.Checksum;
 
 namespace GALRIRIX.SROExpert.Client
 {
@@ -26,7 +26,7 @@ namespace GALRIRIX.SROExpert.Client
             entities = new Hashtable();
             // Sets the code page globally for all zip entry names in the process, not just for
             // this instance, so non-ASCII keys are written and read with code page 866.
-            ZipConstants.DefaultCodePage = 866;
+            ZipStrings.CodePage = 866;
         }
 
         public void Add(string key, object entity) 

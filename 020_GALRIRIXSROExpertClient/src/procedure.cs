@@ -458,7 +458,7 @@ namespace GALRIRIX.SROExpert.Client
 				// Entry names are written with code page 866 so that Cyrillic file names survive
 				// in the archive. This setting is global and also affects other zip operations in
 				// the process.
-				ZipConstants.DefaultCodePage = 866; // Russian Code Page
+				ZipStrings.CodePage = 866; // Russian Code Page
 
 				Storage store = new Storage( fname );
 				store.Add( metaFileName, GetMetaInfo() );
@@ -481,7 +481,7 @@ namespace GALRIRIX.SROExpert.Client
 		{
 			try 
 			{
-				ZipConstants.DefaultCodePage = 866; // Russian Code Page
+				ZipStrings.CodePage = 866; // Russian Code Page
 
 				Storage store = new Storage( fname );
 				store.Add( metaFileName, GetMetaInfo() );

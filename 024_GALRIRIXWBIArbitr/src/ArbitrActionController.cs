@@ -174,11 +174,11 @@ namespace GALRIRIX.WBI.Arbitr
             
             bool ruleMatchSucceded = true;
             //Определили можем ли мы вообще выполнять rule(если rule вообще есть)
-            if (CurrentActionChain.CurrentAction.rules.Any(x => x.LaunchTime == LaunchMonent.BEFORE_DOM_LOAD_COMPLETED) && CurrentActionChain.CurrentAction.Status != ActionStatus.EXECUTION_PROGRESS)
+            if (CurrentActionChain.CurrentAction.rules.Any(x => x.LaunchTime == LaunchMonent.BeforeScriptExecition) && CurrentActionChain.CurrentAction.Status != ActionStatus.ProcessSciptExecution)
             {
                 ruleMatchSucceded = false;
                 foreach (ActionRule rule in CurrentActionChain.CurrentAction.rules
-                  .Where(x => x.LaunchTime == LaunchMonent.BEFORE_DOM_LOAD_COMPLETED))
+                  .Where(x => x.LaunchTime == LaunchMonent.BeforeScriptExecition))
                 {
                     bool canExecRule = Convert.ToBoolean(rule.Invoke());
                     if (canExecRule == false)
@@ -203,7 +203,7 @@ namespace GALRIRIX.WBI.Arbitr
             if (ruleMatchSucceded == true)
             {
                 //Если все ок - Выполняем действие на странице и меняем статус действия
-                if (CurrentActionChain.CurrentAction.Status != ActionStatus.EXECUTION_PROGRESS)
+                if (CurrentActionChain.CurrentAction.Status != ActionStatus.ProcessSciptExecution)
                 {
                     DebugLog("-----------");
                     DebugLog("Processing of " + CurrentActionChain.CurrentAction.SystemName);
@@ -212,7 +212,7 @@ namespace GALRIRIX.WBI.Arbitr
                     if (string.IsNullOrEmpty(CurrentActionChain.CurrentAction.ProcScriptName))
                     {
                         //То скрипт загружается из ScriptLoader
-                        script = ScriptLoader.Instance(assemblyName).LoadScriptByType(ScriptTypes.PROCESS, CurrentActionChain.CurrentAction.SystemName);
+                        script = ScriptLoader.Instance(assemblyName).LoadScriptByType(ScriptTypes.ProcessScript, CurrentActionChain.CurrentAction.SystemName);
                     }
                     else
                     {
@@ -226,16 +226,16 @@ namespace GALRIRIX.WBI.Arbitr
 
                     wb.Document.InvokeScript("process", ParamsVault.Instance.GetParamsValuesByNames(CurrentActionChain.CurrentAction.ScriptParamsNames));
 
-                    CurrentActionChain.CurrentAction.Status = ActionStatus.EXECUTION_PROGRESS;
+                    CurrentActionChain.CurrentAction.Status = ActionStatus.ProcessSciptExecution;
 
                 }
                 //Затем выполняем правила, если такие есть
                 bool afterRuleMatchSucceded = true;
-                if (CurrentActionChain.CurrentAction.rules.Any(x => x.LaunchTime == LaunchMonent.AFTER_DOM_LOAD_COMPLETED) && CurrentActionChain.CurrentAction.Status == ActionStatus.EXECUTION_PROGRESS)
+                if (CurrentActionChain.CurrentAction.rules.Any(x => x.LaunchTime == LaunchMonent.AfterScriptExecution) && CurrentActionChain.CurrentAction.Status == ActionStatus.ProcessSciptExecution)
                 {
 
                     foreach (ActionRule rule in CurrentActionChain.CurrentAction.rules
-                        .Where(x => x.LaunchTime == LaunchMonent.AFTER_DOM_LOAD_COMPLETED))
+                        .Where(x => x.LaunchTime == LaunchMonent.AfterScriptExecution))
                     {
                         bool canExecRule = Convert.ToBoolean(rule.Invoke());
                         if (canExecRule == false)

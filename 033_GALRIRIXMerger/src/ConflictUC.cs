@@ -195,6 +195,7 @@ namespace GALRIRIX.Merger
 		{
 			// CheckedChanged fires for both the button being unchecked and the one being checked,
 			// so a single switch runs this handler twice.
+			ucFieldTable.SetData(ucFieldTable.m_Fields, m_Settings, Decision);
 			ucFieldTable.UpdateGrid();
 			ucFieldTable.Visible = Decision != ConflictDecision.Ignore;
 			ucNotImportMessage.Visible = Decision == ConflictDecision.Ignore;

@@ -53,6 +53,10 @@ namespace GALRIRIX.GARTARO.SharpUtils.AsyncSearch
         int pause { get; set; }
     }
 
+    public interface IRevisionedRequestDispatcher : IRevisionedRequest, IDispatcher
+    {
+    }
+
     public interface ISearcherDispatcher : IRevisionedRequestDispatcher
     {
         ISearcher Searcher { get; set; }

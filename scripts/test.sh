@@ -1,0 +1,10 @@
+#!/usr/bin/env bash
+# Restores and builds the whole solution, then runs every test project under Mono
+# (through xvfb-run, since WinForms needs a display), with the local PostgreSQL ready.
+set -euo pipefail
+root="$(cd "$(dirname "$0")/.." && pwd)"
+cd "$root"
+bash scripts/db.sh
+dotnet restore GARTARO.sln -v q
+dotnet build GARTARO.sln --no-restore -nologo -v q
+xvfb-run -a dotnet test GARTARO.sln --no-build -nologo -v q

@@ -1,0 +1,20 @@
+// Stand-in for the Xceed component: namespaces placeholder.
+namespace Xceed.SmartUI { internal class NsPlaceholder { } }
+namespace Xceed.SmartUI.Controls { internal class NsPlaceholder { } }
+namespace Xceed.SmartUI.Controls.ButtonItem { internal class NsPlaceholder { } }
+namespace Xceed.SmartUI.Controls.ButtonList { internal class NsPlaceholder { } }
+namespace Xceed.SmartUI.Controls.CheckedListBox { internal class NsPlaceholder { } }
+namespace Xceed.SmartUI.Controls.Expando { internal class NsPlaceholder { } }
+namespace Xceed.SmartUI.Controls.ExplorerBar { internal class NsPlaceholder { } }
+namespace Xceed.SmartUI.Controls.ExplorerTaskPane { internal class NsPlaceholder { } }
+namespace Xceed.SmartUI.Controls.GridView { internal class NsPlaceholder { } }
+namespace Xceed.SmartUI.Controls.MenuBar { internal class NsPlaceholder { } }
+namespace Xceed.SmartUI.Controls.Navigation { internal class NsPlaceholder { } }
+namespace Xceed.SmartUI.Controls.OutlookBar { internal class NsPlaceholder { } }
+namespace Xceed.SmartUI.Controls.SpinEdit { internal class NsPlaceholder { } }
+namespace Xceed.SmartUI.Controls.StatusBar { internal class NsPlaceholder { } }
+namespace Xceed.SmartUI.Controls.Tab { internal class NsPlaceholder { } }
+namespace Xceed.SmartUI.Controls.TaskList { internal class NsPlaceholder { } }
+namespace Xceed.SmartUI.Controls.ToolBar { internal class NsPlaceholder { } }
+namespace Xceed.SmartUI.Graphics { internal class NsPlaceholder { } }
+namespace Xceed.SmartUI.UIStyle { internal class NsPlaceholder { } }

@@ -24,7 +24,7 @@ namespace GALRIRIX.SyncData
 
         public override void Resolve()
         {
-            DataRow row = Master.LoadRowFromDB(Master.ReplicaDb, Link);
+            DataRow row = Master.get_row(Master.ReplicaDb, Link);
 
             // If the replica no longer has the row, nothing is queued.
             if (row != null)

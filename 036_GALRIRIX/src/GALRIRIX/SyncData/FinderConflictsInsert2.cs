@@ -27,7 +27,7 @@ namespace GALRIRIX.SyncData
         {
             var list_conflicts = new List<Conflict>();
 
-            TableGateway table = Master.MasterDb.Table(obj.Table.TableName);
+            TableGateway table = Master.MasterDb.FindTable(obj.Table.TableName);
             
             AddKeyConflicts(list_conflicts, table, obj, obj.Keys);
 

@@ -26,7 +26,7 @@ namespace GALRIRIX.SyncData
         {
             var list_conflicts = new List<Conflict>();
 
-            TableGateway table = Master.MasterDb.Table(obj.Table.TableName);
+            TableGateway table = Master.MasterDb.FindTable(obj.Table.TableName);
 
             DataRow row = table.FindRowByValues(obj.Keys);
 

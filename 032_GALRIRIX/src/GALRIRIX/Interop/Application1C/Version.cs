@@ -10,6 +10,7 @@ namespace GALRIRIX.Interop.Application1C
 		/// </summary>
 		none	= -1,
 		Platform77	= 4,
+		r1C77	= Platform77,
 		r1С80	= 5,
 		r1С81 = 6
 

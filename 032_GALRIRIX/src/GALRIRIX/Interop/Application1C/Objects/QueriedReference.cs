@@ -102,7 +102,7 @@ namespace GALRIRIX.Interop.Application1C.Objects
 			Query query = new Query( m_Parent );
 			// m_Parent must be a Server1C_8. Otherwise the 'as' cast yields null, the call throws,
 			// and the fallback path is taken.
-			query.Update( (m_Parent as Server1C_8).CreateComObject("Запрос") );
+			query.Update( (m_Parent as Server1C_8).CreateObject("Запрос") );
 			object enums = m_Parent.GetProperty( "Перечисления" );
 			// The enum value Адрес for ТипыКонтактнойИнформации is looked up here. It becomes the
 			// &АдресСсылка parameter that filters the address subquery.

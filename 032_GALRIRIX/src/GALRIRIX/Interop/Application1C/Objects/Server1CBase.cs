@@ -21,9 +21,9 @@ namespace GALRIRIX.Interop.Application1C.Objects
 
         public Server1CBase(string type1C) : base(null)
         {
-            // The ProgID is resolved through the registry. Null means the server is not
+            // The ProgID is resolved to a class of the program (no COM). Null means the server is not
             // registered, hence the exception below.
-            m_Type = Type.GetTypeFromProgID(type1C);
+            m_Type = ProgIdTypes.GetTypeFromProgID(type1C);
 
             if (m_Type == null)
                 throw new ApplicationException("Не удалось создать объект 1C.Предприятие.\r\nПроверьте, что программа 1С.Предприятие корректно установлена на данной машине.");

@@ -105,6 +105,20 @@ namespace GALRIRIX.ReportLib {
 			return Path.Combine(Config.TheInstance.TmpDir, String.Format("{0}{1}.{2}", pfx, DateTime.Now.Ticks, sfx));
 		}
 
+		/// <summary>
+		/// A temporary file name that no file has yet; the tick-based name is taken again until
+		/// one is free.
+		/// </summary>
+		public static string GetUnusedFileName(string pfx, string sfx) {
+			string fname = _CreateTmpFileName(pfx, sfx.TrimStart('.'));
+			while (File.Exists(fname)) fname = _CreateTmpFileName(pfx, sfx.TrimStart('.'));
+			return fname;
+		}
+
+		public static string MakeTempFileName(string pfx, string sfx) { return GetUnusedFileName(pfx, sfx); }
+
+		public static string GetSkeletonFileName(string pfx, string sfx) { return GetUnusedFileName(pfx, sfx); }
+
 		internal string _CreateHtmlContent() {
 			return SaveAsHtml(_CreateTmpFileName("", "html"));
 		}

@@ -190,7 +190,7 @@ namespace GALRIRIX.ReportLib
 			ArrayList keys = GetDocumentElementKeys(documentId, meta.Form);
 			
 			foreach (string key in keys)
-				meta.Add(key);
+				meta._Add(key);
 		}
 		
 		public static ArrayList GetDocumentElementKeys(string documentId, string form)

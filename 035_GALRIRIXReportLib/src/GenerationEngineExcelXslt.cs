@@ -23,7 +23,7 @@ namespace GALRIRIX.ReportLib{
 				if(_IsInterrupted())return;
 				_controller.DoStep();
 
-				string tmpFileName = ((Document)_document).GetOutputFileName();
+				string tmpFileName = ((Document)_document)._CreateHtmlContent();
 				if(_IsInterrupted())return;
 				_controller.DoStep();
 

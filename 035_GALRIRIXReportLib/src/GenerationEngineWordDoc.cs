@@ -59,7 +59,7 @@ namespace GALRIRIX.ReportLib{
 					// Elements with children first expand their "FOREACH_<NAME>" block, then have
 					// their own fields set.
 					string label = "FOREACH_"+elem.Name.ToUpper();
-					_veditor.DoForEach(_controller, label, elem);
+					_veditor.InsertXmlData(_controller, label, elem);
 				}
 				_ProcessElement(elem, string.Empty);
 				if(_controller.IsInterrupted())return;

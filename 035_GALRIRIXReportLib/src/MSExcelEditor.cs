@@ -204,7 +204,7 @@ namespace GALRIRIX.ReportLib
                 }
 
 				// Each Name COM object is released at once to avoid holding Excel open.
-				Marshal.ReleaseComObject(name);
+				if (Marshal.IsComObject(name)) Marshal.ReleaseComObject(name);
 				name = null;
 			}
 			return keys;
@@ -276,20 +276,20 @@ namespace GALRIRIX.ReportLib
 				
 				foreach (string key in keys)
 				{
-					Marshal.ReleaseComObject(_cells[key]);
+					if (Marshal.IsComObject(_cells[key])) Marshal.ReleaseComObject(_cells[key]);
 					_cells[key] = null;
 				}
 			}
 			
 			if (_excelBook != null)
 			{
-				Marshal.ReleaseComObject(_excelBook);
+				if (Marshal.IsComObject(_excelBook)) Marshal.ReleaseComObject(_excelBook);
 				_excelBook = null;
 			}
 
 			if (_excelApp != null)
 			{
-				Marshal.ReleaseComObject(_excelApp);
+				if (Marshal.IsComObject(_excelApp)) Marshal.ReleaseComObject(_excelApp);
 				_excelApp = null;
 			}
 

@@ -356,7 +356,7 @@ namespace GALRIRIX.ReportLib
 		private void ReleaseDocument(){
 			if(_wordDoc != null)
 			{
-				System.Runtime.InteropServices.Marshal.ReleaseComObject(_wordDoc);
+				if (System.Runtime.InteropServices.Marshal.IsComObject(_wordDoc)) System.Runtime.InteropServices.Marshal.ReleaseComObject(_wordDoc);
 				_wordDoc = null;
 			}
 		}
@@ -367,7 +367,7 @@ namespace GALRIRIX.ReportLib
 		private void ReleaseApplication(){
 			if(_wordApp != null)
 			{
-				System.Runtime.InteropServices.Marshal.ReleaseComObject(_wordApp);
+				if (System.Runtime.InteropServices.Marshal.IsComObject(_wordApp)) System.Runtime.InteropServices.Marshal.ReleaseComObject(_wordApp);
 				_wordApp = null;
 			}
 		}
@@ -384,7 +384,7 @@ namespace GALRIRIX.ReportLib
 				_wordDoc.Close(ref saveChanges,
 				               ref MISSING,
 				               ref MISSING);
-				System.Runtime.InteropServices.Marshal.ReleaseComObject(_wordDoc);
+				if (System.Runtime.InteropServices.Marshal.IsComObject(_wordDoc)) System.Runtime.InteropServices.Marshal.ReleaseComObject(_wordDoc);
 				_wordDoc = null;
 			}
 		}

@@ -21,7 +21,7 @@ namespace GALRIRIX.ReportLib.OfficeAddin
 	/// Activator turns these into a tree of actions.
 	/// </summary>
 	[AttributeUsage(AttributeTargets.All)]
-	public class Action : Attribute
+	public class Action : System.Attribute
 	{
 		public Action[] PrSubAction
 		{
@@ -189,7 +189,7 @@ namespace GALRIRIX.ReportLib.OfficeAddin
 			object[] objTypeAttributes = type.GetCustomAttributes(typeof(Action), true);
 			for (int i = 0; i < objTypeAttributes.Length; i++)
 			{
-				Attribute objTypeAttribute = (Attribute)objTypeAttributes[i];
+				System.Attribute objTypeAttribute = (System.Attribute)objTypeAttributes[i];
 				if (objTypeAttribute is Action)
 				{
 					mainAction = (Action)objTypeAttribute;

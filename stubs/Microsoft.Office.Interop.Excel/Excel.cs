@@ -72,6 +72,9 @@ namespace Microsoft.Office.Interop.Excel
 			return book;
 		}
 
+		/// <summary>The late-bound form: the file name and Excel's remaining arguments, as Type.Missing.</summary>
+		public Workbook Open(object Filename, params object[] rest) { return Open(Filename, null, null); }
+
 		/// <summary>A new unsaved workbook, a copy of the template file when one is given.</summary>
 		public Workbook Add(object Template = null)
 		{

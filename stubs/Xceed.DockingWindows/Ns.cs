@@ -1,2 +1,0 @@
-// Stand-in for the Xceed component: namespaces placeholder.
-namespace Xceed.DockingWindows { internal class NsPlaceholder { } }

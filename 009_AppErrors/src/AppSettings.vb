@@ -153,11 +153,10 @@ Public Class AppSettings
         Log.InfoFormat("Database Path: {0}", SDataBasePath)
         stringBuilder = New Text.StringBuilder
         With stringBuilder
-            .Append("Provider=Microsoft.Jet.OLEDB.4.0;")
-            .Append("Data Source=""").Append(SDataBasePath).Append(""";")
-            .Append("Mode=Share Deny None;")
-            .Append("Jet OLEDB:Database Password=""").Append(PASSWORD).Append(""";")
-            .Append("Jet OLEDB:Encrypt Database=True;")
+            ' The settlements tables live in the local PostgreSQL database (sql/settlements.sql).
+            .Append("Host=localhost;Port=5432;")
+            .Append("Database=gartaro;")
+            .Append("Username=gartaro;Password=gartaro;")
         End With
         ConnectionString = stringBuilder.ToString
     End Sub

@@ -168,10 +168,10 @@ Module Program
     End Sub
 
 #Region "Database access"
-    Friend _dbConnection As OleDbConnection
+    Friend _dbConnection As NpgsqlConnection
 
     Public Function OpenDatabaseConnection() As Boolean
-        _dbConnection = New OleDbConnection()
+        _dbConnection = New NpgsqlConnection()
         Try
             _dbConnection.ConnectionString = AppSettings.Instance.ConnectionString
             _dbConnection.Open()

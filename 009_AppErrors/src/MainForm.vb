@@ -68,15 +68,15 @@ Public Class MainForm
         End If
     End Sub
 
-    Private Sub ctlGrid_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ctlGrid_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ctlGrid.DoubleClick
         mnuSettingEdit_Click()
     End Sub
 
-    Private Sub ctlGrid_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub ctlGrid_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ctlGrid.MouseDown
         UpdateLeftPanelState()
     End Sub
 
-    Private Sub ctlGrid_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub ctlGrid_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ctlGrid.KeyDown
         Select Case e.KeyCode
             Case Keys.Enter
                 ' Enter with a modifier key does not open the editor.
@@ -90,7 +90,7 @@ Public Class MainForm
         End Select
     End Sub
 
-    Private Sub ctlGrid_CurrentCellChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ctlGrid_CurrentCellChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ctlGrid.CurrentCellChanged
         UpdateLeftPanelState()
     End Sub
 
@@ -257,12 +257,12 @@ Public Class MainForm
         dgs.GridColumnStyles.Clear()
 
         ' Widths are in pixels.
-        GridColumnFactory.CreateColumn(dgs, "Тип", Settlements.abbreviationColumn.ColumnName, 60)
-        GridColumnFactory.CreateColumn(dgs, "Наименование", Settlements.nameColumn.ColumnName, 150)
-        GridColumnFactory.CreateColumn(dgs, "Район", Settlements.SubRegionFullNameColumn.ColumnName, 150)
-        GridColumnFactory.CreateColumn(dgs, "Регион", Settlements.RegionFullNameColumn.ColumnName, 150)
-        GridColumnFactory.CreateColumn(dgs, "Индекс", Settlements.post_indexColumn.ColumnName, 50)
-        GridColumnFactory.CreateColumn(dgs, "Полное наименование", Settlements.SettlementFullNameColumn.ColumnName, 250)
+        GridColumnFactory.AddTextColumn(dgs, "Тип", Settlements.abbreviationColumn.ColumnName, 60)
+        GridColumnFactory.AddTextColumn(dgs, "Наименование", Settlements.nameColumn.ColumnName, 150)
+        GridColumnFactory.AddTextColumn(dgs, "Район", Settlements.SubRegionFullNameColumn.ColumnName, 150)
+        GridColumnFactory.AddTextColumn(dgs, "Регион", Settlements.RegionFullNameColumn.ColumnName, 150)
+        GridColumnFactory.AddTextColumn(dgs, "Индекс", Settlements.post_indexColumn.ColumnName, 50)
+        GridColumnFactory.AddTextColumn(dgs, "Полное наименование", Settlements.SettlementFullNameColumn.ColumnName, 250)
         Settlements = Nothing
 
     End Sub

@@ -253,7 +253,12 @@ Friend NotInheritable Class NativeMethods
         Dim ret As New System.Text.StringBuilder(260)
         ' A null token means the current user, and flags 0 ask for the current path rather than
         ' the default.
-        GetFolderPath(IntPtr.Zero, folder, IntPtr.Zero, 0, ret)
+        Try
+            GetFolderPath(IntPtr.Zero, folder, IntPtr.Zero, 0, ret)
+        Catch ex As DllNotFoundException
+            ' Off Windows there is no shfolder.dll; Environment.SpecialFolder has the CSIDL values.
+            Return Environment.GetFolderPath(CType(folder, Environment.SpecialFolder))
+        End Try
         Return ret.ToString
     End Function
 

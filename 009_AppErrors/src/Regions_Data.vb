@@ -34,10 +34,9 @@ Public Class RegionCatalog
             ds.SubRegions.AddSubRegionsRow(ds.SubRegions.NewSubRegionsRow())
 
             da.oleDBDA.SelectCommand = da.SubRegionsCommand
-            ' OleDb binds parameters by position, so only the order matters, not the
-            ' @region_id name. Each call builds a new LocationCommands, so parameters never
-            ' pile up on the command.
-            da.oleDBDA.SelectCommand.Parameters.Add("@region_id", OleDbType.TinyInt).Value = RegionID
+            ' Npgsql binds the parameter by its @region_id name. Each call builds a new
+            ' LocationCommands, so parameters never pile up on the command.
+            da.oleDBDA.SelectCommand.Parameters.Add("@region_id", NpgsqlDbType.Smallint).Value = RegionID
             da.oleDBDA.Fill(ds.SubRegions)
 
             Return ds
@@ -52,12 +51,13 @@ End Class
 Public Class LocationCommands
     Inherits TableAdapterBase
 
-    Public RegionsCommand As OleDbCommand = New OleDbCommand()
-    Public SubRegionsCommand As OleDbCommand = New OleDbCommand()
+    Public RegionsCommand As NpgsqlCommand = New NpgsqlCommand()
+    Public SubRegionsCommand As NpgsqlCommand = New NpgsqlCommand()
 
-    Public Sub New(ByRef connection As OleDbConnection)
+    Public Sub New(ByRef connection As NpgsqlConnection)
         MyBase.New(connection)
         InitializeComponent()
+        TranslateCommands()
     End Sub
 
     <System.Diagnostics.DebuggerStepThrough()> _
@@ -76,35 +76,35 @@ Public Class LocationCommands
         With Me.insertCommand
             .CommandText = "INSERT INTO Settlements (name, abbreviation, region_id, subregion_id, post_index, phone_code, SettlementFullName) VALUES (?,?,?,?,?,?,?)"
 
-            .Parameters.Add(New System.Data.OleDb.OleDbParameter("name", System.Data.OleDb.OleDbType.VarWChar, 40, "name"))
-            .Parameters.Add(New System.Data.OleDb.OleDbParameter("abbreviation", System.Data.OleDb.OleDbType.VarWChar, 50, "abbreviation"))
-            .Parameters.Add(New System.Data.OleDb.OleDbParameter("region_id", System.Data.OleDb.OleDbType.TinyInt, 0, "region_id"))
-            .Parameters.Add(New System.Data.OleDb.OleDbParameter("subregion_id", System.Data.OleDb.OleDbType.TinyInt, 0, "subregion_id"))
-            .Parameters.Add(New System.Data.OleDb.OleDbParameter("post_index", System.Data.OleDb.OleDbType.VarWChar, 6, "post_index"))
-            .Parameters.Add(New System.Data.OleDb.OleDbParameter("phone_code", System.Data.OleDb.OleDbType.VarWChar, 7, "phone_code"))
-            .Parameters.Add(New System.Data.OleDb.OleDbParameter("SettlementFullName", System.Data.OleDb.OleDbType.VarWChar, 60, "SettlementFullName"))
+            .Parameters.Add(New NpgsqlParameter("name", NpgsqlDbType.Varchar, 40, "name"))
+            .Parameters.Add(New NpgsqlParameter("abbreviation", NpgsqlDbType.Varchar, 50, "abbreviation"))
+            .Parameters.Add(New NpgsqlParameter("region_id", NpgsqlDbType.Smallint, 0, "region_id"))
+            .Parameters.Add(New NpgsqlParameter("subregion_id", NpgsqlDbType.Smallint, 0, "subregion_id"))
+            .Parameters.Add(New NpgsqlParameter("post_index", NpgsqlDbType.Varchar, 6, "post_index"))
+            .Parameters.Add(New NpgsqlParameter("phone_code", NpgsqlDbType.Varchar, 7, "phone_code"))
+            .Parameters.Add(New NpgsqlParameter("SettlementFullName", NpgsqlDbType.Varchar, 60, "SettlementFullName"))
         End With
 
         'Настраиваем команду изменения
         With Me.updateCommand
             .CommandText = "UPDATE Settlements SET name=?, abbreviation=?, region_id=?, subregion_id=?, post_index=?, phone_code=?, SettlementFullName=? WHERE (ID = ?)"
 
-            .Parameters.Add(New System.Data.OleDb.OleDbParameter("name", System.Data.OleDb.OleDbType.VarWChar, 40, "name"))
-            .Parameters.Add(New System.Data.OleDb.OleDbParameter("abbreviation", System.Data.OleDb.OleDbType.VarWChar, 50, "abbreviation"))
-            .Parameters.Add(New System.Data.OleDb.OleDbParameter("region_id", System.Data.OleDb.OleDbType.TinyInt, 0, "region_id"))
-            .Parameters.Add(New System.Data.OleDb.OleDbParameter("subregion_id", System.Data.OleDb.OleDbType.TinyInt, 0, "subregion_id"))
-            .Parameters.Add(New System.Data.OleDb.OleDbParameter("post_index", System.Data.OleDb.OleDbType.VarWChar, 6, "post_index"))
-            .Parameters.Add(New System.Data.OleDb.OleDbParameter("phone_code", System.Data.OleDb.OleDbType.VarWChar, 7, "phone_code"))
-            .Parameters.Add(New System.Data.OleDb.OleDbParameter("SettlementFullName", System.Data.OleDb.OleDbType.VarWChar, 60, "SettlementFullName"))
+            .Parameters.Add(New NpgsqlParameter("name", NpgsqlDbType.Varchar, 40, "name"))
+            .Parameters.Add(New NpgsqlParameter("abbreviation", NpgsqlDbType.Varchar, 50, "abbreviation"))
+            .Parameters.Add(New NpgsqlParameter("region_id", NpgsqlDbType.Smallint, 0, "region_id"))
+            .Parameters.Add(New NpgsqlParameter("subregion_id", NpgsqlDbType.Smallint, 0, "subregion_id"))
+            .Parameters.Add(New NpgsqlParameter("post_index", NpgsqlDbType.Varchar, 6, "post_index"))
+            .Parameters.Add(New NpgsqlParameter("phone_code", NpgsqlDbType.Varchar, 7, "phone_code"))
+            .Parameters.Add(New NpgsqlParameter("SettlementFullName", NpgsqlDbType.Varchar, 60, "SettlementFullName"))
 
             'для определения строки
-            .Parameters.Add(New System.Data.OleDb.OleDbParameter("ID", System.Data.OleDb.OleDbType.BigInt, 0, System.Data.ParameterDirection.Input, False, CType(10, Byte), CType(0, Byte), "ID", System.Data.DataRowVersion.Original, Nothing))
+            .Parameters.Add(New NpgsqlParameter("ID", NpgsqlDbType.Bigint, 0, "ID", System.Data.ParameterDirection.Input, False, CType(10, Byte), CType(0, Byte), System.Data.DataRowVersion.Original, Nothing))
         End With
 
         With Me.deleteCommand
             .CommandText = "DELETE FROM Settlements WHERE ID = ?"
 
-            .Parameters.Add(New System.Data.OleDb.OleDbParameter("ID", System.Data.OleDb.OleDbType.BigInt, 0, System.Data.ParameterDirection.Input, False, CType(10, Byte), CType(0, Byte), "ID", System.Data.DataRowVersion.Original, Nothing))
+            .Parameters.Add(New NpgsqlParameter("ID", NpgsqlDbType.Bigint, 0, "ID", System.Data.ParameterDirection.Input, False, CType(10, Byte), CType(0, Byte), System.Data.DataRowVersion.Original, Nothing))
         End With
 
         With Me.RegionsCommand

@@ -44,7 +44,7 @@ Public Class SettlementRepository
 
             'выберем запись
             da.oleDBDA.SelectCommand = da.selectCommand
-            ' Added to a fresh command each call. The Long binds to the single positional ID
+            ' Added to a fresh command each call. The Long binds to the @id
             ' placeholder.
             da.oleDBDA.SelectCommand.Parameters.AddWithValue("@id", ID)
             da.oleDBDA.Fill(ds.Settlements)
@@ -94,10 +94,10 @@ Public Class SettlementRepository
 
             ' These are added in the order the names first appear in the query text. At most
             ' 1000 rows come back.
-            da.oleDBDA.SelectCommand.Parameters.Add("@region", System.Data.OleDb.OleDbType.VarChar).Value = FilterRegion
-            da.oleDBDA.SelectCommand.Parameters.Add("@subregion", System.Data.OleDb.OleDbType.VarChar).Value = FilterSubRegion
-            da.oleDBDA.SelectCommand.Parameters.Add("@name", System.Data.OleDb.OleDbType.VarChar).Value = FilterName
-            da.oleDBDA.SelectCommand.Parameters.Add("@index", System.Data.OleDb.OleDbType.VarChar).Value = FilterIndex
+            da.oleDBDA.SelectCommand.Parameters.Add("@region", NpgsqlDbType.Varchar).Value = FilterRegion
+            da.oleDBDA.SelectCommand.Parameters.Add("@subregion", NpgsqlDbType.Varchar).Value = FilterSubRegion
+            da.oleDBDA.SelectCommand.Parameters.Add("@name", NpgsqlDbType.Varchar).Value = FilterName
+            da.oleDBDA.SelectCommand.Parameters.Add("@index", NpgsqlDbType.Varchar).Value = FilterIndex
 
             da.oleDBDA.Fill(ds.Settlements)
             Return ds

@@ -738,8 +738,8 @@ Public Class SelectableGrid
             End If
 
             ' A press and a release are sent back to back with the same flags and point.
-            NativeMethods.SendMessage(MyBase.Handle, 513, flags, lParam)
-            NativeMethods.SendMessage(MyBase.Handle, 514, flags, lParam)
+            MyBase.WndProc(Message.Create(MyBase.Handle, 513, New IntPtr(flags), New IntPtr(lParam)))
+            MyBase.WndProc(Message.Create(MyBase.Handle, 514, New IntPtr(flags), New IntPtr(lParam)))
             Return
         End If
     End Sub

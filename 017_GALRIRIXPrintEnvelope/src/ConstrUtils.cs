@@ -10,6 +10,7 @@ using System.Xml;
 using System.Drawing;
 
 using log4net;
+using GALRIRIX.PrintEnvelope.CustomBlank;
 
 namespace GALRIRIX.PrintEnvelope
 {

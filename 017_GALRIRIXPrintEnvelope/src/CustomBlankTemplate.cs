@@ -32,7 +32,7 @@ namespace GALRIRIX.PrintEnvelope
 		}
 
 		private int width = 100;
-        private ETypeBlank typeBlank = ETypeBlank.Envelope;
+        private ETypeBlank typeBlank = ETypeBlank.Notify;
         public ETypeBlank TypeBlank
         {
           get { return typeBlank; }
@@ -148,7 +148,7 @@ namespace GALRIRIX.PrintEnvelope
             catch // если типа бланка нет
             {
               // исходя из количества страниц
-              typeBlank = (pages.Count == 2) ? ETypeBlank.Envelope : ETypeBlank.Letter;
+              typeBlank = (pages.Count == 2) ? ETypeBlank.Notify : ETypeBlank.Letter;
             }
 		}
 

@@ -72,7 +72,7 @@ namespace GALRIRIX.PrintEnvelope
 				// the parser does not accept it.
 				if(line.Trim() == "}")
 					break;
-				if(line.Trim()!="" && ConstPrinterParams.oGetOneParam(line,ref param, ref value))
+				if(line.Trim()!="" && ConstPrinterParams.SeparateParam(line,ref param, ref value))
 				{
 					switch(param)
 					{
@@ -113,7 +113,7 @@ namespace GALRIRIX.PrintEnvelope
 				float width = 0, height = 0;
 				while((line = reader.ReadLine()) != null)
 				{
-					if(line.Trim()!="" && ConstPrinterParams.oGetOneParam(line,ref param, ref value))
+					if(line.Trim()!="" && ConstPrinterParams.SeparateParam(line,ref param, ref value))
 					{
 						switch(param)
 						{

@@ -55,7 +55,7 @@ namespace GALRIRIX.PrintEnvelope
 
 		protected bool m_okNoPrinter = false;
 
-		internal A.a print_manager = null;
+		internal ActualEnvelope print_manager = null;
 		private bool m_IsLoaded = false;			
 		#region Конструктор с Destructor
         public FormPrintPreview() {
@@ -502,7 +502,7 @@ namespace GALRIRIX.PrintEnvelope
                 FormPrintPreview.StaticOnLoad(this, new EventArgs());
 
 
-            print_manager.A(new A.a.aa(this.SetEnvelopeCount));
+            print_manager.SetEndPrintDelegate(new ActualEnvelope.EndPrintDelegate(this.SetEnvelopeCount));
         }
 
         private void FormPrintPreview_PlacementChanged(object sender, EventArgs e) {
@@ -790,7 +790,7 @@ namespace GALRIRIX.PrintEnvelope
         private void FillEnvelopeList()
         {
             Settings s=Settings.GetInstance();
-            global::A.A.li(cboxEnvelope, printer_paper_sizes, s.AIgnoreSize, s.AFixSizeA4);
+            Fix.EnvelopeSpecFix.FillEnvelopeCombo(cboxEnvelope, printer_paper_sizes, s.AIgnoreSize, s.AFixSizeA4);
         }
 
         public EnvelopeSize GetCurrentEnvelopeSize(){
@@ -1175,7 +1175,7 @@ namespace GALRIRIX.PrintEnvelope
             log.Debug($"FormPrintPreview.FixPaperSize for {metrics.EnvelopeName}");
 
             PaperSize printer_paper = metrics.PaperSize;
-            PaperSize found_near_paper = global::A.b.a(printer_paper, sizes);
+            PaperSize found_near_paper = PaperTools.PaperSizeFinder.FindSimilar(printer_paper, sizes);
             Settings settings=Settings.GetInstance();
 
             if (!settings.AIgnoreSize && !settings.AFixSizeA4 && (found_near_paper != null))
@@ -1185,7 +1185,7 @@ namespace GALRIRIX.PrintEnvelope
             }
             log.Debug("FindNearPaperSize(envelope_paper)==null");
 
-            found_near_paper = global::A.b.a(settings.AFixSizeA4 ? PrintEnvelopeManager.PaperSizeA4 : metrics.PaperSizeA, sizes);
+            found_near_paper = PaperTools.PaperSizeFinder.FindSimilar(settings.AFixSizeA4 ? PrintEnvelopeManager.PaperSizeA4 : metrics.PaperSizeA, sizes);
 
             if (found_near_paper != null)
             {
@@ -1202,7 +1202,7 @@ namespace GALRIRIX.PrintEnvelope
             }
             //Конвертная печать. Вынужденный фикс "ибо нечего делать", формат А3->А4 для принтеров не вернувших А3
             log.Debug("metrics.PaperSizeA.PaperName!=\"A3\"");
-            found_near_paper = global::A.b.A(System.Drawing.Printing.PaperKind.A4, sizes);
+            found_near_paper = PaperTools.PaperSizeFinder.FindByKind(System.Drawing.Printing.PaperKind.A4, sizes);
             if (found_near_paper != null) return found_near_paper;
             return printer_paper;
         }
@@ -1232,7 +1232,7 @@ namespace GALRIRIX.PrintEnvelope
                     log.Debug("print_manager.m_DefaultPaperSize= printer_paper;");
                     // The print manager gets the same paper as the document so that what is
                     // printed matches the preview.
-                    this.print_manager.ms = new_paper;
+                    this.print_manager.m_DefaultPaperSize = new_paper;
                 }
                 log.Debug($"FormPrintPreview.m_Document.DefaultPageSettings.PaperSize= {m_Document.DefaultPageSettings.PaperSize};");
 

@@ -631,7 +631,7 @@ namespace GALRIRIX.PrintEnvelope {
     /// </summary>
     private void SetEnvelopeMetrics(EnvelopeSize env) {
       PaperSize paperAvail = Factory.Metrics(env).PaperSize;
-      PaperSize paper = PaperSizeHelper.FindPaperSize(paperAvail, m_Printer.PaperSizes);
+      PaperSize paper = PrintHelperInAdd.FindPaperSize(paperAvail, m_Printer.PaperSizes);
       Settings settings = Settings.GetInstance();
 
       if (paper == null || settings.AIgnoreSize || settings.AFixSizeA4) {

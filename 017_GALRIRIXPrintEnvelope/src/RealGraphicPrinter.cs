@@ -141,7 +141,7 @@ namespace GALRIRIX.PrintEnvelope
 		/// </summary>
 		public IEnumerable PaperSizes { set { foreach(PaperSize e in value) _PaperSizes.Add(e);} get { return _PaperSizes; }}
 		public PaperSize PaperSize { set { _PaperSize = value;} get { return _PaperSize; }}
-		public RectangleF PrintableArea { get { return Helper.getClipBounds(graphics); } }
+		public RectangleF PrintableArea { get { return PrintHelperInAdd.GetPrintableArea(graphics); } }
 		public float GetHeight(Font font) { return (float)(font.GetHeight(graphics)); }
 		public SizeF MeasureString(String text, Font font) { return graphics.MeasureString(text, font); }
 	}//class GraphicsPrinterParams

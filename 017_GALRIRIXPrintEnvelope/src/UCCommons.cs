@@ -192,7 +192,7 @@ namespace GALRIRIX.PrintEnvelope
 
 		private void FillBlankList()
 		{
-			BlankListFiller.Fill(this.cboxEnvelope, this.m_PaperSizes, this.checkIgnoreSize.Checked, this.checkFixSizeA4.Checked);
+			Fix.EnvelopeSpecFix.FillEnvelopeCombo(this.cboxEnvelope, this.m_PaperSizes, this.checkIgnoreSize.Checked, this.checkFixSizeA4.Checked);
 		}
 
 		protected override void Dispose(bool disposing)

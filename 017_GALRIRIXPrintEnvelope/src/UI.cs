@@ -146,13 +146,13 @@ namespace GALRIRIX.PrintEnvelope
 				UI.SetEnvelopePageSettings(print_doc.DefaultPageSettings, settings.AEnvelopeSize, settings.ATranspose);
 
 				RealGraphicPrinter printer = new RealGraphicPrinter();
-				Printing print_doc_handler = new Printing(printer, dataarr, textGALRIRIX, versionPEP);
-				print_doc_handler.SetEventHandlers(print_doc);
+				ActualEnvelope print_doc_handler = new ActualEnvelope(printer, dataarr, textGALRIRIX, versionPEP);
+				print_doc_handler.SetPrintHandlers(print_doc);
 				
-				Data.SetIdxRcpnt(dataarr);
+				Data.FixNotifyParams(dataarr);
 				
 				FormPrintPreview dlg = new FormPrintPreview();
-				dlg.PrintDocHandler = print_doc_handler;
+				dlg.print_manager = print_doc_handler;
 				dlg.Document = print_doc;
 				dlg.DataArr = dataarr;
 				if(!DataChange)

@@ -416,7 +416,7 @@ namespace GALRIRIX.GARTARO.Analytics.API
         {
             // Reachability is checked first. On failure the error is reported through OnError as
             // "Connection refused" and no request is sent.
-            if (!Common.Settings.VerifyingAccessLink())
+            if (!Common.Settings.VerifyingAccessLink(""))
             {
                 if (OnError != null)
                     OnError(this, new APIEventArgs(new Exception("Connection refused")));

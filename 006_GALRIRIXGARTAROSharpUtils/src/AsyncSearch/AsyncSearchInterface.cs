@@ -20,6 +20,8 @@ namespace GALRIRIX.GARTARO.SharpUtils.AsyncSearch
     public interface ISearcher : IDisposable
     {
         System.Collections.IEnumerable Find(Object Conditions);
+        IEnumerable<Object> Search(Object objSearch);
+        bool EnableSearch { get; set; }
     }
 
     public interface IRequest

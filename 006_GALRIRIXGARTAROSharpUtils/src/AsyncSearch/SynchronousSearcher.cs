@@ -65,6 +65,8 @@ namespace GALRIRIX.GARTARO.SharpUtils.AsyncSearch
             if(portion.Count!=0)yield return portion;
             EndFind();
         }
+        public IEnumerable<object> Search(object objSearch) { return Find(objSearch).Cast<object>(); }
+        public bool EnableSearch { get; set; } = true;
         public virtual void EndFind() { }
         #region IDisposable Members
 

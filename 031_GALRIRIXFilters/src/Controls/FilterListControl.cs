@@ -551,6 +551,14 @@ namespace GALRIRIX.Filters.Controls
 			return -1;
 		}
 
+		/// <summary>
+		/// Whether a built-in or personal filter of that name is in the list.
+		/// </summary>
+		internal bool ContainsFilter( string name )
+		{
+			return this.filtersArray != null && IndexOf( name ) != -1;
+		}
+
 		private void lstFilters_KeyDown(object sender, KeyEventArgs e)
 		{
 			// Built-in filters cannot be deleted from the keyboard, just as their Delete button is

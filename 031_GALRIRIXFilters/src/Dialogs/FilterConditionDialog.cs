@@ -142,7 +142,7 @@ namespace GALRIRIX.Filters.Dialogs
 				}
 				else
 				{
-					string filtername = (( GALRIRIX.Filters.Interface.IFilterItem)( m_Filter)).Name;
+					string filtername = (( GALRIRIX.Filters.Interface.NamedCustomDBFilter)( m_Filter)).Name;
 					string errormsg = $@"Пустой спецификатор фильтра ""{ filtername}""";
 					throw new Exception( errormsg);
 				}

@@ -7,7 +7,7 @@ using System.Reflection;
 using GALRIRIX.Common;
 using GALRIRIX.Common.DataMap;
 using GALRIRIX.ReportLib;
-using GALRIRIX.Common.Russian_numeral;
+using static GALRIRIX.Common.Russian_numeral;
 using System.Drawing.Printing;
 using GALRIRIX.PostRegisters;
 using Reports;

@@ -9,7 +9,6 @@ using System.Reflection;
 using System.Windows.Forms;
 using GALRIRIX.Common;
 using log4net;
-using GALRIRIX.Common.Assert;
 using GALRIRIX.Common.Controls;
 using GALRIRIX.PostRegisters.Mock;
 using Xceed.Grid;

@@ -38,6 +38,15 @@ namespace GALRIRIX.Common.UI.Base
 		}
 
 		/// <summary>
+		/// Команда с аргументами: без аргументов выполняется как простая команда
+		/// </summary>
+		public virtual void DoCommand(string command, object args)
+		{
+			if (args == null)
+				DoCommand(command);
+		}
+
+		/// <summary>
 		/// См метод CheckedCommand
 		/// </summary>
 		/// <param name="command"></param>

@@ -50,7 +50,7 @@ namespace GALRIRIX.Common.UI.Helpers
 			foreach (Action action in actions)
 			{
 				MenuItem itemMenu = null;
-				if (action.ActionType == ActionType.Separator)
+				if (action.ActionType == ActionTypes.Separator)
 				{
 					itemMenu = new SeparatorMenuItem();
 				}

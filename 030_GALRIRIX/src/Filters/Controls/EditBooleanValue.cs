@@ -13,7 +13,7 @@ namespace GALRIRIX.Filters.Controls
 	/// <summary>
 	/// Yes/no condition editor. Yes starts checked, and the two buttons are mutually exclusive.
 	/// </summary>
-	public class EditBooleanValue: System.Windows.Forms.UserControl, IFieldValueEditor
+	public class EditBooleanValue: System.Windows.Forms.UserControl, IFieldValueEditor, IValidateable
 	{
 		public event OnModify FilterChanged;
 

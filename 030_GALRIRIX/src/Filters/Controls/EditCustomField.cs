@@ -7,7 +7,6 @@ using System.Windows.Forms;
 
 using GALRIRIX.Common;
 using GALRIRIX.Common.DataMap;
-using GALRIRIX.Common.Collections;
 using GALRIRIX.Filters;
 using GALRIRIX.Filters.Common;
 using GALRIRIX.Filters.Interface;
@@ -19,7 +18,7 @@ namespace GALRIRIX.Filters.Controls
 	/// Condition editor for a user-defined field: a field chosen from a lookup list, a string
 	/// compare mode and a text value.
 	/// </summary>
-	public class EditCustomField : UserControl, IFieldValueEditor
+	public class EditCustomField : UserControl, IFieldValueEditor, IValidateable
 	{
 		public event OnModify FilterChanged;
 
@@ -193,7 +192,7 @@ namespace GALRIRIX.Filters.Controls
 					}
 
 				}
-				return this._field;
+				return (IFilterItem)this._field;
 			}
 			set
 			{

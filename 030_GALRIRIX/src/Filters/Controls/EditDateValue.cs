@@ -14,7 +14,7 @@ namespace GALRIRIX.Filters.Controls
 	/// Date condition editor: either one date or an interval. Each date can be marked current
 	/// instead of typed. Controls for the second date show only in Interval mode.
 	/// </summary>
-	public class EditDateValue : UserControl, IFieldValueEditor 
+	public class EditDateValue : UserControl, IFieldValueEditor, IValidateable
 	{
 		public event OnModify FilterChanged;
 
@@ -28,7 +28,7 @@ namespace GALRIRIX.Filters.Controls
 			// CompareDateVariants.
 			foreach(CompareDateVariants v in Enum.GetValues(typeof(CompareDateVariants)))
 			{
-				this.comboBoxCompareVariants.Items.Add(CompareVariant.GetName(v));
+				this.comboBoxCompareVariants.Items.Add(GALRIRIX.Common.DataMap.CompareVariant.GetName(v));
 			}
 			this.comboBoxCompareVariants.TabStop=false;
 
@@ -238,7 +238,7 @@ namespace GALRIRIX.Filters.Controls
 					this._field.Date2IsCurrent=this.checkBoxDate2Current.Checked;
 				}
 
-				return this._field;
+				return (IFilterItem)this._field;
 			}
 			set
 			{

@@ -24,11 +24,11 @@ namespace GALRIRIX.Filters.Controls
 			// Names are added in enum order, so a combo index equals the CompareNumberVariants
 			// value; the getter and setter cast between them.
 			foreach(CompareNumberVariants variant in Enum.GetValues(typeof(CompareNumberVariants)))
-				this.comboBoxCompareVariants.Items.Add(DataMap.CompareVariant.GetName(variant));
+				this.comboBoxCompareVariants.Items.Add(CompareVariant.GetName(variant));
 			
 			comboBoxCompareVariants.TabStop=false;
 			// Setting the index here runs SelectedIndexChanged, which hides the second value and
-			// its labels unless the first variant is IsBetween.
+			// its labels unless the first variant is Interval.
 			comboBoxCompareVariants.SelectedIndex = 0;
 		}
 
@@ -137,10 +137,10 @@ namespace GALRIRIX.Filters.Controls
 		#region Events
 		private void comboBoxCompareVariants_SelectedIndexChanged(object sender, System.EventArgs e)
 		{
-			// The second value box and its range labels show only for IsBetween; for other
+			// The second value box and its range labels show only for Interval; for other
 			// variants it keeps its text.
 			bool isBetweenVariant = comboBoxCompareVariants.SelectedIndex == 
-				(int)CompareNumberVariants.IsBetween;
+				(int)CompareNumberVariants.Interval;
 			this.txtValue2.Visible = isBetweenVariant;
 			this.label1.Visible = isBetweenVariant;
 			this.label2.Visible = isBetweenVariant;

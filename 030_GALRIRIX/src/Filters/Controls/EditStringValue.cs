@@ -32,7 +32,7 @@ namespace GALRIRIX.Filters.Controls
 			// EndWith is the last member; the getter and setter cast index and enum directly.
 			foreach(CompareStringVariants variant in Enum.GetValues(typeof(CompareStringVariants)))
 				if (_showendwith || variant!=CompareStringVariants.EndWith)
-					comboBoxCompareVariants.Items.Add(DataMap.CompareVariant.GetName(variant));
+					comboBoxCompareVariants.Items.Add(GALRIRIX.Common.DataMap.CompareVariant.GetName(variant));
 			
 			comboBoxCompareVariants.TabStop=false;
 			comboBoxCompareVariants.SelectedIndex = 0;

@@ -2,7 +2,6 @@ using System;
 using System.Collections;
 using System.Windows.Forms;
 using System.Data.SqlClient;
-using GALRIRIX.CommonDialogs;
 using GALRIRIX.Common.DataMap;
 using GALRIRIX.Common;
 using GALRIRIX.Filters.Common;

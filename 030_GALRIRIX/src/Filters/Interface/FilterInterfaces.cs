@@ -52,11 +52,6 @@ namespace GALRIRIX.Filters.Interface
         string id { get; }
     }
 
-    public interface IFilterSpecificatorList
-    {
-        void AddSpecNode(string text, NodeTag node_tag);
-    }
-
     public delegate void OnModify(bool changed);
 
     public interface IFieldValueEditor

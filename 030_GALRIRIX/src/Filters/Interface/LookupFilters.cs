@@ -1,7 +1,6 @@
 using System;
 using System.Collections;
 using System.Windows.Forms;
-using GALRIRIX.CommonDialogs;
 using GALRIRIX.Common.DataMap;
 using GALRIRIX.Common;
 using GALRIRIX.Filters.Common;

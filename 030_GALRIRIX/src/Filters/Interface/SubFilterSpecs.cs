@@ -53,6 +53,7 @@ namespace GALRIRIX.Filters.Interface
 				/// item.
 				/// </summary>
 				protected int real_table_number = -1;
+				internal SubFilter _next;
 				public SubFilter(FilterItemsSpecs parent, FilterItemsSpecs filters, string SubfilterName, string FromPart)
 						: base(SubfilterName, new string[] { FromPart }, filters)
 				{

@@ -26,7 +26,7 @@ namespace GALRIRIX.Filters.Common.Zip
 			try
 			{
 			// set default zip codepage to 866
-				ZipConstants.DefaultCodePage = 866;
+				ZipStrings.CodePage = 866;
 				MemoryStream zipStream=new MemoryStream();
 				ZipOutputStream outStream=new ZipOutputStream(zipStream);
 				outStream.SetLevel(9);
@@ -75,7 +75,7 @@ namespace GALRIRIX.Filters.Common.Zip
 			try
 			{
 				// Entry names are matched under the same code page used when packing.
-				ZipConstants.DefaultCodePage = 866;
+				ZipStrings.CodePage = 866;
 				MemoryStream zipStream=new MemoryStream(buffer);
 			
 				ZipInputStream inStream=new ZipInputStream(zipStream);

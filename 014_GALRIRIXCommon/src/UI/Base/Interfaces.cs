@@ -1,0 +1,62 @@
+namespace GALRIRIX.Common.UI.Base
+{
+	/// <summary>
+	/// Представление: держит свой контроллер и состояние
+	/// </summary>
+	public interface IView
+	{
+		IController Controller { get; set; }
+		IState State { get; set; }
+	}
+
+	/// <summary>
+	/// Контроллер: выполняет команды меню и говорит, доступны ли они
+	/// </summary>
+	public interface IController
+	{
+		IView View { get; }
+		void DoCommand(string command);
+		void DoCommand(string command, object args);
+		bool EnabledCommand(string command);
+		bool CheckedCommand(string command);
+	}
+
+	/// <summary>
+	/// Состояние представления
+	/// </summary>
+	public interface IState
+	{
+		IView View { get; }
+	}
+
+	public delegate void StateChangedEventHandler(object sender, StateChangedEventArgs e);
+
+	/// <summary>
+	/// Тип действия: каким элементом меню или кнопочной панели оно показывается
+	/// </summary>
+	public enum ActionTypes
+	{
+		Empty,
+		Default,
+		Checked,
+		Menu,
+		MixedTool,
+		TextBox,
+		ComboBox,
+		Separator,
+		Search,
+		ToolButton,
+		MenuButton,
+		MixButton,
+		CheckButton,
+		CombBox,
+		Text,
+		Radio,
+		Section,
+		SectionChange,
+		Login,
+		Undo,
+		None,
+		_MENU_
+	}
+}

@@ -1,0 +1,371 @@
+-- Procedures, debtors, contacts and what hangs on them (the typed DataSets of 039 named in each
+-- CREATE TABLE). Re-runnable: scripts/db.sh applies it at each start. Seeds only the fixed lists
+-- the code names by number (DBCommon.GetGuid): procedure types and contact types.
+
+CREATE TABLE IF NOT EXISTS ManagerProcedure (
+    manproc_id uuid,
+    manager_id uuid,
+    procedure_id uuid,
+    deptor_id uuid,
+    contact_id uuid,
+    judge_id uuid,
+    judge_name text,
+    declarant_id uuid,
+    declarant_name text,
+    declaration_date timestamp,
+    newspaper_contact_id uuid,
+    newspaper_no text,
+    poster_no text,
+    owner_contact_id uuid,
+    rosreestr_id uuid,
+    open_proc_court_doc_id uuid,
+    verdict_id text,
+    verdict_def_id text,
+    procedure_start timestamp,
+    procedure_finish timestamp,
+    procedure_continue timestamp,
+    procedure_continue_history_json text,
+    closed boolean,
+    assembly_date timestamp,
+    assembly_builder_date timestamp,
+    assembly_id uuid,
+    builder_assembly_id uuid,
+    comm_assembly_id uuid,
+    worker_assembly_id uuid,
+    assigned_manager_date timestamp,
+    assigned_manager_resolute timestamp,
+    proc_start_resolute timestamp,
+    appointFoundation boolean,
+    beginFoundation boolean,
+    fedresurs_date timestamp,
+    fedresurs_number text,
+    fedresurs_message_json text,
+    publication_date timestamp,
+    next_session_date timestamp,
+    registryclose_date timestamp,
+    managerfee numeric,
+    managerfee_date timestamp,
+    measure text,
+    subsidiary text,
+    mask_mail_in text,
+    mask_mail_out text,
+    json_biddings text,
+    deal_json text,
+    registry_report_data text,
+    estimate_data text,
+    inventory_data text,
+    description text,
+    notes text,
+    project_group_id uuid,
+    rd_plan_is_approved boolean,
+    appeals text,
+    ensurence_dop_name text,
+    ensurence_dop_number text,
+    switch_date timestamp,
+    close_date timestamp,
+    PRIMARY KEY (manproc_id)
+);
+
+CREATE TABLE IF NOT EXISTS ManagerProcedureTeam (
+    team_id uuid,
+    manproc_id uuid,
+    contact_id uuid,
+    queue integer,
+    is_create_cur_claim boolean,
+    accreditation text,
+    additional_contract text,
+    amount numeric,
+    description text,
+    expiration_date timestamp,
+    expiration_desc text,
+    founding_source text,
+    payment_type text,
+    starting_date timestamp,
+    PRIMARY KEY (team_id)
+);
+
+CREATE TABLE IF NOT EXISTS ProcedureList (
+    procedure_id uuid,
+    parent_id uuid,
+    name text,
+    shortname text,
+    readablename text,
+    managertitle text,
+    padezh_name text,
+    padezh_managertitle text,
+    PRIMARY KEY (procedure_id)
+);
+
+
+CREATE TABLE IF NOT EXISTS Deptor (
+    deptor_id uuid,
+    manager_id uuid,
+    name text,
+    fullname text,
+    last_name text,
+    first_name text,
+    middle_name text,
+    sex integer,
+    manager_lastname text,
+    manager_firstname text,
+    manager_middlename text,
+    category text,
+    activity text,
+    employer text,
+    inn text,
+    kpp text,
+    ogrn text,
+    okpo text,
+    okved text,
+    snils text,
+    phone_code text,
+    phone text,
+    fax text,
+    email text,
+    celphone text,
+    post_index text,
+    region1 text,
+    city text,
+    a_address text,
+    post_index2 text,
+    region2 text,
+    city2 text,
+    a_address2 text,
+    id_region integer,
+    id_region_fact integer,
+    date_birth timestamp,
+    place_birth text,
+    passport_series text,
+    passport_number text,
+    passport_given text,
+    previous_fio_list text,
+    previous_passport_info text,
+    json text,
+    is_employable boolean,
+    is_pensioner boolean,
+    use_fact_region_for_living_wage boolean,
+    territoryfactor double precision,
+    date_dismissal_workers timestamp,
+    account_contact_id uuid,
+    ifns_id uuid,
+    closed boolean,
+    PRIMARY KEY (deptor_id)
+);
+
+CREATE TABLE IF NOT EXISTS Contact (
+    contact_id uuid,
+    type_id uuid,
+    lastname text,
+    firstname text,
+    middlename text,
+    shortname text,
+    inn text,
+    kpp text,
+    ogrn text,
+    director text,
+    phone_code text,
+    phone text,
+    fax text,
+    celphone text,
+    email text,
+    description text,
+    post_index text,
+    region1 text,
+    city text,
+    a_address text,
+    country text,
+    post_index2 text,
+    region2 text,
+    city2 text,
+    a_address2 text,
+    country2 text,
+    id_region integer,
+    id_region_postal integer,
+    fulladdress text,
+    bank_name text,
+    bank_bik text,
+    bank_korrschet text,
+    bank_schet text,
+    bank_licschet text,
+    bank_branch_name text,
+    bank_requisites text,
+    bank_is_structured boolean,
+    account_contact_id uuid,
+    passport_id uuid,
+    passport_series text,
+    passport_number text,
+    passport_given text,
+    author uuid,
+    PRIMARY KEY (contact_id)
+);
+
+CREATE TABLE IF NOT EXISTS ContactType (
+    type_id uuid,
+    name text,
+    bank boolean,
+    tax boolean,
+    PRIMARY KEY (type_id)
+);
+
+CREATE TABLE IF NOT EXISTS Worker (
+    worker_id uuid,
+    deptor_id uuid,
+    contact_id uuid,
+    fired boolean,
+    date_fired timestamp,
+    author uuid,
+    PRIMARY KEY (worker_id)
+);
+
+CREATE TABLE IF NOT EXISTS CourtDocuments (
+    id uuid,
+    manproc_id uuid,
+    file_path text,
+    in_file_storage boolean,
+    PRIMARY KEY (id)
+);
+
+CREATE TABLE IF NOT EXISTS Prosecution (
+    prosecution_id integer,
+    manproc_id uuid,
+    control_person_id integer,
+    PRIMARY KEY (prosecution_id)
+);
+
+CREATE TABLE IF NOT EXISTS Violation (
+    violation_id integer,
+    manproc_id uuid,
+    PRIMARY KEY (violation_id)
+);
+
+CREATE TABLE IF NOT EXISTS ProsecutionViolation (
+    prosecution_id integer,
+    violation_id integer,
+    PRIMARY KEY (prosecution_id,violation_id)
+);
+
+CREATE TABLE IF NOT EXISTS ControlPerson (
+    control_person_id integer,
+    manproc_id uuid,
+    PRIMARY KEY (control_person_id)
+);
+
+CREATE TABLE IF NOT EXISTS DebtorBankCard (
+    bank_card_id uuid,
+    deptor_id uuid,
+    account_num text,
+    bank_name text,
+    bank_address text,
+    card_num text,
+    card_exp_date text,
+    card_status text,
+    is_virtual boolean,
+    status_changed_date timestamp,
+    transfer_date timestamp,
+    comments text,
+    PRIMARY KEY (bank_card_id)
+);
+
+CREATE TABLE IF NOT EXISTS Params (
+    param_id uuid,
+    document_id uuid,
+    name text,
+    datasource text,
+    dataname text,
+    type text,
+    visible boolean,
+    parent_id uuid,
+    parent_action_id uuid,
+    PRIMARY KEY (param_id)
+);
+
+CREATE TABLE IF NOT EXISTS Header (
+    manager_id uuid,
+    document_id uuid,
+    name text,
+    dont_use_logo boolean,
+    logo text,
+    logo_image bytea,
+    logo_zoom integer,
+    logo_width integer,
+    logo_height integer,
+    PRIMARY KEY (manager_id)
+);
+
+CREATE TABLE IF NOT EXISTS DataExchange (
+    manproc_id uuid,
+    is_use_access_available boolean,
+    is_use_data_mart boolean,
+    is_use_data_mart_km boolean,
+    is_use_data_mart_report boolean,
+    is_use_data_mart_rtt boolean,
+    send_km_for_bidding boolean,
+    outcome_source_type integer,
+    PRIMARY KEY (manproc_id)
+);
+
+CREATE TABLE IF NOT EXISTS ManagerDataExchange (
+    manager_id uuid,
+    is_accept_access boolean,
+    is_accept_data_mart boolean,
+    PRIMARY KEY (manager_id)
+);
+
+CREATE TABLE IF NOT EXISTS DataExchangeLog (
+    data_exchange_log_id uuid,
+    user_id uuid,
+    start_date timestamp,
+    finish_date timestamp,
+    description text,
+    filepath text,
+    is_started_by_timer boolean,
+    PRIMARY KEY (data_exchange_log_id)
+);
+CREATE TABLE IF NOT EXISTS ManagerDeptor (
+    manager_id uuid,
+    deptor_id uuid,
+    PRIMARY KEY (manager_id, deptor_id)
+);
+
+CREATE TABLE IF NOT EXISTS DeptorContacts (
+    deptor_id uuid,
+    contact_id uuid,
+    PRIMARY KEY (deptor_id, contact_id)
+);
+
+CREATE TABLE IF NOT EXISTS UserProcedure (
+    user_id uuid,
+    manproc_id uuid,
+    PRIMARY KEY (user_id, manproc_id)
+);
+
+CREATE TABLE IF NOT EXISTS SystemTable (
+    name text PRIMARY KEY,
+    value text
+);
+
+-- Procedure types (DBCommon.ManagerProcedureType): id = GetGuid(n), n in the first group.
+INSERT INTO ProcedureList (procedure_id, name, shortname, readablename, managertitle) VALUES
+    ('00000004-0000-0000-0000-000000000000', 'Финансовое оздоровление', 'ФО', 'финансовое оздоровление', 'Административный управляющий'),
+    ('00000005-0000-0000-0000-000000000000', 'Наблюдение', 'Н', 'наблюдение', 'Временный управляющий'),
+    ('00000006-0000-0000-0000-000000000000', 'Конкурсное производство', 'КП', 'конкурсное производство', 'Конкурсный управляющий'),
+    ('00000007-0000-0000-0000-000000000000', 'Внешнее управление', 'ВУ', 'внешнее управление', 'Внешний управляющий'),
+    ('00000008-0000-0000-0000-000000000000', 'Отсутствующий должник', 'ОД', 'банкротство отсутствующего должника', 'Конкурсный управляющий'),
+    ('00000009-0000-0000-0000-000000000000', 'Реструктуризация долгов', 'РД', 'реструктуризация долгов гражданина', 'Финансовый управляющий'),
+    ('0000000a-0000-0000-0000-000000000000', 'Реализация имущества', 'РИ', 'реализация имущества гражданина', 'Финансовый управляющий'),
+    ('0000000b-0000-0000-0000-000000000000', 'Внесудебное банкротство', 'ВБ', 'внесудебное банкротство гражданина', 'Финансовый управляющий')
+ON CONFLICT DO NOTHING;
+
+-- Contact types (DBCommon.ContactType): id = GetGuid(n); bank and tax mark the bank and the tax office.
+INSERT INTO ContactType (type_id, name, bank, tax) VALUES
+    ('00000001-0000-0000-0000-000000000000', 'Физическое лицо', false, false),
+    ('00000002-0000-0000-0000-000000000000', 'Юридическое лицо', false, false),
+    ('00000003-0000-0000-0000-000000000000', 'Банк, финансово-кредитное учреждение', true, false),
+    ('00000004-0000-0000-0000-000000000000', 'Суд', false, false),
+    ('00000005-0000-0000-0000-000000000000', 'Саморегулируемая организация', false, false),
+    ('00000016-0000-0000-0000-000000000000', 'Получатель', false, false),
+    ('00000018-0000-0000-0000-000000000000', 'Росреестр', false, false),
+    ('0000001a-0000-0000-0000-000000000000', 'Иное', false, false),
+    ('0000001b-0000-0000-0000-000000000000', 'Налоговая инспекция', false, true),
+    ('0000001c-0000-0000-0000-000000000000', 'Печатное издание', false, false)
+ON CONFLICT DO NOTHING;

@@ -1,0 +1,21 @@
+Namespace GALRIRIX.GARTARO.Data.BO
+
+    ''' <summary>The debtor's property as the financial analysis lists it (DeptorsProperty). Pattern: ManagerBO.vb.</summary>
+    Public NotInheritable Class DeptorsPropertyBO
+
+        Private Sub New()
+        End Sub
+
+        ''' <summary>The procedure's property; a filter adds a condition whose values are the parameters @p1, @p2, ...</summary>
+        Public Shared Function GetByFilter(ByVal manprocId As Guid, ByVal filter As String, ByVal parameters As ArrayList) As DeptorsPropertyDS
+            Dim ds As New DeptorsPropertyDS()
+            Dim args As New List(Of Object) From {manprocId}
+            args.AddRange(parameters.Cast(Of Object)())
+            DataAccess.Fill(ds.DeptorsProperty, "SELECT * FROM DeptorsProperty WHERE manproc_id = @p0" &
+                            If(String.IsNullOrEmpty(filter), "", " AND (" & filter & ")") & " ORDER BY PropNumber", Nothing, args.ToArray())
+            Return ds
+        End Function
+
+    End Class
+
+End Namespace

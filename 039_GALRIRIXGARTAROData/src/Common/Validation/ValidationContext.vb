@@ -1,0 +1,103 @@
+Imports System.Text.RegularExpressions
+
+Namespace GALRIRIX.GARTARO.Common.Validation
+
+    ''' <summary>
+    ''' The program's checks of input fields: GALRIRIX.Common's ValidationContext (the rounds, the
+    ''' marking, the common checks) with the checks of dates, sums and ids the program's forms add.
+    ''' The message of a failed check also goes on the form's ToolTip when one is given.
+    ''' </summary>
+    Public Class ValidationContext
+        Inherits Global.GALRIRIX.Common.ValidationContext
+
+        Private ReadOnly _toolTip As ToolTip
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ByVal toolTip As ToolTip)
+            _toolTip = toolTip
+        End Sub
+
+        Private Sub Check(ByVal control As Control, ByVal isError As Boolean, ByVal message As String)
+            ValidateIf(control, isError, message)
+            If isError AndAlso control.Enabled AndAlso _toolTip IsNot Nothing Then _toolTip.SetToolTip(control, message)
+        End Sub
+
+        Private Shared Function IsEmptyText(ByVal text As String) As Boolean
+            Return If(text, "").Replace(".", "").Replace("_", "").Replace(",", "").Trim() = ""
+        End Function
+
+        ''' <summary>The field holds a date (dd.MM.yyyy); an empty field passes only with canBeEmpty.</summary>
+        Public Shared Function DateIsValid(ByVal control As Control, Optional ByVal canBeEmpty As Boolean = True) As Boolean
+            If IsEmptyText(control.Text) Then Return canBeEmpty
+            Return Util.ParseDate(control.Text) <> Util.MinDate
+        End Function
+
+        Public Shared Function CurrencyIsValid(ByVal control As Control) As Boolean
+            Return Global.GALRIRIX.Common.StringUtil.IsCurrency(control.Text)
+        End Function
+
+        Public Overloads Sub ValidateDate(ByVal control As Control, ByVal canBeEmpty As Boolean)
+            Check(control, Not DateIsValid(control, canBeEmpty), "Введённое значение не является датой")
+        End Sub
+
+        Public Overloads Sub ValidateCurrency(ByVal control As Control, ByVal min As Double)
+            ValidateCurrency(control, min, Double.MaxValue)
+        End Sub
+
+        ''' <summary>The date of the field is not later than maxDate.</summary>
+        Public Sub ValidateDateMax(ByVal control As Control, ByVal maxDate As DateTime, ByVal message As String)
+            If Not DateIsValid(control) OrElse IsEmptyText(control.Text) Then Return
+            Check(control, Util.ParseDate(control.Text) > maxDate, message)
+        End Sub
+
+        ''' <summary>The date of the first field is not later than that of the second.</summary>
+        Public Sub ValidateDateRangeGT(ByVal control As Control, ByVal laterControl As Control, ByVal message As String)
+            If IsEmptyText(control.Text) OrElse IsEmptyText(laterControl.Text) OrElse Not DateIsValid(control) OrElse Not DateIsValid(laterControl) Then Return
+            Check(control, Util.ParseDate(control.Text) > Util.ParseDate(laterControl.Text), message)
+        End Sub
+
+        Public Sub ValidateListControlSelection(ByVal control As ListControl)
+            Check(control, control.SelectedIndex < 0, "Выберите значение из списка")
+        End Sub
+
+        Public Sub ValidatePercent(ByVal control As Control)
+            ValidateDouble(control, 0, 100)
+        End Sub
+
+        Public Sub ValidateEmail(ByVal control As Control)
+            If IsEmptyText(control.Text) Then Return
+            Check(control, Not Regex.IsMatch(control.Text.Trim(), "^[^@\s]+@[^@\s]+\.[^@\s]+$"), "Введённое значение не является адресом электронной почты")
+        End Sub
+
+        Public Sub ValidateCellPhone(ByVal control As Control)
+            If IsEmptyText(control.Text) Then Return
+            Dim digits = Regex.Replace(control.Text, "\D", "")
+            Check(control, digits.Length <> 11 OrElse Not (digits.StartsWith("7") OrElse digits.StartsWith("8")), "Введённое значение не является номером мобильного телефона")
+        End Sub
+
+        Public Overloads Sub ValidateSNILS(ByVal control As Control)
+            If IsEmptyText(control.Text) Then Return
+            Dim digits As String = Nothing
+            Check(control, Not ValidateSNILS(control.Text, digits), "Неверный СНИЛС")
+        End Sub
+
+        ''' <summary>
+        ''' The SNILS is 11 digits whose last two are the check number of the first nine (weights 9
+        ''' to 1, sum mod 101, 100 as 00). digits gets the 11 digits without separators.
+        ''' </summary>
+        Public Overloads Shared Function ValidateSNILS(ByVal snils As String, ByRef digits As String) As Boolean
+            digits = Regex.Replace(If(snils, ""), "\D", "")
+            If digits.Length <> 11 Then Return False
+            Dim sum = 0
+            For i = 0 To 8
+                sum += CInt(digits(i).ToString()) * (9 - i)
+            Next
+            Dim control = If(sum < 100, sum, If(sum = 100 OrElse sum = 101, 0, sum Mod 101 Mod 100))
+            Return control = CInt(digits.Substring(9))
+        End Function
+
+    End Class
+
+End Namespace

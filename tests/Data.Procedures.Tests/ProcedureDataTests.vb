@@ -1,0 +1,221 @@
+Imports Npgsql
+
+''' <summary>Opens g_Connection on the local test database that scripts/db.sh prepares.</summary>
+Public Class DatabaseFixture
+    Public Sub New()
+        If DBCommon.g_Connection Is Nothing OrElse DBCommon.g_Connection.State <> ConnectionState.Open Then
+            Dim conn As New NpgsqlConnection("Host=localhost;Port=5432;Database=gartaro;Username=gartaro;Password=gartaro")
+            conn.Open()
+            DBCommon.g_Connection = conn
+        End If
+    End Sub
+End Class
+
+Public Class ProcedureDataTests
+    Implements IClassFixture(Of DatabaseFixture)
+
+    Public Sub New(ByVal fixture As DatabaseFixture)
+    End Sub
+
+    Private Shared Function NewManager() As Guid
+        Dim ds As New ManagerDS()
+        Dim row = ManagerBO.NewManagerRow(ds)
+        row.lastname = "Петров"
+        row.firstname = "Иван"
+        row.middlename = "Сергеевич"
+        ds.Manager.AddManagerRow(row)
+        ManagerBO.Update(ds)
+        Return row.manager_id
+    End Function
+
+    Private Shared Function NewDeptor(ByVal name As String) As Guid
+        Dim ds As New DeptorDS()
+        Dim row = DeptorBO.NewDeptorRow(ds)
+        row.name = name
+        row.inn = "7701000000"
+        Return DeptorBO.Create(ds)
+    End Function
+
+    Private Shared Function NewProcedure(ByVal managerId As Guid, ByVal deptorId As Guid, ByVal type As DBCommon.ManagerProcedureType) As Guid
+        Dim ds As New ManagerProcedureDS()
+        Dim row = ManagerProcedureBO.NewManagerProcedureRow(ds)
+        row.manager_id = managerId
+        row.deptor_id = deptorId
+        row.procedure_id = DBCommon.GetGuid(type)
+        row.procedure_start = New Date(2024, 3, 1)
+        row.verdict_id = "А40-1/2024"
+        Return ManagerProcedureBO.Create(ds)
+    End Function
+
+    <Fact>
+    Public Sub ProcedureOfManagerAndDebtorIsSavedAndLoadedBackWithTheirNames()
+        Dim managerId = NewManager()
+        Dim deptorId = NewDeptor("ООО Ромашка")
+        Dim manprocId = NewProcedure(managerId, deptorId, DBCommon.ManagerProcedureType.Konkurs)
+
+        Dim row = ManagerProcedureBO.GetByManProcId(manprocId).ManagerProcedure(0)
+        Assert.Equal("А40-1/2024", row.verdict_id)
+        Assert.Equal("ООО Ромашка", row.d_name)
+        Assert.Equal("КП", row.p_shortname)
+        Assert.Equal("Петров И.С.", row.m_shortname)
+        Assert.Equal(manprocId, ManagerProcedureBO.GetManProcID(managerId, row.procedure_id, deptorId))
+        Assert.Equal(deptorId, DeptorBO.GetByManagerId(managerId, True).Deptor.Single().deptor_id)
+        Assert.Equal(deptorId, DeptorBO.GetByManprocId(manprocId).Deptor(0).deptor_id)
+
+        ' A change written back is read back; the joined names are not written.
+        Dim ds = ManagerProcedureBO.GetByManProcId(manprocId)
+        ds.ManagerProcedure(0).judge_name = "Иванова А.А."
+        ManagerProcedureBO.Update(ds)
+        Assert.Equal("Иванова А.А.", ManagerProcedureBO.GetJudgeName(managerId, row.procedure_id, deptorId))
+    End Sub
+
+    <Fact>
+    Public Sub DebtorCountsAsClosedOnlyWhenEveryProcedureIsClosed()
+        Dim managerId = NewManager()
+        Dim deptorId = NewDeptor("ООО Лютик")
+        NewProcedure(managerId, deptorId, DBCommon.ManagerProcedureType.Nabludenie)
+        NewProcedure(managerId, deptorId, DBCommon.ManagerProcedureType.Konkurs)
+        Dim observation = DBCommon.GetGuid(DBCommon.ManagerProcedureType.Nabludenie)
+
+        ManagerProcedureBO.CloseProcedure(managerId, observation, deptorId, True)
+        Assert.False(ManagerProcedureBO.CheckDeptorClosed(deptorId))
+        Assert.Equal(1, ManagerProcedureBO.GetByManagerId(managerId, False, CType(Nothing, IDbTransaction)).ManagerProcedure.Count)
+
+        ManagerProcedureBO.CloseProcedure(managerId, DBCommon.GetGuid(DBCommon.ManagerProcedureType.Konkurs), deptorId, True)
+        Assert.True(ManagerProcedureBO.CheckDeptorClosed(deptorId))
+    End Sub
+
+    <Fact>
+    Public Sub DebtorIsPhysicalOnlyWithACitizensProcedure()
+        Dim managerId = NewManager()
+        Dim citizen = NewDeptor("Сидоров Петр Петрович")
+        Dim company = NewDeptor("ООО Василек")
+        NewProcedure(managerId, citizen, DBCommon.ManagerProcedureType.RI)
+        NewProcedure(managerId, company, DBCommon.ManagerProcedureType.Konkurs)
+
+        Assert.True(DeptorBO.IsPhysical(DeptorBO.GetById(citizen).Deptor(0)))
+        Assert.False(DeptorBO.IsPhysical(DeptorBO.GetById(company).Deptor(0)))
+    End Sub
+
+    <Fact>
+    Public Sub ContactIsFoundByNameIgnoringCaseButNotWhenExcluded()
+        Dim ds As New ContactDS()
+        Dim row = ContactBO.NewContactRow(ds)
+        Dim name = "Банк " & Guid.NewGuid().ToString("N")
+        row.type_id = DBCommon.GetGuid(DBCommon.ContactType.Bank)
+        row.lastname = name
+        row.inn = "7707083893"
+        Dim id = ContactBO.Create(ds)
+
+        Dim found = ContactBO.ExistsByName(name.ToUpper(), Guid.Empty)
+        Assert.Equal(id, found.Contact.Single().contact_id)
+        Assert.Equal(name, found.Contact(0).ContactFullName)
+        Assert.Equal("Банк, финансово-кредитное учреждение", found.Contact(0).ContactTypeName)
+        Assert.Empty(ContactBO.ExistsByName(name, id).Contact)
+        Assert.Contains(ContactBO.FindContactByString(name.Substring(10, 12), True).Contact, Function(c) c.contact_id = id)
+
+        ContactBO.Delete(id)
+        Assert.Empty(ContactBO.GetById(id).Contact)
+    End Sub
+
+    <Fact>
+    Public Sub SystemValueIsReplacedNotAddedTwice()
+        SystemBO.SetSystemTableValue("TESTVALUE", "1")
+        SystemBO.SetSystemTableValue("TESTVALUE", "2")
+        Assert.Equal("2", SystemBO.GetSystemTableValue("TESTVALUE"))
+        Assert.Null(SystemBO.GetSystemTableValue("NO SUCH VALUE"))
+    End Sub
+
+    Private Shared Function NewCourt() As Guid
+        Dim ds As New ContactDS()
+        Dim row = ContactBO.NewContactRow(ds)
+        row.type_id = DBCommon.GetGuid(DBCommon.ContactType.Court)
+        row.lastname = "Арбитражный суд города Москвы"
+        Return ContactBO.Create(ds)
+    End Function
+
+    <Fact>
+    Public Sub FoundationNamesTheActOfTheCourtThatBeganOrAppointed()
+        Dim managerId = NewManager()
+        Dim manprocId = NewProcedure(managerId, NewDeptor("ООО Клевер"), DBCommon.ManagerProcedureType.Konkurs)
+        Dim ds = ManagerProcedureBO.GetByManProcId(manprocId)
+        Dim row = ds.ManagerProcedure(0)
+        row.contact_id = NewCourt()
+        row.beginFoundation = False
+        row.appointFoundation = False
+        row.assigned_manager_date = New Date(2024, 3, 15)
+        ManagerProcedureBO.Update(ds)
+
+        Dim begin As New Text.StringBuilder()
+        ManagerProcedureBO.GetFoundation(row, begin, True)
+        Assert.Equal("Решение Арбитражного суда города Москвы от 01.03.2024 по делу № А40-1/2024", begin.ToString())
+        Dim appointed As New Text.StringBuilder()
+        ManagerProcedureBO.GetFoundation(row, appointed, False)
+        Assert.Equal("Определение Арбитражного суда города Москвы от 15.03.2024 по делу № А40-1/2024", appointed.ToString())
+        Assert.Contains("решил признать ООО Клевер (ИНН 7701000000", ManagerProcedureBO.GetProcedureMessage(row, False))
+    End Sub
+
+    <Fact>
+    Public Sub CurrentMeetingIsSetInTheColumnOfItsKind()
+        Dim managerId = NewManager()
+        Dim deptorId = NewDeptor("ООО Мак")
+        Dim manprocId = NewProcedure(managerId, deptorId, DBCommon.ManagerProcedureType.Konkurs)
+        Dim assemblyId = Guid.NewGuid()
+        ManagerProcedureBO.SetCurrentAssemblyIdByType(managerId, DBCommon.GetGuid(DBCommon.ManagerProcedureType.Konkurs), deptorId, assemblyId, AssemblyType.CommitteeCreditor)
+
+        Dim row = ManagerProcedureBO.GetByManProcId(manprocId).ManagerProcedure(0)
+        Assert.Equal(assemblyId, row.comm_assembly_id)
+        Assert.True(row.Isassembly_idNull())
+    End Sub
+
+    <Fact>
+    Public Sub BuilderCategoryMovesTheThirdQueueToTheFourthAndBack()
+        Dim managerId = NewManager()
+        Dim deptorId = NewDeptor("ООО Стройка")
+        Dim manprocId = NewProcedure(managerId, deptorId, DBCommon.ManagerProcedureType.Konkurs)
+        Dim registryId = Guid.NewGuid()
+        DataAccess.Execute("INSERT INTO CreditorRegistry (registry_id, manproc_id, queue) VALUES (@p0, @p1, 3)", Nothing, registryId, manprocId)
+        Dim queue = Function() CInt(DataAccess.ExecuteScalar("SELECT queue FROM CreditorRegistry WHERE registry_id = @p0", Nothing, registryId))
+
+        DeptorBO.SetCategoryBuilder(deptorId)
+        Assert.True(DeptorBO.IsBuilder(deptorId))
+        Assert.Equal(4, queue())
+        Assert.True(DeptorBO.IsBuilderEmpty(deptorId))
+
+        DeptorBO.SetCategoryEmpty(deptorId)
+        Assert.False(DeptorBO.IsBuilder(deptorId))
+        Assert.Equal(3, queue())
+    End Sub
+
+    <Fact>
+    Public Sub CascadeDeleteRemovesWhatHangsOnTheProcedure()
+        Dim managerId = NewManager()
+        Dim deptorId = NewDeptor("ООО Тюльпан")
+        Dim manprocId = NewProcedure(managerId, deptorId, DBCommon.ManagerProcedureType.Nabludenie)
+        Dim team As New ManagerProcedureTeamDS()
+        Dim member = ManagerProcedureTeamBO.NewManagerProcedureTeamRow(team)
+        member.manproc_id = manprocId
+        member.amount = 150000D
+        team.ManagerProcedureTeam.AddManagerProcedureTeamRow(member)
+        ManagerProcedureTeamBO.Create(team)
+        Assert.Equal("150,00", ManagerProcedureTeamBO.SafeGetContractAmount(ManagerProcedureTeamBO.GetAll(manprocId).ManagerProcedureTeam(0), True))
+
+        ManagerProcedureBO.CascadeDelete(managerId, DBCommon.GetGuid(DBCommon.ManagerProcedureType.Nabludenie), deptorId, Nothing)
+        Assert.Empty(ManagerProcedureBO.GetByManProcId(manprocId).ManagerProcedure)
+        Assert.Empty(ManagerProcedureTeamBO.GetAll(manprocId).ManagerProcedureTeam)
+    End Sub
+
+    <Fact>
+    Public Sub ManagersContactTakesHisNamesAndAddressForLetters()
+        Dim ds = ManagerBO.GetById(NewManager())
+        ds.Manager(0).a_index = "101000"
+        ds.Manager(0).a_city = "Москва"
+        ds.Manager(0).a_address = "ул. Мясницкая, д. 1"
+        ManagerBO.Update(ds)
+
+        Dim id = ContactBO.CreateContactOnBasisManager(ds.Manager(0))
+        Assert.Equal("Петров Иван Сергеевич", ContactBO.GetContactName(id, True, False))
+        Assert.Equal("101000, Москва, ул. Мясницкая, д. 1", ContactBO.GetContactPostAddress(id))
+    End Sub
+
+End Class

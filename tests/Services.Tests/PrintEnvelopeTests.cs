@@ -1,0 +1,49 @@
+using System.Drawing;
+using System.IO;
+using GALRIRIX.PrintEnvelope;
+using Xunit;
+
+namespace Services.Tests
+{
+    public class PrintEnvelopeTests
+    {
+        [Fact]
+        public void EnvelopeIsLaidOutIntoAnImage()
+        {
+            string paramsFile = Path.GetTempFileName();
+            File.WriteAllLines(paramsFile, new[] {
+                "IsRealPrinter=False", "",
+                "PrintableArea.Left=0", "PrintableArea.Top=0", "PrintableArea.Right=8.27", "PrintableArea.Bottom=11.69", "",
+                "PaperSize.PaperName=A4", "PaperSize.Width=827", "PaperSize.Height=1169" });
+            ConstPrinterParams printerParams = new ConstPrinterParams();
+            printerParams.LoadFromFile(paramsFile);
+
+            Data data = new Data();
+            data.FillSampleData();
+            using (Bitmap image = new Bitmap(800, 1130))
+            using (Graphics graphics = Graphics.FromImage(image))
+            {
+                graphics.Clear(Color.White);
+                GraphicsPrinterOutput output = new GraphicsPrinterOutput();
+                output.SetGraphics(graphics);
+                PrinterComposition printer = new PrinterComposition(printerParams);
+                printer.outputs.Add(output);
+
+                PrintEnvelopeManager manager = new PrintEnvelopeManager(printer, new[] { data }, false, "test");
+                manager.Begin_Print();
+                manager.Print_Page();
+                manager.End_Print();
+
+                Assert.True(HasInk(image));
+            }
+        }
+
+        private static bool HasInk(Bitmap image)
+        {
+            for (int x = 0; x < image.Width; x += 2)
+                for (int y = 0; y < image.Height; y += 2)
+                    if (image.GetPixel(x, y).ToArgb() != Color.White.ToArgb()) return true;
+            return false;
+        }
+    }
+}

@@ -180,7 +180,7 @@ Public Class CustomToolAddSettings
         Dim bounds As Rectangle = BoundsImgClip(e.Bounds)
         e.Graphics.DrawImageUnscaled(ImgClip, bounds)
 
-        Dim boundsText As Rectangle = BoundsText(e.Bounds)
+        Dim boundsText As Rectangle = Me.BoundsText(e.Bounds)
         ' Two 1 px lines, dark then light, 7 and 6 px left of the arrow, split the body from
         ' the drop-down part.
         e.Graphics.DrawLine(New Pen(Color.FromArgb(205, 79, 83)), bounds.X - 7, boundsText.Y + 1, bounds.X - 7, boundsText.Y + boundsText.Height - 5)

@@ -134,14 +134,14 @@ Public Class CustomToolSettings
     End Sub
 
     Private Sub PaintText(ByVal e As SmartItemPaintEventArgs)
-        Dim boundsText As Rectangle = BoundsText(e.Bounds)
+        Dim boundsText As Rectangle = Me.BoundsText(e.Bounds)
         ' The text turns gray on hover.
         Dim _bunit As Brush = IIf(SmartCtrl.HasMouseOver, Brushes.DarkGray, Brushes.Black)
         e.Graphics.DrawString(SmartCtrl.Text, SmartCtrl.Font, _bunit, boundsText, StringFormat)
     End Sub
 
     Private Sub PaintImgClip(ByVal e As SmartItemPaintEventArgs)
-        Dim boundsImgClip As Rectangle = BoundsImgClip(e.Bounds)
+        Dim boundsImgClip As Rectangle = Me.BoundsImgClip(e.Bounds)
         e.Graphics.DrawImageUnscaled(ImgClip, boundsImgClip)
     End Sub
 End Class

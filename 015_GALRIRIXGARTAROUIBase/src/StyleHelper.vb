@@ -4,7 +4,7 @@ Imports Xceed.Utils
 Imports System.Drawing
 Imports GALRIRIX.Common.UI.Helpers
 Imports GALRIRIX.Common.USettings
-Public Class StyleHelper
+Public Class StyleHelper : Inherits GALRIRIX.Common.UI.Helpers.StyleHelper
 
     Public Sub New()
     End Sub

@@ -108,6 +108,9 @@ namespace AnalyticsService
                 case "/sro":
                     var sro = Records("sro").ToList();
                     return new { status = true, data = new { limit = sro.Count, offset = 0, total = sro.Count, items = sro } };
+                case "/company":
+                    var companies = Records("companies").Where(c => Matches(c, "inn", q["inn"]) && Matches(c, "ogrn", q["ogrn"])).ToList();
+                    return new { status = true, data = new { limit = companies.Count, offset = 0, total = companies.Count, items = companies } };
                 case "/api/userlogged":
                 case "/api/useremail":
                     return new { status = true, data = new { email = Field(user, "email") } };

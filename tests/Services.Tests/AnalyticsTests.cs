@@ -28,6 +28,22 @@ namespace Services.Tests
             }
         }
 
+        [Fact]
+        public void PostOfficeCardComesWithItsAddressInParts()
+        {
+            const string prefix = "http://127.0.0.1:18766/";
+            Settings.SettingsFileName = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".config");
+            Settings.Instance.ALinkAnalytics = prefix.TrimEnd('/');
+            using (new AnalyticsServer(prefix, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "analytics-data.json")))
+            {
+                var post = new ContactAPI().GetPostContact();
+
+                Assert.Single(post);
+                Assert.Equal("7724490000", post[0].inn);
+                Assert.Equal("Москва", post[0].city);
+            }
+        }
+
         private static void ContactFullAssert(ContactAPI api, string id, string inn)
         {
             var card = api.GetInfoByContragent(id);

@@ -114,6 +114,26 @@ namespace GALRIRIX.GARTARO.Analytics.API
         /// </summary>
         public const string PathSaveAs = "/request/saveas?message={0}";
 
+        /// <summary>
+        /// путь "история запросов"
+        /// </summary>
+        public const string LinkRequestHistory = "/request/history";
+
+        /// <summary>
+        /// путь "картотека" (вторая версия)
+        /// </summary>
+        public const string LinkCardIndexV2 = "/request/companies/v2";
+
+        static public string GetLinkRequestHistory()
+        {
+            return ServerAddressPlusCustomPath(LinkRequestHistory);
+        }
+
+        static public string GetLinkToLinkCardIndexV2()
+        {
+            return ServerAddressPlusCustomPath(LinkCardIndexV2);
+        }
+
         static public string ServerAddressPlusCustomPath(string path)
         {
             return String.Format("{0}{1}", LinkUrl, path);

@@ -133,6 +133,30 @@ namespace GALRIRIX.GARTARO.Analytics.API
 			return null;
 		}
 		
+		/// <summary>
+		/// ИНН АО "Почта России"
+		/// </summary>
+		private const string c_POST_INN = "7724490000";
+		
+		/// <summary>
+		/// Карточка АО "Почта России" из реестра, с адресом по частям
+		/// </summary>
+		public IList<ContactProbiliSeparated> GetPostContact()
+		{
+			try
+			{
+				string JSONResponse = GetResponse(string.Format("{0}/company/?auth_token={1}&inn={2}", _URL_API, c_KEY_API, c_POST_INN));
+				SimpleRequest<ProbiliContacts> serializedResponse = jss.Deserialize<SimpleRequest<ProbiliContacts>>(JSONResponse);
+				if (serializedResponse == null || serializedResponse.data == null)
+					return null;
+				return serializedResponse.data.items;
+			}
+			catch (Exception ex) {
+				if (OnError != null) OnError(this, new APIEventArgs (ex));
+			}
+			return null;
+		}
+		
 		private log4net.ILog _log = log4net.LogManager.GetLogger(typeof(ContactAPI));
 
     	public IList<object> GetSROList()
@@ -172,6 +196,14 @@ namespace GALRIRIX.GARTARO.Analytics.API
 		/// </summary>
 		public sealed class SearchOptions
 		{
+			/// <summary>
+			/// Поиск без ограничений
+			/// </summary>
+			public static SearchOptions All
+			{
+				get { return new SearchOptions(); }
+			}
+			
 			/// <summary>
 			/// Категория
 			/// </summary>

@@ -146,4 +146,27 @@ namespace GALRIRIX.GARTARO.Analytics.Serialization
 		public string court_code;
 		#endregion
 	}
+	
+	/// <summary>
+	/// Контрагент реестра с адресом по частям
+	/// </summary>
+	public class ContactProbiliSeparated
+	{
+		public string ogrn;
+		public string inn;
+		public string kpp;
+		public string title;
+		public string stitle;
+		public string fio;
+		public string region;
+		public string city;
+		public string address;
+		public string addressf;
+	}
+	
+	public class ProbiliContacts
+	{
+		public int total;
+		public IList<ContactProbiliSeparated> items;
+	}
 }

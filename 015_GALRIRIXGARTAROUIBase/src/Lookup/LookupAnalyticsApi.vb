@@ -51,7 +51,7 @@ Namespace Lookup
             End If
 
             ' Without an access link, the state is disconnected and IsAuthorized is not called.
-            If Settings.VerifyingAccessLink() Then
+            If Settings.VerifyingAccessLink("") Then
                 ConnectedToServer = ContactAPI.Instance.IsAuthorized()
             Else
                 ConnectedToServer = False

@@ -1,6 +1,6 @@
 Imports GALRIRIX.Common.UI.Grids
 Imports GALRIRIX.GARTARO.Analytics.Serialization
-Imports GALRIRIX.GARTARO.Analytics.Serialization.LookupAnalyticsAPI
+Imports GALRIRIX.GARTARO.UIBase.Lookup.LookupAnalyticsAPI
 
 Namespace Lookup
 

@@ -233,7 +233,8 @@ Namespace GALRIRIX.GARTARO.Common
         Public Property LastGARTAROVersion As String = ""
         Public Property DefaultCountryForContact As String = "Россия"
         Public Property PgUtilsDir As String = "/usr/bin"
-        Public Property ALinkAnalytics As String = ""
+        ' The analytics service: the local stand-in (stubs/AnalyticsService) serves on this address.
+        Public Property ALinkAnalytics As String = "http://127.0.0.1:8765"
         Public Property DataMartLink As String = ""
         Public Property DatamartAPILink As String = ""
         Public Property AUCommunityLink As String = ""

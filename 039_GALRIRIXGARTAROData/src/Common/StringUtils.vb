@@ -177,9 +177,9 @@ Namespace GALRIRIX.GARTARO.Common
 
 #Region "Names"
 
-        ''' <summary>"Фамилия Имя Отчество" from its parts; empty parts are left out.</summary>
-        Public Shared Function FullName(ByVal firstName As String, ByVal middleName As String, ByVal lastName As String) As String
-            Return JoinParts(" ", lastName, firstName, middleName)
+        ''' <summary>"Фамилия Имя Отчество" from its parts (text or a row's value); empty parts are left out.</summary>
+        Public Shared Function FullName(ByVal firstName As Object, ByVal middleName As Object, ByVal lastName As Object) As String
+            Return JoinParts(" ", Convert.ToString(lastName), Convert.ToString(firstName), Convert.ToString(middleName))
         End Function
 
         ''' <summary>"Фамилия И.О."</summary>

@@ -64,6 +64,91 @@ Namespace GALRIRIX.GARTARO.Data
             DBCommon.CloseDatabaseConnection()
         End Sub
 
+        ''' <summary>
+        ''' The states of the database (GetStatusDB gives the database's own: NotExist,
+        ''' PGWrongPassword, PGCannotAccess, ErrorOpen, Old, EmptyMaganer, Online); the others are
+        ''' those the start and the licence screens keep for themselves.
+        ''' </summary>
+        Public Enum StatusDB
+            Ok = 0
+            Online
+            WorkDB
+            [New]
+            Old
+            NotExist
+            ErrorOpen
+            PGWrongPassword
+            PGCannotAccess
+            EmptyMaganer
+            ManagerNotFound
+            NoConnectedFile
+            NeefRollback
+            CanOnlyRestoreBackup
+            Restoring
+            Poor
+            Full
+            Valid
+            Expired
+            LackAuthentifications
+        End Enum
+
+        ''' <summary>Whether the database Settings names can be reached, and whether it holds the schema and a manager.</summary>
+        Public Function GetStatusDB() As StatusDB
+            Using conn As New NpgsqlConnection(DBCommon.GetConnectionString())
+                Try
+                    conn.Open()
+                Catch ex As PostgresException When ex.SqlState = "3D000"
+                    Return StatusDB.NotExist
+                Catch ex As PostgresException When ex.SqlState = "28P01" OrElse ex.SqlState = "28000"
+                    Return StatusDB.PGWrongPassword
+                Catch ex As Exception When TypeOf ex Is Net.Sockets.SocketException OrElse TypeOf ex.InnerException Is Net.Sockets.SocketException
+                    Return StatusDB.PGCannotAccess
+                Catch ex As Exception
+                    Return StatusDB.ErrorOpen
+                End Try
+                Using cmd As New NpgsqlCommand("SELECT to_regclass('manager') IS NOT NULL", conn)
+                    If Not CBool(cmd.ExecuteScalar()) Then Return StatusDB.Old
+                End Using
+                Using cmd As New NpgsqlCommand("SELECT count(*) FROM Manager", conn)
+                    If CLng(cmd.ExecuteScalar()) = 0 Then Return StatusDB.EmptyMaganer
+                End Using
+                Return StatusDB.Online
+            End Using
+        End Function
+
+        ''' <summary>The database can be opened and holds the schema and a manager.</summary>
+        Public Function CheckDatabase() As Boolean
+            Return GetStatusDB() = StatusDB.Online
+        End Function
+
+        ''' <summary>A new, closed connection to the PostgreSQL database given.</summary>
+        Public Function GetPostgresqlConnection(ByVal server As String, ByVal port As Integer, ByVal catalogName As String,
+                                                ByVal userName As String, ByVal password As String, ByVal ssl As Boolean) As DbConnection
+            Dim builder As New NpgsqlConnectionStringBuilder() With {
+                .Host = server, .Port = port, .Database = catalogName, .Username = userName, .Password = password,
+                .SslMode = If(ssl, SslMode.Prefer, SslMode.Disable)}
+            Return New NpgsqlConnection(builder.ConnectionString)
+        End Function
+
+        ' Jet (the Access file) can't be had here: the Access calls hand on to the PostgreSQL
+        ' database Settings names, which holds what the Access file held.
+
+        ''' <summary>A new, closed connection to the program's database (the Access path is not used).</summary>
+        Public Function GetMSAccessConnection(ByVal dbPath As String) As DbConnection
+            Return GetConnectionByConfig()
+        End Function
+
+        ''' <summary>Opens g_Connection on the program's database (the Access path is not used).</summary>
+        Public Function OpenMSAccessDataBaseConnection(ByVal dbPath As String, Optional ByVal showErrors As Boolean = True, Optional ByVal setAsMain As Boolean = True) As Boolean
+            Return DBCommon.OpenDatabaseConnection(showErrors)
+        End Function
+
+        ''' <summary>Work goes back from the local (autonomous) copy to the main database.</summary>
+        Public Sub ResetLocalDBPath()
+            Common.Settings.Instance.AReplicaDBPath = String.Empty
+            Common.Settings.Instance.Save()
+        End Sub
+
     End Module
 
 End Namespace

@@ -11,6 +11,8 @@ Namespace GALRIRIX.Common.Sys
         Running = Started
         InProc = Started
         InProgress = Started
+        ' Started and waiting for its end behind a progress form.
+        Sheduled = Started
         Stopped = 3
         Finished = 4
         Finish = Finished
@@ -28,6 +30,10 @@ Namespace GALRIRIX.Common.Sys
         Exception = [Error]
         Failed = [Error]
         Broken = [Error]
+        ' The progress form was closed after the process ended with an error.
+        Closed = 8
+        ' The progress form was closed while the process, which can't be cancelled, still runs.
+        CloseAwaiting = 9
     End Enum
 
     ''' <summary>

@@ -32,7 +32,7 @@ Partial Class FormLightLookup
         Me.lnkCreate = New System.Windows.Forms.LinkLabel
         Me.btnOk = New System.Windows.Forms.Button
         Me.pnlMiddleBase = New System.Windows.Forms.Panel
-        Me.ContentViewGrid = New GALRIRIX.GARTARO.UIBase.Lookup.LightLookup.BaseXceedListControl
+        Me.ContentViewGrid = New GALRIRIX.GARTARO.UIBase.BaseXceedListControl
         Me.pnlTopBase.SuspendLayout()
         Me.pnlSearch.SuspendLayout()
         CType(Me.pbButtonSearch, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -187,7 +187,7 @@ Partial Class FormLightLookup
     Friend WithEvents lnkCreate As System.Windows.Forms.LinkLabel
     Friend WithEvents btnOk As System.Windows.Forms.Button
     Friend WithEvents pnlMiddleBase As System.Windows.Forms.Panel
-    Friend WithEvents ContentViewGrid As GALRIRIX.GARTARO.UIBase.Lookup.LightLookup.BaseXceedListControl
+    Friend WithEvents ContentViewGrid As GALRIRIX.GARTARO.UIBase.BaseXceedListControl
     Friend WithEvents pnlSearch As System.Windows.Forms.Panel
     Friend WithEvents pbButtonSearch As System.Windows.Forms.PictureBox
     Friend WithEvents ContentViewToolbar As Xceed.SmartUI.Controls.ToolBar.SmartToolBar

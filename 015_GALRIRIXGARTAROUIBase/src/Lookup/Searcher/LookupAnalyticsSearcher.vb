@@ -10,7 +10,7 @@ Namespace Lookup.Searcher
     ''' Searcher over the online company registry that turns its contacts into rows shaped like the
     ''' lookup table.
     ''' </summary>
-    Public Class LookupAnalyticsSearcher : Implements ISearcher
+    Partial Public Class LookupAnalyticsSearcher : Implements ISearcher
         Private m_enableSearch As Boolean
 
         Property EnableSearch() As Boolean Implements ISearcher.EnableSearch

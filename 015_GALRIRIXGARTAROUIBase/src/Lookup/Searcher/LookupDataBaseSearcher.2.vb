@@ -10,11 +10,11 @@ Namespace Lookup.Searcher
         ''' <summary>
         ''' This is an iterator, so the checks run only when the result is enumerated. It yields at
         ''' most one element: the whole search result as a single item, not each match. It yields
-        ''' nothing when there is no controller, search is off, or _exit is set.
+        ''' nothing when there is no api, search is off, or the searcher was disposed.
         ''' </summary>
         Public Iterator Function Search(ByVal objSearch As Object) As IEnumerable(Of Object) Implements SharpUtils.AsyncSearch.ISearcher.Search
-            If Not IsNothing(AnalyticsController) AndAlso EnableSearch AndAlso Not _exit Then
-                Yield ReturnEnumerable(AnalyticsController.Search(CStr(objSearch), New Analytics.API.ContactAPI.SearchOptions With {.Category = Entities.Analytics.CategorySearch}))
+            If Not IsNothing(api) AndAlso EnableSearch AndAlso Not cancelFindStatus Then
+                Yield AnalyticsContactToRowTable(api.Search(CStr(objSearch), New Analytics.API.ContactAPI.SearchOptions With {.Category = _filterLookup.Analytics.CategorySearch}))
             End If
         End Function
 

@@ -8,7 +8,7 @@ Namespace Lookup.Searcher
     ''' Searcher over locally loaded rows, pairing each display row with the source row it came
     ''' from.
     ''' </summary>
-    Public Class LookupDataBaseSearcher : Implements ISearcher
+    Partial Public Class LookupDataBaseSearcher : Implements ISearcher
         Private Const MaxNumberOfRowsOnOnePath As Integer = 1000
 
         Private Property _arrRows As ArrayList
@@ -30,6 +30,12 @@ Namespace Lookup.Searcher
 
             Dim txt As String = CType(otxt, String)
 
+            ' The first search after LoadDataSearch builds the table and hands it on whole.
+            If _tableOutSearch Is Nothing Then
+                _tableOutSearch = CommonLoadData(_filterLookup)
+                Yield New KeyValuePair(Of DataTable, ArrayList)(_tableOutSearch, _arrRows)
+            End If
+
             Const maxNumberIterationsInMemory As Integer = 100000000
 
             Dim inmemoryIteration As Integer = 0
@@ -44,11 +50,11 @@ Namespace Lookup.Searcher
 
                     Dim rowSource As DataRow
 
-                    ' Example: with _arrRows.Count = 3, indexes 0 and 1 go through the text
-                    ' search. At index 2 the display row is yielded unchanged and the search ends.
-                    If _arrRows.Count <= inmemoryIteration + 1 Then
+                    ' Example: with _arrRows.Count = 3, indexes 0 to 2 go through the text
+                    ' search. At the next pass the last portion is yielded and the search ends.
+                    If _arrRows.Count <= inmemoryIteration Then
                         ' строк больше нет, перестаем писать в массив
-                        Yield row
+                        Yield portion
                         Return
                     End If
 

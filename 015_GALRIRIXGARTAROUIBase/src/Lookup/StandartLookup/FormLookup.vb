@@ -339,7 +339,7 @@ Namespace Lookup.StandartLookup
             ' minimum rather than from the previous record's height.
             listBoxPreview.Size = New Size(listBoxPreview.Size.Width, listBoxPreview.MinimumSize.Height)
             listBoxPreview.AutoSize = True
-            Dim infos As ArrayList = MyState.SelectRows
+            Dim infos As ArrayList = MyState.SelectRows(False)
 
 
             ' Details are shown only for exactly one selected row whose grid row is visible.
@@ -347,7 +347,7 @@ Namespace Lookup.StandartLookup
             If Not IsNothing(infos) AndAlso infos.Count = 1 _
                 AndAlso Not IsNothing(ge.Grid.SelectedRows(0)) _
                 AndAlso CType(ge.Grid.SelectedRows(0), Xceed.Grid.GridElement).Visible Then
-                Dim row As DataRow = CType(MyState.SelectRows()(0), DataRow)
+                Dim row As DataRow = CType(MyState.SelectRows(False)(0), DataRow)
                 Dim _title As Font = New Font("Tahoma", 16)
                 Dim small_title As Font = New Font("Tahoma", 11)
                 Dim small_title_italic As Font = New Font("Tahoma", 11, FontStyle.Italic)
@@ -565,7 +565,7 @@ Namespace Lookup.StandartLookup
         End Sub
 
         'Удаление последнего фильтра
-        Private Sub btnDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Private Sub btnDelete_Click()
             Controller.DoCommand("Delete")
         End Sub
 

@@ -459,7 +459,7 @@ Public Class LookupController
         If Not MyState.SearchInAnalytics AndAlso searcher.Revision = _repeateRequest.Revision AndAlso Not MyState.Settings.IsUnderTesting Then
             CheckNullResultSearch()
         End If
-        If searcher.State = State.Ended Then
+        If searcher.State = State.Done Then
             IsFoundInDb = True
         End If
     End Sub
@@ -473,7 +473,7 @@ Public Class LookupController
         If searcher.Revision = _repeateRequest.Revision AndAlso Not MyState.Settings.IsUnderTesting Then
             CheckNullResultSearch()
         End If
-        If searcher.State = State.Ended Then
+        If searcher.State = State.Done Then
             IsFoundInAnalytics = True
         End If
     End Sub

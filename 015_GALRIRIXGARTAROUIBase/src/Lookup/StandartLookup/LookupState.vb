@@ -83,7 +83,7 @@ Namespace Lookup.StandartLookup
 			End If
 			' Applied directly to the dialog's grid, so the view must already hold its grid when
 			' the state is built.
-			Me.Lookup.GridPanel.Grid.SelectionMode = IIf(settings.IsMultiSelect, SelectionMode.MultiExtended, System.Windows.Forms.SelectionMode.One)
+			Me.Lookup.ge.Grid.SelectionMode = IIf(settings.IsMultiSelect, SelectionMode.MultiExtended, System.Windows.Forms.SelectionMode.One)
 		End Sub
 		''' <summary>
 		''' Форма на который находится BaseState
@@ -106,7 +106,7 @@ Namespace Lookup.StandartLookup
 		''' </summary>
 		Public ReadOnly Property CurrentRow() As Xceed.Grid.DataRow
 			Get
-				Return Me.Lookup.GridPanel.Grid.CurrentRow
+				Return Me.Lookup.ge.Grid.CurrentRow
 			End Get
 		End Property
 		''' <summary>
@@ -136,7 +136,7 @@ Namespace Lookup.StandartLookup
 		''' <summary>
 		''' Выбраный объект во включая аналитики
 		''' </summary>
-		Public ReadOnly Property SelectRows(ByVal getIncludingAnalytics As Boolean) As ArrayList Implements ILookupState.Item
+		Public ReadOnly Property SelectRows(ByVal getIncludingAnalytics As Boolean) As ArrayList Implements ILookupState.SelectRows
 			Get
 				' Package rows are returned only when asked for and not empty. Otherwise the
 				' analytics row alone is returned, then the grid selection. The result is Nothing
@@ -146,8 +146,8 @@ Namespace Lookup.StandartLookup
 				If Not IsNothing(SelectItemAnalytics) Then
 					arr_select_rows.Add(SelectItemAnalytics)
 					Return arr_select_rows
-				ElseIf Not IsNothing(Me.Lookup.GridPanel.Grid.SelectedRows) Then
-					For Each r As Xceed.Grid.DataRow In Me.Lookup.GridPanel.Grid.SelectedRows
+				ElseIf Not IsNothing(Me.Lookup.ge.Grid.SelectedRows) Then
+					For Each r As Xceed.Grid.DataRow In Me.Lookup.ge.Grid.SelectedRows
 						arr_select_rows.Add(GetRow(r.Index))
 					Next
 					Return arr_select_rows

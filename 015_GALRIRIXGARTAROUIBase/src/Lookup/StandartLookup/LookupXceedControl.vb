@@ -3,9 +3,9 @@ Imports Xceed.Grid.Editors
 Imports Xceed.Grid
 Imports GALRIRIX.Common.USettings
 Imports GALRIRIX.Common.UI.Base
-Imports GALRIRIX.GARTARO.LookupAnalyticsAPI
+Imports GALRIRIX.GARTARO.UIBase.Lookup.LookupAnalyticsAPI
 
-Namespace Lookup.StandartLookup
+Namespace Lookup
 
 	Public Class LookupXceedControl : Inherits BaseXceedListControl
 

@@ -1,0 +1,51 @@
+Imports Newtonsoft.Json
+
+Namespace GARTARO.ServerLicense.Models
+
+    ''' <summary>The licence server's answer to a licence request: the licence (unpacked) or an error.</summary>
+    Public Class license_response
+        Public Property contract_number As String
+        Public Property license_envelope As license_envelope
+        Public Property license_unpacked As license_unpacked
+        Public Property [error] As String
+    End Class
+
+    ''' <summary>A licence as the server signs it: the packed licence text and its signature.</summary>
+    Public Class license_envelope
+        Public Property license As String
+        Public Property license_signature As String
+    End Class
+
+    ''' <summary>The terms of a licence once its envelope has been opened and checked.</summary>
+    Public Class license_unpacked
+        Public Property license_id As String
+        Public Property trial_date_start As String
+        Public Property trial_manager As Boolean
+        Public Property tech_support As String
+        Public Property subscription_date_end As String
+        Public Property probili_date_end As String
+        Public Property debtors_count As Integer
+        Public Property manager_count As Integer
+        Public Property active_manager_count As Integer
+        Public Property terminal_count As Integer
+        Public Property phone As String
+        Public Property email As String
+    End Class
+
+    ''' <summary>A manager the licence names.</summary>
+    Public Class license_manager
+        Public Property Name As String
+    End Class
+
+    ''' <summary>What the licence file keeps: the last envelope, its managers and the dates of its use.</summary>
+    Public Class license_file
+        Public Property managers As List(Of license_manager)
+        Public Property license_envelope As license_envelope
+        Public Property usage_date As Date
+        Public Property date_recording As Date
+        Public Property hours_active_license As Integer
+        <JsonIgnore>
+        Public Property license_unpacked As license_unpacked
+    End Class
+
+End Namespace

@@ -147,6 +147,8 @@ Partial Public MustInherit Class BaseGenerator
 
     End Property
 
+' BaseGenerator.5.vb holds the GetDeptorName that the generators call (the debtor's name, empty-safe); this copy stays out.
+#If False Then
     Private Function GetDeptorName() As String
         Dim firstPadezhName As String
         Dim currentName As String
@@ -157,6 +159,7 @@ Partial Public MustInherit Class BaseGenerator
         firstPadezhName = StringUtils.GetTextToPadezh(currentName, Padezh.Rodit)
         Return firstPadezhName
     End Function
+#End If
 
     Private Function GetDeptorName_Who() As String
         Dim firstPadezhName As String
@@ -180,6 +183,8 @@ Partial Public MustInherit Class BaseGenerator
         Return Name
     End Function
 
+' BaseGenerator.5.vb holds the GetDeptorAddress that the generators call (empty-safe, short form); this copy stays out.
+#If False Then
     Private Function GetDeptorAddress() As String
         Dim deptorRow = DeptorCache.Deptor(0)
         Dim address As String = StringUtils.Address(deptorRow.post_index, deptorRow.region1, deptorRow.city, deptorRow.a_address, StringUtils.AddressForm.Full)
@@ -191,6 +196,7 @@ Partial Public MustInherit Class BaseGenerator
             Return address
         End If
     End Function
+#End If
 
 
 #End Region

@@ -1,4 +1,3 @@
-Imports System
 Imports GALRIRIX.GARTARO.Data
 Imports GALRIRIX.GARTARO.Data.Extensions
 Imports GALRIRIX.ReportLib

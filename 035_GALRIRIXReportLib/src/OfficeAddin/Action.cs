@@ -14,7 +14,8 @@ namespace GALRIRIX.ReportLib.OfficeAddin
 		ComboBox,
 		PopupBox,
 		Menu,
-		Checked
+		Checked,
+		Separator
 	}
 	/// <summary>
 	/// Attribute placed on a class to make it a menu, or on a field to make it a menu item;

@@ -44,4 +44,12 @@ namespace GALRIRIX.Common
 		void Do();
 		event ProgressHandler ProgressEvent;
 	}
+
+	/// <summary>
+	/// An item that names its own type.
+	/// </summary>
+	public interface ITypedList
+	{
+		Type Type { get; }
+	}
 }

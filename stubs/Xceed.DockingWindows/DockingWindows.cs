@@ -71,7 +71,7 @@ namespace Xceed.DockingWindows
         }
     }
 
-    public class DockLayoutManager
+    public class DockLayoutManager : IDisposable
     {
         private readonly Control m_host;
         private readonly Control m_client;
@@ -124,6 +124,13 @@ namespace Xceed.DockingWindows
             if (m_suspended > 0) m_suspended--;
             m_host.ResumeLayout();
             Arrange();
+        }
+
+        /// <summary>Takes the auto-hide strip out of the host; the windows stay with the host.</summary>
+        public void Dispose()
+        {
+            m_host.Controls.Remove(m_strip);
+            m_strip.Dispose();
         }
 
         /// <summary>Docks the windows at the left, or folds the AutoHide ones to the strip.</summary>

@@ -14,6 +14,7 @@ namespace Xceed.Grid
         private object m_value;
         private bool m_readOnly;
         private ICellViewer m_viewer;
+        private string m_format;
 
         protected Cell() { }
 
@@ -25,13 +26,23 @@ namespace Xceed.Grid
         public event EventHandler DoubleClick;
         public event MouseEventHandler MouseMove;
         public event MouseEventHandler MouseDown;
+        public event EventHandler MouseEnter;
         public event EventHandler MouseLeave;
         public event EventHandler ValueChanged;
+        public event KeyEventHandler KeyDown;
 
         /// <summary>Names the column of a cell made by the designer before the row joins a grid.</summary>
         public void Initialize(string fieldName) { m_fieldName = fieldName; }
 
-        internal string FieldName { get { return m_column != null ? m_column.FieldName : m_fieldName; } }
+        /// <summary>The field name of the cell's column.</summary>
+        public string FieldName { get { return m_column != null ? m_column.FieldName : m_fieldName; } }
+
+        /// <summary>The format of the cell's value; by default its column's.</summary>
+        public string FormatSpecifier
+        {
+            get { return m_format ?? (m_column != null ? m_column.FormatSpecifier : null); }
+            set { m_format = value; Changed(false); }
+        }
 
         internal void CopyFrom(Cell template)
         {
@@ -39,12 +50,13 @@ namespace Xceed.Grid
             CopyEvents(template);
             m_readOnly = template.m_readOnly;
             m_viewer = template.m_viewer;
+            m_format = template.m_format;
         }
 
         private void CopyEvents(Cell t)
         {
             Click = t.Click; DoubleClick = t.DoubleClick; MouseMove = t.MouseMove; MouseDown = t.MouseDown;
-            MouseLeave = t.MouseLeave; ValueChanged = t.ValueChanged;
+            MouseEnter = t.MouseEnter; MouseLeave = t.MouseLeave; ValueChanged = t.ValueChanged; KeyDown = t.KeyDown;
         }
 
         internal override GridElement ParentElement { get { return m_row; } }
@@ -64,6 +76,8 @@ namespace Xceed.Grid
         public event EventHandler VisibleChanged;
 
         protected override void OnVisibleChanged() { VisibleChanged?.Invoke(this, EventArgs.Empty); }
+
+        internal void RaiseVisibleChanged() { OnVisibleChanged(); }
 
         public override bool Visible
         {
@@ -113,7 +127,7 @@ namespace Xceed.Grid
         {
             object v = Value;
             if (v == null || v is DBNull) return m_column != null ? m_column.NullText : string.Empty;
-            string format = m_column != null ? m_column.FormatSpecifier : null;
+            string format = FormatSpecifier;
             var f = v as IFormattable;
             if (f != null && !string.IsNullOrEmpty(format)) return f.ToString(format, CultureInfo.CurrentCulture);
             return Convert.ToString(v, CultureInfo.CurrentCulture);
@@ -176,7 +190,9 @@ namespace Xceed.Grid
         internal void RaiseDoubleClick(EventArgs e) { DoubleClick?.Invoke(this, e); }
         internal void RaiseMouseMove(MouseEventArgs e) { MouseMove?.Invoke(this, e); }
         internal void RaiseMouseDown(MouseEventArgs e) { MouseDown?.Invoke(this, e); }
+        internal void RaiseMouseEnter(EventArgs e) { MouseEnter?.Invoke(this, e); }
         internal void RaiseMouseLeave(EventArgs e) { MouseLeave?.Invoke(this, e); }
+        internal void RaiseKeyDown(KeyEventArgs e) { KeyDown?.Invoke(this, e); }
     }
 
     /// <summary>A cell of a data row: its value is written back to the row's source item.</summary>

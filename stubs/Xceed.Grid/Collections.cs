@@ -25,9 +25,16 @@ namespace Xceed.Grid.Collections
 
         public void AddRange(Column[] columns) { foreach (Column c in columns) Add(c); }
 
+        /// <summary>The position of the column of that field name, or -1.</summary>
+        public int IndexOf(string fieldName)
+        {
+            Column c = this[fieldName];
+            return c != null ? IndexOf(c) : -1;
+        }
+
         internal IEnumerable<Column> InVisibleOrder()
         {
-            return this.Where(c => c.Visible).OrderBy(c => c.VisibleIndex).ThenBy(c => IndexOf(c));
+            return this.Where(c => c.Visible && (m_grid.ShowUnlinkedColumns || m_grid.IsLinked(c))).OrderBy(c => c.VisibleIndex).ThenBy(c => IndexOf(c));
         }
 
         protected override void InsertItem(int index, Column item)
@@ -61,6 +68,15 @@ namespace Xceed.Grid.Collections
 
         public void AddRange(Column[] columns) { foreach (Column c in columns) if (!Contains(c)) Add(c); }
 
+        /// <summary>Sorts next by the column of that field name, ascending or descending.</summary>
+        public void Add(string fieldName, bool ascending)
+        {
+            Column c = m_grid.Columns[fieldName];
+            if (c == null) return;
+            c.SortDirection = ascending ? SortDirection.Ascending : SortDirection.Descending;
+            if (!Contains(c)) Add(c);
+        }
+
         protected override void InsertItem(int index, Column item)
         {
             base.InsertItem(index, item);
@@ -79,11 +95,13 @@ namespace Xceed.Grid.Collections
     public class RowList : Collection<Row>
     {
         private readonly GridControl m_grid;
-        private readonly Group m_group;
+        private readonly GroupBase m_group;
+
+        internal RowList() { }
 
         internal RowList(GridControl grid) { m_grid = grid; }
 
-        internal RowList(Group group, bool header) { m_group = group; }
+        internal RowList(GroupBase group, bool header) { m_group = group; }
 
         protected override void InsertItem(int index, Row item)
         {
@@ -108,7 +126,7 @@ namespace Xceed.Grid.Collections
     }
 
     /// <summary>The selected rows of a grid; changes raise SelectedRowsChanged.</summary>
-    public class SelectedRowList : Collection<Row>
+    public class SelectedRowList : RowList
     {
         private readonly GridControl m_grid;
 
@@ -142,7 +160,7 @@ namespace Xceed.Grid.Collections
     }
 
     /// <summary>The data rows of a grid, in the order they were added.</summary>
-    public class DataRowList : Collection<DataRow>
+    public class DataRowList : ReadOnlyDataRowList
     {
         private readonly GridControl m_grid;
 
@@ -178,9 +196,12 @@ namespace Xceed.Grid.Collections
         }
     }
 
-    public class ReadOnlyDataRowList : ReadOnlyCollection<DataRow>
+    /// <summary>Data rows to read; the grid's own DataRows derive from it and may be changed.</summary>
+    public class ReadOnlyDataRowList : Collection<DataRow>
     {
-        internal ReadOnlyDataRowList(IList<DataRow> rows) : base(rows) { }
+        internal ReadOnlyDataRowList() { }
+
+        internal ReadOnlyDataRowList(IList<DataRow> rows) : base(new ReadOnlyCollection<DataRow>(rows)) { }
     }
 
     /// <summary>The cells of a row, found by position, field name or column.</summary>
@@ -207,6 +228,13 @@ namespace Xceed.Grid.Collections
         public Cell this[Column column] { get { return m_cells.FirstOrDefault(c => c.ParentColumn == column); } }
 
         public int IndexOf(Cell cell) { return m_cells.IndexOf(cell); }
+
+        /// <summary>The position of the cell of that field name, or -1.</summary>
+        public int IndexOf(string fieldName)
+        {
+            Cell cell = this[fieldName];
+            return cell != null ? m_cells.IndexOf(cell) : -1;
+        }
 
         internal Cell Pending(string fieldName) { return m_cells.FirstOrDefault(c => c.ParentColumn == null && c.m_fieldName == fieldName); }
 

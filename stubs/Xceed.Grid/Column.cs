@@ -12,6 +12,7 @@ namespace Xceed.Grid
         private int m_visibleIndex = -1;
         private SortDirection m_sortDirection = SortDirection.None;
         private ICellViewer m_viewer;
+        private System.Collections.IComparer m_comparer;
         internal GridControl m_grid;
 
         public Column() { }
@@ -37,8 +38,19 @@ namespace Xceed.Grid
 
         public event EventHandler WidthChanged;
         public event EventHandler VisibleIndexChanged;
+        public event EventHandler SortDirectionChanged;
+
+        /// <summary>Compares the column's values when the grid sorts or groups by it; Nothing compares them plainly.</summary>
+        public System.Collections.IComparer DataComparer
+        {
+            get { return m_comparer; }
+            set { m_comparer = value; if (m_grid != null) m_grid.InvalidateLayout(true, true); }
+        }
 
         public HorizontalAlignment HorizontalAlignment { get; set; }
+
+        /// <summary>Scrolls the grid sideways so that the column is shown.</summary>
+        public void BringIntoView() { if (m_grid != null) m_grid.BringIntoView(this); }
 
         /// <summary>The width that shows the title and every value of the column.</summary>
         public int GetFittedWidth()
@@ -65,7 +77,13 @@ namespace Xceed.Grid
         public bool Visible
         {
             get { return m_visible; }
-            set { m_visible = value; Changed(true); }
+            set
+            {
+                bool changed = m_visible != value;
+                m_visible = value;
+                Changed(true);
+                if (changed && m_grid != null) m_grid.OnColumnVisibleChanged(this);
+            }
         }
 
         /// <summary>The position among the columns as shown; by default the position in Columns.</summary>
@@ -97,6 +115,7 @@ namespace Xceed.Grid
             get { return m_sortDirection; }
             set
             {
+                bool changed = m_sortDirection != value;
                 m_sortDirection = value;
                 if (m_grid != null)
                 {
@@ -104,6 +123,7 @@ namespace Xceed.Grid
                     else if (!m_grid.SortedColumns.Contains(this)) m_grid.SortedColumns.Add(this);
                     m_grid.InvalidateLayout(true, true);
                 }
+                if (changed) SortDirectionChanged?.Invoke(this, EventArgs.Empty);
             }
         }
 

@@ -49,7 +49,7 @@ namespace Xceed.Grid
         private IBindingList m_boundList;
         private PropertyDescriptorCollection m_props;
         private int m_initializing;
-        private bool m_needRebuild = true, m_needLayout = true, m_loading, m_writing;
+        private bool m_needRebuild = true, m_needLayout = true, m_loading, m_writing, m_rowsPending, m_raisingGrouping;
         private Row m_currentRow, m_hoverRow, m_anchorRow;
         private Cell m_hoverCell;
         private Column m_currentColumn;
@@ -103,6 +103,7 @@ namespace Xceed.Grid
         public event EventHandler CurrentColumnChanged;
         public event EventHandler DataSourceChanged;
         public event EventHandler FirstVisibleColumnChanged;
+        public event EventHandler GroupingUpdated;
         public event AddingDataRowEventHandler AddingDataRow;
         public event GroupAddedEventHandler GroupAdded;
 
@@ -145,6 +146,17 @@ namespace Xceed.Grid
 
         public bool ReadOnly { get; set; }
         public bool HideSelection { get; set; }
+        public bool WordWrap { get; set; }
+
+        /// <summary>False hides the columns that stand for no field of the data source.</summary>
+        public bool ShowUnlinkedColumns { get; set; } = true;
+
+        /// <summary>False keeps the grid from taking the focus.</summary>
+        public new bool CanSelect
+        {
+            get { return GetStyle(ControlStyles.Selectable) && base.CanSelect; }
+            set { SetStyle(ControlStyles.Selectable, value); }
+        }
         public System.Reflection.Assembly ResourceAssembly { get; set; }
         public bool AllowCellNavigation { get; set; } = true;
         public SelectionMode SelectionMode { get; set; } = SelectionMode.MultiExtended;
@@ -238,13 +250,38 @@ namespace Xceed.Grid
 
         public void EndInit()
         {
-            if (m_initializing > 0 && --m_initializing == 0 && m_dataSource != null) Reload();
+            if (m_initializing > 0 && --m_initializing == 0 && m_rowsPending) Reload(false);
         }
 
-        /// <summary>Reads the rows of the data source anew: one DataRow per item, columns added for new fields.</summary>
-        private void Reload()
+        /// <summary>Empties the grid: data source, columns, rows, row templates and group templates.</summary>
+        public void Clear()
         {
-            if (m_initializing > 0) return;
+            EndEdit(false);
+            if (m_boundList != null) m_boundList.ListChanged -= OnListChanged;
+            m_boundList = null;
+            m_props = null;
+            m_dataSource = null;
+            m_dataMember = string.Empty;
+            m_rowsPending = false;
+            m_dataRows.Clear();
+            m_columns.Clear();
+            m_fixedHeaderRows.Clear();
+            m_fixedFooterRows.Clear();
+            m_headerRows.Clear();
+            m_footerRows.Clear();
+            m_groupTemplates.Clear();
+            m_dataRowTemplate = null;
+            CurrentRow = null;
+        }
+
+        internal bool IsLinked(Column column) { return m_props == null || m_props.Find(column.FieldName, true) != null; }
+
+        private void Reload() { Reload(true); }
+
+        /// <summary>Reads the data source anew: columns added for new fields at once, one DataRow per item
+        /// (after EndInit while the grid is being initialized).</summary>
+        private void Reload(bool columns)
+        {
             EndEdit(false);
             if (m_boundList != null) m_boundList.ListChanged -= OnListChanged;
             m_boundList = null;
@@ -259,13 +296,15 @@ namespace Xceed.Grid
             m_loading = true;
             try
             {
-                m_dataRows.Clear();
-                if (m_props != null)
+                if (columns && m_props != null)
                     foreach (PropertyDescriptor p in m_props)
                     {
                         if (typeof(IList).IsAssignableFrom(p.PropertyType) || m_columns[p.Name] != null) continue;
                         m_columns.Add(new Column(p.Name, Nullable.GetUnderlyingType(p.PropertyType) ?? p.PropertyType));
                     }
+                m_rowsPending = m_initializing > 0;
+                if (m_rowsPending) return;
+                m_dataRows.Clear();
                 if (list != null)
                     for (int i = 0; i < list.Count; i++)
                     {
@@ -306,11 +345,12 @@ namespace Xceed.Grid
                 DataRow row = m_dataRows.FirstOrDefault(r => r.m_index == e.NewIndex);
                 if (row != null) { ReadFromSource(row); Invalidate(); return; }
             }
-            if (e.ListChangedType == ListChangedType.PropertyDescriptorAdded || e.ListChangedType == ListChangedType.PropertyDescriptorChanged || e.ListChangedType == ListChangedType.PropertyDescriptorDeleted || e.ListChangedType == ListChangedType.ItemChanged || e.ListChangedType == ListChangedType.ItemAdded || e.ListChangedType == ListChangedType.ItemDeleted || e.ListChangedType == ListChangedType.Reset || e.ListChangedType == ListChangedType.ItemMoved)
-                Reload();
+            bool schema = e.ListChangedType == ListChangedType.PropertyDescriptorAdded || e.ListChangedType == ListChangedType.PropertyDescriptorChanged || e.ListChangedType == ListChangedType.PropertyDescriptorDeleted;
+            if (schema || e.ListChangedType == ListChangedType.ItemChanged || e.ListChangedType == ListChangedType.ItemAdded || e.ListChangedType == ListChangedType.ItemDeleted || e.ListChangedType == ListChangedType.Reset || e.ListChangedType == ListChangedType.ItemMoved)
+                Reload(schema);
         }
 
-        private void ReadFromSource(DataRow row)
+        internal void ReadFromSource(DataRow row)
         {
             if (m_props == null || row.m_source == null) return;
             foreach (Cell cell in row.Cells)
@@ -390,6 +430,12 @@ namespace Xceed.Grid
             InvalidateLayout(true, true);
         }
 
+        /// <summary>The cells of a column hidden or shown raise VisibleChanged.</summary>
+        internal void OnColumnVisibleChanged(Column column)
+        {
+            foreach (CellRow row in AllCellRows()) row.Cells[column]?.RaiseVisibleChanged();
+        }
+
         internal void OnRowRemoved(DataRow row)
         {
             if (m_editCell != null && m_editCell.ParentRow == row) EndEdit(false);
@@ -455,23 +501,43 @@ namespace Xceed.Grid
             foreach (Column c in m_sortedColumns)
             {
                 if (c.SortDirection == SortDirection.None) continue;
-                int r = CompareValues(a.Cells[c]?.Value, b.Cells[c]?.Value);
+                int r = CompareValues(a.Cells[c]?.Value, b.Cells[c]?.Value, c.DataComparer);
                 if (r != 0) return c.SortDirection == SortDirection.Descending ? -r : r;
             }
             return 0;
         }
 
-        private static int CompareValues(object x, object y)
+        private static int CompareValues(object x, object y, IComparer comparer)
         {
+            if (comparer != null) return comparer.Compare(x, y);
             bool xn = x == null || x is DBNull, yn = y == null || y is DBNull;
             if (xn || yn) return xn == yn ? 0 : xn ? -1 : 1;
             if (x.GetType() == y.GetType() && x is IComparable) return ((IComparable)x).CompareTo(y);
             return string.Compare(Convert.ToString(x), Convert.ToString(y), StringComparison.CurrentCulture);
         }
 
+        /// <summary>Groups the rows anew by the group templates.</summary>
+        public void UpdateGrouping()
+        {
+            InvalidateLayout(true, true);
+            EnsureBuilt();
+        }
+
+        /// <summary>Sorts and groups the rows when they changed; with group templates, GroupingUpdated
+        /// follows, and what its handlers change (a column's DataComparer) is applied at once.</summary>
         private void EnsureBuilt()
         {
             if (!m_needRebuild) return;
+            Build();
+            if (m_groupTemplates.Count == 0 || m_raisingGrouping || GroupingUpdated == null) return;
+            m_raisingGrouping = true;
+            try { GroupingUpdated(this, EventArgs.Empty); }
+            finally { m_raisingGrouping = false; }
+            if (m_needRebuild) Build();
+        }
+
+        private void Build()
+        {
             m_needRebuild = false;
             var position = new Dictionary<DataRow, int>();
             for (int i = 0; i < m_dataRows.Count; i++) position[m_dataRows[i]] = i;
@@ -505,7 +571,7 @@ namespace Xceed.Grid
                 if (!byKey.TryGetValue(key, out list)) { byKey[key] = list = new List<DataRow>(); keys.Add(key); }
                 list.Add(r);
             }
-            keys.Sort((a, b) => (column != null && column.SortDirection == SortDirection.Descending ? -1 : 1) * CompareValues(a == nullKey ? null : a, b == nullKey ? null : b));
+            keys.Sort((a, b) => (column != null && column.SortDirection == SortDirection.Descending ? -1 : 1) * CompareValues(a == nullKey ? null : a, b == nullKey ? null : b, column?.DataComparer));
             foreach (object key in keys)
             {
                 object value = key == nullKey ? null : key;
@@ -633,6 +699,20 @@ namespace Xceed.Grid
             else m_hScroll.Value = 0;
         }
 
+        internal void BringIntoView(Column column)
+        {
+            EnsureLayout();
+            UpdateScrollBars();
+            if (!m_hScroll.Visible || !column.Visible) return;
+            int x = ColumnLeft(column) + m_hScroll.Value, minX = Inset + m_rowSelectorPane.ActualWidth, maxX = BodyArea.Right;
+            int scroll = m_hScroll.Value;
+            if (x - scroll < minX) scroll = x - minX;
+            else if (x + column.Width - scroll > maxX) scroll = x + column.Width - maxX;
+            m_hScroll.Value = Math.Max(0, Math.Min(scroll, m_hScroll.Maximum - m_hScroll.LargeChange + 1));
+            Invalidate();
+            FirstVisibleColumnChanged?.Invoke(this, EventArgs.Empty);
+        }
+
         internal void BringIntoView(Row row)
         {
             EnsureLayout();
@@ -683,6 +763,17 @@ namespace Xceed.Grid
                 ControlPaint.DrawBorder(g, ClientRectangle, SystemColors.ControlDark, ButtonBorderStyle.Solid);
         }
 
+        /// <summary>The colour of the margin of a group's rows: its margin's, else the group's, else its parent group's.</summary>
+        private static Color MarginColor(Group group)
+        {
+            for (Group g = group; g != null; g = g.ParentGroup)
+            {
+                if (g.Margin != null && g.Margin.BackColor != Color.Empty) return g.Margin.BackColor;
+                if (g.BackColor != Color.Empty) return g.BackColor;
+            }
+            return Color.Empty;
+        }
+
         private void PaintRow(Graphics g, Row row, int top, int right)
         {
             int h = row.Height;
@@ -694,8 +785,13 @@ namespace Xceed.Grid
             int width = row is CellRow ? ColumnsWidth : Math.Max(0, right - left);
             if (row is CellRow && !(row is DataRow) && !(row is ColumnManagerRow)) width = Math.Max(width, right - left);
             var bounds = new Rectangle(left, top, width, h);
+            int marginLeft = Inset + m_rowSelectorPane.ActualWidth;
+            Color margin = MarginColor(group);
+            if (margin.A != 0 && left > marginLeft)
+                using (var b = new SolidBrush(margin)) g.FillRectangle(b, marginLeft, top, left - marginLeft, h);
             m_painted.Add(row);
             row.PaintElement(g, bounds, false);
+            row.RowSelector.m_bounds = new Rectangle(Inset, top, m_rowSelectorPane.ActualWidth, h);
             if (m_rowSelectorPane.ActualWidth > 0)
             {
                 var sel = new Rectangle(Inset, top, m_rowSelectorPane.ActualWidth, h);
@@ -737,14 +833,15 @@ namespace Xceed.Grid
 
         protected override void OnMouseDown(MouseEventArgs e)
         {
-            Focus();
+            if (CanSelect) Focus();
             Row row; Cell cell;
             HitTest(e.Location, out row, out cell);
-            if (row != null && e.Button == MouseButtons.Left && row is DataRow)
+            Row target = row ?? SelectorAt(e.Location);
+            if (target != null && e.Button == MouseButtons.Left && target is DataRow)
             {
                 if (cell != null && cell.ParentColumn != null) CurrentColumn = cell.ParentColumn;
-                CurrentRow = row;
-                Select(row, ModifierKeys);
+                CurrentRow = target;
+                Select(target, ModifierKeys);
             }
             cell?.RaiseMouseDown(e);
             row?.RaiseMouseDown(e);
@@ -776,6 +873,13 @@ namespace Xceed.Grid
             }
         }
 
+        private Row SelectorAt(Point p)
+        {
+            for (int i = m_painted.Count - 1; i >= 0; i--)
+                if (m_painted[i].RowSelector.ClientRectangle.Contains(p)) return m_painted[i];
+            return null;
+        }
+
         protected override void OnMouseClick(MouseEventArgs e)
         {
             Row row; Cell cell;
@@ -788,6 +892,7 @@ namespace Xceed.Grid
                 cell.Value = !(bool)cell.Value;
             cell?.RaiseClick(e);
             row?.OnClick(e);
+            if (e.Button == MouseButtons.Left) SelectorAt(e.Location)?.RowSelector.RaiseClick(e);
             base.OnMouseClick(e);
         }
 
@@ -815,6 +920,7 @@ namespace Xceed.Grid
             HitTest(e.Location, out row, out cell);
             if (m_hoverCell != null && m_hoverCell != cell) m_hoverCell.RaiseMouseLeave(EventArgs.Empty);
             if (m_hoverRow != null && m_hoverRow != row) m_hoverRow.RaiseMouseLeave(EventArgs.Empty);
+            if (cell != null && cell != m_hoverCell) cell.RaiseMouseEnter(EventArgs.Empty);
             m_hoverCell = cell; m_hoverRow = row;
             cell?.RaiseMouseMove(e);
             row?.RaiseMouseMove(e);
@@ -856,6 +962,20 @@ namespace Xceed.Grid
         {
             base.OnKeyDown(e);
             if (e.Handled) return;
+            CurrentCell?.RaiseKeyDown(e);
+            if (!e.Handled) m_currentRow?.RaiseKeyDown(e);
+            if (e.Handled) return;
+            if (e.KeyCode == Keys.Left || e.KeyCode == Keys.Right)
+            {
+                var cellRow = m_currentRow as CellRow;
+                List<Column> columns = m_columns.InVisibleOrder().ToList();
+                if (!AllowCellNavigation || cellRow == null || !cellRow.AllowCellNavigation || columns.Count == 0) return;
+                int c = columns.IndexOf(m_currentColumn ?? columns[0]) + (e.KeyCode == Keys.Left ? -1 : 1);
+                CurrentColumn = columns[Math.Max(0, Math.Min(columns.Count - 1, c))];
+                BringIntoView(CurrentColumn);
+                e.Handled = true;
+                return;
+            }
             List<Row> rows = m_body.Where(r => r is DataRow && r.CanBeCurrent).ToList();
             if (rows.Count == 0) return;
             int i = rows.IndexOf(m_currentRow), page = Math.Max(1, BodyArea.Height / Math.Max(1, rows[0].Height));

@@ -14,6 +14,7 @@ namespace Xceed.Grid
         private HorizontalAlignment? m_hAlign;
         private VerticalAlignment? m_vAlign;
         private StringTrimming? m_trimming;
+        private bool? m_wordWrap;
         internal Rectangle m_bounds;
 
         protected GridElement() { }
@@ -32,7 +33,7 @@ namespace Xceed.Grid
             m_hAlign = template.m_hAlign;
             m_vAlign = template.m_vAlign;
             m_trimming = template.m_trimming;
-            WordWrap = template.WordWrap;
+            m_wordWrap = template.m_wordWrap;
             Tag = template.Tag;
         }
 
@@ -45,7 +46,11 @@ namespace Xceed.Grid
 
         public object Tag { get; set; }
 
-        public bool WordWrap { get; set; }
+        public bool WordWrap
+        {
+            get { return m_wordWrap ?? (ParentElement != null ? ParentElement.WordWrap : GridControl != null && GridControl.WordWrap); }
+            set { m_wordWrap = value; Changed(true); }
+        }
 
         public virtual bool Visible
         {
@@ -60,6 +65,11 @@ namespace Xceed.Grid
         }
 
         internal bool HasOwnBackColor { get { return m_backColor != Color.Empty; } }
+
+        /// <summary>Drops the element's own colour: it shows its parent's again.</summary>
+        public void ResetBackColor() { BackColor = Color.Empty; }
+
+        public void ResetForeColor() { ForeColor = Color.Empty; }
 
         public Color ForeColor
         {

@@ -3,6 +3,7 @@
 // template's header and footer rows, and raises GroupAdded for each.
 using System;
 using System.Collections.Generic;
+using System.Drawing;
 using Xceed.Grid.Collections;
 
 namespace Xceed.Grid
@@ -36,56 +37,37 @@ namespace Xceed.Grid
             if (m_groups.Count == 0) rows.AddRange(m_rows);
             else if (recursive) foreach (Group g in m_groups) g.Collect(rows, true);
         }
-    }
 
-    public class Group : GroupBase
-    {
-        private bool m_collapsed, m_visible = true;
+        private bool m_collapsed;
+        private bool? m_visible;
         private readonly RowList m_headerRows, m_footerRows;
-        internal Group m_parentGroup;
-        internal Group m_template;
 
-        public Group()
+        protected GroupBase()
         {
             m_headerRows = new RowList(this, true);
             m_footerRows = new RowList(this, false);
         }
 
-        public Group(string groupBy) : this() { GroupBy = groupBy; }
-
-        protected Group(Group template) : this()
-        {
-            m_template = template;
-            GroupBy = template.GroupBy;
-            m_collapsed = template.m_collapsed;
-            foreach (Row r in template.HeaderRows) m_headerRows.Add(r.Clone());
-            foreach (Row r in template.FooterRows) m_footerRows.Add(r.Clone());
-        }
-
-        protected virtual Group CreateInstance() { return new Group(this); }
-
-        internal Group Clone() { return CreateInstance(); }
-
         public event EventHandler CollapsedChanged;
 
-        /// <summary>The field name of the column the rows are grouped by.</summary>
-        public string GroupBy { get; set; }
-
-        /// <summary>The value the rows of the group share.</summary>
-        public object Key { get; internal set; }
-
         public string Title { get; set; }
-
-        public Group ParentGroup { get { return m_parentGroup; } }
 
         public RowList HeaderRows { get { return m_headerRows; } }
 
         public RowList FooterRows { get { return m_footerRows; } }
 
+        /// <summary>Whether the group is shown; by default it is.</summary>
         public bool Visible
         {
-            get { return m_visible; }
+            get { return m_visible ?? true; }
             set { m_visible = value; if (m_grid != null) m_grid.InvalidateLayout(true); }
+        }
+
+        /// <summary>Drops the visibility set on the group: it is shown again.</summary>
+        public void ResetVisible()
+        {
+            m_visible = null;
+            if (m_grid != null) m_grid.InvalidateLayout(true);
         }
 
         public bool Collapsed
@@ -100,8 +82,61 @@ namespace Xceed.Grid
             }
         }
 
+        internal void SetCollapsedSilently(bool value) { m_collapsed = value; }
+
         public void Expand() { Collapsed = false; }
 
         public void Collapse() { Collapsed = true; }
+    }
+
+    /// <summary>The margin at the left of a group's rows.</summary>
+    public class GroupMargin
+    {
+        public Color BackColor { get; set; } = Color.Empty;
+    }
+
+    public class Group : GroupBase
+    {
+        internal Group m_parentGroup;
+        internal Group m_template;
+
+        public Group() { }
+
+        public Group(string groupBy) { GroupBy = groupBy; }
+
+        /// <summary>A group whose rows are indented by the given margin.</summary>
+        public Group(GroupMargin margin) { Margin = margin; }
+
+        protected Group(Group template)
+        {
+            m_template = template;
+            GroupBy = template.GroupBy;
+            Margin = template.Margin;
+            BackColor = template.BackColor;
+            GroupByRowTitle = template.GroupByRowTitle;
+            SetCollapsedSilently(template.Collapsed);
+            foreach (Row r in template.HeaderRows) HeaderRows.Add(r.Clone());
+            foreach (Row r in template.FooterRows) FooterRows.Add(r.Clone());
+        }
+
+        protected virtual Group CreateInstance() { return new Group(this); }
+
+        internal Group Clone() { return CreateInstance(); }
+
+        /// <summary>The field name of the column the rows are grouped by.</summary>
+        public string GroupBy { get; set; }
+
+        /// <summary>The value the rows of the group share.</summary>
+        public object Key { get; internal set; }
+
+        public Group ParentGroup { get { return m_parentGroup; } }
+
+        public GroupMargin Margin { get; }
+
+        /// <summary>The colour of the group's margin where the margin sets none.</summary>
+        public Color BackColor { get; set; } = Color.Empty;
+
+        /// <summary>The name the group-by row shows for this grouping, instead of the column's title.</summary>
+        public string GroupByRowTitle { get; set; }
     }
 }

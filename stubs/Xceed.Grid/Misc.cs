@@ -93,4 +93,31 @@ namespace Xceed.Grid
         public Color BackColor { get; set; } = SystemColors.Control;
         internal int ActualWidth { get { return m_visible ? m_width : 0; } }
     }
+
+    /// <summary>The selector of a row in the row selector pane; a click on it raises Click.</summary>
+    public class RowSelector : GridElement
+    {
+        private readonly Row m_row;
+
+        internal RowSelector(Row row) { m_row = row; }
+
+        public event EventHandler Click;
+
+        public Row Row { get { return m_row; } }
+
+        public bool AllowDrop { get; set; } = true;
+
+        internal override GridElement ParentElement { get { return m_row; } }
+
+        public override GridControl GridControl { get { return m_row.GridControl; } }
+
+        internal void CopyFrom(RowSelector template)
+        {
+            CopyLookFrom(template);
+            Click = template.Click;
+            AllowDrop = template.AllowDrop;
+        }
+
+        internal void RaiseClick(EventArgs e) { Click?.Invoke(this, e); }
+    }
 }

@@ -14,11 +14,14 @@ namespace Xceed.Grid
         internal GridControl m_grid;
         internal GroupBase m_parentGroup;
         internal Row m_template;
+        private readonly RowSelector m_rowSelector;
 
-        protected Row() { }
+        protected Row() { m_rowSelector = new RowSelector(this); }
 
         protected Row(Row template) : base(template)
         {
+            m_rowSelector = new RowSelector(this);
+            m_rowSelector.CopyFrom(template.m_rowSelector);
             m_template = template;
             m_height = template.m_height;
             m_canBeCurrent = template.m_canBeCurrent;
@@ -30,6 +33,7 @@ namespace Xceed.Grid
             MouseMove = template.MouseMove;
             MouseLeave = template.MouseLeave;
             MouseDown = template.MouseDown;
+            KeyDown = template.KeyDown;
         }
 
         public event EventHandler Click;
@@ -37,12 +41,16 @@ namespace Xceed.Grid
         public event MouseEventHandler MouseMove;
         public event EventHandler MouseLeave;
         public event MouseEventHandler MouseDown;
+        public event KeyEventHandler KeyDown;
 
         internal override GridElement ParentElement { get { return null; } }
 
         public override GridControl GridControl { get { return m_grid; } }
 
         public GroupBase ParentGroup { get { return m_parentGroup; } }
+
+        /// <summary>The row's selector in the row selector pane.</summary>
+        public RowSelector RowSelector { get { return m_rowSelector; } }
 
         public AutoHeightMode AutoHeightMode { get; set; }
 
@@ -70,6 +78,15 @@ namespace Xceed.Grid
 
         public bool IsCurrent { get { return m_grid != null && m_grid.CurrentRow == this; } }
 
+        /// <summary>Paints the row anew; a data row first reads its item's values again.</summary>
+        public void Invalidate()
+        {
+            if (m_grid == null) return;
+            var data = this as DataRow;
+            if (data != null) m_grid.ReadFromSource(data);
+            m_grid.Invalidate();
+        }
+
         /// <summary>Scrolls the grid so that the row is shown.</summary>
         public void BringIntoView() { if (m_grid != null) m_grid.BringIntoView(this); }
 
@@ -95,6 +112,7 @@ namespace Xceed.Grid
         internal void RaiseMouseMove(MouseEventArgs e) { MouseMove?.Invoke(this, e); }
         internal void RaiseMouseLeave(EventArgs e) { MouseLeave?.Invoke(this, e); }
         internal void RaiseMouseDown(MouseEventArgs e) { MouseDown?.Invoke(this, e); }
+        internal void RaiseKeyDown(KeyEventArgs e) { KeyDown?.Invoke(this, e); }
 
         public void BeginInit() { }
         public void EndInit() { }
@@ -107,9 +125,12 @@ namespace Xceed.Grid
 
         protected CellRow() { m_cells = new CellList(this); }
 
-        protected CellRow(CellRow template) : base(template) { m_cells = new CellList(this); }
+        protected CellRow(CellRow template) : base(template) { m_cells = new CellList(this); AllowCellNavigation = template.AllowCellNavigation; }
 
         public CellList Cells { get { return m_cells; } }
+
+        /// <summary>False keeps the left and right keys from moving the current column in this row.</summary>
+        public bool AllowCellNavigation { get; set; } = true;
 
         public bool ReadOnly { get; set; }
 
@@ -177,10 +198,20 @@ namespace Xceed.Grid
         }
     }
 
-    public abstract class ValueRow : CellRow
+    /// <summary>A row of values set by code, such as a footer of totals.</summary>
+    public class ValueRow : CellRow
     {
-        protected ValueRow() { }
+        public ValueRow() { }
         protected ValueRow(ValueRow template) : base(template) { }
+
+        protected override Row CreateInstance() { return new ValueRow(this); }
+
+        protected override Cell CreateCell(Column parentColumn) { return new ValueCell(parentColumn); }
+
+        private sealed class ValueCell : Cell
+        {
+            public ValueCell(Column parentColumn) : base(parentColumn) { }
+        }
     }
 
     /// <summary>A row of data: bound to an item of the grid's data source, or added by code.</summary>
@@ -191,7 +222,10 @@ namespace Xceed.Grid
 
         public DataRow() { }
 
-        protected DataRow(DataRow template) : base(template) { }
+        protected DataRow(DataRow template) : base(template) { FitHeightToEditors = template.FitHeightToEditors; }
+
+        /// <summary>Kept for the designer: the stand-in's rows never size to editors.</summary>
+        public bool FitHeightToEditors { get; set; } = true;
 
         protected override Row CreateInstance() { return new DataRow(this); }
 
@@ -261,12 +295,25 @@ namespace Xceed.Grid
     {
         public GroupManagerRow() { }
 
-        protected GroupManagerRow(GroupManagerRow template) : base(template) { }
+        protected GroupManagerRow(GroupManagerRow template) : base(template) { TitleFormat = template.TitleFormat; }
 
         protected override Row CreateInstance() { return new GroupManagerRow(this); }
 
-        /// <summary>The title of the row's group.</summary>
-        public string Title { get { var g = ParentGroup as Group; return g != null ? g.Title : string.Empty; } }
+        /// <summary>How the title is made: %GroupTitle% stands for the group's value, %ColumnTitle% for the title of the column grouped by.</summary>
+        public string TitleFormat { get; set; } = "%GroupTitle%";
+
+        /// <summary>The title of the row's group, after TitleFormat.</summary>
+        public string Title
+        {
+            get
+            {
+                var g = ParentGroup as Group;
+                if (g == null) return string.Empty;
+                Column c = GridControl != null ? GridControl.Columns[g.GroupBy] : null;
+                string column = g.GroupByRowTitle ?? (c != null ? c.Title : g.GroupBy);
+                return (TitleFormat ?? string.Empty).Replace("%GroupTitle%", g.Title).Replace("%ColumnTitle%", column);
+            }
+        }
 
         protected override void PaintBackground(GridPaintEventArgs e)
         {
@@ -287,7 +334,7 @@ namespace Xceed.Grid
             var textRect = new Rectangle(glyph.Right + 6, r.Y, Math.Max(0, r.Right - glyph.Right - 6), r.Height);
             using (var b = new SolidBrush(ForeColor))
             using (StringFormat sf = GetStringFormatToPaint())
-                e.Graphics.DrawString(group.Title + " (" + group.GetSortedDataRows(true).Count + ")", new Font(Font, FontStyle.Bold), b, textRect, sf);
+                e.Graphics.DrawString(Title + " (" + group.GetSortedDataRows(true).Count + ")", new Font(Font, FontStyle.Bold), b, textRect, sf);
         }
 
         protected internal override void OnClick(EventArgs e)
@@ -303,7 +350,19 @@ namespace Xceed.Grid
     {
         public GroupByRow() { }
 
-        protected GroupByRow(GroupByRow template) : base(template) { }
+        protected GroupByRow(GroupByRow template) : base(template)
+        {
+            AllowGroupingModification = template.AllowGroupingModification;
+            AllowSort = template.AllowSort;
+            VisibleWhenCollapsed = template.VisibleWhenCollapsed;
+        }
+
+        /// <summary>Kept for the designer: the stand-in's group-by row takes no columns dragged onto it.</summary>
+        public bool AllowGroupingModification { get; set; } = true;
+
+        public bool AllowSort { get; set; } = true;
+
+        public bool VisibleWhenCollapsed { get; set; } = true;
 
         protected override Row CreateInstance() { return new GroupByRow(this); }
 
@@ -314,7 +373,7 @@ namespace Xceed.Grid
             foreach (Group g in GridControl.GroupTemplates)
             {
                 Column c = GridControl.Columns[g.GroupBy];
-                names.Add(c != null ? c.Title : g.GroupBy);
+                names.Add(g.GroupByRowTitle ?? (c != null ? c.Title : g.GroupBy));
             }
             using (var b = new SolidBrush(SystemColors.GrayText))
             using (StringFormat sf = GetStringFormatToPaint())

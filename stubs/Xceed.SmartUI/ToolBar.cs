@@ -55,8 +55,19 @@ namespace Xceed.SmartUI.Controls.ToolBar
 
     public class LabelTool : Tool
     {
+        private int m_width;
+
         public LabelTool() { }
         public LabelTool(string text) : base(text) { }
+
+        /// <summary>A fixed width for the label; 0 sizes it to its text.</summary>
+        public int Width { get { return m_width; } set { m_width = value; Changed(); } }
+
+        protected override Size CalculateSize(System.Drawing.Graphics graphics, Font font, StringFormat format)
+        {
+            Size s = base.CalculateSize(graphics, font, format);
+            return m_width > 0 ? new Size(m_width, s.Height) : s;
+        }
 
         protected override void PaintBackground(SmartItemPaintEventArgs e)
         {

@@ -8,7 +8,7 @@ namespace GALRIRIX.Common.Lists
 	/// Реализует интерфейс ITypedList, который сообщает распределенной сетке тип объектов, обрабатываемых
 	/// этим списком и предоставляет выражения свойства интерфейса этого типа.
 	/// </summary>
-	public class TypedProxyList : ListProxy, ITypedList
+	public class TypedProxyList : ListProxy, System.ComponentModel.ITypedList
 	{
 		/// <summary>
 		/// Defaults to object, which exposes no properties to a bound grid until a contained type

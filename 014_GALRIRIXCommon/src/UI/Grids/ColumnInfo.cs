@@ -1,0 +1,83 @@
+using Xceed.Grid;
+
+namespace GALRIRIX.Common.UI.Grids
+{
+	/// <summary>
+	/// Вид значений колонки грида.
+	/// </summary>
+	public enum GridColumnTypes
+	{
+		Default = 0,
+		Text,
+		Numeric,
+		Bool,
+		CheckBox
+	}
+
+	/// <summary>
+	/// Описание колонки грида по умолчанию, из которого строятся ее настройки
+	/// (GridHelper.FillGridSettings).
+	/// </summary>
+	public class ColumnInfo
+	{
+		public string FieldName;
+		public string Title;
+		public int Width;
+		public bool ReadOnly;
+		public bool Visible = true;
+		/// <summary>
+		/// Место колонки среди видимых; -1 — по порядку описаний.
+		/// </summary>
+		public int DefaultVisibleIndex = -1;
+		public GridColumnTypes ColumnType = GridColumnTypes.Default;
+		public SortDirection SortDir = SortDirection.None;
+		/// <summary>
+		/// -1 — колонка не сортируется.
+		/// </summary>
+		public int SortIndex = -1;
+
+		public ColumnInfo(string fieldName, string title, int width, bool readOnly)
+		{
+			FieldName = fieldName;
+			Title = title;
+			Width = width;
+			ReadOnly = readOnly;
+		}
+
+		public ColumnInfo(string fieldName, string title, int width, bool readOnly, bool visible)
+			: this(fieldName, title, width, readOnly)
+		{
+			Visible = visible;
+		}
+
+		public ColumnInfo(string fieldName, string title, int width, bool readOnly, bool visible, GridColumnTypes columnType)
+			: this(fieldName, title, width, readOnly, visible)
+		{
+			ColumnType = columnType;
+		}
+
+		public ColumnInfo(string fieldName, string title, int width, bool readOnly, bool visible, SortDirection sortDir, int sortIndex)
+			: this(fieldName, title, width, readOnly, visible, GridColumnTypes.Default, sortDir, sortIndex)
+		{
+		}
+
+		public ColumnInfo(string fieldName, string title, int width, bool readOnly, bool visible, GridColumnTypes columnType, SortDirection sortDir, int sortIndex)
+			: this(fieldName, title, width, readOnly, visible, columnType)
+		{
+			SortDir = sortDir;
+			SortIndex = sortIndex;
+		}
+
+		public ColumnInfo(int defaultVisibleIndex, string fieldName, string title, int width, bool readOnly, bool visible)
+			: this(fieldName, title, width, readOnly, visible)
+		{
+			DefaultVisibleIndex = defaultVisibleIndex;
+		}
+
+		public ColumnInfo(int defaultVisibleIndex, string fieldName, string title, int width, bool readOnly, bool visible, GridColumnTypes columnType)
+			: this(fieldName, title, width, readOnly, visible, columnType)
+		{
+			DefaultVisibleIndex = defaultVisibleIndex;
+		}
+	}
+}

@@ -1,0 +1,43 @@
+using System.Windows.Forms;
+using GALRIRIX.Filters.Dialogs;
+using GALRIRIX.Filters.Interface;
+using GALRIRIX.Filters.Common;
+using Xunit;
+
+// WinForms under Mono wants one thread at a time.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
+namespace Common.Tests
+{
+	public class FilterDialogTests
+	{
+		private static Control Find(Control parent, string name)
+		{
+			foreach (Control c in parent.Controls)
+			{
+				Control found = c.Name == name ? c : Find(c, name);
+				if (found != null)
+					return found;
+			}
+			return null;
+		}
+
+		[Fact]
+		public void TemplateDialogPutsTheAskedValueIntoTheOpenCondition()
+		{
+			NamedCustomDBFilter filter = FilterTests.NewFilter();
+			using (FilterTemplateDialog dialog = new FilterTemplateDialog(new FilterTemplateDialogArguments(filter, null)))
+			{
+				dialog.Show();
+				Assert.Equal("Должники", dialog.Text);
+				Find(dialog, "txtValue").Text = "5 000,50";
+				((Button)dialog.AcceptButton).PerformClick();
+			}
+
+			NumberFieldFilter debt = (NumberFieldFilter)filter.FieldFilters[1];
+			Assert.Equal(5000.50m, debt.ValueToCompareWith);
+			Assert.Equal(CompareNumberVariants.More, debt.CompareNumberVariant);
+			Assert.True(debt.IsFilled);
+		}
+	}
+}

@@ -7,4 +7,5 @@ cd "$root"
 bash scripts/db.sh
 dotnet restore GARTARO.sln -v q
 dotnet build GARTARO.sln --no-restore -nologo -v q
-xvfb-run -a dotnet test GARTARO.sln --no-build -nologo -v q
+# One test assembly at a time: they share the display, the database and the settings file.
+xvfb-run -a dotnet test GARTARO.sln --no-build -nologo -v q -m:1

@@ -65,7 +65,7 @@ Public Class ContactExport
     ''' DataSet that owns it.
     ''' </summary>
     Public Class Organization
-        Implements Subjects.ILegalPerson
+        Implements Subjects.ILegalPerson, Import.ICustomFields
 
         Private Contact As Data.ContactDS.ContactRow
         Public Sub New(ByVal contact_row As Data.ContactDS.ContactRow)
@@ -132,7 +132,7 @@ Public Class ContactExport
         ''' Builds a new Address from the row's current columns on every read. Editing the returned
         ''' object does not change the row.
         ''' </summary>
-        Public ReadOnly Property Address() As Subjects.IAddress Implements Import.IEconomicItem.Address
+        Public ReadOnly Property Address() As Subjects.IAddress Implements Subjects.ISubject.Address
             Get
                 Dim add As New Address
                 add.ZipCode = Me.Contact.post_index
@@ -143,15 +143,15 @@ Public Class ContactExport
             End Get
         End Property
 
-        Public Sub Delete(ByVal t As BLL.ITransaction) Implements Import.IEconomicItem.Delete
+        Public Sub Delete(ByVal t As BLL.ITransaction)
 
         End Sub
 
-        Public Sub StartEdit(ByVal t As BLL.ITransaction) Implements Import.IEconomicItem.StartEdit
+        Public Sub StartEdit(ByVal t As BLL.ITransaction)
 
         End Sub
 
-        Public ReadOnly Property Type() As System.Type Implements GALRIRIX.Common.ITypedList.Type
+        Public ReadOnly Property Type() As System.Type Implements Import.IEconomicItem.Type
             Get
                 Return Me.GetType
             End Get
@@ -161,7 +161,7 @@ Public Class ContactExport
         ''' Always returns Nothing rather than an empty list, so callers must check for Nothing
         ''' before they iterate.
         ''' </summary>
-        Public ReadOnly Property CustomFields() As System.Collections.IList Implements Import.IEconomicItem.CustomFields
+        Public ReadOnly Property CustomFields() As System.Collections.IList Implements Import.ICustomFields.CustomFields
             Get
                 Dim ret As System.Collections.IList = Nothing
                 Return ret
@@ -175,7 +175,7 @@ Public Class ContactExport
     ''' writing.
     ''' </summary>
     Public Class Person
-        Implements Subjects.INaturalPerson
+        Implements Subjects.INaturalPerson, Import.ICustomFields
 
         Private Contact As Data.ContactDS.ContactRow
         Public Sub New(ByVal contact_row As Data.ContactDS.ContactRow)
@@ -231,7 +231,7 @@ Public Class ContactExport
         ''' Builds a new Address from the row on every read, so edits to the returned object are not
         ''' written back.
         ''' </summary>
-        Public ReadOnly Property Address() As Subjects.IAddress Implements Import.IEconomicItem.Address
+        Public ReadOnly Property Address() As Subjects.IAddress Implements Subjects.ISubject.Address
             Get
                 Dim add As New Address
                 add.ZipCode = Me.Contact.post_index
@@ -242,21 +242,21 @@ Public Class ContactExport
             End Get
         End Property
 
-        Public Sub Delete(ByVal t As BLL.ITransaction) Implements Import.IEconomicItem.Delete
+        Public Sub Delete(ByVal t As BLL.ITransaction)
 
         End Sub
 
-        Public Sub StartEdit(ByVal t As BLL.ITransaction) Implements Import.IEconomicItem.StartEdit
+        Public Sub StartEdit(ByVal t As BLL.ITransaction)
 
         End Sub
 
-        Public ReadOnly Property Type() As System.Type Implements GALRIRIX.Common.ITypedList.Type
+        Public ReadOnly Property Type() As System.Type Implements Import.IEconomicItem.Type
             Get
                 Return Me.GetType
             End Get
         End Property
 
-        Public ReadOnly Property CustomFields() As System.Collections.IList Implements Import.IEconomicItem.CustomFields
+        Public ReadOnly Property CustomFields() As System.Collections.IList Implements Import.ICustomFields.CustomFields
             Get
                 Dim ret As System.Collections.IList = Nothing
                 Return ret

@@ -33,7 +33,7 @@ Public Class ContactPerson
     ''' <summary>
     ''' The postal address, backed by the row's suffix-2 columns (region2, city2 and so on).
     ''' </summary>
-    Public ReadOnly Property Address() As GALRIRIX.Economic.Subjects.IAddress Implements Economic.Subjects.IFullAddressed.Address
+    Public ReadOnly Property Address() As GALRIRIX.Economic.Subjects.IAddress Implements Economic.Subjects.IFullAddressed.Address, Economic.Subjects.ISubject.Address
         Get
             If _address_post Is Nothing Then
                 _address_post = New ContactAddressPost(_contact)

@@ -89,7 +89,7 @@ Namespace GALRIRIX.GARTARO.Interop
       If is_nat = False Then
         Dim lem As ILegalPerson = DirectCast(em, ILegalPerson)
         name = lem.ShortName
-        inn = lem.INN
+        inn = DirectCast(lem, IRussianTaxInfo).INN
       Else
         Dim nem As INaturalPerson = DirectCast(em, INaturalPerson)
         If Not String.IsNullOrEmpty(nem.LastName) Then
@@ -102,7 +102,7 @@ Namespace GALRIRIX.GARTARO.Interop
           name += " " & nem.MiddleName.Trim
         End If
         name = name.Trim
-        inn = nem.INN
+        inn = DirectCast(nem, IRussianTaxInfo).INN
       End If
     End Sub
     ''' <summary>
@@ -141,7 +141,7 @@ Namespace GALRIRIX.GARTARO.Interop
       End Set
     End Property
 
-    Public Function AddCustomField(ByVal em As GALRIRIX.Economic.Import.IEconomicItem, ByVal name As String, ByVal value As String) As GALRIRIX.Economic.Import.ICustomField Implements GALRIRIX.Economic.Import.IHome.AddCustomField
+    Public Function AddCustomField(ByVal em As GALRIRIX.Economic.Import.IEconomicItem, ByVal name As String, ByVal value As String) As GALRIRIX.Economic.Import.ICustomField Implements GALRIRIX.Economic.Subjects.IHome.AddCustomField
       Dim row As GALRIRIX.Economic.Import.ICustomField = Nothing
       Return row
     End Function
@@ -154,14 +154,14 @@ Namespace GALRIRIX.GARTARO.Interop
 
 #Region " Members "
 
-    Private cl As System.Data.OleDb.OleDbConnection
+    Private cl As DbConnection
     Private cm As SimpleTimeProvider = New SimpleTimeProvider
 
 #End Region
 
 #Region " Constructors "
 
-    Public Sub New(ByVal connection As OleDb.OleDbConnection)
+    Public Sub New(ByVal connection As DbConnection)
       cl = connection
     End Sub
 
@@ -174,7 +174,7 @@ Namespace GALRIRIX.GARTARO.Interop
       End Get
     End Property
 
-    Public Sub PreviewRow(ByVal row As GALRIRIX.Economic.Import.PreviewRowBase) Implements GALRIRIX.Economic.Import.IHome.PreviewRow
+    Public Sub PreviewRow(ByVal row As GALRIRIX.Economic.Import.PreviewRowBase) Implements GALRIRIX.Economic.Subjects.IHome.PreviewRow
 
     End Sub
 
@@ -182,7 +182,7 @@ Namespace GALRIRIX.GARTARO.Interop
     ''' Copies the first bank account onto the flat Bank fields of a legal person, and further
     ''' accounts are ignored. A missing Bank or BankInfo leaves the matching fields as they were.
     ''' </summary>
-    Public Sub ChangeFields(ByVal item As GALRIRIX.Economic.Import.IEconomicItem) Implements GALRIRIX.Economic.Import.IHome.ChangeFields
+    Public Sub ChangeFields(ByVal item As GALRIRIX.Economic.Import.IEconomicItem) Implements GALRIRIX.Economic.Subjects.IHome.ChangeFields
       If TypeOf (item) Is LegalPerson Then
         Dim LP As LegalPerson = DirectCast(item, LegalPerson)
         If LP.BankAccounts.Count > 0 Then
@@ -216,8 +216,8 @@ Namespace AccountTransactionCommit
 
 #Region " Members "
 
-    Friend _connection As OleDb.OleDbConnection
-    Friend _transaction As OleDb.OleDbTransaction = Nothing
+    Friend _connection As DbConnection
+    Friend _transaction As DbTransaction = Nothing
 
     Private Shared _log As log4net.ILog = log4net.LogManager.GetLogger(GetType(TransactionBase))
 
@@ -225,7 +225,7 @@ Namespace AccountTransactionCommit
 
 #Region " Constructors "
 
-    Public Sub New(ByVal connection As OleDb.OleDbConnection)
+    Public Sub New(ByVal connection As DbConnection)
       _connection = connection
       StartTransaction()
     End Sub
@@ -289,7 +289,7 @@ Namespace AccountTransactionCommit
 
 #Region " Constructors "
 
-    Public Sub New(ByVal home As GALRIRIX.GARTARO.Interop.ContactsHome, ByVal connection As OleDb.OleDbConnection)
+    Public Sub New(ByVal home As GALRIRIX.GARTARO.Interop.ContactsHome, ByVal connection As DbConnection)
       MyBase.New(connection)
       Me._home = home
     End Sub

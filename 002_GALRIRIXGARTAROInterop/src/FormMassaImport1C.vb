@@ -21,7 +21,7 @@ Public Class FormMassaImport1C
     Private _endCalculatedPeriod As Date
     Private _endCalculatedPeriodmessAlt As String
     Private _itemGroupDs As ItemGroupDS
-    Private _typeKMLast As KmImport.typeKM = KmImport.typeKM.none
+    Private _typeKMLast As GALRIRIX.KmImport.typeKM = GALRIRIX.KmImport.typeKM.None
 
 #Region " Methods "
 
@@ -41,8 +41,8 @@ Public Class FormMassaImport1C
         Handles ComboBoxKmImport.SelectedIndexChanged
         FillAssetGroup()
         ' Must run after FillAssetGroup, which updates _typeKMLast; the 1C group list is enabled
-        ' only for matAssets.
-        ComboBox1cGroup.Enabled = _typeKMLast = KmImport.typeKM.matAssets
+        ' only for OS.
+        ComboBox1cGroup.Enabled = _typeKMLast = GALRIRIX.KmImport.typeKM.OS
         btnOk.Enabled = IsValidatedInputData()
     End Sub
 
@@ -52,7 +52,7 @@ Public Class FormMassaImport1C
     End Sub
 
     ''' <summary>
-    ''' Items are added as given; SelectItem1cGroup later casts them to KmImport.IEnumItem.
+    ''' Items are added as given; SelectItem1cGroup later casts them to GALRIRIX.KmImport.IEnumItem.
     ''' </summary>
     Public Sub Fill1cGroup(ByVal groups As IList)
         ComboBox1cGroup.Items.Clear()
@@ -68,17 +68,17 @@ Public Class FormMassaImport1C
         _typeKMLast = TypeKmForImport()
         Dim systemItemGroups As GARTARO.Data.DBCommon.SystemItemGroups
         Select Case _typeKMLast
-            Case KmImport.typeKM.vn
+            Case GALRIRIX.KmImport.typeKM.Material
                 systemItemGroups = Data.DBCommon.SystemItemGroups.vn
-            Case KmImport.typeKM.matAssets
+            Case GALRIRIX.KmImport.typeKM.OS
                 systemItemGroups = Data.DBCommon.SystemItemGroups.matAssets
-            Case KmImport.typeKM.money
+            Case GALRIRIX.KmImport.typeKM.Money
                 systemItemGroups = Data.DBCommon.SystemItemGroups.money
-            Case KmImport.typeKM.tmcConstruction
+            Case GALRIRIX.KmImport.typeKM.WorkInProcess
                 systemItemGroups = Data.DBCommon.SystemItemGroups.tmcConstruction
-            Case KmImport.typeKM.nds
+            Case GALRIRIX.KmImport.typeKM.NDS
                 systemItemGroups = Data.DBCommon.SystemItemGroups.nds
-            ' For dz or none the asset list is disabled, and the EnabledChanged handler then
+            ' For DebtorDepts or None the asset list is disabled, and the EnabledChanged handler then
             ' clears its selection.
             Case Else
                 ComboBoxAssetGroup.Enabled = False
@@ -141,24 +141,24 @@ Public Class FormMassaImport1C
     ''' <summary>
     ''' Вид конкурсной массы(загружаемые данные)
     ''' </summary>
-    Public Function TypeKmForImport() As KmImport.typeKM
-        Dim importKm As KmImport.typeKM
-        If ComboBoxKmImport.SelectedIndex < 0 Then Return KmImport.typeKM.none
+    Public Function TypeKmForImport() As GALRIRIX.KmImport.typeKM
+        Dim importKm As GALRIRIX.KmImport.typeKM
+        If ComboBoxKmImport.SelectedIndex < 0 Then Return GALRIRIX.KmImport.typeKM.None
         ' Relies on the exact item texts set in the designer; a renamed item falls through and
         ' yields the default value.
         Select Case CStr(ComboBoxKmImport.SelectedItem)
             Case "Основные средства"
-                importKm = KmImport.typeKM.matAssets
+                importKm = GALRIRIX.KmImport.typeKM.OS
             Case "Незавершенное строительство"
-                importKm = KmImport.typeKM.tmcConstruction
+                importKm = GALRIRIX.KmImport.typeKM.WorkInProcess
             Case "Материалы"
-                importKm = KmImport.typeKM.vn
+                importKm = GALRIRIX.KmImport.typeKM.Material
             Case "Денежные средства"
-                importKm = KmImport.typeKM.money
+                importKm = GALRIRIX.KmImport.typeKM.Money
             Case "Дебиторская задолженность"
-                importKm = KmImport.typeKM.dz
+                importKm = GALRIRIX.KmImport.typeKM.DebtorDepts
             Case "НДС (Налог на добавленную стоимость)"
-                importKm = KmImport.typeKM.nds
+                importKm = GALRIRIX.KmImport.typeKM.NDS
         End Select
         Return importKm
     End Function
@@ -166,8 +166,8 @@ Public Class FormMassaImport1C
     ''' <summary>
     ''' Выбраная группа в 1С для импорта
     ''' </summary>
-    Public Function SelectItem1cGroup() As KmImport.IEnumItem
-        Return DirectCast(ComboBox1cGroup.SelectedItem, KmImport.IEnumItem)
+    Public Function SelectItem1cGroup() As GALRIRIX.KmImport.IEnumItem
+        Return DirectCast(ComboBox1cGroup.SelectedItem, GALRIRIX.KmImport.IEnumItem)
     End Function
 
     ''' <summary>

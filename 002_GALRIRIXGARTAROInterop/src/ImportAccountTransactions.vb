@@ -68,12 +68,12 @@ Namespace GALRIRIX.GARTARO.Interop
     Public Class AccountTransactionsHome
         Inherits ObjectsHome
         Protected _default_account As UIParameter
-        Public Sub New(ByVal connection As System.Data.OleDb.OleDbConnection, ByVal manproc_id As Guid, ByVal default_account As UIParameter)
+        Public Sub New(ByVal connection As DbConnection, ByVal manproc_id As Guid, ByVal default_account As UIParameter)
             MyBase.New(connection, manproc_id)
             Me._default_account = default_account
         End Sub
 
-        Protected Overrides Function CreateTransaction(ByVal connection As System.Data.OleDb.OleDbConnection) As BLL.ITransaction
+        Protected Overrides Function CreateTransaction(ByVal connection As DbConnection) As BLL.ITransaction
             Return New AccountTransactionCommit.AccountTransactionCommitter(Me, connection)
         End Function
 
@@ -99,9 +99,9 @@ Namespace AccountTransactionCommit
     ''' Writes one import's data set to the database inside the host transaction.
     ''' </summary>
     Friend Class AccountTransactionCommitter
-        Inherits Host.TransactionBase
+        Inherits TransactionBase
         Protected _home As GALRIRIX.GARTARO.Interop.ObjectsHome
-        Public Sub New(ByVal home As GALRIRIX.GARTARO.Interop.ObjectsHome, ByVal connection As System.Data.OleDb.OleDbConnection)
+        Public Sub New(ByVal home As GALRIRIX.GARTARO.Interop.ObjectsHome, ByVal connection As DbConnection)
             MyBase.New(connection)
             Me._home = home
         End Sub

@@ -46,7 +46,7 @@ Namespace GALRIRIX.GARTARO.Interop
                 Case typeKM.Material
                     _docParse = New MaterialDocParser(ereader)
                     CurrentThread = New Threading.Thread(AddressOf ImportMaterial)
-                Case typeKM.DeptorsDebts
+                Case typeKM.DebtorDepts
                     _docParse = New DeptorsDebtsDocParser(ereader)
                     CurrentThread = New Threading.Thread(AddressOf ImportDeptorsDebts)
                 Case Else

@@ -309,8 +309,9 @@ Namespace GALRIRIX.GARTARO.Interop
                         _AssetNotSold.Add(asset)
                     Else
                         _List.item_sold = True
-                        ' Unlike fixed assets, a sold debt also has its status set to sold.
-                        _List.DebtStatus = DeptorDebtDS.StatusType.Продана
+                        ' Unlike fixed assets, a sold debt also has its status set to sold (3, as 013's
+                        ' DebtorDebtUpdateAnalyse reads it).
+                        _List.DebtStatus = CByte(3)
                         _List.date_sold = asset.sale.date
                         _List.price_sold = Convert.ToDouble(asset.sale.amount)
                         _List.sold_contract_number = asset.sale.number

@@ -135,11 +135,11 @@ Namespace GALRIRIX.GARTARO.Interop
   Public Class MassaCashHome
     Inherits ObjectsHome
 
-    Public Sub New(ByVal connection As OleDb.OleDbConnection, ByVal manproc_id As Guid)
+    Public Sub New(ByVal connection As DbConnection, ByVal manproc_id As Guid)
       MyBase.New(connection, manproc_id)
     End Sub
 
-    Protected Overrides Function CreateTransaction(ByVal connection As System.Data.OleDb.OleDbConnection) As GALRIRIX.BLL.ITransaction
+    Protected Overrides Function CreateTransaction(ByVal connection As DbConnection) As GALRIRIX.BLL.ITransaction
       Return New AccountTransactionCommit.MassaCashTransaction(Me, connection)
     End Function
 
@@ -245,11 +245,11 @@ Namespace GALRIRIX.GARTARO.Interop
   Public Class MassaDeptorsDebtHome
     Inherits ObjectsHome
 
-    Public Sub New(ByVal connection As OleDb.OleDbConnection, ByVal manproc_id As Guid)
+    Public Sub New(ByVal connection As DbConnection, ByVal manproc_id As Guid)
       MyBase.New(connection, manproc_id)
     End Sub
 
-    Protected Overrides Function CreateTransaction(ByVal connection As System.Data.OleDb.OleDbConnection) As GALRIRIX.BLL.ITransaction
+    Protected Overrides Function CreateTransaction(ByVal connection As DbConnection) As GALRIRIX.BLL.ITransaction
       Return New AccountTransactionCommit.DeptorsDebtTransaction(Me, connection)
     End Function
   End Class
@@ -356,11 +356,11 @@ Namespace GALRIRIX.GARTARO.Interop
   Public Class MassaNDSHome
     Inherits ObjectsHome
 
-    Public Sub New(ByVal connection As OleDb.OleDbConnection, ByVal manproc_id As Guid)
+    Public Sub New(ByVal connection As DbConnection, ByVal manproc_id As Guid)
       MyBase.New(connection, manproc_id)
     End Sub
 
-    Protected Overrides Function CreateTransaction(ByVal connection As System.Data.OleDb.OleDbConnection) As GALRIRIX.BLL.ITransaction
+    Protected Overrides Function CreateTransaction(ByVal connection As DbConnection) As GALRIRIX.BLL.ITransaction
       Return New AccountTransactionCommit.MassaNDSTransaction(Me, connection)
     End Function
   End Class
@@ -447,11 +447,11 @@ Namespace GALRIRIX.GARTARO.Interop
   Public Class ObjectsKMHome
     Inherits ObjectsHome
 
-    Public Sub New(ByVal connection As OleDb.OleDbConnection, ByVal manproc_id As Guid)
+    Public Sub New(ByVal connection As DbConnection, ByVal manproc_id As Guid)
       MyBase.New(connection, manproc_id)
     End Sub
 
-    Protected Overrides Function CreateTransaction(ByVal connection As System.Data.OleDb.OleDbConnection) As GALRIRIX.BLL.ITransaction
+    Protected Overrides Function CreateTransaction(ByVal connection As DbConnection) As GALRIRIX.BLL.ITransaction
       Return New AccountTransactionCommit.ObjectsKMTransaction(Me, connection)
     End Function
   End Class
@@ -542,7 +542,7 @@ Namespace AccountTransactionCommit
   Friend Class ObjectsKMTransaction
     Inherits ObjectsTransactionBase
 
-    Public Sub New(ByVal home As GALRIRIX.GARTARO.Interop.ObjectsHome, ByVal connection As OleDb.OleDbConnection)
+    Public Sub New(ByVal home As GALRIRIX.GARTARO.Interop.ObjectsHome, ByVal connection As DbConnection)
       MyBase.New(home, connection)
     End Sub
 

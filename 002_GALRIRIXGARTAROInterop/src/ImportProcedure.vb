@@ -605,7 +605,7 @@ Namespace GALRIRIX.GARTARO.Interop
 
             ' Only the manager procedure insert runs under this transaction. The deptor, workers,
             ' accounts, contacts, categories and commitments above are already written.
-            Dim trans As OleDbTransaction = DBCommon.g_Connection.BeginTransaction(IsolationLevel.ReadCommitted)
+            Dim trans As DbTransaction = DBCommon.g_Connection.BeginTransaction(IsolationLevel.ReadCommitted)
             Try
                 importManProc.ManagerProcedure(0).deptor_id = Me.m_deptorId
                 importManProc.ManagerProcedure(0).manager_id = Me.m_managerID
@@ -745,7 +745,7 @@ Namespace GALRIRIX.GARTARO.Interop
 
             ' Both registry datasets are saved under one transaction. If either save fails, both
             ' are rolled back and the error is rethrown as BOException.
-            Dim trans As OleDbTransaction = DBCommon.g_Connection.BeginTransaction(IsolationLevel.ReadCommitted)
+            Dim trans As DbTransaction = DBCommon.g_Connection.BeginTransaction(IsolationLevel.ReadCommitted)
             Try
                 If isRegistry Then
                     CreditorClaimBO.CreateCreditorRegistry(addRegistry, trans)

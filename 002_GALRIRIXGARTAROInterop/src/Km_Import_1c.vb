@@ -151,20 +151,20 @@ Public Class Km_Import_1c
                 Case typeKM.OS
                     ' Основные средства
                     OsKM_Import(formImportKm.SelectItem1cGroup)
-                Case typeKM.CASH
+                Case typeKM.Money
 
                     ' Денежные средства
                     BankMoneyKM_Import()
-                Case typeKM.MATERIAL
+                Case typeKM.Material
                     ' Материалы
                     MaterialKM_Import()
-                Case typeKM.WorkInProc
+                Case typeKM.WorkInProcess
                     ' Внеоборотные активы
                     WorkInProcKM_Import()
                 Case typeKM.NDS
                     ' НДС
                     NDSKM_Import()
-                Case typeKM.Debtor
+                Case typeKM.DebtorDepts
                     ' Дебиторская задолженость
                     DebtorKM_Import()
                 Case Else
@@ -207,22 +207,22 @@ Public Class Km_Import_1c
     End Function
 
     ''' <summary>
-    ''' The importer set for CASH is only the first of two; BankMoneyKM_Import swaps in
+    ''' The importer set for Money is only the first of two; BankMoneyKM_Import swaps in
     ''' CashMoneyImport1C for its second pass.
     ''' </summary>
     Public Sub SetImportData(ByVal item As GALRIRIX.KmImport.typeKM)
         Select Case item
-            Case typeKM.Debtor
+            Case typeKM.DebtorDepts
                 importerKM = New DebtorDeptsImport1C
-            Case typeKM.MATERIAL
+            Case typeKM.Material
                 importerKM = New MaterialImport1C
             Case typeKM.OS
                 importerKM = New OSImport1C
             Case typeKM.NDS
                 importerKM = New NDSImport1C
-            Case typeKM.WorkInProc
+            Case typeKM.WorkInProcess
                 importerKM = New WorkInProcImport1C
-            Case typeKM.CASH
+            Case typeKM.Money
                 importerKM = New BankMoneyImport1C
 
             Case Else

@@ -46,15 +46,15 @@ Namespace GALRIRIX.GARTARO.Interop
 
 #Region "IMassa"
 
-    Public Sub Delete(ByVal t As BLL.ITransaction) Implements BLL.ICommon.Delete
+    Public Sub Delete(ByVal t As BLL.ITransaction) Implements IMassa.Delete
 
     End Sub
 
-    Public Sub StartEdit(ByVal t As BLL.ITransaction) Implements BLL.ICommon.StartEdit
+    Public Sub StartEdit(ByVal t As BLL.ITransaction) Implements IMassa.StartEdit
 
     End Sub
 
-    Public ReadOnly Property Type() As System.Type Implements BLL.ICommon.Type
+    Public ReadOnly Property Type() As System.Type Implements IMassa.Type
       Get
         Return Me.GetType
       End Get
@@ -114,7 +114,7 @@ Namespace AccountTransactionCommit
 
     Protected _home As GALRIRIX.GARTARO.Interop.ObjectsHome
 
-    Public Sub New(ByVal home As GALRIRIX.GARTARO.Interop.ObjectsHome, ByVal connection As OleDb.OleDbConnection)
+    Public Sub New(ByVal home As GALRIRIX.GARTARO.Interop.ObjectsHome, ByVal connection As DbConnection)
       MyBase.New(connection)
       _home = home
     End Sub
@@ -153,7 +153,7 @@ Namespace AccountTransactionCommit
   Friend Class MassaCashTransaction
     Inherits ObjectsTransactionBase
 
-    Public Sub New(ByVal home As GALRIRIX.GARTARO.Interop.ObjectsHome, ByVal connection As OleDb.OleDbConnection)
+    Public Sub New(ByVal home As GALRIRIX.GARTARO.Interop.ObjectsHome, ByVal connection As DbConnection)
       MyBase.New(home, connection)
     End Sub
 

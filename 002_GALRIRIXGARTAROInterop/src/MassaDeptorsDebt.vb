@@ -29,14 +29,14 @@ Public Class MassaDeptorsDebt
     End Sub
 
 
-    Public Sub Delete(ByVal t As GALRIRIX.BLL.ITransaction)
+    Public Sub Delete(ByVal t As GALRIRIX.BLL.ITransaction) Implements Economic.Objects.IObject.Delete
     End Sub
 
-    Public Sub StartEdit(ByVal t As GALRIRIX.BLL.ITransaction)
+    Public Sub StartEdit(ByVal t As GALRIRIX.BLL.ITransaction) Implements GALRIRIX.BLL.IEditable.StartEdit
 
     End Sub
 
-    Public ReadOnly Property Type() As System.Type Implements Economic.Subjects.ISubject.Type
+    Public ReadOnly Property Type() As System.Type Implements Economic.Import.IEconomicItem.Type
         Get
             Return Me.GetType
         End Get

@@ -12,7 +12,7 @@ Namespace GALRIRIX.GARTARO.Interop
     Public MustInherit Class ObjectsHome
         Implements GALRIRIX.Economic.Objects.IHome
 
-        Private _connection As System.Data.OleDb.OleDbConnection
+        Private _connection As DbConnection
         Public ds_account_tr As AccountDS
         Public ds_massa As ItemListDS
         Public ds_massa_deptors_debt As DeptorsDebtDS
@@ -20,11 +20,11 @@ Namespace GALRIRIX.GARTARO.Interop
         ''' <summary>
         ''' A single time provider instance is shared by every item created through this home.
         ''' </summary>
-        Private _time_provider As GALRIRIX.GARTARO.Common.SimpleTimeProvider = New GALRIRIX.GARTARO.Common.SimpleTimeProvider()
+        Private _time_provider As GALRIRIX.Common.SimpleTimeProvider = New GALRIRIX.Common.SimpleTimeProvider()
 
-        Protected MustOverride Function CreateTransaction(ByVal connection As System.Data.OleDb.OleDbConnection) As ITransaction
+        Protected MustOverride Function CreateTransaction(ByVal connection As DbConnection) As ITransaction
 
-        Public Sub New(ByVal connection As System.Data.OleDb.OleDbConnection, ByVal manproc_id As Guid)
+        Public Sub New(ByVal connection As DbConnection, ByVal manproc_id As Guid)
             Me._connection = connection
             Me._manproc_id = manproc_id
         End Sub

@@ -268,7 +268,7 @@ Public Class PhotoBO
                 Next
 
             Catch ex As Exception
-                Alert.Error("Не могу скопировать фотографии в новую директорию", ex, Nothing)
+                Alert.Error(Nothing, "Не могу скопировать фотографии в новую директорию", ex)
                 ' A failed copy removes the partly filled destination, and the files it held
                 ' before are already gone.
                 System.IO.Directory.Delete(DestDir, True)

@@ -31,7 +31,10 @@ namespace GALRIRIX.Economic.Import
     public abstract class TextParser : CellParser
     {
         public TextParser(char id, string name, string type) : base(id , name , type) { }
-        protected abstract void ApplyValue(string txt, IEconomicItem em);
+        /// <summary>
+        /// By default the text goes into the item's note (the note columns use it as it is).
+        /// </summary>
+        protected virtual void ApplyValue(string txt, IEconomicItem em) { ((INoteable)em).Note = txt; }
         public override void ParseToItem(string txt, IEconomicItem em)
         {
             // An empty string is still applied; only null is skipped.

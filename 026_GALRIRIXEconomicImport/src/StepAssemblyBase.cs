@@ -5,7 +5,6 @@ using System.IO;
 using System.Reflection;
 using System.Threading;
 using System.Windows.Forms;
-using GALRIRIX.Economic.Import.Base;
 using log4net;
 using GALRIRIX.Common;
 using GALRIRIX.Common.UI.Dialogs;
@@ -163,6 +162,8 @@ namespace GALRIRIX.Economic.Import
 		public StepAssemblyBase(ImportSettings import_settings)
 		{
 			this.ImportSettings = import_settings;
+			// The file step reads the chosen file when the wizard starts, inside Initialize.
+			Step_FileName.SourceFile = import_settings.SourceFile;
 			this.Initialize(import_settings.PathToDirectoryWithRecentSettings);
 			step_FileName.PrepareModule();
 		}

@@ -9,13 +9,6 @@ using System.Windows.Forms;
 using log4net;
 
 using GALRIRIX.Common;
-using GALRIRIX.Common.UI.Controls;
-using GALRIRIX.Economic.Import.CsvUserControl.BelEkon;
-using GALRIRIX.Economic.Import.CsvUserControl.Columns;
-using GALRIRIX.Economic.Import.CsvUserControl.InterExpert;
-using GALRIRIX.Economic.Import.Panasonic;
-using GALRIRIX.Economic.IO.IAccess;
-using GALRIRIX.Economic.IO.IAccess.SettingsTitles;
 using System.Drawing;
 
 namespace GALRIRIX.Economic.Import
@@ -282,6 +275,14 @@ namespace GALRIRIX.Economic.Import
         }
 
         #endregion
+
+        /// <summary>
+        /// Prepares the step once the wizard hosts it: shows the help link the import settings name.
+        /// </summary>
+        public void PrepareModule()
+        {
+            InitHelpLink();
+        }
 
         internal void InitHelpLink()
         {
@@ -553,6 +554,8 @@ namespace GALRIRIX.Economic.Import
             forbidden.Add('>');
             forbidden.Add('<');
             forbidden.Add('|');
+            // The path separator is never stripped ('/' is one where the program runs under Mono).
+            forbidden.Remove(Path.DirectorySeparatorChar);
             foreach (char c in txtFilePath.Text)
                 if (!forbidden.Contains(c))
                     sb.Append(c);

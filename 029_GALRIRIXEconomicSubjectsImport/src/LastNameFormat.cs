@@ -38,5 +38,14 @@ namespace GALRIRIX.Economic.Subjects.Import
                 return "LegalPerson";
             }
         }
+
+        /// <summary>
+        /// Only a natural person has name parts; other items are skipped.
+        /// </summary>
+        public void ParseToItem(string txt, IEconomicItem em)
+        {
+            INaturalPersonName person = em as INaturalPersonName;
+            if (person != null) person.LastName = txt;
+        }
     }
 }

@@ -166,7 +166,7 @@ namespace GALRIRIX.Economic.Subjects.Import
 						Smart.Home.CIDgenerator = new IDgenerator(Settings.file_name);
 						return Next_ForChoosedColumnParsers();
 					}
-					return StepAssemblyBase.Step.ImportProcess;
+					return StepAssemblyBase.Step.ImportProces;
 				}
 				else
 				{
@@ -177,7 +177,7 @@ namespace GALRIRIX.Economic.Subjects.Import
 					// more than once.
 					m_ButtonCancel.Click += new EventHandler(m_ButtonCancel_Click);
 					step_Conflicts.DataLoad(m_ImportProcess.m_Conflicts, Settings.file_name);
-					return StepAssemblyBase.Step.StepConflicts;
+					return StepAssemblyBase.Step.Conflicts;
 				}
 			}
 			else

@@ -3,8 +3,6 @@ using System.Drawing;
 using GALRIRIX.Common;
 using System.Windows.Forms;
 using GALRIRIX.Economic.Import;
-using GALRIRIX.Economic.Import.CsvUI;
-using GALRIRIX.Common.UCProgress;
 using GALRIRIX.Economic.Subjects.Merger;
 using GALRIRIX.Common.UI.Dialogs;
 using GALRIRIX.Economic.Subjects.Smart;
@@ -34,7 +32,7 @@ namespace GALRIRIX.Economic.Subjects.Import
 
         protected Settings m_Settings = new Settings();
 
-        public LengthFieldsChecker m_FieldsChecker;
+        public Smart.LengthFieldsChecker m_FieldsChecker;
 
 		protected AbstractImporterBase m_ImportProcess;
 
@@ -47,7 +45,7 @@ namespace GALRIRIX.Economic.Subjects.Import
             AbstractImporterBase process,
 			Settings settings,
 			IHome Home,
-            LengthFieldsChecker checker)
+            Smart.LengthFieldsChecker checker)
         {
 			if (settings != null)
                 m_Settings = settings;
@@ -158,7 +156,7 @@ namespace GALRIRIX.Economic.Subjects.Import
         /// The checker must be stored before OrigHome is assigned, because the setter builds the
         /// Home with it.
         /// </summary>
-        public void SetHome(IHome Home, LengthFieldsChecker checker)
+        public void SetHome(IHome Home, Smart.LengthFieldsChecker checker)
         {
             m_FieldsChecker = checker;
             OrigHome = Home;

@@ -1,7 +1,6 @@
 using System.Collections;
 using GALRIRIX.Common;
 using GALRIRIX.Economic.Import;
-using GALRIRIX.Common.UCProgress;
 using System.Windows.Forms;
 using GALRIRIX.Economic.Subjects.Merger;
 

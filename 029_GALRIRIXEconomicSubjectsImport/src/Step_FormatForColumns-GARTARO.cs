@@ -1,7 +1,5 @@
 using Xceed.Grid;
 using GALRIRIX.Economic.Import;
-using GALRIRIX.Economic.Import.CsvUI;
-using GALRIRIX.Common.UCProgress;
 using GALRIRIX.Common.UI.Dialogs;
 using System.Windows.Forms;
 using Xceed.Grid.Editors;

@@ -23,7 +23,7 @@ namespace GALRIRIX.Economic.Subjects.Import
 
         protected override PreviewRowBase CreatePreviewRow(SettingsBase settings, DataRow orow, int[] cvmap, int itypecolumn, string note)
         {
-            return new PreviewRow(settings, orow, cvmap, itypecolumn, note);
+            return new SubjectPreviewRow(settings, orow, cvmap, itypecolumn, note);
         }
 
         /// <summary>

@@ -28,7 +28,7 @@ namespace GALRIRIX.Economic.Subjects.Import {
 			column_values_map = cvmap;
 			natural_person = new Mock.NaturalPerson();
 			legal_person = new Mock.LegalPerson();
-			status = Status.Ok;
+			status = Status.isApproved;
 			legal_person.Note = note;
 			natural_person.Note = note;
 

@@ -82,3 +82,18 @@ CREATE TABLE IF NOT EXISTS UserList (
     open_create_form_claim boolean
 );
 CREATE INDEX IF NOT EXISTS userlist_manager_id ON UserList (manager_id);
+
+-- The user's own settings (the account summary filter, the schedule of the data exchange, the
+-- living-wage exclusion, whether a new claim's form opens).
+ALTER TABLE UserList ADD COLUMN IF NOT EXISTS open_create_form_claim_cur boolean DEFAULT false;
+ALTER TABLE UserList ADD COLUMN IF NOT EXISTS account_summary_settings text;
+ALTER TABLE UserList ADD COLUMN IF NOT EXISTS scheduller_options text;
+ALTER TABLE UserList ADD COLUMN IF NOT EXISTS settings_auto_exclude_living_wage smallint;
+
+-- The news of the program shown in the messages (NewsDS).
+CREATE TABLE IF NOT EXISTS News (
+    news_id uuid PRIMARY KEY,
+    title text,
+    text text,
+    news_date timestamp
+);

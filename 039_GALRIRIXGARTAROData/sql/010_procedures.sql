@@ -222,6 +222,10 @@ CREATE TABLE IF NOT EXISTS CourtDocuments (
     manproc_id uuid,
     file_path text,
     in_file_storage boolean,
+    name text,
+    type text,
+    publish_date timestamp,
+    casebook_id uuid,
     PRIMARY KEY (id)
 );
 

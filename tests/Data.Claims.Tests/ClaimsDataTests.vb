@@ -163,4 +163,71 @@ Public Class ClaimsDataTests
         Assert.Equal(1, AssemblyBO.GetAssembliesByManProcID(_manProcId).Assembly.Count)
     End Sub
 
+    <Fact>
+    Public Sub MeetingCountsOnlyCreditorsIncludedByItsDate()
+        Dim early = NewCreditor("Кредитор до собрания"), late = NewCreditor("Кредитор после собрания")
+        Dim claimId = EnterClaim(early, 3, 2, 1000D, New Date(2024, 3, 1))
+        EnterClaim(early, 3, 4, 50D, New Date(2024, 3, 1))
+        EnterClaim(late, 3, 2, 700D, New Date(2024, 6, 1))
+        Pay(claimId, 300D, New Date(2024, 4, 1))
+        Dim meeting = New Date(2024, 5, 1)
+
+        Dim creditors = CreditorRegistryBO.GetIncludedByQueuePartAndDate(_manProcId, meeting, 2, 3)
+        Assert.Equal(early, creditors.Single().contact_id)
+        Assert.Equal(700D, CreditorClaimBO.GetTotalClaimSumByCreditor(_manProcId, early, 3, meeting, 0, 2) -
+                           CreditorClaimHistoryBO.GetTotalPaidSumByCreditorID(_manProcId, early, 3, meeting, 0, 2))
+        Assert.Equal(1000D, CreditorRegistryBO.GetClaimSummByDateForReport(_manProcId, meeting))
+        Assert.Equal(1050D, CreditorRegistryBO.GetClaimSummByDateForReportNandRD(_manProcId, meeting))
+
+        Dim ds As New CreditorRegistryDS()
+        CreditorRegistryBO.GetAllFirstSecondParts(_manProcId, 3, ds, True)
+        CreditorClaimBO.GetListIncludedByManProcId(ds, meeting, _manProcId)
+        Assert.Equal(2, ds.CreditorRegistry.Count)
+        Assert.Equal(2, ds.CreditorClaim.Count)
+    End Sub
+
+    <Fact>
+    Public Sub LineNumberAndVersionDatesAreCheckedAgainstOtherClaims()
+        Dim creditor = NewCreditor("Кредитор с версиями")
+        Dim firstId = EnterClaim(creditor, 1, 0, 100D, New Date(2024, 1, 10))
+        Dim secondId = EnterClaim(creditor, 1, 0, 200D, New Date(2024, 2, 10))
+        Dim ds = CreditorClaimBO.GetById(secondId)
+        Dim second = ds.CreditorClaim.FindByclaim_id(secondId)
+        Dim firstLine = CreditorClaimBO.GetById(firstId).CreditorClaim(0).number_line
+
+        Assert.True(CreditorClaimBO.IsNumberLineExist(_manProcId, Guid.Empty, 1, 0, secondId, firstLine.ToString()))
+        Assert.False(CreditorClaimBO.IsNumberLineExist(_manProcId, Guid.Empty, 1, 0, secondId, second.number_line.ToString()))
+
+        Dim original As New CreditorRegistryDS()
+        original.CreditorClaim.ImportRow(second)
+        second.date_in = New Date(2024, 2, 20)
+        CreditorClaimBO.UpdateForCoOwners(second, original.CreditorClaim(0), True, ds, Nothing, True)
+        Assert.Equal(New Date(2024, 2, 10), CreditorClaimBO.GetPrevDate(second, False))
+        Assert.Equal(New Date(2024, 2, 20), CreditorClaimBO.GetPrevDate(second, True))
+        Assert.Equal(Date.MaxValue, CreditorClaimBO.GetNextDate(second))
+    End Sub
+
+    <Fact>
+    Public Sub BuildingCreditorKeepsItsNumberInTheBuildingList()
+        Dim building = Guid.NewGuid(), creditor = NewCreditor("Дольщик"), other = NewCreditor("Другой дольщик")
+        Assert.Equal(1L, CreditorRegistryBO.GetNextCreditorNumberForBuilding(_manProcId, creditor, building))
+        Dim ds As New CreditorRegistryDS()
+        Dim line = CreditorRegistryBO.NewCreditorRegistryRow(ds)
+        line.manproc_id = _manProcId : line.contact_id = creditor : line.building_id = building : line.queue = 100 : line.part = 0
+        line.creditor_no = 5
+        ds.CreditorRegistry.AddCreditorRegistryRow(line)
+        CreditorClaimBO.CreateCreditorRegistry(ds)
+
+        Assert.Equal(5L, CreditorRegistryBO.GetNextCreditorNumberForBuilding(_manProcId, creditor, building))
+        Assert.Equal(6L, CreditorRegistryBO.GetNextCreditorNumberForBuilding(_manProcId, other, building))
+        Assert.Equal(-1L, CreditorRegistryBO.GetCreditorNumberForBuilding(_manProcId, other, building))
+        Assert.Equal(line.registry_id, CreditorRegistryBO.GetByCreditorForBuildings(_manProcId, creditor, building).CreditorRegistry.Single().registry_id)
+    End Sub
+
+    <Fact>
+    Public Sub AgendaVariantsAreNumberedOneALine()
+        Dim item As New AssemblyBO.AgendaItem With {.Variants = "За" & vbCrLf & "Против" & vbCrLf}
+        Assert.Equal("1. За" & vbCrLf & "2. Против", AssemblyBO.GetAgendaVariants(item))
+    End Sub
+
 End Class

@@ -218,4 +218,28 @@ Public Class ProcedureDataTests
         Assert.Equal("101000, Москва, ул. Мясницкая, д. 1", ContactBO.GetContactPostAddress(id))
     End Sub
 
+    ' A court document kept in the file storage is found by its day and follows the procedure's
+    ' folder when the procedure moves to another manager.
+    <Fact>
+    Public Sub CourtDocumentFollowsTheProcedureFolder()
+        Dim manProcId = Guid.NewGuid()
+        Dim root = GALRIRIX.GARTARO.Common.Settings.Instance.AFMRoot
+        Dim source = IO.Path.Combine(root, "Петров", "ООО Должник"), target = IO.Path.Combine(root, "Иванов", "ООО Должник")
+        Dim doc As New GARTARO.Domain.CourtDocInfo With {.ManProcId = manProcId, .InFileStorage = True, .Name = "Определение",
+            .FilePath = IO.Path.Combine(source, "Определения суда", "акт.pdf").Replace(root, ""), .PublishDate = New Date(2024, 2, 5, 10, 30, 0)}
+        doc.Id = CourtDocumentsBO.Create(doc)
+
+        Assert.Equal(doc.Id, CourtDocumentsBO.GetCourtDocByDateAndManProcId(New Date(2024, 2, 5), manProcId).Id)
+        Assert.Null(CourtDocumentsBO.GetCourtDocByDateAndManProcId(New Date(2024, 2, 6), manProcId))
+        Assert.False(CourtDocumentsBO.IsPathRooted(doc.FilePath))
+
+        CourtDocumentsBO.ChangeManagerFolderOfFileStorageDocuments(manProcId, source, target)
+        Dim moved = CourtDocumentsBO.GetCourtDocumentsInfoById(doc.Id)
+        Assert.Equal(IO.Path.Combine(target, "Определения суда", "акт.pdf"), CourtDocumentsBO.AddFMRootToRelativePath(moved.FilePath))
+        Assert.Equal(1, CourtDocumentsBO.GetCountByManprocId(manProcId))
+
+        CourtDocumentsBO.DeleteById(doc.Id)
+        Assert.Empty(CourtDocumentsBO.GetCourtDocList(manProcId, False))
+    End Sub
+
 End Class

@@ -17,7 +17,7 @@ Namespace AccountTransactionCommit
   Friend Class DeptorsDebtTransaction
     Inherits ObjectsTransactionBase
 
-    Public Sub New(ByVal home As GALRIRIX.GARTARO.Interop.ObjectsHome, ByVal connection As OleDb.OleDbConnection)
+    Public Sub New(ByVal home As GALRIRIX.GARTARO.Interop.ObjectsHome, ByVal connection As DbConnection)
 
       MyBase.New(home, connection)
 

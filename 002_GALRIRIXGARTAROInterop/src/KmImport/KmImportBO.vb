@@ -439,9 +439,9 @@ Public Class MoneyImportBO
             ' type6 tells money rows apart: 0 for the cash desk, 1 for a settlement account. The
             ' checks in _Check rely on these values.
             Select Case CType(item, GALRIRIX.KmImport.IKmItemMoney).MoneyType
-                Case GALRIRIX.KmImport.MoneyAccountType.Касса
+                Case GALRIRIX.KmImport.MoneyAccountType.CASH
                     ilRow.type6 = 0
-                Case GALRIRIX.KmImport.MoneyAccountType.РасчетныйСчет
+                Case GALRIRIX.KmImport.MoneyAccountType.BANK
                     ' Match the bank contact by correspondent account and BIK, the same way _Check
                     ' does. _Check accepts an account only after finding a contact, so at least
                     ' one row exists here. If several contacts match, the first is used.
@@ -487,7 +487,7 @@ Public Class MoneyImportBO
         Dim _resultCheck As Boolean = True
 
         ' Only one cash row may exist in the estate. Any existing type6=0 row rejects the new one.
-        If KmItem.MoneyType = GALRIRIX.KmImport.MoneyAccountType.Касса Then
+        If KmItem.MoneyType = GALRIRIX.KmImport.MoneyAccountType.CASH Then
             If CType(m_ExistItemKm, ItemListDS).ItemList.Select("type6=0").Length > 0 Then
                 _logReport.WriteLogText("Запись о денежных средствах в кассе уже существует в конкурсной массе")
                 CountError += 1
@@ -709,7 +709,7 @@ Public Class OSImportBO
             ilRow.is_available = (KmItemOS.ActualCount = KmItemOS.Count OrElse KmItemOS.ActualPrice = KmItemOS.PriceBalance)
 
             ' The import date is added to the comment so imported assets can be recognised later.
-            ilRow.comment = String.Format("{0} Дата импорта объекта в базу {1}", KmItemOS.Comment, GetDate(Date.Now, DateFormat.eShort))
+            ilRow.comment = String.Format("{0} Дата импорта объекта в базу {1}", KmItemOS.Comment, GetDate(Date.Now, DateFormat.ShortDate))
 
 
             ilRow.price_estimation = 0

@@ -95,13 +95,22 @@ Module StartupModule
 
             ' OverrideMetadata may be called only once per type, so this must run once, before any
             ' WPF tooltip is used.
-            System.Windows.Controls.ToolTipService.InitialShowDelayProperty.OverrideMetadata(GetType(System.Windows.DependencyObject), New System.Windows.FrameworkPropertyMetadata(0))
+            Try
+                SetToolTipDelay()
+            Catch ex As IO.FileNotFoundException
+                _logger.Error(ex)
+            End Try
             Application.Run(GAppContext.Instance)
         Catch ex As InvalidOperationException
             _logger.Error(ex)
         Finally
             Closing()
         End Try
+    End Sub
+
+    ''' <summary>The one WPF line of the start, apart from Main: where WPF is missing this method fails as a whole.</summary>
+    Private Sub SetToolTipDelay()
+        System.Windows.Controls.ToolTipService.InitialShowDelayProperty.OverrideMetadata(GetType(System.Windows.DependencyObject), New System.Windows.FrameworkPropertyMetadata(0))
     End Sub
 
     Private Sub HideSplashScreen(ByVal splash As Form)

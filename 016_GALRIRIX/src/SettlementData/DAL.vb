@@ -1,4 +1,4 @@
-Imports System.Data.OleDb
+Imports Npgsql
 Imports GALRIRIX.GARTARO
 Imports GALRIRIX.GARTARO.Settlements
 Namespace SettlementData
@@ -13,7 +13,6 @@ Friend Class SettlementLookup
         ' A trailing % makes this a prefix match, e.g. "Моск" becomes "Моск%". An empty filter
         ' becomes "%" and matches every row.
         If Microsoft.VisualBasic.Right(Filter, 1) <> "%" Then Filter &= "%"
-        ' OLE DB binds parameters by position, not by name; each command has exactly one.
         Adapter._countCommand.Parameters.AddWithValue("@SettName", Filter)
         Dim result As Object = Adapter._countCommand.ExecuteScalar
         ' The count query has no joins, so it can exceed the search result when a settlement has
@@ -43,10 +42,10 @@ Friend Class SettlementLookup
 End Class
 
 Friend Class DatabaseSession
-    Friend _adapter As OleDbDataAdapter
-    Friend _byIdCommand As OleDbCommand
-    Friend _searchCommand As OleDbCommand
-    Friend _countCommand As OleDbCommand
+    Friend _adapter As NpgsqlDataAdapter
+    Friend _byIdCommand As NpgsqlCommand
+    Friend _searchCommand As NpgsqlCommand
+    Friend _countCommand As NpgsqlCommand
 
     Private Shared log As log4net.ILog = _
     log4net.LogManager.GetLogger(GetType(DatabaseSession))
@@ -55,13 +54,13 @@ Friend Class DatabaseSession
     ''' One shared connection is opened on first use and reused by every DatabaseSession. Each
     ''' session builds its own commands.
     ''' </summary>
-    Friend Shared _connection As OleDbConnection = Nothing
+    Friend Shared _connection As NpgsqlConnection = Nothing
 
     Friend Sub New()
-        _adapter = New OleDbDataAdapter
-        _byIdCommand = New OleDbCommand
-        _searchCommand = New OleDbCommand
-        _countCommand = New OleDbCommand
+        _adapter = New NpgsqlDataAdapter
+        _byIdCommand = New NpgsqlCommand
+        _searchCommand = New NpgsqlCommand
+        _countCommand = New NpgsqlCommand
         Me.EnsureConnection()
         With _byIdCommand
             .Connection = _connection
@@ -85,7 +84,7 @@ Friend Class DatabaseSession
 
     Private Sub EnsureConnection()
         If _connection Is Nothing Then
-            _connection = New OleDbConnection
+            _connection = New NpgsqlConnection
             Try
                 _connection.ConnectionString = BuildConnectionString()
                 _connection.Open()
@@ -101,14 +100,8 @@ Friend Class DatabaseSession
     End Sub
 
     Private Function BuildConnectionString() As String
-        Dim result As New Text.StringBuilder
-        ' The path is quoted so it may contain spaces. Share Deny None lets other processes open
-        ' the file at the same time.
-        result.Append("Provider=Microsoft.Jet.OLEDB.4.0;") _
-          .Append("Data Source=""").Append(Settlement.DatabasePath).Append(""";") _
-          .Append("Mode=Share Deny None;") _
-          .Append("Jet OLEDB:Encrypt Database=True;")
-        Return result.ToString()
+        ' The settlements tables live in the program's PostgreSQL database (009's sql/settlements.sql).
+        Return GALRIRIX.GARTARO.Data.DBCommon.GetConnectionString()
     End Function
 End Class
 End Namespace

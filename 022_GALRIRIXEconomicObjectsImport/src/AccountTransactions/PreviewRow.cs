@@ -46,7 +46,7 @@ namespace GALRIRIX.Economic.Objects.Import.AccountTransactions
     {
       original_row = orow;
       column_values_map = cvmap;
-      status = Status.Ok;
+      status = Status.isApproved;
 
       // Income is the default when no type column decides the row.
       type = ReturnType(orow, settings.columns, cvmap, typeof(GALRIRIX.Economic.Objects.AccountTransactions.Income));

@@ -57,7 +57,7 @@ class PreviewRow : PreviewRowBase
   {
     original_row = orow;
     column_values_map = cvmap;
-    status = Status.Ok;
+    status = Status.isApproved;
 
     type = ColumnFormat.TypeMassa;
 

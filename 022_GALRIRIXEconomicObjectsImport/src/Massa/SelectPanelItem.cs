@@ -3,7 +3,6 @@ using System.Collections.Generic; // For IEnumerable (dirty)
 using System.Linq; // For IEnumerable (dirty)
 using GALRIRIX.Economic.Import;
 using GALRIRIX.Economic.Objects.Smart;
-using GALRIRIX.Economic.Objects.LocalizableStrings;
 
 namespace GALRIRIX.Economic.Objects.Import.Massa {
 

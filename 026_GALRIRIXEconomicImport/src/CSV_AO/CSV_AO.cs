@@ -69,6 +69,7 @@ namespace GALRIRIX.Economic.Import.CSV_AO
 		char _limiterString;
 		int _widthColumn;
 		int _startWithLineNumber;
+		long _dataStart; // where the data begins, after a byte-order mark
 
 		public char Delimiter
 		{
@@ -137,9 +138,10 @@ namespace GALRIRIX.Economic.Import.CSV_AO
 
         public IEnumerable GetExactRows(int FromRow)
         {
-            // Rewinds without DiscardBufferedData, so rows already buffered by the StreamReader
-            // can come back before the rewound data.
-            _reader.BaseStream.Position = 0;
+            // Rewinds to the first data byte: the reader strips a byte-order mark only on its first
+            // read, so a rewind to zero would put the mark into the first value.
+            _reader.BaseStream.Position = _dataStart;
+            _reader.DiscardBufferedData();
             StartWithLineNumber = FromRow + 1;
             foreach (List<string> line in ReadLine())
             {
@@ -205,6 +207,7 @@ namespace GALRIRIX.Economic.Import.CSV_AO
                     break;
                 }
             }
+            _dataStart = _reader.BaseStream.Position;
 			// The counting pass rewinds the base stream itself; the reader keeps no buffered data
 			// at that point because only the stream position has been touched.
 			_count = GetCountCsvLine();

@@ -4,7 +4,6 @@ using System.Collections.Generic;
 using System.Reflection;
 using System.Text;
 using log4net;
-using GALRIRIX.Effect;
 
 namespace GALRIRIX.Economic.Import.Xls
 {

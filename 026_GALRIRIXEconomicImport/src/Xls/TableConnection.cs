@@ -7,6 +7,7 @@ using System.Runtime.InteropServices;
 using System.Threading;
 
 using Excel;
+using Office = Microsoft.Office.Core;
 using GALRIRIX.Common;
 using log4net;
 
@@ -30,7 +31,7 @@ namespace GALRIRIX.Economic.Import.Xls
 			{
 				// Each wrapper owns exactly one COM reference; dispose it or the Excel process
 				// stays alive.
-				Marshal.ReleaseComObject(m_Object);
+				if (Marshal.IsComObject(m_Object)) Marshal.ReleaseComObject(m_Object);
 				m_Object = null;
 			}
 		}
@@ -39,15 +40,15 @@ namespace GALRIRIX.Economic.Import.Xls
 		{
 			// Late-bound calls pass the culture of the Excel interface so that locale-sensitive
 			// members behave as Excel expects.
-			return m_Type.InvokeMember(name, System.Reflection.BindingFlags.GetProperty, null, m_Object, null, m_Culture);
+			return m_Type.InvokeMember(name, System.Reflection.BindingFlags.GetProperty | System.Reflection.BindingFlags.InvokeMethod, null, m_Object, null, m_Culture);
 		}
 		public object MemberGet(string name, object arg)
 		{
-			return m_Type.InvokeMember(name, System.Reflection.BindingFlags.GetProperty, null, m_Object, new object[]{arg}, m_Culture);
+			return m_Type.InvokeMember(name, System.Reflection.BindingFlags.GetProperty | System.Reflection.BindingFlags.InvokeMethod, null, m_Object, new object[]{arg}, m_Culture);
 		}
 		public object MemberGet(string name, object[] args)
 		{
-			return m_Type.InvokeMember(name, System.Reflection.BindingFlags.GetProperty, null, m_Object, args, m_Culture);
+			return m_Type.InvokeMember(name, System.Reflection.BindingFlags.GetProperty | System.Reflection.BindingFlags.InvokeMethod, null, m_Object, args, m_Culture);
 		}
 	}
 	
@@ -198,7 +199,7 @@ namespace GALRIRIX.Economic.Import.Xls
 	   				{
 	   					try
 	   					{
-		    				Marshal.ReleaseComObject(m_App);
+		    				if (Marshal.IsComObject(m_App)) Marshal.ReleaseComObject(m_App);
 		    			}
 	   					finally
 	    				{
@@ -306,7 +307,7 @@ namespace GALRIRIX.Economic.Import.Xls
             m_Worksheet=source;
             // Starts one before the first data row, because MoveNext increments before the first
             // read.
-            m_Position=m_Worksheet.m_StartRow-1;
+            m_Position=m_Worksheet._notEnumeratedRow-1;
         }
 
         #region IEnumerator Members
@@ -314,12 +315,12 @@ namespace GALRIRIX.Economic.Import.Xls
         public bool MoveNext()
         {
             m_Position++;
-            return (m_Position <= m_Worksheet.m_Max);
+            return (m_Position <= m_Worksheet._rowsCount);
         }
 
         public void Reset()
         {
-            m_Position=m_Worksheet.m_StartRow-1;
+            m_Position=m_Worksheet._notEnumeratedRow-1;
         }
 
         public object Current
@@ -334,10 +335,10 @@ namespace GALRIRIX.Economic.Import.Xls
 
         public string GetColumnValue(int icolumn)
         {
-            if (m_Worksheet.m_BatchTable == null) return "";
+            if (m_Worksheet.ExcelCells == null) return "";
             // The batch table is indexed by row and one-based column, so column 0 of the caller is
             // Excel column 1.
-            object value = m_Worksheet.m_BatchTable[m_Position, icolumn+1];
+            object value = m_Worksheet.ExcelCells[m_Position, icolumn+1];
             return (value!=null)? value.ToString():"";
         }
 	}

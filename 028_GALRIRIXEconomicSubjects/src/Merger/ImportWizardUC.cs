@@ -220,7 +220,7 @@ namespace GALRIRIX.Economic.Subjects.Merger
 				m_Home = new Smart.Home(m_OrigHome, m_Checker);
 			}
 		}
-		public void SetHome(IHome Home, LengthFieldsChecker checker)
+		public void SetHome(IHome Home, Smart.LengthFieldsChecker checker)
 		{
 			m_Checker = checker;
 			OrigHome = Home;
@@ -453,7 +453,7 @@ namespace GALRIRIX.Economic.Subjects.Merger
 				// Only the incoming records are written, whatever decision each conflict carries.
 				foreach (Conflict conflict in m_Process.m_Conflicts)
 					AddedSubjects.Add(conflict.m_New);
-				new GALRIRIX.Economic.Subjects.Merger.ExporterToXMLFile(AddedSubjects, sfd.FileName).Do();
+				new GALRIRIX.Economic.Subjects.ExporterToXMLFile(AddedSubjects, sfd.FileName).Do();
 			}
 		}
 	}

@@ -9,7 +9,7 @@ namespace GALRIRIX.Economic.Subjects.Mock
   /// Mock counterparty for a private person; fields are plain storage with no validation, so any
   /// value, including null, is kept as given.
   /// </summary>
-  public class NaturalPerson:Subject, INaturalPerson, ICustomFields
+  public class NaturalPerson:Subject, INaturalPerson, ICustomFields, IAdditionalDataNaturalPerson, IBorn, IEmployee, IPerformer, IRussianTaxInfoNaturalPerson
   {
     private NaturalPersonPassport _Passport;
     private IChiefInfo _Chief;
@@ -216,7 +216,7 @@ namespace GALRIRIX.Economic.Subjects.Mock
   /// <summary>
   /// Mock company. Bank derives from it, so Bank gets these fields and the lazy Chief too.
   /// </summary>
-  public class LegalPerson:Subject, ILegalPerson
+  public class LegalPerson:Subject, ILegalPerson, ICustomFields, IAdditionalDataLegalPerson
   {
     private ChiefInfo _Chief;
     private string _INN;

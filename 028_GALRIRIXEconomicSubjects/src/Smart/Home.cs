@@ -12,6 +12,11 @@ namespace GALRIRIX.Economic.Subjects.Smart
   /// </summary>
   public class Home: HomeWriter, IHome
   {
+    /// <summary>
+    /// Генератор идентификаторов для порции файла, что импортируется сейчас.
+    /// </summary>
+    public static IDgenerator CIDgenerator;
+
     public Home(IHome original_home) : base(original_home, new Mock.Home())
     {
     }

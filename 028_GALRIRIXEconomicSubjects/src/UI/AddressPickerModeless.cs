@@ -3,7 +3,6 @@ using System.Drawing;
 using System.Windows.Forms;
 using GALRIRIX.Common.Controls;
 using GALRIRIX.Common;
-using GALRIRIX.Economic.Subjects.Data;
 
 namespace GALRIRIX.Economic.Subjects.UI
 {

@@ -251,6 +251,13 @@ namespace GALRIRIX.Economic.Subjects.UI
             this.InitEvents(linkClick);
         }
 
+        /// <summary>
+        /// Для юридического, фактического и почтового адреса: копировать можно из двух других.
+        /// </summary>
+        public void SetLinksDataUpdaterForLegal(EventHandler linkClick) { No(false, true, true); InitEvents(linkClick); }
+        public void SetLinksDataUpdaterForFact(EventHandler linkClick) { No(true, false, true); InitEvents(linkClick); }
+        public void SetLinksDataUpdaterForPost(EventHandler linkClick) { No(true, true, false); InitEvents(linkClick); }
+
         #endregion Visibility-режимы
 
         /// <summary>

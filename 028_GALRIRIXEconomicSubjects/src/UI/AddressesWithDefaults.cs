@@ -1,7 +1,6 @@
 using System;
 using System.Drawing;
 using System.Windows.Forms;
-using GALRIRIX.Economic.Subjects.Data;
 using GALRIRIX.Common;
 
 namespace GALRIRIX.Economic.Subjects.UI
@@ -105,7 +104,7 @@ namespace GALRIRIX.Economic.Subjects.UI
 			// 
 			// cboxAddressDefault
 			// 
-			this.cboxAddressDefault.AddressType = GALRIRIX.Economic.Subjects.AddressType.Legal;
+			this.cboxAddressDefault.AddressType = GALRIRIX.Economic.Subjects.UI.AddressType.Legal;
 			this.cboxAddressDefault.Anchor = ((System.Windows.Forms.AnchorStyles)(((System.Windows.Forms.AnchorStyles.Top | System.Windows.Forms.AnchorStyles.Left) 
 				| System.Windows.Forms.AnchorStyles.Right)));
 			this.cboxAddressDefault.Location = new System.Drawing.Point(168, 0);
@@ -115,7 +114,7 @@ namespace GALRIRIX.Economic.Subjects.UI
 			// 
 			// cboxAddressNotify
 			// 
-			this.cboxAddressNotify.AddressType = GALRIRIX.Economic.Subjects.AddressType.Legal;
+			this.cboxAddressNotify.AddressType = GALRIRIX.Economic.Subjects.UI.AddressType.Legal;
 			this.cboxAddressNotify.Anchor = ((System.Windows.Forms.AnchorStyles)(((System.Windows.Forms.AnchorStyles.Top | System.Windows.Forms.AnchorStyles.Left) 
 				| System.Windows.Forms.AnchorStyles.Right)));
 			this.cboxAddressNotify.Location = new System.Drawing.Point(168, 24);

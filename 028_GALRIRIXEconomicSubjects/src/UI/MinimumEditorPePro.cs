@@ -6,7 +6,6 @@ namespace GALRIRIX.Economic.Subjects.UI
 	using System.ComponentModel;
 	using System.Windows.Forms;
 	using GALRIRIX.Common;
-	using GALRIRIX.Numbering.Settings;
 	using System.Reflection;
 
 	/// <summary>
@@ -85,7 +84,7 @@ namespace GALRIRIX.Economic.Subjects.UI
 		{
 			get
 			{
-				return minimumPEPro.ld;
+				return minimumPEPro.txtNote;
 			}
 		}
 

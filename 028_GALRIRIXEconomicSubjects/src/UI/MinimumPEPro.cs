@@ -360,7 +360,7 @@ namespace GALRIRIX.Economic.Subjects.UI
 			// simpleType
 			// 
 			this.simpleType.ChangeEvent = null;
-			this.simpleType.CurrentType = typeof(GALRIRIX.Economic.Import.INaturalPerson);
+			this.simpleType.CurrentType = typeof(INaturalPerson);
 			this.simpleType.Location = new System.Drawing.Point(120, 5);
 			this.simpleType.Name = "simpleType";
 			this.simpleType.Size = new System.Drawing.Size(268, 24);
@@ -448,9 +448,15 @@ namespace GALRIRIX.Economic.Subjects.UI
 			this.txtName1.Select();
 		}
 		//------------
+		private bool m_Entering;
 		private void MinimumPEPro_Enter(object sender, System.EventArgs e)
 		{
-			this.SetFocumsOnName1();
+			// Under Mono selecting the surname box raises Enter of this control again before the
+			// first Select returns; that nested Enter is skipped.
+			if (m_Entering) return;
+			m_Entering = true;
+			try { this.SetFocumsOnName1(); }
+			finally { m_Entering = false; }
 		}
 		//------------
 		private void MinimumPEPro_Load(object sender, System.EventArgs e)

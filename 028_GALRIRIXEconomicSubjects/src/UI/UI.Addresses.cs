@@ -4,9 +4,6 @@ using System.Drawing;
 using System.Windows.Forms;
 using GALRIRIX.Common;
 using GALRIRIX.Common.Controls;
-using GALRIRIX.Data;
-using GALRIRIX.Economic.Subjects.Logic;
-using GALRIRIX.Economic.Subjects.Data;
 
 namespace GALRIRIX.Economic.Subjects.UI
 {

@@ -1,5 +1,4 @@
 using GALRIRIX.Economic.Import;
-using GALRIRIX.Economic.Import.CSV;
 
 namespace GALRIRIX.Economic.Subjects.Import.CSV
 {
@@ -12,7 +11,7 @@ namespace GALRIRIX.Economic.Subjects.Import.CSV
         public Specification()
             : base
                 (
-                    GALRIRIX.Economic.Import.SourceType.SourceTypeCSVEconomic,
+                    GALRIRIX.Economic.Import.SourceType.CSV,
                     "Старый формат CSV-файл (CSV)",
                     "CSV",
                     "CSV (*.csv)"

@@ -12,7 +12,7 @@ namespace GALRIRIX.Economic.Subjects.Import.CSV_AO
         public Specification()
             : base
                 (
-                    GALRIRIX.Economic.Import.SourceType.SourceTypeCSV,
+                    GALRIRIX.Economic.Import.SourceType.CSV_AO,
                     "Формат CSV (CSV)",
                     "CSV",
                     "CSV (*.csv)"

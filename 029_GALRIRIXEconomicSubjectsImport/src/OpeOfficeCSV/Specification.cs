@@ -15,7 +15,7 @@ namespace GALRIRIX.Economic.Subjects.Import.OpeOfficeCSV
         public Specification()
             : base
                 (
-                    GALRIRIX.Economic.Import.SourceType.SourceTypeOpenOfficeCSV,
+                    GALRIRIX.Economic.Import.SourceType.OpenOfficeScv,
                     "Формат OpenOffice CSV (CSV)",
                     "CSV",
                     "CSV (*.csv)"

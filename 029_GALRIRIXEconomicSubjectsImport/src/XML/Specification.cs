@@ -11,7 +11,7 @@ namespace GALRIRIX.Economic.Subjects.Import.XML
 		public Specification()
             : base
                 (
-                    SourceType.SourceTypeXMLEconomic,
+                    SourceType.XML,
                     "XML-файл (XML)",
                     "XML",
                     "XML (*.xml)"

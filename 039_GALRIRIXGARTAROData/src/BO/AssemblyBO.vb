@@ -45,6 +45,8 @@ Namespace GALRIRIX.GARTARO.Data.BO
             Public Property IdBulletinUser As Guid
             Public Property IsWithSecuredCreditorVotes As Boolean
             Public Property IsPresentCalcPercent As Boolean
+            ' The answer variants of a bulletin with solution options, one a line.
+            Public Property Variants As String
         End Class
 
         Private Const CurrentFirst As String =
@@ -187,6 +189,14 @@ Namespace GALRIRIX.GARTARO.Data.BO
                 Throw New BOException("Ошибка при удалении собрания", ex)
             End Try
         End Function
+
+        ''' <summary>The answer variants of the question as the bulletin's table shows them: numbered, one a line.</summary>
+        Public Shared Function GetAgendaVariants(ByVal agenda As AgendaItem) As String
+            If String.IsNullOrEmpty(agenda.Variants) Then Return ""
+            Dim lines = agenda.Variants.Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
+            Return String.Join(vbCrLf, lines.Select(Function(line, i) (i + 1) & ". " & line.Trim()))
+        End Function
+
 
     End Class
 

@@ -104,6 +104,58 @@ Namespace GALRIRIX.GARTARO.Data.BO
             End Try
         End Sub
 
+        ''' <summary>
+        ''' What was paid by the date on the creditor's current claims of the status that stand in
+        ''' the registry at the date, of the queue and part (0: any); as CreditorClaimBO.GetTotalClaimSumByCreditor.
+        ''' </summary>
+        Public Shared Function GetTotalPaidSumByCreditorID(ByVal manProcId As Guid, ByVal contactId As Guid, ByVal queue As Byte, ByVal [date] As DateTime,
+                                                           ByVal status As Integer, ByVal part As Byte) As Decimal
+            Dim value = DataAccess.ExecuteScalar("SELECT SUM(h.sum_paid) FROM CreditorClaimHistory h JOIN CreditorClaim cc ON cc.claim_id = h.claim_id " &
+                                                 "JOIN CreditorRegistry cr ON cr.registry_id = cc.registry_id WHERE cc.manproc_id = @p0 AND NOT COALESCE(h.is_archive, FALSE) " &
+                                                 "AND h.date_paid <= @p1 AND NOT COALESCE(cc.is_archive, FALSE) AND cc.include AND cc.date_in <= @p1 " &
+                                                 "AND (cc.exclude_date IS NULL OR cc.exclude_date > @p1) AND cr.contact_id = @p2 AND (@p3 = 0 OR cr.queue = @p3) " &
+                                                 "AND COALESCE(cc.status, 0) = @p4 AND (@p5 = 0 OR cr.part = @p5)",
+                                                 Nothing, manProcId, [date], contactId, CShort(queue), status, CShort(part))
+            Return If(value Is Nothing OrElse IsDBNull(value), 0D, CDec(value))
+        End Function
+
+        ''' <summary>Adds the claim's current history lines to ds.</summary>
+        Public Shared Function GetListByQueue(ByVal claimId As Guid, ByVal ds As CreditorRegistryDS, ByVal trans As IDbTransaction) As CreditorRegistryDS
+            Return Load(ds, "WHERE h.claim_id = @p0" & Current, trans, claimId)
+        End Function
+
+        ''' <summary>Whether a claim of the queue and part (0: any) of the procedure was paid on after the date.</summary>
+        Public Shared Function HasHistoryAfterDateByQueue(ByVal manProcId As Guid, ByVal queue As Byte, ByVal part As Byte, ByVal [date] As DateTime) As Boolean
+            Return Sum("SELECT COUNT(*) FROM CreditorClaimHistory h JOIN CreditorClaim cc ON cc.claim_id = h.claim_id JOIN CreditorRegistry cr ON cr.registry_id = cc.registry_id " &
+                       "WHERE cc.manproc_id = @p0 AND cr.queue = @p1 AND (@p2 = 0 OR cr.part = @p2) AND h.date_paid > @p3 AND NOT COALESCE(cc.is_archive, FALSE)" & Current,
+                       manProcId, CShort(queue), CShort(part), [date]) > 0
+        End Function
+
+        ''' <summary>A claim of a building's list (the transfer of a dwelling) takes one repayment only; any other claim takes more.</summary>
+        Public Shared Function IsValidCreateHistory(ByVal claimId As Guid, ByVal trans As IDbTransaction) As Boolean
+            Return CLng(DataAccess.ExecuteScalar("SELECT COUNT(*) FROM CreditorClaimHistory h JOIN CreditorClaim cc ON cc.claim_id = h.claim_id " &
+                                                 "WHERE cc.claim_id = @p0 AND cc.building_id IS NOT NULL" & Current, trans, claimId)) = 0
+        End Function
+
+        ''' <summary>Links the history line to the expense (account transaction) that paid it.</summary>
+        Public Shared Sub UpdateOutcomeIdByHistId(ByVal outcomeId As Guid, ByVal histId As Guid)
+            DataAccess.Execute("UPDATE CreditorClaimHistory SET outcome_id = @p0 WHERE hist_id = @p1", Nothing, outcomeId, histId)
+        End Sub
+
+        ''' <summary>Writes the expenses that the history lines of ds were linked to after they were saved.</summary>
+        Public Shared Sub UpdateOutcomeIdInHistoryDS(ByVal ds As CreditorRegistryDS)
+            For Each row In ds.CreditorClaimHistory.Where(Function(h) h.RowState <> DataRowState.Deleted AndAlso Not h.Isoutcome_idNull())
+                UpdateOutcomeIdByHistId(row.outcome_id, row.hist_id)
+            Next
+        End Sub
+
+        ''' <summary>What was paid up to the date on the claims held "за реестром" (queues 41 to 44) that stand at the date.</summary>
+        Public Shared Function GetSumPaidIncludedOutRegistry(ByVal manProcId As Guid, ByVal [date] As DateTime) As Decimal
+            Return Sum("SELECT SUM(h.sum_paid) FROM CreditorClaimHistory h JOIN CreditorClaim cc ON cc.claim_id = h.claim_id JOIN CreditorRegistry cr ON cr.registry_id = cc.registry_id " &
+                       "WHERE cc.manproc_id = @p0 AND cr.queue BETWEEN 41 AND 44 AND h.date_paid <= @p1 AND cc.include AND cc.date_in <= @p1 " &
+                       "AND (cc.exclude_date IS NULL OR cc.exclude_date > @p1) AND NOT COALESCE(cc.is_archive, FALSE)" & Current, manProcId, [date])
+        End Function
+
     End Class
 
 End Namespace

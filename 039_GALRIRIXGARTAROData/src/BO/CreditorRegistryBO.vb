@@ -6,12 +6,15 @@ Namespace GALRIRIX.GARTARO.Data.BO
     ''' </summary>
     Public NotInheritable Class CreditorRegistryBO
 
+        ' The state of a registry line: 4 moved, 3 archived, 0 current.
+        Private Const RegistryStateSql As String = "CASE WHEN cr.is_moved THEN 4 WHEN cr.is_archive THEN 3 ELSE 0 END"
+
         ' The registry line with the creditor's name and the totals of its current claims.
         Friend Const SelectSql As String =
             "SELECT cr.*, " & CreditorClaimBO.ContactNameSql & " AS _name, " & CreditorClaimBO.ContactNameSql & " AS name_grid, " &
             "cr.contact_id AS _contact_id, cr.creditor_no AS _creditor_no, cr.queue AS _queue, cr.part AS _part, " &
             "lpad(cr.queue::text, 3, '0') || '.' || cr.part AS _queueString, " &
-            "CASE WHEN cr.is_moved THEN 4 WHEN cr.is_archive THEN 3 ELSE 0 END AS _registry_state, " &
+            RegistryStateSql & " AS _registry_state, " &
             "COALESCE(t.claim_sum, 0) AS _claim_sum, COALESCE(t.paid, 0) AS _paid_sum, " &
             "COALESCE(t.claim_sum, 0) - COALESCE(t.paid, 0) AS _sum_rest, " &
             "CASE WHEN COALESCE(t.claim_sum, 0) = 0 THEN 0 ELSE round(COALESCE(t.paid, 0) * 100 / t.claim_sum, 2) END AS _paid_percent, " &
@@ -93,14 +96,33 @@ Namespace GALRIRIX.GARTARO.Data.BO
                                                  "AND (@p1 = '00000000-0000-0000-0000-000000000000'::uuid OR building_id = @p1)", Nothing, manProcId, buildingId))
         End Function
 
-        ''' <summary>
-        ''' The registry lines with claims included by the date, of the queue and part; the claim
-        ''' totals (_claim_sum, _paid_sum, ...) count only those claims.
-        ''' </summary>
-        Public Shared Function GetIncludedByQueuePartAndDate(ByVal manProcId As Guid, ByVal [date] As DateTime, ByVal queue As Byte, ByVal part As Byte) As CreditorRegistryDS.CreditorRegistryDataTable
-            Return Load(Nothing, "WHERE cr.manproc_id = @p0 AND cr.queue = @p2 AND cr.part = @p3 AND EXISTS (SELECT 1 FROM CreditorClaim x WHERE x.registry_id = cr.registry_id " &
-                        "AND x.include AND NOT COALESCE(x.is_archive, FALSE) AND x.date_in <= @p1 AND (x.exclude_date IS NULL OR x.exclude_date > @p1))",
-                        Nothing, manProcId, [date], CShort(queue), CShort(part)).CreditorRegistry
+        ' A claim of the line counts in the registry at @p1: included by then and not yet excluded.
+        Private Const IncludedClaimAt As String = "EXISTS (SELECT 1 FROM CreditorClaim x WHERE x.registry_id = cr.registry_id " &
+            "AND x.include AND NOT COALESCE(x.is_archive, FALSE) AND x.date_in <= @p1 AND (x.exclude_date IS NULL OR x.exclude_date > @p1))"
+
+        ''' <summary>The creditors (contacts) of the registry lines that match the condition on cr.</summary>
+        Private Shared Function LoadContacts(ByVal where As String, ByVal ParamArray args() As Object) As ContactDS.ContactDataTable
+            Try
+                Dim ds As New ContactDS()
+                DataAccess.Fill(ds.Contact, "SELECT c.* FROM Contact c WHERE c.contact_id IN (SELECT cr.contact_id FROM CreditorRegistry cr " & where & ") " &
+                                "ORDER BY c.lastname, c.firstname, c.middlename", Nothing, args)
+                ContactBO.FillContactFullName(ds)
+                Return ds.Contact
+            Catch ex As Exception
+                Throw New BOException("Ошибка при получении списка кредиторов", ex)
+            End Try
+        End Function
+
+        ''' <summary>The creditors with a claim included by the date in the part of the queue (the callers pass the part first).</summary>
+        Public Shared Function GetIncludedByQueuePartAndDate(ByVal manProcId As Guid, ByVal [date] As DateTime, ByVal part As Byte, ByVal queue As Byte) As ContactDS.ContactDataTable
+            Return LoadContacts("WHERE cr.manproc_id = @p0 AND cr.queue = @p2 AND cr.part = @p3 AND NOT COALESCE(cr.is_archive, FALSE) AND " & IncludedClaimAt,
+                                manProcId, [date], CShort(queue), CShort(part))
+        End Function
+
+        ''' <summary>The creditors with a claim of a building's list (queue 100, part 0) included by the date.</summary>
+        Public Shared Function GetIncludedBuildingByDate(ByVal manProcId As Guid, ByVal [date] As DateTime) As ContactDS.ContactDataTable
+            Return LoadContacts("WHERE cr.manproc_id = @p0 AND cr.queue = 100 AND cr.part = 0 AND NOT COALESCE(cr.is_archive, FALSE) AND " & IncludedClaimAt,
+                                manProcId, [date])
         End Function
 
         ''' <summary>How many creditors have a claim included in the registry by the date.</summary>
@@ -149,6 +171,127 @@ Namespace GALRIRIX.GARTARO.Data.BO
             Catch ex As Exception
                 Throw New BOException("Ошибка при удалении кредиторов", ex)
             End Try
+        End Function
+
+        ''' <summary>Adds to ds the lines of the queue's parts 1 and 2 (pledged and not), without archived ones when asked.</summary>
+        Public Shared Sub GetAllFirstSecondParts(ByVal manProcId As Guid, ByVal queue As Byte, ByVal ds As CreditorRegistryDS, ByVal withoutArchive As Boolean,
+                                                 Optional ByVal trans As IDbTransaction = Nothing)
+            Load(ds, "WHERE cr.manproc_id = @p0 AND cr.queue = @p1 AND cr.part IN (1, 2) AND (NOT @p2 OR NOT COALESCE(cr.is_archive, FALSE))",
+                 trans, manProcId, CShort(queue), withoutArchive)
+        End Sub
+
+        ''' <summary>
+        ''' Adds to ds the lines a builders' meeting counts: the third queue and the builders' queue
+        ''' (3 and 10, parts 1 and 2) and the buildings' lists (queue 100, part 0).
+        ''' </summary>
+        Public Shared Sub GetAllForBuildingAssembly(ByVal manProcId As Guid, ByVal ds As CreditorRegistryDS, ByVal withoutArchive As Boolean,
+                                                    Optional ByVal trans As IDbTransaction = Nothing)
+            Load(ds, "WHERE cr.manproc_id = @p0 AND ((cr.queue IN (3, 10) AND cr.part IN (1, 2)) OR (cr.queue = 100 AND cr.part = 0)) " &
+                 "AND (NOT @p1 OR NOT COALESCE(cr.is_archive, FALSE))", trans, manProcId, withoutArchive)
+        End Sub
+
+        ''' <summary>The creditor's lines in the building's list.</summary>
+        Public Shared Function GetByCreditorForBuildings(ByVal manProcId As Guid, ByVal contactId As Guid, ByVal buildingId As Guid, Optional ByVal ds As CreditorRegistryDS = Nothing,
+                                                         Optional ByVal withArchive As Boolean = False, Optional ByVal trans As IDbTransaction = Nothing) As CreditorRegistryDS
+            Return Load(ds, "WHERE cr.manproc_id = @p0 AND cr.contact_id = @p1 AND cr.building_id = @p2 AND (@p3 OR NOT COALESCE(cr.is_archive, FALSE))",
+                        trans, manProcId, contactId, buildingId, withArchive)
+        End Function
+
+        ''' <summary>The creditor's lines of the queue and part in the building's list.</summary>
+        Public Shared Function GetRegistryByBuildingAndContactId(ByVal manProcId As Guid, ByVal buildingId As Guid, ByVal contactId As Guid, ByVal queue As Byte, ByVal part As Byte) As CreditorRegistryDS
+            Return Load(Nothing, "WHERE cr.manproc_id = @p0 AND cr.building_id = @p1 AND cr.contact_id = @p2 AND cr.queue = @p3 AND cr.part = @p4 AND NOT COALESCE(cr.is_archive, FALSE)",
+                        Nothing, manProcId, buildingId, contactId, CShort(queue), CShort(part))
+        End Function
+
+        ''' <summary>The creditor's number in the building's list, or -1 when it has none there.</summary>
+        Public Shared Function GetCreditorNumberForBuilding(ByVal manProcId As Guid, ByVal contactId As Guid, ByVal buildingId As Guid, Optional ByVal trans As IDbTransaction = Nothing) As Long
+            Dim existing = DataAccess.ExecuteScalar("SELECT MIN(creditor_no) FROM CreditorRegistry WHERE manproc_id = @p0 AND contact_id = @p1 AND building_id = @p2",
+                                                    trans, manProcId, contactId, buildingId)
+            Return If(existing Is Nothing OrElse IsDBNull(existing), -1L, CLng(existing))
+        End Function
+
+        ''' <summary>The creditor's number in the building's list: the one it already has, else the next free one there.</summary>
+        Public Shared Function GetNextCreditorNumberForBuilding(ByVal manProcId As Guid, ByVal contactId As Guid, ByVal buildingId As Guid, Optional ByVal trans As IDbTransaction = Nothing) As Long
+            Dim existing = GetCreditorNumberForBuilding(manProcId, contactId, buildingId, trans)
+            Return If(existing >= 0, existing, GetNextAvailableCreditorNumberForBuilding(manProcId, buildingId, trans))
+        End Function
+
+        Public Shared Function GetNextAvailableCreditorNumberForBuilding(ByVal manProcId As Guid, ByVal buildingId As Guid, Optional ByVal trans As IDbTransaction = Nothing) As Long
+            Return CLng(DataAccess.ExecuteScalar("SELECT COALESCE(MAX(creditor_no), 0) + 1 FROM CreditorRegistry WHERE manproc_id = @p0 AND building_id = @p1",
+                                                 trans, manProcId, buildingId))
+        End Function
+
+        ''' <summary>The next creditor number in the queue.</summary>
+        Public Shared Function GetNextCreditorNumberByQueue(ByVal manProcId As Guid, ByVal queue As Byte, Optional ByVal trans As IDbTransaction = Nothing) As Long
+            Return CLng(DataAccess.ExecuteScalar("SELECT COALESCE(MAX(creditor_no), 0) + 1 FROM CreditorRegistry WHERE manproc_id = @p0 AND queue = @p1",
+                                                 trans, manProcId, CShort(queue)))
+        End Function
+
+        Public Shared Sub SetCreditorStatusMoved(ByVal registryId As Guid, ByVal isMoved As Boolean, Optional ByVal trans As IDbTransaction = Nothing)
+            DataAccess.Execute("UPDATE CreditorRegistry SET is_moved = @p1 WHERE registry_id = @p0", trans, registryId, isMoved)
+        End Sub
+
+        ''' <summary>The sum of the claims standing in the registry at the date, without the penalties (part 4).</summary>
+        Public Shared Function GetClaimSummByDateForReport(ByVal manProcId As Guid, ByVal [date] As DateTime) As Decimal
+            Return ClaimSumAt(manProcId, [date], False)
+        End Function
+
+        ''' <summary>The sum of the claims standing in the registry at the date with the penalties (the reports N and RD).</summary>
+        Public Shared Function GetClaimSummByDateForReportNandRD(ByVal manProcId As Guid, ByVal [date] As DateTime) As Decimal
+            Return ClaimSumAt(manProcId, [date], True)
+        End Function
+
+        Private Shared Function ClaimSumAt(ByVal manProcId As Guid, ByVal [date] As DateTime, ByVal withPenalties As Boolean) As Decimal
+            Dim value = DataAccess.ExecuteScalar("SELECT SUM(x.claim_sum) FROM CreditorClaim x JOIN CreditorRegistry cr ON cr.registry_id = x.registry_id " &
+                                                 "WHERE x.manproc_id = @p0 AND x.include AND NOT COALESCE(x.is_archive, FALSE) AND x.date_in <= @p1 " &
+                                                 "AND (x.exclude_date IS NULL OR x.exclude_date > @p1) AND (@p2 OR cr.part <> 4)", Nothing, manProcId, [date], withPenalties)
+            Return If(value Is Nothing OrElse IsDBNull(value), 0D, CDec(value))
+        End Function
+
+        ''' <summary>
+        ''' The creditors of current payments of the queue (0: all five; 1 to 5 or 11 to 15: that
+        ''' one); noArchive leaves out archived lines, withPaid False the lines paid off.
+        ''' </summary>
+        Public Shared Function GetListCurrent(ByVal manProcId As Guid, ByVal ds As CreditorRegistryDS, ByVal trans As IDbTransaction, ByVal queue As Byte,
+                                              ByVal noArchive As Boolean, ByVal withPaid As Boolean) As CreditorRegistryDS
+            If queue > 0 AndAlso queue <= 5 Then queue = CByte(queue + 10)
+            Return Load(ds, "WHERE cr.manproc_id = @p0" & CreditorClaimBO.CurrentQueue & " AND (@p1 = 0 OR cr.queue = @p1) AND NOT (@p2 AND COALESCE(cr.is_archive, FALSE)) " &
+                        "AND (@p3 OR COALESCE(t.claim_sum, 0) - COALESCE(t.paid, 0) > 0)", trans, manProcId, CShort(queue), noArchive, withPaid)
+        End Function
+
+        ''' <summary>
+        ''' The creditors list of the registry page: the queue and part (0: any), the state of the
+        ''' lines (_registry_state; Nothing or a negative value: any) and the grid's filter;
+        ''' noArchive leaves out archived lines, withCurrent adds the creditors of current payments.
+        ''' The paid sums are always read (withPaid only says whether the grid shows them).
+        ''' </summary>
+        Public Shared Function GetList2(ByVal manProcId As Guid, ByVal ds As CreditorRegistryDS, ByVal queue As Byte, ByVal part As Byte, ByVal withPaid As Boolean,
+                                        ByVal registryState As Object, ByVal trans As IDbTransaction, ByVal noArchive As Boolean, ByVal filter As Object,
+                                        ByVal withCurrent As Boolean) As CreditorRegistryDS
+            Try
+                If ds Is Nothing Then ds = New CreditorRegistryDS()
+                Dim state = If(registryState Is Nothing OrElse Not IsNumeric(registryState), -1, CInt(registryState))
+                CreditorClaimBO.FillFiltered(ds.CreditorRegistry, SelectSql & "WHERE cr.manproc_id = @p0 AND (@p1 = 0 OR cr.queue = @p1) AND (@p2 = 0 OR cr.part = @p2) " &
+                                             "AND (@p3 OR cr.queue NOT BETWEEN 11 AND 15) AND NOT (@p4 AND COALESCE(cr.is_archive, FALSE)) AND (@p5 < 0 OR " & RegistryStateSql & " = @p5)",
+                                             "_queue, _part, number_line", filter, manProcId, CShort(queue), CShort(part), withCurrent, noArchive, state)
+                Return ds
+            Catch ex As Exception
+                Throw New BOException("Ошибка при получении списка кредиторов", ex)
+            End Try
+        End Function
+
+        ''' <summary>The current registry lines of the procedure but those of current payments.</summary>
+        Public Shared Function GetAllByManProcIdWithoutCurrent(ByVal manProcId As Guid, ByVal ds As CreditorRegistryDS) As CreditorRegistryDS
+            Return Load(ds, "WHERE cr.manproc_id = @p0 AND NOT COALESCE(cr.is_archive, FALSE)" & CreditorClaimBO.RegistryQueue, Nothing, manProcId)
+        End Function
+
+        ''' <summary>The note of the creditor's line in the registry report: its note, and why it was moved when it was.</summary>
+        Public Shared Function GetNote(ByVal line As CreditorRegistryDS.CreditorRegistryRow, ByVal ds As CreditorRegistryDS, ByVal verdictDefId As String,
+                                       ByVal managerName As String, ByVal queue As Byte, ByVal part As Byte) As String
+            Dim notes As New List(Of String)
+            If Not line.IsnoteNull() AndAlso line.note <> "" Then notes.Add(line.note)
+            If Not line.Isis_movedNull() AndAlso line.is_moved AndAlso Not line.Ismove_noteNull() AndAlso line.move_note <> "" Then notes.Add(line.move_note)
+            Return String.Join(Environment.NewLine, notes)
         End Function
 
     End Class

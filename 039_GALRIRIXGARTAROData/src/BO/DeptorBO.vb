@@ -1,7 +1,7 @@
 Namespace GALRIRIX.GARTARO.Data.BO
 
     ''' <summary>The debtors (Deptor) the managers run procedures for. Pattern: ManagerBO.vb.</summary>
-    Public NotInheritable Class DeptorBO
+    Partial Public NotInheritable Class DeptorBO
 
         Private Sub New()
         End Sub

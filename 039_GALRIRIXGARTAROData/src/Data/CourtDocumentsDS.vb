@@ -23,6 +23,10 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("manproc_id", GetType(Guid))
                 AddColumn("file_path", GetType(String))
                 AddColumn("in_file_storage", GetType(Boolean))
+                AddColumn("name", GetType(String))
+                AddColumn("type", GetType(String))
+                AddColumn("publish_date", GetType(DateTime))
+                AddColumn("casebook_id", GetType(Guid))
             End Sub
 
             Public Function NewCourtDocumentsRow() As CourtDocumentsRow
@@ -100,6 +104,62 @@ Namespace GALRIRIX.GARTARO.Data
             End Function
             Public Sub Setin_file_storageNull()
                 SetNull("in_file_storage")
+            End Sub
+            Public Property name As String
+                Get
+                    Return GetValue(Of String)("name")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("name", value)
+                End Set
+            End Property
+            Public Function IsnameNull() As Boolean
+                Return IsNull("name")
+            End Function
+            Public Sub SetnameNull()
+                SetNull("name")
+            End Sub
+            Public Property type As String
+                Get
+                    Return GetValue(Of String)("type")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("type", value)
+                End Set
+            End Property
+            Public Function IstypeNull() As Boolean
+                Return IsNull("type")
+            End Function
+            Public Sub SettypeNull()
+                SetNull("type")
+            End Sub
+            Public Property publish_date As DateTime
+                Get
+                    Return GetValue(Of DateTime)("publish_date")
+                End Get
+                Set(ByVal value As DateTime)
+                    SetValue("publish_date", value)
+                End Set
+            End Property
+            Public Function Ispublish_dateNull() As Boolean
+                Return IsNull("publish_date")
+            End Function
+            Public Sub Setpublish_dateNull()
+                SetNull("publish_date")
+            End Sub
+            Public Property casebook_id As Guid
+                Get
+                    Return GetValue(Of Guid)("casebook_id")
+                End Get
+                Set(ByVal value As Guid)
+                    SetValue("casebook_id", value)
+                End Set
+            End Property
+            Public Function Iscasebook_idNull() As Boolean
+                Return IsNull("casebook_id")
+            End Function
+            Public Sub Setcasebook_idNull()
+                SetNull("casebook_id")
             End Sub
         End Class
 

@@ -63,6 +63,14 @@ Namespace GALRIRIX.GARTARO.Data
             End Using
         End Function
 
+        ''' <summary>Execute on a connection the caller holds open, without a transaction (Nothing: g_Connection).</summary>
+        Public Shared Function Execute(ByVal conn As IDbConnection, ByVal sql As String, ByVal ParamArray args() As Object) As Integer
+            If conn Is Nothing Then Return Execute(sql, Nothing, args)
+            Using command = CreateCommand(CType(conn, DbConnection), sql, Nothing, args)
+                Return command.ExecuteNonQuery()
+            End Using
+        End Function
+
         Public Shared Function ExecuteScalar(ByVal sql As String, ByVal trans As IDbTransaction, ByVal ParamArray args() As Object) As Object
             Using command = CreateCommand(sql, trans, args)
                 Return command.ExecuteScalar()

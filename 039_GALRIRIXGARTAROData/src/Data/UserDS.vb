@@ -32,6 +32,10 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("data_exchange_settings", GetType(String))
                 AddColumn("data_exchange_finish", GetType(DateTime))
                 AddColumn("open_create_form_claim", GetType(Boolean))
+                AddColumn("open_create_form_claim_cur", GetType(Boolean)).DefaultValue = False
+                AddColumn("account_summary_settings", GetType(String))
+                AddColumn("scheduller_options", GetType(String))
+                AddColumn("settings_auto_exclude_living_wage", GetType(Short))
             End Sub
 
             Public Function NewUserRow() As UserRow
@@ -173,6 +177,47 @@ Namespace GALRIRIX.GARTARO.Data
                     SetValue("open_create_form_claim", value)
                 End Set
             End Property
+            Public Property open_create_form_claim_cur As Boolean
+                Get
+                    Return GetValue(Of Boolean)("open_create_form_claim_cur")
+                End Get
+                Set(ByVal value As Boolean)
+                    SetValue("open_create_form_claim_cur", value)
+                End Set
+            End Property
+            Public Property account_summary_settings As String
+                Get
+                    Return GetValue(Of String)("account_summary_settings")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("account_summary_settings", value)
+                End Set
+            End Property
+            Public Function Isaccount_summary_settingsNull() As Boolean
+                Return IsNull("account_summary_settings")
+            End Function
+            Public Property scheduller_options As String
+                Get
+                    Return GetValue(Of String)("scheduller_options")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("scheduller_options", value)
+                End Set
+            End Property
+            Public Function Isscheduller_optionsNull() As Boolean
+                Return IsNull("scheduller_options")
+            End Function
+            Public Property settings_auto_exclude_living_wage As Short
+                Get
+                    Return GetValue(Of Short)("settings_auto_exclude_living_wage")
+                End Get
+                Set(ByVal value As Short)
+                    SetValue("settings_auto_exclude_living_wage", value)
+                End Set
+            End Property
+            Public Function Issettings_auto_exclude_living_wageNull() As Boolean
+                Return IsNull("settings_auto_exclude_living_wage")
+            End Function
         End Class
 
     End Class

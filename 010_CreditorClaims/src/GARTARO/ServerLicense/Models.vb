@@ -33,13 +33,13 @@ Namespace GARTARO.ServerLicense.Models
     End Class
 
     ''' <summary>A manager the licence names.</summary>
-    Public Class license_manager
+    Public Class managers
         Public Property Name As String
     End Class
 
     ''' <summary>What the licence file keeps: the last envelope, its managers and the dates of its use.</summary>
     Public Class license_file
-        Public Property managers As List(Of license_manager)
+        Public Property managers As List(Of managers)
         Public Property license_envelope As license_envelope
         Public Property usage_date As Date
         Public Property date_recording As Date

@@ -58,6 +58,17 @@ Namespace GALRIRIX.GARTARO.Common.Validation
             Check(control, Util.ParseDate(control.Text) > Util.ParseDate(laterControl.Text), message)
         End Sub
 
+        ''' <summary>
+        ''' The field is filled (unless canBeEmpty) and holds at most maxLength characters (-1: any
+        ''' number). True when it holds a value, so that the checks of the value may follow.
+        ''' </summary>
+        Public Overloads Function ValidateRequired(ByVal control As Control, ByVal maxLength As Integer, Optional ByVal canBeEmpty As Boolean = False) As Boolean
+            Dim isEmpty = IsEmptyText(control.Text)
+            If Not canBeEmpty Then Check(control, isEmpty, "Поле должно быть заполнено")
+            If maxLength >= 0 Then Check(control, control.Text.Length > maxLength, String.Format("Длина значения не должна превышать {0} символов", maxLength))
+            Return Not isEmpty
+        End Function
+
         Public Sub ValidateListControlSelection(ByVal control As ListControl)
             Check(control, control.SelectedIndex < 0, "Выберите значение из списка")
         End Sub

@@ -33,6 +33,9 @@ Public Class FormFindSettlement
             Return CType(0, Int64)
         End If
     End Function
+    Private Sub New()
+        InitializeComponent()
+    End Sub
     ''' <summary>
     ''' Конструктор класса.
     ''' </summary>

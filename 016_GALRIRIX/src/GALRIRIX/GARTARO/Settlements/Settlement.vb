@@ -8,7 +8,7 @@ Public Module Settlement
 
     Friend ReadOnly Property DatabasePath() As String
         Get
-            Return GALRIRIX.GARTARO.Common.Settings.Instance.SDataBasePath
+            Return GALRIRIX.GARTARO.Common.Settings.Instance.AConnectedDBPath
         End Get
     End Property
 

@@ -1,0 +1,48 @@
+using System.IO;
+using System.Linq;
+using System.Text;
+using GALRIRIX.Economic.Import;
+using GALRIRIX.Economic.Import.CSVTools;
+using GALRIRIX.Economic.Subjects;
+using Xunit;
+using Subjects = GALRIRIX.Economic.Subjects.Import;
+
+namespace Economic.Tests
+{
+	public class SubjectsImportTests
+	{
+		[Fact]
+		public void SubjectsWizardImportsPersonsFromCsv()
+		{
+			string dir = Wizard.NewFolder();
+			string csv = Path.Combine(dir, "контрагенты.csv");
+			File.WriteAllLines(csv, new[] {
+				"Иванов Иван Иванович;771234567890",
+				"Петрова Анна Сергеевна;500100732259" }, Encoding.UTF8);
+
+			// The columns chosen on an earlier run are kept in the wizard's settings folder.
+			Subjects.Settings saved = new Subjects.Settings { file_name = csv, type = SourceType.CSV_AO };
+			saved.CsvProperty = new CSVProperties { Delimiter = ';', Encoding = "utf-8", WithDelimiter = true };
+			saved.columns.Add(new Subjects.ColumnFormat { Name = "1", ParsersAsString = "T" });
+			saved.columns.Add(new Subjects.ColumnFormat { Name = "2", ParsersAsString = "i" });
+			saved.Save(Path.Combine(dir, "контрагенты.import.settings.xml"));
+
+			GALRIRIX.Economic.Subjects.Mock.Home home = new GALRIRIX.Economic.Subjects.Mock.Home();
+			ImportSettings settings = new ImportSettings { Home = home, PathToDirectoryWithRecentSettings = dir, SourceFile = csv };
+			using (Wizard wizard = new Wizard(new Subjects.WizardForm(settings)))
+			{
+				Assert.Equal(StepAssemblyBase.Step.ChooseSource, wizard.Next());
+				Assert.Equal(StepAssemblyBase.Step.ChooseFormatForColumns, wizard.Next());
+				Assert.Equal(StepAssemblyBase.Step.ParseRows, wizard.Next());
+				Assert.Equal(StepAssemblyBase.Step.ImportProces, wizard.ImportAll());
+				Assert.Equal(StepAssemblyBase.Step.Close, wizard.Next());
+			}
+
+			INaturalPerson[] persons = home.EconomicItems.Cast<INaturalPerson>().ToArray();
+			Assert.Equal(2, persons.Length);
+			Assert.Equal("Иванов", persons[0].LastName);
+			Assert.Equal("Сергеевна", persons[1].MiddleName);
+			Assert.Equal("771234567890", ((IRussianTaxInfo)persons[0]).INN);
+		}
+	}
+}

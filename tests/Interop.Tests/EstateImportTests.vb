@@ -1,0 +1,94 @@
+Imports GALRIRIX.GARTARO.Interop
+Imports GALRIRIX.KmImport
+Imports NPOI.HSSF.UserModel
+Imports Npgsql
+
+''' <summary>Opens g_Connection on the local test database that scripts/db.sh prepares.</summary>
+Public Class DatabaseFixture
+    Public Sub New()
+        If DBCommon.g_Connection Is Nothing OrElse DBCommon.g_Connection.State <> ConnectionState.Open Then
+            Dim conn As New NpgsqlConnection("Host=localhost;Port=5432;Database=gartaro;Username=gartaro;Password=gartaro")
+            conn.Open()
+            DBCommon.g_Connection = conn
+        End If
+    End Sub
+End Class
+
+''' <summary>The estate list imported from an inventory workbook (form ИНВ-1) into the database.</summary>
+Public Class EstateImportTests
+    Implements IClassFixture(Of DatabaseFixture)
+
+    Public Sub New(ByVal fixture As DatabaseFixture)
+    End Sub
+
+    Private Shared Sub SetCell(sheet As NPOI.SS.UserModel.ISheet, row As Integer, column As Integer, text As String)
+        Dim r = If(sheet.GetRow(row - 1), sheet.CreateRow(row - 1))
+        r.CreateCell(column - 1).SetCellValue(text)
+    End Sub
+
+    ''' <summary>An inventory of fixed assets (OKUD 0317001) with its column-number row and two assets.</summary>
+    Private Shared Function WriteInventory() As String
+        Dim book As New HSSFWorkbook()
+        Dim sheet = book.CreateSheet("ИНВ-1")
+        SetCell(sheet, 1, 1, "Унифицированная форма № ИНВ-1")
+        SetCell(sheet, 5, 119, "0317001")
+        SetCell(sheet, 10, 1, "1") : SetCell(sheet, 10, 7, "2") : SetCell(sheet, 10, 32, "3") : SetCell(sheet, 10, 137, "14")
+        SetCell(sheet, 11, 1, "1") : SetCell(sheet, 11, 7, "Станок токарный") : SetCell(sheet, 11, 72, "000123")
+        SetCell(sheet, 11, 62, "1998") : SetCell(sheet, 11, 102, "1") : SetCell(sheet, 11, 121, "1") : SetCell(sheet, 11, 129, "15000")
+        SetCell(sheet, 12, 1, "2") : SetCell(sheet, 12, 7, "Кран мостовой") : SetCell(sheet, 12, 72, "000124")
+        SetCell(sheet, 12, 102, "1") : SetCell(sheet, 12, 121, "1") : SetCell(sheet, 12, 129, "80000")
+        Dim file As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".xls")
+        Using stream As New FileStream(file, FileMode.Create)
+            book.Write(stream)
+        End Using
+        Return file
+    End Function
+
+    Private Shared Function NewGroup(ByVal manprocId As Guid) As ItemGroupDS.ItemGroupRow
+        Dim groups As New ItemGroupDS()
+        Dim group = ItemGroupBO.NewItemGroupRow(groups)
+        group.name = "Основные средства"
+        group.manproc_id = manprocId
+        groups.ItemGroup.AddItemGroupRow(group)
+        ItemGroupBO.Create(groups)
+        Return group
+    End Function
+
+    <Fact>
+    Public Sub FixedAssetsOfAnInventoryWorkbookAreNumberedIntoTheChosenGroup()
+        Dim manprocId = Guid.NewGuid()
+        Dim group = NewGroup(manprocId)
+
+        Using controller As New ImportController(manprocId)
+            controller.StartImportAndJoin(WriteInventory(), typeKM.OS, group)
+        End Using
+
+        Dim items = ItemListBO.GetByGroup(manprocId, group.group_id).ItemList.OrderBy(Function(i) i.item_number).ToList()
+        Assert.Equal({"Станок токарный", "Кран мостовой"}, items.Select(Function(i) i.name))
+        Assert.Equal({1S, 2S}, items.Select(Function(i) i.item_number))
+        Assert.Equal("000123", items(0).inventory_number)
+        Assert.Equal(15000.0, items(0).price_balance)
+        Assert.Equal(1998S, items(0).made_year)
+        Assert.True(items(0).at_balance)
+    End Sub
+
+    <Fact>
+    Public Sub AnAssetWhoseInventoryNumberIsAlreadyInTheEstateIsNotAddedAgain()
+        Dim manprocId = Guid.NewGuid()
+        Dim group = NewGroup(manprocId)
+        Dim file = WriteInventory()
+
+        Using controller As New ImportController(manprocId)
+            controller.StartImportAndJoin(file, typeKM.OS, group)
+        End Using
+        Dim log As String
+        Using controller As New ImportController(manprocId)
+            controller.StartImportAndJoin(file, typeKM.OS, group)
+            log = IO.File.ReadAllText(controller.LogFileName)
+        End Using
+
+        Assert.Equal(2, ItemListBO.GetList(manprocId).ItemList.Count)
+        Assert.Contains("'Кран мостовой' инв.№ 000124уже существует.", log)
+        Assert.Contains("Количество добавленых объектов основных средств: 0", log)
+    End Sub
+End Class

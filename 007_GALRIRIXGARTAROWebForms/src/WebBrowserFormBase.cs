@@ -53,6 +53,24 @@ namespace GALRIRIX.GARTARO.WebForms
         {
             return true;
         }
+
+        protected WebBrowser WebBrowser
+        {
+            get { return _webBrowser; }
+        }
+
+        /// <summary>
+        /// Ключ для учета использования; формы с лицензией его переопределяют
+        /// </summary>
+        public virtual string GetToken()
+        {
+            return string.Empty;
+        }
+
+        public void SendScreenToGoogleAnalitycs(string screenName, params object[] args)
+        {
+            GALRIRIX.GARTARO.Analytics.GoogleAnalytics.Instance.SendScreen(screenName);
+        }
         
         public string GetTextToPadezh(string text, string padezh)
         {

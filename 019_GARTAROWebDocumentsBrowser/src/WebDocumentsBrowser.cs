@@ -20,6 +20,7 @@ namespace GARTARO.Web.Documents.Browser
     using System.Text;
     using Interfaces;
     using System.Data.OleDb;
+    using WebBrowserFormBase = GALRIRIX.GARTARO.WebForms.WebBrowserFormBase;
 
     [ComVisible(true)]
     public class WebDocumentsBrowser : WebBrowserFormBase, IWebDocumentsExternal
@@ -281,6 +282,16 @@ namespace GARTARO.Web.Documents.Browser
         public string GetResponse(string url, string requestData)
         {
             throw new NotSupportedException();
+        }
+
+        public override string GetFormName()
+        {
+            return this.Name;
+        }
+
+        public override void CloseForm()
+        {
+            this.CloseDialog();
         }
 
         /// <summary>

@@ -1,20 +1,22 @@
 namespace GALRIRIX.GARTARO.WebForms.Model
 {
-    /// <summary>
-    /// Values are explicit numbers, so stored or serialized values depend on them; renumbering
-    /// would misread existing data.
-    /// </summary>
-    public enum DebtorLeaderType
-    {
-        /// <summary>
-        /// Предприниматель
-        /// </summary>
-        Physical = 1,
-        /// <summary>
-        /// Компания
-        /// </summary>
-        Juradical = 2
-    }
+    // DebtorLeaderType stands twice in this part; the copy built is the one in Debtor.cs, beside
+    // the Debtor.LeaderType it types.
+    // /// <summary>
+    // /// Values are explicit numbers, so stored or serialized values depend on them; renumbering
+    // /// would misread existing data.
+    // /// </summary>
+    // public enum DebtorLeaderType
+    // {
+    //     /// <summary>
+    //     /// Предприниматель
+    //     /// </summary>
+    //     Physical = 1,
+    //     /// <summary>
+    //     /// Компания
+    //     /// </summary>
+    //     Juradical = 2
+    // }
 
     public enum ProcedureType
     {

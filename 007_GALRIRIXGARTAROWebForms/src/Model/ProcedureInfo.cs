@@ -1,5 +1,5 @@
 using System;
-using GARTARO.Common;
+// using GARTARO.Common; -- no part declares it and nothing here uses it
 
 namespace GALRIRIX.GARTARO.WebForms.Model
 {

@@ -12,5 +12,9 @@ namespace GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal
         string GetContentForReport();
 
         void GenerateReport(string content);
+
+        void PushDiagrammArray(string diagramsJson);
+
+        void Dispose();
     }
 }

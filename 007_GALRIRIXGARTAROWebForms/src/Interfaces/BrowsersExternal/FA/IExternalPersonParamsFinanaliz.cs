@@ -1,0 +1,18 @@
+namespace GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.FA
+{
+    /// <summary>
+    /// Script bridge; its members are those the application's forms implement for the page.
+    /// </summary>
+    public interface IExternalPersonParamsFinanaliz
+    {
+        string GetFAPersonParamsExternal();
+
+        void SaveFAPersonParamsExternal(string m_actions);
+
+        string GetLivingWageAfterChangeWorkerCategory(string et_ArbitrMenu);
+
+        void CloseFAPersonParamsExternal();
+
+        void OnCheckNotIncludedReport();
+    }
+}

@@ -47,9 +47,9 @@ Namespace GALRIRIX.GARTARO.Interop
                 Alert.Warning(Nothing, errorLog)
             End If
 
-            ' The report type is always FullFinactivity, whatever procedure type GetProcedureData
+            ' The report type is always Report, whatever procedure type GetProcedureData
             ' set.
-            Report.SetType(SROExpert.Client.ReportMetainfo.TypeKind.FullFinactivity)
+            Report.SetType(SROExpert.Client.ReportMetainfo.TypeKind.Report)
             Dim copiedPath = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "report.doc")
             ' File.Copy without the overwrite flag throws if the target exists, so a leftover copy
             ' from an earlier run is removed first.
@@ -299,9 +299,9 @@ Namespace GALRIRIX.GARTARO.Interop
                     Case Data.DBCommon.GetGuid(Data.DBCommon.ManagerProcedureType.ProcedureNablud)
                         ManagerProcedure.type = SROExpert.Client.ReportMetainfo.ProcedureType.Nabludenie
                     Case Data.DBCommon.GetGuid(Data.DBCommon.ManagerProcedureType.ProcedureFinAct)
-                        ManagerProcedure.type = SROExpert.Client.ReportMetainfo.ProcedureType.finansovoeOzdorovlenie
+                        ManagerProcedure.type = SROExpert.Client.ReportMetainfo.ProcedureType.Ozdorovlenie
                     Case Data.DBCommon.GetGuid(Data.DBCommon.ManagerProcedureType.ProcedureWindup)
-                        ManagerProcedure.type = SROExpert.Client.ReportMetainfo.ProcedureType.WindUp
+                        ManagerProcedure.type = SROExpert.Client.ReportMetainfo.ProcedureType.Konkurs
                 End Select
 
 

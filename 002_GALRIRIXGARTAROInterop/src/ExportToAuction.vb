@@ -80,7 +80,7 @@ Public Class ExportToAuction
 
             ' Starts with an empty list, so only rows from this run go into the archive.
             _procedure.Massa = New ArrayList
-            _procedure.SetType(ManagerProcedure.TypeKind.sell)
+            _procedure.SetType(ManagerProcedure.TypeKind.AuctionTo)
 
             reportData = New ArrayList
 

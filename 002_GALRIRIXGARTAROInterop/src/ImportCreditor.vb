@@ -224,7 +224,7 @@ Public Class ImportCreditor
             Next
             If rowsNotFound.Count > 0 Then
                 mWriteLog.WriteLogText("В документе не найдены следующие таблицы:")
-                mWriteLog.WriteLogText(rowsNotFound)
+                mWriteLog.WriteLogText(String.Join(Environment.NewLine, rowsNotFound.ToArray()))
                 mWriteLog.WriteLogText("")
             End If
 

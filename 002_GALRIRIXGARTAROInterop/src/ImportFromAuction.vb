@@ -146,7 +146,7 @@ Namespace GALRIRIX.GARTARO.Interop
 
                     ' Only auction-export data that has a Massa collection is accepted. Anything
                     ' else returns False, and no import runs.
-                    If _Manager.dataKind <> GALRIRIX.SROExpert.Client.ReportMetainfo.TypeKind.НаАукцион OrElse _Manager.Massa Is Nothing Then
+                    If _Manager.dataKind <> GALRIRIX.SROExpert.Client.ReportMetainfo.TypeKind.AuctionTo OrElse _Manager.Massa Is Nothing Then
                         _LogReport.WriteLogText(String.Format("Файл '{0}', не имеет данные для импорта из торгов", _FileName))
                         Return False
                     End If

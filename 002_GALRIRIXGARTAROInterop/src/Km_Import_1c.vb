@@ -367,7 +367,7 @@ Public Class Km_Import_1c
             Start()
 
 
-            Dim ff As New FormProgress("Импорт " & st & " из 1С", Me)
+            Dim ff As New GALRIRIX.GARTARO.Common.FormProgress("Импорт " & st & " из 1С", Me)
             ' Blocks until the progress form closes; ProcArgs.State is read only after that.
             ff.ShowDialog(CType(_ownner, System.Windows.Forms.Form))
 

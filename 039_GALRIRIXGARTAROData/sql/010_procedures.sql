@@ -83,6 +83,9 @@ CREATE TABLE IF NOT EXISTS ManagerProcedureTeam (
     starting_date timestamp,
     PRIMARY KEY (team_id)
 );
+ALTER TABLE ManagerProcedureTeam ADD COLUMN IF NOT EXISTS is_organization boolean, ADD COLUMN IF NOT EXISTS regularity integer,
+    ADD COLUMN IF NOT EXISTS contract text, ADD COLUMN IF NOT EXISTS doc_kind text, ADD COLUMN IF NOT EXISTS doc_number text,
+    ADD COLUMN IF NOT EXISTS doc_date timestamp, ADD COLUMN IF NOT EXISTS expiration_type integer, ADD COLUMN IF NOT EXISTS category_id uuid;
 
 CREATE TABLE IF NOT EXISTS ProcedureList (
     procedure_id uuid,
@@ -151,6 +154,8 @@ CREATE TABLE IF NOT EXISTS Deptor (
     closed boolean,
     PRIMARY KEY (deptor_id)
 );
+ALTER TABLE Deptor ADD COLUMN IF NOT EXISTS egrulexclusionnumber text, ADD COLUMN IF NOT EXISTS egrulexclusiondate timestamp,
+    ADD COLUMN IF NOT EXISTS account text, ADD COLUMN IF NOT EXISTS manager_type integer, ADD COLUMN IF NOT EXISTS securitylevel integer;
 
 CREATE TABLE IF NOT EXISTS Contact (
     contact_id uuid,
@@ -214,8 +219,15 @@ CREATE TABLE IF NOT EXISTS Worker (
     fired boolean,
     date_fired timestamp,
     author uuid,
+    snils text,
+    position text,
+    sex boolean,
+    order_date timestamp,
+    date_notification timestamp,
     PRIMARY KEY (worker_id)
 );
+ALTER TABLE Worker ADD COLUMN IF NOT EXISTS snils text, ADD COLUMN IF NOT EXISTS position text, ADD COLUMN IF NOT EXISTS sex boolean,
+    ADD COLUMN IF NOT EXISTS order_date timestamp, ADD COLUMN IF NOT EXISTS date_notification timestamp;
 
 CREATE TABLE IF NOT EXISTS CourtDocuments (
     id uuid,
@@ -256,7 +268,7 @@ CREATE TABLE IF NOT EXISTS ControlPerson (
 
 CREATE TABLE IF NOT EXISTS DebtorBankCard (
     bank_card_id uuid,
-    deptor_id uuid,
+    debtor_id uuid,
     account_num text,
     bank_name text,
     bank_address text,
@@ -269,6 +281,11 @@ CREATE TABLE IF NOT EXISTS DebtorBankCard (
     comments text,
     PRIMARY KEY (bank_card_id)
 );
+DO $$ BEGIN
+    IF EXISTS (SELECT 1 FROM information_schema.columns WHERE lower(table_name) = 'debtorbankcard' AND column_name = 'deptor_id') THEN
+        ALTER TABLE DebtorBankCard RENAME COLUMN deptor_id TO debtor_id;
+    END IF;
+END $$;
 
 CREATE TABLE IF NOT EXISTS Params (
     param_id uuid,

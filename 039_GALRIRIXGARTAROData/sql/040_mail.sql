@@ -228,8 +228,10 @@ CREATE TABLE IF NOT EXISTS Appointments (
     assignee_id uuid,
     histories text,
     task_status integer,
+    address text,
     PRIMARY KEY (appointment_id)
 );
+ALTER TABLE Appointments ADD COLUMN IF NOT EXISTS address text;
 
 CREATE TABLE IF NOT EXISTS AnalyticsQuery (
     analytics_query_id uuid,

@@ -230,4 +230,97 @@ Public Class ClaimsDataTests
         Assert.Equal("1. За" & vbCrLf & "2. Против", AssemblyBO.GetAgendaVariants(item))
     End Sub
 
+    ' The registry summary of a report: per queue and part, what stands in the registry at the
+    ' date, what was paid on it, how many creditors and claims, and the claims excluded by then.
+    <Fact>
+    Public Sub RegistryTotalsCountWhatStandsInTheRegistryAtTheDate()
+        Dim first = NewCreditor("ООО Первый")
+        Dim second = NewCreditor("ООО Второй")
+        Dim paidClaim = EnterClaim(first, 3, 1, 1000D, New Date(2024, 4, 1))
+        EnterClaim(first, 3, 2, 300D, New Date(2024, 4, 1))
+        Dim laterClaim = EnterClaim(second, 3, 1, 500D, New Date(2024, 6, 1))
+        Pay(paidClaim, 250D, New Date(2024, 5, 1))
+        Dim totals As New RegistryTotalsCalculator(New RegistryTotalsArgs(_manProcId))
+
+        Dim may = New Date(2024, 5, 15)
+        Assert.Equal(1300D, totals.TotalSumClaimQueue(3, may))
+        Assert.Equal(1000D, totals.TotalSumClaimQueue(3, may, False, 2, 0))
+        Assert.Equal(300D, totals.TotalSumClaimQueue(3, may, False, 0, 2))
+        Assert.Equal(250.0, totals.TotalSumPaidQueue(3, may))
+        Assert.Equal(1, totals.CountCreditors(3, 1, may, False))
+
+        Dim july = New Date(2024, 7, 1)
+        Assert.Equal(2, totals.CountCreditors(3, 1, july, False))
+        Assert.Equal(1500D, totals.TotalSumClaim(3, 1, july, False))
+
+        DataAccess.Execute("UPDATE CreditorClaim SET exclude_date = @p1 WHERE claim_id = @p0", Nothing, laterClaim, New Date(2024, 8, 1))
+        Dim september = New Date(2024, 9, 1)
+        Assert.Equal(1, totals.CountInClaims(3, 1, september, False))
+        Assert.Equal(1, totals.CountExClaims(3, 1, september))
+        Assert.Equal(1500D, totals.TotalSumClaim(3, 1, september, True))
+    End Sub
+
+    ' A pledge's share is its sum over the sum of the claim it secures, or of the co-creditors' claims.
+    <Fact>
+    Public Sub PawnShareIsTakenOfTheClaimOrOfTheCoCreditorsClaims()
+        Dim ds As New CreditorRegistryDS()
+        Dim group = Guid.NewGuid()
+        For Each sum In {400D, 600D}
+            Dim claim = CreditorClaimBO.NewCreditorClaimRow(ds)
+            claim.claim_sum = sum
+            claim.claim_group_id = group
+            ds.CreditorClaim.AddCreditorClaimRow(claim)
+        Next
+        Dim pawn = CreditorClaimPawnBO.NewCreditorClaimPawnRow(ds)
+        pawn.pawn_sum = 200D
+
+        RegistryTotalsCalculator.CalcPawnPercent(pawn, ds.CreditorClaim(0).claim_id, ds.CreditorClaim)
+        Assert.Equal(0.5D, pawn._percent)
+        RegistryTotalsCalculator.CalcPawnPercentForCoCreditors(pawn, group, ds.CreditorClaim)
+        Assert.Equal(0.2D, pawn._percent)
+    End Sub
+
+    ' The registry prints a claim's creditor with his details, addresses and bank.
+    <Fact>
+    Public Sub CreditorInfoOfAClaimNamesTheCreditorAndHisDetails()
+        Dim creditor = NewCreditor("ООО Банк-Кредитор")
+        DataAccess.Execute("UPDATE Contact SET inn = '7702000000', director = 'Иванов И.И.' WHERE contact_id = @p0", Nothing, creditor)
+        Dim claimId = EnterClaim(creditor, 3, 1, 100D, New Date(2024, 4, 1))
+
+        Dim info = CreditorBO.GetCreditorInfo(CreditorClaimBO.GetById(claimId).CreditorClaim(0))
+
+        Assert.Equal("ООО Банк-Кредитор", info(0))
+        Assert.Equal("ИНН 7702000000", info(1))
+        Assert.Equal("Иванов И.И.", info(4))
+        Dim contacts = CreditorBO.GetListByDeptorEx(_manProcId, True, Date.MinValue)
+        Assert.Contains(contacts.Contact, Function(c) c.contact_id = creditor)
+    End Sub
+
+    ' A meeting coming within the days gives the user one notice, however often the check runs;
+    ' a meeting already held gives none.
+    <Fact>
+    Public Sub ComingMeetingIsNotifiedOnce()
+        Dim procedures As New ManagerProcedureDS()
+        Dim procedure = ManagerProcedureBO.NewManagerProcedureRow(procedures)
+        procedure.manproc_id = _manProcId
+        procedure.deptor_id = Guid.NewGuid()
+        Dim meetings As New AssemblyDS()
+        For Each done In {False, True}
+            Dim meeting = AssemblyBO.NewAssemblyDatesRow(meetings)
+            meeting.manproc_id = _manProcId
+            meeting.assembly_date = Date.Today.AddDays(3)
+            meeting.done = done
+            meetings.Assembly.AddAssemblyRow(meeting)
+        Next
+        AssemblyBO.Create(meetings)
+        Dim userId = Guid.NewGuid()
+
+        For i = 1 To 2
+            MessageBO.CheckNewAssembly(procedures, New DeptorDS(), userId, 7, False, DBCommon.g_Connection, Date.MinValue)
+        Next
+
+        Assert.Equal(1L, CLng(DataAccess.ExecuteScalar("SELECT COUNT(*) FROM Messages WHERE user_id = @p0 AND object_id = @p1", Nothing, userId, meetings.Assembly(0).assembly_id)))
+        Assert.Equal(1L, CLng(DataAccess.ExecuteScalar("SELECT COUNT(*) FROM Messages WHERE user_id = @p0", Nothing, userId)))
+    End Sub
+
 End Class

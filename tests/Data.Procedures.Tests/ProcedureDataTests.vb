@@ -242,4 +242,94 @@ Public Class ProcedureDataTests
         Assert.Empty(CourtDocumentsBO.GetCourtDocList(manProcId, False))
     End Sub
 
+    ' A worker imported with his name gets a contact of his own and is read back by it; one
+    ' dismissed before a date no longer counts at that date.
+    <Fact>
+    Public Sub WorkerIsSavedWithHisContactAndCountedUntilDismissed()
+        Dim deptorId = NewDeptor("ООО Завод")
+        Dim ds As New WorkerDS()
+        For Each name In {"Сидоров", "Кузнецов"}
+            Dim row = ds.Worker.NewWorkerRow()
+            row.worker_id = Guid.NewGuid()
+            row.deptor_id = deptorId
+            row.lastname = name
+            row.firstname = "Пётр"
+            row.fired = name = "Кузнецов"
+            If row.fired Then row.date_fired = New Date(2024, 2, 1)
+            ds.Worker.AddWorkerRow(row)
+        Next
+        WorkerBO.Create(ds)
+
+        Assert.Equal(2, WorkerBO.GetByDeptorId(deptorId).Worker.Count)
+        Assert.Equal("Сидоров Пётр", WorkerBO.GetWorkerName(ds.Worker(0).worker_id))
+        Dim working = WorkerBO.GetWorkerByDateDeptorId(deptorId, New Date(2024, 3, 1))
+        Assert.Equal("Сидоров", Assert.Single(working.Worker).lastname)
+        Assert.Equal(2, WorkerBO.GetWorkerByDateDeptorId(deptorId, New Date(2024, 1, 1)).Worker.Count)
+    End Sub
+
+    ' A document's template takes the parameters its filter names, from the catalogue.
+    <Fact>
+    Public Sub ParametersNamedByTheFilterAreTakenFromTheCatalogue()
+        Dim ds As New ParamsDS()
+        Dim ids As New List(Of Guid)
+        For Each name In {"debtor.name", "debtor.inn", "manager.name"}
+            Dim row = ds.Params.NewParamsRow()
+            row.param_id = Guid.NewGuid()
+            row.name = name
+            row.datasource = name.Split("."c)(0)
+            row.dataname = name.Split("."c)(1)
+            ds.Params.AddParamsRow(row)
+            ids.Add(row.param_id)
+        Next
+        DataAccess.Update(ds.Params)
+        Dim documentId = Guid.NewGuid()
+
+        Dim found = ParamBO.GetBySetQuery(documentId, String.Format("param_id = '{{{0}}}' OR param_id = '{{{1}}}'", ids(0), ids(2)))
+
+        Assert.Equal({"debtor.name", "manager.name"}, found.Params.Select(Function(p) p.name).ToArray())
+        Assert.All(found.Params, Sub(p) Assert.Equal(documentId, p.document_id))
+        Assert.Equal("debtor", ParamBO.GetByParamId(ids(1)).Params(0).datasource)
+    End Sub
+
+    ' A procedure hands nothing on until its settings are saved; the manager's consent is kept once.
+    <Fact>
+    Public Sub ExchangeSettingsOfAProcedureAreOffUntilSaved()
+        Dim managerId = NewManager()
+        Dim manProcId = NewProcedure(managerId, NewDeptor("ООО Обмен"), DBCommon.ManagerProcedureType.Bankruptcy)
+
+        Dim ds = DataExchangeBO.GetProcedureListByManagerId(managerId, Nothing)
+        Dim row = Assert.Single(ds.DataExchange)
+        Assert.False(row.is_use_data_mart)
+        Assert.Equal("А40-1/2024", row._case_number)
+        Assert.Equal(0, DataExchangeBO.GetProceduresWithDataExchangeByManager(managerId, Nothing).DataExchange.Count)
+
+        row.is_use_data_mart = True
+        DataExchangeBO.UpdateManagerProcedure(ds)
+        Assert.True(DataExchangeBO.GetByManprocId(manProcId).DataExchange(0).is_use_data_mart)
+        Assert.Equal(1, DataExchangeBO.GetProceduresWithDataExchangeByManager(managerId, Nothing).DataExchange.Count)
+
+        ManagerDataExchangeBO.UpdateIsAcceptDatamart(managerId, False)
+        ManagerDataExchangeBO.UpdateIsAcceptDatamart(managerId, True)
+        Assert.True(Assert.Single(ManagerDataExchangeBO.GetByManagerId(managerId).ManagerDataExchange).is_accept_data_mart)
+    End Sub
+
+    ' The debtor's cards are found by the account they are on.
+    <Fact>
+    Public Sub BankCardsAreFoundByTheirAccount()
+        Dim debtorId = NewDeptor("Иванов Иван")
+        Dim ds As New DebtorBankCardDS()
+        For Each account In {"40817810000000000001", "40817810000000000002"}
+            Dim card = DebtorBankCardBO.NewDebtorBankCardRow(ds)
+            card.debtor_id = debtorId
+            card.account_num = account
+            card.card_num = "2200 0000 0000 000" & account.Last()
+            ds.DebtorBankCard.AddDebtorBankCardRow(card)
+        Next
+        DebtorBankCardBO.Create(ds)
+
+        Dim found = DebtorBankCardBO.GetByAccountNumber("40817810000000000002", debtorId)
+        Assert.Equal("2200 0000 0000 0002", Assert.Single(found.DebtorBankCard).card_num)
+        Assert.Equal(2, DebtorBankCardBO.GetCardNums(debtorId).Count)
+    End Sub
+
 End Class

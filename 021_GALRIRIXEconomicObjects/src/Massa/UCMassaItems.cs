@@ -21,6 +21,19 @@ namespace GALRIRIX.Economic.Objects.Massa
             txtName = AddRow("Наименование:");
         }
 
+        /// <summary>
+        /// A row whose "..." button calls pick; a host's subclass overrides the picker.
+        /// </summary>
+        protected TextBox AddPickRow(string title, EventHandler pick)
+        {
+            TextBox box = AddRow(title);
+            box.Width -= 30;
+            Button button = new Button() { Text = "...", Left = box.Right + 4, Top = box.Top, Width = 26, Height = box.Height };
+            button.Click += pick;
+            Controls.Add(button);
+            return box;
+        }
+
         protected TextBox AddRow(string title)
         {
             Controls.Add(new Label() { Text = title, Left = 8, Top = _top + 3, Width = 150 });
@@ -62,25 +75,48 @@ namespace GALRIRIX.Economic.Objects.Massa
     public class UCMassaCash : UCMassaFields
     {
         private TextBox txtAmount;
+        private TextBox txtBank;
+        private object _bank;
 
         public override Type CurrentType { get { return typeof(MassaCash); } }
 
         public UCMassaCash()
         {
             txtAmount = AddRow("Сумма:");
+            txtBank = AddPickRow("Банк:", delegate
+            {
+                UIParameter bank = GetBank();
+                if (bank == null) return;
+                _bank = bank;
+                txtBank.Text = bank.Name;
+            });
+            txtBank.ReadOnly = true;
             AddNotes();
+        }
+
+        /// <summary>
+        /// Picks the bank of the cash; null leaves the current one. Without a host there is nothing to pick from.
+        /// </summary>
+        protected virtual UIParameter GetBank()
+        {
+            return null;
         }
 
         public override void DataLoad(IEconomicItem item)
         {
             base.DataLoad(item);
-            if (item is IMassaCash) txtAmount.Text = GetText(((IMassaCash)item).Amount);
+            if (!(item is IMassaCash)) return;
+            txtAmount.Text = GetText(((IMassaCash)item).Amount);
+            _bank = ((IMassaCash)item).Bank;
+            txtBank.Text = GetText(_bank);
         }
 
         public override void DataSave(IEconomicItem item)
         {
             base.DataSave(item);
-            if (item is IMassaCash) ((IMassaCash)item).Amount = ParseDouble(txtAmount.Text);
+            if (!(item is IMassaCash)) return;
+            ((IMassaCash)item).Amount = ParseDouble(txtAmount.Text);
+            ((IMassaCash)item).Bank = _bank;
         }
     }
 
@@ -129,7 +165,13 @@ namespace GALRIRIX.Economic.Objects.Massa
 
         public UCMassaDeptorsDebt()
         {
-            txtDebitor = AddRow("Дебитор:");
+            txtDebitor = AddPickRow("Дебитор:", delegate
+            {
+                UIParameterDebitor debitor = GetDebitor();
+                if (debitor == null) return;
+                txtDebitor.Text = debitor.Name;
+                txtDebitorAddress.Text = debitor.Address;
+            });
             txtDebitorAddress = AddRow("Адрес дебитора:");
             txtINN = AddRow("ИНН:");
             txtAmount = AddRow("Сумма:");
@@ -138,6 +180,14 @@ namespace GALRIRIX.Economic.Objects.Massa
             AddNotes();
             chIsExclude = new CheckBox() { Text = "Исключено из конкурсной массы", Left = 160, Top = txtNotes.Bottom + 6, Width = 300 };
             Controls.Add(chIsExclude);
+        }
+
+        /// <summary>
+        /// Picks the debitor (name and address); null leaves the typed ones. Without a host there is nothing to pick from.
+        /// </summary>
+        protected virtual UIParameterDebitor GetDebitor()
+        {
+            return null;
         }
 
         public override void DataLoad(IEconomicItem item)
@@ -166,6 +216,24 @@ namespace GALRIRIX.Economic.Objects.Massa
             debt.Date = ParseDateOrNull(txtDate.Text);
             debt.AssessedValue = ParseDouble(txtAssessedValue.Text);
             debt.IsExclude = chIsExclude.Checked;
+        }
+    }
+
+    /// <summary>
+    /// A debitor picked for a receivable: its name and address.
+    /// </summary>
+    public class UIParameterDebitor : UIParameter
+    {
+        public const string PARAM_ADDRESS = "address";
+
+        public string Address
+        {
+            get { return this.GetValue(PARAM_ADDRESS) as string; }
+            set { this.AddValue(PARAM_ADDRESS, value); }
+        }
+
+        public UIParameterDebitor(string name) : base(name)
+        {
         }
     }
 }

@@ -298,6 +298,26 @@ Namespace GALRIRIX.GARTARO.Data.BO
             Return Create(ds, trans)
         End Function
 
+        ''' <summary>The banks whose name, short name, INN or BIK holds the text; with withBranches also their branches.</summary>
+        Public Shared Function FindBankByString(ByVal text As String, ByVal withBranches As Boolean) As ContactDS
+            Return Load("WHERE C.type_id = @p1 AND (@p2 OR COALESCE(C.bank_branch_name, '') = '') AND (LOWER(C.lastname) LIKE '%' || LOWER(@p0) || '%' OR " &
+                        "LOWER(C.shortname) LIKE '%' || LOWER(@p0) || '%' OR C.inn LIKE '%' || @p0 || '%' OR C.bank_bik LIKE '%' || @p0 || '%')",
+                        Nothing, If(text, ""), DBCommon.GetGuid(DBCommon.ContactType.Bank), withBranches)
+        End Function
+
+        ''' <summary>The branches of the bank of that INN whose branch name, name, address or BIK holds the text.</summary>
+        Public Shared Function FindBankBranch(ByVal text As String, ByVal bankInn As String, Optional ByVal trans As IDbTransaction = Nothing) As ContactDS
+            Return Load("WHERE C.type_id = @p1 AND TRIM(C.inn) = TRIM(@p2) AND (LOWER(COALESCE(C.bank_branch_name, '')) LIKE '%' || LOWER(@p0) || '%' OR " &
+                        "LOWER(C.lastname) LIKE '%' || LOWER(@p0) || '%' OR LOWER(COALESCE(C.fulladdress, C.a_address, '')) LIKE '%' || LOWER(@p0) || '%' OR " &
+                        "C.bank_bik LIKE '%' || @p0 || '%')", trans, If(text, ""), DBCommon.GetGuid(DBCommon.ContactType.Bank), If(bankInn, ""))
+        End Function
+
+        ''' <summary>The debtor's credit organizations, each once without its accounts: the banks linked to the debtor or holding its accounts.</summary>
+        Public Shared Function GetBankWithoutAccount(ByVal deptorId As Guid) As ContactDS
+            Return Load("WHERE C.type_id = @p1 AND (C.contact_id IN (SELECT DC.contact_id FROM DeptorContacts DC WHERE DC.deptor_id = @p0) OR " &
+                        "C.contact_id IN (SELECT DA.account_contact_id FROM DeptorAccount DA WHERE DA.deptor_id = @p0))", Nothing, deptorId, DBCommon.GetGuid(DBCommon.ContactType.Bank))
+        End Function
+
     End Class
 
 End Namespace

@@ -8,8 +8,10 @@ Namespace GALRIRIX.GARTARO.Domain.Debtor
 
         Public Class DebtorFullInfo
             Public Property полноеИмя As String
+            ''' <summary>The full name in the genitive.</summary>
+            Public Property полноеИмяРодПадеж As String
             Public Property сокрИмя As String
-            ''' <summary>The name in the genitive. Not declined here: 039 has no declension (the name as stored).</summary>
+            ''' <summary>The short name in the genitive (StringUtils.GetTextToPadezh).</summary>
             Public Property FullNameGenetive As String
             Public Property инн As String
             Public Property кпп As String

@@ -221,7 +221,9 @@ Namespace GALRIRIX.GARTARO.Data.BO
             Dim name = DBCommon.StringDBValue(row, "name")
             Return New GALRIRIX.GARTARO.Domain.Debtor.DebtorData.DebtorFullInfo() With {
                 .полноеИмя = If(DBCommon.StringDBValue(row, "fullname") = "", name, row.fullname), .сокрИмя = GetShortDebtorName(row),
-                .FullNameGenetive = name, .инн = DBCommon.StringDBValue(row, "inn"), .кпп = DBCommon.StringDBValue(row, "kpp"),
+                .FullNameGenetive = GALRIRIX.GARTARO.Common.StringUtils.GetTextToPadezh(name, GALRIRIX.GARTARO.Common.Padezh.Родительный),
+                .полноеИмяРодПадеж = GALRIRIX.GARTARO.Common.StringUtils.GetTextToPadezh(If(DBCommon.StringDBValue(row, "fullname") = "", name, row.fullname), GALRIRIX.GARTARO.Common.Padezh.Родительный),
+                .инн = DBCommon.StringDBValue(row, "inn"), .кпп = DBCommon.StringDBValue(row, "kpp"),
                 .огрн = DBCommon.StringDBValue(row, "ogrn"), .снилс = DBCommon.StringDBValue(row, "snils"),
                 .адрес = GetDeptorAddress(deptorId, Nothing, False), .почтовыйАдрес = GetDeptorAddress(deptorId, Nothing, True),
                 .рукПолноеИмя = GetDebtorManagerFullName(row), .рукСокрИмя = GetDeptorManagerName(deptorId, Nothing, False),

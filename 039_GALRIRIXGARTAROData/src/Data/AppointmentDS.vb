@@ -38,6 +38,7 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("assignee_id", GetType(Guid))
                 AddColumn("histories", GetType(String))
                 AddColumn("task_status", GetType(Integer))
+                AddColumn("address", GetType(String))
             End Sub
 
             Public Function NewAppointmentsRow() As AppointmentsRow

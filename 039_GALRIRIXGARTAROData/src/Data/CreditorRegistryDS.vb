@@ -84,6 +84,9 @@ Namespace GALRIRIX.GARTARO.Data
                 Columns.Add("_a_address", GetType(String))
                 Columns.Add("_post_index", GetType(String))
                 Columns.Add("_region1", GetType(String))
+                Columns.Add("_passport_series", GetType(String))
+                Columns.Add("_passport_number", GetType(String))
+                Columns.Add("_passport_given", GetType(String))
             End Sub
 
             Public Function NewCreditorRegistryRow() As CreditorRegistryRow

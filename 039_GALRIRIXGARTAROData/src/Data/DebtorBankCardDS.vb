@@ -20,7 +20,7 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub New()
                 MyBase.New("DebtorBankCard", "DebtorBankCard")
                 AddColumn("bank_card_id", GetType(Guid), True)
-                AddColumn("deptor_id", GetType(Guid))
+                AddColumn("debtor_id", GetType(Guid))
                 AddColumn("account_num", GetType(String))
                 AddColumn("bank_name", GetType(String))
                 AddColumn("bank_address", GetType(String))
@@ -67,19 +67,19 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub Setbank_card_idNull()
                 SetNull("bank_card_id")
             End Sub
-            Public Property deptor_id As Guid
+            Public Property debtor_id As Guid
                 Get
-                    Return GetValue(Of Guid)("deptor_id")
+                    Return GetValue(Of Guid)("debtor_id")
                 End Get
                 Set(ByVal value As Guid)
-                    SetValue("deptor_id", value)
+                    SetValue("debtor_id", value)
                 End Set
             End Property
-            Public Function Isdeptor_idNull() As Boolean
-                Return IsNull("deptor_id")
+            Public Function Isdebtor_idNull() As Boolean
+                Return IsNull("debtor_id")
             End Function
-            Public Sub Setdeptor_idNull()
-                SetNull("deptor_id")
+            Public Sub Setdebtor_idNull()
+                SetNull("debtor_id")
             End Sub
             Public Property account_num As String
                 Get

@@ -70,6 +70,11 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("account_contact_id", GetType(Guid))
                 AddColumn("ifns_id", GetType(Guid))
                 AddColumn("closed", GetType(Boolean))
+                AddColumn("egrulexclusionnumber", GetType(String))
+                AddColumn("egrulexclusiondate", GetType(DateTime))
+                AddColumn("account", GetType(String))
+                AddColumn("manager_type", GetType(Integer))
+                AddColumn("securitylevel", GetType(Integer))
             End Sub
 
             Public Function NewDeptorRow() As DeptorRow
@@ -805,6 +810,76 @@ Namespace GALRIRIX.GARTARO.Data
             End Function
             Public Sub SetclosedNull()
                 SetNull("closed")
+            End Sub
+            Public Property egrulexclusionnumber As String
+                Get
+                    Return GetValue(Of String)("egrulexclusionnumber")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("egrulexclusionnumber", value)
+                End Set
+            End Property
+            Public Function IsegrulexclusionnumberNull() As Boolean
+                Return IsNull("egrulexclusionnumber")
+            End Function
+            Public Sub SetegrulexclusionnumberNull()
+                SetNull("egrulexclusionnumber")
+            End Sub
+            Public Property egrulexclusiondate As DateTime
+                Get
+                    Return GetValue(Of DateTime)("egrulexclusiondate")
+                End Get
+                Set(ByVal value As DateTime)
+                    SetValue("egrulexclusiondate", value)
+                End Set
+            End Property
+            Public Function IsegrulexclusiondateNull() As Boolean
+                Return IsNull("egrulexclusiondate")
+            End Function
+            Public Sub SetegrulexclusiondateNull()
+                SetNull("egrulexclusiondate")
+            End Sub
+            Public Property account As String
+                Get
+                    Return GetValue(Of String)("account")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("account", value)
+                End Set
+            End Property
+            Public Function IsaccountNull() As Boolean
+                Return IsNull("account")
+            End Function
+            Public Sub SetaccountNull()
+                SetNull("account")
+            End Sub
+            Public Property manager_type As Integer
+                Get
+                    Return GetValue(Of Integer)("manager_type")
+                End Get
+                Set(ByVal value As Integer)
+                    SetValue("manager_type", value)
+                End Set
+            End Property
+            Public Function Ismanager_typeNull() As Boolean
+                Return IsNull("manager_type")
+            End Function
+            Public Sub Setmanager_typeNull()
+                SetNull("manager_type")
+            End Sub
+            Public Property securitylevel As Integer
+                Get
+                    Return GetValue(Of Integer)("securitylevel")
+                End Get
+                Set(ByVal value As Integer)
+                    SetValue("securitylevel", value)
+                End Set
+            End Property
+            Public Function IssecuritylevelNull() As Boolean
+                Return IsNull("securitylevel")
+            End Function
+            Public Sub SetsecuritylevelNull()
+                SetNull("securitylevel")
             End Sub
         End Class
 

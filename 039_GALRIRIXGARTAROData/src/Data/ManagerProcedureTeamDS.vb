@@ -33,6 +33,14 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("founding_source", GetType(String))
                 AddColumn("payment_type", GetType(String))
                 AddColumn("starting_date", GetType(DateTime))
+                AddColumn("is_organization", GetType(Boolean))
+                AddColumn("regularity", GetType(Integer))
+                AddColumn("contract", GetType(String))
+                AddColumn("doc_kind", GetType(String))
+                AddColumn("doc_number", GetType(String))
+                AddColumn("doc_date", GetType(DateTime))
+                AddColumn("expiration_type", GetType(Integer))
+                AddColumn("category_id", GetType(Guid))
                 Columns.Add("firstname", GetType(String))
                 Columns.Add("lastname", GetType(String))
                 Columns.Add("middlename", GetType(String))
@@ -310,6 +318,118 @@ Namespace GALRIRIX.GARTARO.Data
             End Function
             Public Sub SetfullnameNull()
                 SetNull("fullname")
+            End Sub
+            Public Property is_organization As Boolean
+                Get
+                    Return GetValue(Of Boolean)("is_organization")
+                End Get
+                Set(ByVal value As Boolean)
+                    SetValue("is_organization", value)
+                End Set
+            End Property
+            Public Function Isis_organizationNull() As Boolean
+                Return IsNull("is_organization")
+            End Function
+            Public Sub Setis_organizationNull()
+                SetNull("is_organization")
+            End Sub
+            Public Property regularity As Integer
+                Get
+                    Return GetValue(Of Integer)("regularity")
+                End Get
+                Set(ByVal value As Integer)
+                    SetValue("regularity", value)
+                End Set
+            End Property
+            Public Function IsregularityNull() As Boolean
+                Return IsNull("regularity")
+            End Function
+            Public Sub SetregularityNull()
+                SetNull("regularity")
+            End Sub
+            Public Property contract As String
+                Get
+                    Return GetValue(Of String)("contract")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("contract", value)
+                End Set
+            End Property
+            Public Function IscontractNull() As Boolean
+                Return IsNull("contract")
+            End Function
+            Public Sub SetcontractNull()
+                SetNull("contract")
+            End Sub
+            Public Property doc_kind As String
+                Get
+                    Return GetValue(Of String)("doc_kind")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("doc_kind", value)
+                End Set
+            End Property
+            Public Function Isdoc_kindNull() As Boolean
+                Return IsNull("doc_kind")
+            End Function
+            Public Sub Setdoc_kindNull()
+                SetNull("doc_kind")
+            End Sub
+            Public Property doc_number As String
+                Get
+                    Return GetValue(Of String)("doc_number")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("doc_number", value)
+                End Set
+            End Property
+            Public Function Isdoc_numberNull() As Boolean
+                Return IsNull("doc_number")
+            End Function
+            Public Sub Setdoc_numberNull()
+                SetNull("doc_number")
+            End Sub
+            Public Property doc_date As DateTime
+                Get
+                    Return GetValue(Of DateTime)("doc_date")
+                End Get
+                Set(ByVal value As DateTime)
+                    SetValue("doc_date", value)
+                End Set
+            End Property
+            Public Function Isdoc_dateNull() As Boolean
+                Return IsNull("doc_date")
+            End Function
+            Public Sub Setdoc_dateNull()
+                SetNull("doc_date")
+            End Sub
+            Public Property expiration_type As Integer
+                Get
+                    Return GetValue(Of Integer)("expiration_type")
+                End Get
+                Set(ByVal value As Integer)
+                    SetValue("expiration_type", value)
+                End Set
+            End Property
+            Public Function Isexpiration_typeNull() As Boolean
+                Return IsNull("expiration_type")
+            End Function
+            Public Sub Setexpiration_typeNull()
+                SetNull("expiration_type")
+            End Sub
+            Public Property category_id As Guid
+                Get
+                    Return GetValue(Of Guid)("category_id")
+                End Get
+                Set(ByVal value As Guid)
+                    SetValue("category_id", value)
+                End Set
+            End Property
+            Public Function Iscategory_idNull() As Boolean
+                Return IsNull("category_id")
+            End Function
+            Public Sub Setcategory_idNull()
+                SetNull("category_id")
             End Sub
         End Class
 

@@ -28,6 +28,15 @@ Namespace GALRIRIX.GARTARO.Data
                 Columns.Add("firstname", GetType(String))
                 Columns.Add("lastname", GetType(String))
                 Columns.Add("middlename", GetType(String))
+                AddColumn("snils", GetType(String))
+                AddColumn("position", GetType(String))
+                AddColumn("sex", GetType(Boolean))
+                AddColumn("order_date", GetType(DateTime))
+                AddColumn("date_notification", GetType(DateTime))
+                Columns.Add("post_index", GetType(String))
+                Columns.Add("region1", GetType(String))
+                Columns.Add("city", GetType(String))
+                Columns.Add("a_address", GetType(String))
             End Sub
 
             Public Function NewWorkerRow() As WorkerRow
@@ -175,6 +184,132 @@ Namespace GALRIRIX.GARTARO.Data
             End Function
             Public Sub SetmiddlenameNull()
                 SetNull("middlename")
+            End Sub
+            Public Property snils As String
+                Get
+                    Return GetValue(Of String)("snils")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("snils", value)
+                End Set
+            End Property
+            Public Function IssnilsNull() As Boolean
+                Return IsNull("snils")
+            End Function
+            Public Sub SetsnilsNull()
+                SetNull("snils")
+            End Sub
+            Public Property position As String
+                Get
+                    Return GetValue(Of String)("position")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("position", value)
+                End Set
+            End Property
+            Public Function IspositionNull() As Boolean
+                Return IsNull("position")
+            End Function
+            Public Sub SetpositionNull()
+                SetNull("position")
+            End Sub
+            Public Property sex As Boolean
+                Get
+                    Return GetValue(Of Boolean)("sex")
+                End Get
+                Set(ByVal value As Boolean)
+                    SetValue("sex", value)
+                End Set
+            End Property
+            Public Function IssexNull() As Boolean
+                Return IsNull("sex")
+            End Function
+            Public Sub SetsexNull()
+                SetNull("sex")
+            End Sub
+            Public Property order_date As DateTime
+                Get
+                    Return GetValue(Of DateTime)("order_date")
+                End Get
+                Set(ByVal value As DateTime)
+                    SetValue("order_date", value)
+                End Set
+            End Property
+            Public Function Isorder_dateNull() As Boolean
+                Return IsNull("order_date")
+            End Function
+            Public Sub Setorder_dateNull()
+                SetNull("order_date")
+            End Sub
+            Public Property date_notification As DateTime
+                Get
+                    Return GetValue(Of DateTime)("date_notification")
+                End Get
+                Set(ByVal value As DateTime)
+                    SetValue("date_notification", value)
+                End Set
+            End Property
+            Public Function Isdate_notificationNull() As Boolean
+                Return IsNull("date_notification")
+            End Function
+            Public Sub Setdate_notificationNull()
+                SetNull("date_notification")
+            End Sub
+            Public Property post_index As String
+                Get
+                    Return GetValue(Of String)("post_index")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("post_index", value)
+                End Set
+            End Property
+            Public Function Ispost_indexNull() As Boolean
+                Return IsNull("post_index")
+            End Function
+            Public Sub Setpost_indexNull()
+                SetNull("post_index")
+            End Sub
+            Public Property region1 As String
+                Get
+                    Return GetValue(Of String)("region1")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("region1", value)
+                End Set
+            End Property
+            Public Function Isregion1Null() As Boolean
+                Return IsNull("region1")
+            End Function
+            Public Sub Setregion1Null()
+                SetNull("region1")
+            End Sub
+            Public Property city As String
+                Get
+                    Return GetValue(Of String)("city")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("city", value)
+                End Set
+            End Property
+            Public Function IscityNull() As Boolean
+                Return IsNull("city")
+            End Function
+            Public Sub SetcityNull()
+                SetNull("city")
+            End Sub
+            Public Property a_address As String
+                Get
+                    Return GetValue(Of String)("a_address")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("a_address", value)
+                End Set
+            End Property
+            Public Function Isa_addressNull() As Boolean
+                Return IsNull("a_address")
+            End Function
+            Public Sub Seta_addressNull()
+                SetNull("a_address")
             End Sub
         End Class
 

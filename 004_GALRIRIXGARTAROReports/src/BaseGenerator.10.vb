@@ -326,7 +326,7 @@ Partial Public MustInherit Class BaseGenerator
     ''' in plain units. Otherwise only those with has_request&lt;&gt;0 are listed, scaled to
     ''' thousands when the settings ask for it for this kind of procedure.
     ''' </summary>
-    Protected Function GetDebitorTable(ByVal IsSRO As Boolean, ByVal IsFA As Boolean) As String
+    Protected Function GetDebitorTable(ByVal IsSRO As Boolean, Optional ByVal IsFA As Boolean = False) As String
         Dim sb As New StringBuilder
         Dim dsDeptors As DeptorsDebtDS
         Dim iCounter As Long
@@ -548,14 +548,14 @@ Partial Public MustInherit Class BaseGenerator
         ' row, throws here or on the next line.
         Dim managerRow As ManagerProcedureDS.ManagerProcedureRow = ManagerProcedureCache.ManagerProcedure(0)
 
-        Dim procedureRow As ProcedureDS.ProcedureRow = BO.ProcedureBO.GetById(managerRow.procedure_id, Nothing).Procedure(0)
+        Dim procedureRow As ProcedureDS.ProcedureRow = Data.BO.ProcedureBO.GetById(managerRow.procedure_id, Nothing).Procedure(0)
         ' Ip and DeptorDep are tested before Fin, so a procedure whose own id and parent fall
         ' on both sides takes the first branch.
         If ((managerRow.procedure_id = ipProcedureID) OrElse _
             (Not procedureRow.Isparent_idNull AndAlso procedureRow.parent_id = ipProcedureID)) OrElse _
            ((managerRow.procedure_id = depProcedureID) OrElse _
             (Not procedureRow.Isparent_idNull AndAlso procedureRow.parent_id = depProcedureID)) Then
-            ds = BO.ManagerProcedureBO.GetByDepProcParID(managerRow.deptor_id, DBCommon.GetGuid(ManagerProcedureType.DeptorDep))
+            ds = Data.BO.ManagerProcedureBO.GetByDepProcParID(managerRow.deptor_id, DBCommon.GetGuid(ManagerProcedureType.DeptorDep))
         ElseIf ((managerRow.procedure_id = finProcedureID) OrElse _
               (Not procedureRow.Isparent_idNull AndAlso procedureRow.parent_id = finProcedureID)) Then
             ' Only ever set to True, so the caller's variable must start as False.

@@ -291,7 +291,7 @@ Partial Public MustInherit Class BaseGenerator
     If ManagerProcedureCache.ManagerProcedure.Count > 0 Then
       Dim result As StringBuilder = New StringBuilder
       Dim mngrProcRow As ManagerProcedureDS.ManagerProcedureRow = ManagerProcedureCache.ManagerProcedure(0)
-      Dim contactDS As ContactDS = BO.ContactBO.GetById(mngrProcRow.contact_id, Nothing)
+      Dim contactDS As ContactDS = Data.BO.ContactBO.GetById(mngrProcRow.contact_id, Nothing)
 
       If contactDS.Contact.Count > 0 Then
 
@@ -319,7 +319,7 @@ Partial Public MustInherit Class BaseGenerator
         result.Append(IIf(isPhysical, GetDeptorNameTvorForPhysical, GetDeptorName()))
 
 
-        Dim deptorDS As DeptorDS = BO.DeptorBO.GetById(mngrProcRow.deptor_id, Nothing)
+        Dim deptorDS As DeptorDS = Data.BO.DeptorBO.GetById(mngrProcRow.deptor_id, Nothing)
         If deptorDS.Deptor.Count > 0 AndAlso includeAddress = True Then
           If isPhysical Then
             Dim sDateBirth As String = "_____"
@@ -422,7 +422,7 @@ Partial Public MustInherit Class BaseGenerator
       Dim isNP As Boolean = procedure.p_shortname.ToLower = "ри"
       Dim isSRO As Boolean = procedure.p_shortname.ToLower = "рд"
 
-      Dim contactFio As String = StringUtils.GetTextToPadezh(BO.ContactBO.GetById(procedure.contact_id, Nothing).Contact(0).lastname, Padezh.Tvoritelniy)
+      Dim contactFio As String = StringUtils.GetTextToPadezh(Data.BO.ContactBO.GetById(procedure.contact_id, Nothing).Contact(0).lastname, Padezh.Tvoritelniy)
 
       Dim simpleProcedure As Boolean = IsSimpleProcedure(documentId)
 
@@ -456,8 +456,8 @@ Partial Public MustInherit Class BaseGenerator
         result.Append(m_Address(deptor, isNP, simpleProcedure))
       Else
         result.Append(deptor.name)
-        result.Append(" (ОГРН ").Append(BO.ManagerProcedureBO.CheckDBNull(deptor, "ogrn", "________________"))
-        result.Append(", ИНН ").Append(BO.ManagerProcedureBO.CheckDBNull(deptor, "inn", "____________"))
+        result.Append(" (ОГРН ").Append(Data.BO.ManagerProcedureBO.CheckDBNull(deptor, "ogrn", "________________"))
+        result.Append(", ИНН ").Append(Data.BO.ManagerProcedureBO.CheckDBNull(deptor, "inn", "____________"))
         result.Append(", адрес: ")
         result.Append(StringUtils.Address(deptor.post_index, deptor.region1,
                                           deptor.city, deptor.a_address, StringUtils.AddressForm.full)).Append(") ")
@@ -477,8 +477,8 @@ Partial Public MustInherit Class BaseGenerator
       End If
       result.Append(" управляющим утвержден ")
       result.Append(GetManagerName(False))
-      result.Append(" (ИНН ").Append(BO.ManagerProcedureBO.CheckDBNull(manager, "inn", "____________"))
-      result.Append(", СНИЛС ").Append(BO.ManagerProcedureBO.CheckDBNull(manager, "snils", "________________"))
+      result.Append(" (ИНН ").Append(Data.BO.ManagerProcedureBO.CheckDBNull(manager, "inn", "____________"))
+      result.Append(", СНИЛС ").Append(Data.BO.ManagerProcedureBO.CheckDBNull(manager, "snils", "________________"))
 
       If showFullAddress = False Then
         If simpleProcedure Then
@@ -488,7 +488,7 @@ Partial Public MustInherit Class BaseGenerator
         End If
         ' The correspondence address falls back from c_address to the manager's address parts,
         ' then to a blank line.
-        contactTitulName = BO.ManagerProcedureBO.CheckDBNull(manager, "c_address", String.Empty)
+        contactTitulName = Data.BO.ManagerProcedureBO.CheckDBNull(manager, "c_address", String.Empty)
         If String.IsNullOrEmpty(contactTitulName) Then contactTitulName = StringUtils.Address(manager.a_index, manager.a_region, manager.a_city, manager.a_address, StringUtils.AddressForm.full)
         If String.IsNullOrEmpty(contactTitulName) Then contactTitulName = "____________"
         result.Append(contactTitulName)
@@ -502,9 +502,9 @@ Partial Public MustInherit Class BaseGenerator
       result.Append(" ").Append(Chr(150)).Append(" член ") _
                                          .Append(contactTitulName)
 
-      result.Append(" (ОГРН ").Append(BO.ManagerProcedureBO.CheckDBNull(manager, "sro_ogrn", "________________"))
-      result.Append(", ИНН ").Append(BO.ManagerProcedureBO.CheckDBNull(manager, "sro_inn", "____________"))
-      result.Append(", адрес: ").Append(BO.ManagerProcedureBO.CheckDBNull(manager, "sro_address", "____________"))
+      result.Append(" (ОГРН ").Append(Data.BO.ManagerProcedureBO.CheckDBNull(manager, "sro_ogrn", "________________"))
+      result.Append(", ИНН ").Append(Data.BO.ManagerProcedureBO.CheckDBNull(manager, "sro_inn", "____________"))
+      result.Append(", адрес: ").Append(Data.BO.ManagerProcedureBO.CheckDBNull(manager, "sro_address", "____________"))
       result.Append(").")
 
       Return result.ToString

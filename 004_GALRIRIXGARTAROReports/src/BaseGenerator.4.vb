@@ -1972,7 +1972,7 @@ Partial Public MustInherit Class BaseGenerator
                                 Next
                             End If
                         Catch ex As Exception
-                            log.Error("Ошибка при заполнении таблицы жалобы на АУ", ex)
+                            m_log.Error("Ошибка при заполнении таблицы жалобы на АУ", ex)
                         Finally
                         End Try
                     End If

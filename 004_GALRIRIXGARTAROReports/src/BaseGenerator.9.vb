@@ -150,15 +150,15 @@ Partial Public MustInherit Class BaseGenerator
     Protected Function GetCreditorQueue2PaySheetTable(ByVal bydate As DateTime) As String
         Dim report As New StringBuilder
         Dim ds As New CreditorRegistryDS
-        BO.CreditorBO.GetListByQueue(ManProcID, 2, 0, bydate, ds, False)
+        Data.BO.CreditorBO.GetListByQueue(ManProcID, 2, 0, bydate, ds, False)
         Dim num As Integer = 1
         For Each row As CreditorRegistryDS.CreditorRegistryRow In ds.CreditorRegistry
             ' This is the unpaid balance of second-queue claims up to bydate: claimed minus
             ' paid. Creditors whose balance is zero or negative are left out and do not use up
             ' a number.
-            Dim claimSum As Double = BO.CreditorClaimBO.GetTotalClaimSumByCreditor( _
+            Dim claimSum As Double = Data.BO.CreditorClaimBO.GetTotalClaimSumByCreditor( _
                 ManProcID, row.contact_id, 2, bydate, 0, 1) _
-            - BO.CreditorClaimHistoryBO.GetTotalPaidSumByCreditorID( _
+            - Data.BO.CreditorClaimHistoryBO.GetTotalPaidSumByCreditorID( _
                 ManProcID, row.contact_id, 2, bydate, 0, 1)
             ' The minimum widths 4, 8 and 16 only apply when a field is empty.
             Dim passportRI As String = _
@@ -223,13 +223,13 @@ Partial Public MustInherit Class BaseGenerator
 
         For Each creditor_id In creditor_ids
             Dim registryDS As New CreditorRegistryDS
-            BO.CreditorClaimBO.GetNotIncludedListByCreditorID(ManProcID, creditor_id, registryDS)
+            Data.BO.CreditorClaimBO.GetNotIncludedListByCreditorID(ManProcID, creditor_id, registryDS)
             Dim creditor_name As String = ContactBO.GetContactName(creditor_id, True, False).Replace("<br/>", " ")
             report.Append("<li>Требование " & creditor_name)
             report.Append(" к " & DeptorBO.GetDeptorName(DeptorID, Nothing, Nothing))
             ' The amount is appended as a number in its default string form, without the unit
             ' divider or a fixed format.
-            report.Append(" в размере " & BO.CreditorClaimBO.GetTotalClaimSumByNotIncludedCreditor(ManProcID, creditor_id))
+            report.Append(" в размере " & Data.BO.CreditorClaimBO.GetTotalClaimSumByNotIncludedCreditor(ManProcID, creditor_id))
             report.Append(" руб.</li>")
         Next
 
@@ -253,7 +253,7 @@ Partial Public MustInherit Class BaseGenerator
         End If
         For Each creditor_id In creditor_ids
             Dim registryDS As New CreditorRegistryDS
-            BO.CreditorClaimBO.GetListByCreditorID(ManProcID, creditor_id, DBCommon.ClaimPartEnum.FirstPart, dateAssembly, DBCommon.ClaimStatusEnum.Confirmed, 0, registryDS)
+            Data.BO.CreditorClaimBO.GetListByCreditorID(ManProcID, creditor_id, DBCommon.ClaimPartEnum.FirstPart, dateAssembly, DBCommon.ClaimStatusEnum.Confirmed, 0, registryDS)
             Dim creditor_name As String = ContactBO.GetContactName(creditor_id, True, False).Replace("<br/>", " ")
             ' One list item is written per confirmed first-part claim. Each item shows the
             ' creditor's whole remaining demand, so a creditor with several claims repeats the
@@ -393,7 +393,7 @@ Partial Public MustInherit Class BaseGenerator
                     report.Append("<tr align=""center""><td>")
                     report.Append(ClaimsCount.ToString)
                     report.Append("</td><td align=""left"" style=""padding-left:15pt"">")
-                    report.Append(XmlUtils.Escaping(claim.Name)).Append("<br/></td>")
+                    report.Append(XmlUtils.FilterNonXmlChars(claim.Name)).Append("<br/></td>")
 
                     ' For Status 1 the cancelled amount fills both the sum and the cancel
                     ' columns.

@@ -35,19 +35,19 @@ Public Class FBGenerator
    Private Sub EvaluateParameter(ByVal output As StringBuilder, ByVal parameterName As String)
       ' A rate of exactly 100 counts as growth, so an unchanged coefficient gets the growth
       ' wording.
-      output.Append(CStr(IIf(FinAnalyzer.GetRatePercent(parameterName) >= 100, "роста", "снижения")))
+      output.Append(CStr(IIf(FinAnalyzer.GetMdlValue(parameterName) >= 100, "роста", "снижения")))
    End Sub
 
    Friend Sub EvaluateCoeffDirection(ByVal output As StringBuilder, ByVal parameterName As String)
       ' A zero change is reported with the increase wording.
-      output.Append(CStr(IIf(FinAnalyzer.GetChange(parameterName) >= 0, "возрос", "снизился")))
+      output.Append(CStr(IIf(FinAnalyzer.GetAbsDeltaValue(parameterName) >= 0, "возрос", "снизился")))
    End Sub
 
    Private Function EvalFictBankruptParam(ByVal ParameterName As String) As String
       Dim result As New StringBuilder
       ' With no periods every fictitious-bankruptcy parameter comes out as an empty string instead
       ' of querying the analyzer.
-      If FinAnalyzer.GetPeriodCount() <= 0 Then
+      If FinAnalyzer.GetTotalCount() <= 0 Then
          Return result.ToString
       End If
 
@@ -57,50 +57,50 @@ Public Class FBGenerator
             ' follows the user's locale.
             result.Append(FinAnalyzer.GetMaxValue("AbsoluteLiquidityCoef"))
          Case "FICTBANKRUPT.KABL.BEGIN"
-            result.Append(FinAnalyzer.GetBeginValue("AbsoluteLiquidityCoef"))
+            result.Append(FinAnalyzer.GetMeanValue("AbsoluteLiquidityCoef"))
          Case "FICTBANKRUPT.KABL.END"
-            result.Append(FinAnalyzer.GetEndValue("AbsoluteLiquidityCoef"))
+            result.Append(FinAnalyzer.GetFinalValue("AbsoluteLiquidityCoef"))
          Case "FICTBANKRUPT.KABL.END_PERCENT"
             ' The end coefficient is shown as a percentage, e.g. 0.12346 becomes 12.35.
-            result.Append(Math.Round(100 * FinAnalyzer.GetEndValue("AbsoluteLiquidityCoef"), 2))
+            result.Append(Math.Round(100 * FinAnalyzer.GetFinalValue("AbsoluteLiquidityCoef"), 2))
          Case "FICTBANKRUPT.KABL.RATE.DESC"
             EvaluateParameter(result, "AbsoluteLiquidityCoef")
          Case "FICTBANKRUPT.KABL.RATE.VALUE"
-            result.Append(FinAnalyzer.GetRatePercent("AbsoluteLiquidityCoef"))
+            result.Append(FinAnalyzer.GetMdlValue("AbsoluteLiquidityCoef"))
 
          Case "FICTBANKRUPT.KCURL.BEGIN"
-            result.Append(FinAnalyzer.GetBeginValue("CurrentLiquidityCoef"))
+            result.Append(FinAnalyzer.GetMeanValue("CurrentLiquidityCoef"))
          Case "FICTBANKRUPT.KCURL.END"
-            result.Append(FinAnalyzer.GetEndValue("CurrentLiquidityCoef"))
+            result.Append(FinAnalyzer.GetFinalValue("CurrentLiquidityCoef"))
          Case "FICTBANKRUPT.KCURL.RATE.DESC"
             EvaluateParameter(result, "CurrentLiquidityCoef")
          Case "FICTBANKRUPT.KCURL.RATE.VALUE"
-            result.Append(FinAnalyzer.GetRatePercent("CurrentLiquidityCoef"))
+            result.Append(FinAnalyzer.GetMdlValue("CurrentLiquidityCoef"))
          Case "FICTBANKRUPT.KCURL.CONCLUSION"
             ' The threshold is inclusive: an end value of exactly 1 picks the sufficiency wording.
-            result.Append(CStr(IIf(FinAnalyzer.GetEndValue("CurrentLiquidityCoef") >= 1, "достаточности", "нехватке")))
+            result.Append(CStr(IIf(FinAnalyzer.GetFinalValue("CurrentLiquidityCoef") >= 1, "достаточности", "нехватке")))
 
          Case "FICTBANKRUPT.KOBLIGATION_SECURITY.BEGIN"
-            result.Append(FinAnalyzer.GetBeginValue("ObligationSecurityCoef"))
+            result.Append(FinAnalyzer.GetMeanValue("ObligationSecurityCoef"))
          Case "FICTBANKRUPT.KOBLIGATION_SECURITY.END"
-            result.Append(FinAnalyzer.GetEndValue("ObligationSecurityCoef"))
+            result.Append(FinAnalyzer.GetFinalValue("ObligationSecurityCoef"))
          Case "FICTBANKRUPT.KOBLIGATION_SECURITY.RATE.DESC"
             EvaluateParameter(result, "ObligationSecurityCoef")
          Case "FICTBANKRUPT.KOBLIGATION_SECURITY.RATE.VALUE"
-            result.Append(FinAnalyzer.GetRatePercent("ObligationSecurityCoef"))
+            result.Append(FinAnalyzer.GetMdlValue("ObligationSecurityCoef"))
          Case "FICTBANKRUPT.KOBLIGATION_SECURITY.CONCLUSION"
-            result.Append(CStr(IIf(FinAnalyzer.GetEndValue("ObligationSecurityCoef") >= 1, "достаточной", "недостаточной")))
+            result.Append(CStr(IIf(FinAnalyzer.GetFinalValue("ObligationSecurityCoef") >= 1, "достаточной", "недостаточной")))
 
          Case "FICTBANKRUPT.KURRENT_SOLVENCY.BEGIN"
-            result.Append(FinAnalyzer.GetBeginValue("CurrentSolvencyCoef"))
+            result.Append(FinAnalyzer.GetMeanValue("CurrentSolvencyCoef"))
          Case "FICTBANKRUPT.KURRENT_SOLVENCY.END"
-            result.Append(FinAnalyzer.GetEndValue("CurrentSolvencyCoef"))
+            result.Append(FinAnalyzer.GetFinalValue("CurrentSolvencyCoef"))
          Case "FICTBANKRUPT.KURRENT_SOLVENCY.RATE.CHANGED"
             EvaluateCoeffDirection(result, "CurrentSolvencyCoef")
          Case "FICTBANKRUPT.KURRENT_SOLVENCY.RATE.DESC"
             EvaluateParameter(result, "CurrentSolvencyCoef")
          Case "FICTBANKRUPT.KURRENT_SOLVENCY.RATE.VALUE"
-            result.Append(FinAnalyzer.GetRatePercent("CurrentSolvencyCoef"))
+            result.Append(FinAnalyzer.GetMdlValue("CurrentSolvencyCoef"))
 
          Case Else
             ' Every name listed in the Case of PreparePreconstructedParameterEx needs a branch

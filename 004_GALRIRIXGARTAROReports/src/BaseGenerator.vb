@@ -30,7 +30,7 @@ Partial Public MustInherit Class BaseGenerator
     ''' The ratio of 1080 to the primary screen height. For example, a 720-pixel screen gives
     ''' 1.5 and a 1080-pixel screen gives 1.0.
     ''' </summary>
-    Protected ReadOnly ScreenScale As Single = DEFAULTRESOLUTIONHEIGHT / System.Windows.SystemParameters.PrimaryScreenHeight
+    Protected ReadOnly ScreenScale As Single = DEFAULTRESOLUTIONHEIGHT / Screen.PrimaryScreen.Bounds.Height
     Private m_log As log4net.ILog = log4net.LogManager.GetLogger(GetType(BaseGenerator))
 
     ''' <summary>
@@ -573,9 +573,9 @@ Protected Sub FinGeneration()
 
         Dim delegateCreateParamNode As CreateParamNode
         If IsNewDocumentStyle Then
-            delegateCreateParamNode = AddressOf XmlUtils.NewCreateParamNode
+            delegateCreateParamNode = AddressOf XmlUtils.NewParamNodeXML
         Else
-            delegateCreateParamNode = AddressOf XmlUtils.CreateParamNode
+            delegateCreateParamNode = AddressOf XmlUtils.NewParamNode
         End If
 
         XmlUtils.AppendTextNode(xmldom, nodeParameters, "document_template_number", Util.ConvertGuidToLong(DocumentID).ToString, True)

@@ -88,7 +88,7 @@ Public Class DocumentGenerator
                         ' Old-style documents take the report as a plain parameter, with CRLF
                         ' line breaks turned into <br/>.
                         nodeParameters.AppendChild( _
-                                            XmlUtils.CreateParamNodeSpec(xmldom, "preconstructed.action_report." & actionLong, _
+                                            XmlUtils.NewParamNodeCDATA(xmldom, "preconstructed.action_report." & actionLong, _
                                                                       actionRow.document_body.Replace(vbCrLf, "<br/>")))
                     Else
                         Dim replacementString As String = "preconstructed.action_report." & actionLong

@@ -30,7 +30,7 @@ Public Class ERegistryBuildings : Inherits Element
         ' A sub-procedure is treated as its parent type. Both the close-date check and
         ' procedure_type use that parent type.
         Dim currentProcType As Guid = ctx.ProcedureId
-        Dim prTypeRow As ProcedureDS.ProcedureRow = BO.ProcedureBO.GetById(ctx.ProcedureId, Nothing).Procedure(0)
+        Dim prTypeRow As ProcedureDS.ProcedureRow = Data.BO.ProcedureBO.GetById(ctx.ProcedureId, Nothing).Procedure(0)
         If Not prTypeRow.Isparent_idNull Then
             currentProcType = prTypeRow.parent_id
         End If

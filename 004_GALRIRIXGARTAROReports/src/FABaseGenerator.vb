@@ -51,9 +51,9 @@ Public Class FABaseGenerator
             If _fad_ds Is Nothing Then
                 ' An empty analysis id means the active analysis of the procedure is used.
                 If _FA <> Guid.Empty Then
-                    _fad_ds = BO.FinanalizDataBO.GetList(_FA)
+                    _fad_ds = Data.BO.FinanalizDataBO.GetList(_FA)
                 Else
-                    _fad_ds = BO.FinanalizDataBO.GetActive(ManProcID)
+                    _fad_ds = Data.BO.FinanalizDataBO.GetActive(ManProcID)
                 End If
             End If
             Return _fad_ds
@@ -65,7 +65,7 @@ Public Class FABaseGenerator
             If _fa_ds Is Nothing Then
                 ' This needs at least one row in FADataCache. The analysis header is looked up
                 ' by the finanaliz_id of the first data row.
-                _fa_ds = BO.FinanalizBO.GetById(FADataCache.FinanalizData(0).finanaliz_id)
+                _fa_ds = Data.BO.FinanalizBO.GetById(FADataCache.FinanalizData(0).finanaliz_id)
             End If
             Return _fa_ds
         End Get
@@ -155,7 +155,7 @@ Public Class FABaseGenerator
     Protected Function EvalBaseCoef(ByVal paramName As String) As String
 
         ' Without analysis results the cell stays empty, so no bare table is printed.
-        If FinAnalyzer.AnalisysResultsCount = 0 Then Return String.Empty
+        If FinAnalyzer.GetTotalCount = 0 Then Return String.Empty
 
         Dim sb = New StringBuilder()
         Dim ds As DateValueSeries
@@ -165,71 +165,71 @@ Public Class FABaseGenerator
             Case "TF1"
                 'Совокупные активы
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.TotalAssets)
-                sb.AppendTable(ds, False, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, False, False)
                 GenerateImage(sb, "tf1", ds)
             Case "TF2"
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.CorrectedExtrafloatingAssets)
-                sb.AppendTable(ds, False, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, False, False)
                 GenerateImage(sb, "tf2", ds)
             Case "TF3"
                 'Оборотные активы
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.FloatingAssets)
-                sb.AppendTable(ds, False, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, False, False)
                 GenerateImage(sb, "tf3", ds)
             Case "TF4"
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.LongtermReceivableAccounts)
-                sb.AppendTable(ds, False, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, False, False)
                 GenerateImage(sb, "tf4", ds)
             Case "TF5"
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.QuickAssets)
-                sb.AppendTable(ds, False, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, False, False)
                 GenerateImage(sb, "tf5", ds)
             Case "TF6"
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.QuickFloatingAssets)
-                sb.AppendTable(ds, False, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, False, False)
                 GenerateImage(sb, "tf6", ds)
             Case "TF7"
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.ShorttermReceivableAccounts)
-                sb.AppendTable(ds, False, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, False, False)
                 GenerateImage(sb, "tf7", ds)
             Case "TF8"
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.PotentiallyReturnableFloatingAssets)
-                sb.AppendTable(ds, False, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, False, False)
                 GenerateImage(sb, "tf8", ds)
             Case "TF9"
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.InternalFunds)
-                sb.AppendTable(ds, False, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, False, False)
                 GenerateImage(sb, "tf9", ds)
             Case "TF10"
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.Obligations)
-                sb.AppendTable(ds, False, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, False, False)
                 GenerateImage(sb, "tf10", ds)
             Case "TF11"
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.LongtermObligations)
-                sb.AppendTable(ds, False, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, False, False)
                 GenerateImage(sb, "tf11", ds)
             Case "TF12"
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.CurrentObligations)
-                sb.AppendTable(ds, False, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, False, False)
                 GenerateImage(sb, "tf12", ds)
             Case "TF13"
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.NetReceipt)
-                sb.AppendTable(ds, False, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, False, False)
                 GenerateImage(sb, "tf13", ds)
             Case "TF14"
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.GrossReceipt)
-                sb.AppendTable(ds, False, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, False, False)
                 GenerateImage(sb, "tf14", ds)
             Case "TF15"
                 'Среднемесячная выручка
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.MonthlyAveragedReceipt)
                 ' Monthly average receipt is the only base series with a scaled chart and the
                 ' third AppendTable flag set.
-                sb.AppendTable(ds, False, True)
+                FAReportHelper.AppendSeriesTable(sb, ds, False, True)
                 GenerateImage(sb, "tf15", ds, True)
             Case "TF16"
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.NetProfit)
-                sb.AppendTable(ds, False, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, False, False)
                 GenerateImage(sb, "tf16", ds)
         End Select
 
@@ -244,7 +244,7 @@ Public Class FABaseGenerator
     ''' <param name="paramName">Полное имя параметра</param>
     Protected Function EvalSolvencyCoef(ByVal paramName As String) As String
 
-        If FinAnalyzer.AnalisysResultsCount = 0 Then Return String.Empty
+        If FinAnalyzer.GetTotalCount = 0 Then Return String.Empty
 
         Dim sb = New StringBuilder()
         Dim ds As DateValueSeries
@@ -252,7 +252,7 @@ Public Class FABaseGenerator
             Case "TF17"
 
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.AbsoluteLiquidityCoef)
-                sb.AppendTable(ds, False, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, False, False)
                 ' Coefficients are charted with FormatWithScale, unlike the absolute sums in
                 ' EvalBaseCoef.
                 GenerateImage(sb, "tf17", ds, True)
@@ -261,20 +261,20 @@ Public Class FABaseGenerator
             Case "TF18"
 
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.CurrentLiquidityCoef)
-                sb.AppendTable(ds, False, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, False, False)
                 GenerateImage(sb, "tf18", ds, True)
 
             Case "TF19"
 
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.ObligationSecurityCoef)
-                sb.AppendTable(ds, False, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, False, False)
                 GenerateImage(sb, "tf19", ds, True)
 
             Case "TF20"
 
                 'Текущая платежеспособность
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.CurrentSolvencyCoef)
-                sb.AppendTable(ds, False, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, False, False)
                 GenerateImage(sb, "tf20", ds, True)
 
 
@@ -292,31 +292,31 @@ Public Class FABaseGenerator
     ''' <param name="paramName">Полное имя параметра</param>
     Protected Function EvalStabilityCoef(ByVal paramName As String) As String
 
-        If FinAnalyzer.AnalisysResultsCount = 0 Then Return String.Empty
+        If FinAnalyzer.GetTotalCount = 0 Then Return String.Empty
 
         Dim sb = New StringBuilder()
         Dim ds As DateValueSeries
         Select Case paramName.ToUpper.Split("."c)(1)
             Case "TF21"
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.AutonomyCoef)
-                sb.AppendTable(ds, False, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, False, False)
                 GenerateImage(sb, "tf21", ds, True)
             Case "TF22"
                 'Обеспеченность соб. оборотн. срдс-ми
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.InternalFundsSecurityCoef)
-                sb.AppendTable(ds, False, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, False, False)
                 GenerateImage(sb, "tf22", ds, True)
             Case "TF23"
                 'Доля просроч. деб. в обяз.
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.ExpiredDebtsFraction)
-                sb.AppendTable(ds, True, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, True, False)
                 ' Share indicators are charted in percent. Every series charted this way in
                 ' this class is also passed True, False to AppendTable.
                 GenerateImage(sb, "tf23", ds, False, True)
             Case "TF24"
                 'Доля деб.зад. в активах
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.ReceivableAccountsFraction)
-                sb.AppendTable(ds, False, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, False, False)
                 GenerateImage(sb, "tf24", ds, True)
         End Select
 
@@ -333,7 +333,7 @@ Public Class FABaseGenerator
     ''' <param name="paramName">Полное имя параметра</param>
     Protected Function EvalActivityCoef(ByVal paramName As String) As String
 
-        If FinAnalyzer.AnalisysResultsCount = 0 Then Return String.Empty
+        If FinAnalyzer.GetTotalCount = 0 Then Return String.Empty
 
         Dim sb = New StringBuilder()
         Dim ds As DateValueSeries
@@ -341,12 +341,12 @@ Public Class FABaseGenerator
             Case "TF25"
                 'Рентабельность активов
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.ROA)
-                sb.AppendTable(ds, True, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, True, False)
                 GenerateImage(sb, "tf25", ds, False, True)
             Case "TF26"
                 'Уровень рентабельности
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.NetProfitNorm)
-                sb.AppendTable(ds, True, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, True, False)
                 GenerateImage(sb, "tf26", ds, False, True)
         End Select
 
@@ -364,22 +364,22 @@ Public Class FABaseGenerator
     ''' <param name="paramName">Полное имя параметра</param>
     Protected Function EvalFictbankruptCoef(ByVal paramName As String) As String
 
-        If FinAnalyzer.AnalisysResultsCount = 0 Then Return String.Empty
+        If FinAnalyzer.GetTotalCount = 0 Then Return String.Empty
 
         Dim sb = New StringBuilder()
         Dim ds As DateValueSeries
         Select Case paramName.ToUpper.Split("."c)(1)
             Case "TF30"
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.ObligationsSecurityTotalCoef)
-                sb.AppendTable(ds, False, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, False, False)
                 GenerateImage(sb, "tf30", ds, True)
             Case "TF31"
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.ObligationsSecurityFloatingCoef)
-                sb.AppendTable(ds, False, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, False, False)
                 GenerateImage(sb, "tf31", ds, True)
             Case "TF32"
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.NetAssets)
-                sb.AppendTable(ds, False, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, False, False)
                 ' Net assets is an absolute sum and is charted without scaling, like the base
                 ' figures.
                 GenerateImage(sb, "tf32", ds)
@@ -399,7 +399,7 @@ Public Class FABaseGenerator
     ''' </summary>
     ''' <param name="paramName">Полное имя параметра</param>
     Protected Function EvalAssets(ByVal paramName As String) As String
-        If FinAnalyzer.AnalisysResultsCount = 0 Then Return String.Empty      'Если результаты фин. анализа отсутствуют, то параметры не заполняем
+        If FinAnalyzer.GetTotalCount = 0 Then Return String.Empty      'Если результаты фин. анализа отсутствуют, то параметры не заполняем
         'Таблица состоит из трёх частей
         Const TABLE_HEADER As String = "<table border=""1"" cellspacing=""0"" cellpadding=""3"">"
         Const TABLE_FOOTER As String = "</table>"
@@ -425,73 +425,73 @@ Public Class FABaseGenerator
                 '1.Внеоборотные активы
                 values = Me.GetFormatedRows("b190", "Значение <br>(уд. вес, %)", True, "b300")
                 Dim caption = "<b>1. Внеоборотные активы</b>"
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 '- Нематериальные активы
                 values = Me.GetFormatedRows("b110", "Значение <br>(уд. вес, %)", True, "b300")
                 caption = "Нематериальные активы"
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 '- Основные средства
                 values = Me.GetFormatedRows("b120", "Значение <br>(уд. вес, %)", True, "b300")
                 caption = "Основные средства"
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 '- Незаверш. строительство
                 values = Me.GetFormatedRows("b130", "Значение <br>(уд. вес, %)", True, "b300")
                 caption = "Незаверш. строительство"
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 '- Дох. вложения в мат. ценности
                 values = Me.GetFormatedRows("b135", "Значение <br>(уд. вес, %)", True, "b300")
                 caption = "Дох. вложения в мат. ценности"
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 '- Долгоср. фин. вложения
                 values = Me.GetFormatedRows("b140", "Значение <br>(уд. вес, %)", True, "b300")
                 caption = "Долгоср. фин. вложения"
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 '- Отложенные налоговые активы
                 values = Me.GetFormatedRows("b145", "Значение <br>(уд. вес, %)", True, "b300")
                 caption = "Отложенные налоговые активы"
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 '- Прочие внеоборотн. активы
                 values = Me.GetFormatedRows("b150", "Значение <br>(уд. вес, %)", True, "b300")
                 caption = "Прочие внеоборотн. активы"
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
 
                 '2.Оборотные активы
                 values = Me.GetFormatedRows("b290", "Значение <br>(уд. вес, %)", True, "b300")
                 caption = "<b>2. Оборотные активы</b>"
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 '- Запасы
                 values = Me.GetFormatedRows("b210", "Значение <br>(уд. вес, %)", True, "b300")
                 caption = "Запасы"
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 '- НДС
                 values = Me.GetFormatedRows("b220", "Значение <br>(уд. вес, %)", True, "b300")
                 caption = "НДС"
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 '- Дебиторская задолженность (платежи по которой ожидаются более чем через 12 месяцев после отчетной даты)
                 values = Me.GetFormatedRows("b230", "Значение <br>(уд. вес, %)", True, "b300")
                 caption = "Дебиторская задолженность (платежи по которой ожидаются более чем через 12 месяцев после отчетной даты)"
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 '- Дебиторская задолженность (платежи по которой ожидаются в течение 12 месяцев после отчетной даты)
                 values = Me.GetFormatedRows("b240", "Значение <br>(уд. вес, %)", True, "b300")
                 caption = "Дебиторская задолженность (платежи по которой ожидаются в течение 12 месяцев после отчетной даты)"
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 '- Краткоср. фин. вложения
                 values = Me.GetFormatedRows("b250", "Значение <br>(уд. вес, %)", True, "b300")
                 caption = "Краткоср. фин. вложения"
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 '- Денежные средства
                 values = Me.GetFormatedRows("b260", "Значение <br>(уд. вес, %)", True, "b300")
                 caption = "Денежные средства"
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 '- Прочие оборотные активы
                 values = Me.GetFormatedRows("b270", "Значение <br>(уд. вес, %)", True, "b300")
                 caption = "Прочие оборотные активы"
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
 
                 '3.Совокупные активы
                 values = Me.GetFormatedRows("b300", "Значение <br>(уд. вес, %)", True, "b300")
                 caption = "<b>Совокупные активы</b>"
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 sb.Append(TABLE_FOOTER)
 
             Case "TF28"
@@ -501,15 +501,15 @@ Public Class FABaseGenerator
                 'Собственный капитал
                 Dim values = Me.GetFormatedRows("b490", "Значение", False, "vsego")
                 Dim caption = "Собственный капитал"
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 'Заемный капитал
                 values = Me.GetFormatedRows("TF28_loan_capital", "Значение", False, "vsego")
                 caption = "Заемный капитал"
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 'ВСЕГО
                 values = Me.GetFormatedRows("b700", "Значение", False, "vsego")
                 caption = "ВСЕГО"
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 sb.Append(TABLE_FOOTER)
 
             Case "TF29"
@@ -521,47 +521,47 @@ Public Class FABaseGenerator
                 Dim values As ArrayList
                 Dim caption = "<b>Капитал и резервы</b>"
                 values = GetFormatedRows("b490", "Значение", False, "vsego")
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 '- Уставный капитал
                 caption = "Уставный капитал"
                 values = GetFormatedRows("b410", "Значение", False, "vsego")
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 '- Собственные акции, выкупленные у акционеров
                 caption = "Собственные акции, выкупленные у акционеров"
                 values = GetFormatedRows("b411", "Значение", False, "vsego")
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 '- Добавочный капитал
                 caption = "Добавочный капитал"
                 values = GetFormatedRows("b420", "Значение", False, "vsego")
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 '- Резервный капитал
                 caption = "Резервный капитал"
                 values = GetFormatedRows("b430", "Значение", False, "vsego")
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 '- Нераспр. прибыль (непокрытый убыток)
                 caption = "Нераспр. прибыль (непокрытый убыток)"
                 values = GetFormatedRows("b470", "Значение", False, "vsego")
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 'Долгосрочные обязательства
                 caption = "<b>Долгосрочные обязательства</b>"
                 values = GetFormatedRows("b590", "Значение", False, "vsego")
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 'Краткосрочные обязательства
                 caption = "<b>Краткосрочные обязательства</b>"
                 values = GetFormatedRows("b690", "Значение", False, "vsego")
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 '- Кредиторская задолженность
                 caption = "Кредиторская задолженность"
                 values = GetFormatedRows("b620", "Значение", False, "vsego")
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 '- Прочее (займы и кредиты)
                 caption = "Прочее (займы и кредиты)"
                 values = GetFormatedRows("b610", "Значение", False, "vsego")
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 '- Совокупные пассивы
                 caption = "<b>Совокупные пассивы</b>"
                 values = GetFormatedRows("b700", "Значение", False, "vsego")
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 sb.Append(TABLE_FOOTER)
 
             Case "TF33"
@@ -571,19 +571,19 @@ Public Class FABaseGenerator
                 'Основные средства
                 Dim values = GetFormatedRows("b120", "Значение <br>(уд. вес, %)", True, "vsego")
                 Dim caption = "<b>Основные средства</b>"
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 'Незавершенное строительство
                 values = GetFormatedRows("b130", "Значение <br>(уд. вес, %)", True, "vsego")
                 caption = "<b>Незавершенное строительство</b>"
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 'Доходные вложения в материальные ценности
                 values = GetFormatedRows("b135", "Значение <br>(уд. вес, %)", True, "vsego")
                 caption = "<b>Доходные вложения в материальные ценности</b>"
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 'ВСЕГО
                 values = GetFormatedRows("vsego", "Значение <br>(уд. вес, %)", True, "vsego")
                 caption = "<b>ВСЕГО</b>"
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 sb.Append(TABLE_FOOTER)
         End Select
 
@@ -600,7 +600,7 @@ Public Class FABaseGenerator
     ''' <param name="paramName">Полное имя параметра</param>
     Protected Function EvalLiabilities(ByVal paramName As String) As String
 
-        If FinAnalyzer.AnalisysResultsCount = 0 Then Return String.Empty      'Если результаты фин. анализа отсутствуют, то параметры не заполняем
+        If FinAnalyzer.GetTotalCount = 0 Then Return String.Empty      'Если результаты фин. анализа отсутствуют, то параметры не заполняем
 
         Dim sb = New StringBuilder()
         Dim ds As DateValueSeries
@@ -631,7 +631,7 @@ Public Class FABaseGenerator
                 If ImageLevel = ImageGenerationLevel.All Then
                     'Создаём график изменения коэф. внутр. задолженности
                     Dim vs As New NameValueSeries 'Собираем массив на основе полученной таблицы
-                    Dim debitors = BO.DeptorDebtsBO.GetDeptors(ManProcID)
+                    Dim debitors = Data.BO.DeptorDebtsBO.GetDeptors(ManProcID)
                     Dim name As String
                     Dim value As Double
                     For Each debitor In debitors.DeptorsDebt
@@ -643,7 +643,7 @@ Public Class FABaseGenerator
                     Next
                     ' The chart needs at least two debtors. With fewer, only the table is
                     ' emitted.
-                    If vs.Count >= 2 Then sb.Append(CreateImageTag(ChartsAuxRoutine.GenerateChartFile(" ", vs, SupportFolderName, "tf34", False, False, True, False, False), 640, 240))
+                    If vs.Count >= 2 Then sb.Append(CreateImageTag(FAReportHelper.CreateChartFile(" ", vs, SupportFolderName, "tf34", False, False, True, False, False), 640, 240))
                 End If
 
             Case "TF35"
@@ -659,44 +659,44 @@ Public Class FABaseGenerator
                 'Долгосрочные займы и кредиты
                 caption = "Долгосрочные займы и кредиты"
                 values = GetFormatedRows("b510", "Значение", False, "vsego")
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 'Прочие долгосрочные обязательства
                 caption = "Прочие долгосрочные обязательства"
                 values = GetFormatedRows("b520", "Значение", False, "vsego")
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 'Краткосрочные займы и кредиты
                 caption = "Краткосрочные займы и кредиты"
                 values = GetFormatedRows("b610", "Значение", False, "vsego")
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 'Кредиторская задолженность
                 caption = "Кредиторская задолженность"
                 values = GetFormatedRows("b620", "Значение", False, "vsego")
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 'Задолженность участникам (учредителям) по выплате доходов
                 caption = "Задолженность участникам (учредителям) по выплате доходов"
                 values = GetFormatedRows("b630", "Значение", False, "vsego")
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 'Доходы будущих периодов
                 caption = "Доходы будущих периодов"
                 values = GetFormatedRows("b640", "Значение", False, "vsego")
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 'Резервы предстоящих периодов
                 caption = "Резервы предстоящих периодов"
                 values = GetFormatedRows("b650", "Значение", False, "vsego")
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 'Прочие краткосрочные обязательства
                 caption = "Прочие краткосрочные обязательства"
                 values = GetFormatedRows("b660", "Значение", False, "vsego")
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 'ВСЕГО
                 caption = "<b>ВСЕГО</b>"
                 ' TF36_VSEGO is the per-period sum of the eight rows above.
                 values = GetFormatedRows("TF36_VSEGO", "Значение", False, "vsego")
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 sb.Append(TABLE_FOOTER)
             Case "TF36_1"
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.DebtsFraction)
-                sb.AppendTable(ds, True, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, True, False)
                 GenerateImage(sb, "tf36_1", ds, False, True)
 
             Case "TF37"
@@ -709,32 +709,32 @@ Public Class FABaseGenerator
                 'Поставщики и подрядчики
                 caption = "Поставщики и подрядчики"
                 values = GetFormatedRows("b621", "Значение", False, "vsego")
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 'Задолженность перед персоналом организации
                 caption = "Задолженность перед персоналом организации"
                 values = GetFormatedRows("b622", "Значение", False, "vsego")
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 'Задолженность перед государственными внебюджетными фондами
                 caption = "Задолженность перед государственными внебюджетными фондами"
                 values = GetFormatedRows("b623", "Значение", False, "vsego")
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 'Задолженность перед бюджетом
                 caption = "Задолженность перед бюджетом"
                 values = GetFormatedRows("b624", "Значение", False, "vsego")
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 'Прочие кредиторы
                 caption = "Прочие кредиторы"
                 values = GetFormatedRows("b625", "Значение", False, "vsego")
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 'ВСЕГО
                 caption = "<b>ВСЕГО</b>"
                 ' TF37_VSEGO is the per-period sum of b621 to b625, the five rows above.
                 values = GetFormatedRows("TF37_VSEGO", "Значение", False, "vsego")
-                ChartsAuxRoutine.AppendRow(caption, sb, dates, values)
+                FAReportHelper.AppendPeriodRow(caption, sb, dates, values)
                 sb.Append(TABLE_FOOTER)
             Case "TF37_1"
                 ds = FinAnalyzer.GetAnalisysVector(FinancWellFoundnessIndexes.ShorttermDebtsFraction)
-                sb.AppendTable(ds, True, False)
+                FAReportHelper.AppendSeriesTable(sb, ds, True, False)
                 GenerateImage(sb, "tf37_1", ds, False, True)
         End Select
 
@@ -759,7 +759,7 @@ Public Class FABaseGenerator
                                  FinAnalyzer.GetBaseParamFromAnalisysResults(FinancProfitAnalisysResultIndexes.VariableCost), _
                                  FinAnalyzer.GetBaseParamFromAnalisysResults(FinancProfitAnalisysResultIndexes.ConstantCost), _
                                  FACache.Finanaliz(0).unit)
-            sb.Append(CreateImageTag(ChartsAuxRoutine.GenerateChartFile(" ", cv, SupportFolderName, "tf38", False, False, False, True, True), 640, 480))
+            sb.Append(CreateImageTag(FAReportHelper.CreateChartFile(" ", cv, SupportFolderName, "tf38", False, False, False, True, True), 640, 480))
             EvalOperatedActivity = sb.ToString()
         Else
             ' This returns Nothing, not an empty string, when images are off, since this
@@ -867,10 +867,10 @@ Public Class FABaseGenerator
                         ' the zero set above.
                         InputValue = period_vsego
                     End If
-                    str += ChartsAuxRoutine.FormatCell(InputValue, needNewRow, cellValue)
+                    str += FAReportHelper.FormatValueCell(InputValue, needNewRow, cellValue)
                 Else
                     'обычная строка
-                    str += ChartsAuxRoutine.FormatCell(InputValue, needNewRow, -1.0)
+                    str += FAReportHelper.FormatValueCell(InputValue, needNewRow, -1.0)
                 End If
             End If
 
@@ -911,7 +911,7 @@ Public Class FABaseGenerator
         ' Charts are drawn only at the full image level and only for at least two periods,
         ' because a single point shows no trend. The table is appended either way.
         If ImageLevel <> BaseGenerator.ImageGenerationLevel.All OrElse data.Count < 2 Then Return
-        output.Append(CreateImageTag(ChartsAuxRoutine.GenerateChartFile(" ", data, SupportFolderName, name, FormatWithScale, FormatAsPercent, False, True, False), 640, 480))
+        output.Append(CreateImageTag(FAReportHelper.CreateChartFile(" ", data, SupportFolderName, name, FormatWithScale, FormatAsPercent, False, True, False), 640, 480))
     End Sub
 
 #End Region

@@ -271,7 +271,7 @@ Public Class FinancialAnalyzer
             output.AppendFormat("<tr align=""center""><td colspan=""4""><b>{0}</b></td></tr>", header)
             For Each creditorClaimRow As CreditorRegistryDS.CreditorClaimRow In CreditorClaimBO.SortClaims(ds.CreditorClaim.ToArray)
                 Dim total As Double = Convert.ToDouble((creditorClaimRow.claim_sum - CreditorClaimHistoryBO.GetSumPaid(creditorClaimRow.claim_id, Me._end_date, System.Guid.Empty, False)))
-                ReportTableHelper.AppendCreditorRow(output, BaseGenerator.GetCreditorName(creditorClaimRow._contact_id, True, False), total, total_sum, total_fine_sum)
+                FAReportHelper.AppendCreditorRow(output, BaseGenerator.GetCreditorName(creditorClaimRow._contact_id, True, False), total, total_sum, total_fine_sum)
             Next
         End If
     End Sub

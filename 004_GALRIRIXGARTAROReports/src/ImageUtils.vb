@@ -741,7 +741,7 @@ Public NotInheritable Class ImageUtils
             If yMin = 0 AndAlso yMax = 0 Then yMax = 1
 
             Dim zeroY As Integer = indentTop + workAreaHeight
-            Dim Ys As New A.A(zeroY, workAreaHeight, yMin, Math.Ceiling(yMax * 1.1))
+            Dim Ys As New ChartScale(zeroY, workAreaHeight, yMin, Math.Ceiling(yMax * 1.1))
 
             ' The step is rounded up, then the work area is widened to a whole number of steps
             ' so the last point lands exactly on its end. A width of 500 with 13 points gives
@@ -751,7 +751,7 @@ Public NotInheritable Class ImageUtils
             'generate points
             Dim listPoint As New ArrayList()
             For I = 0 To Data.Count - 1
-                listPoint.Add(New Point(indentLeft + (I * stepX), Ys.bg(Data(I).Value)))
+                listPoint.Add(New Point(indentLeft + (I * stepX), Ys.ValueToPixel(Data(I).Value)))
             Next
             'заполнение серой областью, цвет WHITE_COLOR
             Dim areaPoint As New ArrayList(listPoint)
@@ -793,7 +793,7 @@ Public NotInheritable Class ImageUtils
             Dim YcurrentValue As Double
             Dim YcurrentY As Integer
             Dim YpreviousY As Integer
-            Dim step1 As Double = Ys.a(CInt(Math.Ceiling(XDateSize.Height * 2)))
+            Dim step1 As Double = Ys.RoundedStep(CInt(Math.Ceiling(XDateSize.Height * 2)))
             YcurrentValue = yMin
             YpreviousY = 2000
             YcurrentY = indentTop + workAreaHeight
@@ -810,7 +810,7 @@ Public NotInheritable Class ImageUtils
                 If step1 > 0 Then
                     YcurrentValue += step1
                     YpreviousY = YcurrentY
-                    YcurrentY = Ys.bg(YcurrentValue)
+                    YcurrentY = Ys.ValueToPixel(YcurrentValue)
                 Else
                     YpreviousY = YcurrentY
                     YcurrentY = indentTop - 1

@@ -317,7 +317,7 @@ Public Class MasterDialogs
       tLst = ""
     End If
 
-    For Each row As DataRow In dt.Rows
+    For Each row As System.Data.DataRow In dt.Rows
       Dim dst As String = GetRowDataSource(row)
       ' The "rpname" test must stay ahead of the "name" test, because IndexOf("name") also
       ' matches "rpname" and the representative's case-declined full name would otherwise be
@@ -502,7 +502,7 @@ Public Class MasterDialogs
       Case "debtoraccount.account", "debtoraccount.bank", "debtoraccount.address", "debtoraccount.bik", "debtoraccount.closedate", _
       "debtoraccount.bankinn", "debtoraccount.bankkpp", "debtoraccount.ks", "debtoraccount.ogrn", "debtoraccount.reg_index", "debtoraccount.reg_region", _
       "debtoraccount.reg_city", "debtoraccount.reg_address", "debtoraccount.full_address", "debtoraccount.full_address_new"
-        For Each row As DataRow In cw.paramCache.Props.Rows
+        For Each row As System.Data.DataRow In cw.paramCache.Props.Rows
           Dim dst As String = GetRowDataSource(row)
           Select Case dst
             Case "debtoraccount.bank"
@@ -689,7 +689,7 @@ Public Class MasterDialogs
       "debtoraccountany.kpp", "debtoraccountany.ogrn", "debtoraccountany.closedate", _
       "debtoraccountany.reg_index", "debtoraccountany.reg_region", _
       "debtoraccountany.reg_city", "debtoraccountany.reg_address", "debtoraccountany.full_address", "debtoraccountany.full_address_new"
-        For Each row As DataRow In cw.paramCache.Props.Rows
+        For Each row As System.Data.DataRow In cw.paramCache.Props.Rows
           Dim dst As String = GetRowDataSource(row)
           Select Case dst
             Case "debtoraccountany.bank"
@@ -877,7 +877,7 @@ Public Class MasterDialogs
   End Sub
 
   Private Sub SetWorkers(ByVal select_item As System.Object, ByVal select_items As ICollection, ByRef dt As InternalDS.PropsDataTable, ByVal RowNumber As Integer, ByVal type As String)
-    For Each row As DataRow In dt.Rows
+    For Each row As System.Data.DataRow In dt.Rows
       If Me.GetRowDataSource(row) = "workers" Then
         ' Any count other than one, including zero, writes "список".
         If select_items.Count = 1 Then
@@ -1008,7 +1008,7 @@ Public Class MasterDialogs
 
     Dim ag As AssemblyBO.AgendaItem = CType(arAgenda(CInt(select_item)), AssemblyBO.AgendaItem)
 
-    For Each row As DataRow In dt.Rows
+    For Each row As System.Data.DataRow In dt.Rows
       ' With several selections every agenda field shows "список"; with one selection the chosen
       ' item's fields are shown.
       If select_items.Count > 1 OrElse Not ag Is Nothing Then
@@ -1036,7 +1036,7 @@ Public Class MasterDialogs
 
   Private Sub SetAddressees(ByVal select_item As System.Object, ByVal select_items As ICollection, ByRef dt As InternalDS.PropsDataTable, ByVal RowNumber As Integer, ByVal type As String)
 
-    For Each row As DataRow In dt.Rows
+    For Each row As System.Data.DataRow In dt.Rows
 
       Dim dst As String = GetRowDataSource(row)
       If dst = "notify_list.name" Then
@@ -1085,7 +1085,7 @@ Public Class MasterDialogs
   End Sub
 
   Private Sub SetItemGroups(ByVal select_item As System.Object, ByVal select_items As ICollection, ByRef dt As InternalDS.PropsDataTable, ByVal RowNumber As Integer, ByVal type As String)
-    For Each row As DataRow In dt.Rows
+    For Each row As System.Data.DataRow In dt.Rows
       If Me.GetRowDataSource(row) = "itemgroup" Then
         ' An unknown group id leaves the value unchanged.
         If select_items.Count = 1 Then
@@ -1145,7 +1145,7 @@ Public Class MasterDialogs
     ' dependent tables are left as they were.
     If Util.IsDateString(strDate, Util.DateFormat.Text) Then
       Dim dt1 As Date = Util.ParseDate(strDate, Util.DateFormat.Text)
-      For Each row As DataRow In dt.Rows
+      For Each row As System.Data.DataRow In dt.Rows
         Dim dst As String = GetRowDataSource(row)
         If dst = "itemlist.table" Then
           SetValue(row, _gen.GetItemListTable(dt1))
@@ -1248,32 +1248,32 @@ Public Class MasterDialogs
   End Function
 
 #Region "Utils"
-  Private Function GetRowDataSource(ByVal row As DataRow) As String
+  Private Function GetRowDataSource(ByVal row As System.Data.DataRow) As String
     ' The props row is read by position: column 2 holds the data source and column 5 the value,
     ' written by SetValue below. Changing the column order of the props table breaks every
     ' setter here.
     Return row(2).ToString.ToLower
   End Function
 
-  Private Sub SetValue(ByVal row As DataRow, ByVal value As Object)
+  Private Sub SetValue(ByVal row As System.Data.DataRow, ByVal value As Object)
     row(5) = value
   End Sub
 
-  Private Sub SetValueToAListMsg(ByVal row As DataRow)
+  Private Sub SetValueToAListMsg(ByVal row As System.Data.DataRow)
     ' "список" marks a field whose value is a list of several selections.
     SetValue(row, "список")
   End Sub
 
-  Private Sub SetEmptyString(ByVal row As DataRow)
+  Private Sub SetEmptyString(ByVal row As System.Data.DataRow)
     ' "-" is the placeholder for a value that is missing.
     SetValue(row, "-")
   End Sub
 
-  Private Sub SetMiss(ByVal row As DataRow)
+  Private Sub SetMiss(ByVal row As System.Data.DataRow)
     SetValue(row, "")
   End Sub
 
-  Private Sub SetEmptyDate(ByVal row As DataRow)
+  Private Sub SetEmptyDate(ByVal row As System.Data.DataRow)
     ' A blank date form is written when no date is known.
     SetValue(row, "«___» ______________ ______г.")
   End Sub
@@ -1297,10 +1297,10 @@ Public Class MasterDialogs
   Private Sub Log(ByVal text As String)
     _log.ErrorFormat("{0}.{1} {2}", DataSource, DataName, text)
     ' Errors are always logged; the dialog is suppressed only when IsUnderTesting is set.
-    If Not IsUnderTesting Then Alert.Warning(Nothing, text)
+    If Not IsUnderTesting Then Common.Alert.Warning(Nothing, text)
   End Sub
   Private Sub Log(ByVal ex As Exception)
     _log.Error(ex)
-    If Not IsUnderTesting Then Alert.ShowErrorBox(ex)
+    If Not IsUnderTesting Then Common.Alert.ShowErrorBox(ex)
   End Sub
 End Class

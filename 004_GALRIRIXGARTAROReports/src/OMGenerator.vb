@@ -122,7 +122,7 @@ Public Class OMGenerator
       For Each dvValue As System.Data.DataRowView In dsValues.DocumentParamValues.DefaultView
         Dim drValue As DocumentParamValuesDS.DocumentParamValuesRow = dvValue.Row
         xmlRoot.AppendChild( _
-          XmlUtils.BuildFieldNode( _
+          XmlUtils.NewFieldNodeCDATA( _
             xmlResult, _
             drValue._datasource & "." & drValue._dataname, _
             drValue.param_value))
@@ -131,7 +131,7 @@ Public Class OMGenerator
 
     If Not fn.Ispublication_dateNull Then
       xmlRoot.AppendChild( _
-                XmlUtils.BuildFieldNode( _
+                XmlUtils.NewFieldNodeCDATA( _
                   xmlResult, _
                   "managerprocedure.publication_date", _
                   Util.GetDate(fn.publication_date, Util.DateFormat.ShortDate)))
@@ -139,7 +139,7 @@ Public Class OMGenerator
       ' Date.MinValue means the registry is not closed, so no close date node is written.
       If Not Date.Equals(registryDateClosed, Date.MinValue) Then
         xmlRoot.AppendChild( _
-                  XmlUtils.BuildFieldNode( _
+                  XmlUtils.NewFieldNodeCDATA( _
                     xmlResult, _
                     "managerprocedure.registry_close_date", _
                     Util.GetDate(registryDateClosed, Util.DateFormat.ShortDate)))
@@ -152,7 +152,7 @@ Public Class OMGenerator
     If dsMngr.Manager.Count > 0 Then
       If Not dsMngr.Manager(0).IsmemberofNull Then
         xmlRoot.AppendChild( _
-            XmlUtils.BuildFieldNode( _
+            XmlUtils.NewFieldNodeCDATA( _
             xmlResult, _
             "manager.memberof", _
             dsMngr.Manager(0).memberof))
@@ -161,21 +161,21 @@ Public Class OMGenerator
 
     ' 2 manager_name
     xmlRoot.AppendChild( _
-      XmlUtils.BuildFieldNode( _
+      XmlUtils.NewFieldNodeCDATA( _
       xmlResult, _
       "preconstructed.managername", _
       ManagerBO.GetManagerName(fn.manager_id, True, Nothing)))
 
     ' 3 manager_address
     xmlRoot.AppendChild( _
-      XmlUtils.BuildFieldNode( _
+      XmlUtils.NewFieldNodeCDATA( _
       xmlResult, _
       "preconstructed.manageraddress", _
       ManagerBO.GetManagerAddress(fn.manager_id, Nothing)))
 
     ' 4 deptor_name
     xmlRoot.AppendChild( _
-      XmlUtils.BuildFieldNode( _
+      XmlUtils.NewFieldNodeCDATA( _
       xmlResult, _
       "deptor.name", _
       System.Security.SecurityElement.Escape( _
@@ -187,7 +187,7 @@ Public Class OMGenerator
     If dsDeptor.Deptor.Count > 0 Then
       If Not dsDeptor.Deptor(0).IsemployerNull Then
         xmlRoot.AppendChild( _
-            XmlUtils.BuildFieldNode( _
+            XmlUtils.NewFieldNodeCDATA( _
             xmlResult, _
             "deptor.employer", _
             dsDeptor.Deptor(0).employer.ToString))
@@ -203,7 +203,7 @@ Public Class OMGenerator
       End If
     Next
     xmlRoot.AppendChild( _
-      XmlUtils.BuildFieldNode( _
+      XmlUtils.NewFieldNodeCDATA( _
       xmlResult, _
       "deptordebts.exactsum", _
       sumExact.ToString("0.00")))
@@ -222,7 +222,7 @@ Public Class OMGenerator
       sumExact -= debtSumm
     End If
     xmlRoot.AppendChild( _
-          XmlUtils.BuildFieldNode( _
+          XmlUtils.NewFieldNodeCDATA( _
           xmlResult, _
           "preconstructed.first_queue_percent", _
           precent.ToString("0.00")))
@@ -236,7 +236,7 @@ Public Class OMGenerator
       sumExact -= debtSumm
     End If
     xmlRoot.AppendChild( _
-          XmlUtils.BuildFieldNode( _
+          XmlUtils.NewFieldNodeCDATA( _
           xmlResult, _
           "preconstructed.second_queue_percent", _
           precent.ToString("0.00")))
@@ -250,14 +250,14 @@ Public Class OMGenerator
       sumExact -= debtSumm
     End If
     xmlRoot.AppendChild( _
-          XmlUtils.BuildFieldNode( _
+          XmlUtils.NewFieldNodeCDATA( _
           xmlResult, _
           "preconstructed.third_queue_percent", _
           precent.ToString("0.00")))
 
     ' 10 Фамилия судьи, принявшего исполнительный документы к производству
     xmlRoot.AppendChild( _
-      XmlUtils.BuildFieldNode( _
+      XmlUtils.NewFieldNodeCDATA( _
       xmlResult, _
       "preconstructed.judgename", _
       ManagerProcedureBO.GetJudgeName(fn.manager_id, fn.procedure_id, fn.deptor_id, Nothing)))
@@ -289,7 +289,7 @@ Public Class OMGenerator
     End If
     ' This node is always written, empty when there is no meeting or agenda.
     xmlRoot.AppendChild( _
-       XmlUtils.BuildFieldNode( _
+       XmlUtils.NewFieldNodeCDATA( _
        xmlResult, _
        "preconstructed.agenda_items", _
        sbItems.ToString))

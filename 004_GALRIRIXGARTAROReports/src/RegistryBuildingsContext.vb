@@ -48,7 +48,7 @@ Public Class RegistryBuildingsContext
         If Me.IsExtract Then
             ' The name is looked up only for an extract. Otherwise CreditorName stays an empty
             ' string.
-            Me.CreditorName = BO.ContactBO.GetContactName(Me._creditorid, False, True)
+            Me.CreditorName = Data.BO.ContactBO.GetContactName(Me._creditorid, False, True)
         End If
 
     End Sub

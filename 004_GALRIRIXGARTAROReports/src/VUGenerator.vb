@@ -71,37 +71,37 @@ Public Class VUGenerator
             Case "VUPLAN.PERMANENT_ASSETS.CHANGE.VALUE"
                 ' Only the magnitude is written, because the direction comes from the matching
                 ' DESC parameter.
-                strData = Math.Abs(FinAnalyzer.c("PermanentAssets")).ToString
+                strData = Math.Abs(FinAnalyzer.GetAbsDeltaValue("PermanentAssets")).ToString
             Case "VUPLAN.PERMANENT_ASSETS.CHANGE.VALUE_PERCENT"
-                strData = Math.Abs(FinAnalyzer.CP("PermanentAssets")).ToString
+                strData = Math.Abs(FinAnalyzer.GetRelativeDeltaValue("PermanentAssets")).ToString
 
             Case "VUPLAN.FUNDS.CHANGE.DESC"
                 strData = EvalChangeDesc("Funds")
             Case "VUPLAN.FUNDS.CHANGE.VALUE"
-                strData = Math.Abs(FinAnalyzer.c("Funds")).ToString
+                strData = Math.Abs(FinAnalyzer.GetAbsDeltaValue("Funds")).ToString
             Case "VUPLAN.FUNDS.CHANGE.VALUE_PERCENT"
-                strData = Math.Abs(FinAnalyzer.CP("Funds")).ToString
+                strData = Math.Abs(FinAnalyzer.GetRelativeDeltaValue("Funds")).ToString
 
             Case "VUPLAN.SHORT_TERM_INVESTMENTS.CHANGE.DESC"
                 strData = EvalChangeDesc("ShortTermInvestments")
             Case "VUPLAN.SHORT_TERM_INVESTMENTS.CHANGE.VALUE"
-                strData = Math.Abs(FinAnalyzer.c("ShortTermInvestments")).ToString
+                strData = Math.Abs(FinAnalyzer.GetAbsDeltaValue("ShortTermInvestments")).ToString
             Case "VUPLAN.SHORT_TERM_INVESTMENTS.CHANGE.VALUE_PERCENT"
-                strData = Math.Abs(FinAnalyzer.CP("ShortTermInvestments")).ToString
+                strData = Math.Abs(FinAnalyzer.GetRelativeDeltaValue("ShortTermInvestments")).ToString
 
             Case "VUPLAN.ACCOUNTS_RECEIVABLE.CHANGE.DESC"
                 strData = EvalChangeDesc("ReceivableAccounts")
             Case "VUPLAN.ACCOUNTS_RECEIVABLE.CHANGE.VALUE"
-                strData = Math.Abs(FinAnalyzer.c("ReceivableAccounts")).ToString
+                strData = Math.Abs(FinAnalyzer.GetAbsDeltaValue("ReceivableAccounts")).ToString
             Case "VUPLAN.ACCOUNTS_RECEIVABLE.CHANGE.VALUE_PERCENT"
-                strData = Math.Abs(FinAnalyzer.CP("ReceivableAccounts")).ToString
+                strData = Math.Abs(FinAnalyzer.GetRelativeDeltaValue("ReceivableAccounts")).ToString
 
             Case "VUPLAN.RESOURCES.CHANGE.DESC"
                 strData = EvalChangeDesc("Resources")
             Case "VUPLAN.RESOURCES.CHANGE.VALUE"
-                strData = Math.Abs(FinAnalyzer.c("Resources")).ToString
+                strData = Math.Abs(FinAnalyzer.GetAbsDeltaValue("Resources")).ToString
             Case "VUPLAN.RESOURCES.CHANGE.VALUE_PERCENT"
-                strData = Math.Abs(FinAnalyzer.CP("Resources")).ToString
+                strData = Math.Abs(FinAnalyzer.GetRelativeDeltaValue("Resources")).ToString
 
             Case "VUPLAN.SALES.VOLUME.ACTUAL", "VUPLAN.SALES.VOLUME.PLAN"
                 ' Without data these plan tables are blank grids with a total column, 13 months
@@ -751,6 +751,6 @@ Public Class VUGenerator
 
     Friend Function EvalChangeDesc(ByVal paramName As String) As String
       ' The test is >= 0, so a zero change gets the "increased" wording.
-      Return IIf(FinAnalyzer.c(paramName) >= 0, "возросла", "снизилась")
+      Return IIf(FinAnalyzer.GetAbsDeltaValue(paramName) >= 0, "возросла", "снизилась")
    End Function
 End Class

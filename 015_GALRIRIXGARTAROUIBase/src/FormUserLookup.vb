@@ -27,7 +27,7 @@ Public Class FormUserLookup
     Private _searchbox As TextBoxTool
     Public ReadOnly Property UserId() As Guid
         Get
-            Return Me.State.CurrentUser.user_id
+            Return CType(Me.State, UserLookupState).CurrentUser.user_id
         End Get
     End Property
     ''' <summary>
@@ -53,10 +53,14 @@ Public Class FormUserLookup
         Me.DesktopLocation = _caller.PointToScreen(New Point(_caller.Width - 400, 0))
 
 #If DEBUG Then
-        Me.Text = "Выбор пользователя [CurrentUser: " + Me.State.CurrentUser.login + "]"
+        Me.Text = "Выбор пользователя [CurrentUser: " + CType(Me.State, UserLookupState).CurrentUser.login + "]"
 #End If
 
 
+    End Sub
+    Public Sub New()
+        ' Этот вызов является обязательным для конструктора.
+        InitializeComponent()
     End Sub
     Public Sub New(ByVal callcontrol As Control)
         Me.New()

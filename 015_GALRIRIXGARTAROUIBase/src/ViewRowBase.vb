@@ -38,20 +38,33 @@ Public Class ViewRowBase
         PaintString(e, cell, Margin)
     End Sub
 
-    Protected Sub PaintString(ByVal e As GridPaintEventArgs, ByVal cell As Cell, ByVal left_margin As Integer, Optional ByVal alignment As Xceed.Grid.HorizontalAlignment = HorizontalAlignment.Left)
-        ' A null value paints nothing.
-        If (cell.Value Is Nothing) Then Exit Sub
-        Dim sText As String = cell.Value.ToString()
+    ''' <summary>
+    ''' Paints the given text in place of the cell's value, indented as Paint indents.
+    ''' </summary>
+    Protected Sub Paint(ByVal e As Xceed.Grid.GridPaintEventArgs, ByVal cell As Xceed.Grid.Cell, ByVal text As String)
+        PaintString(e, cell, CInt(IIf(IsFirst(cell), 3, 0)), HorizontalAlignment.Left, 0, False, text)
+    End Sub
+
+    ''' <summary>
+    ''' right_margin narrows the text box from the right, bold draws the text in bold and a non-empty
+    ''' text is painted in place of the cell's value.
+    ''' </summary>
+    Protected Sub PaintString(ByVal e As GridPaintEventArgs, ByVal cell As Cell, ByVal left_margin As Integer, Optional ByVal alignment As Xceed.Grid.HorizontalAlignment = HorizontalAlignment.Left, Optional ByVal right_margin As Integer = 0, Optional ByVal bold As Boolean = False, Optional ByVal text As String = "")
+        ' A null value paints nothing, unless a text is given.
+        If (cell.Value Is Nothing AndAlso text = "") Then Exit Sub
+        Dim sText As String = Convert.ToString(cell.Value)
         If (TypeOf (cell.Value) Is DateTime) Then sText = CDate(cell.Value).ToString(cell.FormatSpecifier)
 
         If (TypeOf (cell.Value) Is DateTime) Then sText = CDate(cell.Value).ToString(cell.FormatSpecifier)
         ' Dates and decimals use the cell's format specifier; every other type uses ToString.
         If (TypeOf (cell.Value) Is Decimal) Then sText = CDec(cell.Value).ToString(cell.FormatSpecifier)
+        If text <> "" Then sText = text
+        Dim font As Font = If(bold, New Font(cell.Font, FontStyle.Bold), cell.Font)
 
-        Dim sz = e.Graphics.MeasureString(sText, cell.Font)
+        Dim sz = e.Graphics.MeasureString(sText, font)
         ' The text box is centred vertically: text 14 px high in a 20 px cell starts at y = 3. Its
-        ' width shrinks by the left margin.
-        Dim rect As New Rectangle(left_margin, CInt((e.ClientRectangle.Height - CLng(sz.Height)) \ 2), e.ClientRectangle.Width - left_margin, CInt(sz.Height))
+        ' width shrinks by the left and right margins.
+        Dim rect As New Rectangle(left_margin, CInt((e.ClientRectangle.Height - CLng(sz.Height)) \ 2), e.ClientRectangle.Width - left_margin - right_margin, CInt(sz.Height))
         Dim row = cell.ParentRow
 
         Using brush As Brush = New SolidBrush(cell.ForeColor)
@@ -67,7 +80,7 @@ Public Class ViewRowBase
                     End Select
                 End If
 
-                e.Graphics.DrawString(sText, cell.Font, brush, rect, sf)
+                e.Graphics.DrawString(sText, font, brush, rect, sf)
             End Using
         End Using
     End Sub

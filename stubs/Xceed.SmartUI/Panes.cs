@@ -84,6 +84,36 @@ namespace Xceed.SmartUI.Controls.CheckedListBox
         public SmartCheckedListBox(IContainer container) : this() { container?.Add(this); }
 
         internal override bool Vertical { get { return true; } }
+
+        public event EventHandler SelectedItemChanged;
+
+        /// <summary>The item last clicked or selected; null for none.</summary>
+        public SmartItem SelectedItem
+        {
+            get { return m_selected; }
+            set { if (m_selected == value) return; m_selected = value; SelectedItemChanged?.Invoke(this, EventArgs.Empty); Invalidate(); }
+        }
+
+        internal override void SelectItem(SmartItem item) { SelectedItem = item; }
+    }
+
+    /// <summary>A check box item of the list; a click also makes it the list's selected item.</summary>
+    public class CheckedListBoxItem : CheckBoxItem
+    {
+        public CheckedListBoxItem() { }
+        public CheckedListBoxItem(string text) : base(text) { }
+
+        protected override void OnClick(SmartItemClickEventArgs e)
+        {
+            Select();
+            base.OnClick(e);
+        }
+
+        protected override void PaintBackground(SmartItemPaintEventArgs e)
+        {
+            if (Selected) e.Graphics.FillRectangle(SystemBrushes.ControlLight, e.Bounds);
+            base.PaintBackground(e);
+        }
     }
 
     public class CheckBoxItem : SmartItem

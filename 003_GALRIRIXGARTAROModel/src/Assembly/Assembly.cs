@@ -3,13 +3,11 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Reflection;
 
-using GALRIRIX.CommonClasses;
 
 using Morpher;
 using GALRIRIX.GARTARO.Data;
-using GALRIRIX.GARTARO.Data.DBCommon;
+using static GALRIRIX.GARTARO.Data.DBCommon;
 using System.Web.Script.Serialization;
-using GARTARO.Common;
 
 namespace GALRIRIX.GARTARO.Model.Assembly // Bulletins
 {

@@ -9,8 +9,6 @@ using System.Data;
 using System.Collections;
 using System.Web.Script.Serialization;
 using System.Web.UI;
-using GALRIRIX.GARTARO.Model.FinAnalys.FinState;
-using GALRIRIX.GARTARO.Data.FinAnalys;
 using System.Text.RegularExpressions;
 using GALRIRIX.GARTARO.Model.Base;
 using Slepov.Russian.Morpher;

@@ -61,7 +61,7 @@ namespace GALRIRIX.GARTARO.Model.Assembly
             AssemblyDS assemblyDS = AssemblyBO.GetAssembliesByManProcID(managerProcedure.ManagerProcedure[0].manproc_id);
 
             // Assemblies are listed by date, and only finished ones are included.
-            foreach (AssemblyDS.AssemblyRow assemblyDSRow in assemblyDS.Assembly.AsEnumerable().OrderBy(row => row.assembly_date))
+            foreach (AssemblyDS.AssemblyRow assemblyDSRow in assemblyDS.Assembly.AsEnumerable<AssemblyDS.AssemblyRow>().OrderBy(row => row.assembly_date))
             {
                 if (assemblyDSRow.done)
                 {

@@ -915,7 +915,7 @@ namespace GALRIRIX.GARTARO.Model.Assembly
         {
             JavaScriptSerializer jsSerializer = new JavaScriptSerializer();
             IDictionary<string,object> procAgendaMap = new Dictionary<string, object>();
-            ManagerProcedureDS procList = ManagerProcedureBO.GetByManagerId(managerID,true);
+            ManagerProcedureDS procList = ManagerProcedureBO.GetByManagerId(managerID,true,(IDbTransaction)null);
             try
             {
                 foreach (ManagerProcedureDS.ManagerProcedureRow procedure in procList.ManagerProcedure)

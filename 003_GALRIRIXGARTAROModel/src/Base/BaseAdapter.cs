@@ -1,4 +1,3 @@
-using GARTARO.Data.Int;
 using System.Data;
 
 namespace GALRIRIX.GARTARO.Model.Base

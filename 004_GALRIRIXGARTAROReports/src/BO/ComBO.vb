@@ -57,7 +57,7 @@ Namespace BO
                     Alert.ShowErrorBox(ex)
                 Finally
                     If Not worddoc Is Nothing Then
-                        Marshal.ReleaseComObject(worddoc)
+                        If Marshal.IsComObject(worddoc) Then Marshal.ReleaseComObject(worddoc)
                     End If
                     worddoc = Nothing
                 End Try
@@ -66,7 +66,7 @@ Namespace BO
                 Alert.Warning(Nothing, "Ошибка при формировании документа: не удалось создать объект Word.Application." + vbCrLf + vbCrLf + "Проверьте, что Microsoft Word корректно установлен на этом компьютере.")
             Finally
                 If msword IsNot Nothing Then
-                    Marshal.ReleaseComObject(msword)
+                    If Marshal.IsComObject(msword) Then Marshal.ReleaseComObject(msword)
                     msword = Nothing
                 End If
             End Try
@@ -114,7 +114,7 @@ Namespace BO
                         Catch
                         End Try
                         If worddoc IsNot Nothing Then
-                            Marshal.ReleaseComObject(worddoc)
+                            If Marshal.IsComObject(worddoc) Then Marshal.ReleaseComObject(worddoc)
                         End If
                         worddoc = Nothing
                     End Try
@@ -126,7 +126,7 @@ Namespace BO
                     Catch
                     End Try
                     If msword IsNot Nothing Then
-                        Marshal.ReleaseComObject(msword)
+                        If Marshal.IsComObject(msword) Then Marshal.ReleaseComObject(msword)
                     End If
                     msword = Nothing
                 End Try
@@ -157,7 +157,7 @@ Namespace BO
                     Alert.ShowErrorBox(ex)
                 Finally
                     If workbook IsNot Nothing Then
-                        Marshal.ReleaseComObject(workbook)
+                        If Marshal.IsComObject(workbook) Then Marshal.ReleaseComObject(workbook)
                     End If
                     workbook = Nothing
                 End Try
@@ -165,7 +165,7 @@ Namespace BO
                 log.Error("Ошибка при открытии Excel документа", ex)
                 Alert.Warning(Nothing, "Ошибка при формировании документа: не удалось создать объект Excel.Application." + vbCrLf + vbCrLf + "Проверьте, что Microsoft Excel корректно установлен на этом компьютере.")
             Finally
-                Marshal.ReleaseComObject(mssheel)
+                If Marshal.IsComObject(mssheel) Then Marshal.ReleaseComObject(mssheel)
                 mssheel = Nothing
             End Try
         End Sub
@@ -206,7 +206,7 @@ Namespace BO
                         Catch
                         End Try
                         If worddoc IsNot Nothing Then
-                            Marshal.ReleaseComObject(worddoc)
+                            If Marshal.IsComObject(worddoc) Then Marshal.ReleaseComObject(worddoc)
                         End If
                         worddoc = Nothing
                     End Try
@@ -216,7 +216,7 @@ Namespace BO
                     Catch
                     End Try
                     If msword IsNot Nothing Then
-                        Marshal.ReleaseComObject(msword)
+                        If Marshal.IsComObject(msword) Then Marshal.ReleaseComObject(msword)
                     End If
                     msword = Nothing
                 End Try
@@ -253,7 +253,7 @@ Namespace BO
                         Catch
                         End Try
                         If worddoc IsNot Nothing Then
-                            Marshal.ReleaseComObject(worddoc)
+                            If Marshal.IsComObject(worddoc) Then Marshal.ReleaseComObject(worddoc)
                         End If
                         worddoc = Nothing
                     End Try
@@ -263,7 +263,7 @@ Namespace BO
                     Catch
                     End Try
                     If msword IsNot Nothing Then
-                        Marshal.ReleaseComObject(msword)
+                        If Marshal.IsComObject(msword) Then Marshal.ReleaseComObject(msword)
                     End If
                     msword = Nothing
                 End Try
@@ -320,7 +320,7 @@ Namespace BO
                         Catch
                         End Try
                         If worddoc IsNot Nothing Then
-                            Marshal.ReleaseComObject(worddoc)
+                            If Marshal.IsComObject(worddoc) Then Marshal.ReleaseComObject(worddoc)
                         End If
                         worddoc = Nothing
                     End Try
@@ -330,7 +330,7 @@ Namespace BO
                     Catch
                     End Try
                     If msword IsNot Nothing Then
-                        Marshal.ReleaseComObject(msword)
+                        If Marshal.IsComObject(msword) Then Marshal.ReleaseComObject(msword)
                     End If
                     msword = Nothing
                 End Try
@@ -369,7 +369,7 @@ Namespace BO
                         Catch ignore As Exception
                         End Try
                         If workbook IsNot Nothing Then
-                            Marshal.ReleaseComObject(workbook)
+                            If Marshal.IsComObject(workbook) Then Marshal.ReleaseComObject(workbook)
                         End If
                         workbook = Nothing
                     End Try
@@ -378,7 +378,7 @@ Namespace BO
                         mexcel.Quit()
                     Catch
                     End Try
-                    Marshal.ReleaseComObject(mexcel)
+                    If Marshal.IsComObject(mexcel) Then Marshal.ReleaseComObject(mexcel)
                     mexcel = Nothing
                 End Try
             Catch ex As Exception
@@ -430,7 +430,7 @@ Namespace BO
                     Catch
                     End Try
                     If worddoc IsNot Nothing Then
-                        Marshal.ReleaseComObject(worddoc)
+                        If Marshal.IsComObject(worddoc) Then Marshal.ReleaseComObject(worddoc)
                     End If
                     worddoc = Nothing
                     Try
@@ -438,7 +438,7 @@ Namespace BO
                     Catch
                     End Try
                     If msword IsNot Nothing Then
-                        Marshal.ReleaseComObject(msword)
+                        If Marshal.IsComObject(msword) Then Marshal.ReleaseComObject(msword)
                     End If
                     msword = Nothing
                 End Try

@@ -45,7 +45,7 @@ Public Class ReportBO
             Next
             OpenWordXmlDocument(xmldoc, "MailOrderList", "")
         Catch ex As Exception
-            Alert.Error("Ошибка при печати списка приказов", ex)
+            Common.Alert.Error("Ошибка при печати списка приказов", ex)
         Finally
             Cursor.Current = Cursors.Default
         End Try
@@ -71,7 +71,7 @@ Public Class ReportBO
             Next
             OpenWordXmlDocument(xmldoc, "MailOtherList", "")
         Catch ex As Exception
-            Alert.Error("Ошибка при печати списка прочих документов", ex)
+            Common.Alert.Error("Ошибка при печати списка прочих документов", ex)
         Finally
             Cursor.Current = Cursors.Default
         End Try
@@ -105,7 +105,7 @@ Public Class ReportBO
             Next
             OpenWordXmlDocument(xmldoc, "MailAgreementList", "")
         Catch ex As Exception
-            Alert.Error("Ошибка при печати списка договоров", ex)
+            Common.Alert.Error("Ошибка при печати списка договоров", ex)
         Finally
             Cursor.Current = Cursors.Default
         End Try
@@ -133,7 +133,7 @@ Public Class ReportBO
             Next
             OpenWordXmlDocument(xmldoc, "MailOutList", "")
         Catch ex As Exception
-            Alert.Error("Ошибка при печати списка исходящей корреспонденции", ex)
+            Common.Alert.Error("Ошибка при печати списка исходящей корреспонденции", ex)
         Finally
             Cursor.Current = Cursors.Default
         End Try
@@ -159,7 +159,7 @@ Public Class ReportBO
             Next
             OpenWordXmlDocument(xmldoc, "MailInList", "")
         Catch ex As Exception
-            Alert.Error("Ошибка при печати списка входящей корреспонденции", ex)
+            Common.Alert.Error("Ошибка при печати списка входящей корреспонденции", ex)
         Finally
             Cursor.Current = Cursors.Default
         End Try
@@ -195,7 +195,7 @@ Public Class ReportBO
             Next
             OpenWordXmlDocument(xmldoc, "DeptorsDebtList", "")
         Catch ex As Exception
-            Alert.Error("Ошибка при печати списка дебиторской задолженности", ex)
+            Common.Alert.Error("Ошибка при печати списка дебиторской задолженности", ex)
         Finally
             Cursor.Current = Cursors.Default
         End Try
@@ -220,7 +220,7 @@ Public Class ReportBO
             Next
             OpenWordXmlDocument(xmldoc, "DeptorsPropertyList", "")
         Catch ex As Exception
-            Alert.Error("Ошибка при печати списка имущества, находящегося у третьих лиц", ex)
+            Common.Alert.Error("Ошибка при печати списка имущества, находящегося у третьих лиц", ex)
         Finally
             Cursor.Current = Cursors.Default
         End Try
@@ -247,7 +247,7 @@ Public Class ReportBO
         OpenWordXmlDocument(xmldoc, "ContactList", "")
 #If Not DEBUG Then
         Catch ex As Exception
-            Alert.Error("Ошибка при печати списка контрагентов", ex)
+            Common.Alert.Error("Ошибка при печати списка контрагентов", ex)
         Finally
             Cursor.Current = Cursors.Default
         End Try
@@ -297,7 +297,7 @@ Public Class ReportBO
 
             OpenWordXmlDocument(xmldoc, "MassList", "")
         Catch ex As Exception
-            Alert.Error("Ошибка при печати списка объектов  конкурсной массы", ex)
+            Common.Alert.Error("Ошибка при печати списка объектов  конкурсной массы", ex)
         Finally
             Cursor.Current = Cursors.Default
         End Try
@@ -328,7 +328,7 @@ Public Class ReportBO
         ' The debtor name is built first, but an empty group list stops here with a warning and no
         ' document is opened.
         If tableGroup.Count = 0 Then
-            Alert.Warning(Nothing, "Нет данных для печати")
+            Common.Alert.Warning(Nothing, "Нет данных для печати")
             Return
         End If
 
@@ -444,7 +444,7 @@ Public Class ReportBO
 
             OpenWordXmlDocument(xmldoc, "CreditorList", "")
         Catch ex As Exception
-            Alert.Error("Ошибка при печати списка кредиторов", ex)
+            Common.Alert.Error("Ошибка при печати списка кредиторов", ex)
         Finally
             Cursor.Current = Cursors.Default
         End Try
@@ -454,7 +454,7 @@ Public Class ReportBO
         ' An empty list, or one whose first element is Nothing, shows a warning before the wait
         ' cursor is set and nothing is rendered.
         If rows.Count = 0 OrElse IsNothing(rows(0)) Then
-            Alert.Warning(Nothing, "Список процедур пуст")
+            Common.Alert.Warning(Nothing, "Список процедур пуст")
             Return
         End If
 
@@ -479,7 +479,7 @@ Public Class ReportBO
             ' Procedure lists are rendered to Excel, not Word.
             OpenExcelXmlDocument(xmldoc, "ManagerProcedureList", "")
         Catch ex As Exception
-            Alert.Error("Ошибка при печати списка процедур", ex)
+            Common.Alert.Error("Ошибка при печати списка процедур", ex)
         Finally
             Cursor.Current = Cursors.Default
         End Try
@@ -618,7 +618,7 @@ Public Class ReportBO
 
             OpenWordXmlDocument(xmldoc, "ActionList", "")
         Catch ex As Exception
-            Alert.Error("Ошибка при печати списка мероприятий", ex)
+            Common.Alert.Error("Ошибка при печати списка мероприятий", ex)
         Finally
             Cursor.Current = Cursors.Default
         End Try
@@ -719,7 +719,7 @@ Public Class ReportBO
 
             OpenWordXmlDocument(xmldoc, "ActionPlan", "")
         Catch ex As Exception
-            Alert.Error("Ошибка при печати списка мероприятий", ex)
+            Common.Alert.Error("Ошибка при печати списка мероприятий", ex)
         Finally
             Cursor.Current = Cursors.Default
         End Try
@@ -770,7 +770,7 @@ Public Class ReportBO
 
             OpenExcelXmlDocument(xmldoc, "DeptorList", "")
         Catch ex As Exception
-            Alert.Error("Ошибка при печати списка предприятий", ex)
+            Common.Alert.Error("Ошибка при печати списка предприятий", ex)
         Finally
             Cursor.Current = Cursors.Default
         End Try
@@ -979,7 +979,7 @@ Public Class ReportBO
             OpenWordXmlDocument(xmldoc, "AnalyticsList", "")
 #If Not DEBUG Then
         Catch ex As Exception
-            Alert.Error("Ошибка при печати списка Аналитикса", ex)
+            Common.Alert.Error("Ошибка при печати списка Аналитикса", ex)
         Finally
             Cursor.Current = Cursors.Default
         End Try
@@ -1149,7 +1149,7 @@ Public Class ReportBO
         Dim stream As New MemoryStream
         Dim templatePath As String = IO.Path.Combine(Settings.Instance.AXsltTemplateRoot, IO.Path.Combine("reports", reportname + ".xslt"))
         If Not File.Exists(templatePath) Then
-            Alert.Warning(Nothing, "Не удалось найти шаблон отчета: " + templatePath)
+            Common.Alert.Warning(Nothing, "Не удалось найти шаблон отчета: " + templatePath)
             Return Nothing
         End If
         xsl.Load(templatePath)

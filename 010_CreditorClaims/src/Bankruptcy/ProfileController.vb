@@ -7,7 +7,7 @@ Public Class ProfileController
 
 #Region "Конструкторы"
 
-    Public Sub New(ByVal view As GALRIRIX.GARTARO.UIBase.IView)
+    Public Sub New(ByVal view As GALRIRIX.Common.UI.Base.IView)
         MyBase.New(view)
         ' Each new controller replaces the shared instance, so the last one constructed is the one
         ' returned.

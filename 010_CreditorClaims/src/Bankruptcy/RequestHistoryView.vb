@@ -1,5 +1,5 @@
 Imports GALRIRIX.GARTARO.UIBase
-Imports GALRIRIX.GARTARO.Common.CS.UI.Grids
+Imports GALRIRIX.Common.UI.Grids
 
 Namespace Bankruptcy
 Public Class RequestHistoryView

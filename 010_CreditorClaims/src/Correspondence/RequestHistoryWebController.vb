@@ -5,7 +5,7 @@ Namespace Correspondence
 Public Class RequestHistoryWebController
     Inherits CreditorClaims.AnalyticsController
 
-    Public Sub New(ByVal view As GALRIRIX.GARTARO.UIBase.IView)
+    Public Sub New(ByVal view As GALRIRIX.Common.UI.Base.IView)
         MyBase.New(view)
         ' Each new controller replaces the shared instance, so the last one constructed is the one
         ' returned.

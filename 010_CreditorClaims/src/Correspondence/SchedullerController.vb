@@ -71,9 +71,9 @@ Namespace Cases
             End Get
         End Property
 
-        Public Overrides ReadOnly Property PopupActions() As GALRIRIX.GARTARO.UIBase.Action()
+        Public Overrides ReadOnly Property PopupActions() As GALRIRIX.Common.UI.Base.Action()
             Get
-                Return New GALRIRIX.GARTARO.UIBase.Action() {}
+                Return New GALRIRIX.Common.UI.Base.Action() {}
             End Get
         End Property
 
@@ -83,7 +83,7 @@ Namespace Cases
         Public Class ToolbarActions
 
             Public Shared ReadOnly RefreshAction As _
-                New GALRIRIX.GARTARO.UIBase.Action(Correspondence.SchedullerCommands.ShowSchedullerCommand, "Обновить", "analytics.png")
+                New GALRIRIX.Common.UI.Base.Action(Correspondence.SchedullerCommands.ShowSchedullerCommand, "Обновить", "analytics.png")
 
         End Class
 

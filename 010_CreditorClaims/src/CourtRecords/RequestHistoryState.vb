@@ -7,7 +7,7 @@ Namespace CourtRecords
 Public Class RequestHistoryState
     Inherits CreditorClaims.AnalyticsRequestHistoryGrid
 
-    Public Sub New(view As GALRIRIX.GARTARO.UIBase.IView)
+    Public Sub New(view As GALRIRIX.Common.UI.Base.IView)
         MyBase.New(view)
 
     End Sub

@@ -1,5 +1,6 @@
 Imports GALRIRIX.GARTARO.Common
 Imports GALRIRIX.GARTARO.UIBase
+Imports GALRIRIX.Common.UI.Base
 Imports GALRIRIX.GARTARO.Data
 Imports GALRIRIX.GARTARO.Data.BO
 Imports GALRIRIX.GARTARO.Common.Common

@@ -5,9 +5,9 @@ Imports CourtRecords
 Imports Interop.Datamart
 Imports GALRIRIX.GARTARO.Analytics
 Imports GALRIRIX.GARTARO.Common
-Imports GALRIRIX.GARTARO.Common.CS.UI.Grids
-Imports GALRIRIX.GARTARO.Common.CS.UI.Helpers
-Imports GALRIRIX.GARTARO.Common.CS.USettings
+Imports GALRIRIX.Common.UI.Grids
+Imports GALRIRIX.Common.UI.Helpers
+Imports GALRIRIX.Common.USettings
 Imports GALRIRIX.GARTARO.Data
 Imports GALRIRIX.GARTARO.Data.DBCommon
 Imports GALRIRIX.GARTARO.Data.InternalDS

@@ -10,6 +10,7 @@ Imports GALRIRIX.GARTARO.Data.BO
 Imports GALRIRIX.GARTARO.Reports
 Imports GALRIRIX.GARTARO.Reports.BO
 Imports GALRIRIX.GARTARO.UIBase
+Imports GALRIRIX.Common.UI.Base
 
 Namespace CreditorClaims
 Public Class ActionController

@@ -22,23 +22,23 @@ Public Class AnalyticsController
 	Private Shared _instance As AnalyticsController = Nothing
 	Private _disposables As New List(Of IDisposable)
 	Private _autoInputLink As HtmlElement = Nothing
-	Public Overrides ReadOnly Property PopupActions As GALRIRIX.GARTARO.UIBase.Action()
+	Public Overrides ReadOnly Property PopupActions As GALRIRIX.Common.UI.Base.Action()
 		Get
-			Return New GALRIRIX.GARTARO.UIBase.Action() {Actions2.RefreshAction}
+			Return New GALRIRIX.Common.UI.Base.Action() {Actions2.RefreshAction}
 		End Get
 	End Property
 	Public Class Actions2
-		Public Shared ReadOnly RefreshAction As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("RefreshWebBrowser", "Обновить", "TExportExcel.png")
-		Public Shared ReadOnly NewQueryAction As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("NewAnalyticsQuery", "Новый запрос", "TAddButton.png") With {.IsAdd = True, .IsVisibleText = True}
-		Public Shared ReadOnly OpenFileStoreAction As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("OpenAnalyticsFM", "Файловое хранилище Аналитикс", String.Empty) With {.IsVisibleText = True}
-		Public Shared ReadOnly RequestHistoryAction As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("AnalyticsRequestHistory", "История запросов", String.Empty)
-		Public Shared ReadOnly RequestHistoryWebAction As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("AnalyticsRequestHistoryWEB", "История запросов WEB", String.Empty)
-		Public Shared ReadOnly ProfileAction As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("AnalyticsProfile", "Профиль", String.Empty)
-		Public Shared ReadOnly CardIndexAction As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("AnalyticsCardIndex", "Картотека", String.Empty)
+		Public Shared ReadOnly RefreshAction As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.Common.UI.Base.Action("RefreshWebBrowser", "Обновить", "TExportExcel.png")
+		Public Shared ReadOnly NewQueryAction As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("NewAnalyticsQuery", "Новый запрос", "TAddButton.png") With {.IsAdd = True, .IsVisibleText = True}
+		Public Shared ReadOnly OpenFileStoreAction As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("OpenAnalyticsFM", "Файловое хранилище Аналитикс", String.Empty) With {.IsVisibleText = True}
+		Public Shared ReadOnly RequestHistoryAction As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.Common.UI.Base.Action("AnalyticsRequestHistory", "История запросов", String.Empty)
+		Public Shared ReadOnly RequestHistoryWebAction As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.Common.UI.Base.Action("AnalyticsRequestHistoryWEB", "История запросов WEB", String.Empty)
+		Public Shared ReadOnly ProfileAction As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.Common.UI.Base.Action("AnalyticsProfile", "Профиль", String.Empty)
+		Public Shared ReadOnly CardIndexAction As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.Common.UI.Base.Action("AnalyticsCardIndex", "Картотека", String.Empty)
 	End Class
-	Public Overrides ReadOnly Property PrintActions As GALRIRIX.GARTARO.UIBase.Action()
+	Public Overrides ReadOnly Property PrintActions As GALRIRIX.Common.UI.Base.Action()
 		Get
-			Return New GALRIRIX.GARTARO.UIBase.Action() {ControllerBase2.PrintActionSet.PrintList}
+			Return New GALRIRIX.Common.UI.Base.Action() {ControllerBase2.PrintActionSet.PrintList}
 		End Get
 	End Property
 	''' <summary>

@@ -2,7 +2,7 @@ Namespace CreditorClaims
 Public Class AnalyticsRequestHistoryGrid
 	Inherits GridViewState
 
-	Public Sub New(ByVal m_actions As GALRIRIX.GARTARO.UIBase.IView)
+	Public Sub New(ByVal m_actions As GALRIRIX.Common.UI.Base.IView)
 		MyBase.New(m_actions)
 	End Sub
 

@@ -146,9 +146,9 @@ Namespace CreditorClaims
         ''' Возвращает список команд которые доступны из popup-меню
         ''' </summary>
         ''' <remarks></remarks>
-        Public Overrides ReadOnly Property PopupActions As GALRIRIX.GARTARO.UIBase.Action()
+        Public Overrides ReadOnly Property PopupActions As GALRIRIX.Common.UI.Base.Action()
             Get
-                Return New GALRIRIX.GARTARO.UIBase.Action() {}
+                Return New GALRIRIX.Common.UI.Base.Action() {}
             End Get
         End Property
 
@@ -2287,13 +2287,13 @@ Namespace CreditorClaims
             ''' <summary>
             ''' Меню собраний кредиторов (собрания кредиторов/собрания комитета кредиторов)
             ''' </summary>
-            Public Shared CreditorAssemblySection As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("AssemblyCreditorSection", "Собрание кредиторов", "claim-list.png", ActionTypes.SectionChange)
-            Public Shared CommitteeAssemblySection As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("AssemblyCommitteeCreditorSection", "Комитет кредиторов", "claim-list.png", ActionTypes.SectionChange)
+            Public Shared CreditorAssemblySection As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.Common.UI.Base.Action("AssemblyCreditorSection", "Собрание кредиторов", "claim-list.png", ActionTypes.SectionChange)
+            Public Shared CommitteeAssemblySection As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.Common.UI.Base.Action("AssemblyCommitteeCreditorSection", "Комитет кредиторов", "claim-list.png", ActionTypes.SectionChange)
             ''' <summary>
             ''' Меню собраний собраний работников (собрания работников)
             ''' </summary>
-            Public Shared WorkerAssemblySection As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("AssemblyWorkerSection", "Собрание работников", "claim-list.png", ActionTypes.SectionChange)
-            Public Shared DeveloperAssemblySection As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("AssemblyDevelopers", "Собрание дольщиков", "claim-list.png", ActionTypes.SectionChange)
+            Public Shared WorkerAssemblySection As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.Common.UI.Base.Action("AssemblyWorkerSection", "Собрание работников", "claim-list.png", ActionTypes.SectionChange)
+            Public Shared DeveloperAssemblySection As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.Common.UI.Base.Action("AssemblyDevelopers", "Собрание дольщиков", "claim-list.png", ActionTypes.SectionChange)
         End Class
 
 #End Region

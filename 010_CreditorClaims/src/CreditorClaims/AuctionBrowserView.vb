@@ -40,11 +40,11 @@ Namespace CreditorClaims
         ''' Reads always return the shared AuctionController instance. A value assigned here goes
         ''' only to the base property.
         ''' </summary>
-        Public Overrides Property Controller As GALRIRIX.GARTARO.UIBase.IController
+        Public Overrides Property Controller As GALRIRIX.Common.UI.Base.IController
             Get
                 Return AuctionController.AuctionControllerInstance
             End Get
-            Set(value As GALRIRIX.GARTARO.UIBase.IController)
+            Set(value As GALRIRIX.Common.UI.Base.IController)
                 MyBase.Controller = value
             End Set
         End Property

@@ -90,9 +90,9 @@ Namespace CreditorClaims
             End Try
         End Sub
 
-        Public Overrides ReadOnly Property PopupActions As GALRIRIX.GARTARO.UIBase.Action()
+        Public Overrides ReadOnly Property PopupActions As GALRIRIX.Common.UI.Base.Action()
             Get
-                Return New GALRIRIX.GARTARO.UIBase.Action() {}
+                Return New GALRIRIX.Common.UI.Base.Action() {}
 
             End Get
         End Property

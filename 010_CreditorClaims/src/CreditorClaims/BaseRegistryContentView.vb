@@ -93,13 +93,13 @@ Namespace CreditorClaims
 			AddHandler Me.ContentViewGrid.Grid.GroupAdded, New Xceed.Grid.GroupAddedEventHandler(AddressOf Me.OnGroupAdded)
 		End Sub
 
-		Public Overrides Property Controller() As GALRIRIX.GARTARO.UIBase.IController
+		Public Overrides Property Controller() As GALRIRIX.Common.UI.Base.IController
 			Get
                 ' The getter ignores the setter's value and always returns the shared accounting
                 ' controller.
                 Return AccountingSectionHost.AccountingControllerInstance
             End Get
-			Set(ByVal value As GALRIRIX.GARTARO.UIBase.IController)
+			Set(ByVal value As GALRIRIX.Common.UI.Base.IController)
 				MyBase.Controller = value
 			End Set
 		End Property

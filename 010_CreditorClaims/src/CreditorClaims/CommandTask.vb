@@ -7,7 +7,7 @@ Namespace CreditorClaims
         Inherits Xceed.SmartUI.Controls.ExplorerTaskPane.Task
         Dim m_systemName As ProcedureScope
         Dim m_command As String
-        Dim m_actionType As GALRIRIX.GARTARO.UIBase.ActionTypes
+        Dim m_actionType As GALRIRIX.Common.UI.Base.ActionTypes
         Private components As System.ComponentModel.IContainer
 
         Public Sub New(ByVal entry As MenuEntry)
@@ -84,11 +84,11 @@ Namespace CreditorClaims
         ''' runs before this one.
         ''' </summary>
         Private Sub ConClick(ByVal sender As Object, ByVal e As Xceed.SmartUI.SmartItemClickEventArgs) Handles Me.Click
-            If m_actionType <> GALRIRIX.GARTARO.UIBase.ActionTypes.Undo Then
+            If m_actionType <> GALRIRIX.Common.UI.Base.ActionTypes.Undo Then
                 If Not Parent.IsActive Then Parent.ExecuteCommand()
             End If
 
-            If (m_actionType = GALRIRIX.GARTARO.UIBase.ActionTypes.Undo AndAlso (Not GALRIRIX.GARTARO.UIBase.GARTAROBaseController.Instance.EnabledCommand(m_command))) Then
+            If (m_actionType = GALRIRIX.Common.UI.Base.ActionTypes.Undo AndAlso (Not GALRIRIX.GARTARO.UIBase.GARTAROBaseController.Instance.EnabledCommand(m_command))) Then
                 Parent.ExecuteCommand()
             End If
 

@@ -1,5 +1,5 @@
 Imports GALRIRIX.GARTARO.Data.BO
-Imports GALRIRIX.GARTARO.Common.CS.UI.Grids
+Imports GALRIRIX.Common.UI.Grids
 
 Namespace CreditorClaims
 Public Class CommitmentGrid

@@ -2,7 +2,7 @@ Imports GALRIRIX.GARTARO.Analytics.Serialization
 Imports GALRIRIX.GARTARO.UIBase
 Imports GALRIRIX.GARTARO.Data.DBCommon
 Imports GALRIRIX.GARTARO.Data.BO
-Imports GALRIRIX.GARTARO.Common.CS.UI.Grids
+Imports GALRIRIX.Common.UI.Grids
 Imports GALRIRIX.GARTARO.Data
 
 Namespace CreditorClaims

@@ -1,5 +1,5 @@
 Imports GALRIRIX.GARTARO.Analytics.Serialization
-Imports GALRIRIX.GARTARO.Common.CS.UI.Grids
+Imports GALRIRIX.Common.UI.Grids
 Imports GALRIRIX.GARTARO.Data
 Imports GALRIRIX.GARTARO.Data.BO
 Imports GALRIRIX.GARTARO.UIBase

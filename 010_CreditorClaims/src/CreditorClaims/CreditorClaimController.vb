@@ -1,5 +1,6 @@
 Imports GALRIRIX.GARTARO.Data, GALRIRIX.GARTARO.Data.BO
 Imports GALRIRIX.GARTARO.UIBase
+Imports GALRIRIX.Common.UI.Base
 Imports GALRIRIX.GARTARO.Common
 Imports GALRIRIX.GARTARO.Data.CreditorRegistryDS
 Imports GALRIRIX.GARTARO.Data.AccountDS
@@ -209,16 +210,16 @@ Public Class CreditorClaimController
         MyBase.DoCommand("Refresh")
     End Sub
 
-    Public Overrides ReadOnly Property ToolbarActions() As GALRIRIX.GARTARO.UIBase.Action()
+    Public Overrides ReadOnly Property ToolbarActions() As GALRIRIX.Common.UI.Base.Action()
         Get
-            Return New GALRIRIX.GARTARO.UIBase.Action() {ActionCatalog.CreateNewClaimMenu(MyBase.TypeDeptor), ActionCatalog.MassRepaymentAction, ActionCatalog.PrintRegistryAction, ActionCatalog.CloneClaimAction, ActionCatalog.DelClaimAction, CreateOtherMenu()}
+            Return New GALRIRIX.Common.UI.Base.Action() {ActionCatalog.CreateNewClaimMenu(MyBase.TypeDeptor), ActionCatalog.MassRepaymentAction, ActionCatalog.PrintRegistryAction, ActionCatalog.CloneClaimAction, ActionCatalog.DelClaimAction, CreateOtherMenu()}
         End Get
     End Property
 
     'Получение перечня действий для контекстного (правого) меню
-    Public Overrides ReadOnly Property PopupActions() As GALRIRIX.GARTARO.UIBase.Action()
+    Public Overrides ReadOnly Property PopupActions() As GALRIRIX.Common.UI.Base.Action()
         Get
-            Return New GALRIRIX.GARTARO.UIBase.Action() {ActionCatalog.ClaimPropsAction, ActionCatalog.CloneClaimAction, ActionCatalog.PrintRegistryAction, ActionCatalog.DelClaimAction, ActionCatalog.CreateDistributeMoneyAction(IsPhysicalProcedure()), ActionCatalog.CreateMoveToQueueMenu(IsPhysicalProcedure())}
+            Return New GALRIRIX.Common.UI.Base.Action() {ActionCatalog.ClaimPropsAction, ActionCatalog.CloneClaimAction, ActionCatalog.PrintRegistryAction, ActionCatalog.DelClaimAction, ActionCatalog.CreateDistributeMoneyAction(IsPhysicalProcedure()), ActionCatalog.CreateMoveToQueueMenu(IsPhysicalProcedure())}
         End Get
     End Property
 

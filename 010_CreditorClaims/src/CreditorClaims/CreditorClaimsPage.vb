@@ -10,7 +10,7 @@ Public Class RegistryQueueBase
     Inherits GridViewState
     Private _dataQueues() As [QueueItem]
 
-    Public Sub New(ByVal view As GALRIRIX.GARTARO.UIBase.IView)
+    Public Sub New(ByVal view As GALRIRIX.Common.UI.Base.IView)
         MyBase.New(view)
     End Sub
 
@@ -31,7 +31,7 @@ Public Class CreditorClaimsPage
     Inherits RegistryQueueBase
     Private _dataCache As GALRIRIX.GARTARO.Data.CreditorRegistryDS.CreditorClaimDataTable
 
-    Public Sub New(ByVal view As GALRIRIX.GARTARO.UIBase.IView)
+    Public Sub New(ByVal view As GALRIRIX.Common.UI.Base.IView)
         MyBase.New(view)
     End Sub
 

@@ -4,7 +4,7 @@ Imports System.Text
 Imports System.Text.RegularExpressions
 Imports GALRIRIX.GARTARO.Common
 Imports GALRIRIX.GARTARO.Data.CreditorRegistryDS
-Imports GALRIRIX.GARTARO.Common.CS.USettings
+Imports GALRIRIX.Common.USettings
 
 
 Namespace CreditorClaims
@@ -12,7 +12,7 @@ Partial Public Class CreditorRegistryPanel
     Inherits RegistryQueueBase
 
 #Region " Constructors "
-    Public Sub New(ByVal et_ArbitrMenu As GALRIRIX.GARTARO.UIBase.IView)
+    Public Sub New(ByVal et_ArbitrMenu As GALRIRIX.Common.UI.Base.IView)
         MyBase.New(et_ArbitrMenu)
     End Sub
 #End Region

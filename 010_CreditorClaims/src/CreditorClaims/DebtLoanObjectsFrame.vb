@@ -3,7 +3,7 @@ Imports Xceed.Grid.Collections
 Imports GALRIRIX.GARTARO.UIBase
 Imports GALRIRIX.GARTARO.Data
 Imports GALRIRIX.GARTARO.Common
-Imports GALRIRIX.GARTARO.Common.CS.UI.Grids
+Imports GALRIRIX.Common.UI.Grids
 Imports Interop.Instruction
 Imports log4net
 

@@ -1,7 +1,7 @@
 Imports Xceed.Grid
 Imports GALRIRIX.GARTARO.Common
-Imports GALRIRIX.GARTARO.Common.CS.UI.Helpers
-Imports GALRIRIX.GARTARO.Common.CS.USettings
+Imports GALRIRIX.Common.UI.Helpers
+Imports GALRIRIX.Common.USettings
 Imports GALRIRIX.GARTARO.Data.BO
 Imports GALRIRIX.GARTARO.Data.DataClasses
 Imports GALRIRIX.GARTARO.Common.Extentions.FormExtension
@@ -16,7 +16,7 @@ Public Class DebtorCardsForm
     Implements IView
 
 
-    Public _gridSettings As GALRIRIX.GARTARO.Common.CS.USettings.GridSettings = Nothing
+    Public _gridSettings As GALRIRIX.Common.USettings.GridSettings = Nothing
     Public _isReady As Boolean = False
     Private m_Controller As CardController = Nothing
     Private m_State As CardState = Nothing
@@ -59,7 +59,7 @@ Public Class DebtorCardsForm
         End Set
     End Property
 
-    Public Property State() As GALRIRIX.GARTARO.UIBase.IState Implements GALRIRIX.GARTARO.UIBase.IView.State
+    Public Property State() As GALRIRIX.Common.UI.Base.IState Implements GALRIRIX.Common.UI.Base.IView.State
         Get
             Return m_State
         End Get
@@ -144,7 +144,7 @@ Public Class DebtorCardsForm
 
         Me._gridSettings = UserSettings.Instance.GetGridSettings("GridCard", "", "")
         If Me._gridSettings Is Nothing Then
-            Me._gridSettings = New GALRIRIX.GARTARO.Common.CS.USettings.GridSettings("GridCard", "", "", True)
+            Me._gridSettings = New GALRIRIX.Common.USettings.GridSettings("GridCard", "", "", True)
         End If
         ' Defaults are written only when the stored settings have no columns, so a user's saved
         ' layout and sort are kept.

@@ -1,7 +1,7 @@
 Imports GALRIRIX.GARTARO.Data
 Imports GALRIRIX.GARTARO.Data.DBCommon
 Imports GALRIRIX.GARTARO.Data.BO
-Imports GALRIRIX.GARTARO.Common.CS.UI.Grids
+Imports GALRIRIX.Common.UI.Grids
 
 Imports GALRIRIX.GARTARO.UIBase
 

@@ -1,6 +1,6 @@
 Imports System.ComponentModel
 Imports System.Windows.Forms.Integration
-Imports GALRIRIX.GARTARO.Common.CS.USettings
+Imports GALRIRIX.Common.USettings
 Imports GALRIRIX.GARTARO.Data
 Imports GALRIRIX.GARTARO.UIBase
 Imports GALRIRIX.GARTARO.Reports

@@ -10,18 +10,18 @@ Namespace CreditorClaims
         ''' Shared by all instances and returned as DefaultColumns, so a change here affects every
         ''' grid of this type.
         ''' </summary>
-        Private Shared sortsCol As GALRIRIX.GARTARO.Common.CS.UI.Grids.ColumnInfo() = {
-          New GALRIRIX.GARTARO.Common.CS.UI.Grids.ColumnInfo("dd_document_name", "Название документа", 400, True, True, Xceed.Grid.SortDirection.Ascending, 0), _
-          New GALRIRIX.GARTARO.Common.CS.UI.Grids.ColumnInfo("g_groupname", "Группа", 300, True, False, Xceed.Grid.SortDirection.Ascending, 1) _
+        Private Shared sortsCol As GALRIRIX.Common.UI.Grids.ColumnInfo() = {
+          New GALRIRIX.Common.UI.Grids.ColumnInfo("dd_document_name", "Название документа", 400, True, True, Xceed.Grid.SortDirection.Ascending, 0), _
+          New GALRIRIX.Common.UI.Grids.ColumnInfo("g_groupname", "Группа", 300, True, False, Xceed.Grid.SortDirection.Ascending, 1) _
       }
 
-        Public Overrides Property Controller() As GALRIRIX.GARTARO.UIBase.IController
+        Public Overrides Property Controller() As GALRIRIX.Common.UI.Base.IController
             Get
                 ' Always returns the host's controller; a value set is passed only to the base and
                 ' never returned here.
                 Return ActionControllerHost.ActionControllerInstance
             End Get
-            Set(ByVal value As GALRIRIX.GARTARO.UIBase.IController)
+            Set(ByVal value As GALRIRIX.Common.UI.Base.IController)
                 MyBase.Controller = value
             End Set
         End Property

@@ -2,8 +2,8 @@ Option Strict On
 Option Explicit On
 
 Imports GALRIRIX.GARTARO.UIBase
-Imports GALRIRIX.GARTARO.Common.CS.UI.Helpers
-Imports GALRIRIX.GARTARO.Common.CS.USettings
+Imports GALRIRIX.Common.UI.Helpers
+Imports GALRIRIX.Common.USettings
 Imports Xceed.Grid
 Imports Xceed.SmartUI
 Imports Xceed.SmartUI.Controls.ToolBar

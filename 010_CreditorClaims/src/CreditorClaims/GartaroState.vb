@@ -28,8 +28,8 @@ Public Class GartaroState
 
     Public Shared ReadOnly Property ProductEdition As String
         Get
-            If Common.Common.g_IsEnterprise Then Return "Enterprise"
-            Return If(Common.Common.g_IsPro, "Pro", "Lite")
+            If Common.g_IsEnterprise Then Return "Enterprise"
+            Return If(Common.g_IsPro, "Pro", "Lite")
         End Get
     End Property
 

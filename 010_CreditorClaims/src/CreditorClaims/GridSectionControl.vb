@@ -3,9 +3,9 @@ Imports GARTARO.Filters.Core
 Imports GALRIRIX.GARTARO.UIBase
 Imports GALRIRIX.GARTARO.UI
 Imports GALRIRIX.GARTARO.Common
-Imports GALRIRIX.GARTARO.Common.CS.USettings
-Imports GALRIRIX.GARTARO.Common.CS.UI.Helpers
-Imports GALRIRIX.GARTARO.Common.CS.UI.Grids
+Imports GALRIRIX.Common.USettings
+Imports GALRIRIX.Common.UI.Helpers
+Imports GALRIRIX.Common.UI.Grids
 
 Namespace CreditorClaims
   Public Class GridSectionControl

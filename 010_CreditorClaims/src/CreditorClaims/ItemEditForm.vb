@@ -144,7 +144,7 @@ Partial Public Class ItemEditForm
     ''' <summary>
     ''' Controller interface
     ''' </summary>
-    Private _controller As GALRIRIX.GARTARO.UIBase.IController
+    Private _controller As GALRIRIX.Common.UI.Base.IController
 #End Region
 
 #Region "Construction/Destruction"

@@ -2,6 +2,7 @@ Imports GALRIRIX.GARTARO.Common
 Imports GALRIRIX.GARTARO.Common.CS
 Imports GALRIRIX.GARTARO.Common.CS.UI.Controls
 Imports GALRIRIX.GARTARO.UIBase
+Imports GALRIRIX.Common.UI.Base
 Imports GALRIRIX.GARTARO.UIBase.UIFilters
 
 Namespace CreditorClaims

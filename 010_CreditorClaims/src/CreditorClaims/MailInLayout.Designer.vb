@@ -1,6 +1,6 @@
 Imports System.ComponentModel
 Imports GALRIRIX.GARTARO.Common
-Imports GALRIRIX.GARTARO.Common.CS.UI.Grids
+Imports GALRIRIX.Common.UI.Grids
 Imports GALRIRIX.GARTARO.SharpUtils
 Imports GALRIRIX.GARTARO.UIBase
 Imports GALRIRIX.GARTARO.Common.CS.UI.Content
@@ -27,11 +27,11 @@ Public Class MailInGridView
         New ColumnInfo("include_report_other_data", "В иных сведениях", 50, True, True, GridColumnTypes.Image)
     }
 
-    Public Overrides Property Controller As GALRIRIX.GARTARO.UIBase.IController
+    Public Overrides Property Controller As GALRIRIX.Common.UI.Base.IController
         Get
             Return MailInControllerHolder.MailInControllerInstance
         End Get
-        Set(value As GALRIRIX.GARTARO.UIBase.IController)
+        Set(value As GALRIRIX.Common.UI.Base.IController)
             MyBase.Controller = value
         End Set
     End Property

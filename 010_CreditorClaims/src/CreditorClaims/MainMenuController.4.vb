@@ -185,29 +185,29 @@ Partial Public Class MainMenuController
     Private ReadOnly Property FirstManagerMenuActions() As System.Collections.IList
         Get
             Dim firstMenuActions As New ArrayList()
-            firstMenuActions.Add(New GALRIRIX.GARTARO.UIBase.Action("ManagerSettings", "Свойства управляющего"))
+            firstMenuActions.Add(New GALRIRIX.Common.UI.Base.Action("ManagerSettings", "Свойства управляющего"))
             If Common.g_IsEnterprise Then
-                firstMenuActions.Add(New GALRIRIX.GARTARO.UIBase.Action(AppCommands.Manager.Create, "Новый управляющий"))
+                firstMenuActions.Add(New GALRIRIX.Common.UI.Base.Action(AppCommands.Manager.Create, "Новый управляющий"))
             End If
             firstMenuActions.Add(TemplateActions.ActionDefinitions.EmptyAction)
             Return firstMenuActions
         End Get
     End Property
 
-    Private ReadOnly Property ManagerMenuActions() As GALRIRIX.GARTARO.UIBase.Action()
+    Private ReadOnly Property ManagerMenuActions() As GALRIRIX.Common.UI.Base.Action()
         Get
             Dim firstMenuActions As IList = FirstManagerMenuActions
             ' VB array bounds are upper bounds, so the array holds exactly both lists. For
             ' example, 3 first actions and 5 section actions give an upper bound of 7, which is 8
             ' slots.
-            Dim menuActions As GALRIRIX.GARTARO.UIBase.Action() = New GALRIRIX.GARTARO.UIBase.Action(firstMenuActions.Count + (SectionCatalog.SectionActions.Length - 1)) {}
+            Dim menuActions As GALRIRIX.Common.UI.Base.Action() = New GALRIRIX.Common.UI.Base.Action(firstMenuActions.Count + (SectionCatalog.SectionActions.Length - 1)) {}
             Dim index As Integer = 0
-            For Each firstAction As GALRIRIX.GARTARO.UIBase.Action In firstMenuActions
+            For Each firstAction As GALRIRIX.Common.UI.Base.Action In firstMenuActions
                 menuActions(index) = firstAction
                 index += 1
             Next
 
-            For Each action As GALRIRIX.GARTARO.UIBase.Action In SectionCatalog.SectionActions
+            For Each action As GALRIRIX.Common.UI.Base.Action In SectionCatalog.SectionActions
                 menuActions(index) = action
                 index += 1
             Next

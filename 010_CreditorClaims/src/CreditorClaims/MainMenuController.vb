@@ -26,7 +26,7 @@ Partial Public Class MainMenuController
     End Property
 
 
-    Sub New(ByVal et_ArbitrMenu As GALRIRIX.GARTARO.UIBase.IView)
+    Sub New(ByVal et_ArbitrMenu As GALRIRIX.Common.UI.Base.IView)
         MyBase.New(et_ArbitrMenu)
         ' The most recently built controller becomes the shared instance in m_Inst.
         GARTAROBaseController.m_Inst = Me

@@ -1,7 +1,7 @@
 Imports GALRIRIX.GARTARO.UIBase
-Imports GALRIRIX.GARTARO.Common.CS.UI.Helpers
+Imports GALRIRIX.Common.UI.Helpers
 Imports GALRIRIX.GARTARO.Data.BO
-Imports GALRIRIX.GARTARO.Common.CS.USettings
+Imports GALRIRIX.Common.USettings
 Imports GALRIRIX.GARTARO.Data
 Imports GALRIRIX.GARTARO.Common.CS.Collections
 Imports GALRIRIX.GARTARO.Common.CS.Entity
@@ -17,21 +17,21 @@ Public Class ManagerListForm
     Private ComboBox_GroupBy As Xceed.SmartUI.Controls.ToolBar.ComboBoxTool
 #End Region
 
-    Public Property Controller() As GALRIRIX.GARTARO.UIBase.IController Implements GALRIRIX.GARTARO.UIBase.IView.Controller
+    Public Property Controller() As GALRIRIX.Common.UI.Base.IController Implements GALRIRIX.Common.UI.Base.IView.Controller
         Get
             Return m_Controller
         End Get
-        Set(ByVal value As GALRIRIX.GARTARO.UIBase.IController)
+        Set(ByVal value As GALRIRIX.Common.UI.Base.IController)
             ' A controller that is not a ManagerController throws InvalidCastException here.
             m_Controller = CType(value, ManagerController)
         End Set
     End Property
 
-    Public Property State() As GALRIRIX.GARTARO.UIBase.IState Implements GALRIRIX.GARTARO.UIBase.IView.State
+    Public Property State() As GALRIRIX.Common.UI.Base.IState Implements GALRIRIX.Common.UI.Base.IView.State
         Get
             Return m_State
         End Get
-        Set(ByVal value As GALRIRIX.GARTARO.UIBase.IState)
+        Set(ByVal value As GALRIRIX.Common.UI.Base.IState)
             m_State = CType(value, ManagerState)
         End Set
     End Property
@@ -189,7 +189,7 @@ Public Class ManagerListForm
 
     Private Sub comboBox_GroupBy_SelectedItemChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' Each group-by item's Tag must hold an Action, or this cast fails.
-        Dim action As GALRIRIX.GARTARO.UIBase.Action = CType(CType(sender, Xceed.SmartUI.Controls.ToolBar.ComboBoxTool).SelectedItem.Tag, GALRIRIX.GARTARO.UIBase.Action)
+        Dim action As GALRIRIX.Common.UI.Base.Action = CType(CType(sender, Xceed.SmartUI.Controls.ToolBar.ComboBoxTool).SelectedItem.Tag, GALRIRIX.Common.UI.Base.Action)
 
         Me.m_Controller.DoCommand(action.Command)
 

@@ -1,8 +1,8 @@
 Imports GALRIRIX.GARTARO.UIBase
 Imports GALRIRIX.GARTARO.Data.BO
-Imports GALRIRIX.GARTARO.Common.CS.USettings
+Imports GALRIRIX.Common.USettings
 Imports GALRIRIX.GARTARO.Common.CS
-Imports GALRIRIX.GARTARO.Common.CS.UI.Helpers
+Imports GALRIRIX.Common.UI.Helpers
 Imports Xceed.SmartUI.Controls.ToolBar
 Imports Xceed.Grid
 
@@ -227,20 +227,20 @@ Public Class ManagerLookupForm
 #End Region
 
 #Region " Интерфейс IView "
-    Public Property Controller() As GALRIRIX.GARTARO.UIBase.IController Implements GALRIRIX.GARTARO.UIBase.IView.Controller
+    Public Property Controller() As GALRIRIX.Common.UI.Base.IController Implements GALRIRIX.Common.UI.Base.IView.Controller
         Get
             Return m_controller
         End Get
-        Set(ByVal the_value As GALRIRIX.GARTARO.UIBase.IController)
+        Set(ByVal the_value As GALRIRIX.Common.UI.Base.IController)
             m_controller = CType(the_value, ManagerEditController)
         End Set
     End Property
 
-    Public Property State() As GALRIRIX.GARTARO.UIBase.IState Implements GALRIRIX.GARTARO.UIBase.IView.State
+    Public Property State() As GALRIRIX.Common.UI.Base.IState Implements GALRIRIX.Common.UI.Base.IView.State
         Get
             Return m_state
         End Get
-        Set(ByVal the_value As GALRIRIX.GARTARO.UIBase.IState)
+        Set(ByVal the_value As GALRIRIX.Common.UI.Base.IState)
             m_state = CType(the_value, ManagerEditState)
         End Set
     End Property

@@ -7,7 +7,7 @@ Namespace CreditorClaims
         Inherits Xceed.SmartUI.Controls.MenuBar.MenuItem
         Dim m_systemName As ProcedureScope
         Dim m_command As String
-        Dim m_actionType As GALRIRIX.GARTARO.UIBase.ActionTypes
+        Dim m_actionType As GALRIRIX.Common.UI.Base.ActionTypes
 
         Public Sub New(ByVal entry As MenuEntry)
             MyBase.New()
@@ -43,7 +43,7 @@ Namespace CreditorClaims
         ''' an inactive group before it runs.
         ''' </summary>
         Private Sub ClickEvent(ByVal sender As Object, ByVal e As Xceed.SmartUI.SmartItemClickEventArgs) Handles Me.Click
-            If m_actionType <> GALRIRIX.GARTARO.UIBase.ActionTypes.Undo Then
+            If m_actionType <> GALRIRIX.Common.UI.Base.ActionTypes.Undo Then
                 If Not Parent.IsActive Then Parent.ExecuteCommand()
 
             End If

@@ -7,18 +7,18 @@
 Namespace CreditorClaims
 Public Class MenuEntry
     Public Permission As ProcedureScope
-    Public Action As GALRIRIX.GARTARO.UIBase.Action
+    Public Action As GALRIRIX.Common.UI.Base.Action
     Public Parameters() As String
     Public Children() As MenuEntry = Nothing
 
-    Dim _view As GALRIRIX.GARTARO.UIBase.IView = Nothing
+    Dim _view As GALRIRIX.Common.UI.Base.IView = Nothing
 
-    Public Sub New(theAction As GALRIRIX.GARTARO.UIBase.Action, theMenuItem As ProcedureScope)
+    Public Sub New(theAction As GALRIRIX.Common.UI.Base.Action, theMenuItem As ProcedureScope)
         Permission = theMenuItem
         Action = theAction
     End Sub
 
-    Public Sub New(theAction As GALRIRIX.GARTARO.UIBase.Action, theArgs() As String, theMenuItem As ProcedureScope)
+    Public Sub New(theAction As GALRIRIX.Common.UI.Base.Action, theArgs() As String, theMenuItem As ProcedureScope)
         Parameters = theArgs
         Permission = theMenuItem
         Action = theAction

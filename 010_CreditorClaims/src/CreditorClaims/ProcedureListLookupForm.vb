@@ -1,9 +1,9 @@
 Imports System.Windows.Forms
 Imports GALRIRIX.GARTARO.Data
 Imports GALRIRIX.GARTARO.UIBase
-Imports GALRIRIX.GARTARO.Common.CS.USettings
+Imports GALRIRIX.Common.USettings
 Imports GALRIRIX.GARTARO.Data.BO
-Imports GALRIRIX.GARTARO.Common.CS.UI.Helpers
+Imports GALRIRIX.Common.UI.Helpers
 Imports Xceed.Grid
 Imports GALRIRIX.GARTARO.Analytics
 Imports GALRIRIX.GARTARO.Model

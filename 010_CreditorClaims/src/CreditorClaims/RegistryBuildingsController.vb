@@ -52,7 +52,7 @@ Namespace CreditorClaims
         Inherits ControllerBase2
         Private logger As ILog = LogManager.GetLogger("RegistryBuildingsController")
         Private Shared _registryBuildingsControllerInstance As RegistryBuildingsController = Nothing
-		Public Sub New(ByVal et_ArbitrMenu As GALRIRIX.GARTARO.UIBase.IView)
+		Public Sub New(ByVal et_ArbitrMenu As GALRIRIX.Common.UI.Base.IView)
             MyBase.New(et_ArbitrMenu)
             ' Every constructor, including a derived controller's, overwrites the shared instance.
             ' It therefore holds whichever controller was built last.
@@ -68,7 +68,7 @@ Namespace CreditorClaims
             End Set
         End Property
 
-        Public Shared Sub CreateInstance(ByVal et_ArbitrMenu As GALRIRIX.GARTARO.UIBase.IView)
+        Public Shared Sub CreateInstance(ByVal et_ArbitrMenu As GALRIRIX.Common.UI.Base.IView)
             _registryBuildingsControllerInstance = New RegistryBuildingsController(et_ArbitrMenu)
         End Sub
 
@@ -143,9 +143,9 @@ Namespace CreditorClaims
             End Get
         End Property
 
-        Public Overrides ReadOnly Property PrintActions() As GALRIRIX.GARTARO.UIBase.Action()
+        Public Overrides ReadOnly Property PrintActions() As GALRIRIX.Common.UI.Base.Action()
             Get
-                Return New GALRIRIX.GARTARO.UIBase.Action() {ControllerBase2.PrintActionSet.Print}
+                Return New GALRIRIX.Common.UI.Base.Action() {ControllerBase2.PrintActionSet.Print}
             End Get
         End Property
 
@@ -239,46 +239,46 @@ Namespace CreditorClaims
         ''' instances.
         ''' </summary>
         Public Class RegistryBuildingActions
-            Public Shared AddBuilding As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("NewRegistryBuilding", "Добавить объект", "TAddButton.png") With {.IsAdd = True, .IsVisibleText = True}
-            Public Shared ShowBuildingProps As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("ShowRegistryBuildingProps", "Свойства", "TOpenInfo.png")
-            Public Shared DeleteBuilding As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("DeleteRegistryBuilding", "Удалить", "TDelete.png") With {.IsVisibleText = True}
+            Public Shared AddBuilding As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("NewRegistryBuilding", "Добавить объект", "TAddButton.png") With {.IsAdd = True, .IsVisibleText = True}
+            Public Shared ShowBuildingProps As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.Common.UI.Base.Action("ShowRegistryBuildingProps", "Свойства", "TOpenInfo.png")
+            Public Shared DeleteBuilding As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("DeleteRegistryBuilding", "Удалить", "TDelete.png") With {.IsVisibleText = True}
             ''' <summary>
             ''' ShowArchive and HideArchive form a radio pair whose checked state comes from
             ''' CheckedCommand.
             ''' </summary>
-            Public Shared ShowArchive As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("ShowArch", "Показывать архивные записи", String.Empty, GALRIRIX.GARTARO.UIBase.ActionTypes.Radio)
-            Public Shared HideArchive As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("HideArch", "Скрывать архивные записи", String.Empty, GALRIRIX.GARTARO.UIBase.ActionTypes.Radio)
-            Public Shared ImportFromClipboard As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("ImportFromClipboard", "Импорт требований из буфера обмена", String.Empty)
-            Public Shared OpenImportTemplate As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("OpenImportTemplate", "Открыть образец файла для импорта", String.Empty)
-            Public Shared AddClaim As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("NewClaim", "Зарегистрировать требование", "TAddButton.png") With {.IsAdd = True, .IsVisibleText = True}
-            Public Shared RepaySelectedClaims As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("RepaymentSelectedClaims", "Выбранные из списка", String.Empty)
-            Public Shared RepayClaimsByBuilding As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("RepaymentClaimsByBuilding", "По выбранному объекту строительства", String.Empty)
+            Public Shared ShowArchive As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.Common.UI.Base.Action("ShowArch", "Показывать архивные записи", String.Empty, GALRIRIX.Common.UI.Base.ActionTypes.Radio)
+            Public Shared HideArchive As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.Common.UI.Base.Action("HideArch", "Скрывать архивные записи", String.Empty, GALRIRIX.Common.UI.Base.ActionTypes.Radio)
+            Public Shared ImportFromClipboard As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.Common.UI.Base.Action("ImportFromClipboard", "Импорт требований из буфера обмена", String.Empty)
+            Public Shared OpenImportTemplate As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.Common.UI.Base.Action("OpenImportTemplate", "Открыть образец файла для импорта", String.Empty)
+            Public Shared AddClaim As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("NewClaim", "Зарегистрировать требование", "TAddButton.png") With {.IsAdd = True, .IsVisibleText = True}
+            Public Shared RepaySelectedClaims As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.Common.UI.Base.Action("RepaymentSelectedClaims", "Выбранные из списка", String.Empty)
+            Public Shared RepayClaimsByBuilding As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.Common.UI.Base.Action("RepaymentClaimsByBuilding", "По выбранному объекту строительства", String.Empty)
             ''' <summary>
             ''' Uses the same command key as RepaySelectedClaims with a different caption, so both
             ''' run the same handler.
             ''' </summary>
-            Public Shared RepayClaims As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("RepaymentSelectedClaims", "Погасить требования", String.Empty)
-            Public Shared ShowClaimProps As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("ClaimProps", "Свойства", "TOpenInfo.png")
-            Public Shared DeleteClaim As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("DelClaim", "Удалить", "TDelete.png") With {.IsVisibleText = True}
-            Public Shared CloneClaim As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("CloneClaim", "Клонировать", "TCopy.png") With {.IsVisibleText = True}
-            Public Shared MoveClaim As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("MoveClaim", "Перенести требование в реестр требований кредиторов", String.Empty)
-            Public Shared SetClaimGroup As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("SetClaimGroup", "Сделать совместным требованием", String.Empty)
-            Public Shared ShowCreditorProps As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("CreditorProps", "Свойства", "TOpenInfo.png")
-            Public Shared DeleteCreditor As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("DelCreditor", "Удалить", "TDelete.png") With {.IsVisibleText = True}
-            Public Shared ShowCreditorCard As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("CreditorCard", "Карта кредитора", String.Empty)
-            Public Shared BuildingsSection As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("RegistryObjectBuildingsSection", "Список по объектам строительства", "builders_list.png", GALRIRIX.GARTARO.UIBase.ActionTypes.Radio)
-            Public Shared ClaimsSection As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("RegistryClaimBuildingsSection", "Список по требованиям", "claim-list.png", GALRIRIX.GARTARO.UIBase.ActionTypes.Radio)
-            Public Shared CreditorsSection As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.Action("RegistryCreditorBuildingsSection", "Список по кредиторам", "creditor-list.png", GALRIRIX.GARTARO.UIBase.ActionTypes.Radio)
-            Public Shared PrintRegistry As GALRIRIX.GARTARO.UIBase.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("PrintRegistryBuildings", "Печать реестра", "TPrint.png") With {.IsVisibleText = True}
+            Public Shared RepayClaims As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.Common.UI.Base.Action("RepaymentSelectedClaims", "Погасить требования", String.Empty)
+            Public Shared ShowClaimProps As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.Common.UI.Base.Action("ClaimProps", "Свойства", "TOpenInfo.png")
+            Public Shared DeleteClaim As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("DelClaim", "Удалить", "TDelete.png") With {.IsVisibleText = True}
+            Public Shared CloneClaim As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("CloneClaim", "Клонировать", "TCopy.png") With {.IsVisibleText = True}
+            Public Shared MoveClaim As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.Common.UI.Base.Action("MoveClaim", "Перенести требование в реестр требований кредиторов", String.Empty)
+            Public Shared SetClaimGroup As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.Common.UI.Base.Action("SetClaimGroup", "Сделать совместным требованием", String.Empty)
+            Public Shared ShowCreditorProps As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.Common.UI.Base.Action("CreditorProps", "Свойства", "TOpenInfo.png")
+            Public Shared DeleteCreditor As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("DelCreditor", "Удалить", "TDelete.png") With {.IsVisibleText = True}
+            Public Shared ShowCreditorCard As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.Common.UI.Base.Action("CreditorCard", "Карта кредитора", String.Empty)
+            Public Shared BuildingsSection As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.Common.UI.Base.Action("RegistryObjectBuildingsSection", "Список по объектам строительства", "builders_list.png", GALRIRIX.Common.UI.Base.ActionTypes.Radio)
+            Public Shared ClaimsSection As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.Common.UI.Base.Action("RegistryClaimBuildingsSection", "Список по требованиям", "claim-list.png", GALRIRIX.Common.UI.Base.ActionTypes.Radio)
+            Public Shared CreditorsSection As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.Common.UI.Base.Action("RegistryCreditorBuildingsSection", "Список по кредиторам", "creditor-list.png", GALRIRIX.Common.UI.Base.ActionTypes.Radio)
+            Public Shared PrintRegistry As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("PrintRegistryBuildings", "Печать реестра", "TPrint.png") With {.IsVisibleText = True}
             ''' <summary>
             ''' Shared field initializers run in declaration order, so every action in these arrays
             ''' must be declared above them, or the arrays would hold Nothing. Both menus use the
             ''' command key "OtherMenu".
             ''' </summary>
-            Public Shared OtherClaimMenu As GALRIRIX.GARTARO.UIBase.ActionToolbar = New GALRIRIX.GARTARO.UIBase.ActionToolbar("OtherMenu", "Ещё", String.Empty, GALRIRIX.GARTARO.UIBase.ActionTypes.Menu, _
-                                       New GALRIRIX.GARTARO.UIBase.Action() {ShowArchive, HideArchive, MoveClaim, ImportFromClipboard, OpenImportTemplate}) With {.IsVisibleText = True}
-            Public Shared OtherCreditorMenu As GALRIRIX.GARTARO.UIBase.ActionToolbar = New GALRIRIX.GARTARO.UIBase.ActionToolbar("OtherMenu", "Ещё", String.Empty, GALRIRIX.GARTARO.UIBase.ActionTypes.Menu, _
-                                       New GALRIRIX.GARTARO.UIBase.Action() {ShowArchive, HideArchive, ShowCreditorCard, ImportFromClipboard, OpenImportTemplate}) With {.IsVisibleText = True}
+            Public Shared OtherClaimMenu As GALRIRIX.GARTARO.UIBase.ActionToolbar = New GALRIRIX.GARTARO.UIBase.ActionToolbar("OtherMenu", "Ещё", String.Empty, GALRIRIX.Common.UI.Base.ActionTypes.Menu, _
+                                       New GALRIRIX.Common.UI.Base.Action() {ShowArchive, HideArchive, MoveClaim, ImportFromClipboard, OpenImportTemplate}) With {.IsVisibleText = True}
+            Public Shared OtherCreditorMenu As GALRIRIX.GARTARO.UIBase.ActionToolbar = New GALRIRIX.GARTARO.UIBase.ActionToolbar("OtherMenu", "Ещё", String.Empty, GALRIRIX.Common.UI.Base.ActionTypes.Menu, _
+                                       New GALRIRIX.Common.UI.Base.Action() {ShowArchive, HideArchive, ShowCreditorCard, ImportFromClipboard, OpenImportTemplate}) With {.IsVisibleText = True}
         End Class
 
     End Class

@@ -1,4 +1,4 @@
-Imports GALRIRIX.GARTARO.Common.CS.UI.Grids
+Imports GALRIRIX.Common.UI.Grids
 Imports GALRIRIX.GARTARO.UIBase.Lookup.Report
 
 Namespace CreditorClaims
@@ -28,13 +28,13 @@ Public Class RegistryBuildingsGrid
         MyBase.New(False)
     End Sub
 
-	Public Overrides Property Controller As GALRIRIX.GARTARO.UIBase.IController
+	Public Overrides Property Controller As GALRIRIX.Common.UI.Base.IController
 		Get
 			' Always returns the shared controller. A value passed to the setter goes to the base
 			' class and is never read back here.
 			Return RegistryObjectBuildingsControllers.RegistryObjectBuildingsControllerInstance
 		End Get
-		Set(value As GALRIRIX.GARTARO.UIBase.IController)
+		Set(value As GALRIRIX.Common.UI.Base.IController)
 			MyBase.Controller = value
 		End Set
 	End Property

@@ -1,7 +1,7 @@
 Imports GALRIRIX.GARTARO.Data
 Imports GALRIRIX.GARTARO.Common
 Imports GALRIRIX.GARTARO.UIBase
-Imports GALRIRIX.GARTARO.Common.CS.UI.Grids
+Imports GALRIRIX.Common.UI.Grids
 
 Namespace CreditorClaims
 Partial Public Class RegistryClaimContentView

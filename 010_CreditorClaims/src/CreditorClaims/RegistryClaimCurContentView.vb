@@ -8,23 +8,23 @@ Partial Public Class RegistryClaimCurView
     ''' Field names bind to columns of CreditorClaimDataTable. _queueString is also the default
     ''' grouping column.
     ''' </summary>
-    Private Shared m_defaultColumns As GALRIRIX.GARTARO.Common.CS.UI.Grids.ColumnInfo() = New GALRIRIX.GARTARO.Common.CS.UI.Grids.ColumnInfo() { _
-        New GALRIRIX.GARTARO.Common.CS.UI.Grids.ColumnInfo("number_line", "№", 40, True, True, GALRIRIX.GARTARO.Common.CS.UI.Grids.GridColumnTypes.Text), _
-        New GALRIRIX.GARTARO.Common.CS.UI.Grids.ColumnInfo("_name", "Кредитор", 200, True, True), _
-        New GALRIRIX.GARTARO.Common.CS.UI.Grids.ColumnInfo("commitment", "Назначение", 200, True, True), _
-        New GALRIRIX.GARTARO.Common.CS.UI.Grids.ColumnInfo("claim_sum", "Размер, руб.", 150, True, True, GALRIRIX.GARTARO.Common.CS.UI.Grids.GridColumnTypes.Money), _
-        New GALRIRIX.GARTARO.Common.CS.UI.Grids.ColumnInfo("_sum_paid", "Погашено, руб.", 100, True, False, GALRIRIX.GARTARO.Common.CS.UI.Grids.GridColumnTypes.Money), _
-        New GALRIRIX.GARTARO.Common.CS.UI.Grids.ColumnInfo("_paid_percent", "Погашено, %", 60, True, False, GALRIRIX.GARTARO.Common.CS.UI.Grids.GridColumnTypes.Money), _
-        New GALRIRIX.GARTARO.Common.CS.UI.Grids.ColumnInfo("claim_date", "Дата возникновения", 120, True, True, GALRIRIX.GARTARO.Common.CS.UI.Grids.GridColumnTypes.Date), _
-        New GALRIRIX.GARTARO.Common.CS.UI.Grids.ColumnInfo("info_about_account_transaction", "*", 30, True, True, GALRIRIX.GARTARO.Common.CS.UI.Grids.GridColumnTypes.Text), _
-        New GALRIRIX.GARTARO.Common.CS.UI.Grids.ColumnInfo("_queueString", "Очередь реестра", 200, True, False), _
-        New GALRIRIX.GARTARO.Common.CS.UI.Grids.ColumnInfo("_last_payment_date", "Дата последнего погашения", 120, True, True, GALRIRIX.GARTARO.Common.CS.UI.Grids.GridColumnTypes.Date), _
-        New GALRIRIX.GARTARO.Common.CS.UI.Grids.ColumnInfo("_sum_rest", "Не погашено, руб.", 90, True, False, GALRIRIX.GARTARO.Common.CS.UI.Grids.GridColumnTypes.Money), _
-        New GALRIRIX.GARTARO.Common.CS.UI.Grids.ColumnInfo("_rest_percent", "Не погашено, %", 110, True, False, GALRIRIX.GARTARO.Common.CS.UI.Grids.GridColumnTypes.Money), _
-        New GALRIRIX.GARTARO.Common.CS.UI.Grids.ColumnInfo("claim", "Основание", 150, True, True)}
+    Private Shared m_defaultColumns As GALRIRIX.Common.UI.Grids.ColumnInfo() = New GALRIRIX.Common.UI.Grids.ColumnInfo() { _
+        New GALRIRIX.Common.UI.Grids.ColumnInfo("number_line", "№", 40, True, True, GALRIRIX.Common.UI.Grids.GridColumnTypes.Text), _
+        New GALRIRIX.Common.UI.Grids.ColumnInfo("_name", "Кредитор", 200, True, True), _
+        New GALRIRIX.Common.UI.Grids.ColumnInfo("commitment", "Назначение", 200, True, True), _
+        New GALRIRIX.Common.UI.Grids.ColumnInfo("claim_sum", "Размер, руб.", 150, True, True, GALRIRIX.Common.UI.Grids.GridColumnTypes.Money), _
+        New GALRIRIX.Common.UI.Grids.ColumnInfo("_sum_paid", "Погашено, руб.", 100, True, False, GALRIRIX.Common.UI.Grids.GridColumnTypes.Money), _
+        New GALRIRIX.Common.UI.Grids.ColumnInfo("_paid_percent", "Погашено, %", 60, True, False, GALRIRIX.Common.UI.Grids.GridColumnTypes.Money), _
+        New GALRIRIX.Common.UI.Grids.ColumnInfo("claim_date", "Дата возникновения", 120, True, True, GALRIRIX.Common.UI.Grids.GridColumnTypes.Date), _
+        New GALRIRIX.Common.UI.Grids.ColumnInfo("info_about_account_transaction", "*", 30, True, True, GALRIRIX.Common.UI.Grids.GridColumnTypes.Text), _
+        New GALRIRIX.Common.UI.Grids.ColumnInfo("_queueString", "Очередь реестра", 200, True, False), _
+        New GALRIRIX.Common.UI.Grids.ColumnInfo("_last_payment_date", "Дата последнего погашения", 120, True, True, GALRIRIX.Common.UI.Grids.GridColumnTypes.Date), _
+        New GALRIRIX.Common.UI.Grids.ColumnInfo("_sum_rest", "Не погашено, руб.", 90, True, False, GALRIRIX.Common.UI.Grids.GridColumnTypes.Money), _
+        New GALRIRIX.Common.UI.Grids.ColumnInfo("_rest_percent", "Не погашено, %", 110, True, False, GALRIRIX.Common.UI.Grids.GridColumnTypes.Money), _
+        New GALRIRIX.Common.UI.Grids.ColumnInfo("claim", "Основание", 150, True, True)}
 
-    Private Shared m_defaultGroups As GALRIRIX.GARTARO.Common.CS.UI.Grids.GroupingInfo() = New GALRIRIX.GARTARO.Common.CS.UI.Grids.GroupingInfo() { _
-        New GALRIRIX.GARTARO.Common.CS.UI.Grids.GroupingInfo("Одним списком", "WithoutGroupingSettings")}
+    Private Shared m_defaultGroups As GALRIRIX.Common.UI.Grids.GroupingInfo() = New GALRIRIX.Common.UI.Grids.GroupingInfo() { _
+        New GALRIRIX.Common.UI.Grids.GroupingInfo("Одним списком", "WithoutGroupingSettings")}
 #End Region
 #Region " Constructor "
     Public Sub New()
@@ -67,13 +67,13 @@ Partial Public Class RegistryClaimCurView
         BuildTotalsSummary(Me.pnlBodyBottom, totalValue, totalMoneyAY, Percent, NotYetResultMoney, NotPercent, totalMoneyShedule, GALRIRIX.GARTARO.Common.ViewUtils.GetCopyAllGroupText(Me.ContentViewGrid.Grid.Groups))
     End Sub
 
-    Public Overrides Property Controller() As GALRIRIX.GARTARO.UIBase.IController
+    Public Overrides Property Controller() As GALRIRIX.Common.UI.Base.IController
         Get
             ' The getter always returns the shared controller instance, whatever the setter stored
             ' on the base.
             Return CreditorClaimController.RegistryClaimCurControllerInstance
         End Get
-        Set(value As GALRIRIX.GARTARO.UIBase.IController)
+        Set(value As GALRIRIX.Common.UI.Base.IController)
             MyBase.Controller = value
         End Set
     End Property
@@ -246,7 +246,7 @@ Public Class RegistryClaimCurViewState
     Inherits GridViewState
 
 #Region " Constructors "
-    Public Sub New(ByVal view As GALRIRIX.GARTARO.UIBase.IView)
+    Public Sub New(ByVal view As GALRIRIX.Common.UI.Base.IView)
         MyBase.New(view)
     End Sub
 

@@ -15,7 +15,7 @@ Namespace CreditorClaims
 
         Private ReadOnly logger As ILog = LogManager.GetLogger(GetType(RegistryCreditorBuildingsController))
         Private Shared _registryCreditorBuildingsControllerInstance As RegistryCreditorBuildingsController = Nothing
-		Public Sub New(ByVal et_ArbitrMenu As GALRIRIX.GARTARO.UIBase.IView)
+		Public Sub New(ByVal et_ArbitrMenu As GALRIRIX.Common.UI.Base.IView)
             MyBase.New(et_ArbitrMenu)
             ' MyBase.New has already pointed the base shared instance at this object, so after
             ' construction both shared instance properties return it.
@@ -43,7 +43,7 @@ Namespace CreditorClaims
         ''' controller is built. Both versions also replace RegistryBuildingsControllerInstance
         ''' through the constructor.
         ''' </summary>
-        Public Shared Shadows Sub CreateInstance(ByVal et_ArbitrMenu As GALRIRIX.GARTARO.UIBase.IView)
+        Public Shared Shadows Sub CreateInstance(ByVal et_ArbitrMenu As GALRIRIX.Common.UI.Base.IView)
             _registryCreditorBuildingsControllerInstance = New RegistryCreditorBuildingsController(et_ArbitrMenu)
         End Sub
 
@@ -108,14 +108,14 @@ Namespace CreditorClaims
             End Try
 
         End Sub
-        Public Overrides ReadOnly Property ToolbarActions() As GALRIRIX.GARTARO.UIBase.Action()
+        Public Overrides ReadOnly Property ToolbarActions() As GALRIRIX.Common.UI.Base.Action()
             Get
-                Return New GALRIRIX.GARTARO.UIBase.Action() {RegistryBuildingsController.RegistryBuildingActions.PrintRegistry, RegistryBuildingsController.RegistryBuildingActions.DeleteCreditor, RegistryBuildingsController.RegistryBuildingActions.OtherCreditorMenu}
+                Return New GALRIRIX.Common.UI.Base.Action() {RegistryBuildingsController.RegistryBuildingActions.PrintRegistry, RegistryBuildingsController.RegistryBuildingActions.DeleteCreditor, RegistryBuildingsController.RegistryBuildingActions.OtherCreditorMenu}
             End Get
         End Property
-        Public Overrides ReadOnly Property PopupActions() As GALRIRIX.GARTARO.UIBase.Action()
+        Public Overrides ReadOnly Property PopupActions() As GALRIRIX.Common.UI.Base.Action()
             Get
-                Return New GALRIRIX.GARTARO.UIBase.Action() {RegistryBuildingsController.RegistryBuildingActions.ShowCreditorProps, RegistryBuildingsController.RegistryBuildingActions.DeleteCreditor, RegistryBuildingsController.RegistryBuildingActions.OtherCreditorMenu}
+                Return New GALRIRIX.Common.UI.Base.Action() {RegistryBuildingsController.RegistryBuildingActions.ShowCreditorProps, RegistryBuildingsController.RegistryBuildingActions.DeleteCreditor, RegistryBuildingsController.RegistryBuildingActions.OtherCreditorMenu}
             End Get
         End Property
 

@@ -12,7 +12,7 @@ Public Class RegistryCreditorController
     Inherits ControllerBase
     Private ReadOnly log As ILog = LogManager.GetLogger(GetType(RegistryCreditorController))
 
-    Public Sub New(ByVal broker As GALRIRIX.GARTARO.UIBase.IView)
+    Public Sub New(ByVal broker As GALRIRIX.Common.UI.Base.IView)
         MyBase.New(broker)
         ' Registers itself, so any new controller replaces the shared instance.
         RegistryCreditorControllerInstance = Me
@@ -24,7 +24,7 @@ Public Class RegistryCreditorController
         End Get
     End Property
 
-    Public Shared Sub Create(ByVal broker As GALRIRIX.GARTARO.UIBase.IView)
+    Public Shared Sub Create(ByVal broker As GALRIRIX.Common.UI.Base.IView)
         RegistryCreditorControllerInstance = New RegistryCreditorController(broker)
     End Sub
 
@@ -89,9 +89,9 @@ Public Class RegistryCreditorController
         End If
     End Sub
 
-    Public Overrides ReadOnly Property ToolbarActions() As GALRIRIX.GARTARO.UIBase.Action()
+    Public Overrides ReadOnly Property ToolbarActions() As GALRIRIX.Common.UI.Base.Action()
         Get
-            Return New GALRIRIX.GARTARO.UIBase.Action() _
+            Return New GALRIRIX.Common.UI.Base.Action() _
                    {ActionRegistry.Bsubmenu, _
                     ActionRegistry.MenuSeparator, _
                     ActionRegistry.GetPreviewAction(TypeDeptor)}
@@ -99,9 +99,9 @@ Public Class RegistryCreditorController
 
     End Property
 
-    Public Overrides ReadOnly Property PopupActions() As GALRIRIX.GARTARO.UIBase.Action()
+    Public Overrides ReadOnly Property PopupActions() As GALRIRIX.Common.UI.Base.Action()
         Get
-            Return New GALRIRIX.GARTARO.UIBase.Action() _
+            Return New GALRIRIX.Common.UI.Base.Action() _
                    {ActionRegistry.msubmenu, _
                     ActionRegistry.MenuSeparator, _
                     ActionRegistry.GetPreviewAction(TypeDeptor)}

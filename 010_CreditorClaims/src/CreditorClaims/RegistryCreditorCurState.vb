@@ -3,7 +3,7 @@ Imports GALRIRIX.GARTARO.Data.BO
 Imports GALRIRIX.GARTARO.Data.FO
 Imports GALRIRIX.GARTARO.Common
 Imports GALRIRIX.GARTARO.Common.CS
-Imports GALRIRIX.GARTARO.Common.CS.UI.Grids
+Imports GALRIRIX.Common.UI.Grids
 Imports GALRIRIX.GARTARO.UIBase
 Imports GARTARO.Filters.Core
 

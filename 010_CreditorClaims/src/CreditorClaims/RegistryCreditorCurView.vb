@@ -6,7 +6,7 @@ Imports GALRIRIX.GARTARO.Reports.Forms
 Imports GALRIRIX.GARTARO.Common
 Imports GALRIRIX.GARTARO.UIBase
 Imports GALRIRIX.GARTARO.Common.CS
-Imports GALRIRIX.GARTARO.Common.CS.UI.Grids
+Imports GALRIRIX.Common.UI.Grids
 Imports GALRIRIX.GARTARO.UIBase.Controllers
 
 Namespace CreditorClaims

@@ -113,7 +113,7 @@ Public Class AssemblySource
 End Class
 
 Public Class ExpenseState
-    Inherits GALRIRIX.GARTARO.UIBase.BaseState
+    Inherits GALRIRIX.Common.UI.Base.BaseState
 
     Private m_currentRow As Xceed.Grid.DataRow
 

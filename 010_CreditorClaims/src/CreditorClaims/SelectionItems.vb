@@ -2,7 +2,7 @@ Imports GALRIRIX.GARTARO.Analytics
 
 Namespace CreditorClaims
 Public Class SelectionItemsControl
-    Implements GALRIRIX.GARTARO.UIBase.IView
+    Implements GALRIRIX.Common.UI.Base.IView
 
     ''' <summary>
     ''' Name of the checkbox column that LoadItems puts first. Caller columns must not use this
@@ -10,7 +10,7 @@ Public Class SelectionItemsControl
     ''' </summary>
     Public Const SelectColumnName As String = "is_select"
 
-    Friend _gridSettings As GALRIRIX.GARTARO.Common.CS.USettings.GridSettings
+    Friend _gridSettings As GALRIRIX.Common.USettings.GridSettings
     Private m_sizeChanged As Boolean
     Private m_controller As SelectionItemsController
     Public _selectionState As SelectionItemsState
@@ -18,11 +18,11 @@ Public Class SelectionItemsControl
     ''' <summary>
     ''' Контроллер
     ''' </summary>
-    Public Property Controller() As GALRIRIX.GARTARO.UIBase.IController Implements GALRIRIX.GARTARO.UIBase.IView.Controller
+    Public Property Controller() As GALRIRIX.Common.UI.Base.IController Implements GALRIRIX.Common.UI.Base.IView.Controller
         Get
             Return m_controller
         End Get
-        Set(value As GALRIRIX.GARTARO.UIBase.IController)
+        Set(value As GALRIRIX.Common.UI.Base.IController)
             m_controller = value
         End Set
     End Property
@@ -30,11 +30,11 @@ Public Class SelectionItemsControl
     ''' <summary>
     ''' Состояние
     ''' </summary>
-    Public Property State() As GALRIRIX.GARTARO.UIBase.IState Implements GALRIRIX.GARTARO.UIBase.IView.State
+    Public Property State() As GALRIRIX.Common.UI.Base.IState Implements GALRIRIX.Common.UI.Base.IView.State
         Get
             Return _selectionState
         End Get
-        Set(value As GALRIRIX.GARTARO.UIBase.IState)
+        Set(value As GALRIRIX.Common.UI.Base.IState)
             _selectionState = value
         End Set
     End Property
@@ -120,13 +120,13 @@ Public Class SelectionItemsControl
         Me.ListItems.StartLoading()
         AddHandler Me.ListItems.Grid.CurrentRowChanged, AddressOf GridTitles_CurrentRowChanged
 
-        _gridSettings = New GALRIRIX.GARTARO.Common.CS.USettings.GridSettings("ListItems", "", "", False)
+        _gridSettings = New GALRIRIX.Common.USettings.GridSettings("ListItems", "", "", False)
 
         For Each o As ColumnDefinition In columns
             If o.DataType Is GetType(System.Boolean) Then
-                GALRIRIX.GARTARO.Common.CS.UI.Helpers.GridHelper.MakeBooleanColumn(_gridSettings, o.Name, o.Title, o.Width, True, True)
+                GALRIRIX.Common.UI.Helpers.GridHelper.MakeBooleanColumn(_gridSettings, o.Name, o.Title, o.Width, True, True)
             Else
-                GALRIRIX.GARTARO.Common.CS.UI.Helpers.GridHelper.MakeColumn(_gridSettings, o.Name, o.Title, o.Width, True, True)
+                GALRIRIX.Common.UI.Helpers.GridHelper.MakeColumn(_gridSettings, o.Name, o.Title, o.Width, True, True)
             End If
         Next
 
@@ -150,7 +150,7 @@ End Class
 Public Class SelectionItemsController
     Inherits GALRIRIX.GARTARO.UIBase.GARTAROBaseController
 
-    Public Sub New(ByVal view As GALRIRIX.GARTARO.UIBase.IView)
+    Public Sub New(ByVal view As GALRIRIX.Common.UI.Base.IView)
         MyBase.New(view)
     End Sub
 
@@ -215,7 +215,7 @@ Public Class SelectionItemsController
 End Class
 
 Public Class SelectionItemsState
-    Inherits GALRIRIX.GARTARO.UIBase.BaseState
+    Inherits GALRIRIX.Common.UI.Base.BaseState
 
     Public _sourceRows() As System.Data.DataRow
 
@@ -272,7 +272,7 @@ Public Class SelectionItemsState
 
     Private Property GridControl() As Xceed.Grid.GridControl
 
-    Sub New(view As GALRIRIX.GARTARO.UIBase.IView, ByVal grid As Xceed.Grid.GridControl)
+    Sub New(view As GALRIRIX.Common.UI.Base.IView, ByVal grid As Xceed.Grid.GridControl)
         MyBase.New(view)
         Me.GridControl = grid
     End Sub

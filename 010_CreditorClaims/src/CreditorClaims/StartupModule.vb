@@ -2,7 +2,7 @@ Imports System.Configuration
 Imports System.Net
 Imports log4net
 Imports GALRIRIX.GARTARO.Common
-Imports GALRIRIX.GARTARO.Common.CS.USettings
+Imports GALRIRIX.Common.USettings
 Imports GALRIRIX.GARTARO.Data
 Imports GALRIRIX.GARTARO.Data.BO
 Imports GALRIRIX.GARTARO.Data.DB

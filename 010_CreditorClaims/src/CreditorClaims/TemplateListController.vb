@@ -1,4 +1,5 @@
 Imports GALRIRIX.GARTARO.UIBase
+Imports GALRIRIX.Common.UI.Base
 Imports GALRIRIX.GARTARO.UIBase.GARTAROBaseController
 
 Namespace CreditorClaims

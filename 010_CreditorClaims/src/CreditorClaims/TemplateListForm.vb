@@ -3,8 +3,8 @@ Imports GALRIRIX.GARTARO.Analytics
 Imports GALRIRIX.GARTARO.Common
 Imports GALRIRIX.GARTARO.Common.CS
 Imports GALRIRIX.GARTARO.Common.CS.UI
-Imports GALRIRIX.GARTARO.Common.CS.UI.Helpers
-Imports GALRIRIX.GARTARO.Common.CS.USettings
+Imports GALRIRIX.Common.UI.Helpers
+Imports GALRIRIX.Common.USettings
 Imports GALRIRIX.GARTARO.Data
 Imports GALRIRIX.GARTARO.Data.BO
 Imports GALRIRIX.GARTARO.Data.DocumentGroupValuesDS
@@ -42,19 +42,19 @@ Namespace CreditorClaims
 #Region "IView"
 
 #Region "Properties"
-		Public Property Controller() As GALRIRIX.GARTARO.UIBase.IController Implements GALRIRIX.GARTARO.UIBase.IView.Controller
+		Public Property Controller() As GALRIRIX.Common.UI.Base.IController Implements GALRIRIX.Common.UI.Base.IView.Controller
 			Get
 				Return Me.m_controller
 			End Get
-			Set(ByVal Value As GALRIRIX.GARTARO.UIBase.IController)
+			Set(ByVal Value As GALRIRIX.Common.UI.Base.IController)
 				Me.m_controller = CType(Value, TemplateController)
 			End Set
 		End Property
-		Public Property State() As GALRIRIX.GARTARO.UIBase.IState Implements GALRIRIX.GARTARO.UIBase.IView.State
+		Public Property State() As GALRIRIX.Common.UI.Base.IState Implements GALRIRIX.Common.UI.Base.IView.State
 			Get
 				Return Me.m_state
 			End Get
-			Set(ByVal Value As GALRIRIX.GARTARO.UIBase.IState)
+			Set(ByVal Value As GALRIRIX.Common.UI.Base.IState)
 				Me.m_state = CType(Value, ArbitrMenuState)
 			End Set
 		End Property
@@ -70,7 +70,7 @@ Namespace CreditorClaims
 #Region " Grid's data "
 		Private frmFormSettings As FormSettings = Nothing
 		Private m_idCurrentTemplate As Long = -1
-		Public GridSettings As GALRIRIX.GARTARO.Common.CS.USettings.GridSettings
+		Public GridSettings As GALRIRIX.Common.USettings.GridSettings
 		Private m_DocumentGroupValuesDb As DocumentGroupValuesDS
 		Private ActionDocumentDb As ActionDocumentDS = ActionDocumentBO.GetAll()
 
@@ -89,7 +89,7 @@ Namespace CreditorClaims
 		Private Sub GridPrepare()
 			GridSettings = UserSettings.Instance.GetGridSettings("GridTemplates", "", "")
 			If GridSettings Is Nothing Then
-				GridSettings = New GALRIRIX.GARTARO.Common.CS.USettings.GridSettings("GridTemplates", "", "", True)
+				GridSettings = New GALRIRIX.Common.USettings.GridSettings("GridTemplates", "", "", True)
 			End If
 
 			' Default columns are built only when no saved layout exists, so a user's saved

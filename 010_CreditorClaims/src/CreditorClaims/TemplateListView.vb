@@ -1,11 +1,12 @@
 Imports GALRIRIX.GARTARO.Common.Util
 Imports GALRIRIX.GARTARO.Common.CS
-Imports GALRIRIX.GARTARO.Common.CS.USettings
+Imports GALRIRIX.Common.USettings
 Imports GALRIRIX.GARTARO.Data
 Imports GALRIRIX.GARTARO.Data.BO
 Imports GALRIRIX.GARTARO.Data.DBCommon
 Imports GALRIRIX.GARTARO.UIBase
-Imports GALRIRIX.GARTARO.Common.CS.UI.Helpers
+Imports GALRIRIX.Common.UI.Base
+Imports GALRIRIX.Common.UI.Helpers
 
 Namespace CreditorClaims
 Partial Public Class TemplateListView

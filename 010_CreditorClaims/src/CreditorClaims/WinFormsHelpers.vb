@@ -3,6 +3,7 @@ Imports GALRIRIX.GARTARO.Common.CS.Reports
 Imports GALRIRIX.GARTARO.Data.ItemListDS
 Imports GALRIRIX.GARTARO.Reports.CS.ReportLib
 Imports GALRIRIX.GARTARO.UIBase
+Imports GALRIRIX.Common.UI.Base
 Imports GALRIRIX.GARTARO.Reports
 Imports Xceed.Grid
 Imports Xceed.SmartUI.Controls.ToolBar

@@ -1,6 +1,6 @@
 Namespace CreditorClaims
 Public Class WorkerSelectionState
-    Inherits GALRIRIX.GARTARO.UIBase.BaseState
+    Inherits GALRIRIX.Common.UI.Base.BaseState
 
     Private m_currentWorker As GALRIRIX.GARTARO.Data.WorkerDS.WorkerRow = Nothing
     Private m_DeptorID As Guid = Guid.Empty
@@ -9,7 +9,7 @@ Public Class WorkerSelectionState
     Private m_IsUserDeptor As Boolean = False
     Private m_SelectedRows As System.Collections.IList = New ArrayList()
 
-    Sub New(view As GALRIRIX.GARTARO.UIBase.IView)
+    Sub New(view As GALRIRIX.Common.UI.Base.IView)
         MyBase.New(view)
     End Sub
 

@@ -1,4 +1,4 @@
-Imports GALRIRIX.GARTARO.Common.CS.UI.Grids
+Imports GALRIRIX.Common.UI.Grids
 Imports GALRIRIX.GARTARO.UIBase
 Imports GALRIRIX.GARTARO.Data
 

@@ -1,5 +1,5 @@
 Imports GALRIRIX.GARTARO.Common
-Imports GALRIRIX.GARTARO.Common.CS.UI.Grids
+Imports GALRIRIX.Common.UI.Grids
 Imports GALRIRIX.GARTARO.UIBase
 Imports GALRIRIX.GARTARO.Data.BO
 Imports GALRIRIX.GARTARO.Data

@@ -124,6 +124,16 @@ namespace GALRIRIX.Common.USettings
 		}
 
 		/// <summary>
+		/// Удаляет сохраненные разделы гридов (наборы настроек и их колонки); сведения о
+		/// программе остаются.
+		/// </summary>
+		public void ClearSectionSettings()
+		{
+			_ds.DColumnSettings.Rows.Clear();
+			_ds.DGridSettings.Rows.Clear();
+		}
+
+		/// <summary>
 		/// Программа и версия, записавшие файл; null для файла без этих сведений.
 		/// </summary>
 		public ProductInfoSetting GetProductInfo()

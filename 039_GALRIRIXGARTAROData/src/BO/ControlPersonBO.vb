@@ -25,6 +25,15 @@ Namespace GALRIRIX.GARTARO.Data.BO
             DataAccess.Update(ds.ControlPerson, trans)
         End Sub
 
+        ''' <summary>The procedure's controlling persons as the request forms send them to the page: per person its columns by name.</summary>
+        Public Shared Function GetControlPersonInfo(ByVal manprocId As Guid) As ArrayList
+            Dim persons As New ArrayList()
+            For Each row In GetAllByManprocId(manprocId).ControlPerson
+                persons.Add(row.Table.Columns.Cast(Of DataColumn)().ToDictionary(Function(c) c.ColumnName, Function(c) If(row.IsNull(c), Nothing, row(c))))
+            Next
+            Return persons
+        End Function
+
     End Class
 
 End Namespace

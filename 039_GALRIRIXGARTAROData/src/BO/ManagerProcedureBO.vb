@@ -1,7 +1,7 @@
 Namespace GALRIRIX.GARTARO.Data.BO
 
     ''' <summary>The procedures a manager runs for a debtor (ManagerProcedure). Pattern: ManagerBO.vb.</summary>
-    Public NotInheritable Class ManagerProcedureBO
+    Partial Public NotInheritable Class ManagerProcedureBO
 
         ' The procedure with the names the screens show beside it: debtor, procedure type, manager.
         Private Const SelectSql As String =

@@ -568,6 +568,7 @@ Namespace GALRIRIX.GARTARO.Data
             [Vote_for_Realization] = 13
             [Vote_for_Request] = 14
             [Vote_for_Request_points] = 15
+            [СописокПлюсДополнительныйВопрос] = 16
         End Enum
 
         Public Enum ClaimPartEnum

@@ -8,7 +8,6 @@ using GALRIRIX.GARTARO.Data;
 using GALRIRIX.GARTARO.Data.AssemblyDSTableAdapters;
 using GALRIRIX.GARTARO.Data.BO;
 using GALRIRIX.GARTARO.Model.Assembly.Interfaces;
-using GALRIRIX.GARTARO.Model.ManagerProcedure.Output;
 
 namespace GALRIRIX.GARTARO.Model.Assembly.JsonFactory
 {

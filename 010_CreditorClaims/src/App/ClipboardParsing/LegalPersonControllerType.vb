@@ -1,5 +1,6 @@
 Imports GALRIRIX.GARTARO.Common
 Imports GALRIRIX.GARTARO.UIBase
+Imports GALRIRIX.Common.UI.Base
 
 Namespace App.ClipboardParsing
 Public Class LegalPersonControllerType
@@ -7,7 +8,7 @@ Public Class LegalPersonControllerType
 
 #Region "Конструкторы"
 
-    Public Sub New(ByVal view As GALRIRIX.GARTARO.UIBase.IView)
+    Public Sub New(ByVal view As GALRIRIX.Common.UI.Base.IView)
         MyBase.New(view)
         AnalyticsLegalPersonControllerInstance = Me
     End Sub
@@ -27,7 +28,7 @@ Public Class LegalPersonControllerType
     Public Overrides ReadOnly Property ToolbarActions As Action()
         Get
             ' The toolbar offers only the new query and open file store actions.
-            Return New GALRIRIX.GARTARO.UIBase.Action() {CreditorClaims.AnalyticsController.Actions2.NewQueryAction, CreditorClaims.AnalyticsController.Actions2.OpenFileStoreAction}
+            Return New GALRIRIX.Common.UI.Base.Action() {CreditorClaims.AnalyticsController.Actions2.NewQueryAction, CreditorClaims.AnalyticsController.Actions2.OpenFileStoreAction}
         End Get
     End Property
 

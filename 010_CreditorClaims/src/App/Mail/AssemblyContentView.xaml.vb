@@ -36,11 +36,11 @@ Public Class AssemblyContentView
 
     Private NotificationWebBrowser As New WebBrowser()
 
-    Public Overrides Property Controller As GALRIRIX.GARTARO.UIBase.IController
+    Public Overrides Property Controller As GALRIRIX.Common.UI.Base.IController
         Get
             Return CreditorClaims.AssemblyController.AssemblyControllerInstance
         End Get
-        Set(value As GALRIRIX.GARTARO.UIBase.IController)
+        Set(value As GALRIRIX.Common.UI.Base.IController)
             MyBase.Controller = value
         End Set
     End Property

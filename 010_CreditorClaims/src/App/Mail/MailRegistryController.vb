@@ -5,6 +5,7 @@ Imports GALRIRIX.GARTARO.Data.BO
 Imports GARTARO.UserPermission
 Imports GALRIRIX.GARTARO.Common
 Imports GALRIRIX.GARTARO.UIBase
+Imports GALRIRIX.Common.UI.Base
 Imports GALRIRIX.GARTARO.SharpUtils
 Imports GARTARO.Common.CS.AppCommands
 
@@ -14,7 +15,7 @@ Namespace App.Mail
 
         Private Shared ReadOnly LOG As log4net.ILog = log4net.LogManager.GetLogger(GetType(MailRegistryController))
 
-        Public Sub New(ByVal view As GALRIRIX.GARTARO.UIBase.IView)
+        Public Sub New(ByVal view As GALRIRIX.Common.UI.Base.IView)
             MyBase.New(view)
             ' Each new controller replaces the shared instance, so the shared instance is always
             ' the last one created.
@@ -22,7 +23,7 @@ Namespace App.Mail
         End Sub
 
 
-        Protected Overrides ReadOnly Property FirstAction() As GALRIRIX.GARTARO.UIBase.Action
+        Protected Overrides ReadOnly Property FirstAction() As GALRIRIX.Common.UI.Base.Action
             Get
                 Return New GALRIRIX.GARTARO.UIBase.ActionToolbar("Print", "Печать реестра", "TAddButton.png") With {
                     .IsAdd = True,
@@ -31,15 +32,15 @@ Namespace App.Mail
                 }
             End Get
         End Property
-        Public Overrides ReadOnly Property ToolbarActions() As GALRIRIX.GARTARO.UIBase.Action()
+        Public Overrides ReadOnly Property ToolbarActions() As GALRIRIX.Common.UI.Base.Action()
             Get
-                Return New GALRIRIX.GARTARO.UIBase.Action() {FirstAction, CreditorClaims.MailController.MailActions.DeleteAction, CreditorClaims.MailController.MailActions.GenerateFileAction}
+                Return New GALRIRIX.Common.UI.Base.Action() {FirstAction, CreditorClaims.MailController.MailActions.DeleteAction, CreditorClaims.MailController.MailActions.GenerateFileAction}
             End Get
         End Property
 
         Public Shared Property MailRegistryControllerInstance() As MailRegistryController
 
-        Public Shared Sub CreateInstance(ByVal view As GALRIRIX.GARTARO.UIBase.IView)
+        Public Shared Sub CreateInstance(ByVal view As GALRIRIX.Common.UI.Base.IView)
             MailRegistryControllerInstance = New MailRegistryController(view)
         End Sub
 

@@ -1,4 +1,7 @@
+using System;
 using System.Collections;
+using System.Collections.Generic;
+using System.Linq;
 using GALRIRIX.Common.UI.Grids;
 using GALRIRIX.Common.USettings;
 
@@ -25,6 +28,7 @@ namespace GALRIRIX.Common.UI.Helpers
 				ColumnSettings column = settings.AddColumnSettings(info.FieldName);
 				column.Title = info.Title;
 				column.Width = info.Width;
+				column.MinWidth = info.Width;
 				column.ReadOnly = info.ReadOnly;
 				column.Visible = info.Visible;
 				column.VisibleIndex = index;
@@ -52,6 +56,83 @@ namespace GALRIRIX.Common.UI.Helpers
 			for ( int i = first; i <= last; i++ )
 				if ( grid.Columns [i].Visible )
 					grid.Columns [i].Width += remainder * grid.Columns [i].Width / stretched;
+		}
+
+		/// <summary>
+		/// Переносит в колонки грида, что есть в настройках, заголовок, ширину (не меньше
+		/// минимальной), доступ, формат и выравнивание.
+		/// </summary>
+		public static void SetUpColumns(Xceed.Grid.GridControl grid, GridSettings settings)
+		{
+			foreach (Xceed.Grid.Column column in grid.Columns)
+			{
+				ColumnSettings setting = settings.GetColumnSettings(column.FieldName);
+				if (setting == null) continue;
+				column.Title = setting.Title;
+				if (setting.Width > 0 || setting.MinWidth > 0) column.Width = Math.Max(setting.Width, setting.MinWidth);
+				column.ReadOnly = setting.ReadOnly;
+				if (setting.FormatSpecifer != "") column.FormatSpecifier = setting.FormatSpecifer;
+				column.HorizontalAlignment = setting.Aligment;
+			}
+		}
+
+		/// <summary>
+		/// Привязывает грид к данным; логические колонки показываются флажками.
+		/// </summary>
+		public static void RefreshData(Xceed.Grid.GridControl grid, object source)
+		{
+			grid.DataSource = source;
+			foreach (Xceed.Grid.Column column in grid.Columns)
+				if (column.DataType == typeof(bool) && column.CellViewer == null)
+					column.CellViewer = new Xceed.Grid.Editors.GridCheckBox();
+		}
+
+		/// <summary>
+		/// Показывает колонки из настроек на их местах (с их заголовками и шириной), прочие скрывает.
+		/// </summary>
+		public static void SetVisibleGrid(Xceed.Grid.GridControl grid, GridSettings settings)
+		{
+			SetUpColumns(grid, settings);
+			foreach (Xceed.Grid.Column column in grid.Columns)
+			{
+				ColumnSettings setting = settings.GetColumnSettings(column.FieldName);
+				column.Visible = setting != null && setting.Visible;
+				if (setting != null) column.VisibleIndex = setting.VisibleIndex;
+			}
+		}
+
+		/// <summary>
+		/// Сортирует грид по колонкам настроек в порядке их SortIndex; прочие колонки не сортируются.
+		/// </summary>
+		public static void SetSortedGrid(Xceed.Grid.GridControl grid, GridSettings settings)
+		{
+			foreach (Xceed.Grid.Column column in grid.Columns)
+				column.SortDirection = Xceed.Grid.SortDirection.None;
+			foreach (ColumnSettings setting in settings.Columns.Cast<ColumnSettings>().Where(c => c.SortIndex >= 0).OrderBy(c => c.SortIndex))
+			{
+				Xceed.Grid.Column column = grid.Columns[setting.Name];
+				if (column != null) column.SortDirection = setting.SortDirection;
+			}
+		}
+
+		/// <summary>
+		/// Заголовок каждой группы — ее значение в формате колонки группировки.
+		/// </summary>
+		public static void FormatGroupTitles(Xceed.Grid.GridControl grid)
+		{
+			FormatGroupTitles(grid, grid.Groups);
+		}
+
+		private static void FormatGroupTitles(Xceed.Grid.GridControl grid, IList<Xceed.Grid.Group> groups)
+		{
+			foreach (Xceed.Grid.Group group in groups)
+			{
+				Xceed.Grid.Column column = grid.Columns[group.GroupBy];
+				IFormattable value = group.Key as IFormattable;
+				group.Title = value != null && column != null && !string.IsNullOrEmpty(column.FormatSpecifier)
+					? value.ToString(column.FormatSpecifier, null) : Convert.ToString(group.Key);
+				FormatGroupTitles(grid, group.Groups);
+			}
 		}
 
 		public static ColumnSettings MakeColumn(GridSettings settings, string fieldName, string title, int width, bool readOnly, bool visible)

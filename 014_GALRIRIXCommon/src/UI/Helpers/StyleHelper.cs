@@ -23,7 +23,7 @@ namespace GALRIRIX.Common.UI.Helpers
 	/// </summary>
 	public class StyleHelper
 	{
-		private StyleHelper ()
+		protected StyleHelper ()
 		{
 		}
 

@@ -307,7 +307,7 @@ Public Class ActionSimple
         End Get
     End Property
 
-    Public Sub New(value As GALRIRIX.GARTARO.UIBase.Action)
+    Public Sub New(value As GALRIRIX.Common.UI.Base.Action)
         MyBase.New(value.Title, value.Command)
     End Sub
 
@@ -334,7 +334,7 @@ End Class
 Public Class ActionSubdivisionSimple
     Inherits ActionSimple
 
-    Public Sub New(value As GALRIRIX.GARTARO.UIBase.Action)
+    Public Sub New(value As GALRIRIX.Common.UI.Base.Action)
         MyBase.New(value)
     End Sub
 

@@ -6,6 +6,12 @@ using Converters;
 using DebtorAddress;
 using DebtorPassport;
 using Newtonsoft.Json;
+using DebtorFinance;
+using Applicant = DebtorAddress.Applicant;
+using Certificate = Converters.Certificate;
+using Foundation = DebtorPassport.Foundation;
+using PassportDetails = Addresses.PassportDetails;
+using RelationshipType = Addresses2.RelationshipType;
 
 namespace Debtor
 {

@@ -4,6 +4,9 @@ using Addresses3;
 using DebtorAddress;
 using DebtorPassport;
 using Statements;
+using Address = Addresses3.Address;
+using IdentityDocument = DebtorAddress.IdentityDocument;
+using FoundationInfo = Statements.FoundationInfo;
 
 namespace Debtor
 {
@@ -29,7 +32,7 @@ namespace Debtor
             Certificate = new IdentityDocument();
             RequestFoundation = new FoundationInfo();
             NoPayReason = string.Empty;
-            NotificationReachAge = NotifyAge.NoNotify;
+            NotificationReachAge = NotifyAge.noNotify;
         }
 
         [JsonProperty("isDependent")]

@@ -4,6 +4,7 @@ using System.ComponentModel;
 using Converters;
 using Debtor;
 using Dependents;
+using Person = Converters.Person;
 
 namespace DebtorFinance
 {

@@ -5,6 +5,9 @@ using Addresses3;
 using Converters;
 using DebtorAddress;
 using DebtorPassport;
+using Foundation = Converters.Foundation;
+using IdentityDocument = DebtorPassport.IdentityDocument;
+using PassportData = DebtorAddress.PassportData;
 
 namespace Dependents
 {
@@ -55,7 +58,7 @@ namespace Dependents
         public PassportData Passport { get; set; } = new PassportData();
 
         [JsonProperty("address")]
-        public Address Address { get; set; } = new Address();
+        public Addresses2.Address Address { get; set; } = new Addresses2.Address();
 
         /// <summary>
         /// An entry with no "relationship" key deserialises as Child.

@@ -2,6 +2,8 @@ using Addresses;
 using Addresses2;
 using Converters;
 using Debtor;
+using DebtorFinance;
+using NullableDateConverter = Converters.NullableDateConverter;
 using DebtorPassport;
 using Newtonsoft.Json;
 using System;
@@ -153,18 +155,18 @@ namespace Addresses3 {
 
         public bool IsHeir { get; set; }
 
-        private RequestFoundationKind? _requestFoundationType = null;
+        private FoundationKind? _requestFoundationType = null;
 
         public LivingWageKind LivingWageType { get; set; }
 
         public string NoPayReason { get; set; }
 
-        public AgeNotification ReachAgeNotify { get; set; }
+        public NotifyAge ReachAgeNotify { get; set; }
 
         /// <summary>
         /// Null means no request foundation was recorded for this applicant.
         /// </summary>
-        public RequestFoundationKind? RequestFoundationType
+        public FoundationKind? RequestFoundationType
         {
             get => _requestFoundationType;
             set => _requestFoundationType = value;

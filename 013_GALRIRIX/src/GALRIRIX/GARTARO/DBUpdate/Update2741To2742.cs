@@ -6,8 +6,7 @@ using System.Web.Script.Serialization;
 using log4net;
 using GALRIRIX.GARTARO.Data;
 using GALRIRIX.GARTARO.Data.BO;
-using GARTARO.Data.CS.CreditorMeeting;
-using GALRIRIX.GARTARO.Domain.CreditorMeetings;
+using GALRIRIX.GARTARO.Model.Assembly;
 using System.Text;
 
 namespace GALRIRIX.GARTARO.DBUpdate

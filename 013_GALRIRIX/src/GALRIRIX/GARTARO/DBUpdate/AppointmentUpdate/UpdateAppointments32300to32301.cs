@@ -11,7 +11,6 @@ using static GALRIRIX.GARTARO.Data.AppointmentDS;
 using log4net;
 using GARTARO.Data.CS.UserPermission;
 using GARTARO.Domain;
-using GARTARO.Common.CS;
 
 namespace GALRIRIX.GARTARO.DBUpdate.AppointmentUpdate
 {

@@ -560,10 +560,10 @@ namespace GALRIRIX.GARTARO.DBUpdate.Controllers
         /// <param name="isAlertError">Запускать ли предупреждение об ошибке</param>
         public static void OpenDBConnection(PostgreSQLSetting pgInfo, bool isAlertError = false)
         {
-            // pgInfo must not be null; GetPgInfo returns null for incomplete settings. The port
-            // goes back to text because the open call takes it as a string.
-            if (!DB.OpenPostgresqlDatabaseConnection(pgInfo.Server, pgInfo.Port.ToString(), pgInfo.Database, pgInfo.Username, pgInfo.Password, pgInfo.SSL, isAlertError))
-                throw new Exception("Не удалось подключиться к базе данных Postgres");
+            // pgInfo must not be null; GetPgInfo returns null for incomplete settings. A failed
+            // open throws the provider's exception.
+            DB.g_Connection = DB.GetPostgresqlConnection(pgInfo.Server, pgInfo.Port, pgInfo.Database, pgInfo.Username, pgInfo.Password, pgInfo.SSL);
+            DB.OpenDbConnection(DB.g_Connection);
         }
 
 
@@ -573,7 +573,7 @@ namespace GALRIRIX.GARTARO.DBUpdate.Controllers
         public static void CloseDBConnection()
         {
             // Closes whichever connection the open methods stored, Access or PostgreSQL.
-            DB.CloseDatabaseConnection(DB.g_Connection);
+            DB.CloseDatabaseConnection();
             // Clearing the global stops later code from using a closed connection through
             // DB.g_Connection.
             DB.g_Connection = null;

@@ -2,6 +2,7 @@ using System;
 using System.Text;
 using log4net;
 using GALRIRIX.GARTARO.Data;
+using GARTARO.Domain.DebtorDebt;
 using System.Data;
 using GALRIRIX.GARTARO.Data.BO;
 

@@ -6,6 +6,8 @@ using DebtorAddress;
 using DebtorFinance;
 using DebtorPassport;
 using Dependents;
+using Dependent = Debtor.Dependent;
+using RelationshipType = Addresses2.RelationshipType;
 using log4net;
 using Newtonsoft.Json;
 using GALRIRIX.GARTARO.DBUpdate.DebtorFamily.To6300Models;

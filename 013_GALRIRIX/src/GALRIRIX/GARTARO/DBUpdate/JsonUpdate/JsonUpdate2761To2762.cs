@@ -12,7 +12,7 @@ namespace GALRIRIX.GARTARO.DBUpdate.JsonUpdate
 	/// contract date, number or value, and rebuilds each PersonalItem json on the template's Data
 	/// layout.
 	/// </summary>
-	public class JsonUpdate2761To2762 : Addresses2.JsonUpdateBase
+	public class JsonUpdate2761To2762
 	{
 		private readonly ILog log = LogManager.GetLogger(typeof(JsonUpdate2761To2762));
 		private readonly JavaScriptSerializer jSerializer = new JavaScriptSerializer();

@@ -7,7 +7,6 @@ using GALRIRIX.GARTARO.Data;
 using GALRIRIX.GARTARO.Data.BO;
 using GALRIRIX.GARTARO.Data.BO.Mail;
 using GALRIRIX.GARTARO.Domain.Debtor;
-using GALRIRIX.GARTARO.Domain.Declension;
 
 namespace GALRIRIX.GARTARO.DBUpdate.MailUpdate
 {
@@ -213,13 +212,13 @@ namespace GALRIRIX.GARTARO.DBUpdate.MailUpdate
 
 			// Type 13 only counts as a bankrupt-monitoring request; for any other procedure it
 			// falls through to the generic sentence in the last else.
-			if (mailRow.type_request == "13" && (procedure_id.Equals(DBCommon.GetGuid(DBCommon.ManagerProcedureType.BankruptActivityMonitoring)) || parent_id.Equals(DBCommon.GetGuid(DBCommon.ManagerProcedureType.BankruptActivityMonitoring))))
+			if (mailRow.type_request == 13 && (procedure_id.Equals(DBCommon.GetGuid(DBCommon.ManagerProcedureType.BankruptActivityMonitoring)) || parent_id.Equals(DBCommon.GetGuid(DBCommon.ManagerProcedureType.BankruptActivityMonitoring))))
 			{
 				reportString = string.Format(
 					"{0} направлен запрос должнику с требованием предоставить сведения об имеющемся имуществе должника и обеспечить передачу финансовому управляющему всех имеющихся банковских карт, ценных бумаг, товарно-материальных и иных ценностей.",
 					!mailRow.Issend_dateNull() ? mailRow.send_date.ToShortDateString() : string.Empty).Trim();
 			}
-			else if (!mailRow.Istype_requestNull() && mailRow.type_request == "11")
+			else if (!mailRow.Istype_requestNull() && mailRow.type_request == 11)
 			{
 				if (procedure_id.Equals(DBCommon.GetGuid(DBCommon.ManagerProcedureType.AVActivityMonitoring)) || parent_id.Equals(DBCommon.GetGuid(DBCommon.ManagerProcedureType.AVActivityMonitoring)))
 				{
@@ -281,9 +280,7 @@ namespace GALRIRIX.GARTARO.DBUpdate.MailUpdate
 			if (mailRow.Istype_requestNull())
 				return reportString;
 
-			// int.Parse throws on a non-numeric type_request; the exception then surfaces through
-			// the wrapping catch in UpdateMailDS for the whole procedure.
-			int type_request = int.Parse(mailRow.type_request);
+			int type_request = mailRow.type_request;
 
 			// The cast accepts any integer, so codes without a named member fall to the default
 			// branch.
@@ -382,7 +379,7 @@ namespace GALRIRIX.GARTARO.DBUpdate.MailUpdate
 			//      это зависит от типа исходящего запроса, откуда пришел ответ
 
 			//типы        запрос руководителю должника – 11, запрос финансового управляющего – 13
-			if (!outDS.MailOut[0].Istype_requestNull() && (outDS.MailOut[0].type_request == "13" || outDS.MailOut[0].type_request == "11"))
+			if (!outDS.MailOut[0].Istype_requestNull() && (outDS.MailOut[0].type_request == 13 || outDS.MailOut[0].type_request == 11))
 			{
 				// должник
 				string debtorName = debtor.FullNameGenetive;

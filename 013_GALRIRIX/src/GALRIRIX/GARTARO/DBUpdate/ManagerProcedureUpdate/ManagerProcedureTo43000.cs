@@ -2,6 +2,7 @@ using log4net;
 using Newtonsoft.Json;
 using GALRIRIX.GARTARO.Data;
 using GALRIRIX.GARTARO.Domain.Procedures;
+using GALRIRIX.GARTARO.Model.Procedures;
 using Npgsql;
 using NpgsqlTypes;
 using System;
@@ -319,7 +320,7 @@ namespace GALRIRIX.GARTARO.DBUpdate.ManagerProcedureUpdate
             }
 
 
-            else if (GALRIRIX.GARTARO.Data.DB.GetConnectionType(GALRIRIX.GARTARO.Data.DB.g_Connection) == DB.DBConnectionType.PostgreSql && type == System.Data.DbType.Currency)
+            else if (GALRIRIX.GARTARO.Data.DB.GetConnectionType(GALRIRIX.GARTARO.Data.DB.g_Connection) == DB.DBConnectionType.PostgreSQL && type == System.Data.DbType.Currency)
             {
                 NpgsqlParameter npParam = (NpgsqlParameter)(System.Object)parameter;
                 npParam.NpgsqlDbType = NpgsqlDbType.Numeric;

@@ -101,7 +101,7 @@ Namespace GALRIRIX.GARTARO.Interop
             Dim curManager = BO.ManagerBO.GetById(ManagerId, Nothing).Manager(0)
             Dim procRow = BO.ManagerProcedureBO.GetById(ManagerId, ProcedureID, DebtorId, Nothing).ManagerProcedure(0)
             Dim curDeptor = BO.DeptorBO.GetById(DebtorId, Nothing).Deptor(0)
-            Dim claimRow = BO.CreditorClaimBO.GetById(ClaimID, Nothing)
+            Dim claimRow = BO.CreditorClaimBO.GetById(ClaimID, Nothing).CreditorClaim(0)
             Dim contactRow = BO.ContactBO.GetById(ContactID, Nothing).Contact(0)
             InitializeActionController(curDeptor.inn)
             SetAuthData(curManager)

@@ -78,7 +78,7 @@ Public Class FormImportProcedure
                 Me.btnNext.Enabled = False
             End If
 
-            Me.linkChooseManager.Init(New LookupSettings("Выбор АУ", New LookupFilter() {LFilters.Managers}, TypeLookup.LargeDialog), True)
+            Me.linkChooseManager.Init(New LookupSettings("Выбор АУ", New LookupFilter() {LFilters.Managers}, TypeLookup.Lookup), True)
 
             ' The order of adding sets the step index: 0 is the checkbox panel, 1 is the progress
             ' panel.
@@ -138,14 +138,14 @@ Public Class FormImportProcedure
                         ' ImportProcedure is already set and Cancel does not read "Закрыть" yet,
                         ' so FormClosing calls ImportCancel and DeleteImportData.
                         Me.Close()
-                        Alert.Warning(Me, "Версия импортируемой базы не совпадает с текущей версией программы")
+                        GALRIRIX.GARTARO.Common.Alert.Warning(Me, "Версия импортируемой базы не совпадает с текущей версией программы")
                     End If
 
             End Select
         Catch ex As Exception
             ' The form stays on the progress panel after an error.
             LogImport.Error(ex.Message, ex)
-            Alert.Warning(Me, ex.Message)
+            GALRIRIX.GARTARO.Common.Alert.Warning(Me, ex.Message)
         End Try
     End Sub
 
@@ -308,7 +308,7 @@ Public Class FormImportProcedure
                     Me.ImportProcedure = Nothing 'класс не пренадлежит ни кому
                 Catch ex As Exception
                     LogImport.Error(ex.Message, ex)
-                    Alert.Warning(Me, ex.Message)
+                    GALRIRIX.GARTARO.Common.Alert.Warning(Me, ex.Message)
                 End Try
 
             End If

@@ -182,7 +182,7 @@ Namespace GALRIRIX.GARTARO.Interop
         ''' cancelled.
         ''' </summary>
         Public Shared Function DialogGetPayment() As String
-            Dim menu As LookupSettings = New LookupSettings("Выбор контрагента", New LookupFilter() {LSuiteFilters.ContactsAndChildren}, TypeLookup.Standart)
+            Dim menu As LookupSettings = New LookupSettings("Выбор контрагента", New LookupFilter() {LSuiteFilters.ContactsAndChildren}, TypeLookup.Lookup)
             Dim ds As New FormLookup(menu)
             If ds.ShowDialog = DialogResult.OK Then
                 Dim row As ContactDS.ContactRow = ds.MyState.SelectItem
@@ -192,7 +192,7 @@ Namespace GALRIRIX.GARTARO.Interop
         End Function
 
         Public Shared Function DialogGetCategory() As String
-            Dim menu As LookupSettings = New LookupSettings("Выбрать вид дохода", New LookupFilter() {LFilters.CategoriesIncomes}, TypeLookup.Standart)
+            Dim menu As LookupSettings = New LookupSettings("Выбрать вид дохода", New LookupFilter() {LFilters.CategoriesIncomes}, TypeLookup.Lookup)
             Dim ds As New FormLookup(menu)
             If ds.ShowDialog = DialogResult.OK Then
                 Dim row As AccountDS.AccountCategoryRow = ds.MyState.SelectItem
@@ -206,7 +206,7 @@ Namespace GALRIRIX.GARTARO.Interop
         ''' account_contact_id. Returns Nothing on cancel.
         ''' </summary>
         Public Shared Function DialogDeptorAccount() As Object
-            Dim menu As LookupSettings = New LookupSettings("Выбор банковского счета", New LookupFilter() {LFilters.DeptorAccount}, TypeLookup.Standart)
+            Dim menu As LookupSettings = New LookupSettings("Выбор банковского счета", New LookupFilter() {LFilters.DeptorAccount}, TypeLookup.Lookup)
             Dim ds As New FormLookup(menu)
             If ds.ShowDialog = DialogResult.OK Then
                 Dim row As DeptorAccountDS.DeptorAccountRow = ds.MyState.SelectItem
@@ -250,7 +250,7 @@ Namespace GALRIRIX.GARTARO.Interop
         ''' Uses the expense category filter. Returns Nothing on cancel.
         ''' </summary>
         Protected Overrides Function GetSubcategory() As String
-            Dim menu As LookupSettings = New LookupSettings("Выбрать вид расхода", New LookupFilter() {LFilters.CategoriesExpences}, TypeLookup.Standart)
+            Dim menu As LookupSettings = New LookupSettings("Выбрать вид расхода", New LookupFilter() {LFilters.CategoriesExpences}, TypeLookup.Lookup)
             Dim ds As New FormLookup(menu)
             If ds.ShowDialog = DialogResult.OK Then
                 Dim row As AccountDS.AccountCategoryRow = ds.MyState.SelectItem

@@ -611,7 +611,7 @@ Namespace GALRIRIX.GARTARO.Interop
                 importManProc.ManagerProcedure(0).manager_id = Me.m_managerID
                 m_manprocid = ManagerProcedureBO.Create(importManProc, trans)
 
-                If trans Is Nothing Then
+                If trans IsNot Nothing Then
                     trans.Commit()
                 End If
             Catch ex As Exception

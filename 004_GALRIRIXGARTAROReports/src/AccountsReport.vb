@@ -163,7 +163,7 @@ Public MustInherit Class EDeptorAddress
     ''' </summary>
     Protected Overloads Sub EvalAddress(ByVal context As Object, ByVal colName As String)
         ' The base Eval runs once per column, so four times per _Eval.
-        MyBase.Eval(context)
+        MyBase.Eval(Me, context)
         If TypeOf context Is BaseGenerator Then
             Dim sourceContext As BaseGenerator = CType(context, BaseGenerator)
             If sourceContext.DeptorCache.Deptor.Count > 0 AndAlso Not sourceContext.DeptorCache.Deptor(0).IsNull(colName) Then

@@ -114,7 +114,7 @@ Partial Public MustInherit Class BaseGenerator
 
     End Function
 
-    Private Sub GetFoundation(ByVal foundation As StringBuilder, Optional ByVal isByBeginFoundation As Boolean = True)
+    Private Sub GetCourtVerdictText(ByVal foundation As StringBuilder, Optional ByVal isByBeginFoundation As Boolean = True)
         ' This uses the first cached manager procedure row, so the cache must not be empty.
         ManagerProcedureBO.GetFoundation(ManagerProcedureCache.ManagerProcedure(0), foundation, isByBeginFoundation)
     End Sub
@@ -124,7 +124,7 @@ Partial Public MustInherit Class BaseGenerator
 #Region " Public methods "
 
     Protected Function GetDataProcedureN(ByVal opt As String) As String
-        Dim managerProcedure = Me.GetManagerProcedureCache(False)
+        Dim managerProcedure = Me.ManagerProcedureCache
         ' An empty string is returned when there is no procedure row or opt matches none of the
         ' three keys.
         If (managerProcedure IsNot Nothing) AndAlso (managerProcedure.ManagerProcedure.Count > 0) Then
@@ -147,9 +147,7 @@ Partial Public MustInherit Class BaseGenerator
 
     End Property
 
-' BaseGenerator.5.vb holds the GetDeptorName that the generators call (the debtor's name, empty-safe); this copy stays out.
-#If False Then
-    Private Function GetDeptorName() As String
+    Private Function GetDeptorNameRodPadezh() As String
         Dim firstPadezhName As String
         Dim currentName As String
         ' DeptorCache must hold at least one debtor row. The name is returned in case
@@ -159,7 +157,6 @@ Partial Public MustInherit Class BaseGenerator
         firstPadezhName = StringUtils.GetTextToPadezh(currentName, Padezh.Rodit)
         Return firstPadezhName
     End Function
-#End If
 
     Private Function GetDeptorName_Who() As String
         Dim firstPadezhName As String
@@ -206,7 +203,7 @@ Partial Public MustInherit Class BaseGenerator
 #End Region
 
 #Region " Äóíęöčč "
-    Private Sub AddRowQueueHis(ByVal queue As QueueRegistryCur, ByVal htmltable As StringBuilder, ByRef sum As Decimal, ByRef sumHis As Decimal)
+    Private Sub FillQueueRegistryCurrent(ByVal queue As QueueRegistryCur, ByVal htmltable As StringBuilder, ByRef sum As Decimal, ByRef sumHis As Decimal)
         Dim fm As QueueRegistryCur = queue
 
         Dim Registry As New CreditorRegistryDS
@@ -305,7 +302,7 @@ Partial Public MustInherit Class BaseGenerator
     ''' <summary>
     ''' The header has 8 columns. The empty row and AddRow must also emit exactly 8 cells.
     ''' </summary>
-    Private Shared Sub AppealTableTitleAdd(ByRef htmlTable As StringBuilder)
+    Private Shared Sub AddAppealTableHeader(ByRef htmlTable As StringBuilder)
         htmlTable.Append("<table border=""1"" width=""100%"" cellpadding=""3"" cellspacing=""0"">")
         htmlTable.Append("<tr>")
         htmlTable.Append("<td align=""center"" width=""16%"">Сведения о заявителе жалобы</td>")
@@ -329,7 +326,7 @@ Partial Public MustInherit Class BaseGenerator
         htmlTable.Append("</tr>")
     End Sub
 
-    Private Shared Sub AppealTableEmptyRowAdd(ByRef htmlTable As StringBuilder)
+    Private Shared Sub AddEmptyAppealTableRow(ByRef htmlTable As StringBuilder)
         htmlTable.Append("<tr>")
         htmlTable.Append("<td style=""font-size: 8pt;"">").Append("Жалобы на действия арбитражного управляющего не поступали").Append("</td>")
         htmlTable.Append("<td>").Append("").Append("</td>")
@@ -342,7 +339,7 @@ Partial Public MustInherit Class BaseGenerator
         htmlTable.Append("</tr>")
     End Sub
 
-    Private Shared Sub AppealTableAddRow(ByVal appealItem As AppealItem, ByRef htmlTable As StringBuilder)
+    Private Shared Sub AddAppealTableRow(ByVal appealItem As AppealItem, ByRef htmlTable As StringBuilder)
         htmlTable.Append("<tr>")
         ' IIf turns Nothing or empty into "", so every cell gets a string.
         htmlTable.Append("<td style=""font-size: 8pt;"">").Append(IIf(String.IsNullOrEmpty(appealItem.СведенияОЗаявителе), "", appealItem.СведенияОЗаявителе)).Append("</td>")

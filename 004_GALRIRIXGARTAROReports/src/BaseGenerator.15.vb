@@ -262,7 +262,7 @@ Partial Public MustInherit Class BaseGenerator
     ''' <summary>
     ''' Проверяет если ли собственные средства у должника, собираем сумму.
     ''' </summary>
-    Private Function HasOwnMoney() As Double
+    Private Function GetOwnFundsSum() As Double
         Dim ownFunds = AccountTransactionBO.GetOutcomeOwnFunds(ManProcID)
         Dim ownFundsSum As Decimal = New Decimal(0)
 

@@ -285,7 +285,7 @@ Partial Public MustInherit Class BaseGenerator
     End Try
   End Sub
 
-  Private Function m_GetJudgeNameData(ByVal ADocumentID As Guid, _
+  Private Function GetFoundationTextList(ByVal ADocumentID As Guid, _
                                       ByVal includeAddress As Boolean, _
                                       ByVal includeMembership As Boolean, Optional ByVal isDetailed As Boolean = False) As String
     If ManagerProcedureCache.ManagerProcedure.Count > 0 Then
@@ -409,7 +409,7 @@ Partial Public MustInherit Class BaseGenerator
     Return Nothing
   End Function
 
-  Private Function m_GetJudgeNameDataAssessor(ByVal documentId As Guid) As String
+  Private Function GetFoundationTextList(ByVal documentId As Guid) As String
     If ManagerProcedureCache.ManagerProcedure.Count > 0 Then
 
       Dim result As StringBuilder = New StringBuilder
@@ -424,11 +424,11 @@ Partial Public MustInherit Class BaseGenerator
 
       Dim contactFio As String = StringUtils.GetTextToPadezh(Data.BO.ContactBO.GetById(procedure.contact_id, Nothing).Contact(0).lastname, Padezh.Tvoritelniy)
 
-      Dim simpleProcedure As Boolean = IsSimpleProcedure(documentId)
+      Dim simpleProcedure As Boolean = IsDocumentOfFirstGroup(documentId)
 
       ' Full-address mode leaves out the correspondence address. It never applies to a simple
       ' "рд" or "ри" procedure.
-      Dim showFullAddress As Boolean = If(m_IsCatchAboveAddress(documentId) _
+      Dim showFullAddress As Boolean = If(IsDocumentOfSecondGroup(documentId) _
                                           AndAlso Not (simpleProcedure AndAlso (isNP OrElse isSRO)), True, False)
 
       ' "кп", "кпс", "од", "одс" and "ри" cite a decision ("Решением"); every other short name
@@ -453,7 +453,7 @@ Partial Public MustInherit Class BaseGenerator
       result.Append(ps_withRegard)
 
       If isSRO Or isNP Then
-        result.Append(m_Address(deptor, isNP, simpleProcedure))
+        result.Append(DeptorName(deptor, isNP, simpleProcedure))
       Else
         result.Append(deptor.name)
         result.Append(" (ОГРН ").Append(Data.BO.ManagerProcedureBO.CheckDBNull(deptor, "ogrn", "________________"))

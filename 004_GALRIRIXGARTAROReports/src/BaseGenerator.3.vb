@@ -180,7 +180,7 @@ Partial Public MustInherit Class BaseGenerator
     ''' <param name="IsAttestedByCourt">Необходимо включить в строку слово "Заверенная"</param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Private Function GetAttachmentString(ByVal ADocumentID As Guid, ByVal IsAttestedByCourt As Boolean) As String
+    Private Function GetFoundationAttachments(ByVal ADocumentID As Guid, ByVal IsAttestedByCourt As Boolean) As String
 
         If ManagerProcedureCache.ManagerProcedure.Count > 0 Then
             Dim ObligationSimpleList As New System.Text.StringBuilder
@@ -212,9 +212,9 @@ Partial Public MustInherit Class BaseGenerator
             ' For document 195 every occurrence of "определения" in the whole list becomes
             ' "решения", including the second item.
             If ADocumentID = Util.ConvertLongToGuid(195) Then
-                GetAttachmentString = ObligationSimpleList.ToString.Replace("определения", "решения")
+                GetFoundationAttachments = ObligationSimpleList.ToString.Replace("определения", "решения")
             Else
-                GetAttachmentString = ObligationSimpleList.ToString
+                GetFoundationAttachments = ObligationSimpleList.ToString
             End If
         Else
             Return Nothing

@@ -1634,7 +1634,7 @@ Partial Public MustInherit Class BaseGenerator
                     ParamValue = WorkerBO.GetWorkerByDateDeptorId(DeptorID, manProc.procedure_start).Worker.Count
                 End If
             Case "BUDGETITEM"
-                ParamValue = BudgetItem()
+                ParamValue = PrepareSudeBisp()
                 PreparedParameters.AddPropsRow(ADocumentID, row.datasource, row.dataname, row.name, row.type, ParamValue, _
                                                   row.param_id, False, row.visible)
                 Exit Sub
@@ -1726,7 +1726,7 @@ Partial Public MustInherit Class BaseGenerator
             Case "PHYSICAL.FIO.P-ROD"
                 ParamValue = GetDeptorNameRodPadezh()
             Case "PHYSICAL.FIO.P-TVOR"
-                ParamValue = GetDeptorNameTvorPadezh()
+                ParamValue = GetDeptorNameTvorForPhysical()
             Case "PHYSICAL.FIO.P-DAT"
                 Dim deptorRow = DeptorCache.Deptor(0)
                 Dim fio As String = StringUtils.FullName(deptorRow.first_name, deptorRow.middle_name, deptorRow.last_name)

@@ -120,7 +120,7 @@ Partial Public MustInherit Class BaseGenerator
 
         Dim report As New StringBuilder
         Dim totals As AssetsTotals = AssetsTotals.CreateDepositTotals(ItemListCache)
-        WriteCategory(report, totals.grpName, ToHTMLTableRow(totals), True, 0)
+        AppendRow(report, totals.grpName, ToHTMLTableRow(totals), True, 0)
         Return report.ToString
     End Function
 
@@ -129,7 +129,7 @@ Partial Public MustInherit Class BaseGenerator
         Dim report As New StringBuilder
 
         Dim totals As AssetsTotals = AssetsTotals.CreateDepositTotals(ItemListCache)
-        WriteCategory(report, totals.grpName, ToHTMLTableRowForRI(totals), True, 0)
+        AppendRow(report, totals.grpName, ToHTMLTableRowForRI(totals), True, 0)
 
         Return report.ToString
     End Function

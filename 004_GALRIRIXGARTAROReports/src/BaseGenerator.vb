@@ -61,8 +61,8 @@ Public Params As InternalDS.PropsDataTable = Nothing
 Protected DocCopyFile As Boolean
     Protected DocAddReports As Boolean
     Protected DocMailType As Long
-    Protected DocRName As Guid
-    Protected DocRAddr As Guid
+    Protected DocRName As String
+    Protected DocRAddr As String
     Protected DocIsCustom As Boolean
     Protected DocExtend As String
 
@@ -662,7 +662,7 @@ If UserDocument Is Nothing Then
             Dim QParamIds As String = UserDocument.ParamIdentitiesQuery
             If QParamIds <> String.Empty Then
                 ds = ParamBO.GetBySetQuery(DocumentID, QParamIds)
-                GARTARODocument.SimplifyParams(ds)
+                GARTARODocument.AddPrefixToDataName(ds)
             End If
         End If
 
@@ -677,15 +677,15 @@ For Each row As ParamsDS.ParamsRow In ds.Params
 	' listed here is treated as a data parameter.
 	Select Case row.datasource.ToUpper
 		Case "PRECONSTRUCTED"
-                     PrepareUserParameter(DocumentID, Params, row)
+                     PreparePreconstructedParameter(DocumentID, Params, row)
 
                  Case "SYSTEM" 'Системный параметр должен в конкретном документе обрабатываться
                      PrepareSystemParameter(DocumentID, Params, row)
 
 		Case "CUSTOM" 'Пользовательский параметр должен в конкретном документе обрабатываться
-                     PrepareCustomParameter(DocumentID, Params, row)
+                     m_PrepareGenericParameter(DocumentID, Params, row)
                  Case Else
-                     PrepareDataParameter(DocumentID, Params, row)
+                     m_PrepareTableParameter(DocumentID, Params, row)
              End Select
 Next
 End If

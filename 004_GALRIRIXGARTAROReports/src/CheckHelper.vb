@@ -14,7 +14,7 @@ Friend Module CheckHelper
         End If
 
         ' Parameters are keyed by Guid, so the numeric Tag is converted first.
-        Dim drs As DataRow() = DirectCast(gen.Params, DataTable).Select(String.Format("param_id='{0}'", Util.ConvertLongToGuid(CLng(attr.Tag)).ToString))
+        Dim drs As DataRow() = DirectCast(gen.Params, System.Data.DataTable).Select(String.Format("param_id='{0}'", Util.ConvertLongToGuid(CLng(attr.Tag)).ToString))
         Dim prw As InternalDS.PropsRow
 
         If drs.Length > 0 Then

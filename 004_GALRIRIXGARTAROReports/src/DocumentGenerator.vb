@@ -42,7 +42,7 @@ Partial Public MustInherit Class BaseGenerator
         Return GeneratorUtil.CreateImageTag(ImageFileName, width, height, ImageList, SupportFolderName)
     End Function
 
-    Private Sub _asWriteImageManifest()
+    Private Sub GenerateImages()
         GeneratorUtil.WriteImageManifest(Me.ImageList, Me.DocumentID, Me.SupportFolderName, Me.DocumentFileName)
     End Sub
 

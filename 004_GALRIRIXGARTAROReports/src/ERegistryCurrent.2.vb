@@ -47,7 +47,7 @@ Public Class ERegistryCurrent
         If TypeOf context Is BaseGenerator Then
             Dim ctx As BaseGenerator = DirectCast(context, BaseGenerator)
             For Each att As Attribute In e.GetAttributes()
-                Call SubstitutionBO.ProcessAtribute(att, ctx)
+                Call CheckHelper.Eval(att, ctx)
             Next
         End If
     End Sub
@@ -173,9 +173,9 @@ Public Class ERegistryCurrent
         ' built without history.
         If claim_history_row IsNot Nothing Then
             claim_history_row.sum_rest = claim_row.claim_sum
-            listForSorting.Add(New ERegistryCurrentRow(claim_row, claim_history_row))
+            listForSorting.Add(New ERegistryCurrentRow(claim_row, {claim_history_row}))
         Else
-            listForSorting.Add(New ERegistryCurrentRow(claim_row))
+            listForSorting.Add(New ERegistryCurrentRow(claim_row, New CreditorRegistryDS.CreditorClaimHistoryRow() {}))
         End If
 
     End Sub

@@ -70,7 +70,8 @@ Public Class GARTARODocument
         Else
             templ = templForm
         End If
-        Dim md5file As String = Util.MD5SUM(templ)
+        ' MD5SUM takes text: the bytes go to it losslessly as Base64.
+        Dim md5file As String = Util.MD5SUM(Convert.ToBase64String(templ))
         _log.DebugFormat(" - md5 file: {0}", md5file)
         _log.DebugFormat(" - md5 db:   {0}", DBCommon.SafeDBValue(_doc, "checksumm", DBCommon.DBTypeEnum.StringType))
 
@@ -155,6 +156,7 @@ Public Class GARTARODocument
 
             For Each elem As GARTAROElement In GetElements()
                 elem.eh = Me._fields
+                elem._engine = Me._engine
                 Dim attrList As Hashtable = GetHashtableForGetAgendaKey(elem)
 
                 For Each attr As GALRIRIX.ReportLib.Attribute In attrList.Keys

@@ -18,6 +18,8 @@ End Class
 Public MustInherit Class GARTAROElement
     Inherits Element
     Friend eh As ArrayList
+    ''' <summary>The engine of the document that scanned this element (set with eh).</summary>
+    Friend _engine As String
     ''' <summary>
     ''' Returns Nothing unless a subclass overrides it.
     ''' </summary>

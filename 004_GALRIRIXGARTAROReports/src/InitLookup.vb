@@ -82,7 +82,7 @@ Public Class InitLookupContact
         Dim settings As LookupSettings
 
         Dim filter As LookupFilter
-        Dim TL As TypeLookup = TypeLookup.Standart
+        Dim TL As TypeLookup = TypeLookup.Lookup
         ' dataname needs a second segment, e.g. "contact.bank" opens the light lookup with the
         ' bank filter. Unknown kinds fall back to all contacts.
         Select Case dataname.Split(SepChar)(1).ToLower
@@ -98,7 +98,7 @@ Public Class InitLookupContact
                 filter = LSuiteFilters.ContactsAndChildren
             Case "bank"
                 filter = LFilters.ContactsBank
-                TL = TypeLookup.Light
+                TL = TypeLookup.LightLookup
             Case "tax"
                 filter = LFilters.ContactsTax
             Case "commissioner"

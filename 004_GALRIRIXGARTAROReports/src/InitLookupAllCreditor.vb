@@ -15,10 +15,10 @@ Public Class InitLookupAllCreditor
 
   Public Overrides Function Create(ByVal dataname As String) As Lookup.LookupSettings
     MyBase.Create(dataname)
-    ' The ContactsAndChildren suite filter is added alongside Creditors; NoMode, with
+    ' The ContactsAndChildren suite filter is added alongside Creditors; the standard lookup, with
     ' multi-select on.
     Return New Lookup.LookupSettings("Выбор кредитора", _
                                      New Lookup.LookupFilter() {Lookup.LFilters.Creditors, Lookup.LSuiteFilters.ContactsAndChildren}, _
-                                     Lookup.TypeLookup.NoMode) With {.IsMultiSelect = True}
+                                     Lookup.TypeLookup.Lookup) With {.IsMultiSelect = True}
   End Function
 End Class

@@ -20,6 +20,6 @@ Public Class InitLookupCreditor
     MyBase.Create(dataname)
     Return New Lookup.LookupSettings("Выбор кредитора", _
                                      New Lookup.LookupFilter() {Lookup.LFilters.Creditors, Lookup.LSuiteFilters.ContactsAndChildren}, _
-                                     Lookup.TypeLookup.NoMode) With {.IsMultiSelect = True}
+                                     Lookup.TypeLookup.Lookup) With {.IsMultiSelect = True}
   End Function
 End Class

@@ -21,6 +21,6 @@ Public Class InitLookupDebitor
     ' creditor pickers have.
     Return New Lookup.LookupSettings("Выбор дебитора", _
                                     New Lookup.LookupFilter() {Lookup.LFilters.Debitor}, _
-                                     Lookup.TypeLookup.NoMode) With {.IsMultiSelect = True}
+                                     Lookup.TypeLookup.Lookup) With {.IsMultiSelect = True}
   End Function
 End Class

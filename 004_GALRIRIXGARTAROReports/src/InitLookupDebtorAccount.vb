@@ -22,13 +22,13 @@ Public Class InitLookupDebtorAccount
     End Property
 
     ''' <summary>
-    ''' Uses ByCode mode and leaves IsMultiSelect unset, unlike the other pickers, which set it
+    ''' Uses the standard lookup and leaves IsMultiSelect unset, unlike the other pickers, which set it
     ''' to True.
     ''' </summary>
     Public Overrides Function Create(ByVal dataname As String) As Lookup.LookupSettings
         MyBase.Create(dataname)
         Return New Lookup.LookupSettings("Выбор банковского счета", New Lookup.LookupFilter() {
-            Lookup.LFilters.DeptorAccount}, Lookup.TypeLookup.ByCode)
+            Lookup.LFilters.DeptorAccount}, Lookup.TypeLookup.Lookup)
     End Function
 End Class
 

@@ -21,6 +21,6 @@ Public Class InitLookupUchSobr
     ' pickers.
     Return New Lookup.LookupSettings("Выбор кредитора", _
                                      New Lookup.LookupFilter() {Lookup.LFilters.Repr2, Lookup.LSuiteFilters.ContactsAndChildren}, _
-                                     Lookup.TypeLookup.NoMode) With {.IsMultiSelect = True}
+                                     Lookup.TypeLookup.Lookup) With {.IsMultiSelect = True}
   End Function
 End Class

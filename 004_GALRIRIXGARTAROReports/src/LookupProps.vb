@@ -3,14 +3,14 @@ Imports GALRIRIX.GARTARO.UIBase.Lookup
 Public Class LookupProps
 
     ''' <summary>
-    ''' Reached only through Init. Standart and Special share FormLookup; Light uses
+    ''' Reached only through Init. Lookup uses FormLookup; LightLookup uses
     ''' FormLightLookup.
     ''' </summary>
     Private Sub New(ByVal settings As LookupSettings, ByVal init As InitLookup)
         Select Case settings.TypeOfLookup
-            Case TypeLookup.Standart, TypeLookup.Special
+            Case TypeLookup.Lookup
                 Lookup = New GALRIRIX.GARTARO.UIBase.Lookup.StandartLookup.FormLookup(settings)
-            Case TypeLookup.Light
+            Case TypeLookup.LightLookup
                 Lookup = New GALRIRIX.GARTARO.UIBase.Lookup.LightLookup.FormLightLookup(settings)
         End Select
         _init = init
@@ -76,7 +76,7 @@ Public Class LookupProps
                 settings.IsUnderTesting = IsUnderTesting
                 ' Every filter receives the document, manager, procedure and debtor ids of the
                 ' current report.
-                For Each filter In settings.Filters
+                For Each filter As LookupFilter In settings.Filters
                     filter.DocID = DocId
                     filter.ManProcId = ManProcId
                     filter.ManagerID = ManagerID

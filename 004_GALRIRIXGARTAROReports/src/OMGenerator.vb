@@ -56,7 +56,8 @@ Public Class OMGenerator
     For Each drDT In dsDocTypes.ActionDocument
       If Not drDT.Isdocument_idNull Then
         Dim dsDocument = DocumentBO.GetById(drDT.document_id)
-        If dsDocument.Document.Count > 0 AndAlso dsDocument.Document(0).type = DocumentType.Xslt Then
+        ' An XSLT document is one whose extend is neither word nor excel, as BaseGenerator tells them apart.
+        If dsDocument.Document.Count > 0 AndAlso Not (dsDocument.Document(0).extend.EndsWith("word") OrElse dsDocument.Document(0).extend.EndsWith("excel")) Then
           Dim xsltProc As New Xml.Xsl.XslCompiledTransform
           Dim resStream As New System.IO.MemoryStream
 

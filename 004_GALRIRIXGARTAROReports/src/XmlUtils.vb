@@ -172,4 +172,13 @@ Public Module XmlUtils
         End Try
         Return True
     End Function
+
+    ''' <summary>
+    ''' Markup for the inner XML of a font element: a text whose tags (font, b, br…) already form
+    ''' valid XML is kept, any other text has its markup characters escaped.
+    ''' </summary>
+    Friend Function MakeXmlFontTags(ByVal txt As String) As String
+        If IsXMLString("<font>" & txt & "</font>") Then Return txt
+        Return FilterNonXmlChars(txt)
+    End Function
 End Module

@@ -7,9 +7,7 @@ using Lucene.Net.Analysis.Standard;
 using Morpher;
 using Lucene.Net.Documents;
 using System.IO;
-using Analytics;
 using log4net;
-using GALRIRIX.GARTARO.Data.Helper;
 
 namespace GALRIRIX.GARTARO.Search
 {

@@ -199,7 +199,7 @@ namespace GALRIRIX.GARTARO.Search
             // A missing index folder means there is no index yet, so there is nothing to remove.
             if (!_dirInfoFs.Exists) return;
 
-            using (FileIndexReader reader = new FileIndexReader(_fsDir, false))
+            using (DirectoryIndexReader reader = new DirectoryIndexReader(_fsDir, false))
             {
                 var aData = GetList(reader, false);
 
@@ -329,7 +329,7 @@ namespace GALRIRIX.GARTARO.Search
         /// <param name="reader"></param>
         /// <param name="loadFields">прочитать подробно</param>
         /// <returns></returns>
-        private List<DocumentBase> GetList(FileIndexReader reader, bool loadFields)
+        private List<DocumentBase> GetList(DirectoryIndexReader reader, bool loadFields)
         {
             List<DocumentBase> lstResult = new List<DocumentBase>();
 
@@ -351,7 +351,7 @@ namespace GALRIRIX.GARTARO.Search
             Hashtable result = new Hashtable();
             if (!_dirInfoFs.Exists) return result;
 
-            using (FileIndexReader reader = new FileIndexReader(_fsDir, false))
+            using (DirectoryIndexReader reader = new DirectoryIndexReader(_fsDir, false))
             {
                 var aData = GetList(reader, loadFields);
 

@@ -212,12 +212,12 @@ namespace GALRIRIX.GARTARO.Search
         private List<ISearchResult> FindFSFile(string query, SearchResultGroup group)
         {
             List<DocumentBase> list = null;
-            // For All, the file index is queried once for Concept and once for DialogPhrase and
+            // For All, the file index is queried once for Documents and once for DialogPhrase (folders) and
             // the results joined.
             if (group != SearchResultGroup.All) list = fsSearcher.Find(query, group);
             else {
                 list = new List<DocumentBase>();
-                list.AddRange(fsSearcher.Find(query, SearchResultGroup.Concept));
+                list.AddRange(fsSearcher.Find(query, SearchResultGroup.Documents));
                 list.AddRange(fsSearcher.Find(query, SearchResultGroup.DialogPhrase));
             }
 

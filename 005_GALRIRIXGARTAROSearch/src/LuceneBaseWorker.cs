@@ -901,7 +901,7 @@ namespace GALRIRIX.GARTARO.Search
             if (CancellationPending)
                 return true;
 
-            var key = this.GetKey(docgroup);
+            var key = GetKey(docgroup);
             Document docAdd = LuceneBaseWorker.GetDocument(key,
                                           docgroup.documentname, docgroup.documentname,
                                           SearchResultGroupConverter.EnumToString(SearchResultGroup.DocTemplate));
@@ -914,7 +914,7 @@ namespace GALRIRIX.GARTARO.Search
             if (CancellationPending)
                 return true;
 
-            var key = this.GetKey(docgroup);
+            var key = GetKey(docgroup);
             Document docAdd = LuceneBaseWorker.GetDocument(key,
                                           docgroup.name, docgroup.name,
                                           SearchResultGroupConverter.EnumToString(SearchResultGroup.DocTemplate));

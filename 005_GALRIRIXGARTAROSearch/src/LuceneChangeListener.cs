@@ -7,10 +7,10 @@ namespace GALRIRIX.GARTARO.Search {
     /// to the index watcher, deletions to the delete worker.
     /// </summary>
     public class LuceneChangeListener {
-        private readonly LuceneWatcher _watcher = null;
+        private readonly LuceneObjectWorker _watcher = null;
         private readonly LuceneDeleteWorker _delWatcher = null;
         public LuceneChangeListener(string path) {
-            _watcher = new LuceneWatcher(path);
+            _watcher = new LuceneObjectWorker(path);
             _delWatcher = new LuceneDeleteWorker(path);
             // Both events bind to the same method name; the overload is chosen by the event's
             // argument type.
@@ -34,7 +34,7 @@ namespace GALRIRIX.GARTARO.Search {
         }
 
         private void OnDataChanged(object sender, UpdateEventArgs e) {
-           _watcher.Run(new LuceneWatcher.ObjectSearchParams(e.Type, e.Data));
+           _watcher.Run(new LuceneObjectWorker.WorkArgument(e.Type, e.Data));
         }
     }
 }

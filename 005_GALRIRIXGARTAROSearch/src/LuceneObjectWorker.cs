@@ -10,14 +10,11 @@ using Lucene.Net.Analysis;
 using Lucene.Net.Analysis.Standard;
 using Lucene.Net.Documents;
 using GALRIRIX.GARTARO.Data;
-using Analytics;
 using System.Data.SqlClient;
-using Common;
 using System.Windows;
 using System.Windows.Controls;
 using System.Data.Common;
 using Lucene.Net.Util;
-using GALRIRIX.GARTARO.Enums;
 
 namespace GALRIRIX.GARTARO.Search
 {

@@ -6,7 +6,6 @@ using Lucene.Net.Index;
 using Lucene.Net.Documents;
 using Lucene.Net.Store;
 using log4net;
-using GALRIRIX.GARTARO.Data.Helper;
 
 namespace GALRIRIX.GARTARO.Search
 {

@@ -18,6 +18,14 @@ namespace GALRIRIX.Common
 		}
 
 		/// <summary>
+		/// The date in words, as the documents write it: "5 марта 2024 г.".
+		/// </summary>
+		public static string FormatDateLong(DateTime date)
+		{
+			return date.ToString("d MMMM yyyy г.", new CultureInfo("ru-RU"));
+		}
+
+		/// <summary>
 		/// Empty or unreadable text gives DateTime.MinValue.
 		/// </summary>
 		public static DateTime ParseDate(string text)

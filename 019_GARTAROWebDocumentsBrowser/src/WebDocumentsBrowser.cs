@@ -16,6 +16,7 @@ namespace GARTARO.Web.Documents.Browser
     using GALRIRIX.GARTARO.UIBase.Lookup;
     using GALRIRIX.GARTARO.UIBase.Lookup.StandartLookup;
     using System.Collections.Generic;
+    using System.Linq;
     using System.Web.Script.Serialization;
     using System.Text;
     using Interfaces;
@@ -163,13 +164,13 @@ namespace GARTARO.Web.Documents.Browser
                 new LookupSettings(
                     "Выбор контрагента", 
                     new[] { LSuiteFilters.ContactsAndChildren },
-                    TypeLookup.ForFilter);
+                    TypeLookup.Lookup);
 
             var addContactLookup = new FormLookup(contactSettings);
             if (addContactLookup.ShowDialog() == DialogResult.OK)
             {
                 var rows =
-                    addContactLookup.MyState.SelectRows as IEnumerable<ContactDS.ContactRow>;
+                    addContactLookup.MyState.get_SelectRows(false).Cast<ContactDS.ContactRow>();
                 return new JavaScriptSerializer().Serialize(rows);
             }
 

@@ -107,6 +107,14 @@ namespace GALRIRIX.ReportLib
 			this.Value = ivalue;
 			this.Tag = System.Type.Missing;
 		}
+
+		/// <summary>
+		/// This constructor should be used with string attributes that have no default value (an empty string).
+		/// </summary>
+		/// <param name="name">The name of the attribute.</param>
+		public ElementAttribute(string name) : this(name, String.Empty)
+		{
+		}
 		#endregion //Constructors/Destructor
 	}
 

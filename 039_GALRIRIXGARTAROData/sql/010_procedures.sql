@@ -364,6 +364,8 @@ CREATE TABLE IF NOT EXISTS SystemTable (
     name text PRIMARY KEY,
     value text
 );
+-- The version of the schema (013's DBUpdateController.GetDBVersion): the newest one its updates know.
+INSERT INTO SystemTable (name, value) VALUES ('VERSION', '6.400.3') ON CONFLICT (name) DO NOTHING;
 
 -- Procedure types (DBCommon.ManagerProcedureType): id = GetGuid(n), n in the first group.
 INSERT INTO ProcedureList (procedure_id, name, shortname, readablename, managertitle) VALUES

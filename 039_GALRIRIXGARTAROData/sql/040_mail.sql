@@ -259,3 +259,16 @@ FROM ManagerProcedure MP JOIN ActionList A ON A.procedure_id = MP.procedure_id
 LEFT JOIN ActionStatus S ON S.manproc_id = MP.manproc_id AND S.action_id = A.action_id
 LEFT JOIN ProcedureList P ON P.procedure_id = MP.procedure_id
 LEFT JOIN Deptor D ON D.deptor_id = MP.deptor_id;
+
+-- The log of the users' changes (LogsDS, LogsController; 013 reads the last change per procedure).
+CREATE TABLE IF NOT EXISTS Logs (
+    log_id uuid PRIMARY KEY,
+    date_change timestamp,
+    act_event text,
+    description text,
+    user_id uuid,
+    manproc_id uuid,
+    id_record uuid,
+    name_table text,
+    name_section text
+);

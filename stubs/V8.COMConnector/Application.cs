@@ -1,6 +1,7 @@
 // Stand-in for 1C:Enterprise 7.7 automation (v1centerprise.application): Initialize opens the
-// infobase folder named by /d (see V8/InfoBase.cs), CreateObject makes catalogs and
-// enumerations; it runs no 1C language.
+// infobase folder named by /d, or else by the setting V1CENTERPRISE_INFOBASE in the environment
+// (see V8/InfoBase.cs); CreateObject makes catalogs, enumerations and accounting totals; it runs
+// no 1C language.
 using System;
 using System.Data;
 using System.Runtime.InteropServices;
@@ -20,15 +21,22 @@ namespace V1CEnterprise
             get { return this; }
         }
 
+        /// <summary>The infobase folder opened when the command line names none.</summary>
+        public const string DefaultFolderSetting = "V1CENTERPRISE_INFOBASE";
+
         /// <summary>
-        /// /d"folder" (or /dfolder) names the infobase; /n, /p and /m are not checked here.
+        /// /d"folder" (or /dfolder) names the infobase, else the setting DefaultFolderSetting does;
+        /// /n, /p and /m are not checked here.
         /// </summary>
         public bool Initialize(object rmTrade, string commandLine, string splash)
         {
             Match folder = Regex.Match(commandLine ?? string.Empty, "/d(?:\"([^\"]*)\"|(\\S+))", RegexOptions.IgnoreCase);
-            if (!folder.Success)
-                throw new ArgumentException("Не указан каталог информационной базы (/d)");
-            infoBase = InfoBase.Open(folder.Groups[1].Success ? folder.Groups[1].Value : folder.Groups[2].Value);
+            string path = folder.Success
+                ? (folder.Groups[1].Success ? folder.Groups[1].Value : folder.Groups[2].Value)
+                : Environment.GetEnvironmentVariable(DefaultFolderSetting);
+            if (string.IsNullOrEmpty(path))
+                throw new ArgumentException("Не указан каталог информационной базы (/d или " + DefaultFolderSetting + ")");
+            infoBase = InfoBase.Open(path);
             return true;
         }
 
@@ -36,7 +44,14 @@ namespace V1CEnterprise
         {
             if (name.StartsWith(InfoBase.CatalogPrefix)) return new Catalog(infoBase, infoBase.Table(name), -1);
             if (name.StartsWith(InfoBase.EnumPrefix)) return new EnumValue(infoBase.Table(name), -1);
+            if (name == "BookkeepingTotals") return new BookkeepingTotals(infoBase);
             throw new NotSupportedException("Тип не определен: " + name);
+        }
+
+        public object EvalExpr(string expression)
+        {
+            if (expression == "EndOfCalculatedPeriodBT()") return BookkeepingTotals.EndOfCalculatedPeriod(infoBase);
+            throw new NotSupportedException("Язык 1С здесь не исполняется: " + expression);
         }
 
         public object Enum(string name)

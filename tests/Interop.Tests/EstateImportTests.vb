@@ -44,7 +44,7 @@ Public Class EstateImportTests
         Return file
     End Function
 
-    Private Shared Function NewGroup(ByVal manprocId As Guid) As ItemGroupDS.ItemGroupRow
+    Friend Shared Function NewGroup(ByVal manprocId As Guid) As ItemGroupDS.ItemGroupRow
         Dim groups As New ItemGroupDS()
         Dim group = ItemGroupBO.NewItemGroupRow(groups)
         group.name = "Основные средства"

@@ -1,8 +1,14 @@
+Imports GALRIRIX.GARTARO.Common
 Imports GALRIRIX.GARTARO.Interop
+Imports GALRIRIX.GARTARO.Interop.KmImport
 Imports GALRIRIX.Interop.Application1C.Objects
 
 ''' <summary>The estate import from 1C, run over the 1C stand-in's infobase folder.</summary>
 Public Class Import1CTests
+    Implements IClassFixture(Of DatabaseFixture)
+
+    Public Sub New(ByVal fixture As DatabaseFixture)
+    End Sub
 
     ''' <summary>The import dialog offers the groups of fixed assets that the 1C infobase holds, in their order.</summary>
     <Fact>
@@ -21,6 +27,56 @@ Public Class Import1CTests
         Dim items = EnumImport1C.ImportEnum("ГруппыОС", server)
 
         Assert.Equal({"Здания", "Машины"}, items.Select(Function(g) g.Identifier).ToArray())
+    End Sub
+
+    ''' <summary>
+    ''' Fixed assets of the chosen 1C group go into the estate with their balance of account 01 at the
+    ''' end of the calculated period, as Km_Import_1c runs the import (1C opened without /d, from its
+    ''' default infobase).
+    ''' </summary>
+    <Fact>
+    Public Sub FixedAssetsOfTheChosenGroupAreImportedWithTheirBalances()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Dim infobase As New DataSet("ИнформационнаяБаза")
+        Dim groups = infobase.Tables.Add("Перечисление.ГруппыОС")
+        groups.Columns.Add("Имя")
+        groups.Rows.Add("Здания")
+        groups.Rows.Add("Машины")
+        Dim assets = infobase.Tables.Add("Справочник.ОсновныеСредства")
+        assets.Columns.AddRange({New DataColumn("Код"), New DataColumn("Наименование"), New DataColumn("ГруппаОС")})
+        assets.Rows.Add("000001", "Склад", "Перечисление.ГруппыОС:Здания")
+        assets.Rows.Add("000002", "Станок", "Перечисление.ГруппыОС:Машины")
+        Dim totals = infobase.Tables.Add("БухИтоги")
+        totals.Columns.AddRange({New DataColumn("Счет"), New DataColumn("Субконто"), New DataColumn("Дата"), New DataColumn("Сумма")})
+        totals.Rows.Add("01.1", "Справочник.ОсновныеСредства:000001", "2024-01-10", "500000")
+        totals.Rows.Add("01.1", "Справочник.ОсновныеСредства:000001", "2024-02-15", "-100000")
+        totals.Rows.Add("01.1", "Справочник.ОсновныеСредства:000002", "2024-01-10", "70000")
+        infobase.WriteXml(Path.Combine(folder, "infobase.xml"))
+        Environment.SetEnvironmentVariable("V1CENTERPRISE_INFOBASE", folder)
+        Dim manprocId = Guid.NewGuid()
+        Dim group = EstateImportTests.NewGroup(manprocId)
+
+        Using provider As New App1CProvider()
+            provider.OpenApp1C()
+            Dim onDate As Date = provider.Server1C.EndOfCalculatedPeriodBT()
+            Dim buildings = EnumImport1C.ImportEnum("ГруппыОС", provider.Server1C)(0)
+            Dim importer As New OSImport1C()
+            Dim bo As New OSImportBO(manprocId, group.group_id, buildings) With {.logReport = New WriteLog()}
+            importer.DoQuery(onDate, provider.Server1C)
+            Dim item = importer.GetNextKmItem()
+            While item IsNot Nothing
+                bo.AddKmItem(item)
+                item = importer.GetNextKmItem()
+            End While
+            bo.AddItems()
+            Assert.Equal(#2/29/2024#, onDate)
+        End Using
+
+        Dim row = Assert.Single(ItemListBO.GetByGroup(manprocId, group.group_id).ItemList)
+        Assert.Equal("Склад", row.name)
+        Assert.Equal("000001", row.inventory_number)
+        Assert.Equal(400000.0, row.price_balance)
     End Sub
 
 End Class

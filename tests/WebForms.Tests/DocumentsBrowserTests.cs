@@ -13,11 +13,17 @@ namespace WebForms.Tests
         [Fact]
         public void BridgeHandsThePageTheProcedureAndItsPrintData()
         {
+            var managers = new ManagerDS();
+            var manager = ManagerBO.NewManagerRow(managers);
+            manager.lastname = "Петров";
+            managers.Manager.AddManagerRow(manager);
+            ManagerBO.Update(managers);
             var deptors = new DeptorDS();
             DeptorBO.NewDeptorRow(deptors).name = "ООО Ромашка";
             var procedures = new ManagerProcedureDS();
             var procedure = ManagerProcedureBO.NewManagerProcedureRow(procedures);
             procedure.deptor_id = DeptorBO.Create(deptors);
+            procedure.manager_id = manager.manager_id;
             procedure.procedure_id = DBCommon.GetGuid(DBCommon.ManagerProcedureType.Konkurs);
             procedure.procedure_start = new DateTime(2024, 3, 1);
             Guid manProcId = ManagerProcedureBO.Create(procedures);

@@ -153,7 +153,7 @@ Public Class AgreementSigningForm
             If newClubAgreement Is Nothing Then
                 _canDownloadAgreement = False
             Else
-                BO.FileStorageBO.GetManagerFolderPath(CreditorClaims.GartaroState.CurrentManager, Nothing)
+                BO.FileStorageBO.GetManagerFolderPath(CreditorClaims.GartaroState.Manager_ID, Nothing)
                 _canDownloadAgreement = True
             End If
         Catch ex As Exception

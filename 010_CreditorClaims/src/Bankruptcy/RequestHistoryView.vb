@@ -45,14 +45,14 @@ Public Class RequestHistoryView
         End Get
     End Property
 
-    Protected Overrides ReadOnly Property CurrentState As CreditorClaims.ContentStateBase
+    Protected Overrides ReadOnly Property CurrentState As CreditorClaims.GridViewState
         Get
             ' Each read creates a new state object.
             Return New CourtRecords.RequestHistoryState(Me)
         End Get
     End Property
 
-    Public Overrides ReadOnly Property ContentViewState As CreditorClaims.ContentStateBase
+    Public Overrides ReadOnly Property ContentViewState As CreditorClaims.GridViewState
         Get
             ' State must be a RequestHistoryState, otherwise DirectCast throws.
             Return DirectCast(State, CourtRecords.RequestHistoryState)

@@ -214,7 +214,7 @@ Public Class RegistryCurController
                                        0, True, Not form.OnlyUnpaidClaims)
 
         Dim regContext As New RegistryCurrentContext()
-        Dim proc = ManagerProcedureBO.GetById(CreditorClaims.GartaroState.DefaultProcedureKind, GARTAROState.ProcedureID, GARTAROState.DebtorID).ManagerProcedure(0)
+        Dim proc = ManagerProcedureBO.GetById(CreditorClaims.GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID).ManagerProcedure(0)
 
         ' The resolution date takes precedence over the plain start date when it is set. The
         ' manager date and the end date below follow the same rule.

@@ -371,7 +371,7 @@ Public Class AccountSummaryView
 
     Private Function GetAccountSummarySettingColumns() As AccountSummarySettings
         Dim res As AccountSummarySettings = Nothing
-        Dim ds = UserBO.GetById(Global.GartaroState.CurrentUser2.Id)
+        Dim ds = UserBO.GetById(Global.CreditorClaims.GartaroState.CurrentUser2.Id)
         If ds.User.Count > 0 Then
             Dim row = ds.User(0)
             If row.Isaccount_summary_settingsNull = False AndAlso String.IsNullOrEmpty(row.account_summary_settings) = False Then
@@ -444,7 +444,7 @@ Public Class AccountSummaryView
         End Get
     End Property
 
-    Public Overrides ReadOnly Property FilterSpec As GARTARO.Filters.Core.FilterItemsSpecs
+    Public Overrides ReadOnly Property FilterSpec As GALRIRIX.Filters.Interface.FilterItemsSpecs
         Get
             Return AccountingFO.F
         End Get

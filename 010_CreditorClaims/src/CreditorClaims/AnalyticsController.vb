@@ -424,13 +424,13 @@ Public Class AnalyticsController
 	Public Overrides Function CheckedCommand(command As String) As Boolean
 		Select Case command
 			Case "AnalyticsCardIndex"
-				Return GARTAROState.ActiveSection = "AnalyticsCardIndex"
+				Return GARTAROState.CurrentSection = "AnalyticsCardIndex"
 			Case "AnalyticsRequestHistory"
-				Return GARTAROState.ActiveSection = "AnalyticsRequestHistory"
+				Return GARTAROState.CurrentSection = "AnalyticsRequestHistory"
 			Case "AnalyticsRequestHistoryWEB"
-				Return GARTAROState.ActiveSection = "AnalyticsRequestHistoryWEB"
+				Return GARTAROState.CurrentSection = "AnalyticsRequestHistoryWEB"
 			Case "AnalyticsProfile"
-				Return GARTAROState.ActiveSection = "AnalyticsProfile"
+				Return GARTAROState.CurrentSection = "AnalyticsProfile"
 			Case Else
 				Return MyBase.CheckedCommand(command)
 		End Select
@@ -503,7 +503,7 @@ Public Class AnalyticsController
 		AutorizationFromWebBrowser()
 	End Sub
 	Private Sub AutorizationFromWebBrowser()
-		Dim managerDS = ManagerBO.GetById(GartaroState.ManagerId)
+		Dim managerDS = ManagerBO.GetById(GartaroState.Manager_ID)
 		If managerDS.Manager.Count > 0 Then
 			Dim row = managerDS.Manager(0)
 			Dim login = CType(Browser.BrowserInstance, WebBrowser).Document.GetElementById("LoginForm_email")
@@ -527,7 +527,7 @@ Public Class AnalyticsController
 		RegistryFromWebBrowser()
 	End Sub
 	Private Sub RegistryFromWebBrowser()
-		Dim managerDS = ManagerBO.GetById(GartaroState.ManagerId)
+		Dim managerDS = ManagerBO.GetById(GartaroState.Manager_ID)
 		If managerDS.Manager.Count > 0 Then
 			Dim row = managerDS.Manager(0)
 			Dim email = If(row.IsemailNull, String.Empty, row.email)

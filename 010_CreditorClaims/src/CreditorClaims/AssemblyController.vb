@@ -257,7 +257,7 @@ Namespace CreditorClaims
                 SetCurrentAssemblyById(adapter.AssemblyID.ToString)
                 Log.WarnFormat("AssemblyController внутри SaveJsonToDB - получили данные из кэша")
                 Log.WarnFormat("AssemblyController внутри SaveJsonToDB - начали установку текущего собрания")
-                ManagerProcedureBO.SetCurrentAssemblyIdByType(GartaroState.CurrentManagerId, GARTAROState.ProcedureID, GARTAROState.DebtorID, adapter.AssemblyID, AssemblyType)
+                ManagerProcedureBO.SetCurrentAssemblyIdByType(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, adapter.AssemblyID, AssemblyType)
                 Log.WarnFormat("AssemblyController внутри SaveJsonToDB - закончили установку текущего собрания ")
             End If
 
@@ -394,7 +394,7 @@ Namespace CreditorClaims
             End If
             'ставим созданное собрание в текущее
             Log.WarnFormat("AssemblyController внутри CreateNewAssembly - начали установку текущего собрания в ManagerProcedure")
-            ManagerProcedureBO.SetCurrentAssemblyIdByType(GartaroState.CurrentManagerId, GARTAROState.ProcedureID, GARTAROState.DebtorID, adapter.AssemblyID, AssemblyType)
+            ManagerProcedureBO.SetCurrentAssemblyIdByType(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, adapter.AssemblyID, AssemblyType)
             Log.WarnFormat("AssemblyController внутри CreateNewAssembly - закончили установку текущего собрания в ManagerProcedure")
 
             'сохраняем json
@@ -913,7 +913,7 @@ Namespace CreditorClaims
         ''' <returns></returns>
         Public Function GetSroJson() As String
             Log.WarnFormat("AssemblyController начали выполнение GetSRO")
-            Return JsonDBFactory.GetSRO(GartaroState.CurrentManagerId)
+            Return JsonDBFactory.GetSRO(GartaroState.Manager_ID)
         End Function
 
 
@@ -1171,8 +1171,8 @@ Namespace CreditorClaims
                 If templateId <> Guid.Empty Then
                     Dim docsdata As DocumentGroupValuesDS.DocumentGroupValuesRow = DocumentGroupValuesBO.GetByDocumentIdAndActionID(templateId, idTypeDocument).DocumentGroupValues(0)
                     If GetCurrentAssemblyDate(Me.AssemblyType) <> al.AssemblyDate Then
-                        ManagerProcedureBO.SetCurrentAssemblyDate(GartaroState.CurrentManagerId, GARTAROState.ProcedureID, GARTAROState.DebtorID, al.AssemblyDate, False)
-                        ManagerProcedureBO.SetCurrentAssemblyIdByType(GartaroState.CurrentManagerId, GARTAROState.ProcedureID, GARTAROState.DebtorID, al.AssemblyID, AssemblyType)
+                        ManagerProcedureBO.SetCurrentAssemblyDate(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, al.AssemblyDate, False)
+                        ManagerProcedureBO.SetCurrentAssemblyIdByType(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, al.AssemblyID, AssemblyType)
                     End If
 
                     Dim dialogform As Form = CType(View, Form)
@@ -1375,15 +1375,15 @@ Namespace CreditorClaims
                             Dim rr As AssemblyRepresentativeDS.AssemblyRepresentativeRow
                             rr = AssemblyRepresentativeBO.GetByID(rowType.Id).AssemblyRepresentative.FirstOrDefault()
                             If Not rr Is Nothing Then
-                                envelopes.Add(EnvelopeBuilder.CreateRepresentativeEnvelope(GartaroState.CurrentManagerId, GARTAROState.ProcedureID, namesender, rr, AddressKind.DefaultAddress, GARTAROState.DebtorID))
+                                envelopes.Add(EnvelopeBuilder.CreateRepresentativeEnvelope(GartaroState.Manager_ID, GARTAROState.ProcedureID, namesender, rr, AddressKind.DefaultAddress, GARTAROState.DebtorID))
                             End If
                         Case "Комитет кредиторов"
-                            envelopes.Add(EnvelopeBuilder.CreateTextEnvelope(GartaroState.CurrentManagerId, GARTAROState.ProcedureID, namesender, rowType.FullName, rowType.Address, AddressKind.DefaultAddress, GARTAROState.DebtorID))
+                            envelopes.Add(EnvelopeBuilder.CreateTextEnvelope(GartaroState.Manager_ID, GARTAROState.ProcedureID, namesender, rowType.FullName, rowType.Address, AddressKind.DefaultAddress, GARTAROState.DebtorID))
                         Case Else
                             Dim cr As ContactDS.ContactRow
                             cr = ContactBO.GetById(rowType.Id, Nothing).Contact.FirstOrDefault()
                             If Not cr Is Nothing Then
-                                envelopes.Add(EnvelopeBuilder.CreateContactEnvelope(GartaroState.CurrentManagerId, GARTAROState.ProcedureID, namesender, cr, AddressKind.DefaultAddress, GARTAROState.DebtorID))
+                                envelopes.Add(EnvelopeBuilder.CreateContactEnvelope(GartaroState.Manager_ID, GARTAROState.ProcedureID, namesender, cr, AddressKind.DefaultAddress, GARTAROState.DebtorID))
                             End If
                     End Select
 
@@ -1399,13 +1399,13 @@ Namespace CreditorClaims
         Public Sub SendEfrsbMessage()
             Dim al As AssemblyAdapter = CurrentState.AssemblySourceCache
             If al.Type = AssemblyType.CommitteeCreditor Then
-                Efir.CommAssemblyMessage(al, GartaroState.CurrentManagerId, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, Nothing)
+                Efir.CommAssemblyMessage(al, GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, Nothing)
             ElseIf al.Type = AssemblyType.WorkerAssembly Then
-                Efir.WorkerAssemblyMessage(al, GartaroState.CurrentManagerId, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
+                Efir.WorkerAssemblyMessage(al, GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
             ElseIf al.Type = AssemblyType.DevelopersAssembly Then
-                Efir.BuilderAssemblyMessage(al, GartaroState.CurrentManagerId, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, Nothing)
+                Efir.BuilderAssemblyMessage(al, GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, Nothing)
             Else
-                Efir.AssemblyMessage(al, GartaroState.CurrentManagerId, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, Nothing)
+                Efir.AssemblyMessage(al, GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, Nothing)
             End If
         End Sub
 
@@ -1419,28 +1419,28 @@ Namespace CreditorClaims
                     Alert.Info(GARTAROState.MainForm, _
                                "Для подачи данного сообщения на ЕФРСБ необходимо, чтобы текущее заседание комитета кредиторов имело статуc ""Проведено"" или ""Не состоялось""")
                 Else
-                    Efir.CommAssemblyResultMessage(al, GartaroState.CurrentManagerId, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
+                    Efir.CommAssemblyResultMessage(al, GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
                 End If
             ElseIf al.Type = AssemblyType.WorkerAssembly Then
                 If (Not al.Done And Not al.Incomplete) Then
                     Alert.Info(GARTAROState.MainForm, _
                                "Для подачи данного сообщения на ЕФРСБ необходимо, чтобы текущее собрание имело статуc ""Проведено"" или ""Не состоялось""")
                 Else
-                    Efir.WorkerAssemblyResultMessage(al, GartaroState.CurrentManagerId, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
+                    Efir.WorkerAssemblyResultMessage(al, GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
                 End If
             ElseIf al.Type = AssemblyType.DevelopersAssembly Then
                 If (Not al.Done And Not al.Incomplete) Then
                     Alert.Info(GARTAROState.MainForm, _
                                "Для подачи данного сообщения на ЕФРСБ необходимо, чтобы текущее собрание имело статуc ""Проведено"" или ""Не состоялось""")
                 Else
-                    Efir.BuilderAssemblyResultMessage(al, GartaroState.CurrentManagerId, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
+                    Efir.BuilderAssemblyResultMessage(al, GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
                 End If
             Else
                 If (Not al.Done And Not al.Incomplete) Then
                     Alert.Info(GARTAROState.MainForm, _
                                "Для подачи данного сообщения на ЕФРСБ необходимо, чтобы текущее собрание имело статуc ""Проведено"" или ""Не состоялось""")
                 Else
-                    Efir.AssemlbyResultMessage(al, GartaroState.CurrentManagerId, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, Nothing)
+                    Efir.AssemlbyResultMessage(al, GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, Nothing)
                 End If
             End If
         End Sub
@@ -1522,8 +1522,8 @@ Namespace CreditorClaims
             If templateId <> Guid.Empty Then
                 Dim docsdata As DocumentGroupValuesDS.DocumentGroupValuesRow = DocumentGroupValuesBO.GetByDocumentIdAndActionID(templateId, typeDocumentId).DocumentGroupValues(0)
                 If GetCurrentAssemblyDate(Me.AssemblyType) <> al.AssemblyDate Then
-                    ManagerProcedureBO.SetCurrentAssemblyDate(GartaroState.CurrentManagerId, GARTAROState.ProcedureID, GARTAROState.DebtorID, al.AssemblyDate, False)
-                    ManagerProcedureBO.SetCurrentAssemblyIdByType(GartaroState.CurrentManagerId, GARTAROState.ProcedureID, GARTAROState.DebtorID, al.AssemblyID, AssemblyType)
+                    ManagerProcedureBO.SetCurrentAssemblyDate(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, al.AssemblyDate, False)
+                    ManagerProcedureBO.SetCurrentAssemblyIdByType(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, al.AssemblyID, AssemblyType)
                 End If
 
                 Dim dialogform As Form = CType(View, Form)
@@ -2048,7 +2048,7 @@ Namespace CreditorClaims
         ''' <returns></returns>
         Public Function GetManagerWorkAddress() As String
             Log.WarnFormat("AssemblyController начали выполнение GetManagerWorkAddress")
-            Return JsonDBFactory.GetManagerWorkAddress(GartaroState.CurrentManagerId)
+            Return JsonDBFactory.GetManagerWorkAddress(GartaroState.Manager_ID)
         End Function
 
         ''' <summary>
@@ -2058,7 +2058,7 @@ Namespace CreditorClaims
         ''' <param name="useManagementDebtorAddress"></param>
         Public Function GetDefaultAddressesForAssembly(useWorkedDebtorAddress As String, useManagementDebtorAddress As Boolean) As String
             Log.WarnFormat("AssemblyController начали выполнение GetDefaultAddressesForAssembly")
-            Dim assemblyAddress As String = JsonDBFactory.GetDefaultAddressesForAssembly(GartaroState.CurrentManagerId, GARTAROState.DebtorID, GARTAROState.ManProcId, Me.AssemblyType, useWorkedDebtorAddress, useManagementDebtorAddress)
+            Dim assemblyAddress As String = JsonDBFactory.GetDefaultAddressesForAssembly(GartaroState.Manager_ID, GARTAROState.DebtorID, GARTAROState.ManProcId, Me.AssemblyType, useWorkedDebtorAddress, useManagementDebtorAddress)
             Log.WarnFormat("AssemblyController закончили выполнение GetDefaultAddressesForAssembly")
             Return assemblyAddress
         End Function
@@ -2078,7 +2078,7 @@ Namespace CreditorClaims
                 Dim al As AssemblyAdapter = CurrentState.AssemblySourceCache
                 Dim oldDate As Date = GetCurrentAssemblyDate()
                 If oldDate <> al.AssemblyDate Then
-                    ManagerProcedureBO.SetCurrentAssemblyDate(GartaroState.CurrentManagerId, GARTAROState.ProcedureID, GARTAROState.DebtorID, al.AssemblyDate, False)
+                    ManagerProcedureBO.SetCurrentAssemblyDate(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, al.AssemblyDate, False)
                 End If
 
                 Dim templateId As Guid = Util.ConvertLongToGuid(209L)
@@ -2098,7 +2098,7 @@ Namespace CreditorClaims
                 documentForm.ShowDialog(CType(View, Form))
 
                 If oldDate <> al.AssemblyDate Then
-                    ManagerProcedureBO.SetCurrentAssemblyDate(GartaroState.CurrentManagerId, GARTAROState.ProcedureID, GARTAROState.DebtorID, oldDate, False)
+                    ManagerProcedureBO.SetCurrentAssemblyDate(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, oldDate, False)
                 End If
             Catch ex As Exception
                 Alert.Error("Ошибка при печати пакета бюллетеней", ex)
@@ -2134,7 +2134,7 @@ Namespace CreditorClaims
         ''' <returns></returns>
         Public Function GetProceduresAgenda() As String
             Log.WarnFormat("AssemblyController - начали выполнение GetProceduresAgenda")
-            Return JsonDBFactory.GetProceduresAgenda(GartaroState.CurrentManagerId, Me.AssemblyType, GARTAROState.ManProcId)
+            Return JsonDBFactory.GetProceduresAgenda(GartaroState.Manager_ID, Me.AssemblyType, GARTAROState.ManProcId)
         End Function
 
         ''' <summary>
@@ -2221,7 +2221,7 @@ Namespace CreditorClaims
         ''' <returns></returns>
         Public Function GetDefaultReceptionTimeJson() As String
             Log.WarnFormat("AssemblyController начали выполнение GetDefaultReceptionTimeJson")
-            Return JsonDBFactory.GetDefaultReceptionTimeJson(GartaroState.CurrentManagerId)
+            Return JsonDBFactory.GetDefaultReceptionTimeJson(GartaroState.Manager_ID)
         End Function
 
         ''' <summary>
@@ -2231,7 +2231,7 @@ Namespace CreditorClaims
         ''' <param name="longName"></param>
         Public Sub SetDefaultReceptionTime(ByVal defaultAcceptanceTime As String, ByVal longName As String)
             Log.WarnFormat("AssemblyController начали выполнение SetDefaultReceptionTime")
-            JsonDBFactory.SetDefaultReceptionTime(GartaroState.CurrentManagerId, defaultAcceptanceTime, longName)
+            JsonDBFactory.SetDefaultReceptionTime(GartaroState.Manager_ID, defaultAcceptanceTime, longName)
         End Sub
 
         ''' <summary>
@@ -2400,8 +2400,8 @@ Namespace CreditorClaims
                 Dim currentAssemblyType As GALRIRIX.GARTARO.Data.BO.AssemblyType = DocumentBO.GetAssemblyTypeByDocumentGroup(New Guid(templateGroupId))
                 Dim oldDate As Date = GetCurrentAssemblyDate(currentAssemblyType)
                 If (oldDate <> al.AssemblyDate) Then
-                    ManagerProcedureBO.SetCurrentAssemblyDate(GartaroState.CurrentManagerId, GARTAROState.ProcedureID, GARTAROState.DebtorID, al.AssemblyDate, False)
-                    ManagerProcedureBO.SetCurrentAssemblyIdByType(GartaroState.CurrentManagerId, GARTAROState.ProcedureID, GARTAROState.DebtorID, al.AssemblyID, AssemblyType)
+                    ManagerProcedureBO.SetCurrentAssemblyDate(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, al.AssemblyDate, False)
+                    ManagerProcedureBO.SetCurrentAssemblyIdByType(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, al.AssemblyID, AssemblyType)
                 End If
 
                 Dim dialogform As Form = CType(View, Form)
@@ -2409,8 +2409,8 @@ Namespace CreditorClaims
                 packegeDocumentForm.ShowDialog(CType(View, Form))
 
                 If (oldDate <> al.AssemblyDate) Then
-                    ManagerProcedureBO.SetCurrentAssemblyDate(GartaroState.CurrentManagerId, GARTAROState.ProcedureID, GARTAROState.DebtorID, oldDate, False)
-                    ManagerProcedureBO.SetCurrentAssemblyIdByType(GartaroState.CurrentManagerId, GARTAROState.ProcedureID, GARTAROState.DebtorID, al.AssemblyID, AssemblyType)
+                    ManagerProcedureBO.SetCurrentAssemblyDate(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, oldDate, False)
+                    ManagerProcedureBO.SetCurrentAssemblyIdByType(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, al.AssemblyID, AssemblyType)
                 End If
 
             Catch ex As Exception

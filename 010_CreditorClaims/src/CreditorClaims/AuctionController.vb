@@ -165,7 +165,7 @@ Namespace CreditorClaims
         End Function
 
         Public Sub PostTradeMessage(message As String)
-            Efir.PostTradeMessage(CreditorClaims.GartaroState.CaseBookId, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, message)
+            Efir.PostTradeMessage(CreditorClaims.GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, message)
 
         End Sub
 

@@ -392,7 +392,7 @@ Namespace CreditorClaims
             Dim dti = New DataTransferSettings
 
             dti.UserId = GartaroState.CurrentUser2.Id
-            dti.ManagerId = GartaroState.ManagerId
+            dti.ManagerId = GartaroState.Manager_ID
 
             dti.GARTAROVersion = Settings.Instance.PRODUCT_VERSION_FULL
 
@@ -454,7 +454,7 @@ Namespace CreditorClaims
                 ' Задаем список процедур
                 conn = GetConnection()
                 Using conn
-                    arbitrMenuDS = BO.DataExchangeBO.GetProcedureListByManagerId(GartaroState.ManagerId, conn)
+                    arbitrMenuDS = BO.DataExchangeBO.GetProcedureListByManagerId(GartaroState.Manager_ID, conn)
                     conn.Close()
                 End Using
                 ' Cleared so the Finally block does not close the connection a second time after

@@ -16,7 +16,7 @@ Public Class BankGrid
     End Sub
 
     Public Overrides Function LoadData() As DataTable
-        LoadDeptorId()
+        CheckGARTAROState()
         Return ContactBO.GetContactByAccountContactID(DeptorID).Contact
     End Function
 

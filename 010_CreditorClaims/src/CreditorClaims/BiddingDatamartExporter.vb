@@ -126,7 +126,7 @@ Public Class BiddingDatamartExporter
     ' Проверяет, дано ли согласие на передачу данных на Витрину данных
     Public Function EnsureDataMartAccepted() As Boolean
         Dim result As Boolean = False
-        Dim dt As DataExchangeDS = ManagerDataExchangeBO.GetByManagerId(GartaroState.ManId)
+        Dim dt As DataExchangeDS = ManagerDataExchangeBO.GetByManagerId(GartaroState.Manager_ID)
         ' With no exchange-settings row for the manager, this returns False without asking for
         ' consent.
         If dt.ManagerDataExchange.Count > 0 Then
@@ -136,7 +136,7 @@ Public Class BiddingDatamartExporter
                 If result Then
                     ' Consent is stored only when the user accepted it in the dialog. A declined
                     ' or cancelled dialog leaves the stored value unchanged.
-                    ManagerDataExchangeBO.UpdateIsAcceptDatamart(GartaroState.ManId, result)
+                    ManagerDataExchangeBO.UpdateIsAcceptDatamart(GartaroState.Manager_ID, result)
                 End If
             End If
         End If
@@ -156,7 +156,7 @@ Public Class BiddingDatamartExporter
 
     Private Function IsAccessDatamart(ByVal client As Client) As Boolean
         Dim datamartAuthHelper As New DatamartAuthHelper(DB.g_Connection)
-        Dim managerId = GartaroState.ManId
+        Dim managerId = GartaroState.Manager_ID
         ' Password login is used when it is available. Otherwise the license id and contract
         ' number are used for token login.
         If datamartAuthHelper.CanAuthByPassword(managerId) Then
@@ -478,7 +478,7 @@ Public Class BiddingDatamartExporter
         Dim info As New DataTransferSettings
         Dim procList = CreateProcedureList(state.ManProcId)
         info.GARTAROVersion = Settings.Instance.PRODUCT_VERSION_FULL.ToString
-        info.ManagerId = GartaroState.ManId
+        info.ManagerId = GartaroState.Manager_ID
         info.UserId = GartaroState.CurrentUser2.Id
         ' Every other exchange option is switched off, so this run only sends the estate for
         ' bidding.

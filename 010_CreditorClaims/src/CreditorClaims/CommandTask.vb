@@ -132,7 +132,7 @@ Namespace CreditorClaims
 #Region "Enable "
         Private ReadOnly Property GetEnableProc() As Boolean
             Get
-                Return GARTAROState.IsProcedureSelect
+                Return GARTAROState.IsProcedureSelected
             End Get
         End Property
 

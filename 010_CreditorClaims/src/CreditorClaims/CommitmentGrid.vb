@@ -17,7 +17,7 @@ Public Class CommitmentGrid
     End Sub
 
     Public Overrides Function LoadData() As DataTable
-        LoadDeptorId()
+        CheckGARTAROState()
         Return CommitmentBO.GetAll().Commitment
     End Function
 

@@ -51,7 +51,7 @@ Namespace CreditorClaims
         ''' Обновление данных таблицы по контактам
         ''' </summary>
         Public Overrides Function LoadData() As DataTable
-            ClearData()
+            CheckGARTAROState()
             Return ContactBO.GetByTypeId(GetGuid(_contactType), Guid.Empty).Contact
         End Function
 
@@ -60,7 +60,7 @@ Namespace CreditorClaims
         End Function
 
         Public Overrides Function CreateDialogNewObjectOfAnalytics(b_contact As ContactLite, isFromDistributionList As Boolean, Optional ableProjectGroup As Boolean = True) As DataRow
-            Dim contactFull As ContactFull = LoadContactFull(b_contact)
+            Dim contactFull As ContactFull = GetContactJuridical(b_contact)
             If IsNothing(contactFull) Then
                 Return Nothing
             End If
@@ -80,7 +80,7 @@ Namespace CreditorClaims
             End If
             newRow.ogrn = contactFull.ogrn
             newRow.phone = contactFull.phone
-            FillAddresses(contactFull, newRow.post_index, newRow.region1, newRow.city, newRow.a_address, newRow.post_index2, newRow.region2, newRow.city2, newRow.a_address2)
+            ParseAddress2(contactFull, newRow.post_index, newRow.region1, newRow.city, newRow.a_address, newRow.post_index2, newRow.region2, newRow.city2, newRow.a_address2)
             newRow.type_id = GetGuid(_contactType)
             Dim contactTitle As String
             If String.IsNullOrEmpty(contactFull.stitle) Then
@@ -103,13 +103,13 @@ Namespace CreditorClaims
             End If
             ds.Contact.AddContactRow(newRow)
             ContactBO.Create(ds, Nothing)
-            ContactLogger.Log(ds, "Создана запись ", CType(GARTAROBaseController.Instance, MainMenuController).GARTAROState.ManProcId)
+            ContactLogger.LogContact(ds, "Создана запись ", CType(GARTAROBaseController.Instance, MainMenuController).GARTAROState.ManProcId)
             If isFromDistributionList Then
                 needEdit = isFromDistributionList
             End If
             If ableProjectGroup AndAlso needEdit AndAlso New CreditorContactDialog(True, newRow.contact_id, ManProcId, False, False).ShowDialog() <> DialogResult.OK Then
                 ContactBO.Delete(newRow.contact_id)
-                ContactLogger.Log(ds, "", ManProcId)
+                ContactLogger.LogContact(ds, "", ManProcId)
                 Return Nothing
             End If
             Return newRow

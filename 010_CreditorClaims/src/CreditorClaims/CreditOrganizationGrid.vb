@@ -32,7 +32,7 @@ Public Class CreditOrganizationGrid
     End Sub
 
     Public Overrides Function LoadData() As DataTable
-        LoadDeptorId()
+        CheckGARTAROState()
         Return ContactBO.GetBankWithoutAccount(DeptorID).Contact
     End Function
 
@@ -41,7 +41,7 @@ Public Class CreditOrganizationGrid
     End Function
 
     Public Overrides Function CreateDialogNewObjectOfAnalytics(ByVal foundContact As ContactLite, ByVal ableProjectGroup As Boolean, Optional ByVal pro As Boolean = True) As DataRow
-        Dim full_info As ContactFull = GetContact(foundContact)
+        Dim full_info As ContactFull = GetContactJuridical(foundContact)
 
         If Not IsNothing(full_info) Then
             Dim noEditContact As Boolean = False, dataSet As New GALRIRIX.GARTARO.Data.ContactDS(), newContact As GALRIRIX.GARTARO.Data.ContactDS.ContactRow = ContactBO.NewContactRow(dataSet) 'создаём кантакт и записываем в него аттрибуты из анализатора
@@ -62,7 +62,7 @@ Public Class CreditOrganizationGrid
 
 
             'разбиваем адрес по составляющим и записываем адрес 
-            FillAddress(full_info, newContact.post_index, newContact.region1, newContact.city, newContact.a_address, newContact.post_index2, newContact.region2, newContact.city2, newContact.a_address2)
+            ParseAddress2(full_info, newContact.post_index, newContact.region1, newContact.city, newContact.a_address, newContact.post_index2, newContact.region2, newContact.city2, newContact.a_address2)
 
 
             newContact.type_id = DBCommon.GetGuid(DBCommon.ContactType.Kreditor)
@@ -84,12 +84,12 @@ Public Class CreditOrganizationGrid
 
 
             ContactBO.Create(dataSet, Nothing)
-            ContactLogger.Write(dataSet, "Создана запись ", CType(GARTAROBaseController.Instance, MainMenuController).GARTAROState.ManProcId)
+            ContactLogger.LogContact(dataSet, "Создана запись ", CType(GARTAROBaseController.Instance, MainMenuController).GARTAROState.ManProcId)
 
             If noEditContact Then pro = noEditContact 'Делаем isNew фейковым, т.к. поля банка заполнены не все
             If ableProjectGroup AndAlso pro AndAlso (New CreditorContactDialog(True, newContact.contact_id, ManProcId, False, False).ShowDialog() <> DialogResult.OK) Then
                 ContactBO.Delete(newContact.contact_id)
-                ContactLogger.Write(dataSet, "", ManProcId)
+                ContactLogger.LogContact(dataSet, "", ManProcId)
                 Return Nothing
             End If
             Return newContact

@@ -1,7 +1,7 @@
 Imports GALRIRIX.GARTARO.Data.FO
 Imports GALRIRIX.GARTARO.Data.BO
 Imports GALRIRIX.GARTARO.UI
-Imports GARTARO.Filters.Core
+Imports GALRIRIX.Filters.Interface
 Imports GALRIRIX.GARTARO.Data
 Imports GALRIRIX.GARTARO.Common.CS
 
@@ -169,7 +169,7 @@ Public Class CreditorClaimsPage
     End Function
 
     Private Sub FillDataQueues()
-        Dim ta As New RegistryTotalsArgs(Global.CreditorClaims.GartaroState.OrganizerTreeID, Me.GARTAROState.ProcedureID, Me.GARTAROState.DebtorID)
+        Dim ta As New RegistryTotalsArgs(Global.CreditorClaims.GartaroState.Manager_ID, Me.GARTAROState.ProcedureID, Me.GARTAROState.DebtorID)
         ta.RegistryOff = True
         ta.InitAdvancedQueue(False, False, False, False)
 

@@ -121,7 +121,7 @@ Partial Public Class CreditorRegistryPanel
     End Function
 
     Protected Sub LoadTotals()
-        Dim args As New GALRIRIX.GARTARO.Data.RegistryTotalsArgs(Global.CreditorClaims.GartaroState.fas, GARTAROState.ProcedureID, GARTAROState.DebtorID)
+        Dim args As New GALRIRIX.GARTARO.Data.RegistryTotalsArgs(Global.CreditorClaims.GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID)
         ' Registry and advanced-queue options are switched off, so the totals cover only the base
         ' queue table.
         args.RegistryOff = True
@@ -152,7 +152,7 @@ Partial Public Class CreditorRegistryPanel
     End Property
 
 
-    Public Overrides ReadOnly Property FilterSpec() As GARTARO.Filters.Core.FilterItemsSpecs
+    Public Overrides ReadOnly Property FilterSpec() As GALRIRIX.Filters.Interface.FilterItemsSpecs
         Get
             Return GALRIRIX.GARTARO.Data.FO.RegistryFO.F
         End Get
@@ -184,8 +184,8 @@ Partial Public Class CreditorRegistryPanel
             ' The result is only a null check. Both blocks are rebuilt from slices.
             Dim builder As List(Of GALRIRIX.GARTARO.UI.FilterSimple) = BlockFilters(PredefinedFilters)
             If Not builder Is Nothing Then
-                otherThree.Add(BlockFilters(PredefinedFilters.Cast(Of GARTARO.Filters.Core.NamedCustomDBFilter)().Take(indx).ToList()))
-                otherThree.Add(BlockFilters(PredefinedFilters.Cast(Of GARTARO.Filters.Core.NamedCustomDBFilter)().Skip(indx).ToList()))
+                otherThree.Add(BlockFilters(PredefinedFilters.Cast(Of GALRIRIX.Filters.Interface.NamedCustomDBFilter)().Take(indx).ToList()))
+                otherThree.Add(BlockFilters(PredefinedFilters.Cast(Of GALRIRIX.Filters.Interface.NamedCustomDBFilter)().Skip(indx).ToList()))
             End If
             ' Creator filters form the last block and are added only when BlockFilters returns a
             ' list.

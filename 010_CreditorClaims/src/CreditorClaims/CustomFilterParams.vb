@@ -1,4 +1,4 @@
-Imports GARTARO.Filters.Core
+Imports GALRIRIX.Filters.Interface
 Imports GARTARO.Filters.GUI
 Imports GALRIRIX.GARTARO.Data
 

@@ -66,7 +66,7 @@ Namespace CreditorClaims
             Me.AutoScaleDimensions = New SizeF(120.0F, 120.0F)
             Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Dpi
             _manProcId = manProcId
-            _googleCalendarClient = New GoogleCalendarClient(GartaroState.CurrentUser.Id)
+            _googleCalendarClient = New GoogleCalendarClient(GartaroState.CurrentUser2.Id)
             _userSettings = LoadUserSettings()
             AddHandler Me.Load, AddressOf OnFormLoaded
             ' AutoDataTransferManager is a long-lived singleton, so its events keep a reference to
@@ -154,7 +154,7 @@ Namespace CreditorClaims
         End Sub
 
         Public Function GetSupportIsActive() As Boolean Implements IExternalDataExchange.GetSupportIsActive
-            GartaroState.RefreshSupportInfo()
+            GartaroState.RefreshLicenseData()
             ' Only the date parts are compared. Support whose last day is today still counts as
             ' active.
             Return Date.Compare(GartaroState.MaxSupportDate.Date, Date.Now.Date) >= 0
@@ -166,7 +166,7 @@ Namespace CreditorClaims
 
         Public Sub ShowActivateSupportForm() Implements IExternalDataExchange.ShowActivateSupportForm
             LicenseChecker.ShowActivateSupport()
-            GartaroState.RefreshSupportInfo()
+            GartaroState.RefreshLicenseData()
             ' The page is reloaded so it reflects the support state just refreshed. The input
             ' context menu is set up again after the navigation, as in OnFormLoaded.
             WebBrowser.Navigate(PathHelper.DataExchangeHtmlPath)
@@ -199,7 +199,7 @@ Namespace CreditorClaims
         ''' </summary>
         Public Sub SaveAllDataExchangeProcedures(json As String) Implements IExternalDataExchange.SaveAllDataExchangeProcedures
             Dim items As Object() = CType(New JavaScriptSerializer().DeserializeObject(json), Object())
-            Dim ds As DataExchangeDS = DataExchangeBO.GetProcedureListByManagerId(GartaroState.ManagerId, Nothing)
+            Dim ds As DataExchangeDS = DataExchangeBO.GetProcedureListByManagerId(GartaroState.Manager_ID, Nothing)
             For Each procedure As Dictionary(Of String, Object) In items
                 Dim manProcId As New Guid(procedure("ManProcId").ToString())
                 Dim row As DataExchangeDS.DataExchangeRow = ds.DataExchange.FirstOrDefault(Function(r) r.manproc_id = manProcId)
@@ -247,7 +247,7 @@ Namespace CreditorClaims
         ''' LoadUserSettings and StartTransferData force the same two values.
         ''' </summary>
         Public Sub SaveDataExchangeUserOptions(json As String) Implements IExternalDataExchange.SaveDataExchangeUserOptions
-            Dim userId As Guid = GartaroState.CurrentUser.Id
+            Dim userId As Guid = GartaroState.CurrentUser2.Id
             _userSettings = DataExchangeSettingsSerializer.DeserializeSettings(json)
             _userSettings.SaveCourtDocs = True
             _userSettings.GetCourtDates = True
@@ -278,7 +278,7 @@ Namespace CreditorClaims
         ''' </summary>
         Private Function LoadUserSettings() As UserDataExchangeSettings
             Dim result As UserDataExchangeSettings
-            Dim userDs As UserDS = UserBO.GetById(GartaroState.CurrentUser.Id)
+            Dim userDs As UserDS = UserBO.GetById(GartaroState.CurrentUser2.Id)
             If userDs.User.Count > 0 Then
                 Dim serializedSettings As String = ""
                 If Not userDs.User(0).Isdata_exchange_settingsNull() Then
@@ -389,7 +389,7 @@ Namespace CreditorClaims
         ''' </summary>
         Public Function GetManagerAcceptOffertsData() As String Implements IExternalDataExchange.GetManagerAcceptOffertsData
             Dim result As String
-            Dim ds As DataExchangeDS = ManagerDataExchangeBO.GetByManagerId(GartaroState.ManagerId)
+            Dim ds As DataExchangeDS = ManagerDataExchangeBO.GetByManagerId(GartaroState.Manager_ID)
             If ds.ManagerDataExchange.Count > 0 Then
                 Dim row As DataExchangeDS.ManagerDataExchangeRow = ds.ManagerDataExchange(0)
                 Dim acceptance As New OfferAcceptanceData()
@@ -414,7 +414,7 @@ Namespace CreditorClaims
                 Dim row As DataExchangeDS.ManagerDataExchangeRow = New DataExchangeDS().ManagerDataExchange.NewManagerDataExchangeRow()
                 row.is_accept_data_mart = acceptance.IsAcceptDatamart
                 row.is_accept_access = acceptance.IsAcceptAccess
-                row.manager_id = GartaroState.ManagerId
+                row.manager_id = GartaroState.Manager_ID
                 ManagerDataExchangeBO.UpdateAcceptStatusByManagerId(row)
             Catch ex As Exception
                 ' Any failure, including bad JSON, ends in this warning; nothing is thrown to the
@@ -619,8 +619,8 @@ Namespace CreditorClaims
             Dim userSettings As UserDataExchangeSettings = LoadUserSettings()
             Dim transferSettings As New DataTransferSettings()
             transferSettings.GARTAROVersion = Settings.Instance.PRODUCT_VERSION_FULL.ToString()
-            transferSettings.ManagerId = GartaroState.ManagerId
-            transferSettings.UserId = GartaroState.CurrentUser.Id
+            transferSettings.ManagerId = GartaroState.Manager_ID
+            transferSettings.UserId = GartaroState.CurrentUser2.Id
             transferSettings.SaveCourtDocs = True
             transferSettings.GetCourtDates = True
             transferSettings.AddEfirOutcomes = userSettings.AddEfirOutcomes
@@ -666,7 +666,7 @@ Namespace CreditorClaims
         ''' court-date and trade sync all on.
         ''' </summary>
         Public Function GetSchedullerOptions() As String Implements IExternalDataExchange.GetSchedullerOptions
-            Dim userDs As UserDS = UserBO.GetById(GartaroState.CurrentUser.Id)
+            Dim userDs As UserDS = UserBO.GetById(GartaroState.CurrentUser2.Id)
             If userDs.User.Count > 0 AndAlso Not userDs.User(0).Isscheduller_optionsNull() Then
                 Dim options As String = userDs.User(0).scheduller_options
                 If Not String.IsNullOrEmpty(options) Then
@@ -812,7 +812,7 @@ Namespace CreditorClaims
         End Sub
 
         Private Function CountDatamartProcedures() As Integer
-            Dim ds As DataExchangeDS = DataExchangeBO.GetProceduresWithDataExchangeByManager(GartaroState.ManagerId, Nothing)
+            Dim ds As DataExchangeDS = DataExchangeBO.GetProceduresWithDataExchangeByManager(GartaroState.Manager_ID, Nothing)
             Dim count As Integer = 0
             For Each row As DataExchangeDS.DataExchangeRow In ds.DataExchange
                 If row.is_use_data_mart Then
@@ -864,7 +864,7 @@ Namespace CreditorClaims
         End Function
 
         Private Function LoadProcedures() As List(Of ProcedureExchangeItem)
-            Dim ds As DataExchangeDS = DataExchangeBO.GetProcedureListByManagerId(GartaroState.ManagerId, Nothing)
+            Dim ds As DataExchangeDS = DataExchangeBO.GetProcedureListByManagerId(GartaroState.Manager_ID, Nothing)
             Dim result As New List(Of ProcedureExchangeItem)
             Dim availableProcedureIds As New List(Of Guid)
             ' In the enterprise build, only procedures in project groups the user can reach at
@@ -872,7 +872,7 @@ Namespace CreditorClaims
             If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then
                 Dim permissionLevel As Integer = 3
                 Dim permissionController As New UserPermissionController(DB.g_Connection)
-                Dim projectGroups As List(Of ProjectGroup) = permissionController.GetAvailableProjectGroup(GartaroState.CurrentUser, permissionLevel)
+                Dim projectGroups As List(Of ProjectGroup) = permissionController.GetAvailableProjectGroup(GartaroState.CurrentUser2, permissionLevel)
                 availableProcedureIds = permissionController.GetAvailableProceduresIdByProjectGroupList(projectGroups)
             End If
             If ds.DataExchange.Count > 0 Then

@@ -1041,7 +1041,7 @@ Public Class DatabaseUpdater
     End Sub
 
     Private Sub UpdateFa()
-        Dim fasU As New FaUpdate.FaUpdater(GartaroState.fas)
+        Dim fasU As New FaUpdate.FaUpdater(GartaroState.Manager_ID)
         fasU.Update()
     End Sub
 

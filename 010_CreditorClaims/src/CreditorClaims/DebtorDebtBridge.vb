@@ -67,7 +67,7 @@ Public Class DebtorDebtBridge
             If String.IsNullOrEmpty(ogrn) Then Alert.Info(owner, "Т.к. ОГРН не заполнено, Вы можете получить неточную информацию о предприятии")
             ' The extract is saved to the folder of the current debtor and procedure taken from
             ' GARTAROState, not to a folder derived from the INN or OGRN passed in.
-            Dim path As String = GALRIRIX.GARTARO.Data.BO.FileStorageBO.GetProcedureFolderPath(GartaroState.Provider, GARTAROState.DebtorID, GARTAROState.ProcedureID, Nothing)
+            Dim path As String = GALRIRIX.GARTARO.Data.BO.FileStorageBO.GetProcedureFolderPath(GartaroState.Manager_ID, GARTAROState.DebtorID, GARTAROState.ProcedureID, Nothing)
             ' False means the registry returned nothing for these keys.
             Dim result As Boolean = ExtractFromEGRUL.GenerateExtract(inn, ogrn, path, fileName)
             If Not result Then
@@ -238,15 +238,15 @@ Public Class DebtorDebtBridge
     Private Function AuthInDatamart(client As gartaro.datamart.Client) As Boolean
         Dim datamartHelper = New Interop.Datamart.DatamartAuthHelper(GALRIRIX.GARTARO.Data.DB.g_Connection)
         ' When password login is possible, its result is final and token login is not tried.
-        If datamartHelper.CanAuthByPassword(GartaroState.Provider) Then
-            Return datamartHelper.TryAuthByPassword(client, GartaroState.Provider)
+        If datamartHelper.CanAuthByPassword(GartaroState.Manager_ID) Then
+            Return datamartHelper.TryAuthByPassword(client, GartaroState.Manager_ID)
         End If
 
         ' Token login identifies the caller by the license id and this computer's GUID.
         Dim licenseID As String = LicenseService.License.license_id
         Dim managerID As String = StartupModule.PendingConfig.CurrentComputerGUID
 
-        Return datamartHelper.TryAuthByTokenWithManagerData(client, GartaroState.Provider, licenseID, managerID)
+        Return datamartHelper.TryAuthByTokenWithManagerData(client, GartaroState.Manager_ID, licenseID, managerID)
     End Function
 End Class
 End Namespace

@@ -13,25 +13,25 @@ Partial Class DebtorPropertiesForm
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(DebtorPropertiesForm))
         Dim PassportInfo3 As GALRIRIX.GARTARO.Domain.PassportDocument.PassportInfo = New GALRIRIX.GARTARO.Domain.PassportDocument.PassportInfo()
         Dim PassportInfo4 As GALRIRIX.GARTARO.Domain.PassportDocument.PassportInfo = New GALRIRIX.GARTARO.Domain.PassportDocument.PassportInfo()
-        Me.Panel1 = New System.Windows.Forms.Panel()
+        Me.BottomPanel = New System.Windows.Forms.Panel()
         Me.btnExtractFromEGRUL = New System.Windows.Forms.Button()
-        Me.btnPackageSpousesWards = New System.Windows.Forms.Button()
+        Me.PackageSpousesWardsButton = New System.Windows.Forms.Button()
         Me.btnPrint = New System.Windows.Forms.Button()
         Me.btnCancel = New System.Windows.Forms.Button()
         Me.btnOk = New System.Windows.Forms.Button()
         Me.tipValidation = New System.Windows.Forms.ToolTip(Me.Components)
-        Me.tipChangeCategory = New System.Windows.Forms.ToolTip(Me.Components)
+        Me.ChangeCategoryToolTip = New System.Windows.Forms.ToolTip(Me.Components)
         Me.btnChangeCategory = New BuilderIconButton()
-        Me.imglButton = New System.Windows.Forms.ImageList(Me.Components)
-        Me.tipPreviousNamesDocumentsLabel = New System.Windows.Forms.ToolTip(Me.Components)
+        Me.ButtonImageList = New System.Windows.Forms.ImageList(Me.Components)
+        Me.PreviousNamesToolTip = New System.Windows.Forms.ToolTip(Me.Components)
         Me.tabPreviousNames = New System.Windows.Forms.TabPage()
         Me.Panel2 = New System.Windows.Forms.Panel()
         Me.lnkPreviousPassport = New GARTARO.Data.CS.PassportDocument.Controls.PassportLinkLabel()
         Me.mtbBirthDate1 = New System.Windows.Forms.MaskedTextBox()
-        Me.dpBirthDate2 = New GALRIRIX.GARTARO.Common.DatePicker()
+        Me.PreviousBirthDatePicker = New GALRIRIX.GARTARO.Common.DatePicker()
         Me.tbBirthPlace = New System.Windows.Forms.TextBox()
-        Me.Label25 = New System.Windows.Forms.Label()
-        Me.previousBirthDate = New System.Windows.Forms.Label()
+        Me.BirthPlaceLabel = New System.Windows.Forms.Label()
+        Me.PreviousBirthDateLabel = New System.Windows.Forms.Label()
         Me.Label21 = New System.Windows.Forms.Label()
         Me.panelPreviousNamesFields = New System.Windows.Forms.Panel()
         Me.ctlPreviousFIO5 = New PersonNameInput()
@@ -40,24 +40,24 @@ Partial Class DebtorPropertiesForm
         Me.ctlPreviousFIO2 = New PersonNameInput()
         Me.ctlPreviousFIO1 = New PersonNameInput()
         Me.panelFormulationExample = New System.Windows.Forms.Panel()
-        Me.txtFormulationExample = New System.Windows.Forms.TextBox()
-        Me.lblFormulationExample = New System.Windows.Forms.Label()
+        Me.FormulationExampleBox = New System.Windows.Forms.TextBox()
+        Me.FormulationExampleLabel = New System.Windows.Forms.Label()
         Me.tabPropsPhysical = New System.Windows.Forms.TabPage()
         Me.UcPhysicalProps1 = New PhysicalPropsControl()
         Me.tabPropsGeneralPhysical = New System.Windows.Forms.TabPage()
-        Me.FlowLayoutPanel1 = New System.Windows.Forms.FlowLayoutPanel()
-        Me.tblPassportData = New System.Windows.Forms.TableLayoutPanel()
-        Me.lblPhysicalPasswordData = New System.Windows.Forms.Label()
-        Me.linkCopyPassport = New System.Windows.Forms.LinkLabel()
+        Me.ButtonsFlowPanel = New System.Windows.Forms.FlowLayoutPanel()
+        Me.PassportDataTable = New System.Windows.Forms.TableLayoutPanel()
+        Me.PhysicalPassportDataLabel = New System.Windows.Forms.Label()
+        Me.CopyPassportLink = New System.Windows.Forms.LinkLabel()
         Me.lnkPassport = New GARTARO.Data.CS.PassportDocument.Controls.PassportLinkLabel()
         Me.Panel3 = New System.Windows.Forms.Panel()
-        Me.lblPhysicalDateBirth = New System.Windows.Forms.Label()
-        Me.dpPhysicalDateBirth = New GALRIRIX.GARTARO.Common.DatePicker()
+        Me.PhysicalBirthDateLabel = New System.Windows.Forms.Label()
+        Me.PhysicalBirthDatePicker = New GALRIRIX.GARTARO.Common.DatePicker()
         Me.tbPhysicalPlaceBirth = New System.Windows.Forms.TextBox()
-        Me.lblPhysicalPlaceBirth = New System.Windows.Forms.Label()
+        Me.PhysicalBirthPlaceLabel = New System.Windows.Forms.Label()
         Me.mtbPhysicalDateBirth = New System.Windows.Forms.MaskedTextBox()
-        Me.lblStatusPhysical = New System.Windows.Forms.Label()
-        Me.PanelWithStatusPhysical = New System.Windows.Forms.Panel()
+        Me.PhysicalStatusLabel = New System.Windows.Forms.Label()
+        Me.PhysicalStatusPanel = New System.Windows.Forms.Panel()
         Me.rbIsEmployable = New System.Windows.Forms.RadioButton()
         Me.rbIsPensioner = New System.Windows.Forms.RadioButton()
         Me.mtbPhysicalSNILS = New System.Windows.Forms.MaskedTextBox()
@@ -66,53 +66,53 @@ Partial Class DebtorPropertiesForm
         Me.tbPhysicalFirstName = New System.Windows.Forms.TextBox()
         Me.tbPhysicalMiddlename = New System.Windows.Forms.TextBox()
         Me.tbPhysicalLastName = New System.Windows.Forms.TextBox()
-        Me.lblPhysicalOGRN = New System.Windows.Forms.Label()
-        Me.lblPhysicalSNILS = New System.Windows.Forms.Label()
-        Me.lblPhysicalINN = New System.Windows.Forms.Label()
+        Me.PhysicalOgrnLabel = New System.Windows.Forms.Label()
+        Me.PhysicalSnilsLabel = New System.Windows.Forms.Label()
+        Me.PhysicalInnLabel = New System.Windows.Forms.Label()
         Me.rbPhysicalWoman = New System.Windows.Forms.RadioButton()
         Me.rbPhysicalMan = New System.Windows.Forms.RadioButton()
-        Me.lblPhysicalSex = New System.Windows.Forms.Label()
-        Me.lblPhysicalLastName = New System.Windows.Forms.Label()
-        Me.lblPhysicalFirstName = New System.Windows.Forms.Label()
-        Me.lblPhysicalMiddleName = New System.Windows.Forms.Label()
-        Me.tbSearchDebtorAccount = New System.Windows.Forms.TextBox()
-        Me.lblSearchDebtorAccount = New System.Windows.Forms.Label()
+        Me.PhysicalSexLabel = New System.Windows.Forms.Label()
+        Me.PhysicalLastNameLabel = New System.Windows.Forms.Label()
+        Me.PhysicalFirstNameLabel = New System.Windows.Forms.Label()
+        Me.PhysicalMiddleNameLabel = New System.Windows.Forms.Label()
+        Me.SearchAccountBox = New System.Windows.Forms.TextBox()
+        Me.SearchAccountLabel = New System.Windows.Forms.Label()
         Me.tabAccount = New System.Windows.Forms.TabPage()
         Me.btnImportAccounts = New System.Windows.Forms.Button()
         Me.menuGenerateAccountRequest = New MenuButton()
         Me.btnCards = New System.Windows.Forms.Button()
-        Me.Label6 = New System.Windows.Forms.Label()
-        Me.txtNote = New System.Windows.Forms.TextBox()
-        Me.btnAccountAdd = New System.Windows.Forms.Button()
+        Me.NoteLabel = New System.Windows.Forms.Label()
+        Me.NoteBox = New System.Windows.Forms.TextBox()
+        Me.AccountAddButton = New System.Windows.Forms.Button()
         Me.mnuBtnAccountType = New MenuButton()
         Me.lstAccounts = New System.Windows.Forms.ListView()
         Me.ColumnHeader1 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.ColumnHeader2 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.ColumnHeader3 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.btnAccountProps = New System.Windows.Forms.Button()
-        Me.btnAccountDel = New System.Windows.Forms.Button()
+        Me.AccountDeleteButton = New System.Windows.Forms.Button()
         Me.tabAddress = New System.Windows.Forms.TabPage()
         Me.GroupBox3 = New System.Windows.Forms.GroupBox()
         Me.txtAddress2 = New System.Windows.Forms.TextBox()
-        Me.lblAddress2 = New System.Windows.Forms.Label()
+        Me.Address2Label = New System.Windows.Forms.Label()
         Me.txtCity2 = New System.Windows.Forms.TextBox()
-        Me.lblCity2 = New System.Windows.Forms.Label()
+        Me.City2Label = New System.Windows.Forms.Label()
         Me.cmbRegion2 = New System.Windows.Forms.ComboBox()
-        Me.lblRegion2 = New System.Windows.Forms.Label()
+        Me.Region2Label = New System.Windows.Forms.Label()
         Me.txtIndex2 = New System.Windows.Forms.TextBox()
-        Me.lblIndex2 = New System.Windows.Forms.Label()
-        Me.lnkCopyFullRealAddress = New System.Windows.Forms.LinkLabel()
+        Me.Index2Label = New System.Windows.Forms.Label()
+        Me.CopyRealAddressLink = New System.Windows.Forms.LinkLabel()
         Me.chbCopy = New System.Windows.Forms.CheckBox()
         Me.GroupBox1 = New System.Windows.Forms.GroupBox()
         Me.txtAddress = New System.Windows.Forms.TextBox()
-        Me.lblAddress = New System.Windows.Forms.Label()
+        Me.AddressLabel = New System.Windows.Forms.Label()
         Me.txtCity = New System.Windows.Forms.TextBox()
-        Me.lblCity = New System.Windows.Forms.Label()
+        Me.CityLabel = New System.Windows.Forms.Label()
         Me.cmbRegion = New System.Windows.Forms.ComboBox()
-        Me.lblRegion = New System.Windows.Forms.Label()
+        Me.RegionLabel = New System.Windows.Forms.Label()
         Me.txtIndex = New System.Windows.Forms.TextBox()
-        Me.lblIndex = New System.Windows.Forms.Label()
-        Me.lnkCopyFullRegAddress = New System.Windows.Forms.LinkLabel()
+        Me.IndexLabel = New System.Windows.Forms.Label()
+        Me.CopyRegAddressLink = New System.Windows.Forms.LinkLabel()
         Me.ctlPhonePicker = New GALRIRIX.GARTARO.Common.PhonePicker()
         Me.tabProps = New System.Windows.Forms.TabControl()
         Me.tabPropsGeneral = New System.Windows.Forms.TabPage()
@@ -136,12 +136,12 @@ Partial Class DebtorPropertiesForm
         Me.llDeptorWorker = New System.Windows.Forms.LinkLabel()
         Me.DatePicker1 = New GALRIRIX.GARTARO.Common.DatePicker()
         Me.Label8 = New System.Windows.Forms.Label()
-        Me.Label7 = New System.Windows.Forms.Label()
+        Me.DateLabel = New System.Windows.Forms.Label()
         Me.Label14 = New System.Windows.Forms.Label()
         Me.linkIFNS = New GALRIRIX.GARTARO.UIBase.UCObjectPicker()
         Me.Label9 = New System.Windows.Forms.Label()
         Me.cmbCategory = New System.Windows.Forms.ComboBox()
-        Me.Label3 = New System.Windows.Forms.Label()
+        Me.CategoryLabel = New System.Windows.Forms.Label()
         Me.Label4 = New System.Windows.Forms.Label()
         Me.label10 = New System.Windows.Forms.Label()
         Me.Label2 = New System.Windows.Forms.Label()
@@ -149,7 +149,7 @@ Partial Class DebtorPropertiesForm
         Me.Label13 = New System.Windows.Forms.Label()
         Me.GroupBox2 = New System.Windows.Forms.GroupBox()
         Me.cbSecurityLevels = New System.Windows.Forms.ComboBox()
-        Me.Label15 = New System.Windows.Forms.Label()
+        Me.SecurityLabel = New System.Windows.Forms.Label()
         Me.rbTypeFizlico = New System.Windows.Forms.RadioButton()
         Me.txtManagerMiddleName = New System.Windows.Forms.TextBox()
         Me.Label12 = New System.Windows.Forms.Label()
@@ -162,18 +162,18 @@ Partial Class DebtorPropertiesForm
         Me.Label1 = New System.Windows.Forms.Label()
         Me.lblName = New System.Windows.Forms.Label()
         Me.Label17 = New System.Windows.Forms.Label()
-        Me.tipCopyPassportData = New System.Windows.Forms.ToolTip(Me.Components)
-        Me.Panel1.SuspendLayout()
+        Me.CopyPassportToolTip = New System.Windows.Forms.ToolTip(Me.Components)
+        Me.BottomPanel.SuspendLayout()
         Me.tabPreviousNames.SuspendLayout()
         Me.Panel2.SuspendLayout()
         Me.panelPreviousNamesFields.SuspendLayout()
         Me.panelFormulationExample.SuspendLayout()
         Me.tabPropsPhysical.SuspendLayout()
         Me.tabPropsGeneralPhysical.SuspendLayout()
-        Me.FlowLayoutPanel1.SuspendLayout()
-        Me.tblPassportData.SuspendLayout()
+        Me.ButtonsFlowPanel.SuspendLayout()
+        Me.PassportDataTable.SuspendLayout()
         Me.Panel3.SuspendLayout()
-        Me.PanelWithStatusPhysical.SuspendLayout()
+        Me.PhysicalStatusPanel.SuspendLayout()
         Me.tabAccount.SuspendLayout()
         Me.tabAddress.SuspendLayout()
         Me.GroupBox3.SuspendLayout()
@@ -183,18 +183,18 @@ Partial Class DebtorPropertiesForm
         Me.GroupBox2.SuspendLayout()
         Me.SuspendLayout()
         '
-        'Panel1
+        'BottomPanel
         '
-        Me.Panel1.Controls.Add(Me.btnExtractFromEGRUL)
-        Me.Panel1.Controls.Add(Me.btnPackageSpousesWards)
-        Me.Panel1.Controls.Add(Me.btnPrint)
-        Me.Panel1.Controls.Add(Me.btnCancel)
-        Me.Panel1.Controls.Add(Me.btnOk)
-        Me.Panel1.Dock = System.Windows.Forms.DockStyle.Bottom
-        Me.Panel1.Location = New System.Drawing.Point(4, 444)
-        Me.Panel1.Name = "Panel1"
-        Me.Panel1.Size = New System.Drawing.Size(634, 36)
-        Me.Panel1.TabIndex = 6
+        Me.BottomPanel.Controls.Add(Me.btnExtractFromEGRUL)
+        Me.BottomPanel.Controls.Add(Me.PackageSpousesWardsButton)
+        Me.BottomPanel.Controls.Add(Me.btnPrint)
+        Me.BottomPanel.Controls.Add(Me.btnCancel)
+        Me.BottomPanel.Controls.Add(Me.btnOk)
+        Me.BottomPanel.Dock = System.Windows.Forms.DockStyle.Bottom
+        Me.BottomPanel.Location = New System.Drawing.Point(4, 444)
+        Me.BottomPanel.Name = "Panel1"
+        Me.BottomPanel.Size = New System.Drawing.Size(634, 36)
+        Me.BottomPanel.TabIndex = 6
         '
         'btnExtractFromEGRUL
         '
@@ -206,23 +206,23 @@ Partial Class DebtorPropertiesForm
         Me.btnExtractFromEGRUL.Text = "Cправка по предприятию"
         Me.btnExtractFromEGRUL.UseVisualStyleBackColor = True
         '
-        'btnPackageSpousesWards
+        'PackageSpousesWardsButton
         '
-        Me.btnPackageSpousesWards.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
-        Me.btnPackageSpousesWards.BackColor = System.Drawing.Color.FromArgb(CType(CType(217, Byte), Integer), CType(CType(69, Byte), Integer), CType(CType(74, Byte), Integer))
-        Me.btnPackageSpousesWards.FlatAppearance.BorderColor = System.Drawing.Color.FromArgb(CType(CType(217, Byte), Integer), CType(CType(69, Byte), Integer), CType(CType(74, Byte), Integer))
-        Me.btnPackageSpousesWards.FlatAppearance.BorderSize = 0
-        Me.btnPackageSpousesWards.FlatStyle = System.Windows.Forms.FlatStyle.Flat
-        Me.btnPackageSpousesWards.ForeColor = System.Drawing.SystemColors.Control
-        Me.btnPackageSpousesWards.Location = New System.Drawing.Point(16, 8)
-        Me.btnPackageSpousesWards.Name = "btnPackageSpousesWards"
-        Me.btnPackageSpousesWards.Size = New System.Drawing.Size(168, 24)
-        Me.btnPackageSpousesWards.TabIndex = 26
-        Me.btnPackageSpousesWards.Text = "Пакет запросов по супругам"
-        Me.btnPackageSpousesWards.TextAlign = System.Drawing.ContentAlignment.BottomCenter
-        Me.btnPackageSpousesWards.UseCompatibleTextRendering = True
-        Me.btnPackageSpousesWards.UseVisualStyleBackColor = False
-        Me.btnPackageSpousesWards.Visible = False
+        Me.PackageSpousesWardsButton.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.PackageSpousesWardsButton.BackColor = System.Drawing.Color.FromArgb(CType(CType(217, Byte), Integer), CType(CType(69, Byte), Integer), CType(CType(74, Byte), Integer))
+        Me.PackageSpousesWardsButton.FlatAppearance.BorderColor = System.Drawing.Color.FromArgb(CType(CType(217, Byte), Integer), CType(CType(69, Byte), Integer), CType(CType(74, Byte), Integer))
+        Me.PackageSpousesWardsButton.FlatAppearance.BorderSize = 0
+        Me.PackageSpousesWardsButton.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.PackageSpousesWardsButton.ForeColor = System.Drawing.SystemColors.Control
+        Me.PackageSpousesWardsButton.Location = New System.Drawing.Point(16, 8)
+        Me.PackageSpousesWardsButton.Name = "btnPackageSpousesWards"
+        Me.PackageSpousesWardsButton.Size = New System.Drawing.Size(168, 24)
+        Me.PackageSpousesWardsButton.TabIndex = 26
+        Me.PackageSpousesWardsButton.Text = "Пакет запросов по супругам"
+        Me.PackageSpousesWardsButton.TextAlign = System.Drawing.ContentAlignment.BottomCenter
+        Me.PackageSpousesWardsButton.UseCompatibleTextRendering = True
+        Me.PackageSpousesWardsButton.UseVisualStyleBackColor = False
+        Me.PackageSpousesWardsButton.Visible = False
         '
         'btnPrint
         '
@@ -262,11 +262,11 @@ Partial Class DebtorPropertiesForm
         Me.tipValidation.InitialDelay = 500
         Me.tipValidation.ReshowDelay = 500
         '
-        'tipChangeCategory
+        'ChangeCategoryToolTip
         '
-        Me.tipChangeCategory.AutoPopDelay = 5000
-        Me.tipChangeCategory.InitialDelay = 500
-        Me.tipChangeCategory.ReshowDelay = 500
+        Me.ChangeCategoryToolTip.AutoPopDelay = 5000
+        Me.ChangeCategoryToolTip.InitialDelay = 500
+        Me.ChangeCategoryToolTip.ReshowDelay = 500
         '
         'btnChangeCategory
         '
@@ -274,15 +274,15 @@ Partial Class DebtorPropertiesForm
         Me.btnChangeCategory.Name = "btnChangeCategory"
         Me.btnChangeCategory.Size = New System.Drawing.Size(26, 24)
         Me.btnChangeCategory.TabIndex = 22
-        Me.tipChangeCategory.SetToolTip(Me.btnChangeCategory, "Установить/отменить категорию должника 'застройщик'")
+        Me.ChangeCategoryToolTip.SetToolTip(Me.btnChangeCategory, "Установить/отменить категорию должника 'застройщик'")
         Me.btnChangeCategory.UseVisualStyleBackColor = True
         '
-        'imglButton
+        'ButtonImageList
         '
-        Me.imglButton.ImageStream = CType(resources.GetObject("imglButton.ImageStream"), System.Windows.Forms.ImageListStreamer)
-        Me.imglButton.TransparentColor = System.Drawing.Color.Transparent
-        Me.imglButton.Images.SetKeyName(0, "")
-        Me.imglButton.Images.SetKeyName(1, "")
+        Me.ButtonImageList.ImageStream = CType(resources.GetObject("imglButton.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        Me.ButtonImageList.TransparentColor = System.Drawing.Color.Transparent
+        Me.ButtonImageList.Images.SetKeyName(0, "")
+        Me.ButtonImageList.Images.SetKeyName(1, "")
         '
         'tabPreviousNames
         '
@@ -301,10 +301,10 @@ Partial Class DebtorPropertiesForm
         '
         Me.Panel2.Controls.Add(Me.lnkPreviousPassport)
         Me.Panel2.Controls.Add(Me.mtbBirthDate1)
-        Me.Panel2.Controls.Add(Me.dpBirthDate2)
+        Me.Panel2.Controls.Add(Me.PreviousBirthDatePicker)
         Me.Panel2.Controls.Add(Me.tbBirthPlace)
-        Me.Panel2.Controls.Add(Me.Label25)
-        Me.Panel2.Controls.Add(Me.previousBirthDate)
+        Me.Panel2.Controls.Add(Me.BirthPlaceLabel)
+        Me.Panel2.Controls.Add(Me.PreviousBirthDateLabel)
         Me.Panel2.Controls.Add(Me.Label21)
         Me.Panel2.Location = New System.Drawing.Point(4, 247)
         Me.Panel2.Name = "Panel2"
@@ -342,13 +342,13 @@ Partial Class DebtorPropertiesForm
         Me.mtbBirthDate1.TabIndex = 8
         Me.mtbBirthDate1.ValidatingType = GetType(Date)
         '
-        'dpBirthDate2
+        'PreviousBirthDatePicker
         '
-        Me.dpBirthDate2.DateFormat = GALRIRIX.GARTARO.Common.Util.DateFormat.ddMMyyyy
-        Me.dpBirthDate2.Location = New System.Drawing.Point(217, 37)
-        Me.dpBirthDate2.Name = "dpBirthDate2"
-        Me.dpBirthDate2.Size = New System.Drawing.Size(16, 16)
-        Me.dpBirthDate2.TabIndex = 11
+        Me.PreviousBirthDatePicker.DateFormat = GALRIRIX.GARTARO.Common.Util.DateFormat.ddMMyyyy
+        Me.PreviousBirthDatePicker.Location = New System.Drawing.Point(217, 37)
+        Me.PreviousBirthDatePicker.Name = "dpBirthDate2"
+        Me.PreviousBirthDatePicker.Size = New System.Drawing.Size(16, 16)
+        Me.PreviousBirthDatePicker.TabIndex = 11
         '
         'tbBirthPlace
         '
@@ -357,25 +357,25 @@ Partial Class DebtorPropertiesForm
         Me.tbBirthPlace.Size = New System.Drawing.Size(485, 21)
         Me.tbBirthPlace.TabIndex = 10
         '
-        'Label25
+        'BirthPlaceLabel
         '
-        Me.Label25.AutoSize = True
-        Me.Label25.Location = New System.Drawing.Point(9, 65)
-        Me.Label25.Name = "Label25"
-        Me.Label25.Size = New System.Drawing.Size(96, 13)
-        Me.Label25.TabIndex = 9
-        Me.Label25.Text = "Место рождения:"
-        Me.Label25.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
+        Me.BirthPlaceLabel.AutoSize = True
+        Me.BirthPlaceLabel.Location = New System.Drawing.Point(9, 65)
+        Me.BirthPlaceLabel.Name = "Label25"
+        Me.BirthPlaceLabel.Size = New System.Drawing.Size(96, 13)
+        Me.BirthPlaceLabel.TabIndex = 9
+        Me.BirthPlaceLabel.Text = "Место рождения:"
+        Me.BirthPlaceLabel.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         '
-        'previousBirthDate
+        'PreviousBirthDateLabel
         '
-        Me.previousBirthDate.AutoSize = True
-        Me.previousBirthDate.Location = New System.Drawing.Point(16, 40)
-        Me.previousBirthDate.Name = "previousBirthDate"
-        Me.previousBirthDate.Size = New System.Drawing.Size(91, 13)
-        Me.previousBirthDate.TabIndex = 7
-        Me.previousBirthDate.Text = "Дата рождения:"
-        Me.previousBirthDate.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
+        Me.PreviousBirthDateLabel.AutoSize = True
+        Me.PreviousBirthDateLabel.Location = New System.Drawing.Point(16, 40)
+        Me.PreviousBirthDateLabel.Name = "previousBirthDate"
+        Me.PreviousBirthDateLabel.Size = New System.Drawing.Size(91, 13)
+        Me.PreviousBirthDateLabel.TabIndex = 7
+        Me.PreviousBirthDateLabel.Text = "Дата рождения:"
+        Me.PreviousBirthDateLabel.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         '
         'Label21
         '
@@ -456,30 +456,30 @@ Partial Class DebtorPropertiesForm
         '
         'panelFormulationExample
         '
-        Me.panelFormulationExample.Controls.Add(Me.txtFormulationExample)
-        Me.panelFormulationExample.Controls.Add(Me.lblFormulationExample)
+        Me.panelFormulationExample.Controls.Add(Me.FormulationExampleBox)
+        Me.panelFormulationExample.Controls.Add(Me.FormulationExampleLabel)
         Me.panelFormulationExample.Location = New System.Drawing.Point(6, 140)
         Me.panelFormulationExample.Name = "panelFormulationExample"
         Me.panelFormulationExample.Size = New System.Drawing.Size(608, 100)
         Me.panelFormulationExample.TabIndex = 5
         '
-        'txtFormulationExample
+        'FormulationExampleBox
         '
-        Me.txtFormulationExample.Location = New System.Drawing.Point(9, 21)
-        Me.txtFormulationExample.Multiline = True
-        Me.txtFormulationExample.Name = "txtFormulationExample"
-        Me.txtFormulationExample.ReadOnly = True
-        Me.txtFormulationExample.Size = New System.Drawing.Size(585, 67)
-        Me.txtFormulationExample.TabIndex = 5
+        Me.FormulationExampleBox.Location = New System.Drawing.Point(9, 21)
+        Me.FormulationExampleBox.Multiline = True
+        Me.FormulationExampleBox.Name = "txtFormulationExample"
+        Me.FormulationExampleBox.ReadOnly = True
+        Me.FormulationExampleBox.Size = New System.Drawing.Size(585, 67)
+        Me.FormulationExampleBox.TabIndex = 5
         '
-        'lblFormulationExample
+        'FormulationExampleLabel
         '
-        Me.lblFormulationExample.AutoSize = True
-        Me.lblFormulationExample.Location = New System.Drawing.Point(6, 5)
-        Me.lblFormulationExample.Name = "lblFormulationExample"
-        Me.lblFormulationExample.Size = New System.Drawing.Size(280, 13)
-        Me.lblFormulationExample.TabIndex = 4
-        Me.lblFormulationExample.Text = "Пример формулировки, которая будет сформирована"
+        Me.FormulationExampleLabel.AutoSize = True
+        Me.FormulationExampleLabel.Location = New System.Drawing.Point(6, 5)
+        Me.FormulationExampleLabel.Name = "lblFormulationExample"
+        Me.FormulationExampleLabel.Size = New System.Drawing.Size(280, 13)
+        Me.FormulationExampleLabel.TabIndex = 4
+        Me.FormulationExampleLabel.Text = "Пример формулировки, которая будет сформирована"
         '
         'tabPropsPhysical
         '
@@ -506,22 +506,22 @@ Partial Class DebtorPropertiesForm
         'tabPropsGeneralPhysical
         '
         Me.tabPropsGeneralPhysical.BackColor = System.Drawing.SystemColors.Control
-        Me.tabPropsGeneralPhysical.Controls.Add(Me.FlowLayoutPanel1)
+        Me.tabPropsGeneralPhysical.Controls.Add(Me.ButtonsFlowPanel)
         Me.tabPropsGeneralPhysical.Controls.Add(Me.mtbPhysicalSNILS)
         Me.tabPropsGeneralPhysical.Controls.Add(Me.tbPhysicalOGRN)
         Me.tabPropsGeneralPhysical.Controls.Add(Me.tbPhysicalINN)
         Me.tabPropsGeneralPhysical.Controls.Add(Me.tbPhysicalFirstName)
         Me.tabPropsGeneralPhysical.Controls.Add(Me.tbPhysicalMiddlename)
         Me.tabPropsGeneralPhysical.Controls.Add(Me.tbPhysicalLastName)
-        Me.tabPropsGeneralPhysical.Controls.Add(Me.lblPhysicalOGRN)
-        Me.tabPropsGeneralPhysical.Controls.Add(Me.lblPhysicalSNILS)
-        Me.tabPropsGeneralPhysical.Controls.Add(Me.lblPhysicalINN)
+        Me.tabPropsGeneralPhysical.Controls.Add(Me.PhysicalOgrnLabel)
+        Me.tabPropsGeneralPhysical.Controls.Add(Me.PhysicalSnilsLabel)
+        Me.tabPropsGeneralPhysical.Controls.Add(Me.PhysicalInnLabel)
         Me.tabPropsGeneralPhysical.Controls.Add(Me.rbPhysicalWoman)
         Me.tabPropsGeneralPhysical.Controls.Add(Me.rbPhysicalMan)
-        Me.tabPropsGeneralPhysical.Controls.Add(Me.lblPhysicalSex)
-        Me.tabPropsGeneralPhysical.Controls.Add(Me.lblPhysicalLastName)
-        Me.tabPropsGeneralPhysical.Controls.Add(Me.lblPhysicalFirstName)
-        Me.tabPropsGeneralPhysical.Controls.Add(Me.lblPhysicalMiddleName)
+        Me.tabPropsGeneralPhysical.Controls.Add(Me.PhysicalSexLabel)
+        Me.tabPropsGeneralPhysical.Controls.Add(Me.PhysicalLastNameLabel)
+        Me.tabPropsGeneralPhysical.Controls.Add(Me.PhysicalFirstNameLabel)
+        Me.tabPropsGeneralPhysical.Controls.Add(Me.PhysicalMiddleNameLabel)
         Me.tabPropsGeneralPhysical.Location = New System.Drawing.Point(4, 24)
         Me.tabPropsGeneralPhysical.Name = "tabPropsGeneralPhysical"
         Me.tabPropsGeneralPhysical.Padding = New System.Windows.Forms.Padding(3)
@@ -529,54 +529,54 @@ Partial Class DebtorPropertiesForm
         Me.tabPropsGeneralPhysical.TabIndex = 3
         Me.tabPropsGeneralPhysical.Text = "Общие"
         '
-        'FlowLayoutPanel1
+        'ButtonsFlowPanel
         '
-        Me.FlowLayoutPanel1.Controls.Add(Me.tblPassportData)
-        Me.FlowLayoutPanel1.Controls.Add(Me.lnkPassport)
-        Me.FlowLayoutPanel1.Controls.Add(Me.Panel3)
-        Me.FlowLayoutPanel1.Controls.Add(Me.lblStatusPhysical)
-        Me.FlowLayoutPanel1.Controls.Add(Me.PanelWithStatusPhysical)
-        Me.FlowLayoutPanel1.FlowDirection = System.Windows.Forms.FlowDirection.TopDown
-        Me.FlowLayoutPanel1.Location = New System.Drawing.Point(14, 196)
-        Me.FlowLayoutPanel1.Name = "FlowLayoutPanel1"
-        Me.FlowLayoutPanel1.Size = New System.Drawing.Size(579, 210)
-        Me.FlowLayoutPanel1.TabIndex = 42
+        Me.ButtonsFlowPanel.Controls.Add(Me.PassportDataTable)
+        Me.ButtonsFlowPanel.Controls.Add(Me.lnkPassport)
+        Me.ButtonsFlowPanel.Controls.Add(Me.Panel3)
+        Me.ButtonsFlowPanel.Controls.Add(Me.PhysicalStatusLabel)
+        Me.ButtonsFlowPanel.Controls.Add(Me.PhysicalStatusPanel)
+        Me.ButtonsFlowPanel.FlowDirection = System.Windows.Forms.FlowDirection.TopDown
+        Me.ButtonsFlowPanel.Location = New System.Drawing.Point(14, 196)
+        Me.ButtonsFlowPanel.Name = "FlowLayoutPanel1"
+        Me.ButtonsFlowPanel.Size = New System.Drawing.Size(579, 210)
+        Me.ButtonsFlowPanel.TabIndex = 42
         '
-        'tblPassportData
+        'PassportDataTable
         '
-        Me.tblPassportData.ColumnCount = 2
-        Me.tblPassportData.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-        Me.tblPassportData.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.tblPassportData.Controls.Add(Me.lblPhysicalPasswordData, 0, 0)
-        Me.tblPassportData.Controls.Add(Me.linkCopyPassport, 1, 0)
-        Me.tblPassportData.Location = New System.Drawing.Point(3, 3)
-        Me.tblPassportData.Name = "tblPassportData"
-        Me.tblPassportData.RowCount = 1
-        Me.tblPassportData.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.tblPassportData.Size = New System.Drawing.Size(570, 23)
-        Me.tblPassportData.TabIndex = 43
+        Me.PassportDataTable.ColumnCount = 2
+        Me.PassportDataTable.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+        Me.PassportDataTable.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.PassportDataTable.Controls.Add(Me.PhysicalPassportDataLabel, 0, 0)
+        Me.PassportDataTable.Controls.Add(Me.CopyPassportLink, 1, 0)
+        Me.PassportDataTable.Location = New System.Drawing.Point(3, 3)
+        Me.PassportDataTable.Name = "tblPassportData"
+        Me.PassportDataTable.RowCount = 1
+        Me.PassportDataTable.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.PassportDataTable.Size = New System.Drawing.Size(570, 23)
+        Me.PassportDataTable.TabIndex = 43
         '
-        'lblPhysicalPasswordData
+        'PhysicalPassportDataLabel
         '
-        Me.lblPhysicalPasswordData.AutoSize = True
-        Me.lblPhysicalPasswordData.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(204, Byte))
-        Me.lblPhysicalPasswordData.Location = New System.Drawing.Point(3, 0)
-        Me.lblPhysicalPasswordData.Name = "lblPhysicalPasswordData"
-        Me.lblPhysicalPasswordData.Size = New System.Drawing.Size(133, 13)
-        Me.lblPhysicalPasswordData.TabIndex = 27
-        Me.lblPhysicalPasswordData.Text = "Паспортные данные:"
+        Me.PhysicalPassportDataLabel.AutoSize = True
+        Me.PhysicalPassportDataLabel.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(204, Byte))
+        Me.PhysicalPassportDataLabel.Location = New System.Drawing.Point(3, 0)
+        Me.PhysicalPassportDataLabel.Name = "lblPhysicalPasswordData"
+        Me.PhysicalPassportDataLabel.Size = New System.Drawing.Size(133, 13)
+        Me.PhysicalPassportDataLabel.TabIndex = 27
+        Me.PhysicalPassportDataLabel.Text = "Паспортные данные:"
         '
-        'linkCopyPassport
+        'CopyPassportLink
         '
-        Me.linkCopyPassport.AutoSize = True
-        Me.linkCopyPassport.LinkColor = System.Drawing.Color.FromArgb(CType(CType(80, Byte), Integer), CType(CType(80, Byte), Integer), CType(CType(80, Byte), Integer))
-        Me.linkCopyPassport.Location = New System.Drawing.Point(142, 0)
-        Me.linkCopyPassport.Name = "linkCopyPassport"
-        Me.linkCopyPassport.Size = New System.Drawing.Size(180, 13)
-        Me.linkCopyPassport.TabIndex = 28
-        Me.linkCopyPassport.TabStop = True
-        Me.linkCopyPassport.Text = "Скопировать паспортные данные"
-        Me.tipCopyPassportData.SetToolTip(Me.linkCopyPassport, "Скопировать паспортные данные")
+        Me.CopyPassportLink.AutoSize = True
+        Me.CopyPassportLink.LinkColor = System.Drawing.Color.FromArgb(CType(CType(80, Byte), Integer), CType(CType(80, Byte), Integer), CType(CType(80, Byte), Integer))
+        Me.CopyPassportLink.Location = New System.Drawing.Point(142, 0)
+        Me.CopyPassportLink.Name = "linkCopyPassport"
+        Me.CopyPassportLink.Size = New System.Drawing.Size(180, 13)
+        Me.CopyPassportLink.TabIndex = 28
+        Me.CopyPassportLink.TabStop = True
+        Me.CopyPassportLink.Text = "Скопировать паспортные данные"
+        Me.CopyPassportToolTip.SetToolTip(Me.CopyPassportLink, "Скопировать паспортные данные")
         '
         'lnkPassport
         '
@@ -602,33 +602,33 @@ Partial Class DebtorPropertiesForm
         '
         'Panel3
         '
-        Me.Panel3.Controls.Add(Me.lblPhysicalDateBirth)
-        Me.Panel3.Controls.Add(Me.dpPhysicalDateBirth)
+        Me.Panel3.Controls.Add(Me.PhysicalBirthDateLabel)
+        Me.Panel3.Controls.Add(Me.PhysicalBirthDatePicker)
         Me.Panel3.Controls.Add(Me.tbPhysicalPlaceBirth)
-        Me.Panel3.Controls.Add(Me.lblPhysicalPlaceBirth)
+        Me.Panel3.Controls.Add(Me.PhysicalBirthPlaceLabel)
         Me.Panel3.Controls.Add(Me.mtbPhysicalDateBirth)
         Me.Panel3.Location = New System.Drawing.Point(3, 45)
         Me.Panel3.Name = "Panel3"
         Me.Panel3.Size = New System.Drawing.Size(576, 72)
         Me.Panel3.TabIndex = 42
         '
-        'lblPhysicalDateBirth
+        'PhysicalBirthDateLabel
         '
-        Me.lblPhysicalDateBirth.AutoSize = True
-        Me.lblPhysicalDateBirth.Location = New System.Drawing.Point(12, 6)
-        Me.lblPhysicalDateBirth.Name = "lblPhysicalDateBirth"
-        Me.lblPhysicalDateBirth.Size = New System.Drawing.Size(91, 13)
-        Me.lblPhysicalDateBirth.TabIndex = 32
-        Me.lblPhysicalDateBirth.Text = "Дата рождения:"
-        Me.lblPhysicalDateBirth.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.PhysicalBirthDateLabel.AutoSize = True
+        Me.PhysicalBirthDateLabel.Location = New System.Drawing.Point(12, 6)
+        Me.PhysicalBirthDateLabel.Name = "lblPhysicalDateBirth"
+        Me.PhysicalBirthDateLabel.Size = New System.Drawing.Size(91, 13)
+        Me.PhysicalBirthDateLabel.TabIndex = 32
+        Me.PhysicalBirthDateLabel.Text = "Дата рождения:"
+        Me.PhysicalBirthDateLabel.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         '
-        'dpPhysicalDateBirth
+        'PhysicalBirthDatePicker
         '
-        Me.dpPhysicalDateBirth.DateFormat = GALRIRIX.GARTARO.Common.Util.DateFormat.ddMMyyyy
-        Me.dpPhysicalDateBirth.Location = New System.Drawing.Point(211, 5)
-        Me.dpPhysicalDateBirth.Name = "dpPhysicalDateBirth"
-        Me.dpPhysicalDateBirth.Size = New System.Drawing.Size(16, 16)
-        Me.dpPhysicalDateBirth.TabIndex = 17
+        Me.PhysicalBirthDatePicker.DateFormat = GALRIRIX.GARTARO.Common.Util.DateFormat.ddMMyyyy
+        Me.PhysicalBirthDatePicker.Location = New System.Drawing.Point(211, 5)
+        Me.PhysicalBirthDatePicker.Name = "dpPhysicalDateBirth"
+        Me.PhysicalBirthDatePicker.Size = New System.Drawing.Size(16, 16)
+        Me.PhysicalBirthDatePicker.TabIndex = 17
         '
         'tbPhysicalPlaceBirth
         '
@@ -639,15 +639,15 @@ Partial Class DebtorPropertiesForm
         Me.tbPhysicalPlaceBirth.Size = New System.Drawing.Size(467, 34)
         Me.tbPhysicalPlaceBirth.TabIndex = 18
         '
-        'lblPhysicalPlaceBirth
+        'PhysicalBirthPlaceLabel
         '
-        Me.lblPhysicalPlaceBirth.AutoSize = True
-        Me.lblPhysicalPlaceBirth.Location = New System.Drawing.Point(4, 32)
-        Me.lblPhysicalPlaceBirth.Name = "lblPhysicalPlaceBirth"
-        Me.lblPhysicalPlaceBirth.Size = New System.Drawing.Size(96, 13)
-        Me.lblPhysicalPlaceBirth.TabIndex = 35
-        Me.lblPhysicalPlaceBirth.Text = "Место рождения:"
-        Me.lblPhysicalPlaceBirth.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.PhysicalBirthPlaceLabel.AutoSize = True
+        Me.PhysicalBirthPlaceLabel.Location = New System.Drawing.Point(4, 32)
+        Me.PhysicalBirthPlaceLabel.Name = "lblPhysicalPlaceBirth"
+        Me.PhysicalBirthPlaceLabel.Size = New System.Drawing.Size(96, 13)
+        Me.PhysicalBirthPlaceLabel.TabIndex = 35
+        Me.PhysicalBirthPlaceLabel.Text = "Место рождения:"
+        Me.PhysicalBirthPlaceLabel.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         '
         'mtbPhysicalDateBirth
         '
@@ -658,26 +658,26 @@ Partial Class DebtorPropertiesForm
         Me.mtbPhysicalDateBirth.TabIndex = 16
         Me.mtbPhysicalDateBirth.ValidatingType = GetType(Date)
         '
-        'lblStatusPhysical
+        'PhysicalStatusLabel
         '
-        Me.lblStatusPhysical.AutoSize = True
-        Me.lblStatusPhysical.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(204, Byte))
-        Me.lblStatusPhysical.Location = New System.Drawing.Point(3, 125)
-        Me.lblStatusPhysical.Margin = New System.Windows.Forms.Padding(3, 5, 3, 0)
-        Me.lblStatusPhysical.Name = "lblStatusPhysical"
-        Me.lblStatusPhysical.Size = New System.Drawing.Size(125, 13)
-        Me.lblStatusPhysical.TabIndex = 27
-        Me.lblStatusPhysical.Text = "Статус гражданина"
+        Me.PhysicalStatusLabel.AutoSize = True
+        Me.PhysicalStatusLabel.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(204, Byte))
+        Me.PhysicalStatusLabel.Location = New System.Drawing.Point(3, 125)
+        Me.PhysicalStatusLabel.Margin = New System.Windows.Forms.Padding(3, 5, 3, 0)
+        Me.PhysicalStatusLabel.Name = "lblStatusPhysical"
+        Me.PhysicalStatusLabel.Size = New System.Drawing.Size(125, 13)
+        Me.PhysicalStatusLabel.TabIndex = 27
+        Me.PhysicalStatusLabel.Text = "Статус гражданина"
         '
-        'PanelWithStatusPhysical
+        'PhysicalStatusPanel
         '
-        Me.PanelWithStatusPhysical.Controls.Add(Me.rbIsEmployable)
-        Me.PanelWithStatusPhysical.Controls.Add(Me.rbIsPensioner)
-        Me.PanelWithStatusPhysical.Location = New System.Drawing.Point(101, 141)
-        Me.PanelWithStatusPhysical.Margin = New System.Windows.Forms.Padding(101, 3, 3, 3)
-        Me.PanelWithStatusPhysical.Name = "PanelWithStatusPhysical"
-        Me.PanelWithStatusPhysical.Size = New System.Drawing.Size(264, 29)
-        Me.PanelWithStatusPhysical.TabIndex = 40
+        Me.PhysicalStatusPanel.Controls.Add(Me.rbIsEmployable)
+        Me.PhysicalStatusPanel.Controls.Add(Me.rbIsPensioner)
+        Me.PhysicalStatusPanel.Location = New System.Drawing.Point(101, 141)
+        Me.PhysicalStatusPanel.Margin = New System.Windows.Forms.Padding(101, 3, 3, 3)
+        Me.PhysicalStatusPanel.Name = "PanelWithStatusPhysical"
+        Me.PhysicalStatusPanel.Size = New System.Drawing.Size(264, 29)
+        Me.PhysicalStatusPanel.TabIndex = 40
         '
         'rbIsEmployable
         '
@@ -754,35 +754,35 @@ Partial Class DebtorPropertiesForm
         Me.tbPhysicalLastName.TabIndex = 4
         Me.tbPhysicalLastName.WordWrap = False
         '
-        'lblPhysicalOGRN
+        'PhysicalOgrnLabel
         '
-        Me.lblPhysicalOGRN.AutoSize = True
-        Me.lblPhysicalOGRN.Location = New System.Drawing.Point(65, 170)
-        Me.lblPhysicalOGRN.Name = "lblPhysicalOGRN"
-        Me.lblPhysicalOGRN.Size = New System.Drawing.Size(52, 13)
-        Me.lblPhysicalOGRN.TabIndex = 23
-        Me.lblPhysicalOGRN.Text = "ОГРНИП:"
-        Me.lblPhysicalOGRN.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.PhysicalOgrnLabel.AutoSize = True
+        Me.PhysicalOgrnLabel.Location = New System.Drawing.Point(65, 170)
+        Me.PhysicalOgrnLabel.Name = "lblPhysicalOGRN"
+        Me.PhysicalOgrnLabel.Size = New System.Drawing.Size(52, 13)
+        Me.PhysicalOgrnLabel.TabIndex = 23
+        Me.PhysicalOgrnLabel.Text = "ОГРНИП:"
+        Me.PhysicalOgrnLabel.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         '
-        'lblPhysicalSNILS
+        'PhysicalSnilsLabel
         '
-        Me.lblPhysicalSNILS.AutoSize = True
-        Me.lblPhysicalSNILS.Location = New System.Drawing.Point(244, 142)
-        Me.lblPhysicalSNILS.Name = "lblPhysicalSNILS"
-        Me.lblPhysicalSNILS.Size = New System.Drawing.Size(46, 13)
-        Me.lblPhysicalSNILS.TabIndex = 21
-        Me.lblPhysicalSNILS.Text = "СНИЛС:"
-        Me.lblPhysicalSNILS.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.PhysicalSnilsLabel.AutoSize = True
+        Me.PhysicalSnilsLabel.Location = New System.Drawing.Point(244, 142)
+        Me.PhysicalSnilsLabel.Name = "lblPhysicalSNILS"
+        Me.PhysicalSnilsLabel.Size = New System.Drawing.Size(46, 13)
+        Me.PhysicalSnilsLabel.TabIndex = 21
+        Me.PhysicalSnilsLabel.Text = "СНИЛС:"
+        Me.PhysicalSnilsLabel.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         '
-        'lblPhysicalINN
+        'PhysicalInnLabel
         '
-        Me.lblPhysicalINN.AutoSize = True
-        Me.lblPhysicalINN.Location = New System.Drawing.Point(85, 142)
-        Me.lblPhysicalINN.Name = "lblPhysicalINN"
-        Me.lblPhysicalINN.Size = New System.Drawing.Size(35, 13)
-        Me.lblPhysicalINN.TabIndex = 19
-        Me.lblPhysicalINN.Text = "ИНН: "
-        Me.lblPhysicalINN.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.PhysicalInnLabel.AutoSize = True
+        Me.PhysicalInnLabel.Location = New System.Drawing.Point(85, 142)
+        Me.PhysicalInnLabel.Name = "lblPhysicalINN"
+        Me.PhysicalInnLabel.Size = New System.Drawing.Size(35, 13)
+        Me.PhysicalInnLabel.TabIndex = 19
+        Me.PhysicalInnLabel.Text = "ИНН: "
+        Me.PhysicalInnLabel.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         '
         'rbPhysicalWoman
         '
@@ -806,77 +806,77 @@ Partial Class DebtorPropertiesForm
         Me.rbPhysicalMan.Text = "Мужской"
         Me.rbPhysicalMan.UseVisualStyleBackColor = True
         '
-        'lblPhysicalSex
+        'PhysicalSexLabel
         '
-        Me.lblPhysicalSex.AutoSize = True
-        Me.lblPhysicalSex.Location = New System.Drawing.Point(90, 109)
-        Me.lblPhysicalSex.Name = "lblPhysicalSex"
-        Me.lblPhysicalSex.Size = New System.Drawing.Size(30, 13)
-        Me.lblPhysicalSex.TabIndex = 7
-        Me.lblPhysicalSex.Text = "Пол:"
-        Me.lblPhysicalSex.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.PhysicalSexLabel.AutoSize = True
+        Me.PhysicalSexLabel.Location = New System.Drawing.Point(90, 109)
+        Me.PhysicalSexLabel.Name = "lblPhysicalSex"
+        Me.PhysicalSexLabel.Size = New System.Drawing.Size(30, 13)
+        Me.PhysicalSexLabel.TabIndex = 7
+        Me.PhysicalSexLabel.Text = "Пол:"
+        Me.PhysicalSexLabel.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         '
-        'lblPhysicalLastName
+        'PhysicalLastNameLabel
         '
-        Me.lblPhysicalLastName.AutoSize = True
-        Me.lblPhysicalLastName.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(204, Byte))
-        Me.lblPhysicalLastName.Location = New System.Drawing.Point(57, 24)
-        Me.lblPhysicalLastName.Name = "lblPhysicalLastName"
-        Me.lblPhysicalLastName.Size = New System.Drawing.Size(63, 13)
-        Me.lblPhysicalLastName.TabIndex = 3
-        Me.lblPhysicalLastName.Text = "Фамилия: "
+        Me.PhysicalLastNameLabel.AutoSize = True
+        Me.PhysicalLastNameLabel.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(204, Byte))
+        Me.PhysicalLastNameLabel.Location = New System.Drawing.Point(57, 24)
+        Me.PhysicalLastNameLabel.Name = "lblPhysicalLastName"
+        Me.PhysicalLastNameLabel.Size = New System.Drawing.Size(63, 13)
+        Me.PhysicalLastNameLabel.TabIndex = 3
+        Me.PhysicalLastNameLabel.Text = "Фамилия: "
         '
-        'lblPhysicalFirstName
+        'PhysicalFirstNameLabel
         '
-        Me.lblPhysicalFirstName.AutoSize = True
-        Me.lblPhysicalFirstName.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(204, Byte))
-        Me.lblPhysicalFirstName.Location = New System.Drawing.Point(84, 53)
-        Me.lblPhysicalFirstName.Name = "lblPhysicalFirstName"
-        Me.lblPhysicalFirstName.Size = New System.Drawing.Size(36, 13)
-        Me.lblPhysicalFirstName.TabIndex = 2
-        Me.lblPhysicalFirstName.Text = "Имя: "
+        Me.PhysicalFirstNameLabel.AutoSize = True
+        Me.PhysicalFirstNameLabel.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(204, Byte))
+        Me.PhysicalFirstNameLabel.Location = New System.Drawing.Point(84, 53)
+        Me.PhysicalFirstNameLabel.Name = "lblPhysicalFirstName"
+        Me.PhysicalFirstNameLabel.Size = New System.Drawing.Size(36, 13)
+        Me.PhysicalFirstNameLabel.TabIndex = 2
+        Me.PhysicalFirstNameLabel.Text = "Имя: "
         '
-        'lblPhysicalMiddleName
+        'PhysicalMiddleNameLabel
         '
-        Me.lblPhysicalMiddleName.AutoSize = True
-        Me.lblPhysicalMiddleName.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(204, Byte))
-        Me.lblPhysicalMiddleName.Location = New System.Drawing.Point(51, 80)
-        Me.lblPhysicalMiddleName.Name = "lblPhysicalMiddleName"
-        Me.lblPhysicalMiddleName.Size = New System.Drawing.Size(69, 13)
-        Me.lblPhysicalMiddleName.TabIndex = 1
-        Me.lblPhysicalMiddleName.Text = "Отчество: "
+        Me.PhysicalMiddleNameLabel.AutoSize = True
+        Me.PhysicalMiddleNameLabel.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(204, Byte))
+        Me.PhysicalMiddleNameLabel.Location = New System.Drawing.Point(51, 80)
+        Me.PhysicalMiddleNameLabel.Name = "lblPhysicalMiddleName"
+        Me.PhysicalMiddleNameLabel.Size = New System.Drawing.Size(69, 13)
+        Me.PhysicalMiddleNameLabel.TabIndex = 1
+        Me.PhysicalMiddleNameLabel.Text = "Отчество: "
         '
-        'tbSearchDebtorAccount
+        'SearchAccountBox
         '
-        Me.tbSearchDebtorAccount.Location = New System.Drawing.Point(112, 8)
-        Me.tbSearchDebtorAccount.Name = "tbSearchDebtorAccount"
-        Me.tbSearchDebtorAccount.Size = New System.Drawing.Size(263, 21)
-        Me.tbSearchDebtorAccount.TabIndex = 225
-        Me.tbSearchDebtorAccount.Text = "Введите наименование банка или номер счета"
+        Me.SearchAccountBox.Location = New System.Drawing.Point(112, 8)
+        Me.SearchAccountBox.Name = "tbSearchDebtorAccount"
+        Me.SearchAccountBox.Size = New System.Drawing.Size(263, 21)
+        Me.SearchAccountBox.TabIndex = 225
+        Me.SearchAccountBox.Text = "Введите наименование банка или номер счета"
         '
-        'lblSearchDebtorAccount
+        'SearchAccountLabel
         '
-        Me.lblSearchDebtorAccount.AutoSize = True
-        Me.lblSearchDebtorAccount.Location = New System.Drawing.Point(12, 11)
-        Me.lblSearchDebtorAccount.Name = "lblSearchDebtorAccount"
-        Me.lblSearchDebtorAccount.Size = New System.Drawing.Size(94, 13)
-        Me.lblSearchDebtorAccount.TabIndex = 224
-        Me.lblSearchDebtorAccount.Text = "Поиск по счетам:"
+        Me.SearchAccountLabel.AutoSize = True
+        Me.SearchAccountLabel.Location = New System.Drawing.Point(12, 11)
+        Me.SearchAccountLabel.Name = "lblSearchDebtorAccount"
+        Me.SearchAccountLabel.Size = New System.Drawing.Size(94, 13)
+        Me.SearchAccountLabel.TabIndex = 224
+        Me.SearchAccountLabel.Text = "Поиск по счетам:"
         '
         'tabAccount
         '
         Me.tabAccount.Controls.Add(Me.btnImportAccounts)
-        Me.tabAccount.Controls.Add(Me.tbSearchDebtorAccount)
-        Me.tabAccount.Controls.Add(Me.lblSearchDebtorAccount)
+        Me.tabAccount.Controls.Add(Me.SearchAccountBox)
+        Me.tabAccount.Controls.Add(Me.SearchAccountLabel)
         Me.tabAccount.Controls.Add(Me.menuGenerateAccountRequest)
         Me.tabAccount.Controls.Add(Me.btnCards)
-        Me.tabAccount.Controls.Add(Me.Label6)
-        Me.tabAccount.Controls.Add(Me.txtNote)
-        Me.tabAccount.Controls.Add(Me.btnAccountAdd)
+        Me.tabAccount.Controls.Add(Me.NoteLabel)
+        Me.tabAccount.Controls.Add(Me.NoteBox)
+        Me.tabAccount.Controls.Add(Me.AccountAddButton)
         Me.tabAccount.Controls.Add(Me.mnuBtnAccountType)
         Me.tabAccount.Controls.Add(Me.lstAccounts)
         Me.tabAccount.Controls.Add(Me.btnAccountProps)
-        Me.tabAccount.Controls.Add(Me.btnAccountDel)
+        Me.tabAccount.Controls.Add(Me.AccountDeleteButton)
         Me.tabAccount.Location = New System.Drawing.Point(4, 24)
         Me.tabAccount.Name = "tabAccount"
         Me.tabAccount.Size = New System.Drawing.Size(626, 412)
@@ -919,30 +919,30 @@ Partial Class DebtorPropertiesForm
         Me.btnCards.UseVisualStyleBackColor = False
         Me.btnCards.Visible = False
         '
-        'Label6
+        'NoteLabel
         '
-        Me.Label6.Location = New System.Drawing.Point(12, 297)
-        Me.Label6.Name = "Label6"
-        Me.Label6.Size = New System.Drawing.Size(100, 12)
-        Me.Label6.TabIndex = 214
-        Me.Label6.Text = "Примечания:"
+        Me.NoteLabel.Location = New System.Drawing.Point(12, 297)
+        Me.NoteLabel.Name = "Label6"
+        Me.NoteLabel.Size = New System.Drawing.Size(100, 12)
+        Me.NoteLabel.TabIndex = 214
+        Me.NoteLabel.Text = "Примечания:"
         '
-        'txtNote
+        'NoteBox
         '
-        Me.txtNote.Location = New System.Drawing.Point(12, 317)
-        Me.txtNote.Name = "txtNote"
-        Me.txtNote.ReadOnly = True
-        Me.txtNote.Size = New System.Drawing.Size(484, 21)
-        Me.txtNote.TabIndex = 213
+        Me.NoteBox.Location = New System.Drawing.Point(12, 317)
+        Me.NoteBox.Name = "txtNote"
+        Me.NoteBox.ReadOnly = True
+        Me.NoteBox.Size = New System.Drawing.Size(484, 21)
+        Me.NoteBox.TabIndex = 213
         '
-        'btnAccountAdd
+        'AccountAddButton
         '
-        Me.btnAccountAdd.FlatStyle = System.Windows.Forms.FlatStyle.System
-        Me.btnAccountAdd.Location = New System.Drawing.Point(504, 33)
-        Me.btnAccountAdd.Name = "btnAccountAdd"
-        Me.btnAccountAdd.Size = New System.Drawing.Size(96, 24)
-        Me.btnAccountAdd.TabIndex = 2
-        Me.btnAccountAdd.Text = "Добавить"
+        Me.AccountAddButton.FlatStyle = System.Windows.Forms.FlatStyle.System
+        Me.AccountAddButton.Location = New System.Drawing.Point(504, 33)
+        Me.AccountAddButton.Name = "btnAccountAdd"
+        Me.AccountAddButton.Size = New System.Drawing.Size(96, 24)
+        Me.AccountAddButton.TabIndex = 2
+        Me.AccountAddButton.Text = "Добавить"
         '
         'mnuBtnAccountType
         '
@@ -989,14 +989,14 @@ Partial Class DebtorPropertiesForm
         Me.btnAccountProps.TabIndex = 3
         Me.btnAccountProps.Text = "Изменить"
         '
-        'btnAccountDel
+        'AccountDeleteButton
         '
-        Me.btnAccountDel.FlatStyle = System.Windows.Forms.FlatStyle.System
-        Me.btnAccountDel.Location = New System.Drawing.Point(504, 97)
-        Me.btnAccountDel.Name = "btnAccountDel"
-        Me.btnAccountDel.Size = New System.Drawing.Size(96, 24)
-        Me.btnAccountDel.TabIndex = 4
-        Me.btnAccountDel.Text = "Удалить"
+        Me.AccountDeleteButton.FlatStyle = System.Windows.Forms.FlatStyle.System
+        Me.AccountDeleteButton.Location = New System.Drawing.Point(504, 97)
+        Me.AccountDeleteButton.Name = "btnAccountDel"
+        Me.AccountDeleteButton.Size = New System.Drawing.Size(96, 24)
+        Me.AccountDeleteButton.TabIndex = 4
+        Me.AccountDeleteButton.Text = "Удалить"
         '
         'tabAddress
         '
@@ -1012,14 +1012,14 @@ Partial Class DebtorPropertiesForm
         'GroupBox3
         '
         Me.GroupBox3.Controls.Add(Me.txtAddress2)
-        Me.GroupBox3.Controls.Add(Me.lblAddress2)
+        Me.GroupBox3.Controls.Add(Me.Address2Label)
         Me.GroupBox3.Controls.Add(Me.txtCity2)
-        Me.GroupBox3.Controls.Add(Me.lblCity2)
+        Me.GroupBox3.Controls.Add(Me.City2Label)
         Me.GroupBox3.Controls.Add(Me.cmbRegion2)
-        Me.GroupBox3.Controls.Add(Me.lblRegion2)
+        Me.GroupBox3.Controls.Add(Me.Region2Label)
         Me.GroupBox3.Controls.Add(Me.txtIndex2)
-        Me.GroupBox3.Controls.Add(Me.lblIndex2)
-        Me.GroupBox3.Controls.Add(Me.lnkCopyFullRealAddress)
+        Me.GroupBox3.Controls.Add(Me.Index2Label)
+        Me.GroupBox3.Controls.Add(Me.CopyRealAddressLink)
         Me.GroupBox3.Controls.Add(Me.chbCopy)
         Me.GroupBox3.FlatStyle = System.Windows.Forms.FlatStyle.System
         Me.GroupBox3.Location = New System.Drawing.Point(8, 150)
@@ -1036,14 +1036,14 @@ Partial Class DebtorPropertiesForm
         Me.txtAddress2.Size = New System.Drawing.Size(428, 21)
         Me.txtAddress2.TabIndex = 59
         '
-        'lblAddress2
+        'Address2Label
         '
-        Me.lblAddress2.AutoSize = True
-        Me.lblAddress2.Location = New System.Drawing.Point(43, 111)
-        Me.lblAddress2.Name = "lblAddress2"
-        Me.lblAddress2.Size = New System.Drawing.Size(83, 13)
-        Me.lblAddress2.TabIndex = 58
-        Me.lblAddress2.Text = "Адрес (улица):"
+        Me.Address2Label.AutoSize = True
+        Me.Address2Label.Location = New System.Drawing.Point(43, 111)
+        Me.Address2Label.Name = "lblAddress2"
+        Me.Address2Label.Size = New System.Drawing.Size(83, 13)
+        Me.Address2Label.TabIndex = 58
+        Me.Address2Label.Text = "Адрес (улица):"
         '
         'txtCity2
         '
@@ -1052,14 +1052,14 @@ Partial Class DebtorPropertiesForm
         Me.txtCity2.Size = New System.Drawing.Size(428, 21)
         Me.txtCity2.TabIndex = 57
         '
-        'lblCity2
+        'City2Label
         '
-        Me.lblCity2.AutoSize = True
-        Me.lblCity2.Location = New System.Drawing.Point(20, 87)
-        Me.lblCity2.Name = "lblCity2"
-        Me.lblCity2.Size = New System.Drawing.Size(106, 13)
-        Me.lblCity2.TabIndex = 56
-        Me.lblCity2.Text = "Населенный пункт:"
+        Me.City2Label.AutoSize = True
+        Me.City2Label.Location = New System.Drawing.Point(20, 87)
+        Me.City2Label.Name = "lblCity2"
+        Me.City2Label.Size = New System.Drawing.Size(106, 13)
+        Me.City2Label.TabIndex = 56
+        Me.City2Label.Text = "Населенный пункт:"
         '
         'cmbRegion2
         '
@@ -1069,14 +1069,14 @@ Partial Class DebtorPropertiesForm
         Me.cmbRegion2.Size = New System.Drawing.Size(428, 21)
         Me.cmbRegion2.TabIndex = 55
         '
-        'lblRegion2
+        'Region2Label
         '
-        Me.lblRegion2.AutoSize = True
-        Me.lblRegion2.Location = New System.Drawing.Point(54, 63)
-        Me.lblRegion2.Name = "lblRegion2"
-        Me.lblRegion2.Size = New System.Drawing.Size(72, 13)
-        Me.lblRegion2.TabIndex = 54
-        Me.lblRegion2.Text = "Субъект РФ:"
+        Me.Region2Label.AutoSize = True
+        Me.Region2Label.Location = New System.Drawing.Point(54, 63)
+        Me.Region2Label.Name = "lblRegion2"
+        Me.Region2Label.Size = New System.Drawing.Size(72, 13)
+        Me.Region2Label.TabIndex = 54
+        Me.Region2Label.Text = "Субъект РФ:"
         '
         'txtIndex2
         '
@@ -1085,24 +1085,24 @@ Partial Class DebtorPropertiesForm
         Me.txtIndex2.Size = New System.Drawing.Size(67, 21)
         Me.txtIndex2.TabIndex = 53
         '
-        'lblIndex2
+        'Index2Label
         '
-        Me.lblIndex2.AutoSize = True
-        Me.lblIndex2.Location = New System.Drawing.Point(78, 39)
-        Me.lblIndex2.Name = "lblIndex2"
-        Me.lblIndex2.Size = New System.Drawing.Size(48, 13)
-        Me.lblIndex2.TabIndex = 52
-        Me.lblIndex2.Text = "Индекс:"
+        Me.Index2Label.AutoSize = True
+        Me.Index2Label.Location = New System.Drawing.Point(78, 39)
+        Me.Index2Label.Name = "lblIndex2"
+        Me.Index2Label.Size = New System.Drawing.Size(48, 13)
+        Me.Index2Label.TabIndex = 52
+        Me.Index2Label.Text = "Индекс:"
         '
-        'lnkCopyFullRealAddress
+        'CopyRealAddressLink
         '
-        Me.lnkCopyFullRealAddress.AutoSize = True
-        Me.lnkCopyFullRealAddress.Location = New System.Drawing.Point(417, 129)
-        Me.lnkCopyFullRealAddress.Name = "lnkCopyFullRealAddress"
-        Me.lnkCopyFullRealAddress.Size = New System.Drawing.Size(148, 13)
-        Me.lnkCopyFullRealAddress.TabIndex = 22
-        Me.lnkCopyFullRealAddress.TabStop = True
-        Me.lnkCopyFullRealAddress.Text = "Скопировать полный адрес"
+        Me.CopyRealAddressLink.AutoSize = True
+        Me.CopyRealAddressLink.Location = New System.Drawing.Point(417, 129)
+        Me.CopyRealAddressLink.Name = "lnkCopyFullRealAddress"
+        Me.CopyRealAddressLink.Size = New System.Drawing.Size(148, 13)
+        Me.CopyRealAddressLink.TabIndex = 22
+        Me.CopyRealAddressLink.TabStop = True
+        Me.CopyRealAddressLink.Text = "Скопировать полный адрес"
         '
         'chbCopy
         '
@@ -1116,14 +1116,14 @@ Partial Class DebtorPropertiesForm
         'GroupBox1
         '
         Me.GroupBox1.Controls.Add(Me.txtAddress)
-        Me.GroupBox1.Controls.Add(Me.lblAddress)
+        Me.GroupBox1.Controls.Add(Me.AddressLabel)
         Me.GroupBox1.Controls.Add(Me.txtCity)
-        Me.GroupBox1.Controls.Add(Me.lblCity)
+        Me.GroupBox1.Controls.Add(Me.CityLabel)
         Me.GroupBox1.Controls.Add(Me.cmbRegion)
-        Me.GroupBox1.Controls.Add(Me.lblRegion)
+        Me.GroupBox1.Controls.Add(Me.RegionLabel)
         Me.GroupBox1.Controls.Add(Me.txtIndex)
-        Me.GroupBox1.Controls.Add(Me.lblIndex)
-        Me.GroupBox1.Controls.Add(Me.lnkCopyFullRegAddress)
+        Me.GroupBox1.Controls.Add(Me.IndexLabel)
+        Me.GroupBox1.Controls.Add(Me.CopyRegAddressLink)
         Me.GroupBox1.FlatStyle = System.Windows.Forms.FlatStyle.System
         Me.GroupBox1.Location = New System.Drawing.Point(8, 9)
         Me.GroupBox1.Name = "GroupBox1"
@@ -1139,14 +1139,14 @@ Partial Class DebtorPropertiesForm
         Me.txtAddress.Size = New System.Drawing.Size(428, 21)
         Me.txtAddress.TabIndex = 29
         '
-        'lblAddress
+        'AddressLabel
         '
-        Me.lblAddress.AutoSize = True
-        Me.lblAddress.Location = New System.Drawing.Point(43, 93)
-        Me.lblAddress.Name = "lblAddress"
-        Me.lblAddress.Size = New System.Drawing.Size(83, 13)
-        Me.lblAddress.TabIndex = 28
-        Me.lblAddress.Text = "Адрес (улица):"
+        Me.AddressLabel.AutoSize = True
+        Me.AddressLabel.Location = New System.Drawing.Point(43, 93)
+        Me.AddressLabel.Name = "lblAddress"
+        Me.AddressLabel.Size = New System.Drawing.Size(83, 13)
+        Me.AddressLabel.TabIndex = 28
+        Me.AddressLabel.Text = "Адрес (улица):"
         '
         'txtCity
         '
@@ -1155,14 +1155,14 @@ Partial Class DebtorPropertiesForm
         Me.txtCity.Size = New System.Drawing.Size(428, 21)
         Me.txtCity.TabIndex = 27
         '
-        'lblCity
+        'CityLabel
         '
-        Me.lblCity.AutoSize = True
-        Me.lblCity.Location = New System.Drawing.Point(20, 69)
-        Me.lblCity.Name = "lblCity"
-        Me.lblCity.Size = New System.Drawing.Size(106, 13)
-        Me.lblCity.TabIndex = 26
-        Me.lblCity.Text = "Населенный пункт:"
+        Me.CityLabel.AutoSize = True
+        Me.CityLabel.Location = New System.Drawing.Point(20, 69)
+        Me.CityLabel.Name = "lblCity"
+        Me.CityLabel.Size = New System.Drawing.Size(106, 13)
+        Me.CityLabel.TabIndex = 26
+        Me.CityLabel.Text = "Населенный пункт:"
         '
         'cmbRegion
         '
@@ -1172,14 +1172,14 @@ Partial Class DebtorPropertiesForm
         Me.cmbRegion.Size = New System.Drawing.Size(428, 21)
         Me.cmbRegion.TabIndex = 25
         '
-        'lblRegion
+        'RegionLabel
         '
-        Me.lblRegion.AutoSize = True
-        Me.lblRegion.Location = New System.Drawing.Point(54, 45)
-        Me.lblRegion.Name = "lblRegion"
-        Me.lblRegion.Size = New System.Drawing.Size(72, 13)
-        Me.lblRegion.TabIndex = 24
-        Me.lblRegion.Text = "Субъект РФ:"
+        Me.RegionLabel.AutoSize = True
+        Me.RegionLabel.Location = New System.Drawing.Point(54, 45)
+        Me.RegionLabel.Name = "lblRegion"
+        Me.RegionLabel.Size = New System.Drawing.Size(72, 13)
+        Me.RegionLabel.TabIndex = 24
+        Me.RegionLabel.Text = "Субъект РФ:"
         '
         'txtIndex
         '
@@ -1188,24 +1188,24 @@ Partial Class DebtorPropertiesForm
         Me.txtIndex.Size = New System.Drawing.Size(67, 21)
         Me.txtIndex.TabIndex = 23
         '
-        'lblIndex
+        'IndexLabel
         '
-        Me.lblIndex.AutoSize = True
-        Me.lblIndex.Location = New System.Drawing.Point(78, 21)
-        Me.lblIndex.Name = "lblIndex"
-        Me.lblIndex.Size = New System.Drawing.Size(48, 13)
-        Me.lblIndex.TabIndex = 22
-        Me.lblIndex.Text = "Индекс:"
+        Me.IndexLabel.AutoSize = True
+        Me.IndexLabel.Location = New System.Drawing.Point(78, 21)
+        Me.IndexLabel.Name = "lblIndex"
+        Me.IndexLabel.Size = New System.Drawing.Size(48, 13)
+        Me.IndexLabel.TabIndex = 22
+        Me.IndexLabel.Text = "Индекс:"
         '
-        'lnkCopyFullRegAddress
+        'CopyRegAddressLink
         '
-        Me.lnkCopyFullRegAddress.AutoSize = True
-        Me.lnkCopyFullRegAddress.Location = New System.Drawing.Point(417, 116)
-        Me.lnkCopyFullRegAddress.Name = "lnkCopyFullRegAddress"
-        Me.lnkCopyFullRegAddress.Size = New System.Drawing.Size(148, 13)
-        Me.lnkCopyFullRegAddress.TabIndex = 21
-        Me.lnkCopyFullRegAddress.TabStop = True
-        Me.lnkCopyFullRegAddress.Text = "Скопировать полный адрес"
+        Me.CopyRegAddressLink.AutoSize = True
+        Me.CopyRegAddressLink.Location = New System.Drawing.Point(417, 116)
+        Me.CopyRegAddressLink.Name = "lnkCopyFullRegAddress"
+        Me.CopyRegAddressLink.Size = New System.Drawing.Size(148, 13)
+        Me.CopyRegAddressLink.TabIndex = 21
+        Me.CopyRegAddressLink.TabStop = True
+        Me.CopyRegAddressLink.Text = "Скопировать полный адрес"
         '
         'ctlPhonePicker
         '
@@ -1259,12 +1259,12 @@ Partial Class DebtorPropertiesForm
         Me.tabPropsGeneral.Controls.Add(Me.llDeptorWorker)
         Me.tabPropsGeneral.Controls.Add(Me.DatePicker1)
         Me.tabPropsGeneral.Controls.Add(Me.Label8)
-        Me.tabPropsGeneral.Controls.Add(Me.Label7)
+        Me.tabPropsGeneral.Controls.Add(Me.DateLabel)
         Me.tabPropsGeneral.Controls.Add(Me.Label14)
         Me.tabPropsGeneral.Controls.Add(Me.linkIFNS)
         Me.tabPropsGeneral.Controls.Add(Me.Label9)
         Me.tabPropsGeneral.Controls.Add(Me.cmbCategory)
-        Me.tabPropsGeneral.Controls.Add(Me.Label3)
+        Me.tabPropsGeneral.Controls.Add(Me.CategoryLabel)
         Me.tabPropsGeneral.Controls.Add(Me.Label4)
         Me.tabPropsGeneral.Controls.Add(Me.label10)
         Me.tabPropsGeneral.Controls.Add(Me.Label2)
@@ -1460,14 +1460,14 @@ Partial Class DebtorPropertiesForm
         Me.Label8.Text = "Номер:"
         Me.Label8.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         '
-        'Label7
+        'DateLabel
         '
-        Me.Label7.Location = New System.Drawing.Point(186, 276)
-        Me.Label7.Name = "Label7"
-        Me.Label7.Size = New System.Drawing.Size(36, 16)
-        Me.Label7.TabIndex = 28
-        Me.Label7.Text = "Дата:"
-        Me.Label7.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.DateLabel.Location = New System.Drawing.Point(186, 276)
+        Me.DateLabel.Name = "Label7"
+        Me.DateLabel.Size = New System.Drawing.Size(36, 16)
+        Me.DateLabel.TabIndex = 28
+        Me.DateLabel.Text = "Дата:"
+        Me.DateLabel.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         '
         'Label14
         '
@@ -1504,14 +1504,14 @@ Partial Class DebtorPropertiesForm
         Me.cmbCategory.Size = New System.Drawing.Size(432, 21)
         Me.cmbCategory.TabIndex = 21
         '
-        'Label3
+        'CategoryLabel
         '
-        Me.Label3.Location = New System.Drawing.Point(18, 357)
-        Me.Label3.Name = "Label3"
-        Me.Label3.Size = New System.Drawing.Size(120, 14)
-        Me.Label3.TabIndex = 19
-        Me.Label3.Text = "Категория должника:"
-        Me.Label3.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.CategoryLabel.Location = New System.Drawing.Point(18, 357)
+        Me.CategoryLabel.Name = "Label3"
+        Me.CategoryLabel.Size = New System.Drawing.Size(120, 14)
+        Me.CategoryLabel.TabIndex = 19
+        Me.CategoryLabel.Text = "Категория должника:"
+        Me.CategoryLabel.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         '
         'Label4
         '
@@ -1561,7 +1561,7 @@ Partial Class DebtorPropertiesForm
         'GroupBox2
         '
         Me.GroupBox2.Controls.Add(Me.cbSecurityLevels)
-        Me.GroupBox2.Controls.Add(Me.Label15)
+        Me.GroupBox2.Controls.Add(Me.SecurityLabel)
         Me.GroupBox2.Controls.Add(Me.rbTypeFizlico)
         Me.GroupBox2.Controls.Add(Me.txtManagerMiddleName)
         Me.GroupBox2.Controls.Add(Me.Label12)
@@ -1586,14 +1586,14 @@ Partial Class DebtorPropertiesForm
         Me.cbSecurityLevels.Size = New System.Drawing.Size(188, 21)
         Me.cbSecurityLevels.TabIndex = 6
         '
-        'Label15
+        'SecurityLabel
         '
-        Me.Label15.Location = New System.Drawing.Point(8, 114)
-        Me.Label15.Name = "Label15"
-        Me.Label15.Size = New System.Drawing.Size(56, 23)
-        Me.Label15.TabIndex = 8
-        Me.Label15.Text = "Форма допуска:"
-        Me.Label15.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.SecurityLabel.Location = New System.Drawing.Point(8, 114)
+        Me.SecurityLabel.Name = "Label15"
+        Me.SecurityLabel.Size = New System.Drawing.Size(56, 23)
+        Me.SecurityLabel.TabIndex = 8
+        Me.SecurityLabel.Text = "Форма допуска:"
+        Me.SecurityLabel.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         '
         'rbTypeFizlico
         '
@@ -1715,7 +1715,7 @@ Partial Class DebtorPropertiesForm
         Me.CancelButton = Me.btnCancel
         Me.ClientSize = New System.Drawing.Size(642, 484)
         Me.Controls.Add(Me.tabProps)
-        Me.Controls.Add(Me.Panel1)
+        Me.Controls.Add(Me.BottomPanel)
         Me.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(204, Byte))
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.KeyPreview = True
@@ -1726,7 +1726,7 @@ Partial Class DebtorPropertiesForm
         Me.ShowInTaskbar = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
         Me.Text = "Свойства предприятия"
-        Me.Panel1.ResumeLayout(False)
+        Me.BottomPanel.ResumeLayout(False)
         Me.tabPreviousNames.ResumeLayout(False)
         Me.Panel2.ResumeLayout(False)
         Me.Panel2.PerformLayout()
@@ -1736,14 +1736,14 @@ Partial Class DebtorPropertiesForm
         Me.tabPropsPhysical.ResumeLayout(False)
         Me.tabPropsGeneralPhysical.ResumeLayout(False)
         Me.tabPropsGeneralPhysical.PerformLayout()
-        Me.FlowLayoutPanel1.ResumeLayout(False)
-        Me.FlowLayoutPanel1.PerformLayout()
-        Me.tblPassportData.ResumeLayout(False)
-        Me.tblPassportData.PerformLayout()
+        Me.ButtonsFlowPanel.ResumeLayout(False)
+        Me.ButtonsFlowPanel.PerformLayout()
+        Me.PassportDataTable.ResumeLayout(False)
+        Me.PassportDataTable.PerformLayout()
         Me.Panel3.ResumeLayout(False)
         Me.Panel3.PerformLayout()
-        Me.PanelWithStatusPhysical.ResumeLayout(False)
-        Me.PanelWithStatusPhysical.PerformLayout()
+        Me.PhysicalStatusPanel.ResumeLayout(False)
+        Me.PhysicalStatusPanel.PerformLayout()
         Me.tabAccount.ResumeLayout(False)
         Me.tabAccount.PerformLayout()
         Me.tabAddress.ResumeLayout(False)

@@ -210,7 +210,7 @@ Partial Public Class DebtorPropertiesForm
 			' Create returns the new id. Live account rows are re-pointed to it so they belong to
 			' the new debtor; deleted rows are left alone.
 			If IsLoaded Then
-				deptorRow.manager_id = GartaroState.ManagerId
+				deptorRow.manager_id = GartaroState.Manager_ID
 				Dim newDeptorId As Guid = DeptorBO.Create(_deptorDataSet)
 				For Each accountRow As DeptorAccountDS.DeptorAccountRow In DebtorAccountData.DeptorAccount
 					If accountRow.RowState <> DataRowState.Deleted Then

@@ -174,13 +174,13 @@ Partial Public Class DebtorPropertiesForm
         Me.btnCancel.Enabled = Not Me.IsBusy
         Me.btnPrint.Enabled = Not Me.IsBusy
 
-        If Me.btnPackageSpousesWards.Visible Then
-            Me.btnPackageSpousesWards.Enabled = Not Me.IsBusy AndAlso Me.HasSpouses()
+        If Me.PackageSpousesWardsButton.Visible Then
+            Me.PackageSpousesWardsButton.Enabled = Not Me.IsBusy AndAlso Me.HasSpouses()
         End If
 
     End Sub
 
-    Private Sub OpenSpouseForm(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnPackageSpousesWards.Click
+    Private Sub OpenSpouseForm(ByVal sender As Object, ByVal e As System.EventArgs) Handles PackageSpousesWardsButton.Click
         ' The save happens only if the input is valid. With invalid input the package dialog still
         ' opens, and this form then closes without saving.
         Dim isbtnOkEnabled = Me.ValidateInput()
@@ -199,10 +199,10 @@ Partial Public Class DebtorPropertiesForm
     End Sub
 
     Private Sub OnTabPropsChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles tabProps.SelectedIndexChanged
-        Me.btnPackageSpousesWards.Visible = Me.tabProps.SelectedTab Is Me.tabPropsPhysical And DBCommon.ProcedureWithPacketRequest(PhysicalId)
+        Me.PackageSpousesWardsButton.Visible = Me.tabProps.SelectedTab Is Me.tabPropsPhysical And DBCommon.ProcedureWithPacketRequest(PhysicalId)
 
-        If Me.btnPackageSpousesWards.Visible Then
-            Me.btnPackageSpousesWards.Enabled = Me.HasSpouses
+        If Me.PackageSpousesWardsButton.Visible Then
+            Me.PackageSpousesWardsButton.Enabled = Me.HasSpouses
         End If
 
         ' While busy, any attempt to leave the physical tab is reverted.
@@ -225,7 +225,7 @@ Partial Public Class DebtorPropertiesForm
         Return model.spouses.Count > 0
     End Function
 
-    Private Sub CopyAddress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkCopyFullRegAddress.LinkClicked
+    Private Sub CopyAddress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles CopyRegAddressLink.LinkClicked
         Dim address As String = StringUtils.Address(txtIndex.Text, cmbRegion.Text, txtCity.Text, txtAddress.Text, StringUtils.AddressForm.Full)
         ' Clipboard.SetText throws on an empty string, so an empty address leaves the clipboard
         ' untouched.
@@ -234,14 +234,14 @@ Partial Public Class DebtorPropertiesForm
         End If
     End Sub
 
-    Private Sub CopyAddressSecond(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkCopyFullRealAddress.LinkClicked
+    Private Sub CopyAddressSecond(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles CopyRealAddressLink.LinkClicked
         Dim address As String = StringUtils.Address(txtIndex2.Text, cmbRegion2.Text, txtCity2.Text, txtAddress2.Text, StringUtils.AddressForm.Full)
         If Not String.IsNullOrEmpty(address) Then
             Clipboard.SetText(address)
         End If
     End Sub
     Private Sub OnEgrulExtractClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExtractFromEGRUL.Click
-        Global.CreditorClaims.GartaroState.RefreshMaxSupportDate()
+        Global.CreditorClaims.GartaroState.RefreshLicenseData()
         ' An expired support date blocks the extract and shows the support form instead.
         If (Global.CreditorClaims.GartaroState.MaxSupportDate < DateTime.Now) Then
             Dim schedule As New SupportRequiredForm
@@ -259,7 +259,7 @@ Partial Public Class DebtorPropertiesForm
             Alert.Info(Me, "Т.к. ОГРН не заполнено, Вы можете получить неточную информацию о предприятии")
         End If
 
-        Dim folderPath As String = FileStorageBO.GetProcedureFolderPath(Global.CreditorClaims.GartaroState.Connection, Me.GARTAROState.DebtorID, Me.GARTAROState.ProcedureID, Nothing)
+        Dim folderPath As String = FileStorageBO.GetProcedureFolderPath(Global.CreditorClaims.GartaroState.Manager_ID, Me.GARTAROState.DebtorID, Me.GARTAROState.ProcedureID, Nothing)
         ' The short name is used when it is filled, otherwise the full name. The extract is stored
         ' in the procedure's folder.
         If Not ExtractFromEGRUL.GenerateExtract(txtINN.Text, txtOgrn.Text, folderPath, CStr(IIf(String.IsNullOrEmpty(txtName.Text), txtFullName.Text, txtName.Text))) Then
@@ -328,7 +328,7 @@ Partial Public Class DebtorPropertiesForm
         ' The formulation is built from the stored DeptorRow name, not from unsaved edits in the
         ' name fields.
         Dim formulation = Deptor.PreviousFIOFormulation.GetFullFormulation(New DebtorFIO With {.Lastname = Me.DeptorRow.last_name, .Firstname = Me.DeptorRow.first_name, .Middlename = Me.DeptorRow.middle_name}, prevFIOs, False)
-        Me.txtFormulationExample.Text = formulation
+        Me.FormulationExampleBox.Text = formulation
     End Sub
 
     Private Sub OnDeptorAccountsEdit(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCards.Click
@@ -447,11 +447,11 @@ Partial Public Class DebtorPropertiesForm
         btnOk.Enabled = ValidateInput()
     End Sub
 
-    Private Sub UpdatePackageButtonColor(sender As Object, e As EventArgs) Handles btnPackageSpousesWards.EnabledChanged
-        If Me.btnPackageSpousesWards.Enabled Then
-            Me.btnPackageSpousesWards.BackColor = Color.FromArgb(CType(CType(217, Byte), Integer), CType(CType(69, Byte), Integer), CType(CType(74, Byte), Integer))
+    Private Sub UpdatePackageButtonColor(sender As Object, e As EventArgs) Handles PackageSpousesWardsButton.EnabledChanged
+        If Me.PackageSpousesWardsButton.Enabled Then
+            Me.PackageSpousesWardsButton.BackColor = Color.FromArgb(CType(CType(217, Byte), Integer), CType(CType(69, Byte), Integer), CType(CType(74, Byte), Integer))
         Else
-            Me.btnPackageSpousesWards.BackColor = Color.FromArgb(CType(CType(204, Byte), Integer), CType(CType(204, Byte), Integer), CType(CType(204, Byte), Integer))
+            Me.PackageSpousesWardsButton.BackColor = Color.FromArgb(CType(CType(204, Byte), Integer), CType(CType(204, Byte), Integer), CType(CType(204, Byte), Integer))
         End If
     End Sub
 
@@ -475,7 +475,7 @@ Partial Public Class DebtorPropertiesForm
         End If
     End Sub
 
-    Private Sub CopyPassportData(sender As Object, e As EventArgs) Handles linkCopyPassport.LinkClicked
+    Private Sub CopyPassportData(sender As Object, e As EventArgs) Handles CopyPassportLink.LinkClicked
         Dim passportText As String = String.Empty
         If (Me.lnkPassport.Passport IsNot Nothing) Then
             passportText = Me.lnkPassport.Passport.ToString
@@ -488,11 +488,11 @@ Partial Public Class DebtorPropertiesForm
         ' untouched.
         If (Not String.IsNullOrEmpty(passportText)) Then
             Clipboard.SetText(passportText)
-            Me.tipCopyPassportData.Hide(Me)
-            Me.tipCopyPassportData.Show("Паспортные данные скопированы в буфер обмена.", linkCopyPassport, (linkCopyPassport.Width + 5), (linkCopyPassport.Height + 5), showTime)
+            Me.CopyPassportToolTip.Hide(Me)
+            Me.CopyPassportToolTip.Show("Паспортные данные скопированы в буфер обмена.", CopyPassportLink, (CopyPassportLink.Width + 5), (CopyPassportLink.Height + 5), showTime)
         Else
-            Me.tipCopyPassportData.Hide(Me)
-            Me.tipCopyPassportData.Show("Укажите паспортные данные для копирования в буфер обмена.", linkCopyPassport, (linkCopyPassport.Width + 5), (linkCopyPassport.Height + 5), showTime)
+            Me.CopyPassportToolTip.Hide(Me)
+            Me.CopyPassportToolTip.Show("Укажите паспортные данные для копирования в буфер обмена.", CopyPassportLink, (CopyPassportLink.Width + 5), (CopyPassportLink.Height + 5), showTime)
         End If
     End Sub
 
@@ -693,11 +693,11 @@ Partial Public Class DebtorPropertiesForm
         If lstAccounts.SelectedItems.Count = 0 Then
 
             'если не выделено ни одного счета, то обнуляем состояние счета
-            txtNote.Text = String.Empty
+            NoteBox.Text = String.Empty
         Else
             'выделяем выделенный счет
             Dim account As DeptorAccountDS.DeptorAccountRow = CType(lstAccounts.SelectedItems(0).Tag, DeptorAccountDS.DeptorAccountRow)
-            txtNote.Text = GetAccountNote(account)
+            NoteBox.Text = GetAccountNote(account)
         End If
     End Sub
 

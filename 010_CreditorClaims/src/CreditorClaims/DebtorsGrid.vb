@@ -15,7 +15,7 @@ Namespace CreditorClaims
         End Sub
 
         Public Overrides Function LoadData() As DataTable
-            ClearData()
+            CheckGARTAROState()
             Return DeptorDebtsBO.GetFiltered(ManProcId, "").DeptorsDebt
         End Function
     End Class

@@ -47,7 +47,7 @@ Public Class DiagnosticsSendTask
     ''' </summary>
     Private Function GetUserName() As String
         Try
-            Dim managerId As Guid = GartaroState.CurrentManagerId
+            Dim managerId As Guid = GartaroState.Manager_ID
 
             ' If no manager is current, the last manager saved in settings is used.
             If Guid.Empty = managerId Then

@@ -131,7 +131,7 @@ Public Class ExternalBrowserControl
         PERF_LOG.InfoFormat("Начало загрузки интерфейса для {0}", Me.GetType().Name)
         ' If the section needs a debtor procedure and none is selected, an alert is shown and
         ' nothing is refreshed.
-        If GARTAROState.IsProcedureDependent AndAlso Not GARTAROState.IsDebtorProcedureSelected Then
+        If GARTAROState.IsProcedureDependent AndAlso Not GARTAROState.IsProcedureSelected Then
             ShowProcedureAlert(True)
         Else
             ' Settings are not saved while they are being applied.

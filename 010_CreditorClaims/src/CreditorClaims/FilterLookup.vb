@@ -1,4 +1,4 @@
-Imports GARTARO.Filters.Core
+Imports GALRIRIX.Filters.Interface
 
 Namespace CreditorClaims
 Public Class FilterLookup

@@ -1,9 +1,9 @@
-Imports GARTARO.Filters.Core
+Imports GALRIRIX.Filters.Interface
 
 Namespace CreditorClaims
 Public Class FilterPair
-	Public Property First() As GARTARO.Filters.Core.NamedCustomDBFilter
-	Public Property Second() As GARTARO.Filters.Core.NamedCustomDBFilter
+	Public Property First() As GALRIRIX.Filters.Interface.NamedCustomDBFilter
+	Public Property Second() As GALRIRIX.Filters.Interface.NamedCustomDBFilter
 	''' <summary>
 	''' This is empty when First is Nothing, even if Second is set. Otherwise it is "a" or "a;b".
 	''' </summary>

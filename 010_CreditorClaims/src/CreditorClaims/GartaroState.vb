@@ -8,7 +8,7 @@ Namespace CreditorClaims
 ''' the licences on this computer allow (registration status, support and trial dates) and how
 ''' the database stands, each in the words of the screen that asks.
 ''' </summary>
-Public Class GartaroState
+Partial Public Class GartaroState
     Inherits GALRIRIX.Common.UI.Base.BaseState
 
     Public Sub New(ByVal view As GALRIRIX.Common.UI.Base.IView)
@@ -130,6 +130,40 @@ Public Class GartaroState
     Public Shared Sub CheckChangeDB()
         _statusKnown = False
     End Sub
+
+    ''' <summary>The version of the database the program works on.</summary>
+    Public Shared ReadOnly Property ConnectedDBVersion As GARTAROVersion
+        Get
+            Return GALRIRIX.GARTARO.DBUpdate.Controllers.DBUpdateController.GetDBVersion(DB.g_Connection)
+        End Get
+    End Property
+
+    ''' <summary>The version of the database this program needs.</summary>
+    Public Shared ReadOnly Property DBVersionApp As GARTAROVersion
+        Get
+            Return GALRIRIX.GARTARO.DBUpdate.Controllers.DBUpdateController.GetLastDBVersion()
+        End Get
+    End Property
+
+    ''' <summary>The version of the main database (the one the settings name, also while a local copy
+    ''' is worked on); its Version is Nothing when the main database can't be read.</summary>
+    Public Shared ReadOnly Property DBMasterVersion As GARTAROVersion
+        Get
+            Try
+                Using conn = DB.GetMSAccessConnection(Settings.Instance.ADBPath)
+                    conn.Open()
+                    Return GALRIRIX.GARTARO.DBUpdate.Controllers.DBUpdateController.GetDBVersion(conn)
+                End Using
+            Catch ex As Exception
+                Return New GARTAROVersion(String.Empty)
+            End Try
+        End Get
+    End Property
+
+    ''' <summary>Every release of the program with the database version it brings.</summary>
+    Public Shared Function llu() As List(Of VersionRelease)
+        Return GALRIRIX.GARTARO.DBUpdate.Controllers.DBUpdateController.GetReleaseVersions.ToList()
+    End Function
 #End Region
 
 #Region " SQL trace "

@@ -1,5 +1,5 @@
 Imports log4net
-Imports GARTARO.Filters.Core
+Imports GALRIRIX.Filters.Interface
 Imports GALRIRIX.GARTARO.UIBase
 Imports GALRIRIX.GARTARO.UI
 Imports GALRIRIX.GARTARO.Common
@@ -194,7 +194,7 @@ Namespace CreditorClaims
     Public Overrides Sub RefreshView()
       ' For a procedure-dependent section with no debtor procedure selected, the grid is not
       ' filled and settings are not saved.
-      If GARTAROState.IsProcedureDependent AndAlso Not GARTAROState.IsDebtorProcedureSelected Then
+      If GARTAROState.IsProcedureDependent AndAlso Not GARTAROState.IsProcedureSelected Then
         ' Не можем заполнить грид
         ShowProcedureAlert(True)
         Return
@@ -250,7 +250,7 @@ Namespace CreditorClaims
     Private Sub SetGridData(ByVal withSelect As Boolean)
       OptimizationLog.InfoFormat("Начало загрузки грида для {0}", Me.GetType.Name)
 
-      Dim settings As SectionSettings = UserSettings.Instance.GetSafeSectionSettings(GridName, CreditorClaims.GartaroState.ExtentedFilterType)
+      Dim settings As SectionSettings = UserSettings.Instance.GetSafeSectionSettings(GridName, CreditorClaims.GartaroState.UserName)
 
       If settings.Grid Is Nothing Then
         ' Восстанавливаем настройки грида по умолчанию
@@ -354,7 +354,7 @@ Namespace CreditorClaims
     Public Overrides Sub SaveSettings()
       If ContentViewState.CurrentGridSettings IsNot Nothing Then
         ContentViewState.CurrentGridSettings.Save(ContentViewState.GridControl.Grid)
-        Dim settings As SectionSettings = UserSettings.Instance.GetSafeSectionSettings(GridName, CreditorClaims.GartaroState.ExtentedFilterType)
+        Dim settings As SectionSettings = UserSettings.Instance.GetSafeSectionSettings(GridName, CreditorClaims.GartaroState.UserName)
         settings.Grid = ContentViewState.CurrentGridSettings
         ' если не получилось сохранить настройки ширины колонок, то хер с ними!
         Try
@@ -377,9 +377,9 @@ Namespace CreditorClaims
     Public Sub InitDefaultGridSettings()
       ' Группируем на первый уровень вложенности, по которому группируется по дефолту
       Dim res As GridSettings
-      res = UserSettings.Instance.GetGridSettings(GridName, CreditorClaims.GartaroState.ExtentedFilterType, "По умолчанию")
+      res = UserSettings.Instance.GetGridSettings(GridName, CreditorClaims.GartaroState.UserName, "По умолчанию")
       If res Is Nothing Then
-        res = UserSettings.Instance.NewGridSettings(GridName, CreditorClaims.GartaroState.ExtentedFilterType, "По умолчанию", True)
+        res = UserSettings.Instance.NewGridSettings(GridName, CreditorClaims.GartaroState.UserName, "По умолчанию", True)
       End If
       res.DefaultSettings = DefaultGridSettings
       res.Update()
@@ -395,10 +395,10 @@ Namespace CreditorClaims
       ' column. All of them are written with a single Save after the loop.
       If DefaultGroups Is Nothing = False Then
         For Each gi As GroupingInfo In DefaultGroups
-          res = UserSettings.Instance.GetGridSettings(GridName, CreditorClaims.GartaroState.ExtentedFilterType, gi.Name)
+          res = UserSettings.Instance.GetGridSettings(GridName, CreditorClaims.GartaroState.UserName, gi.Name)
 
           If res Is Nothing Then
-            res = UserSettings.Instance.NewGridSettings(GridName, CreditorClaims.GartaroState.ExtentedFilterType, gi.Name, True)
+            res = UserSettings.Instance.NewGridSettings(GridName, CreditorClaims.GartaroState.UserName, gi.Name, True)
           End If
 
           res.DefaultSettings = DefaultGridSettings
@@ -419,7 +419,7 @@ Namespace CreditorClaims
     Public ReadOnly Property DefaultGridSettings As GridSettings
       Get
         ' Настройки грида по умолчанию
-        Dim defaultSettings As GridSettings = New GridSettings(GridName, CreditorClaims.GartaroState.ExtentedFilterType, "По умолчанию", True)
+        Dim defaultSettings As GridSettings = New GridSettings(GridName, CreditorClaims.GartaroState.UserName, "По умолчанию", True)
         ' Колонки по умолчанию
 
         GridHelper.FillGridSettings(defaultSettings, DefaultColumns)
@@ -712,7 +712,7 @@ Namespace CreditorClaims
       Try
         If ContentViewState.CurrentFilter IsNot Nothing Then
 
-          Dim currentFilterSettings = UserSettings.Instance.GetSafeFilterSettings(GridName, ContentViewState.CurrentFilter.Name, CreditorClaims.GartaroState.ExtentedFilterType)
+          Dim currentFilterSettings = UserSettings.Instance.GetSafeFilterSettings(GridName, ContentViewState.CurrentFilter.Name, CreditorClaims.GartaroState.UserName)
 
           ' Parameters of both filters go into one FilterSettings keyed by field id. An existing
           ' entry is reused, otherwise one is added. If both filters share an id, the second

@@ -114,7 +114,7 @@ Public Class LegendGridForm
 	Public Overrides Sub RefreshView()
         ' Outside this case the alert text is cleared and the base refresh runs. Inside it, the
         ' base refresh is skipped.
-        If GARTAROState.IsProcedureDependent AndAlso GARTAROState.IsDebtorProcedureSelected AndAlso Not GARTAROState.IsBuilderDeptor Then
+        If GARTAROState.IsProcedureDependent AndAlso GARTAROState.IsProcedureSelected AndAlso Not GARTAROState.IsBuilderDeptor Then
             lblProcedureAlert.Text = "Реестр требований о передаче жилых помещений доступен только для процедур банкротства должников-застройщиков."
             ShowProcedureAlert(True)
         Else

@@ -7,7 +7,7 @@ Namespace CreditorClaims
 ''' Checks the licence: the one kept in the licence file and the licence server's. The server
 ''' can't be had here: each request to it is refused, so no licence is activated online.
 ''' </summary>
-Friend Class LicenseChecker
+Partial Friend Class LicenseChecker
 
     Private Shared ReadOnly log As log4net.ILog = log4net.LogManager.GetLogger(GetType(LicenseChecker))
 
@@ -94,5 +94,62 @@ Friend Class LicenseChecker
         RequestServer("PostStatistic")
     End Sub
 
+    ''' <summary>The date of this launch fits the trial licence.</summary>
+    Friend Shared Function IsLaunchDateValid() As Boolean
+        Return IsLicenseCorrect()
+    End Function
+
+    ''' <summary>The online licence is a subscription (it names its end).</summary>
+    Friend Shared Function UseSubscription() As Boolean
+        Return LicenseService.License IsNot Nothing AndAlso Not String.IsNullOrEmpty(LicenseService.License.subscription_date_end)
+    End Function
+
+    ''' <summary>Where a licence is ordered: a letter to the sales address.</summary>
+    Friend Shared Function LinkOrder() As String
+        Return "mailto:" & GALRIRIX.GARTARO.Common.Settings.Instance.InfoEmail
+    End Function
+
+    ''' <summary>Buying a key: the order letter.</summary>
+    Friend Shared Sub kvd()
+        Process.Start(LinkOrder())
+    End Sub
+
+    ''' <summary>The support: a letter to the support address.</summary>
+    Friend Shared Sub VisitSupportSite()
+        Process.Start("mailto:" & GALRIRIX.GARTARO.Common.Settings.Instance.SupportEmail)
+    End Sub
+
+    Friend Shared Sub ShowAPTOnline()
+        VisitSupportSite()
+    End Sub
+
+    ''' <summary>The activation of the support: its form.</summary>
+    Friend Shared Sub ShowSupportActivation()
+        Using form As New SupportActivationForm()
+            form.ShowDialog()
+        End Using
+    End Sub
+
+    Friend Shared Sub ShowActivateSupport()
+        ShowSupportActivation()
+    End Sub
+
+    ''' <summary>Tells the licence server of a procedure's change.</summary>
+    Friend Shared Sub SetManprocLastUpdate(ByVal managerId As Guid, ByVal manProcId As Guid)
+        RequestServer("SetManprocLastUpdate")
+    End Sub
+
+    ''' <summary>Registers an imported procedure with the licence server (read-only until it answers).</summary>
+    Friend Shared Sub ReadOnlyInitialize(ByVal managerId As Guid, ByVal manProcId As Guid)
+        RequestServer("ReadOnlyInitialize")
+    End Sub
+
 End Class
+
+''' <summary>What the licence lets be done with a procedure.</summary>
+Public Enum ValidationState
+    Valid = 0
+    WarningState
+    ReadOnlyState
+End Enum
 End Namespace

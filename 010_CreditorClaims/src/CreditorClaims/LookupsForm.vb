@@ -70,7 +70,7 @@ Public Class LookupsForm
             AddLookup(lvCustomGroupName, "G", True)
             ' Refreshes the personal item report if it is open, so it picks up the changed group
             ' list.
-            If GARTAROState.CurrentReportName = "PersonalItemList" Then
+            If GARTAROState.CurrentSection = "PersonalItemList" Then
                 GARTAROBaseController.Instance.DoCommand("Refresh")
             End If
 
@@ -100,7 +100,7 @@ Public Class LookupsForm
         If lvPassport.Visible Then AddLookup(lvPassport, "P", False) : Return
         If lvCustomGroupName.Visible Then
             AddLookup(lvCustomGroupName, "G", False)
-            If GARTAROState.CurrentReportName = "PersonalItemList" Then
+            If GARTAROState.CurrentSection = "PersonalItemList" Then
                 GARTAROBaseController.Instance.DoCommand("Refresh")
             End If
             Return
@@ -126,7 +126,7 @@ Public Class LookupsForm
         If lvPassport.Visible Then DeleteLookup(lvPassport, "P") : Return
         If lvCustomGroupName.Visible Then
             DeleteLookup(lvCustomGroupName, "G")
-            If GARTAROState.CurrentReportName = "PersonalItemList" Then
+            If GARTAROState.CurrentSection = "PersonalItemList" Then
                 GARTAROBaseController.Instance.DoCommand("Refresh")
             End If
             Return

@@ -68,17 +68,17 @@ Public Class MailController
             Case "MailInSection"
                 ' Each case is true only when the current section equals the command name. These
                 ' strings must stay identical to the ids of the section actions in MailActions.
-                Return MyBase.GARTAROState.faa = "MailInSection"
+                Return MyBase.GARTAROState.CurrentSection = "MailInSection"
             Case "MailOutSection"
-                Return MyBase.GARTAROState.faa = "MailOutSection"
+                Return MyBase.GARTAROState.CurrentSection = "MailOutSection"
             Case "MailRegistrySection"
-                Return MyBase.GARTAROState.faa = "MailRegistrySection"
+                Return MyBase.GARTAROState.CurrentSection = "MailRegistrySection"
             Case "MailAgreementSection"
-                Return MyBase.GARTAROState.faa = "MailAgreementSection"
+                Return MyBase.GARTAROState.CurrentSection = "MailAgreementSection"
             Case "MailOrderSection"
-                Return MyBase.GARTAROState.faa = "MailOrderSection"
+                Return MyBase.GARTAROState.CurrentSection = "MailOrderSection"
             Case "MailOtherSection"
-                Return MyBase.GARTAROState.faa = "MailOtherSection"
+                Return MyBase.GARTAROState.CurrentSection = "MailOtherSection"
             Case Else
                 Return MyBase.CheckedCommand(command)
         End Select
@@ -201,7 +201,7 @@ Public Class MailController
 
         ''' <summary>
         ''' The ActionTypes.Section ids below are the values CheckedCommand compares with
-        ''' GARTAROState.faa.
+        ''' GARTAROState.CurrentSection.
         ''' </summary>
         Public Shared MailInSectionAction As Action = New Action("MailInSection", "Входящие", "income.gif", ActionTypes.Section)
 

@@ -32,7 +32,7 @@ Partial Public Class MainForm2
         '' временно, до введения типов субъектов
         mnuServiceManagers.Visible = False
 
-        Dim windowsVersion = GALRIRIX.GARTARO.Common.CS.SystemUtils.GetWindowsVersion
+        Dim windowsVersion = GALRIRIX.Common.SystemUtils.GetWindowsVersion
 
         '' Временно для 7 и выше. Для XP не срабатывает всплывающая подсказка
         If windowsVersion <> 1 AndAlso

@@ -1,5 +1,5 @@
 Imports System.Data.OleDb
-Imports Interop = GALRIRIX.GARTARO.Interop
+Imports GALRIRIX.GARTARO.Interop
 Imports GALRIRIX.GARTARO.Data.SearchObjectsDS
 Imports GALRIRIX.GARTARO.Data
 Imports GALRIRIX.GARTARO.Data.BO
@@ -364,7 +364,7 @@ Partial Public Class MainMenuController
 
         ' With no procedure row, nothing opens and no message is shown.
         If (ds.ManagerProcedure.Count > 0) Then
-            Interop.Arbitr.OpenPageOfActOnArbitr(ds.ManagerProcedure(0).verdict_def_id)
+            Arbitr.OpenPageOfActOnArbitr(ds.ManagerProcedure(0).verdict_def_id)
         End If
     End Sub
 
@@ -426,16 +426,16 @@ Partial Public Class MainMenuController
     End Sub
 
     Public Sub ExportContacts()
-        Dim mes = New Interop.ContactExport.Home()
+        Dim mes = New ContactExport.Home()
 
         For Each item In ContactBO.GetAll("").Contact
             ' Only contacts of the Person type become persons. Every other type is exported as an
             ' organization.
             If item.type_id = DBCommon.GetGuid(DBCommon.ContactType.Person) Then
-                Dim newPerson = New Interop.ContactExport.Person(item)
+                Dim newPerson = New ContactExport.Person(item)
                 mes.Contragents.Add(newPerson)
             Else
-                Dim newOrganization = New Interop.ContactExport.Organization(item)
+                Dim newOrganization = New ContactExport.Organization(item)
                 mes.Contragents.Add(newOrganization)
             End If
         Next
@@ -479,7 +479,7 @@ Partial Public Class MainMenuController
         ' With no procedure row for this debtor and procedure, nothing is exported and no message
         ' is shown.
         If t_man.ManagerProcedure.Count > 0 Then
-            Dim form = New Interop.FormExportProcedure(
+            Dim form = New FormExportProcedure(
                 DeptorBO.GetDeptorName(GARTAROState.DebtorID, Nothing, Nothing), t_man.ManagerProcedure(0).p_shortname,
                 t_man.ManagerProcedure(0).manproc_id,
                 GARTAROState.DebtorID, t_man.ManagerProcedure(0).manager_id, GARTAROState.ProcedureID, GartaroState.DBMasterVersion.Version.ToString())
@@ -506,7 +506,7 @@ Partial Public Class MainMenuController
             End If
         End If
 
-        Interop.Efir.EfirAuth(GartaroState.ProjectGroupId)
+        Efir.EfirAuth(GartaroState.ProjectGroupId)
     End Sub
 
     Public Sub SendAssemblyMessage()
@@ -527,7 +527,7 @@ Partial Public Class MainMenuController
         Else
             Dim assAdapter = New AssemblyAdapter(GARTAROState.ManProcId, assRow.assembly_date, assRow.type)
 
-            Interop.Efir.AssemblyMessage(assAdapter,
+            Efir.AssemblyMessage(assAdapter,
                                                  GartaroState.ProjectGroupId,
                                                  GARTAROState.ProcedureID,
                                                  GARTAROState.DebtorID,
@@ -565,7 +565,7 @@ Partial Public Class MainMenuController
             ManagerProcedureBO.Update(ds, Nothing)
 
             ' Only the edited message text is posted, not the whole serialized data.
-            Interop.Efir.PostFedresursMessage(GARTAROState.ManProcId, messageController.MessageData.Message.EditedText, Nothing)
+            Efir.PostFedresursMessage(GARTAROState.ManProcId, messageController.MessageData.Message.EditedText, Nothing)
             SendDatamartStatistic(CType(26, DM.DMStatisticSections))
             ' The introduction action is sent only after a confirmed post, using the caller's vel
             ' value unchanged.
@@ -582,7 +582,7 @@ Partial Public Class MainMenuController
             Return
         End If
 
-        Interop.Efir.PostEfirMessage(GartaroState.ProjectGroupId, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, Nothing)
+        Efir.PostEfirMessage(GartaroState.ProjectGroupId, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, Nothing)
         SendDatamartStatistic(CType(26, DM.DMStatisticSections))
     End Sub
 
@@ -595,7 +595,7 @@ Partial Public Class MainMenuController
             Return
         End If
 
-        Interop.Efir.PostTradeMessage(GartaroState.ProjectGroupId, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, "")
+        Efir.PostTradeMessage(GartaroState.ProjectGroupId, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, "")
 
         SendDatamartStatistic(CType(26, DM.DMStatisticSections))
     End Sub
@@ -609,7 +609,7 @@ Partial Public Class MainMenuController
             Return
         End If
 
-        Interop.Efir.CreateNewDeptor(GartaroState.ProjectGroupId, GARTAROState.DebtorID, GARTAROState.ProcedureID)
+        Efir.CreateNewDeptor(GartaroState.ProjectGroupId, GARTAROState.DebtorID, GARTAROState.ProcedureID)
     End Sub
 
     Public Sub ShowMessageHint()
@@ -647,7 +647,7 @@ Partial Public Class MainMenuController
                 Return
             End If
 
-            Interop.Efir.AssemlbyResultMessage(adapter,
+            Efir.AssemlbyResultMessage(adapter,
                                                  GartaroState.ProjectGroupId, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, Nothing)
 
             SendDatamartStatistic(CType(26, DM.DMStatisticSections))
@@ -675,7 +675,7 @@ Partial Public Class MainMenuController
             If Not adapter.Done And Not adapter.Incomplete Then
                 Alert.Info(GARTAROState.MainForm, "Для подачи данного сообщения на ЕФРСБ необходимо, чтобы текущее заседание комитета кредиторов имело статуc ""Проведено"" или ""Не состоялось""")
             Else
-                Interop.Efir.CommAssemblyResultMessage(adapter,
+                Efir.CommAssemblyResultMessage(adapter,
                                                  GartaroState.ProjectGroupId, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
             End If
         Else
@@ -703,7 +703,7 @@ Partial Public Class MainMenuController
         Else
             Dim assAdapter = New AssemblyAdapter(GARTAROState.ManProcId, assRow.assembly_date, assRow.type)
 
-            Interop.Efir.CommAssemblyMessage(assAdapter,
+            Efir.CommAssemblyMessage(assAdapter,
                                                      GartaroState.ProjectGroupId,
                                                      GARTAROState.ProcedureID,
                                                      GARTAROState.DebtorID,
@@ -729,7 +729,7 @@ Partial Public Class MainMenuController
             Alert.Info(GARTAROState.MainForm, "В систему не внесены данные о текущем собрании работников")
         Else
             Dim assAdapter = New AssemblyAdapter(GARTAROState.ManProcId, assRow.assembly_date, assRow.type)
-            Interop.Efir.WorkerAssemblyMessage(assAdapter,
+            Efir.WorkerAssemblyMessage(assAdapter,
                                        GartaroState.ProjectGroupId,
                                        GARTAROState.ProcedureID,
                                        GARTAROState.DebtorID,

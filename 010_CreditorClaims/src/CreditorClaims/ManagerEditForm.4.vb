@@ -132,7 +132,7 @@ Namespace CreditorClaims
 				If IsModified Then
 					' Create returns the new key and stores it in ManagerGuid. The contact, header
 					' and logo steps below read ManagerGuid, so they must run after this call.
-					ManagerGuid = ManagerBO.Create(ManagerData, GartaroState.LicenseId)
+					ManagerGuid = ManagerBO.Create(ManagerData, LicenseService.License.license_id)
 				Else
 					ManagerBO.Update(ManagerData)
 				End If
@@ -339,7 +339,7 @@ Namespace CreditorClaims
 		Private Sub OnPrintEnvelopeClick(sender As Object, e As EventArgs) Handles btnPrintEnvelope.Click
 			Dim envArray(0) As GALRIRIX.PrintEnvelope.Data
 			envArray(0) = New GALRIRIX.PrintEnvelope.Data
-			EnvelopeBuilder.FillEnvelopeAddress(envArray(0), GartaroState.ManagerId, Guid.Empty, AddressKind.DefaultAddress, "", False)
+			EnvelopeBuilder.FillEnvelopeAddress(envArray(0), GartaroState.Manager_ID, Guid.Empty, AddressKind.DefaultAddress, "", False)
 			' The short association name is used when it is filled, otherwise the full membership
 			' text. The address is replaced only when an association address is stored; otherwise
 			' it stays as FillEnvelopeAddress set it.

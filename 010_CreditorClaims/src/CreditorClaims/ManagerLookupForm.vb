@@ -118,7 +118,7 @@ Public Class ManagerLookupForm
         For Each The_datarow As Xceed.Grid.DataRow In ManagerSelectorGrid.Grid.DataRows
             Dim The_managerid As Guid = CType(The_datarow.Cells("manager_id").Value, Guid)
 
-            If The_managerid = GartaroState.CurrentManagerID Then
+            If The_managerid = GartaroState.Manager_ID Then
                 ManagerSelectorGrid.Grid.SelectedRows.Clear()
                 ManagerSelectorGrid.Grid.SelectedRows.Add(The_datarow)
                 ManagerSelectorGrid.Grid.CurrentRow = The_datarow

@@ -692,7 +692,7 @@ Partial Public Class ManagerProcedureForm
                 End If
             End If
 
-            GartaroState.g_LastOpenedManagerID = _managerId
+            GartaroState.Manager_ID = _managerId
 
             Me.DialogResult = Windows.Forms.DialogResult.OK
             _continueDateChanged = False

@@ -615,7 +615,7 @@ Public Class ManagerReportPreviewForm
                                   actions = JsonConvert.SerializeObject(ManagerReportData.SubsidiaryDataCollect(Me.procedureId))
 
                               Case "OpenManagerProps"
-                                  Dim managerForm As New ManagerEditForm(GartaroState.ManagerId, False)
+                                  Dim managerForm As New ManagerEditForm(GartaroState.Manager_ID, False)
                                   If managerForm.ShowDialog() = DialogResult.OK Then
                                       ' Reloaded after OK because the dialog saved changes; the
                                       ' row read before the dialog would give the old values.

@@ -543,7 +543,7 @@ Public Class ManagerSearchBridge
             ' This path closes with Cancel, unlike closeForm, which sets OK.
             safManagerSearchForm.DialogResult = DialogResult.Cancel
 
-            GartaroState.ManagerLimit()
+            GartaroState.RefreshLicenseData()
 
             LicenseChecker.OpenFormOfCongratulation(LicenseService.License.active_manager_count, String.Empty, safManagerSearchForm)
 

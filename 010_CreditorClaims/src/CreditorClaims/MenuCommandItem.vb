@@ -65,7 +65,7 @@ Namespace CreditorClaims
 #Region "Enabled правило"
         Private ReadOnly Property GetEnableProc() As Boolean
             Get
-                Return GARTAROState.IsProcedureSelect
+                Return GARTAROState.IsProcedureSelected
             End Get
         End Property
 

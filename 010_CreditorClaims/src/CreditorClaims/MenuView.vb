@@ -68,12 +68,12 @@ Public Class GartaroSectionGroup
             If m_Section.Name = "Реестр жилых помещений" Then 'Нестандартная логика для секции Реестр жилых помещений
                 ' This section is also greyed when a debtor procedure is selected and the debtor
                 ' is not a builder, not only when no procedure is selected.
-                Return Not GARTAROState.IsProcedureSelect OrElse (GARTAROState.IsDebtorProcedureSelected AndAlso Not GARTAROState.IsBuilderDeptor)
+                Return Not GARTAROState.IsProcedureSelected OrElse (GARTAROState.IsProcedureSelected AndAlso Not GARTAROState.IsBuilderDeptor)
             ElseIf m_Section.Name = "Анализ" OrElse m_Section.Name = "Конкурсная масса" OrElse
                m_Section.Name = "Делопроизводство" OrElse m_Section.Name = "Доходы/Расходы" OrElse
                m_Section.Name = "Реестр кредиторов" OrElse m_Section.Name = "Текущие требования" OrElse
                m_Section.Name = "Печать документов" OrElse m_Section.Name = "Аналитикс" Then
-                Return Not GARTAROState.IsProcedureSelect
+                Return Not GARTAROState.IsProcedureSelected
             Else
                 ' Sections not listed are never greyed out.
                 Return False

@@ -50,9 +50,9 @@ Public Class MessageCheckTask
 
             Dim debtors As DeptorDS = Nothing
             'Чтение данных
-            managers = ManagerProcedureBO.GetByManagerId(GartaroState.CurrentManagerId, False, conn)
+            managers = ManagerProcedureBO.GetByManagerId(GartaroState.Manager_ID, False, conn)
             ' Both sets are read once and then passed to every check below.
-            debtors = DeptorBO.GetByManagerId(GartaroState.CurrentManagerId, False, conn)
+            debtors = DeptorBO.GetByManagerId(GartaroState.Manager_ID, False, conn)
 
             'Проверка наличия уведомлений
             If Not CancellationPending Then

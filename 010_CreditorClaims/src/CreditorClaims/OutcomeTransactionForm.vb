@@ -398,12 +398,12 @@ Namespace CreditorClaims
                 reason = outcome("reason")
             End If
             If accountGroup("name").Equals("Собственные средства АУ") OrElse accountGroup("name").Equals("Средства АУ") Then
-                Dim managerName = ManagerBO.GetManagerName(GartaroState.CurrentManagerId, False, Nothing, False)
+                Dim managerName = ManagerBO.GetManagerName(GartaroState.Manager_ID, False, Nothing, False)
                 Dim mgr = ContactBO.ExistsByName(managerName, Guid.Empty)
                 If mgr.Contact.Count > 0 Then
                     Me.m_defaultContractorId = mgr.Contact.Item(0).contact_id
                 Else
-                    mgr = ContactBO.GetById(ContactBO.CreateContactOnBasisManager(ManagerBO.GetById(GartaroState.CurrentManagerId).Manager.Item(0), Nothing), Nothing)
+                    mgr = ContactBO.GetById(ContactBO.CreateContactOnBasisManager(ManagerBO.GetById(GartaroState.Manager_ID).Manager.Item(0), Nothing), Nothing)
                     Me.m_defaultContractorId = mgr.Contact.Item(0).contact_id
                     ContactLogger.createAMUFromManager(mgr, "", Me.m_manProcId)
                 End If

@@ -35,7 +35,7 @@ Public Class PrimaryDataGrid
     End Function
 
     Public Overrides Function CreateDialogNewObjectOfAnalytics(ByVal foundContact As ContactLite, ByVal ableProjectGroup As Boolean, Optional ByVal pro As Boolean = True) As DataRow
-        Dim full_info As ContactFull = GetContact(foundContact)
+        Dim full_info As ContactFull = GetContactJuridical(foundContact)
 
         If Not IsNothing(full_info) Then
 
@@ -66,15 +66,15 @@ Public Class PrimaryDataGrid
             End If
             newContact.ContactFullName = full_info.title
             'разбиваем адрес по составляющим и записываем адрес 
-            FillAddress(full_info, newContact.post_index, newContact.region1, newContact.city, newContact.a_address, newContact.post_index2, newContact.region2, newContact.city2, newContact.a_address2)
+            ParseAddress2(full_info, newContact.post_index, newContact.region1, newContact.city, newContact.a_address, newContact.post_index2, newContact.region2, newContact.city2, newContact.a_address2)
 
             newContact.type_id = DBCommon.GetGuid(DBCommon.ContactType.None)
             dataSet.Contact.AddContactRow(newContact)
             ContactBO.Create(dataSet, Nothing)
-            ContactLogger.Write(dataSet, "Создана запись ", CType(GARTAROBaseController.Instance, MainMenuController).GARTAROState.ManProcId)
+            ContactLogger.LogContact(dataSet, "Создана запись ", CType(GARTAROBaseController.Instance, MainMenuController).GARTAROState.ManProcId)
             If ableProjectGroup AndAlso pro AndAlso (New CreditorContactDialog(True, newContact.contact_id, ManProcId, False, False).ShowDialog() <> DialogResult.OK) Then
                 ContactBO.Delete(newContact.contact_id)
-                ContactLogger.Write(dataSet, "", ManProcId)
+                ContactLogger.LogContact(dataSet, "", ManProcId)
                 Return Nothing
             End If
             Return newContact

@@ -29,7 +29,7 @@ Namespace CreditorClaims
             _UserID = userID
             _parentForm = form
 
-            Dim manager = ManagerBO.GetById(GartaroState.ManagerId).Manager.FirstOrDefault
+            Dim manager = ManagerBO.GetById(GartaroState.Manager_ID).Manager.FirstOrDefault
             ' True only when the current manager's row exists and has a signature image. It is
             ' computed once, so a later change needs a new handler.
             HasSignImage = manager IsNot Nothing AndAlso Not manager.Issign_imageNull

@@ -97,7 +97,7 @@ Partial Public Class ProcedureExchangeForm
     Public Function GetSupportIsActive() As Boolean Implements IExternalNewProcedureExchange.GetSupportIsActive
         ' llv is called before MaxSupportDate is read. Support counts as active through the very
         ' moment of that date.
-        GartaroState.llv()
+        GartaroState.RefreshLicenseData()
         Return GartaroState.MaxSupportDate >= Date.Now()
     End Function
 
@@ -175,7 +175,7 @@ Partial Public Class ProcedureExchangeForm
     ''' </summary>
     Public Sub ShowActivateSupportForm() Implements IExternalNewProcedureExchange.ShowActivateSupportForm
         LicenseChecker.kvd()
-        GartaroState.llv()
+        GartaroState.RefreshLicenseData()
         ' The page is reloaded after the checks so that it re-reads support status.
         WebBrowser.Navigate(PathHelper.ExchangeNewProcedureHtmlPath)
         SetContextMenuItemForInputElement()

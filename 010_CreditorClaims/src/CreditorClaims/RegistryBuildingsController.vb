@@ -95,17 +95,17 @@ Namespace CreditorClaims
             Return MyBase.EnabledCommand(Command)
         End Function
         ''' <summary>
-        ''' The three section entries are radio items, checked by exact match with GARTAROState.MenuKey.
+        ''' The three section entries are radio items, checked by exact match with GARTAROState.CurrentSection.
         ''' For the archive pair, the checked item is the one EnabledCommand disables.
         ''' </summary>
         Public Overrides Function CheckedCommand(ByVal Command As String) As Boolean
             Select Case Command
                 Case "RegistryObjectBuildingsSection"
-                    Return (GARTAROState.MenuKey = "RegistryObjectBuildingsSection")
+                    Return (GARTAROState.CurrentSection = "RegistryObjectBuildingsSection")
                 Case "RegistryClaimBuildingsSection"
-                    Return (GARTAROState.MenuKey = "RegistryClaimBuildingsSection")
+                    Return (GARTAROState.CurrentSection = "RegistryClaimBuildingsSection")
                 Case "RegistryCreditorBuildingsSection"
-                    Return (GARTAROState.MenuKey = "RegistryCreditorBuildingsSection")
+                    Return (GARTAROState.CurrentSection = "RegistryCreditorBuildingsSection")
                 Case CommandNames2.ShowArchiveCommand
                     Return CType(Settings.Instance, Settings).ARegistryBShowArch
                 Case CommandNames2.HideArchiveCommand

@@ -303,7 +303,7 @@ Public Class RegistryClaimCurViewState
         End Get
     End Property
 
-    Public Overrides ReadOnly Property FilterSpec As GARTARO.Filters.Core.FilterItemsSpecs
+    Public Overrides ReadOnly Property FilterSpec As GALRIRIX.Filters.Interface.FilterItemsSpecs
         Get
             Return GALRIRIX.GARTARO.Data.FO.RegistryCurFO.F
         End Get

@@ -5,7 +5,7 @@ Imports GALRIRIX.GARTARO.Common
 Imports GALRIRIX.GARTARO.Common.CS
 Imports GALRIRIX.Common.UI.Grids
 Imports GALRIRIX.GARTARO.UIBase
-Imports GARTARO.Filters.Core
+Imports GALRIRIX.Filters.Interface
 
 
 Namespace CreditorClaims

@@ -54,15 +54,15 @@ Public Class RegistryTotalsView
 	Public Overrides Sub OnSettingsSaved()
 		' Any grid name other than "RegistryClaim grid" maps to "RegistryClaim grid".
 		Dim avaiableGridName As String = IIf(GridName = "RegistryClaim grid", "RegistryCreditor grid", "RegistryClaim grid")
-		Dim currentGridSetting = USettings.UserSettings.Instance.GetSafeSectionSettings(GridName, CreditorClaims.GartaroState.fat)
-		Dim avaiableGridSetting = USettings.UserSettings.Instance.GetSafeSectionSettings(avaiableGridName, CreditorClaims.GartaroState.fat)
+		Dim currentGridSetting = USettings.UserSettings.Instance.GetSafeSectionSettings(GridName, CreditorClaims.GartaroState.UserName)
+		Dim avaiableGridSetting = USettings.UserSettings.Instance.GetSafeSectionSettings(avaiableGridName, CreditorClaims.GartaroState.UserName)
 		If ContentViewState.CurrentFilter IsNot Nothing AndAlso currentGridSetting.Filter IsNot Nothing Then
 			If (currentGridSetting.Filter.Name.Contains("очеред") OrElse currentGridSetting.Filter.Name.Contains("за реестром")) AndAlso (avaiableGridSetting.Filter Is Nothing OrElse avaiableGridSetting.Filter.Name.Contains("очеред") OrElse avaiableGridSetting.Filter.Name.Contains("за реестром")) Then
 				' The sibling's old filter settings are deleted before they are replaced.
 				If avaiableGridSetting.Filter IsNot Nothing Then
 					USettings.UserSettings.Instance.DeleteFilterSettings(avaiableGridSetting.Filter.Key)
 				End If
-				Dim avaiableFilter = USettings.UserSettings.Instance.GetSafeFilterSettings(avaiableGridName, ContentViewState.CurrentFilter.Name, CreditorClaims.GartaroState.fat)
+				Dim avaiableFilter = USettings.UserSettings.Instance.GetSafeFilterSettings(avaiableGridName, ContentViewState.CurrentFilter.Name, CreditorClaims.GartaroState.UserName)
 				avaiableGridSetting.Filter = avaiableFilter
 				avaiableGridSetting.Filter.FilterParams.Clear()
 				Dim i As Integer = 0

@@ -40,7 +40,7 @@ Public Class RussianPostService
     ''' </summary>
     Private Shared Function GetApiToken() As String
         Dim token As String = String.Empty
-        Dim manager As GALRIRIX.GARTARO.Data.ManagerDS = GALRIRIX.GARTARO.Data.BO.ManagerBO.GetById(GartaroState.fas)
+        Dim manager As GALRIRIX.GARTARO.Data.ManagerDS = GALRIRIX.GARTARO.Data.BO.ManagerBO.GetById(GartaroState.Manager_ID)
         If manager.Manager.Count > 0 AndAlso manager.Manager(0).russian_post_token <> String.Empty Then
             token = GALRIRIX.GARTARO.Common.Util.DecriptString(manager.Manager(0).russian_post_token.Trim())
         End If
@@ -55,7 +55,7 @@ Public Class RussianPostService
     ''' </summary>
     Private Shared Function GetUserToken() As String
         Dim token As String = String.Empty
-        Dim manager As GALRIRIX.GARTARO.Data.ManagerDS = GALRIRIX.GARTARO.Data.BO.ManagerBO.GetById(GartaroState.fas)
+        Dim manager As GALRIRIX.GARTARO.Data.ManagerDS = GALRIRIX.GARTARO.Data.BO.ManagerBO.GetById(GartaroState.Manager_ID)
         If manager.Manager.Count > 0 AndAlso manager.Manager(0).russian_post_login <> String.Empty AndAlso
             manager.Manager(0).russian_post_password <> String.Empty Then
             token = Convert.ToBase64String(Text.Encoding.UTF8.GetBytes(manager.Manager(0).russian_post_login.Trim() + ":" +
@@ -81,14 +81,14 @@ Public Class RussianPostService
     ''' With no manager record it returns False without asking.
     ''' </summary>
     Public Shared Function EnsureAuthorized(owner As System.Windows.Forms.IWin32Window) As Boolean
-        Dim manager As GALRIRIX.GARTARO.Data.ManagerDS = GALRIRIX.GARTARO.Data.BO.ManagerBO.GetById(GartaroState.fas)
+        Dim manager As GALRIRIX.GARTARO.Data.ManagerDS = GALRIRIX.GARTARO.Data.BO.ManagerBO.GetById(GartaroState.Manager_ID)
         If manager.Manager.Count > 0 Then
             If manager.Manager(0).russian_post_password = String.Empty OrElse
                 manager.Manager(0).russian_post_login = String.Empty OrElse
                 manager.Manager(0).russian_post_token = String.Empty Then
                 If GALRIRIX.GARTARO.Common.Alert.YesNo(owner, "Для работы с Почтой России необходимо заполнить данные для авторизации. " & vbNewLine & vbNewLine &
                                        "Заполнить данные?") Then
-                    If New ManagerEditForm(GartaroState.fas, False).ShowInsuranceTab() = DialogResult.OK Then
+                    If New ManagerEditForm(GartaroState.Manager_ID, False).ShowInsuranceTab() = DialogResult.OK Then
                         ApplyTokens()
                     End If
                 End If

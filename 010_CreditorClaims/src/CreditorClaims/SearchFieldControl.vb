@@ -63,7 +63,7 @@ Public Class AssemblySource
     End Sub
 
     Private Function AssemblyAdapter() As GALRIRIX.GARTARO.Model.Assembly.AssemblyAdapter
-        Dim managerProcedureDS As GALRIRIX.GARTARO.Data.ManagerProcedureDS = GALRIRIX.GARTARO.Data.BO.ManagerProcedureBO.GetById(CreditorClaims.GartaroState.Connection, Me.GARTAROState.ProcedureID, Me.GARTAROState.DebtorID)
+        Dim managerProcedureDS As GALRIRIX.GARTARO.Data.ManagerProcedureDS = GALRIRIX.GARTARO.Data.BO.ManagerProcedureBO.GetById(CreditorClaims.GartaroState.Manager_ID, Me.GARTAROState.ProcedureID, Me.GARTAROState.DebtorID)
 
 
         ' id собрания по данной секции

@@ -77,7 +77,7 @@ Public Class SubsidiaryBridge
     End Function
 
     Public Function GetSupportIsActive() As Boolean Implements ISubsidiaryBridge.GetSupportIsActive
-        GartaroState.RefreshSupportInfo()
+        GartaroState.RefreshLicenseData()
         ' Only the date parts are compared, so support counts as active for the whole of its last
         ' day.
         Return GartaroState.MaxSupportDate.Date >= Date.Now.Date
@@ -87,7 +87,7 @@ Public Class SubsidiaryBridge
         LicenseChecker.ShowSupportActivation()
         ' Support info is reloaded after activation, so a later GetSupportIsActive reflects the
         ' result.
-        GartaroState.RefreshSupportInfo()
+        GartaroState.RefreshLicenseData()
 
     End Sub
 
@@ -127,7 +127,7 @@ Public Class SubsidiaryBridge
                             Try
                                 Dim projGroup As GARTARO.Domain.ProjectGroup = GARTARO.Data.CS.UserPermission.ProjectGroupController.Instance.GetByManProcId(manProcId)
 
-                                If Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, projGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.[Update]) Then
+                                If Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, projGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.[Update]) Then
                                     GALRIRIX.GARTARO.Common.Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughAccessLevel())
                                     Return
                                 End If
@@ -187,8 +187,8 @@ Public Class SubsidiaryBridge
         Dim ds = New GALRIRIX.GARTARO.CaseBook.DataTransferSettings()
         ds.Procedures = procedures
         ds.GARTAROVersion = GALRIRIX.GARTARO.Common.Settings.Instance.PRODUCT_VERSION_FULL.ToString()
-        ds.ManagerId = GartaroState.CurrentManagerId
-        ds.UserId = GartaroState.CurrentUser.Id
+        ds.ManagerId = GartaroState.Manager_ID
+        ds.UserId = GartaroState.CurrentUser2.Id
         ds.SaveCourtDocs = False
         ds.GetCourtDates = False
         ds.AddEfirOutcomes = False

@@ -39,8 +39,8 @@ Public Class SummaryPanel
         ' "RegistryClaimCur grid".
         Dim grid As String = IIf(GridName = "RegistryClaimCur grid", "RegistryCreditorCur grid", "RegistryClaimCur grid")
 
-        Dim currentSection As USettings.SectionSettings = USettings.UserSettings.Instance.GetSafeSectionSettings(GridName, GartaroState.RegistryClaimCur)
-        Dim anotherSection As USettings.SectionSettings = USettings.UserSettings.Instance.GetSafeSectionSettings(grid, GartaroState.RegistryClaimCur)
+        Dim currentSection As USettings.SectionSettings = USettings.UserSettings.Instance.GetSafeSectionSettings(GridName, GartaroState.UserName)
+        Dim anotherSection As USettings.SectionSettings = USettings.UserSettings.Instance.GetSafeSectionSettings(grid, GartaroState.UserName)
 
         ' With no active filter, both grids are cleared so they stay in step.
         If ContentViewState.CurrentFilter Is Nothing Then
@@ -54,7 +54,7 @@ Public Class SummaryPanel
         If Not anotherSection.Filter Is Nothing Then
             USettings.UserSettings.Instance.DeleteFilterSettings(anotherSection.Filter.Key)
         End If
-        Dim filterSettings As USettings.FilterSettings = USettings.UserSettings.Instance.GetSafeFilterSettings(grid, ContentViewState.CurrentFilter.Name, GartaroState.RegistryClaimCur)
+        Dim filterSettings As USettings.FilterSettings = USettings.UserSettings.Instance.GetSafeFilterSettings(grid, ContentViewState.CurrentFilter.Name, GartaroState.UserName)
         anotherSection.Filter = filterSettings
         ' Cleared so that only the parameters copied below remain.
         anotherSection.Filter.FilterParams.Clear()

@@ -118,13 +118,13 @@ Namespace CreditorClaims
             Dim contactByName As ContactDS
             Dim managerContactId As Guid
             If DirectCast(cmbAccountTarget.SelectedItem, GALRIRIX.GARTARO.DataUtils.NameIdComboItem).Name.Equals("Собственные средства АУ") Then
-                Dim managerName As String = ManagerBO.GetManagerName(GartaroState.CurrentManagerId, False, Nothing, False)
+                Dim managerName As String = ManagerBO.GetManagerName(GartaroState.Manager_ID, False, Nothing, False)
                 managerContactId = Guid.Empty
                 contactByName = ContactBO.ExistsByName(managerName, managerContactId)
                 If (contactByName.Contact.Count > 0) Then
                     Me.ContactId = contactByName.Contact(0).contact_id
                 Else
-                    contactByName = ContactBO.GetById(ContactBO.CreateContactOnBasisManager(ManagerBO.GetById(GartaroState.CurrentManagerId).Manager(0), Nothing), Nothing)
+                    contactByName = ContactBO.GetById(ContactBO.CreateContactOnBasisManager(ManagerBO.GetById(GartaroState.Manager_ID).Manager(0), Nothing), Nothing)
 
                     Me.ContactId = contactByName.Contact(0).contact_id
 

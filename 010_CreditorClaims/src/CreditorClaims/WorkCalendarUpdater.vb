@@ -31,7 +31,7 @@ Public Class WorkCalendarUpdater
             Dim client = New gartaro.datamart.Client($"{Settings.Instance.DataMartLink}/api.php")
             ' Authorises with the licence id and the contract number as token; on failure nothing
             ' is downloaded.
-            Dim success = New Interop.Datamart.DatamartAuthHelper(DB.g_Connection).TryAuthBySettings(client, GartaroState.fas, license, token, GALRIRIX.GARTARO.Common.Common.g_IsEnterprise)
+            Dim success = New Interop.Datamart.DatamartAuthHelper(DB.g_Connection).TryAuthBySettings(client, GartaroState.Manager_ID, license, token, GALRIRIX.GARTARO.Common.Common.g_IsEnterprise)
 
             If success Then
                 ' The storage root is set before the update so the calendar files go to the

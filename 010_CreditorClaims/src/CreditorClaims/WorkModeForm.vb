@@ -44,7 +44,7 @@ Public Class WorkModeForm
 
     Private Sub btnChooseDB_Click(sender As Object, e As EventArgs) Handles btnChooseDB.Click
         Dim x As New AdminForm()
-        x.Controller.DialogChooseDBAfterActivation(Me)
+        DirectCast(x.Controller, GALRIRIX.GARTARO.ServiceAdmin.AdminController).DialogChooseDBAfterActivation(Me)
     End Sub
 End Class
 End Namespace

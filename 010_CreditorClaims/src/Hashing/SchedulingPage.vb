@@ -72,13 +72,13 @@ Namespace Hashing
             If Common.g_IsEnterprise Then
                 _arData = ManagerProcedureBO.GetAll(Nothing)
             Else
-                _arData = ManagerProcedureBO.GetByManagerId(GartaroState.ManagerId, Nothing)
+                _arData = ManagerProcedureBO.GetByManagerId(GartaroState.Manager_ID, Nothing)
             End If
 
             m_workCalendarManager = New WorkCalendarManager(Settings.Instance.AConnectedFMRoot)
 
             ' The client is bound to the user current at load time.
-            _googleCalendarClient = New GoogleCalendarClient(GartaroState.CurrentUser.Id)
+            _googleCalendarClient = New GoogleCalendarClient(GartaroState.CurrentUser2.Id)
 
             ' Set before Navigate so page scripts can call this object through window.external as
             ' soon as the page loads.
@@ -168,7 +168,7 @@ Namespace Hashing
             If Common.g_IsEnterprise Then
                 Dim permissionController As New UserPermissionController(DB.g_Connection)
 
-                Dim availableProjectGroup = permissionController.GetAvailableProjectGroup(GartaroState.CurrentUser, OperationPermission.Read)
+                Dim availableProjectGroup = permissionController.GetAvailableProjectGroup(GartaroState.CurrentUser2, OperationPermission.Read)
                 avalibleProceduresId = permissionController.GetAvailableProceduresIdByProjectGroupList(availableProjectGroup)
             End If
 
@@ -392,7 +392,7 @@ Namespace Hashing
             Dim syncId = resultArg.Id
             ' A new sync object per run, bound to the current user. It is kept in a field so
             ' Release can cancel it.
-            _googleCalendarSync = New GoogleCalendarSync(GartaroState.CurrentUser.Id)
+            _googleCalendarSync = New GoogleCalendarSync(GartaroState.CurrentUser2.Id)
             _googleCalendarSync.SyncSourceForGA = GA_ACTION_SYNC_SOURCE
 
             AddHandler _googleCalendarSync.DownloadEnded, AddressOf _googleCalendarSync_DownloadEnded
@@ -480,7 +480,7 @@ Namespace Hashing
         ''' <returns></returns>
         ''' <remarks></remarks>
         Public Function GetSchedullerOptions() As String Implements ISchedullerExternal.GetSchedullerOptions
-            Dim dClientSettings As UserDS = UserBO.GetById(GartaroState.CurrentUser.Id)
+            Dim dClientSettings As UserDS = UserBO.GetById(GartaroState.CurrentUser2.Id)
             ' Stored options are returned unchanged. A missing user, a null value or an empty
             ' string falls back to defaults with all three sync flags on.
             If (dClientSettings.User.Count > 0 AndAlso Not dClientSettings.User(0).Isscheduller_optionsNull) Then
@@ -617,7 +617,7 @@ Namespace Hashing
                     .IsUnread = True,
                     .TaskStatus = appointmentInfo.TaskStatus,
                     .AssigneeId = appointmentInfo.AssigneeId,
-                    .Histories = TaskHistoryHelper.CreateHistoryItem(GartaroState.CurrentUser),
+                    .Histories = TaskHistoryHelper.CreateHistoryItem(GartaroState.CurrentUser2),
                     .Address = appointmentInfo.Address
                 }
 
@@ -670,7 +670,7 @@ Namespace Hashing
                         Case Else
                             If Not appointmentRow.Ismanproc_idNull AndAlso appointmentRow.manproc_id <> Guid.Empty Then
                                 Dim logsController As LogsController = New LogsController()
-                                logsController.AddLogsToRow(appointmentRow, BuildDeletedMessage(appointmentRow, GartaroState.CurrentUser), "Удалена запись", GartaroState.CurrentUser, appointmentDS.Appointments.Item(0).manproc_id)
+                                logsController.AddLogsToRow(appointmentRow, BuildDeletedMessage(appointmentRow, GartaroState.CurrentUser2), "Удалена запись", GartaroState.CurrentUser2, appointmentDS.Appointments.Item(0).manproc_id)
                                 logsController.SaveLogsToDB(Nothing)
                             End If
                     End Select
@@ -847,7 +847,7 @@ Namespace Hashing
 
                 ' Files go to the current manager's folder under "Мероприятия", even when another
                 ' manager was selected. The folder is created on first export.
-                Dim tempFolderPath = FileStorageBO.GetManagerFolderPath(GartaroState.ManagerId, Nothing)
+                Dim tempFolderPath = FileStorageBO.GetManagerFolderPath(GartaroState.Manager_ID, Nothing)
 
                 Dim pathForSave = System.IO.Path.Combine(tempFolderPath, "Мероприятия")
 
@@ -883,7 +883,7 @@ Namespace Hashing
             If Common.g_IsEnterprise Then
                 usersList = upc.GetUserList()
             Else
-                usersList = upc.GetUserList(GartaroState.ManagerId)
+                usersList = upc.GetUserList(GartaroState.Manager_ID)
             End If
 
             For Each ManagerProcedure As ManagerProcedureDS.ManagerProcedureRow In arData.ManagerProcedure
@@ -952,7 +952,7 @@ Namespace Hashing
             If Common.g_IsEnterprise Then
                 usersList = upc.GetUserList()
             Else
-                usersList = upc.GetUserList(GartaroState.ManagerId)
+                usersList = upc.GetUserList(GartaroState.Manager_ID)
             End If
 
             ' Cache keyed by manproc_id holding {procedure name, debtor name}, so each procedure
@@ -1077,7 +1077,7 @@ Namespace Hashing
                 Return True
             End If
             Dim readOperationName As String = GARTARO.Common.CS.AppCommands.CommonEmployer.Create
-            Dim hasAccess = GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, AppState.ProjectGroup, readOperationName)
+            Dim hasAccess = GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, AppState.ProjectGroup, readOperationName)
             Return hasAccess
         End Function
 
@@ -1095,7 +1095,7 @@ Namespace Hashing
                 End If
                 ' Only users linked to the current manager are listed. Users without manager_id
                 ' are excluded.
-                Dim dUsers = usersDS.User.Where(Function(u) Not u.Ismanager_idNull AndAlso GartaroState.ManagerId = u.manager_id).ToList()
+                Dim dUsers = usersDS.User.Where(Function(u) Not u.Ismanager_idNull AndAlso GartaroState.Manager_ID = u.manager_id).ToList()
 
                 For Each item In dUsers
                     Dim exUserInfo As New PlanningSectionUser
@@ -1120,7 +1120,7 @@ Namespace Hashing
         Public Function GetCurrentUserId() As String Implements ISchedullerExternal.GetCurrentUserId
             Try
                 ' On failure the page gets an empty string instead of an id.
-                Return GartaroState.CurrentUser.Id.ToString()
+                Return GartaroState.CurrentUser2.Id.ToString()
             Catch ex As Exception
                 _log.ErrorFormat("Ошибка при получении текущего пользователя: {0}", ex)
             End Try

@@ -322,7 +322,7 @@ Partial Public Class MailInPropsForm
         Try
             ' A failed permission check is only logged, and the action goes on.
             If Common.g_IsEnterprise AndAlso
-            Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _manProcProjectGroup,
+            Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _manProcProjectGroup,
             CommonEmployer.Create) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel)
                 Exit Sub
@@ -348,7 +348,7 @@ Partial Public Class MailInPropsForm
     Private Sub lblDelete_Click(ByVal sender As Object, ByVal e As EventArgs) Handles lblDelete.Click
         Try
             If Common.g_IsEnterprise AndAlso
-            Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _manProcProjectGroup,
+            Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _manProcProjectGroup,
             CommonEmployer.Delete) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel)
                 Exit Sub
@@ -755,7 +755,7 @@ Partial Public Class MailInPropsForm
         Dim isReply As Boolean
         Try
             If Common.g_IsEnterprise AndAlso
-            Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _manProcProjectGroup,
+            Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _manProcProjectGroup,
             CommonEmployer.Create) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel)
                 ' Cancel closes the dialog without saving.
@@ -931,7 +931,7 @@ Partial Public Class MailInPropsForm
         Dim idxTypeReply As Integer
         Try
             If Common.g_IsEnterprise AndAlso
-            Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _manProcProjectGroup,
+            Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _manProcProjectGroup,
             CommonEmployer.Create) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel)
                 Me.DialogResult = Windows.Forms.DialogResult.Cancel
@@ -1206,7 +1206,7 @@ Partial Public Class MailInPropsForm
     Private Sub Logs()
         If _nMsgValueChanged Then
             Dim cLogctrl As New LogsController
-            cLogctrl.AddLogsToRow(_mailInRow, _logHeader, _nMsgContent, GartaroState.CurrentUser.Id, _manProcId)
+            cLogctrl.AddLogsToRow(_mailInRow, _logHeader, _nMsgContent, GartaroState.CurrentUser2.Id, _manProcId)
             cLogctrl.SaveLogsToDB(Nothing)
         End If
     End Sub

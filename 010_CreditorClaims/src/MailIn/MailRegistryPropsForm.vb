@@ -831,7 +831,7 @@ Public Class MailRegistryPropsForm
         Dim extension As String
         Dim view As DataView
         Try
-            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Create) Then
+            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
@@ -877,7 +877,7 @@ Public Class MailRegistryPropsForm
     Private Sub DeleteSelectedMail()
         Dim ex As Exception
         Try
-            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Delete) Then
+            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Delete) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
@@ -961,7 +961,7 @@ Public Class MailRegistryPropsForm
     ''' </summary>
     Private Sub btnOk_Click(sender As Object, e As EventArgs) Handles btnOk.Click
         Try
-            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Create) Then
+            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                 DialogResult = DialogResult.Cancel
                 Return
@@ -1101,7 +1101,7 @@ Public Class MailRegistryPropsForm
             transactionId = _registryRow.transaction_id
         Else
             Try
-                If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Update) Then
+                If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Update) Then
                     Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                     Return
                 End If
@@ -1237,7 +1237,7 @@ Public Class MailRegistryPropsForm
     Private Sub SaveLog()
         If _logChanged Then
             Dim logs As New LogsController()
-            logs.AddLogsToRow(_registryRow, _logAction, _logText, CreditorClaims.GartaroState.CurrentUser.Id, _manProcId)
+            logs.AddLogsToRow(_registryRow, _logAction, _logText, CreditorClaims.GartaroState.CurrentUser2.Id, _manProcId)
             logs.SaveLogsToDB(Nothing)
         End If
     End Sub
@@ -1248,7 +1248,7 @@ Public Class MailRegistryPropsForm
     ''' </summary>
     Private Sub btnGeneratePrMail_Click(sender As Object, e As EventArgs) Handles btnGeneratePrMail.Click
         Try
-            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Create) Then
+            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
@@ -1268,7 +1268,7 @@ Public Class MailRegistryPropsForm
     Private Sub btnGetPostalNumbers_Click(sender As Object, e As EventArgs) Handles btnGetPostalNumbers.Click
         Dim mails As List(Of MailOutRow)
         Try
-            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Create) Then
+            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
@@ -1572,7 +1572,7 @@ Public Class MailRegistryPropsForm
     Private Sub btnNotifications_Click(sender As Object, e As EventArgs) Handles btnNotifications.Click
         Dim folder As String
         Try
-            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Create) Then
+            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
@@ -1601,7 +1601,7 @@ Public Class MailRegistryPropsForm
     Private Sub btnEnvelopes_Click(sender As Object, e As EventArgs) Handles btnEnvelopes.Click
         Dim folder As String
         Try
-            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Create) Then
+            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
@@ -1628,7 +1628,7 @@ Public Class MailRegistryPropsForm
     Private Sub btnF103_Click(sender As Object, e As EventArgs) Handles btnF103.Click
         Dim folder As String
         Try
-            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Create) Then
+            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If

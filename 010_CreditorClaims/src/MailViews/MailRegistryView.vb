@@ -103,7 +103,7 @@ Namespace MailViews
         Public Overrides Sub RefreshView()
             ' The hint appears only for a selected debtor procedure with an empty registry.
             ' Otherwise both texts are cleared, leaving the labels blank.
-            If Me.GARTAROState.IsProcedureDependent AndAlso Me.GARTAROState.IsDebtorProcedureSelected AndAlso Me.DataSource.Rows.Count = 0 Then
+            If Me.GARTAROState.IsProcedureDependent AndAlso Me.GARTAROState.IsProcedureSelected AndAlso Me.DataSource.Rows.Count = 0 Then
                 ' Texts are set before positions because the labels AutoSize and their Width is
                 ' read below.
                 Me.txtMailOut.Text = "Почтовый реестр формируется из раздела"

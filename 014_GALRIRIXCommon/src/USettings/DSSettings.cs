@@ -18,7 +18,16 @@ namespace GALRIRIX.Common.USettings
 			Tables.Add(new DColumnSettingsDataTable());
 			Tables.Add(new DGridSettingsDataTable());
 			Tables.Add(new DProductInfoDataTable());
+			Tables.Add(new TypedTable.Plain("DSectionSettings", "grid", typeof(string), "user", typeof(string), "key_grid", typeof(string), "key_filter", typeof(string)));
+			Tables.Add(new TypedTable.Plain("DFilterSettings", "key_filter", typeof(string), "grid", typeof(string), "user", typeof(string), "name", typeof(string)));
+			Tables.Add(new TypedTable.Plain("DFilterParamSettings", "key_filter", typeof(string), "id", typeof(string), "compareVariant", typeof(int), "value", typeof(string), "value2", typeof(string)));
+			Tables.Add(new TypedTable.Plain("DFormSettings", "form", typeof(string), "user", typeof(string), "height", typeof(int), "width", typeof(int), "windowState", typeof(string), "xpos", typeof(int), "ypos", typeof(int)));
 		}
+
+		public DataTable DSectionSettings { get { return Tables["DSectionSettings"]; } }
+		public DataTable DFilterSettings { get { return Tables["DFilterSettings"]; } }
+		public DataTable DFilterParamSettings { get { return Tables["DFilterParamSettings"]; } }
+		public DataTable DFormSettings { get { return Tables["DFormSettings"]; } }
 
 		public DColumnSettingsDataTable DColumnSettings { get { return (DColumnSettingsDataTable)Tables["DColumnSettings"]; } }
 		public DGridSettingsDataTable DGridSettings { get { return (DGridSettingsDataTable)Tables["DGridSettings"]; } }
@@ -30,6 +39,11 @@ namespace GALRIRIX.Common.USettings
 			{
 				for (int i = 0; i < columns.Length; i += 2)
 					Columns.Add((string)columns[i], (Type)columns[i + 1]);
+			}
+
+			internal class Plain : TypedTable
+			{
+				public Plain(string name, params object[] columns) : base(name, columns) { }
 			}
 		}
 

@@ -162,6 +162,24 @@ namespace GALRIRIX.Common.USettings
 			UserSettings.Instance.Save();
 		}
 
+		/// <summary>
+		/// Переносит в набор ширину, видимость, место и сортировку колонок грида, затем сохраняет его.
+		/// </summary>
+		public void Save(GridControl grid)
+		{
+			foreach (Column column in grid.Columns)
+			{
+				ColumnSettings setting = GetColumnSettings(column.FieldName);
+				if (setting == null) continue;
+				setting.Width = column.Width;
+				setting.Visible = column.Visible;
+				setting.VisibleIndex = column.VisibleIndex;
+				setting.SortDirection = column.SortDirection;
+				setting.SortIndex = column.SortDirection == SortDirection.None ? -1 : grid.SortedColumns.IndexOf(column);
+			}
+			Save();
+		}
+
 		public override string ToString()
 		{
 			return _name;

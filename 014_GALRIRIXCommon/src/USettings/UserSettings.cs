@@ -9,26 +9,39 @@ namespace GALRIRIX.Common.USettings
 
 	/// <summary>
 	/// Файл пользовательских настроек гридов. Наборы настроек отдаются копиями: изменения
-	/// попадают в файл только через SafeAddGridSettings и Save.
+	/// попадают в файл только через SafeAddGridSettings и Save (наборы из NewGridSettings
+	/// кладутся в хранилище заново при ближайшем Save). Настройки разделов, фильтров и форм
+	/// правятся в хранилище сразу.
 	/// </summary>
 	public class UserSettings
 	{
 		private static UserSettings _instance;
+
+		/// <summary>
+		/// The folder of the settings file; the program sets it before the first use of Instance.
+		/// </summary>
+		public static string DefPath = Path.Combine(
+			Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData),
+			System.Windows.Forms.Application.ProductName);
+
+		/// <summary>
+		/// The logins of the database's users, whose grid settings the file keeps.
+		/// </summary>
+		public static ArrayList DefUsers = new ArrayList();
 
 		public static UserSettings Instance
 		{
 			get
 			{
 				if (_instance == null)
-					_instance = new UserSettings(Path.Combine(Path.Combine(
-						Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData),
-						System.Windows.Forms.Application.ProductName), "UserSettings.xml"));
+					_instance = new UserSettings(Path.Combine(DefPath, "UserSettings.xml"));
 				return _instance;
 			}
 		}
 
 		private DSSettings _ds;
 		private string _fullPath;
+		private readonly ArrayList _newGridSettings = new ArrayList();
 
 		public UserSettings(string fullPath)
 		{
@@ -54,6 +67,9 @@ namespace GALRIRIX.Common.USettings
 		/// </summary>
 		public void Save()
 		{
+			foreach (GridSettings setting in _newGridSettings)
+				SafeAddGridSettings(setting);
+			_newGridSettings.Clear();
 			Directory.CreateDirectory(Path.GetDirectoryName(_fullPath));
 			XmlWriterSettings settings = new XmlWriterSettings();
 			settings.OmitXmlDeclaration = true;
@@ -69,6 +85,71 @@ namespace GALRIRIX.Common.USettings
 		{
 			DataRow row = FindGridRow(GridSettings.MakeKey(grid, user ?? "", name ?? ""));
 			return row == null ? null : ToGridSettings(row);
+		}
+
+		internal GridSettings GetGridSettings(string key)
+		{
+			DataRow row = FindGridRow(key);
+			return row == null ? null : ToGridSettings(row);
+		}
+
+		/// <summary>
+		/// Новый набор настроек в хранилище; его правки попадут в файл при Save.
+		/// </summary>
+		public GridSettings NewGridSettings(string grid, string user, string name, bool isDefault)
+		{
+			GridSettings setting = new GridSettings(grid, user, name, isDefault);
+			SafeAddGridSettings(setting);
+			_newGridSettings.Add(setting);
+			return setting;
+		}
+
+		/// <summary>
+		/// Настройки раздела пользователя; если их нет, заводятся пустые.
+		/// </summary>
+		public SectionSettings GetSafeSectionSettings(string grid, string user)
+		{
+			user = user ?? "";
+			DataRow row = _ds.DSectionSettings.Rows.Cast<DataRow>().FirstOrDefault(r => (string)r["grid"] == grid && (string)r["user"] == user)
+				?? _ds.DSectionSettings.Rows.Add(grid, user);
+			return new SectionSettings(this, row);
+		}
+
+		/// <summary>
+		/// Фильтр раздела с этим именем; если его нет, заводится без параметров.
+		/// </summary>
+		public FilterSettings GetSafeFilterSettings(string grid, string name, string user)
+		{
+			string key = GridSettings.MakeKey(grid, user ?? "", name);
+			return FindFilterSettings(key) ?? new FilterSettings(_ds, _ds.DFilterSettings.Rows.Add(key, grid, user ?? "", name));
+		}
+
+		internal FilterSettings FindFilterSettings(string key)
+		{
+			DataRow row = _ds.DFilterSettings.Rows.Cast<DataRow>().FirstOrDefault(r => (string)r["key_filter"] == key);
+			return row == null ? null : new FilterSettings(_ds, row);
+		}
+
+		/// <summary>
+		/// Удаляет фильтр и его параметры.
+		/// </summary>
+		public void DeleteFilterSettings(string key)
+		{
+			FilterSettings filter = FindFilterSettings(key);
+			if (filter == null) return;
+			filter.ClearParams();
+			_ds.DFilterSettings.Rows.Remove(_ds.DFilterSettings.Rows.Cast<DataRow>().First(r => (string)r["key_filter"] == key));
+		}
+
+		/// <summary>
+		/// Размер и положение окна формы; если их нет, заводятся пустые.
+		/// </summary>
+		public FormSettings GetFormSettings(string form, string user)
+		{
+			user = user ?? "";
+			DataRow row = _ds.DFormSettings.Rows.Cast<DataRow>().FirstOrDefault(r => (string)r["form"] == form && (string)r["user"] == user)
+				?? _ds.DFormSettings.Rows.Add(form, user);
+			return new FormSettings(row);
 		}
 
 		/// <summary>
@@ -131,6 +212,9 @@ namespace GALRIRIX.Common.USettings
 		{
 			_ds.DColumnSettings.Rows.Clear();
 			_ds.DGridSettings.Rows.Clear();
+			_ds.DSectionSettings.Rows.Clear();
+			_ds.DFilterParamSettings.Rows.Clear();
+			_ds.DFilterSettings.Rows.Clear();
 		}
 
 		/// <summary>

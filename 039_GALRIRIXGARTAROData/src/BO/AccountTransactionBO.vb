@@ -89,6 +89,77 @@ Namespace GALRIRIX.GARTARO.Data.BO
             End Try
         End Sub
 
+        ''' <summary>
+        ''' The income (type 1, not yet written) that the sale or the repayment of a debtor's claim
+        ''' (DeptorsDebt, debtDebtId) brings to the account: isNotRepayment marks a sale
+        ''' (sale_debtor_debt_id), else a repayment (debtor_debt_id). createdAutomatically only
+        ''' says that no user keyed it in; nothing of it is stored.
+        ''' </summary>
+        Public Shared Function CreateNewIncomeForSaleObject(ByVal manprocId As Guid, ByVal accountId As Guid, ByVal sum As Double, ByVal description As String,
+                                                            ByVal debtDebtId As Guid, ByVal isNotRepayment As Boolean, ByVal createdAutomatically As Boolean) As AccountDS
+            Dim ds As New AccountDS()
+            AddSaleObjectRow(ds, accountId, 1, CDec(sum), description, debtDebtId, isNotRepayment)
+            Return ds
+        End Function
+
+        ''' <summary>
+        ''' The part of a sale's proceeds that goes on to the deposits (account group 4), not yet
+        ''' written: a transfer (two halves of type 3 with one merge_id) from the account to the
+        ''' procedure's deposit account, or a plain outcome from the account where there is none.
+        ''' </summary>
+        Public Shared Function CreateNewTransferForSaleObject(ByVal manprocId As Guid, ByVal accountId As Guid, ByVal sum As Double, ByVal debtDebtId As Guid,
+                                                              ByVal isNotRepayment As Boolean, ByVal description As String, ByVal createdAutomatically As Boolean) As AccountDS
+            Dim ds As New AccountDS()
+            Dim deposit = AccountBO.GetByGroupAndManprocId(manprocId, 4).Account.FirstOrDefault()
+            If deposit Is Nothing Then
+                AddSaleObjectRow(ds, accountId, 2, -CDec(sum), description, debtDebtId, isNotRepayment)
+                Return ds
+            End If
+            Dim mergeId = Guid.NewGuid()
+            AddSaleObjectRow(ds, accountId, 3, -CDec(sum), description, debtDebtId, isNotRepayment).merge_id = mergeId
+            AddSaleObjectRow(ds, deposit.account_id, 3, CDec(sum), description, debtDebtId, isNotRepayment).merge_id = mergeId
+            Return ds
+        End Function
+
+        Private Shared Function AddSaleObjectRow(ByVal ds As AccountDS, ByVal accountId As Guid, ByVal transactionType As Short, ByVal amount As Decimal,
+                                                 ByVal description As String, ByVal debtDebtId As Guid, ByVal isNotRepayment As Boolean) As AccountDS.AccountTransactionRow
+            Dim row = NewAccountTransactionRow(ds)
+            row.account_id = accountId
+            row.transaction_type = transactionType
+            row.transaction_date = DateTime.Today
+            row.amount = amount
+            row.notes = description
+            If debtDebtId <> Guid.Empty Then
+                If isNotRepayment Then row.sale_debtor_debt_id = debtDebtId Else row.debtor_debt_id = debtDebtId
+            End If
+            ds.AccountTransaction.AddAccountTransactionRow(row)
+            Return row
+        End Function
+
+        ''' <summary>
+        ''' The ground of a payment built from its document: "type №number от date, category", with
+        ''' the notes after it when withNotes; the type and date only go with a number.
+        ''' </summary>
+        Public Shared Function GetAutoBasingInfo(ByVal docnum As String, ByVal doctype As String, ByVal category As String, ByVal notes As String,
+                                                 ByVal docdate As String, ByVal withNotes As Boolean) As String
+            Dim parts As New List(Of String)
+            If Not String.IsNullOrWhiteSpace(docnum) Then
+                Dim doc = (If(doctype, "").Trim() & " №" & docnum.Trim()).Trim()
+                If Not String.IsNullOrWhiteSpace(docdate) Then doc &= " от " & docdate.Trim()
+                parts.Add(doc)
+            End If
+            If Not String.IsNullOrWhiteSpace(category) Then parts.Add(category.Trim())
+            If withNotes AndAlso Not String.IsNullOrWhiteSpace(notes) Then parts.Add(notes.Trim())
+            Return String.Join(", ", parts)
+        End Function
+
+        ''' <summary>The ground of the payment of the row: its payment_basing, else the one built from its document (GetAutoBasingInfo).</summary>
+        Public Shared Function GetBasingInfo(ByVal row As InternalDS.AccountingAllRow, ByVal withNotes As Boolean) As String
+            If Not row.Ispayment_basingNull() AndAlso Not String.IsNullOrWhiteSpace(row.payment_basing) Then Return row.payment_basing
+            Return GetAutoBasingInfo(DBCommon.StringDBValue(row, "docnum"), DBCommon.StringDBValue(row, "doctype"), DBCommon.StringDBValue(row, "category"),
+                                     DBCommon.StringDBValue(row, "notes"), If(row.IsdocdateNull(), String.Empty, row.docdate.ToShortDateString()), withNotes)
+        End Function
+
 #Region "Accounting views (InternalDS)"
 
         Private Const SelectAll As String =
@@ -140,6 +211,39 @@ Namespace GALRIRIX.GARTARO.Data.BO
             If dateTo.HasValue Then sql &= " AND T.transaction_date <= @p" & args.Count : args.Add(dateTo.Value)
             DataAccess.Fill(table, sql & " ORDER BY T.transaction_date", Nothing, args.ToArray())
         End Sub
+
+        ''' <summary>
+        ''' The incomes and outcomes of the procedure that the summary's settings show: the account
+        ''' groups (1, 2 the debtor's, 0 the manager's own funds, 4 deposits, 3 pledge; the amount is
+        ''' repeated in deposit_amount or pledge_amount for those two), incomes (amount above 0) and
+        ''' outcomes (below 0; unconfirmed ones and bank commissions only when asked), the period
+        ''' unless for all time, and the last 50 unless ShowFirst50Rows is off. Start balances (type 5) stay out.
+        ''' </summary>
+        Public Shared Function GetAccountSummary(ByVal manprocId As Guid, ByVal settings As Global.GARTARO.Domain.AccountSummarySettings) As InternalDS
+            Dim groups As New List(Of Integer)
+            If settings.ShowDebtorAccountGroup Then groups.AddRange({1, 2})
+            If settings.ShowManagerAccountGroup Then groups.Add(0)
+            If settings.ShowDepositAccountGroup Then groups.Add(4)
+            If settings.ShowPledgeAccountGroup Then groups.Add(3)
+            Dim sql = "SELECT T.transaction_id, T.transaction_date, T.category, T.amount, " &
+                      "CASE WHEN A.account_group = 4 THEN T.amount END AS deposit_amount, CASE WHEN A.account_group = 3 THEN T.amount END AS pledge_amount " &
+                      "FROM AccountTransaction T JOIN Account A ON A.account_id = T.account_id " &
+                      "WHERE A.manproc_id = @p0 AND T.transaction_type <> 5 AND COALESCE(A.account_group, 1) = ANY(@p1)"
+            Dim args As New List(Of Object) From {manprocId, groups.ToArray()}
+            If Not settings.ShowIncomes Then sql &= " AND T.amount <= 0"
+            If Not settings.ShowOutcomes Then sql &= " AND T.amount >= 0"
+            If Not settings.ShowUnacceptedOutcomes Then sql &= " AND NOT (T.amount < 0 AND NOT COALESCE(T.outcome_is_confirmed, TRUE))"
+            If Not settings.ShowOutcomesOnBankCommision Then sql &= " AND NOT (T.amount < 0 AND COALESCE(T.category, '') || ' ' || COALESCE(T.subcategory, '') ILIKE '%комисси%банк%')"
+            If Not settings.ShowForAllTime Then
+                If settings.DateBegin.HasValue Then sql &= " AND T.transaction_date >= @p" & args.Count : args.Add(settings.DateBegin.Value.Date)
+                sql &= " AND T.transaction_date < @p" & args.Count : args.Add(settings.DateEnd.Date.AddDays(1))
+            End If
+            sql &= " ORDER BY T.transaction_date DESC, T.date_created DESC"
+            If settings.ShowFirst50Rows Then sql &= " LIMIT 50"
+            Dim ds As New InternalDS()
+            DataAccess.Fill(ds.AccountingSummary, "SELECT * FROM (" & sql & ") S ORDER BY transaction_date", Nothing, args.ToArray())
+            Return ds
+        End Function
 
         ''' <summary>The balance of the transactions of the view dated up to the date.</summary>
         Public Shared Function GetBalance(ByVal ds As InternalDS, ByVal toDate As DateTime) As Decimal

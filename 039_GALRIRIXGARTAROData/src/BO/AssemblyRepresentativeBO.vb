@@ -48,9 +48,10 @@ Namespace GALRIRIX.GARTARO.Data.BO
         End Function
 
         ''' <summary>The column (by name) of the procedure's first participant with the status; "" when there is none.</summary>
-        Public Shared Function GetForProcedureByStatusRow(ByVal procedure As ManagerProcedureDS.ManagerProcedureRow, ByVal status As StatusRepr, ByVal column As String) As Object
+        Public Shared Function GetForProcedureByStatusRow(ByVal procedure As ManagerProcedureDS.ManagerProcedureRow, ByVal status As StatusRepr, ByVal column As String,
+                                                          Optional ByVal defaultValue As String = "") As Object
             Dim row = Load("WHERE manproc_id = @p0 AND status = @p1", procedure.manproc_id, CShort(status)).AssemblyRepresentative.FirstOrDefault()
-            If row Is Nothing OrElse row.IsNull(column) Then Return String.Empty
+            If row Is Nothing OrElse row.IsNull(column) Then Return defaultValue
             Return row(column)
         End Function
 

@@ -65,6 +65,46 @@ Namespace GALRIRIX.GARTARO.Data.BO
             Return value("Summ") - value("sum_debited") - value("sum_exacted") - value("sum_repaid_debtor")
         End Function
 
+        ''' <summary>The debts of the procedure exacted (ExactSumm) up to the date.</summary>
+        Public Shared Function GetDebtsCollection(ByVal manprocId As Guid, ByVal [date] As DateTime) As DeptorsDebtDS
+            Return Load("WHERE D.manproc_id = @p0 AND D.ExactSumm IS NOT NULL AND (D.ExactDate IS NULL OR D.ExactDate <= @p1)", Nothing, manprocId, [date])
+        End Function
+
+        ''' <summary>
+        ''' The debt as an "item" element of a report, one child per column (the name without its
+        ''' leading "_") and current_summ, what is still owed; Nothing when nothing is owed.
+        ''' </summary>
+        Public Shared Function PrepareItemNode(ByVal row As DeptorsDebtDS.DeptorsDebtRow, ByVal xmldom As System.Xml.XmlDocument) As System.Xml.XmlNode
+            Dim current = GetCurrentSumm(row)
+            If current <= 0 Then Return Nothing
+            Dim node = xmldom.CreateElement("item")
+            For Each column As DataColumn In row.Table.Columns
+                Dim child = xmldom.CreateElement(column.ColumnName.TrimStart("_"c))
+                If Not row.IsNull(column) Then
+                    child.InnerText = If(column.DataType Is GetType(Double), CDbl(row(column)).ToString("N2"),
+                                         If(column.DataType Is GetType(DateTime), CDate(row(column)).ToShortDateString(), row(column).ToString()))
+                End If
+                node.AppendChild(child)
+            Next
+            node.AppendChild(xmldom.CreateElement("current_summ")).InnerText = current.ToString("N2")
+            Return node
+        End Function
+
+        ''' <summary>
+        ''' Counts the repayment of the transaction (its debtor_debt_id) in the debt's
+        ''' sum_repaid_debtor: the difference to previousAmount, what the transaction held before it
+        ''' was edited (0 for a new one).
+        ''' </summary>
+        Public Shared Sub UpdateDebtorDebtByAccountTransactionRow(ByVal row As AccountDS.AccountTransactionRow, ByVal previousAmount As Decimal,
+                                                                  Optional ByVal trans As IDbTransaction = Nothing)
+            Try
+                DataAccess.Execute("UPDATE DeptorsDebt SET sum_repaid_debtor = COALESCE(sum_repaid_debtor, 0) + @p0 WHERE ID = @p1", trans,
+                                   CDbl(row.amount - previousAmount), row.debtor_debt_id)
+            Catch ex As Exception
+                Throw New BOException("Ошибка при изменении дебиторской задолженности", ex)
+            End Try
+        End Sub
+
         ''' <summary>The largest debt number of the procedure, 0 when it has none.</summary>
         Public Shared Function GetLastNumber(ByVal manprocId As Guid, Optional ByVal trans As IDbTransaction = Nothing) As Long
             Return CLng(DataAccess.ExecuteScalar("SELECT COALESCE(MAX(DebtNumber), 0) FROM DeptorsDebt WHERE manproc_id = @p0", trans, manprocId))

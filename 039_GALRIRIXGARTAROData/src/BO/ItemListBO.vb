@@ -113,6 +113,44 @@ Namespace GALRIRIX.GARTARO.Data.BO
             DataAccess.Update(items)
         End Sub
 
+        ''' <summary>
+        ''' The item as an "item" element of a document's inventory table, one child per column
+        ''' (the name without its leading "_"). The ByRef values give what the item adds to the
+        ''' totals: its value (price_permanent), its value when available, its quantity, its
+        ''' quantity when available.
+        ''' </summary>
+        Public Shared Function PrepareItemListNode(ByVal row As ItemListDS.ItemListRow, ByVal xmldom As System.Xml.XmlDocument, ByRef sumPermanent As Double,
+                                                   ByRef sumAvailable As Double, ByRef quantity As Double, ByRef quantityAvailable As Double) As System.Xml.XmlNode
+            Dim node = xmldom.CreateElement("item")
+            For Each column As DataColumn In row.Table.Columns
+                Dim child = xmldom.CreateElement(column.ColumnName.TrimStart("_"c))
+                If Not row.IsNull(column) Then
+                    child.InnerText = If(column.DataType Is GetType(Double), CDbl(row(column)).ToString("N2"),
+                                         If(column.DataType Is GetType(DateTime), CDate(row(column)).ToShortDateString(), row(column).ToString()))
+                End If
+                node.AppendChild(child)
+            Next
+            Dim available = DBCommon.BoolDBValue(row, "is_available", False)
+            sumPermanent = If(row.Isprice_permanentNull(), 0, row.price_permanent)
+            sumAvailable = If(available, sumPermanent, 0)
+            quantity = If(row.IsquantityNull(), 0, row.quantity)
+            quantityAvailable = If(available, quantity, 0)
+            Return node
+        End Function
+
+        ''' <summary>The bidding category (category_id) that the items of the group have most often, 0 when none has one.</summary>
+        Public Shared Function GetBiddingCategoryByGroup(ByVal group As ItemGroupDS.ItemGroupRow) As Integer
+            Return CInt(If(DataAccess.ExecuteScalar("SELECT category_id FROM ItemList WHERE group_id = @p0 AND category_id IS NOT NULL " &
+                                                    "GROUP BY category_id ORDER BY COUNT(*) DESC, category_id LIMIT 1", Nothing, group.group_id), 0))
+        End Function
+
+        ''' <summary>The classes of the federal register (a JSON list) that the group's items were last given, "[]" when none has any.</summary>
+        Public Shared Function GetFedresursClassJsonByGroup(ByVal group As ItemGroupDS.ItemGroupRow) As String
+            Dim json = DataAccess.ExecuteScalar("SELECT fedresurs_class_json FROM ItemList WHERE group_id = @p0 AND COALESCE(fedresurs_class_json, '') <> '' " &
+                                                "ORDER BY item_number DESC LIMIT 1", Nothing, group.group_id)
+            Return If(json Is Nothing OrElse IsDBNull(json), "[]", CStr(json))
+        End Function
+
     End Class
 
 End Namespace

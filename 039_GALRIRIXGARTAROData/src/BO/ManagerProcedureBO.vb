@@ -107,6 +107,13 @@ Namespace GALRIRIX.GARTARO.Data.BO
             Return row.manproc_id
         End Function
 
+        ''' <summary>Writes the new procedure and binds the user who made it to it (UserProcedure).</summary>
+        Public Shared Function Create(ByVal ds As ManagerProcedureDS, ByVal user As Object, ByVal trans As IDbTransaction) As Guid
+            Dim manprocId = Create(ds, trans)
+            DataAccess.Execute("INSERT INTO UserProcedure (user_id, manproc_id) VALUES (@p0, @p1) ON CONFLICT DO NOTHING", trans, CType(user.Id, Guid), manprocId)
+            Return manprocId
+        End Function
+
         Public Shared Sub Update(ByVal ds As ManagerProcedureDS, Optional ByVal trans As IDbTransaction = Nothing)
             Try
                 DataAccess.Update(ds.ManagerProcedure, trans)

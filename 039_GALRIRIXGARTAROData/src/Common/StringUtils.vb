@@ -15,6 +15,7 @@ Namespace GALRIRIX.GARTARO.Common
             ''' <summary>index, region, city, street</summary>
             Full
             FullAddress
+            full_address
             FULL_NOCOUNTRY
             Normal
             WithIndex

@@ -1336,6 +1336,13 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub Set_queueNull()
                 SetNull("_queue")
             End Sub
+            ''' <summary>The queue of a current claim (11-15) as a bit (1, 2, 4, 8, 16; 0 for registry claims), as 004's QueueRegistryCur tests it.</summary>
+            Public ReadOnly Property state As Integer
+                Get
+                    If Is_queueNull() OrElse _queue < 11 OrElse _queue > 15 Then Return 0
+                    Return 1 << (_queue - 11)
+                End Get
+            End Property
             Public Property _part As Byte
                 Get
                     Return GetValue(Of Byte)("_part")
@@ -1647,6 +1654,12 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub Setsum_paidNull()
                 SetNull("sum_paid")
             End Sub
+            ''' <summary>What the repayment paid (sum_paid; 0 when empty).</summary>
+            Public ReadOnly Property transaction_sum As Decimal
+                Get
+                    Return If(Issum_paidNull(), 0D, sum_paid)
+                End Get
+            End Property
             Public Property sum_rest As Decimal
                 Get
                     Return GetValue(Of Decimal)("sum_rest")

@@ -25,7 +25,7 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("type", GetType(String))
                 AddColumn("value", GetType(String))
                 AddColumn("param_id", GetType(Guid))
-                AddColumn("editable", GetType(Boolean))
+                AddColumn("cdata", GetType(Boolean))
                 AddColumn("visible", GetType(Boolean))
             End Sub
 
@@ -38,10 +38,10 @@ Namespace GALRIRIX.GARTARO.Data
             End Sub
 
             Public Function AddPropsRow(ByVal document_id As Guid, ByVal datasource As String, ByVal dataname As String, ByVal name As String,
-                                        ByVal type As String, ByVal value As String, ByVal param_id As Guid, ByVal editable As Boolean,
+                                        ByVal type As String, ByVal value As String, ByVal param_id As Guid, ByVal cdata As Boolean,
                                         ByVal visible As Boolean) As PropsRow
                 Dim row = NewPropsRow()
-                row.ItemArray = New Object() {document_id, datasource, dataname, name, type, value, param_id, editable, visible}
+                row.ItemArray = New Object() {document_id, datasource, dataname, name, type, value, param_id, cdata, visible}
                 Rows.Add(row)
                 Return row
             End Function
@@ -120,12 +120,12 @@ Namespace GALRIRIX.GARTARO.Data
                     SetValue("param_id", value)
                 End Set
             End Property
-            Public Property editable As Boolean
+            Public Property cdata As Boolean
                 Get
-                    Return GetValue(Of Boolean)("editable")
+                    Return GetValue(Of Boolean)("cdata")
                 End Get
                 Set(ByVal value As Boolean)
-                    SetValue("editable", value)
+                    SetValue("cdata", value)
                 End Set
             End Property
             Public Property visible As Boolean

@@ -38,6 +38,22 @@ Namespace GALRIRIX.GARTARO.Data
                 Rows.Add(row)
             End Sub
 
+            Public Function AddParamsRow(ByVal document_id As Guid, ByVal name As String, ByVal type As String, ByVal datasource As String, ByVal dataname As String,
+                                         ByVal param_id As Guid, ByVal parent_id As Guid, ByVal parent_action_id As Guid, ByVal visible As Boolean) As ParamsRow
+                Dim row = NewParamsRow()
+                row.param_id = param_id
+                row.document_id = document_id
+                row.name = name
+                row.datasource = datasource
+                row.dataname = dataname
+                row.type = type
+                row.visible = visible
+                row.parent_id = parent_id
+                row.parent_action_id = parent_action_id
+                Rows.Add(row)
+                Return row
+            End Function
+
             Public Function FindByparam_id(ByVal param_id As Guid) As ParamsRow
                 Return CType(Rows.Find(param_id), ParamsRow)
             End Function

@@ -59,6 +59,11 @@ Namespace GALRIRIX.GARTARO.Data
             Return Rows.Cast(Of TRow)().GetEnumerator()
         End Function
 
+        ''' <summary>The typed rows (one method, where C# would else see two AsEnumerable extensions).</summary>
+        Public Function AsEnumerable() As IEnumerable(Of TRow)
+            Return Me
+        End Function
+
         Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
             Return GetEnumerator()
         End Function

@@ -780,7 +780,7 @@ Public Class AssemblyContentView
         Dim LicenceGuid = LicenseService.ContractNumber
         Dim ManParam As Client.Manager_for_auth = Nothing
         If Not CreditorClaims.GartaroState.ProductEdition = "Enterprise" Then
-            Dim man = ManagerBO.GetById(CreditorClaims.GartaroState.ManagerId).Manager(0)
+            Dim man = ManagerBO.GetById(CreditorClaims.GartaroState.Manager_ID).Manager(0)
             ManParam = New Client.Manager_for_auth
             ManParam.name = man.firstname
             ManParam.surname = man.lastname
@@ -817,7 +817,7 @@ Public Class AssemblyContentView
     End Function
 
     Public Function GetManagerPhone() As String Implements IExternalDebtorInfo.GetManagerPhone
-        Dim man = ManagerBO.GetById(CreditorClaims.GartaroState.ManagerId).Manager(0)
+        Dim man = ManagerBO.GetById(CreditorClaims.GartaroState.Manager_ID).Manager(0)
         Return man.phone
     End Function
 
@@ -835,7 +835,7 @@ Public Class AssemblyContentView
 
         Dim DatamartClient = New gartaro.datamart.Client(Settings.Instance.DatamartAPILink)
         Dim DatamartAuthHelper = New Interop.Datamart.DatamartAuthHelper(DB.g_Connection)
-        Dim result = DatamartAuthHelper.TryAuthByToken(DatamartClient, CreditorClaims.GartaroState.ManagerId,
+        Dim result = DatamartAuthHelper.TryAuthByToken(DatamartClient, CreditorClaims.GartaroState.Manager_ID,
                                                        LicenceID, LicenceGuid, GALRIRIX.GARTARO.Common.Common.g_IsEnterprise)
 
         Return result
@@ -851,7 +851,7 @@ Public Class AssemblyContentView
 
             Dim DatamartClient = New gartaro.datamart.Client(Settings.Instance.DatamartAPILink)
             Dim DatamartAuthHelper = New Interop.Datamart.DatamartAuthHelper(DB.g_Connection)
-            Dim IsAuth = DatamartAuthHelper.TryAuthByToken(DatamartClient, CreditorClaims.GartaroState.ManagerId, LicenceID, LicenceGuid, GALRIRIX.GARTARO.Common.Common.g_IsEnterprise)
+            Dim IsAuth = DatamartAuthHelper.TryAuthByToken(DatamartClient, CreditorClaims.GartaroState.Manager_ID, LicenceID, LicenceGuid, GALRIRIX.GARTARO.Common.Common.g_IsEnterprise)
             If IsAuth Then
 
                 Dim manProcName As String
@@ -882,7 +882,7 @@ Public Class AssemblyContentView
                     .manager_phone = assembly("телефонАУ")
                 End With
 
-                Dim current_procedume_number = ManagerProcedureBO.GetById(CreditorClaims.GartaroState.ManagerId, GARTAROState.ProcedureID, GARTAROState.DebtorID)
+                Dim current_procedume_number = ManagerProcedureBO.GetById(CreditorClaims.GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID)
 
                 If current_procedume_number.ManagerProcedure.Count = 1 Then
                     _ObjMeetingInfo.case_number = current_procedume_number.ManagerProcedure(0).verdict_id
@@ -947,7 +947,7 @@ Public Class AssemblyContentView
 
             Dim DatamartClient = New gartaro.datamart.Client(String.Format("{0}/api.php", Settings.Instance.DataMartLink))
             Dim DatamartAuthHelper = New Interop.Datamart.DatamartAuthHelper(DB.g_Connection)
-            Dim IsAuth = DatamartAuthHelper.TryAuthBySettings(DatamartClient, CreditorClaims.GartaroState.ManagerId, LicenceID, LicenceGuid, GALRIRIX.GARTARO.Common.Common.g_IsEnterprise)
+            Dim IsAuth = DatamartAuthHelper.TryAuthBySettings(DatamartClient, CreditorClaims.GartaroState.Manager_ID, LicenceID, LicenceGuid, GALRIRIX.GARTARO.Common.Common.g_IsEnterprise)
 
             Dim IdMeeting As String = JsonConvert.DeserializeObject(Of String)(json)
             DatamartClient.DeleteAssembly(IdMeeting)
@@ -981,12 +981,12 @@ Public Class AssemblyContentView
     Public Function IsOperationAvailable(action_id As String) As Boolean Implements IUserPermissionChecker.IsOperationAvailable
         If Not GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then Return True
         Dim v1 As String = CommonEmployer.Create
-        Return GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentManagerID, GARTAROState.ProjectGroup,
+        Return GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.Manager_ID, GARTAROState.ProjectGroup,
                                                                          v1)
     End Function
 
     Public Function GetSupportIsActive() As Boolean Implements IUserPermissionChecker.GetSupportIsActive
-        Call CreditorClaims.GartaroState.RefreshSupportInfo()
+        Call CreditorClaims.GartaroState.RefreshLicenseData()
         Return CreditorClaims.GartaroState.MaxSupportDate.Date >= Now.Date
     End Function
 

@@ -2,7 +2,7 @@ Imports GALRIRIX.GARTARO.Data
 Imports GALRIRIX.GARTARO.Data.BO
 Imports GALRIRIX.GARTARO.Data.BO.Mail
 Imports GALRIRIX.GARTARO.Data.FO
-Imports GARTARO.Filters.Core
+Imports GALRIRIX.Filters.Interface
 Imports GALRIRIX.GARTARO.UIBase
 Imports CreditorClaims
 Imports CardIndex

@@ -49,3 +49,20 @@ Namespace GARTARO.ServerLicense.Models
     End Class
 
 End Namespace
+
+Namespace GARTARO.ServerLicense.Models
+
+    ''' <summary>The program's versions as the licence server lists them.</summary>
+    Public Class versions
+        Inherits List(Of versionItem)
+    End Class
+
+    ''' <summary>One version: its number, release date, installer link and the installer's MD5 sum.</summary>
+    Public Class versionItem
+        Public Property version As String
+        Public Property [date] As String
+        Public Property download_link As String
+        Public Property md5_file As String
+    End Class
+
+End Namespace

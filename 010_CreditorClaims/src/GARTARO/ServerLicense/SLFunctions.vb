@@ -29,10 +29,20 @@ Namespace GARTARO.ServerLicense
             Return dateRecording.AddHours(hoursActive) >= Date.Now
         End Function
 
+        ''' <summary>The program's versions (a JSON list) come from the licence server, which is not
+        ''' to be had: the server refuses, so no version list is known.</summary>
+        Public Function GetVersions() As String
+            Return String.Empty
+        End Function
+
     End Class
 
-    ''' <summary>JSON reading and writing of the licence models.</summary>
-    Public Module JsonExtensions
+End Namespace
+
+Namespace GARTARO.ServerLicense.Models
+
+    ''' <summary>JSON reading and writing of the licence and service models.</summary>
+    Public Module JsonFunctions
 
         <Extension>
         Public Function ReadFromString(Of T)(ByVal json As String) As T

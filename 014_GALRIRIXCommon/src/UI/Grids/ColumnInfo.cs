@@ -11,7 +11,23 @@ namespace GALRIRIX.Common.UI.Grids
 		Text,
 		Numeric,
 		Bool,
-		CheckBox
+		CheckBox,
+		// Виды, по которым FillGridSettings задает колонке формат и выравнивание.
+		Money,
+		Currency,
+		CurrencyColumn,
+		Decimal,
+		NumericMask,
+		Int32,
+		Date,
+		DateColumn,
+		DateTime,
+		Boolean,
+		BoolColumn,
+		Image,
+		String,
+		CharColumn,
+		None
 	}
 
 	/// <summary>

@@ -35,6 +35,27 @@ namespace GALRIRIX.Common.UI.Helpers
 				column.SortIndex = info.SortIndex;
 				column.SortDirection = info.SortDir;
 				column.GroupIndex = -1;
+				SetFormat(column, info.ColumnType);
+			}
+		}
+
+		/// <summary>
+		/// Денежные колонки — с двумя знаками после запятой и по правому краю, колонки дат — короткой датой.
+		/// </summary>
+		private static void SetFormat(ColumnSettings column, GridColumnTypes type)
+		{
+			switch (type)
+			{
+				case GridColumnTypes.Money:
+				case GridColumnTypes.Currency:
+				case GridColumnTypes.CurrencyColumn:
+					column.FormatSpecifer = "N2";
+					column.Aligment = Xceed.Grid.HorizontalAlignment.Right;
+					break;
+				case GridColumnTypes.Date:
+				case GridColumnTypes.DateColumn:
+					column.FormatSpecifer = "d";
+					break;
 			}
 		}
 
@@ -137,8 +158,75 @@ namespace GALRIRIX.Common.UI.Helpers
 
 		public static ColumnSettings MakeColumn(GridSettings settings, string fieldName, string title, int width, bool readOnly, bool visible)
 		{
-			FillGridSettings(settings, new ColumnInfo[] { new ColumnInfo(fieldName, title, width, readOnly, visible) });
+			return MakeColumn(settings, fieldName, title, width, readOnly, visible, GridColumnTypes.Default);
+		}
+
+		public static ColumnSettings MakeColumn(GridSettings settings, string fieldName, string title, int width, bool readOnly)
+		{
+			return MakeColumn(settings, fieldName, title, width, readOnly, true);
+		}
+
+		private static ColumnSettings MakeColumn(GridSettings settings, string fieldName, string title, int width, bool readOnly, bool visible, GridColumnTypes type)
+		{
+			FillGridSettings(settings, new ColumnInfo[] { new ColumnInfo(fieldName, title, width, readOnly, visible, type) });
 			return settings.GetColumnSettings(fieldName);
+		}
+
+		public static ColumnSettings MakeMoneyColumn(GridSettings settings, string fieldName, string title, int width, bool readOnly)
+		{
+			return MakeColumn(settings, fieldName, title, width, readOnly, true, GridColumnTypes.Money);
+		}
+
+		public static ColumnSettings MakeDateColumn(GridSettings settings, string fieldName, string title, int width, bool readOnly)
+		{
+			return MakeColumn(settings, fieldName, title, width, readOnly, true, GridColumnTypes.Date);
+		}
+
+		public static ColumnSettings MakeBooleanColumn(GridSettings settings, string fieldName, string title, int width, bool readOnly, bool visible)
+		{
+			return MakeColumn(settings, fieldName, title, width, readOnly, visible, GridColumnTypes.Boolean);
+		}
+
+		/// <summary>
+		/// Группирует набор по одной колонке (первый уровень); имя, которого нет среди колонок, снимает группировку.
+		/// </summary>
+		public static void SetGroupGridInfo(GridSettings settings, string column)
+		{
+			SetGroupsGridInfo(settings, new string[] { column });
+		}
+
+		/// <summary>
+		/// Группирует набор по колонкам в порядке уровней; прочие колонки не группируются.
+		/// </summary>
+		public static void SetGroupsGridInfo(GridSettings settings, string[] columns)
+		{
+			foreach (ColumnSettings column in settings.Columns)
+				column.GroupIndex = -1;
+			foreach (string name in columns)
+				AddGroupGridInfo(settings, name);
+		}
+
+		/// <summary>
+		/// Добавляет колонку следующим уровнем группировки.
+		/// </summary>
+		public static void AddGroupGridInfo(GridSettings settings, string column)
+		{
+			ColumnSettings setting = settings.GetColumnSettings(column);
+			if (setting != null && setting.GroupIndex < 0)
+				setting.GroupIndex = settings.GetGroupedColumns().Count;
+		}
+
+		/// <summary>
+		/// Привязывает грид к данным и оставляет в нем только колонки настроек, с их заголовками,
+		/// шириной, форматом и видимостью.
+		/// </summary>
+		public static void SetUpGrid(Xceed.Grid.GridControl grid, GridSettings settings, object source)
+		{
+			RefreshData(grid, source);
+			foreach (Xceed.Grid.Column column in new ArrayList(grid.Columns))
+				if (settings.GetColumnSettings(column.FieldName) == null)
+					grid.Columns.Remove(column);
+			SetVisibleGrid(grid, settings);
 		}
 	}
 }

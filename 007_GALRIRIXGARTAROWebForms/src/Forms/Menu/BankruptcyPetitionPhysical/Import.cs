@@ -987,7 +987,7 @@ namespace GALRIRIX.GARTARO.WebForms.Forms.Menu.BankruptcyPetitionPhysical
 
 			newRow.account_form = "Расчетный счет";
 
-			ContactDS bankContact = ContactBO.GetContactByNameByType(accounts.name, ContactType.Bank);
+			ContactDS bankContact = ContactBO.GetContactByNameByType(accounts.name, DBCommon.GetGuid(ContactType.Bank));
 			if(bankContact == null)
 			{
 				ContactDS.ContactRow newBankContact = ContactBO.NewContactRow(contactDS);
@@ -1119,7 +1119,7 @@ namespace GALRIRIX.GARTARO.WebForms.Forms.Menu.BankruptcyPetitionPhysical
 				}
 				else
 				{
-					newRow.type_id = DBCommon.GetGuid(ContactType.Person);
+					newRow.type_id = DBCommon.GetGuid(ContactType.PERSON);
 					if(lastName.Length < 2)
 					{
 						error = true;

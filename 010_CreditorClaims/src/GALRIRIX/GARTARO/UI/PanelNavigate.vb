@@ -1,5 +1,5 @@
 Imports System.Linq
-Imports GARTARO.Filters.Core
+Imports GALRIRIX.Filters.Interface
 Imports GALRIRIX.GARTARO.UIBase
 Imports CreditorClaims
 

@@ -31,7 +31,7 @@ Public Class UCMainProcedureProps
             ' Delete and move skip the manager lookup. ManagerProcedure(0) throws when no row is
             ' found.
             If dlg.LastCommand <> ProcedureEvent.ProcedureDelete AndAlso dlg.LastCommand <> ProcedureEvent.MoveProcedure Then
-                GartaroState.fas = BO.ManagerProcedureBO.GetByManProcId(procId).ManagerProcedure(0).manager_id
+                GartaroState.Manager_ID = BO.ManagerProcedureBO.GetByManProcId(procId).ManagerProcedure(0).manager_id
             End If
             If dlg.LastCommand = ProcedureEvent.MoveProcedure OrElse dlg.LastCommand = ProcedureEvent.ActionReplacement Then
                 ' After a move or replacement, the state follows the procedure id reported by the

@@ -164,7 +164,7 @@ Partial Public Class UCManagerReportMenu
     End Sub
 
     Private Sub ShowFormActionProps(i As Integer, j As Integer)
-        Dim f As New DocumentGenerationForm(AppState.ManProcId, Util.ConvertLongToGuid(i), Util.ConvertLongToGuid(j), AppState.MainForm, True, GartaroState.RegistryObject.Id, Nothing, "")
+        Dim f As New DocumentGenerationForm(AppState.ManProcId, Util.ConvertLongToGuid(i), Util.ConvertLongToGuid(j), AppState.MainForm, True, GartaroState.CurrentUser2.Id, Nothing, "")
         f.ShowDialog(AppState.MainForm)
     End Sub
 
@@ -210,7 +210,7 @@ Partial Public Class UCManagerReportMenu
         CType(GARTAROBaseController.Instance, MainMenuController).SendDatamartStatistic(Global.Interop.Datamart.DMStatisticSections.form_UseOfCash)
 
         If Not CanContinueWithProcedureLicenseStatus() Then Return
-        Using ReportsForm As New ManagerFinReportForm(AppState.ManProcId, GartaroState.RegistryObject.Id)
+        Using ReportsForm As New ManagerFinReportForm(AppState.ManProcId, GartaroState.CurrentUser2.Id)
             If ReportsForm.ShowDialog(AppState.MainForm) = DialogResult.OK Then
                 ' The main view is refreshed only when the report added a mail-out. The Using
                 ' block disposes the form either way.
@@ -250,7 +250,7 @@ Partial Public Class UCManagerReportMenu
             If jsonObjectValue.ContainsKey("notIncludedInReport") Then
                 notIncluded = CBool(jsonObjectValue("notIncludedInReport"))
             End If
-            Dim p As New FinancialAnalysisReporter(AppState.ManProcId, GartaroState.ManagerMember, AppState.DebtorID, True, f._savedParamsJson)
+            Dim p As New FinancialAnalysisReporter(AppState.ManProcId, GartaroState.Manager_ID, AppState.DebtorID, True, f._savedParamsJson)
             Dim fp As New Common.FormProgress("Генерация документа", p)
             fp.StartPosition = FormStartPosition.CenterParent
             ' Generation is started before ShowDialog, because ShowDialog blocks this thread until
@@ -265,7 +265,7 @@ Partial Public Class UCManagerReportMenu
     Private Sub ShowRegisterCreditors()
         Try
             ' The permission check applies only in enterprise mode.
-            If Common.Common.g_IsEnterprise AndAlso Not Global.GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.RegistryObject, AppState.ProjectGroup, Global.GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
+            If Common.Common.g_IsEnterprise AndAlso Not Global.GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, AppState.ProjectGroup, Global.GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
                 Alert.Warning(AppState.MainForm, Global.GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
@@ -274,7 +274,7 @@ Partial Public Class UCManagerReportMenu
             _log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
         End Try
 
-        Dim f As New CreditorsRegistryForm(AppState.ManProcId, GartaroState.ManagerMember, AppState.ProcedureID, AppState.DebtorID, GartaroState.RegistryObject.Id)
+        Dim f As New CreditorsRegistryForm(AppState.ManProcId, GartaroState.Manager_ID, AppState.ProcedureID, AppState.DebtorID, GartaroState.CurrentUser2.Id)
 
         f.ShowDialog(AppState.MainForm)
     End Sub

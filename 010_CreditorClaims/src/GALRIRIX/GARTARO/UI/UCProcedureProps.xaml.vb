@@ -49,7 +49,7 @@ Namespace GALRIRIX.GARTARO.UI
                             ' was neither deleted nor moved.
                             If m_alt.LastCommand <> ProcedureEvent.ProcedureDelete _
                                 AndAlso m_alt.LastCommand <> ProcedureEvent.MoveProcedure Then
-                                GartaroState.ManagerId = ManagerProcedureBO.GetByManProcId(chav).ManagerProcedure(0).manager_id
+                                GartaroState.Manager_ID = ManagerProcedureBO.GetByManProcId(chav).ManagerProcedure(0).manager_id
                             End If
 
                             If m_alt.LastCommand = ProcedureEvent.MoveProcedure OrElse m_alt.LastCommand = ProcedureEvent.ActionReplacement Then

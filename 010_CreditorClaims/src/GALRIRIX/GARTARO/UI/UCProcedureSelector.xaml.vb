@@ -53,7 +53,7 @@ Namespace GALRIRIX.GARTARO.UI
             ' manager exists.
             If TypeOf State.CurrentProcedure Is CreateProcedureItem And ManagerBO.GetAll(Nothing).Manager.Count > 0 Then
                 AutoOpenRegisterForm = False
-                Dim selectedManagerId As Guid = GartaroState.ManagerId
+                Dim selectedManagerId As Guid = GartaroState.Manager_ID
                 RegisterNewProcedure(selectedManagerId)
             End If
         End Sub
@@ -66,14 +66,14 @@ Namespace GALRIRIX.GARTARO.UI
             ' from the current procedure; the permission check must pass first.
             If Common.Common.g_IsEnterprise Then
                 managerId = Guid.Empty
-                If PermissionChecker.IsOperationAvailable(GartaroState.CurrentManagerProcedure, Global.GARTARO.Common.CS.AppCommands.ManagerProcedure.Create) = False Then
+                If PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, Global.GARTARO.Common.CS.AppCommands.ManagerProcedure.Create) = False Then
                     Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel)
                     on_type.Handled = True
                     Return
                 End If
             Else
 #End Region 'Проверка прав на создание процедуры `Manager_Procedure`
-                managerId = GartaroState.ManagerId
+                managerId = GartaroState.Manager_ID
             End If
 
             RegisterNewProcedure(managerId)
@@ -97,9 +97,9 @@ Namespace GALRIRIX.GARTARO.UI
             Else
                 ' An empty manager id is replaced by the current procedure's manager when that one
                 ' is set.
-                If managerId = Guid.Empty AndAlso GartaroState.CurrentManagerProcedure.ManagerId <> Guid.Empty Then managerId = GartaroState.CurrentManagerProcedure.ManagerId
+                If managerId = Guid.Empty AndAlso GartaroState.CurrentUser2.ManagerId <> Guid.Empty Then managerId = GartaroState.CurrentUser2.ManagerId
 
-                Dim pm As New ProcedureRegistrar(managerId, GartaroState.CurrentManagerProcedure.Id)
+                Dim pm As New ProcedureRegistrar(managerId, GartaroState.CurrentUser2.Id)
                 Dim tatx As TempRecordsContainer = pm.RunRegistration()
                 ' Three outcomes: finished, fall back to the old form, or neither, in which case
                 ' only the list is refreshed.
@@ -145,7 +145,7 @@ Namespace GALRIRIX.GARTARO.UI
                         End Select
                     End If
                 ElseIf tatx.IsUseOldForm Then
-                    Dim drd As New ManagerProcedureForm(GartaroState.ManagerId, Guid.Empty, Guid.Empty)
+                    Dim drd As New ManagerProcedureForm(GartaroState.Manager_ID, Guid.Empty, Guid.Empty)
                     drd.ShowDialog()
                 End If
             End If

@@ -23,7 +23,7 @@ Namespace GALRIRIX.GARTARO.UI
         ''' </summary>
         Private Sub Button_Click(sender As Object, e As RoutedEventArgs)
             Dim tempManagerGuid As Guid = Guid.Empty
-            tempManagerGuid = GartaroState.ManagerId
+            tempManagerGuid = GartaroState.Manager_ID
             RegisterNewProcedure(tempManagerGuid)
 
             e.Handled = True
@@ -39,11 +39,11 @@ Namespace GALRIRIX.GARTARO.UI
                 Alert.Info(Nothing, "Для регистрации процедуры необходимо указать данные арбитражного управляющего")
                 Return
             Else
-                If managerGuid = Guid.Empty AndAlso GartaroState.CurrentManager.ManagerId <> Guid.Empty Then
-                    managerGuid = GartaroState.CurrentManager.ManagerId
+                If managerGuid = Guid.Empty AndAlso GartaroState.CurrentUser2.ManagerId <> Guid.Empty Then
+                    managerGuid = GartaroState.CurrentUser2.ManagerId
                 End If
             End If
-            Dim controller = New ProcedureRegistrar(managerGuid, GartaroState.CurrentManager.Id)
+            Dim controller = New ProcedureRegistrar(managerGuid, GartaroState.CurrentUser2.Id)
             Dim container = controller.RunRegistration()
             ' The list refreshes before the new rows are read back. The finish form then picks a
             ' follow-up action.
@@ -109,7 +109,7 @@ Namespace GALRIRIX.GARTARO.UI
             ElseIf container.IsUseOldForm Then
                 ' This is the fallback path: the form opens for the stored manager with empty
                 ' debtor and procedure ids.
-                Dim useOldForm As New ManagerProcedureForm(GartaroState.ManagerId, Guid.Empty, Guid.Empty)
+                Dim useOldForm As New ManagerProcedureForm(GartaroState.Manager_ID, Guid.Empty, Guid.Empty)
                 useOldForm.ShowDialog()
             End If
             ' The list refreshes on every path, including a cancelled registration.

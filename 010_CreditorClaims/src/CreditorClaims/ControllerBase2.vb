@@ -1,0 +1,73 @@
+Imports GALRIRIX.GARTARO.UIBase
+
+Namespace CreditorClaims
+''' <summary>
+''' The controller of a section (a content view of the main window): its toolbar, popup, grid and
+''' print actions, and the commands every section has (Refresh, Print). It works on the main
+''' window's view, so its GARTAROState is the program's state.
+''' </summary>
+Public Class ControllerBase2
+    Inherits GARTAROBaseController
+
+    ''' <summary>The print actions every section may offer.</summary>
+    Public NotInheritable Class PrintActionSet
+        Public Shared ReadOnly Print As New GALRIRIX.Common.UI.Base.Action("Print", "Печать", "print.png")
+        Public Shared ReadOnly PrintList As New GALRIRIX.Common.UI.Base.Action("PrintList", "Печать списка", "print.png")
+        Public Shared ReadOnly PrintRegistryCurrentAction As New GALRIRIX.Common.UI.Base.Action("PrintRegistryCurrentAction", "Печать реестра текущих платежей", "print.png")
+        Public Shared ReadOnly ReportParams As New GALRIRIX.Common.UI.Base.Action("ReportParams", "Параметры отчёта", "print.png")
+    End Class
+
+    Public Sub New(ByVal view As IView)
+        MyBase.New(view)
+    End Sub
+
+    Public Property SectionName As String = String.Empty
+
+    Public ReadOnly Property GARTAROState As GartaroState
+        Get
+            Return CType(View.State, GartaroState)
+        End Get
+    End Property
+
+    Public Overridable ReadOnly Property ToolbarActions As GALRIRIX.Common.UI.Base.Action()
+        Get
+            Return New GALRIRIX.Common.UI.Base.Action() {}
+        End Get
+    End Property
+
+    Public Overridable ReadOnly Property PopupActions As GALRIRIX.Common.UI.Base.Action()
+        Get
+            Return New GALRIRIX.Common.UI.Base.Action() {}
+        End Get
+    End Property
+
+    Public Overridable ReadOnly Property GridActions As GALRIRIX.Common.UI.Base.Action()
+        Get
+            Return New GALRIRIX.Common.UI.Base.Action() {}
+        End Get
+    End Property
+
+    Public Overridable ReadOnly Property PrintActions As GALRIRIX.Common.UI.Base.Action()
+        Get
+            Return New GALRIRIX.Common.UI.Base.Action() {}
+        End Get
+    End Property
+
+    ''' <summary>Prints for a print action (the sections that print override it).</summary>
+    Protected Overridable Sub DoPrint(ByVal command As String)
+        GALRIRIX.Common.Alert.Warning(GARTAROState.MainForm, "Печать в разделе " & SectionName & " не предусмотрена.")
+    End Sub
+
+    Public Overrides Sub DoCommand(ByVal command As String)
+        Select Case command
+            Case "Refresh"
+                If GARTAROState.ContentView IsNot Nothing Then GARTAROState.ContentView.RefreshView()
+            Case "Print", "PrintList", "PrintRegistryCurrentAction", "ReportParams"
+                DoPrint(command)
+            Case Else
+                MyBase.DoCommand(command)
+        End Select
+    End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,77 @@
+Imports System.IO
+Imports System.Text
+Imports GALRIRIX.GARTARO.Common
+Imports GALRIRIX.GARTARO.Data
+Imports GALRIRIX.GARTARO.Data.BO
+Imports GALRIRIX.GARTARO.Reports
+Imports GALRIRIX.GARTARO.Reports.BO
+Imports Npgsql
+Imports Xunit
+
+''' <summary>Opens g_Connection on the local test database that scripts/db.sh prepares.</summary>
+Public Class ReportsDatabaseFixture
+    Public Sub New()
+        If DBCommon.g_Connection Is Nothing OrElse DBCommon.g_Connection.State <> ConnectionState.Open Then
+            Dim conn As New NpgsqlConnection("Host=localhost;Port=5432;Database=gartaro;Username=gartaro;Password=gartaro")
+            conn.Open()
+            DBCommon.g_Connection = conn
+        End If
+    End Sub
+End Class
+
+Public Class DocumentGenerationTests
+    Implements IClassFixture(Of ReportsDatabaseFixture)
+
+    Public Sub New(ByVal fixture As ReportsDatabaseFixture)
+    End Sub
+
+    ' An XSLT document whose one parameter is the debtor's name read from the Deptor table.
+    Private Shared Function NewXsltDocument() As Guid
+        Dim documentId = Guid.NewGuid()
+        Dim template = "notice_" & documentId.ToString("N") & ".xslt"
+        Directory.CreateDirectory(Settings.Instance.AXsltTemplateRoot)
+        File.WriteAllText(Path.Combine(Settings.Instance.AXsltTemplateRoot, template),
+            "<xsl:stylesheet version=""1.0"" xmlns:xsl=""http://www.w3.org/1999/XSL/Transform"">" &
+            "<xsl:template match=""/""><html><body><p>Должник: <xsl:value-of select=""//DEPTOR_dot_name""/></p></body></html></xsl:template>" &
+            "</xsl:stylesheet>")
+        DataAccess.Execute("INSERT INTO Document (document_id, type, name, template, copy_file, add_reports, mail_type, custom, extend, onblank) " &
+                           "VALUES (@p0, 1, 'Уведомление', @p1, false, false, 0, false, 'html', false)", Nothing, documentId, template)
+        Dim paramId = Guid.NewGuid()
+        DataAccess.Execute("INSERT INTO Params (param_id, name, datasource, dataname, type, visible) " &
+                           "VALUES (@p0, 'Должник', 'DEPTOR', 'name', '1', true)", Nothing, paramId)
+        DataAccess.Execute("INSERT INTO DocumentParams (document_id, param_id) VALUES (@p0, @p1)", Nothing, documentId, paramId)
+        Return documentId
+    End Function
+
+    <Fact>
+    Public Sub GeneratedDocumentOfASavedProcedureNamesItsDebtor()
+        Dim managerDs As New ManagerDS()
+        Dim manager = ManagerBO.NewManagerRow(managerDs)
+        manager.lastname = "Петров"
+        managerDs.Manager.AddManagerRow(manager)
+        ManagerBO.Update(managerDs)
+        Dim deptorDs As New DeptorDS()
+        DeptorBO.NewDeptorRow(deptorDs).name = "ООО Ромашка"
+        Dim deptorId = DeptorBO.Create(deptorDs)
+        Dim procedureId = DBCommon.GetGuid(DBCommon.ManagerProcedureType.Konkurs)
+        Dim procedureDs As New ManagerProcedureDS()
+        Dim procedure = ManagerProcedureBO.NewManagerProcedureRow(procedureDs)
+        procedure.manager_id = manager.manager_id
+        procedure.deptor_id = deptorId
+        procedure.procedure_id = procedureId
+        procedure.procedure_start = New Date(2024, 3, 1)
+        Dim manprocId = ManagerProcedureBO.Create(procedureDs)
+        Dim documentId = NewXsltDocument()
+
+        Dim gen As New DocumentGenerator(documentId, manprocId, manager.manager_id, procedureId, deptorId, Guid.Empty, Guid.Empty)
+        gen.PrepareParameters(documentId)
+        Dim props = New InternalDS().Props
+        props.Merge(gen.Params)
+        Dim archiveId = GenerationBO.GenerateDocument(manprocId, manager.manager_id, procedureId, Guid.Empty, documentId, deptorId, gen, Date.Now, props, False, Guid.Empty)
+
+        Dim archived = DocumentArchiveBO.GetByID(archiveId).DocumentArchive(0)
+        Assert.Equal(documentId, archived.document_id)
+        Assert.Contains("Должник: ООО Ромашка", Encoding.Default.GetString(ZippedData.Extract(archived.document)))
+    End Sub
+
+End Class

@@ -1,0 +1,47 @@
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.IO;
+using System.Linq;
+using System.Threading;
+using GALRIRIX.GARTARO.Data;
+using GALRIRIX.GARTARO.Search;
+using Xunit;
+
+namespace Search.Tests
+{
+    public class ObjectIndexTests : IDisposable
+    {
+        private readonly string root = Path.Combine(Path.GetTempPath(), "search-tests-" + Guid.NewGuid().ToString("N"));
+
+        public void Dispose()
+        {
+            Directory.Delete(root, true);
+        }
+
+        // The search box itself (FullTextSearcher's results) holds WPF images and does not load under Mono.
+        [Fact]
+        public void ChangedContactIsIndexedAndFoundByAnotherFormOfItsWord()
+        {
+            string objectsIndex = Path.Combine(root, "Objects");
+            var listener = new LuceneChangeListener(objectsIndex);
+            var contact = new ContactDS().Contact.NewContactRow();
+            contact.contact_id = Guid.NewGuid();
+            contact.type_id = DBCommon.GetGuid(DBCommon.ContactType.Person);
+            contact.lastname = "Иванов";
+            contact.firstname = "Пётр";
+            contact.middlename = "Сергеевич";
+            contact.ContactFullName = "Иванов Пётр Сергеевич";
+            contact.inn = contact.kpp = contact.ogrn = "";
+            contact.city = "Москва";
+            LuceneObserver.Instance.DataUpdated(SearchResultGroup.Contacts, new List<DataRow> { contact });
+            for (int i = 0; i < 100 && !(Directory.Exists(objectsIndex) && !listener.IsBusy); i++)
+                Thread.Sleep(200);
+            listener.CancelAsync();
+
+            var found = new ObjectSearcher(objectsIndex).Find("Москве", SearchResultGroup.Contacts).Cast<ObjectBase>();
+
+            Assert.Equal(new[] { "Иванов Пётр Сергеевич" }, found.Select(o => o.Document.Get(LuceneBaseWorker.ShowField)));
+        }
+    }
+}

@@ -98,6 +98,8 @@ CREATE TABLE IF NOT EXISTS ProcedureList (
     padezh_managertitle text,
     PRIMARY KEY (procedure_id)
 );
+-- custom: a procedure type the user made from a standard one (its parent_id).
+ALTER TABLE ProcedureList ADD COLUMN IF NOT EXISTS custom boolean NOT NULL DEFAULT false;
 
 
 CREATE TABLE IF NOT EXISTS Deptor (

@@ -237,7 +237,7 @@ CREATE TABLE IF NOT EXISTS AnalyticsQuery (
     analytics_query_id uuid,
     user_email text,
     access integer,
-    type integer,
+    type text,
     name text,
     inn text,
     ogrn text,
@@ -248,6 +248,8 @@ CREATE TABLE IF NOT EXISTS AnalyticsQuery (
     query_json text,
     PRIMARY KEY (analytics_query_id)
 );
+-- type: the text code of TypeRequest (company, entrepreneur, person).
+ALTER TABLE AnalyticsQuery ALTER COLUMN type TYPE text;
 
 -- The actions of each manager's procedure with their state (ViewMngProcActionBO).
 CREATE OR REPLACE VIEW ViewMngProcAction AS

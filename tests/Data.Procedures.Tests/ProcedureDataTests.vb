@@ -126,6 +126,19 @@ Public Class ProcedureDataTests
         Assert.Null(SystemBO.GetSystemTableValue("NO SUCH VALUE"))
     End Sub
 
+    <Fact>
+    Public Sub OnlyAProcedureTypeTheUserMadeIsCustom()
+        Dim id = Guid.NewGuid()
+        Dim sale = DBCommon.GetGuid(DBCommon.ManagerProcedureType.RI)
+        DataAccess.Execute("INSERT INTO ProcedureList (procedure_id, parent_id, name, custom) VALUES (@p0, @p1, @p2, TRUE)", Nothing, id, sale, "Реализация (своя)")
+        Try
+            Assert.True(DBCommon.IsProcedureCustom(id))
+            Assert.False(DBCommon.IsProcedureCustom(sale))
+        Finally
+            DataAccess.Execute("DELETE FROM ProcedureList WHERE procedure_id = @p0", Nothing, id)
+        End Try
+    End Sub
+
     Private Shared Function NewCourt() As Guid
         Dim ds As New ContactDS()
         Dim row = ContactBO.NewContactRow(ds)

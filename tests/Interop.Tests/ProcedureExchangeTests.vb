@@ -19,11 +19,7 @@ Public Class ProcedureExchangeTests
         Return row.manager_id
     End Function
 
-    ''' <summary>
-    ''' Waits for 039: ContactDS.ContactRow's inn, ogrn and ContactFullName must read "" when null, as
-    ''' ImportProcedure.GetNewContact compares them over every contact of the database (checked to pass so).
-    ''' </summary>
-    <Fact(Skip:="Waits for 039: ContactRow.inn, ogrn and ContactFullName read as """" when null")>
+    <Fact>
     Public Sub ProcedureExportedToXmlIsImportedBack()
         Dim deptors As New DeptorDS()
         Dim deptor = DeptorBO.NewDeptorRow(deptors)

@@ -24,6 +24,9 @@ namespace Search.Tests
         public void ChangedContactIsIndexedAndFoundByAnotherFormOfItsWord()
         {
             string objectsIndex = Path.Combine(root, "Objects");
+            // xunit waits after a test for every operation begun under its context, and the
+            // listener's queue workers (BackgroundWorker) run until stopped: begin them outside it.
+            SynchronizationContext.SetSynchronizationContext(null);
             var listener = new LuceneChangeListener(objectsIndex);
             var contact = new ContactDS().Contact.NewContactRow();
             contact.contact_id = Guid.NewGuid();

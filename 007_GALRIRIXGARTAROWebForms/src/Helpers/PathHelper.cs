@@ -153,5 +153,13 @@ namespace GALRIRIX.GARTARO.WebForms.Helpers
 
 
       
+        // The pages of the licence and manager screens, in the install folder like the others.
+        public static string TrialExpiredIndexPath { get { return Path.Combine(FormsPath, "TrialExpired/index.html"); } }
+
+        public static string ManagerSearchIndexPath { get { return Path.Combine(FormsPath, "ManagerSearch/index.html"); } }
+
+        public static string AdditionManagerIndexPath { get { return Path.Combine(FormsPath, "AdditionManager/index.html"); } }
+
+        public static string BlockingWorkplaceIndexPath { get { return Path.Combine(FormsPath, "BlockingWorkplace/index.html"); } }
     }
 }

@@ -45,9 +45,9 @@ Public Class AccountingAllController
 
 #End Region
 
-    Public Overrides ReadOnly Property PrintActions As Action()
+    Public Overrides ReadOnly Property PrintActions As GALRIRIX.Common.UI.Base.Action()
         Get
-            Return New Action() {ControllerBase2.PrintActionSet.ReportParams}
+            Return New GALRIRIX.Common.UI.Base.Action() {ControllerBase2.PrintActionSet.ReportParams}
         End Get
     End Property
 
@@ -55,9 +55,9 @@ Public Class AccountingAllController
         s_instance = New AccountingAllController(menuView)
     End Sub
 
-    Public Overrides ReadOnly Property ToolbarActions() As Action()
+    Public Overrides ReadOnly Property ToolbarActions() As GALRIRIX.Common.UI.Base.Action()
         Get
-            Dim actionList As New List(Of Action)
+            Dim actionList As New List(Of GALRIRIX.Common.UI.Base.Action)
             Dim procedureType As String = DBCommon.GetProcedureType(GARTAROState.ProcedureID)
             Dim IsProcedureCustomed As Boolean = False
 
@@ -111,9 +111,9 @@ Public Class AccountingAllController
     ''' <summary>
     ''' This section offers no grid actions.
     ''' </summary>
-    Public Overrides ReadOnly Property GridActions As Action()
+    Public Overrides ReadOnly Property GridActions As GALRIRIX.Common.UI.Base.Action()
         Get
-            Return New Action() {}
+            Return New GALRIRIX.Common.UI.Base.Action() {}
         End Get
     End Property
 

@@ -65,7 +65,15 @@ Public Class ControllerBase2
             Case "Print", "PrintList", "PrintRegistryCurrentAction", "ReportParams"
                 DoPrint(command)
             Case Else
-                MyBase.DoCommand(command)
+                ' The navigation panel's filter items: "Filter.<name>", "SecondFilter.<name>".
+                Dim filterGroup = command.Split("."c)(0)
+                If (filterGroup = "Filter" OrElse filterGroup = "SecondFilter") AndAlso GARTAROState.GridContentView IsNot Nothing Then
+                    If GARTAROState.GridContentView.ContentViewState.SelectFilter(command.Substring(filterGroup.Length + 1), filterGroup = "SecondFilter") Then
+                        GARTAROState.ContentView.RefreshView()
+                    End If
+                Else
+                    MyBase.DoCommand(command)
+                End If
         End Select
     End Sub
 

@@ -20,7 +20,7 @@ Namespace CreditorClaims
     <ClassInterface(ClassInterfaceType.None)> _
     <ComDefaultInterface(GetType(IFinan))> _
     Public Class FinancialAnalysisReporter
-        Inherits GALRIRIX.GARTARO.Common.CS.Sys.ThreadProc
+        Inherits GALRIRIX.Common.Sys.ThreadProc
         Implements IFinan
 
         Public ReportContent As String
@@ -49,7 +49,7 @@ Namespace CreditorClaims
         Public Sub StartGeneration(Optional ByVal withExcluded As Boolean = False)
             includeExcluded = withExcluded
             Dim worker As New System.Threading.Thread(AddressOf BuildReport)
-            ProcArgs.State = GALRIRIX.GARTARO.Common.CS.Sys.State.Running
+            ProcArgs.State = GALRIRIX.Common.Sys.State.Running
             ProcArgs.Count = 100
             worker.Start()
         End Sub
@@ -564,12 +564,12 @@ Namespace CreditorClaims
                 Dim visibility As Boolean = IIf(ManagerBO.GetManagerName(managerId, False, Nothing, False).Equals("Тестов Тест Тестович"), True, False)
                 If StartupModule.PendingConfig.IsTrial AndAlso visibility Then
                     GALRIRIX.GARTARO.Reports.BO.ComBO.OpenDocumentInPDF(full_path_report & ".doc")
-                    ProcArgs.State = GALRIRIX.GARTARO.Common.CS.Sys.State.Finished
+                    ProcArgs.State = GALRIRIX.Common.Sys.State.Finished
                 Else
                     Dim app_copy_To As New Word.ApplicationClass
                     app_copy_To.Visible = False
                     app_copy_To.Options.ConfirmConversions = False
-                    ProcArgs.State = GALRIRIX.GARTARO.Common.CS.Sys.State.Finished
+                    ProcArgs.State = GALRIRIX.Common.Sys.State.Finished
                     app_copy_To.Visible = True
                     app_copy_To.Documents.Open(full_path_report & ".doc")
                 End If

@@ -21,7 +21,7 @@ Partial Public Class MainMenuController
     ''' confirmed.
     ''' </summary>
     Public Function ConfirmProcedureSelection() As Boolean
-        Dim repr As New ManagerEditForm(GartaroState.ProjectGroupId, False)
+        Dim repr As New ManagerEditForm(GartaroState.Manager_ID, False)
 
         If repr.ShowDialog(GARTAROState.MainForm) = Windows.Forms.DialogResult.OK Then
             Return True
@@ -83,7 +83,7 @@ Partial Public Class MainMenuController
             ' only the current project group.
             Dim projectGroupId = System.Guid.Empty
             If Not Common.g_IsEnterprise Then
-                projectGroupId = GartaroState.ProjectGroupId
+                projectGroupId = GartaroState.Manager_ID
             End If
 
             Using formUserListEnterprise As New GARTARO.Data.CS.UserPermission.Forms.FormUserListEnterprise(DB.g_Connection,
@@ -369,13 +369,13 @@ Partial Public Class MainMenuController
     End Sub
 
     Public Sub OpenProcedureForm()
-        Dim f As New CourtDocumentsForm(GARTAROState.ManProcId, GartaroState.ProjectGroupId)
+        Dim f As New CourtDocumentsForm(GARTAROState.ManProcId, GartaroState.Manager_ID)
         f.ShowDialog()
         DoCommand("Refresh")
     End Sub
 
     Public Sub OpenCreditorsList()
-        Dim frm As New AgreementSigning.AgreementSigningForm(GartaroState.ProjectGroupId)
+        Dim frm As New AgreementSigning.AgreementSigningForm(GartaroState.Manager_ID)
         frm.ShowDialog()
     End Sub
 
@@ -499,14 +499,14 @@ Partial Public Class MainMenuController
 
             ' In the enterprise edition the cabinet needs a registered procedure, meaning a
             ' non-empty project group. Other editions call EfirAuth with whatever id is current.
-            If GartaroState.ProjectGroupId = System.Guid.Empty Then
+            If GartaroState.Manager_ID = System.Guid.Empty Then
                 Alert.Info(Nothing, "Для работы с личным кабинетом ЕФРСБ необходимо зарегистрировать процедуру")
 
                 Return
             End If
         End If
 
-        Efir.EfirAuth(GartaroState.ProjectGroupId)
+        Efir.EfirAuth(GartaroState.Manager_ID)
     End Sub
 
     Public Sub SendAssemblyMessage()
@@ -528,7 +528,7 @@ Partial Public Class MainMenuController
             Dim assAdapter = New AssemblyAdapter(GARTAROState.ManProcId, assRow.assembly_date, assRow.type)
 
             Efir.AssemblyMessage(assAdapter,
-                                                 GartaroState.ProjectGroupId,
+                                                 GartaroState.Manager_ID,
                                                  GARTAROState.ProcedureID,
                                                  GARTAROState.DebtorID,
                                                  GARTAROState.MainForm,
@@ -582,7 +582,7 @@ Partial Public Class MainMenuController
             Return
         End If
 
-        Efir.PostEfirMessage(GartaroState.ProjectGroupId, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, Nothing)
+        Efir.PostEfirMessage(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, Nothing)
         SendDatamartStatistic(CType(26, DM.DMStatisticSections))
     End Sub
 
@@ -595,7 +595,7 @@ Partial Public Class MainMenuController
             Return
         End If
 
-        Efir.PostTradeMessage(GartaroState.ProjectGroupId, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, "")
+        Efir.PostTradeMessage(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, "")
 
         SendDatamartStatistic(CType(26, DM.DMStatisticSections))
     End Sub
@@ -609,7 +609,7 @@ Partial Public Class MainMenuController
             Return
         End If
 
-        Efir.CreateNewDeptor(GartaroState.ProjectGroupId, GARTAROState.DebtorID, GARTAROState.ProcedureID)
+        Efir.CreateNewDeptor(GartaroState.Manager_ID, GARTAROState.DebtorID, GARTAROState.ProcedureID)
     End Sub
 
     Public Sub ShowMessageHint()
@@ -648,7 +648,7 @@ Partial Public Class MainMenuController
             End If
 
             Efir.AssemlbyResultMessage(adapter,
-                                                 GartaroState.ProjectGroupId, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, Nothing)
+                                                 GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, Nothing)
 
             SendDatamartStatistic(CType(26, DM.DMStatisticSections))
         Else
@@ -676,7 +676,7 @@ Partial Public Class MainMenuController
                 Alert.Info(GARTAROState.MainForm, "Для подачи данного сообщения на ЕФРСБ необходимо, чтобы текущее заседание комитета кредиторов имело статуc ""Проведено"" или ""Не состоялось""")
             Else
                 Efir.CommAssemblyResultMessage(adapter,
-                                                 GartaroState.ProjectGroupId, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
+                                                 GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
             End If
         Else
             Alert.Info(GARTAROState.MainForm, "В систему не внесены данные о текущем заседании комитета кредиторов")
@@ -704,7 +704,7 @@ Partial Public Class MainMenuController
             Dim assAdapter = New AssemblyAdapter(GARTAROState.ManProcId, assRow.assembly_date, assRow.type)
 
             Efir.CommAssemblyMessage(assAdapter,
-                                                     GartaroState.ProjectGroupId,
+                                                     GartaroState.Manager_ID,
                                                      GARTAROState.ProcedureID,
                                                      GARTAROState.DebtorID,
                                                      GARTAROState.MainForm,
@@ -730,7 +730,7 @@ Partial Public Class MainMenuController
         Else
             Dim assAdapter = New AssemblyAdapter(GARTAROState.ManProcId, assRow.assembly_date, assRow.type)
             Efir.WorkerAssemblyMessage(assAdapter,
-                                       GartaroState.ProjectGroupId,
+                                       GartaroState.Manager_ID,
                                        GARTAROState.ProcedureID,
                                        GARTAROState.DebtorID,
                                        GARTAROState.MainForm)

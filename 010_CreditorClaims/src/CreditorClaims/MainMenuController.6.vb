@@ -37,7 +37,7 @@ Partial Public Class MainMenuController
                 Common.Alert.Info(GARTAROState.MainForm, "Для подачи данного сообщения на ЕФРСБ необходимо, чтобы текущее собрание работников имело статуc ""Проведено"" или ""Не состоялось""")
             Else
                 Efir.WorkerAssemblyResultMessage(assembly,
-                                 GartaroState.fas, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
+                                 GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
             End If
         Else
             Common.Alert.Info(GARTAROState.MainForm, "В систему не внесены данные о текущем собрании работников")
@@ -64,7 +64,7 @@ Partial Public Class MainMenuController
 
         ' This notice has no status requirement. Any current builder assembly row is passed on,
         ' whatever state it is in.
-        Efir.BuilderAssemblyMessage(New AssemblyAdapter(GARTAROState.ManProcId, CDate(assemblyRow.assembly_date), CType(assemblyRow.type, Data.BO.AssemblyType)), GartaroState.fas, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, Nothing)
+        Efir.BuilderAssemblyMessage(New AssemblyAdapter(GARTAROState.ManProcId, CDate(assemblyRow.assembly_date), CType(assemblyRow.type, Data.BO.AssemblyType)), GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, Nothing)
 
         SendDatamartStatistic(Datamart.DMStatisticSections.AssemblyOfCreditors)
     End Sub
@@ -81,7 +81,7 @@ Partial Public Class MainMenuController
             If Not assembly.Done And Not assembly.Incomplete Then
                 Common.Alert.Info(GARTAROState.MainForm, "Для подачи данного сообщения на ЕФРСБ необходимо, чтобы текущее собрание участников строительства имело статуc ""Проведено"" или ""Не состоялось""")
             Else
-                Efir.BuilderAssemblyResultMessage(assembly, GartaroState.fas, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
+                Efir.BuilderAssemblyResultMessage(assembly, GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
             End If
         Else
             Common.Alert.Info(GARTAROState.MainForm, "В систему не внесены данные о текущем собрании участников строительства")
@@ -96,7 +96,7 @@ Partial Public Class MainMenuController
             Return
         End If
 
-        Efir.EfirProcedureExtensionMessage(GartaroState.fas, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
+        Efir.EfirProcedureExtensionMessage(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
 
         SendDatamartStatistic(Datamart.DMStatisticSections.AssemblyOfCreditors)
     End Sub
@@ -108,7 +108,7 @@ Partial Public Class MainMenuController
         End If
 
 
-        Efir.EfirStatementAUMessage(GartaroState.fas, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
+        Efir.EfirStatementAUMessage(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
 
         SendDatamartStatistic(Datamart.DMStatisticSections.AssemblyOfCreditors)
 
@@ -121,7 +121,7 @@ Partial Public Class MainMenuController
             Return
         End If
 
-        Efir.EfirAppraiserReportMessage(GartaroState.fas, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
+        Efir.EfirAppraiserReportMessage(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
 
         SendDatamartStatistic(Datamart.DMStatisticSections.AssemblyOfCreditors)
 
@@ -134,7 +134,7 @@ Partial Public Class MainMenuController
             Return
         End If
 
-        Efir.EfirDeliberateBankruptcyMessage(GartaroState.fas, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
+        Efir.EfirDeliberateBankruptcyMessage(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
 
         SendDatamartStatistic(Datamart.DMStatisticSections.AssemblyOfCreditors)
 
@@ -147,7 +147,7 @@ Partial Public Class MainMenuController
             Return
         End If
 
-        Efir.EfirFailureToApplyRulesOnExemptionMessage(GartaroState.fas, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
+        Efir.EfirFailureToApplyRulesOnExemptionMessage(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
 
         SendDatamartStatistic(Datamart.DMStatisticSections.AssemblyOfCreditors)
 
@@ -160,7 +160,7 @@ Partial Public Class MainMenuController
             Return
         End If
 
-        Efir.EfirDeclarationPersonSusidiaryMessage(GartaroState.fas, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
+        Efir.EfirDeclarationPersonSusidiaryMessage(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
 
         SendDatamartStatistic(Datamart.DMStatisticSections.AssemblyOfCreditors)
 
@@ -173,7 +173,7 @@ Partial Public Class MainMenuController
             Return
         End If
 
-        Efir.DoEfirActPersonSubsidiaryMessage(GartaroState.fas, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
+        Efir.DoEfirActPersonSubsidiaryMessage(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
 
         SendDatamartStatistic(Datamart.DMStatisticSections.AssemblyOfCreditors)
 
@@ -186,7 +186,7 @@ Partial Public Class MainMenuController
             Return
         End If
 
-        Efir.SatisfactionApplications(GartaroState.fas, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
+        Efir.SatisfactionApplications(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
 
         SendDatamartStatistic(Datamart.DMStatisticSections.AssemblyOfCreditors)
 
@@ -199,7 +199,7 @@ Partial Public Class MainMenuController
             Return
         End If
 
-        Efir.DoEfirCreditorChoiceRightSubsidiaryMessage(GartaroState.fas, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
+        Efir.DoEfirCreditorChoiceRightSubsidiaryMessage(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
 
         SendDatamartStatistic(Datamart.DMStatisticSections.AssemblyOfCreditors)
 
@@ -219,7 +219,7 @@ Partial Public Class MainMenuController
             Return
         End If
 
-        Efir.DoEfirPropertyInventoryResultMessage(GartaroState.fas, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
+        Efir.DoEfirPropertyInventoryResultMessage(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
 
         SendDatamartStatistic(Datamart.DMStatisticSections.AssemblyOfCreditors)
 
@@ -234,7 +234,7 @@ Partial Public Class MainMenuController
 
         ' The three trailing flags select the variant of the completion notice. All False gives
         ' the plain completion message.
-        Efir.DoEfirCompletionOfProceduresMessage(GartaroState.fas, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, False, False, False)
+        Efir.DoEfirCompletionOfProceduresMessage(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, False, False, False)
 
         SendDatamartStatistic(Datamart.DMStatisticSections.AssemblyOfCreditors)
     End Sub
@@ -247,7 +247,7 @@ Partial Public Class MainMenuController
         End If
 
         ' Only the first flag is set here, giving the completion notice with invalidity.
-        Efir.DoEfirCompletionOfProceduresMessage(GartaroState.fas, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, True, False, False)
+        Efir.DoEfirCompletionOfProceduresMessage(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, True, False, False)
 
         SendDatamartStatistic(Datamart.DMStatisticSections.AssemblyOfCreditors)
     End Sub
@@ -259,7 +259,7 @@ Partial Public Class MainMenuController
             Return
         End If
 
-        Efir.NoticeOfCollectionFromArbitrationManager(GartaroState.fas, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
+        Efir.NoticeOfCollectionFromArbitrationManager(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
 
         SendDatamartStatistic(Datamart.DMStatisticSections.AssemblyOfCreditors)
     End Sub
@@ -271,7 +271,7 @@ Partial Public Class MainMenuController
             Return
         End If
 
-        Efir.ServiceIllegalArbitrationManagerActions(GartaroState.fas, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
+        Efir.ServiceIllegalArbitrationManagerActions(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm)
         SendDatamartStatistic(Datamart.DMStatisticSections.AssemblyOfCreditors)
     End Sub
 
@@ -298,9 +298,9 @@ Partial Public Class MainMenuController
         ' cancelling the dialog returns before statistics are recorded.
         Select Case form.CustomDialogResult
             Case FormCustomDialog.CustomDialogResults.AdditionalButtonClick
-                Efir.DoEfirCompletionOfProceduresMessage(GartaroState.fas, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, False, False, True)
+                Efir.DoEfirCompletionOfProceduresMessage(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, False, False, True)
             Case FormCustomDialog.CustomDialogResults.RightButtonClick
-                Efir.DoEfirCompletionOfProceduresMessage(GartaroState.fas, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, False, True, False)
+                Efir.DoEfirCompletionOfProceduresMessage(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, GARTAROState.MainForm, False, True, False)
             Case Else
                 Return
         End Select

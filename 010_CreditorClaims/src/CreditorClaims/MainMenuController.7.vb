@@ -388,15 +388,15 @@ Partial Public Class MainMenuController
         ' If no manager is selected and exactly one exists, that manager becomes the selected one.
         ' With zero or several managers the id stays empty, and the import form opens only if
         ' GetById returns a manager.
-        If CreditorClaims.GartaroState.g_HACK_ManagerID = Guid.Empty AndAlso ManagerBO.GetAll().Manager.Count = 1 Then
-            CreditorClaims.GartaroState.g_HACK_ManagerID = ManagerBO.GetAll().Manager(0).manager_id
+        If CreditorClaims.GartaroState.Manager_ID = Guid.Empty AndAlso ManagerBO.GetAll().Manager.Count = 1 Then
+            CreditorClaims.GartaroState.Manager_ID = ManagerBO.GetAll().Manager(0).manager_id
         End If
 
-        Dim man As ManagerDS = ManagerBO.GetById(CreditorClaims.GartaroState.g_HACK_ManagerID)
+        Dim man As ManagerDS = ManagerBO.GetById(CreditorClaims.GartaroState.Manager_ID)
         If man.Manager.Count > 0 Then
             ' The name is built in the order last, first, middle name.
             Dim ArbitrManagerName As String = String.Format("{0} {1} {2}", man.Manager.Item(0).lastname, man.Manager.Item(0).firstname, man.Manager.Item(0).middlename)
-            Dim ImportProcedure As New FormImportProcedure(ProductInfo.ProductRelease, GARTAROState.DebtorID, CreditorClaims.GartaroState.g_HACK_ManagerID, CreditorClaims.GartaroState.DBMasterVersion.Version.ToString, CreditorClaims.GartaroState.CurrentUser2, ArbitrManagerName)
+            Dim ImportProcedure As New FormImportProcedure(ProductInfo.ProductRelease, GARTAROState.DebtorID, CreditorClaims.GartaroState.Manager_ID, CreditorClaims.GartaroState.DBMasterVersion.Version.ToString, CreditorClaims.GartaroState.CurrentUser2, ArbitrManagerName)
             ImportProcedure.ShowDialog()
             ' The program switches procedures only when the form returns an imported procedure.
             ' The read-only state is then set up again for the new manager and procedure.
@@ -414,9 +414,9 @@ Partial Public Class MainMenuController
         ' Without a current debtor, or without a matching manager procedure, nothing is opened.
         If String.IsNullOrEmpty(GARTAROState.DebtorName) Then
         Else
-            If ManagerProcedureBO.GetById(CreditorClaims.GartaroState.g_HACK_ManagerID, GARTAROState.ProcedureID, GARTAROState.DebtorID).ManagerProcedure.Count <= 0 Then
+            If ManagerProcedureBO.GetById(CreditorClaims.GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID).ManagerProcedure.Count <= 0 Then
             Else
-                Dim workFolderPath As String = FileStorageBO.GetProcedureFolderPath(CreditorClaims.GartaroState.g_HACK_ManagerID, GARTAROState.DebtorID, GARTAROState.ProcedureID)
+                Dim workFolderPath As String = FileStorageBO.GetProcedureFolderPath(CreditorClaims.GartaroState.Manager_ID, GARTAROState.DebtorID, GARTAROState.ProcedureID)
                 ' The folder is created first so that Explorer is always given an existing path.
                 If Not Directory.Exists(workFolderPath) Then Directory.CreateDirectory(workFolderPath)
                 ' The path is quoted so that folders with spaces reach Explorer as one argument.

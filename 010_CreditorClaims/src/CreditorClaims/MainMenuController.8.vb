@@ -792,7 +792,7 @@ L:      DoCommand(GARTAROState.CurrentSection)
 #Region "Методы подключения обработчиков команд меню"
     Public Sub OpenBankruptcyPetitionPhysical()
         Dim ds As ManagerDS = ManagerBO.GetAll(Nothing)
-        Dim managerId = GARTAROState.CurrentManager
+        Dim managerId = GARTAROState.Manager_ID
         ' With no current manager, the only manager is used when exactly one exists. With zero or
         ' several managers the user is warned and nothing opens.
         If managerId = Guid.Empty AndAlso ds.Manager.Count = 1 Then
@@ -831,7 +831,7 @@ L:      DoCommand(GARTAROState.CurrentSection)
             Dim RootPath As String = Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\EvriNex\Утилита подписи документов ЭП\", "InstallRoot", String.Empty).ToString
             Dim ExePath As String = IO.Path.Combine(RootPath, "DigitalSignatureManager.exe")
 
-            Dim FolderPath As String = FileStorageBO.GetProcedureFolderPath(GARTAROState.CurrentManager, GARTAROState.DebtorID, GARTAROState.ProcedureID, Nothing)
+            Dim FolderPath As String = FileStorageBO.GetProcedureFolderPath(GARTAROState.Manager_ID, GARTAROState.DebtorID, GARTAROState.ProcedureID, Nothing)
             ' CreateDirectory does nothing when the folder already exists. It runs first so the
             ' utility is always handed an existing folder.
             IO.Directory.CreateDirectory(FolderPath)

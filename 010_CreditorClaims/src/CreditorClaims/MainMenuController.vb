@@ -135,7 +135,7 @@ Partial Public Class MainMenuController
             Case "AssemblyDevelopers"
                 lResult = CanOpenCreditorsMeeting(commandName)
             Case "ManagerSettings"
-                lResult = (GartaroState.ManagerID <> Guid.Empty)
+                lResult = (GartaroState.Manager_ID <> Guid.Empty)
 
 
             
@@ -162,67 +162,67 @@ Partial Public Class MainMenuController
             Case "ServiceEfirAssembly"
                 lResult = GARTAROState.IsProcedureSelected
             Case "ServiceEfirNewDeptor"
-                lResult = GARTAROState.IsDebtorProcedureSelected
+                lResult = GARTAROState.IsProcedureSelected
             Case "ServiceEfirNewTradeMessage"
                 ' A selected debtor procedure is required first, and then enableAdd decides, so
                 ' bankrupt and FoundedProcedureBR procedures stay off.
-                lResult = If(GARTAROState.IsDebtorProcedureSelected, enableAdd, False)
+                lResult = If(GARTAROState.IsProcedureSelected, enableAdd, False)
             Case "ServiceEfirAssemblyResult"
-                lResult = GARTAROState.IsDebtorProcedureSelected
+                lResult = GARTAROState.IsProcedureSelected
             Case "ServiceEfirCommAssembly"
-                lResult = GARTAROState.IsDebtorProcedureSelected
+                lResult = GARTAROState.IsProcedureSelected
             Case "ServiceEfirCommAssemblyResult"
-                lResult = GARTAROState.IsDebtorProcedureSelected
+                lResult = GARTAROState.IsProcedureSelected
             Case "ServiceEfirWorkerAssembly"
-                lResult = Not (GartaroState.ManagerID = Guid.Empty) AndAlso GARTAROState.IsProcedureSelected
+                lResult = Not (GartaroState.Manager_ID = Guid.Empty) AndAlso GARTAROState.IsProcedureSelected
             Case "ServiceEfirWorkerAssemblyResult"
-                lResult = Not (GartaroState.ManagerID = Guid.Empty) AndAlso GARTAROState.IsProcedureSelected
+                lResult = Not (GartaroState.Manager_ID = Guid.Empty) AndAlso GARTAROState.IsProcedureSelected
             Case "ServiceEfirBuilderAssembly"
                 ' The Efir commands below share one pattern: with no manager or no procedure
                 ' selected they are off, and otherwise the type flag decides.
-                lResult = If(GartaroState.ManagerID = Guid.Empty OrElse Not GARTAROState.IsProcedureSelected, False, enableChange)
+                lResult = If(GartaroState.Manager_ID = Guid.Empty OrElse Not GARTAROState.IsProcedureSelected, False, enableChange)
             Case "ServiceEfirBuilderAssemblyResult"
-                lResult = If(GartaroState.ManagerID = Guid.Empty OrElse Not GARTAROState.IsProcedureSelected, False, enableChange)
+                lResult = If(GartaroState.Manager_ID = Guid.Empty OrElse Not GARTAROState.IsProcedureSelected, False, enableChange)
             Case "ServiceEfirProcedureExtension"
-                lResult = If(GartaroState.ManagerID = Guid.Empty OrElse Not GARTAROState.IsProcedureSelected, False, enableAdd)
+                lResult = If(GartaroState.Manager_ID = Guid.Empty OrElse Not GARTAROState.IsProcedureSelected, False, enableAdd)
             Case "ServiceEfirAppraiserReport"
-                lResult = If(GartaroState.ManagerID = Guid.Empty OrElse Not GARTAROState.IsProcedureSelected, False, enableChange)
+                lResult = If(GartaroState.Manager_ID = Guid.Empty OrElse Not GARTAROState.IsProcedureSelected, False, enableChange)
             Case "ServiceEfirDeliberateBankruptcy"
                 ' Only founded procedures of the SNO or BR type qualify, in addition to having a
                 ' manager and a procedure selected.
-                lResult = Not (GartaroState.ManagerID = Guid.Empty) AndAlso GARTAROState.IsProcedureSelected AndAlso (IsProcedureOfType(GARTAROState.ProcedureID, DBCommon.ManagerProcedureType.FoundedProcedureSNO) OrElse IsProcedureOfType(GARTAROState.ProcedureID, DBCommon.ManagerProcedureType.FoundedProcedureBR))
+                lResult = Not (GartaroState.Manager_ID = Guid.Empty) AndAlso GARTAROState.IsProcedureSelected AndAlso (IsProcedureOfType(GARTAROState.ProcedureID, DBCommon.ManagerProcedureType.FoundedProcedureSNO) OrElse IsProcedureOfType(GARTAROState.ProcedureID, DBCommon.ManagerProcedureType.FoundedProcedureBR))
             Case "ServiceEfirFailureToApplyRulesOnExemption"
                 ' Only FoundedProcedureSNO qualifies here, unlike the deliberate bankruptcy
                 ' command above.
-                lResult = Not (GartaroState.ManagerID = Guid.Empty) AndAlso GARTAROState.IsProcedureSelected AndAlso (IsProcedureOfType(GARTAROState.ProcedureID, DBCommon.ManagerProcedureType.FoundedProcedureSNO))
+                lResult = Not (GartaroState.Manager_ID = Guid.Empty) AndAlso GARTAROState.IsProcedureSelected AndAlso (IsProcedureOfType(GARTAROState.ProcedureID, DBCommon.ManagerProcedureType.FoundedProcedureSNO))
             Case "ServiceEfirDeclarationPersonSubsidiary"
-                lResult = If(GartaroState.ManagerID = Guid.Empty OrElse Not GARTAROState.IsProcedureSelected, False, enableDebtorsProcessDescription)
+                lResult = If(GartaroState.Manager_ID = Guid.Empty OrElse Not GARTAROState.IsProcedureSelected, False, enableDebtorsProcessDescription)
             Case "ServiceEfirActPersonSubsidiary"
-                lResult = If(GartaroState.ManagerID = Guid.Empty OrElse Not GARTAROState.IsProcedureSelected, False, enableDebtorsProcessDescription)
+                lResult = If(GartaroState.Manager_ID = Guid.Empty OrElse Not GARTAROState.IsProcedureSelected, False, enableDebtorsProcessDescription)
             Case "ServiceEfirCreditorChoiceRightSubsidiary"
-                lResult = If(GartaroState.ManagerID = Guid.Empty OrElse Not GARTAROState.IsProcedureSelected, False, enableDebtorsProcessDescription)
+                lResult = If(GartaroState.Manager_ID = Guid.Empty OrElse Not GARTAROState.IsProcedureSelected, False, enableDebtorsProcessDescription)
             Case "ServiceEfirPropertyInventoryResult"
-                lResult = If(GartaroState.ManagerID = Guid.Empty OrElse Not GARTAROState.IsProcedureSelected, False, enableOrganizerResult)
+                lResult = If(GartaroState.Manager_ID = Guid.Empty OrElse Not GARTAROState.IsProcedureSelected, False, enableOrganizerResult)
             Case "ServiceEfirCompletionOfProcedures"
-                lResult = If(GartaroState.ManagerID = Guid.Empty OrElse Not GARTAROState.IsProcedureSelected, False, IsResultAppointfoundationExemptionSubsidiary)
+                lResult = If(GartaroState.Manager_ID = Guid.Empty OrElse Not GARTAROState.IsProcedureSelected, False, IsResultAppointfoundationExemptionSubsidiary)
             Case "ServiceEfirOnTerminationOfProceedings"
-                lResult = Not (GartaroState.ManagerID = Guid.Empty) AndAlso GARTAROState.IsProcedureSelected
+                lResult = Not (GartaroState.Manager_ID = Guid.Empty) AndAlso GARTAROState.IsProcedureSelected
             Case "ServiceEfirAboutLiberationAU"
-                lResult = Not (GartaroState.ManagerID = Guid.Empty) AndAlso GARTAROState.IsProcedureSelect
+                lResult = Not (GartaroState.Manager_ID = Guid.Empty) AndAlso GARTAROState.IsProcedureSelected
             Case "ServiceEFRSBFinalReport"
-                lResult = If(GartaroState.ManagerID = Guid.Empty OrElse Not GARTAROState.IsProcedureSelect, False, BRorSNO)
+                lResult = If(GartaroState.Manager_ID = Guid.Empty OrElse Not GARTAROState.IsProcedureSelected, False, BRorSNO)
             Case "ServiceArbitrActOfWebsite", "ServiceCourtDocuments"
-                lResult = GARTAROState.IsDebtorProcedureSelected
+                lResult = GARTAROState.IsProcedureSelected
             Case AppMenuCommands.Export.Procedure
                 If isConsecutiveBankruptcy Then
                     lResult = False
                 Else
-                    lResult = Not (GartaroState.ManagerID = Guid.Empty) AndAlso Not GartaroState.IsGuest AndAlso GARTAROState.IsProcedureSelected
+                    lResult = Not (GartaroState.Manager_ID = Guid.Empty) AndAlso Not GartaroState.IsGuest AndAlso GARTAROState.IsProcedureSelected
                 End If
             Case AppMenuCommands.Import.Procedure
                 ' When no manager is selected, every call queries all managers and enables import
                 ' if at least one exists.
-                lResult = GartaroState.ManagerID <> Guid.Empty OrElse ManagerBO.GetAll(Nothing).Manager.Count > 0
+                lResult = GartaroState.Manager_ID <> Guid.Empty OrElse ManagerBO.GetAll(Nothing).Manager.Count > 0
             Case AppMenuCommands.Import.StandartForms.Creditors
                 lResult = isGuest Or hasBankrot
             Case "ServiceEfirNewMessage"
@@ -231,11 +231,11 @@ Partial Public Class MainMenuController
                 ' The action log is offered only in Normal protection mode.
                 lResult = StartupModule.PendingConfig.ProtectionMode = ProtectionMode.Normal
             Case "ServiceEfirReceivingDemand"
-                lResult = If(GARTAROState.IsDebtorProcedureSelected, enableAdd, False)
+                lResult = If(GARTAROState.IsProcedureSelected, enableAdd, False)
             Case "ServiceFedresursArbitralDecree"
                 ' A selected debtor procedure is required, and appointment or exemption procedures
                 ' stay off.
-                lResult = If(GARTAROState.IsDebtorProcedureSelected, enableDebtorsResult, False)
+                lResult = If(GARTAROState.IsProcedureSelected, enableDebtorsResult, False)
             ' Both commands are hidden for the pure trial and its expired form, and open for every
             ' other registration status.
             Case "OpenDatamart", "ServiceLivingWage"

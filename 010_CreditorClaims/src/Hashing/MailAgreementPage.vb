@@ -13,7 +13,7 @@ Namespace Hashing
     ''' _MailAgreement until ClearDataSource drops it.
     ''' </summary>
     Public Class MailAgreementPage
-        Inherits GARTARODataSource
+        Inherits GridViewState
 
         Dim _MailAgreement As MailAgreementDS
         Public Sub New(ByVal et_ArbitrMenu As IView)

@@ -87,7 +87,7 @@ namespace GALRIRIX.Common.USettings
 			return row == null ? null : ToGridSettings(row);
 		}
 
-		internal GridSettings GetGridSettings(string key)
+		public GridSettings GetGridSettings(string key)
 		{
 			DataRow row = FindGridRow(key);
 			return row == null ? null : ToGridSettings(row);

@@ -61,6 +61,10 @@ Namespace GALRIRIX.GARTARO.Data.BO
             Return Load("WHERE C.type_id = @p1 AND LOWER(C.lastname) LIKE '%' || LOWER(@p0) || '%'", Nothing, If(name, ""), typeId)
         End Function
 
+        Public Shared Function GetContactByNameByType(ByVal name As String, ByVal type As DBCommon.ContactType) As ContactDS
+            Return GetContactByNameByType(name, DBCommon.GetGuid(type))
+        End Function
+
         ''' <summary>Contacts whose name, short name or INN holds the text; with onlyBanks only banks.</summary>
         Public Shared Function FindContactByString(ByVal text As String, ByVal onlyBanks As Boolean) As ContactDS
             Return Load("WHERE (LOWER(CONCAT_WS(' ', C.lastname, C.firstname, C.middlename)) LIKE '%' || LOWER(@p0) || '%' OR " &

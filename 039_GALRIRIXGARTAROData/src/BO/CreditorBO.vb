@@ -82,9 +82,16 @@ Namespace GALRIRIX.GARTARO.Data.BO
         ''' address, post address, director, bank details; empty strings where there is nothing.
         ''' </summary>
         Public Shared Function GetCreditorInfo(ByVal claim As CreditorRegistryDS.CreditorClaimRow) As String()
+            Return GetCreditorInfo(If(claim.Table.Columns.Contains("_contact_id") AndAlso Not claim.IsNull("_contact_id"), CType(claim("_contact_id"), Guid),
+                                      CType(DataAccess.ExecuteScalar("SELECT contact_id FROM CreditorRegistry WHERE registry_id = @p0", Nothing, claim.registry_id), Guid)))
+        End Function
+
+        Public Shared Function GetCreditorInfo(ByVal line As CreditorRegistryDS.CreditorRegistryRow) As String()
+            Return GetCreditorInfo(If(line.Iscontact_idNull(), Guid.Empty, line.contact_id))
+        End Function
+
+        Private Shared Function GetCreditorInfo(ByVal contactId As Guid) As String()
             Dim info = {String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty}
-            Dim contactId = If(claim.Table.Columns.Contains("_contact_id") AndAlso Not claim.IsNull("_contact_id"), CType(claim("_contact_id"), Guid),
-                               CType(DataAccess.ExecuteScalar("SELECT contact_id FROM CreditorRegistry WHERE registry_id = @p0", Nothing, claim.registry_id), Guid))
             Dim contact = ContactBO.GetById(contactId).Contact.FirstOrDefault()
             If contact Is Nothing Then Return info
             Dim value = Function(column As String) DBCommon.StringDBValue(contact, column)

@@ -19,7 +19,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
             "CASE WHEN COALESCE(cc.claim_sum, 0) = 0 THEN 0 ELSE round(COALESCE(h.paid, 0) * 100 / cc.claim_sum, 2) END AS _paid_percent, " &
             "CASE WHEN COALESCE(cc.claim_sum, 0) = 0 THEN 0 ELSE 100 - round(COALESCE(h.paid, 0) * 100 / cc.claim_sum, 2) END AS _rest_percent, " &
             "h.last_paid AS _last_payment_date, cc.claim_group_id IS NOT NULL AS _have_group_id, cc.exclude_date IS NOT NULL AS __exclude, " &
-            "COALESCE(cm.non_voting, FALSE) AS _non_voting " &
+            "COALESCE(cm.non_voting, FALSE) AS _non_voting, COALESCE(cc.exclude_reason, '') AS _exclude_reason " &
             "FROM CreditorClaim cc JOIN CreditorRegistry cr ON cr.registry_id = cc.registry_id LEFT JOIN Contact c ON c.contact_id = cr.contact_id " &
             "LEFT JOIN (SELECT claim_id, SUM(sum_paid) AS paid, MAX(date_paid) AS last_paid FROM CreditorClaimHistory " &
             "WHERE NOT COALESCE(is_archive, FALSE) GROUP BY claim_id) h ON h.claim_id = cc.claim_id " &

@@ -58,7 +58,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
             Return ds
         End Function
 
-        Public Shared Function GetByManagerId(ByVal managerId As Guid, ByVal showClosed As Boolean, ByVal trans As IDbTransaction) As ManagerProcedureDS
+        Public Shared Function GetByManagerId(ByVal managerId As Guid, ByVal showClosed As Boolean, Optional ByVal trans As IDbTransaction = Nothing) As ManagerProcedureDS
             Return Load("WHERE MP.manager_id = @p0" & If(showClosed, "", " AND NOT COALESCE(MP.closed, false)"), trans, managerId)
         End Function
 

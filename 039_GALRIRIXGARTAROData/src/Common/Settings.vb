@@ -195,7 +195,6 @@ Namespace GALRIRIX.GARTARO.Common
         Public Property AProxyPort As Integer = 8080
         Public Property PGDBPort As Integer = 5432
         Public Property MessagesUpdateTime As Integer = 300
-        Public Property AFMIndex As Integer = 0
         Public Property AParagraphMargin As Integer = 0
         Public Property APageTop As Double = 2
         Public Property APageBottom As Double = 2
@@ -251,6 +250,8 @@ Namespace GALRIRIX.GARTARO.Common
         Public Property RussianPostSendingLink As String = "https://otpravka.pochta.ru/"
         Public Property ADBPath As String = ""
         Public Property AFMRoot As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "ПАУ")
+        ''' <summary>The folder of the file index; the object index stands beside it (Objects).</summary>
+        Public Property AFMIndex As String = Path.Combine(Path.GetDirectoryName(SettingsFileName), "Index", "Files")
         Public Property AStartUpMode As StartUpMode = StartUpMode.ANone
         Public Property EnvelopeFrom As EnvelopeFromEnum = EnvelopeFromEnum.Manager
         Public Property NextMaintenanceRunDate As DateTime = DateTime.MinValue

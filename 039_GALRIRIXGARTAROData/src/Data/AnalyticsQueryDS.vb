@@ -23,7 +23,7 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("analytics_query_id", GetType(Guid), True)
                 AddColumn("user_email", GetType(String))
                 AddColumn("access", GetType(Integer))
-                AddColumn("type", GetType(Integer))
+                AddColumn("type", GetType(String))
                 AddColumn("name", GetType(String))
                 AddColumn("inn", GetType(String))
                 AddColumn("ogrn", GetType(String))
@@ -96,11 +96,11 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub SetaccessNull()
                 SetNull("access")
             End Sub
-            Public Property type As Integer
+            Public Property type As String
                 Get
-                    Return GetValue(Of Integer)("type")
+                    Return GetValue(Of String)("type")
                 End Get
-                Set(ByVal value As Integer)
+                Set(ByVal value As String)
                     SetValue("type", value)
                 End Set
             End Property

@@ -172,7 +172,7 @@ Namespace GALRIRIX.GARTARO.Data
             End Sub
             Public Property inn As String
                 Get
-                    Return GetValue(Of String)("inn")
+                    Return If(IsinnNull(), String.Empty, GetValue(Of String)("inn"))
                 End Get
                 Set(ByVal value As String)
                     SetValue("inn", value)
@@ -200,7 +200,7 @@ Namespace GALRIRIX.GARTARO.Data
             End Sub
             Public Property ogrn As String
                 Get
-                    Return GetValue(Of String)("ogrn")
+                    Return If(IsogrnNull(), String.Empty, GetValue(Of String)("ogrn"))
                 End Get
                 Set(ByVal value As String)
                     SetValue("ogrn", value)
@@ -690,7 +690,7 @@ Namespace GALRIRIX.GARTARO.Data
             End Sub
             Public Property ContactFullName As String
                 Get
-                    Return GetValue(Of String)("ContactFullName")
+                    Return If(IsContactFullNameNull(), String.Empty, GetValue(Of String)("ContactFullName"))
                 End Get
                 Set(ByVal value As String)
                     SetValue("ContactFullName", value)

@@ -694,6 +694,7 @@ Namespace GALRIRIX.GARTARO.Data
                 Columns.Add("__exclude", GetType(Boolean))
                 Columns.Add("_is_hist", GetType(Boolean))
                 Columns.Add("_non_voting", GetType(Boolean))
+                Columns.Add("_exclude_reason", GetType(String))
             End Sub
 
             Public Function NewCreditorClaimRow() As CreditorClaimRow
@@ -1497,6 +1498,17 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub Set_non_votingNull()
                 SetNull("_non_voting")
             End Sub
+            Public Property _exclude_reason As String
+                Get
+                    Return GetValue(Of String)("_exclude_reason")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("_exclude_reason", value)
+                End Set
+            End Property
+            Public Function Is_exclude_reasonNull() As Boolean
+                Return IsNull("_exclude_reason")
+            End Function
         End Class
 
         Public Class CreditorClaimHistoryDataTable

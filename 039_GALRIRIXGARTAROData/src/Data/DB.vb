@@ -64,6 +64,10 @@ Namespace GALRIRIX.GARTARO.Data
             DBCommon.CloseDatabaseConnection()
         End Sub
 
+        Public Sub CloseDatabaseConnection(ByVal conn As IDbConnection)
+            If conn IsNot Nothing Then conn.Close()
+        End Sub
+
         ''' <summary>
         ''' The states of the database (GetStatusDB gives the database's own: NotExist,
         ''' PGWrongPassword, PGCannotAccess, ErrorOpen, Old, EmptyMaganer, Online); the others are
@@ -116,6 +120,17 @@ Namespace GALRIRIX.GARTARO.Data
             End Using
         End Function
 
+        ''' <summary>The setup state of the database, as the start screens ask it (DB.Instance.IsNotSetuped()).</summary>
+        Public ReadOnly Property Instance As New DBSetup()
+
+        Public NotInheritable Class DBSetup
+            ''' <summary>The state of GetStatusDB; a database without a manager is ManagerNotFound.</summary>
+            Public Function IsNotSetuped() As StatusDB
+                Dim status = GetStatusDB()
+                Return If(status = StatusDB.EmptyMaganer, StatusDB.ManagerNotFound, status)
+            End Function
+        End Class
+
         ''' <summary>The database can be opened and holds the schema and a manager.</summary>
         Public Function CheckDatabase() As Boolean
             Return GetStatusDB() = StatusDB.Online
@@ -145,7 +160,12 @@ Namespace GALRIRIX.GARTARO.Data
 
         ''' <summary>Work goes back from the local (autonomous) copy to the main database.</summary>
         Public Sub ResetLocalDBPath()
-            Common.Settings.Instance.AReplicaDBPath = String.Empty
+            SetLocalDBPath(String.Empty)
+        End Sub
+
+        ''' <summary>Work goes on in the local (autonomous) copy at the path given.</summary>
+        Public Sub SetLocalDBPath(ByVal path As String)
+            Common.Settings.Instance.AReplicaDBPath = path
             Common.Settings.Instance.Save()
         End Sub
 

@@ -358,7 +358,7 @@ Namespace GALRIRIX.GARTARO.Data
         Public Enum ContactType
             [None] = 0
             [Fiz] = 1
-            [PERSON] = 1
+            [Person] = 1
             [Phisik] = 1
             [Physic] = 1
             [Physical] = 1
@@ -462,6 +462,7 @@ Namespace GALRIRIX.GARTARO.Data
             [tmcConstruction] = 60
             [vn] = 61
             [ДебиторскаяЗадолженность] = 62
+            [DeptorDebt] = 62
             [СергейМаксимыч] = 63
             [СорокИDSerialNumber] = 64
             [СпецОформления] = 65

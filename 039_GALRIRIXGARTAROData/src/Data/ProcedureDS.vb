@@ -27,6 +27,7 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("managertitle", GetType(String))
                 AddColumn("padezh_name", GetType(String))
                 AddColumn("padezh_managertitle", GetType(String))
+                AddColumn("custom", GetType(Boolean)).DefaultValue = False
             End Sub
 
             Public Function NewProcedureRow() As ProcedureRow
@@ -161,6 +162,20 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub Setpadezh_managertitleNull()
                 SetNull("padezh_managertitle")
             End Sub
+            Public Property custom As Boolean
+                Get
+                    Return GetValue(Of Boolean)("custom")
+                End Get
+                Set(ByVal value As Boolean)
+                    SetValue("custom", value)
+                End Set
+            End Property
+            ''' <summary>The type's id (procedure_id), as the type checks name it.</summary>
+            Public ReadOnly Property id As Guid
+                Get
+                    Return procedure_id
+                End Get
+            End Property
         End Class
 
     End Class

@@ -15,7 +15,7 @@ Namespace App.ClipboardParsing
     ''' to Nothing.
     ''' </summary>
     Public Class MailOutPage
-        Inherits GARTARODataSource
+        Inherits GridViewState
 
         Dim _MailOut As MailOutDS
 
@@ -90,7 +90,7 @@ Namespace App.ClipboardParsing
     ''' than mail_id.
     ''' </summary>
     Public Class MailRegistryPage
-        Inherits GARTARODataSource
+        Inherits GridViewState
 
         Dim _MailRegistry As MailRegistryDS
 

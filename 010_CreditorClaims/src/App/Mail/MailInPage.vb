@@ -13,7 +13,7 @@ Namespace App.Mail
     ''' after ClearDataSource sets it to Nothing.
     ''' </summary>
     Public Class MailInPage
-        Inherits GARTARODataSource
+        Inherits GridViewState
 
         Dim _Mail As MailDS
 

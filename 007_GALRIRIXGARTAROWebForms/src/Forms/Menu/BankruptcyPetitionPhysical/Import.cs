@@ -1119,7 +1119,7 @@ namespace GALRIRIX.GARTARO.WebForms.Forms.Menu.BankruptcyPetitionPhysical
 				}
 				else
 				{
-					newRow.type_id = DBCommon.GetGuid(ContactType.PERSON);
+					newRow.type_id = DBCommon.GetGuid(ContactType.Person);
 					if(lastName.Length < 2)
 					{
 						error = true;

@@ -45,5 +45,17 @@ namespace Services.Tests
                     if (image.GetPixel(x, y).ToArgb() != Color.White.ToArgb()) return true;
             return false;
         }
+
+        [Fact]
+        public void DeclaredValueIsPrintedInDigitsAndInWords()
+        {
+            var data = new Data { Price = 1234.5 };
+            Assert.Equal("Ценность 1234,5руб.(Одна тысяча двести тридцать четыре рубля 50 копеек)",
+                data.PriceToPrint.Replace("1234.5", "1234,5"));
+
+            data.isRussianVersion = false;
+            data.Price = 21;
+            Assert.StartsWith("Цінність 21(двадцать одна гривна ноль копеек", data.PriceToPrint);
+        }
     }
 }

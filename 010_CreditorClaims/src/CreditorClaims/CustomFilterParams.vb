@@ -1,5 +1,5 @@
 Imports GALRIRIX.Filters.Interface
-Imports GARTARO.Filters.GUI
+Imports GALRIRIX.Filters.Dialogs
 Imports GALRIRIX.GARTARO.Data
 
 Namespace CreditorClaims

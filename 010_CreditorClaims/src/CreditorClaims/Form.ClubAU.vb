@@ -6,7 +6,7 @@ Imports GALRIRIX.GARTARO.UIBase
 Imports GALRIRIX.GARTARO.WebForms.Interfaces
 
 Namespace CreditorClaims
-Partial Class ClubAuMessengerForm
+Public Partial Class ClubAuMessengerForm
 	Implements IClubAU
 
 	Private Shared ReadOnly configuredClubAUUrl As String = System.Configuration.ConfigurationManager.AppSettings.Get("ClubAUUrl")

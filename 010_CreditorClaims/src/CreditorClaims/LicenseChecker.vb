@@ -48,7 +48,7 @@ Partial Friend Class LicenseChecker
         Return response
     End Function
 
-    Friend Shared Function CheckLicense(ByVal owner As IWin32Window, ByVal lastName As String, ByVal middleName As String, ByVal firstName As String) As license_response
+    Friend Shared Function CheckLicense(Optional ByVal owner As IWin32Window = Nothing, Optional ByVal lastName As String = "", Optional ByVal middleName As String = "", Optional ByVal firstName As String = "") As license_response
         Return GetLicense(owner, lastName, middleName, firstName)
     End Function
 

@@ -456,7 +456,7 @@ Partial Public Class MainMenuController
     ''' stored panel settings.
     ''' </summary>
     Private Sub ExpandManagerTaskListPanel()
-        GARTAROState.MainForm.ExpandList()
+        GARTAROState.MainForm.ExpandManagerTaskPanel()
     End Sub
 
     ''' <summary>
@@ -466,7 +466,7 @@ Partial Public Class MainMenuController
     Private Sub CollapseManagerTaskListPanel()
         If Settings.Instance.AManagerTaskOpened Then
             Settings.Instance.AShowManagerTaskPanel = False
-            GARTAROState.MainForm.CollapseManagerTaskList()
+            GARTAROState.MainForm.CollapseManagerTaskPanel()
         End If
 
     End Sub
@@ -478,7 +478,7 @@ Partial Public Class MainMenuController
     Private Sub ServiceShowTaskListPanel()
         If Not Settings.Instance.AManagerTaskOpened Then
             Settings.Instance.AShowManagerTaskPanel = True
-            GARTAROState.MainForm.ExpandManagerTaskList()
+            GARTAROState.MainForm.ShowManagerTaskPanel()
         End If
     End Sub
 
@@ -487,14 +487,14 @@ Partial Public Class MainMenuController
     ''' </summary>
     Private Sub ServiceCloseManagerTaskPanel()
         Settings.Instance.AShowManagerTaskPanel = False
-        GARTAROState.MainForm.CloseManagerTaskList()
+        GARTAROState.MainForm.HideManagerTaskPanel()
     End Sub
 
     Public Sub ServiceCloseManagerTaskPropsPanel()
-        GARTAROState.MainForm.CloseManagerTaskProps()
+        GARTAROState.MainForm.ShowContentPanel()
     End Sub
     Public Sub ServiceUpdateManagerTaskPanel()
-        GARTAROState.MainForm.UpdateManagerTaskList()
+        GARTAROState.MainForm.RefreshManagerTasks()
     End Sub
 
 

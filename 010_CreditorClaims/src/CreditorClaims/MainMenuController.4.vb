@@ -398,7 +398,7 @@ Partial Public Class MainMenuController
         ' The "all active" entry carries empty ids and the filter a_done=0.
         GARTAROState.DebtorListItems.Add(New DeviceIdentity("Все активные процедуры…", GARTAROState.Manager_id, Guid.Empty, Guid.Empty, Guid.Empty, " a_done=0 "))
 
-        Dim ds As ManagerProcedureDS = ManagerProcedureBO.GetByManagerId(GARTAROState.Manager_id, Nothing)
+        Dim ds As ManagerProcedureDS = ManagerProcedureBO.GetByManagerId(GARTAROState.Manager_id, CType(Nothing, IDbTransaction))
         For Each row As ManagerProcedureDS.ManagerProcedureRow In ds.ManagerProcedure.Rows
             ' Closed procedures are listed only when the show-closed setting is on.
             If row.closed = False OrElse Settings.Instance.AManagerProcedureShowClosed Then

@@ -160,7 +160,7 @@ Partial Public Class MainMenuController
 
         ' The menu is refreshed whether or not the master database is reachable, so it always
         ' shows the latest availability.
-        GARTAROState.MainForm.MenuBar.RefreshAccessDB()
+        GARTAROState.MainForm._mainToolbar.RefreshAccessDB()
 
         If Not result Then
             Alert.Warning(GARTAROState.MainForm, "Нет связи с основной базой")

@@ -43,12 +43,12 @@ Partial Public Class MainMenuController
             ' An open chat is re-expanded only when it lives on the right panel and is collapsed.
             ' Otherwise the user is just told it is already open.
             If Settings.Instance.AMessengerClubAUOnRightPanel AndAlso Settings.Instance.AMessengerClubAUIsCollapsed Then
-                GARTAROState.MainForm.OpenAMessengerClubAU()
+                GARTAROState.MainForm.ExpandMessenger()
             Else
                 Alert.Info(GARTAROState.MainForm, "Чат уже открыт!")
             End If
         Else
-            GARTAROState.MainForm.ShowClubAUForm(False)
+            GARTAROState.MainForm.ShowMessenger(False)
         End If
 
     End Sub

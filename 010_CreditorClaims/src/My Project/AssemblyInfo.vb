@@ -8,3 +8,5 @@ Imports System.Runtime.InteropServices
 <Assembly: ComVisible(False)>
 <Assembly: AssemblyVersion("6.4.0.3")>
 <Assembly: AssemblyFileVersion("6.4.0.3")>
+' The tests (tests/App.Tests) reach the program's Friend classes.
+<Assembly: System.Runtime.CompilerServices.InternalsVisibleTo("App.Tests")>

@@ -1,9 +1,7 @@
-Imports System.Data.SqlClient
 Imports Npgsql
-Imports GALRIRIX.Common.DataMap
-Imports GALRIRIX.Filters.Common
 Imports GALRIRIX.Filters.Interface
 Imports GALRIRIX.GARTARO.Data
+Imports GALRIRIX.GARTARO.Data.FO
 Imports GARTARO.UserPermission
 
 Public Class DatabaseFixture
@@ -41,19 +39,17 @@ Public Class AppJobTests
         Assert.True(PermissionChecker.IsOperationAvailable(employee, Nothing, "User.Create"))
     End Sub
 
-    ' A grid's filter gives the data layer its condition after the prefix and the parameters it names.
+    ' A preset of the claims' list gives the query its queue and part as the parameters the page
+    ' reads (filter_queue, filter_part); a building's debtor has queue 10 as its third queue.
     <Fact>
-    Public Sub FilterBecomesConditionAndParameters()
-        Dim contact As New TableDList(New DatabaseDescription(), Nothing, "Registry", "Registry", "Реестр")
-        Dim specs As New FilterItemsSpecs(contact)
-        Dim nameSpec As New SFISpec(specs, New UFieldD(contact, "name", SqlDbType.NVarChar, 255, "Кредитор"), "Кредитор")
-        Dim filter As New NamedCustomDBFilter(specs, "Банки")
-        filter.FieldFilters.Add(nameSpec.CreateField(CompareStringVariants.Like, "банк", True))
-
-        Dim params As New BaseFilterParams(filter, " WHERE ")
-        Assert.Equal(" WHERE (Registry.name LIKE @name0)", params.FilterWhere)
-        Assert.Equal("%банк%", CType(params.FilterParams.Cast(Of SqlParameter)().Single(Function(p) p.ParameterName = "@name0"), SqlParameter).Value)
-        Assert.Equal(String.Empty, New BaseFilterParams(New NamedCustomDBFilter(specs, "Все"), " WHERE ").FilterWhere)
+    Public Sub RegistryPresetGivesQueueAndPart()
+        Dim preset = RegistryClaimFO.Instance.PredefinedFilters.Cast(Of NamedCustomDBFilter)().Single(Function(f) f.Name = "Третья очередь. Требования, обеспеченные залогом")
+        Dim params As New BaseFilterParams(preset, " WHERE ")
+        Assert.Equal(" WHERE (Registry.filter_queue = @filter_queue01) AND (Registry.filter_part = @filter_part11)", params.FilterWhere)
+        Assert.Equal({3D, 1D}, params.FilterParams.Cast(Of IDataParameter)().Select(Function(p) CDec(p.Value)))
+        Dim builderThird = RegistryClaimFO.Instance.PredefinedFiltersBuilder.Cast(Of NamedCustomDBFilter)().Single(Function(f) f.Name = "Третья очередь")
+        Assert.Equal(10D, CDec(New BaseFilterParams(builderThird, " WHERE ").FilterParams.Cast(Of IDataParameter)().Single().Value))
+        Assert.Equal(String.Empty, New BaseFilterParams(RegistryClaimFO.Instance.AllFilter, " WHERE ").FilterWhere)
     End Sub
 
     ' Once the templates' list is loaded the folder for the user's own templates is there.

@@ -22,7 +22,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
             Dim ds As New BudgetItemDS()
             DataAccess.Fill(ds.BudgetItem, "SELECT I.*, " & SelectTypes & "RIGHT JOIN BudgetItem I ON I.itemtype_id = T.itemtype_id WHERE I.budget_id = @p0 ORDER BY T.sort_order", Nothing, budgetId)
             If withTypes Then
-                DataAccess.Fill(ds.BudgetItem, "SELECT T.itemtype_id, @p0 AS budget_id, 0.0 AS projected_expense, 0.0 AS real_expense, 0.0 AS total_expense, " & SelectTypes &
+                DataAccess.Fill(ds.BudgetItem, "SELECT gen_random_uuid() AS budgetitem_id, T.itemtype_id, @p0 AS budget_id, 0.0 AS projected_expense, 0.0 AS real_expense, 0.0 AS total_expense, " & SelectTypes &
                     "WHERE T.parent_id = (SELECT P.procedure_id FROM Budget B JOIN ManagerProcedure P ON P.manproc_id = B.manproc_id WHERE B.budget_id = @p0) " &
                     "AND NOT EXISTS (SELECT 1 FROM BudgetItem I WHERE I.budget_id = @p0 AND I.itemtype_id = T.itemtype_id) ORDER BY T.sort_order", Nothing, budgetId)
             End If
@@ -32,7 +32,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
         ''' <summary>Empty lines (amounts zero) of every line type of the procedure type.</summary>
         Public Shared Function GetEmptyItemBudget(ByVal procedureTypeId As Guid) As BudgetItemDS
             Dim ds As New BudgetItemDS()
-            DataAccess.Fill(ds.BudgetItem, "SELECT T.itemtype_id, 0.0 AS projected_expense, 0.0 AS real_expense, 0.0 AS total_expense, " & SelectTypes &
+            DataAccess.Fill(ds.BudgetItem, "SELECT gen_random_uuid() AS budgetitem_id, T.itemtype_id, 0.0 AS projected_expense, 0.0 AS real_expense, 0.0 AS total_expense, " & SelectTypes &
                             "WHERE T.parent_id = @p0 ORDER BY T.sort_order", Nothing, procedureTypeId)
             Return ds
         End Function

@@ -326,6 +326,7 @@ CREATE TABLE IF NOT EXISTS DataExchange (
     outcome_source_type integer,
     PRIMARY KEY (manproc_id)
 );
+ALTER TABLE DataExchange ADD COLUMN IF NOT EXISTS date_exchange_finish timestamp;
 
 CREATE TABLE IF NOT EXISTS ManagerDataExchange (
     manager_id uuid,

@@ -11,7 +11,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
             "SELECT mp.manproc_id, COALESCE(de.is_use_access_available, FALSE) AS is_use_access_available, " &
             "COALESCE(de.is_use_data_mart, FALSE) AS is_use_data_mart, COALESCE(de.is_use_data_mart_km, FALSE) AS is_use_data_mart_km, " &
             "COALESCE(de.is_use_data_mart_report, FALSE) AS is_use_data_mart_report, COALESCE(de.is_use_data_mart_rtt, FALSE) AS is_use_data_mart_rtt, " &
-            "COALESCE(de.send_km_for_bidding, FALSE) AS send_km_for_bidding, de.outcome_source_type, " &
+            "COALESCE(de.send_km_for_bidding, FALSE) AS send_km_for_bidding, de.outcome_source_type, de.date_exchange_finish, " &
             "d.name AS _debtor_name, p.name AS _procedure_type, mp.verdict_id AS _case_number " &
             "FROM ManagerProcedure mp LEFT JOIN DataExchange de ON de.manproc_id = mp.manproc_id " &
             "LEFT JOIN Deptor d ON d.deptor_id = mp.deptor_id LEFT JOIN ProcedureList p ON p.procedure_id = mp.procedure_id "

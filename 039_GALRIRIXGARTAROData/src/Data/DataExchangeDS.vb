@@ -34,6 +34,7 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("is_use_data_mart_rtt", GetType(Boolean))
                 AddColumn("send_km_for_bidding", GetType(Boolean))
                 AddColumn("outcome_source_type", GetType(Integer))
+                AddColumn("date_exchange_finish", GetType(DateTime))
                 Columns.Add("_debtor_name", GetType(String))
                 Columns.Add("_procedure_type", GetType(String))
                 Columns.Add("_case_number", GetType(String))
@@ -171,6 +172,14 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub Setoutcome_source_typeNull()
                 SetNull("outcome_source_type")
             End Sub
+            Public ReadOnly Property date_exchange_finish As DateTime
+                Get
+                    Return GetValue(Of DateTime)("date_exchange_finish")
+                End Get
+            End Property
+            Public Function Isdate_exchange_finishNull() As Boolean
+                Return IsNull("date_exchange_finish")
+            End Function
             Public Property _debtor_name As String
                 Get
                     Return GetValue(Of String)("_debtor_name")

@@ -161,5 +161,9 @@ namespace GALRIRIX.GARTARO.WebForms.Helpers
         public static string AdditionManagerIndexPath { get { return Path.Combine(FormsPath, "AdditionManager/index.html"); } }
 
         public static string BlockingWorkplaceIndexPath { get { return Path.Combine(FormsPath, "BlockingWorkplace/index.html"); } }
+
+        public static string FastCreateProcedureHtmlPath { get { return Path.Combine(FormsPath, "FastCreateProcedure/index.html"); } }
+
+        public static string FaPhysBancrDocIndexPath { get { return Path.Combine(FormsPath, "FaPhysBancrDoc/index.html"); } }
     }
 }

@@ -213,6 +213,14 @@ Public Class ProcedureSelectionForm
         Result = RegistrationStep.RegisterWithStandartForm
     End Sub
 
+    Public Overrides Function GetFormName() As String
+        Return "fastCreateProcedure"
+    End Function
+
+    Public Overrides Sub CloseForm()
+        CancelCloseForm()
+    End Sub
+
 #End Region
 
 
@@ -283,9 +291,9 @@ Public Class ProcedureSelectionForm
     ''' </summary>
     Private Function IsCheckLicenzeLimit(managerId As Guid) As Boolean
         If Not StartupModule.PendingConfig Is Nothing Then
-            If StartupModule.PendingConfig.MaxDeptorCount > 0 Then
+            If StartupModule.PendingConfig.MaxDeptors > 0 Then
                 Dim manDTCount = BO.DeptorBO.GetByManagerId(managerId, True)
-                If manDTCount.Deptor.Count >= StartupModule.PendingConfig.MaxDeptorCount Then
+                If manDTCount.Deptor.Count >= StartupModule.PendingConfig.MaxDeptors Then
                     Return False
                 Else
                     Return True

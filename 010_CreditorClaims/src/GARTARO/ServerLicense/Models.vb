@@ -32,10 +32,32 @@ Namespace GARTARO.ServerLicense.Models
         Public Property email As String
     End Class
 
-    ''' <summary>A manager the licence names.</summary>
+    ''' <summary>A manager the licence names; registering one online also sends its EFRSB number, procedures and source.</summary>
     Public Class managers
         Public Property Name As String
+        Public Property efrsb As String
+        Public Property procedures As List(Of procedure)
+        Public Property source As source_manager
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(efrsb As String, fio As String, procedures As List(Of procedure), source As source_manager)
+            Me.efrsb = efrsb
+            Me.Name = fio
+            Me.procedures = procedures
+            Me.source = source
+        End Sub
     End Class
+
+    ''' <summary>A procedure of a manager registered online.</summary>
+    Public Class procedure
+    End Class
+
+    ''' <summary>How a manager came to the licence.</summary>
+    Public Enum source_manager
+        add
+    End Enum
 
     ''' <summary>What the licence file keeps: the last envelope, its managers and the dates of its use.</summary>
     Public Class license_file

@@ -30,6 +30,11 @@ Public NotInheritable Class PermissionChecker
         Return DBCommon.IntDBValue(ds.User(0), "accesslevel", Integer.MaxValue) <= 1 OrElse Not IsLeaderOperation(operation)
     End Function
 
+    ''' <summary>Whether the user may run the operation, whatever the project group.</summary>
+    Public Shared Function IsOperationAvailable(ByVal user As Object, ByVal operation As String) As Boolean
+        Return IsOperationAvailable(user, Nothing, operation)
+    End Function
+
     Private Shared Function IsLeaderOperation(ByVal operation As String) As Boolean
         Return LeaderOperations.Any(Function(p) operation.StartsWith(p))
     End Function

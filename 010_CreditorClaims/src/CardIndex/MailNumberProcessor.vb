@@ -1,5 +1,5 @@
 Imports System.Text.RegularExpressions
-Imports GALRIRIX.GARTARO.Common.CS
+Imports GALRIRIX.Common
 Imports GALRIRIX.GARTARO.Data
 
 

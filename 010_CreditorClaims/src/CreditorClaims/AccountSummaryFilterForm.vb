@@ -12,7 +12,7 @@ Public Class AccountSummaryFilterForm
         LoadFromFilter()
         ' LoadFromFilter never recolours the date boxes, so the begin box still has its normal
         ' colour here and that colour is used to clear a red mark.
-        BadValueColor = GALRIRIX.GARTARO.Common.CS.ValidationContext.GetBadValueColor()
+        BadValueColor = GALRIRIX.Common.ValidationContext.GetBadValueColor()
         GoodValueColor = mtbDateBegin.BackColor
     End Sub
 

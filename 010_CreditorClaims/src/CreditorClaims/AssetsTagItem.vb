@@ -17,7 +17,7 @@ Namespace CreditorClaims
 
         Public Overrides Function ToString() As String
             ' The text comes from the tag's description attribute, not from its enum name.
-            Return GALRIRIX.GARTARO.Common.CS.DataMap.CodeAndDescriptionAttribute.GetDescription(Me.m_ItemAssetsLine)
+            Return GALRIRIX.Common.DataMap.CodeAndDescriptionAttribute.GetDescription(Me.m_ItemAssetsLine)
         End Function
 
 

@@ -1,4 +1,4 @@
-Imports GALRIRIX.GARTARO.Common.CS
+Imports GALRIRIX.Common
 
 Namespace CreditorClaims
 

@@ -99,13 +99,13 @@ Public Class RecipientsBuilder
             ' comparison uses the current date and time.
             Dim supportIsActive As Boolean = GartaroState.MaxSupportDate >= Date.Now
 
-            Return JsonConvert.SerializeObject(New SearchSettings() With {.Token = searchToken, .SearchUrl = searchUrl,
+            Return JsonConvert.SerializeObject(New SearchOptions() With {.Token = searchToken, .SearchUrl = searchUrl,
                                                                           .SupportIsActive = supportIsActive, .SearchAvailable = searchAvailable,
                                                                           .Version = GALRIRIX.GARTARO.Common.Settings.Instance.PRODUCT_VERSION_FULL})
         Catch exNet As Exception
             ' Any other failure still returns valid JSON with search disabled and no token.
             ' Version is filled in both branches.
-            Return JsonConvert.SerializeObject(New SearchSettings() With {.Token = String.Empty, .SearchUrl = String.Empty,
+            Return JsonConvert.SerializeObject(New SearchOptions() With {.Token = String.Empty, .SearchUrl = String.Empty,
                                                                           .SupportIsActive = False, .SearchAvailable = False,
                                                                           .Version = GALRIRIX.GARTARO.Common.Settings.Instance.PRODUCT_VERSION_FULL})
         End Try

@@ -37,7 +37,7 @@ Public Class StatusCellViewer
         paintBrush = New SolidBrush(cell.ForeColor)
         ' cell.Value must not be Nothing, because ToString is called on it. Returning True reports
         ' the value as painted.
-        e.Graphics.DrawString(GALRIRIX.GARTARO.Common.CS.DataMap.CodeAndDescriptionAttribute.GetDescriptionByCode(cell.Value.ToString(), GetType(GALRIRIX.GARTARO.Data.StatusRequest)), cell.Font, paintBrush, New PointF(3, y))
+        e.Graphics.DrawString(GALRIRIX.Common.DataMap.CodeAndDescriptionAttribute.GetDescriptionByCode(cell.Value.ToString(), GetType(GALRIRIX.GARTARO.Data.StatusRequest)), cell.Font, paintBrush, New PointF(3, y))
         Return True
     End Function
 
@@ -77,7 +77,7 @@ Public Class TypeCellViewer
 
         Dim paintBrush As Brush
         paintBrush = New SolidBrush(cell.ForeColor)
-        e.Graphics.DrawString(GALRIRIX.GARTARO.Common.CS.DataMap.CodeAndDescriptionAttribute.GetDescriptionByCode(cell.Value.ToString(), GetType(GALRIRIX.GARTARO.Data.TypeRequest)), cell.Font, paintBrush, New Point(3, y))
+        e.Graphics.DrawString(GALRIRIX.Common.DataMap.CodeAndDescriptionAttribute.GetDescriptionByCode(cell.Value.ToString(), GetType(GALRIRIX.GARTARO.Data.TypeRequest)), cell.Font, paintBrush, New Point(3, y))
         Return True
     End Function
 
@@ -106,7 +106,7 @@ Public Class ImageStatusCellViewer
         paintBrush = New SolidBrush(cell.ForeColor)
 
         Dim _StatusRequest As GALRIRIX.GARTARO.Data.StatusRequest
-        _StatusRequest = CType(GALRIRIX.GARTARO.Common.CS.DataMap.CodeAndDescriptionAttribute.GetValueByCode(GetType(GALRIRIX.GARTARO.Data.StatusRequest), cell.Value.ToString()), GALRIRIX.GARTARO.Data.StatusRequest)
+        _StatusRequest = CType(GALRIRIX.Common.DataMap.CodeAndDescriptionAttribute.GetValueByCode(GetType(GALRIRIX.GARTARO.Data.StatusRequest), cell.Value.ToString()), GALRIRIX.GARTARO.Data.StatusRequest)
 
         Dim _columnWidth As Integer = cell.ParentColumn.Width
         Dim _rowHeight As Integer = cell.ParentRow.Height

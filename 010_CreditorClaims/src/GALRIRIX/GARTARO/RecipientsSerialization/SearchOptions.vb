@@ -18,5 +18,8 @@ Namespace GALRIRIX.GARTARO.RecipientsSerialization
         <JsonProperty("searchAvailable")>
         Public Property SearchAvailable As Boolean
 
+        <JsonProperty("version")>
+        Public Property Version As String
+
     End Class
 End Namespace

@@ -1,5 +1,5 @@
 Imports System.ComponentModel
-Imports GALRIRIX.GARTARO.Common.CS.DataMap
+Imports GALRIRIX.Common.DataMap
 Imports GALRIRIX.GARTARO.Data.DBCommon
 Imports GALRIRIX.GARTARO.Data.MessagesDS
 

@@ -49,6 +49,11 @@ Namespace GALRIRIX.GARTARO.Common
             Return Show(owner, text, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes
         End Function
 
+        ''' <summary>The question under its own title; an empty title gives the program's.</summary>
+        Public Shared Function YesNo(ByVal owner As IWin32Window, ByVal text As String, ByVal title As String) As Boolean
+            Return MessageBox.Show(owner, text, If(String.IsNullOrEmpty(title), Caption, title), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes
+        End Function
+
         Public Shared Function YesNoWarning(ByVal owner As IWin32Window, ByVal text As String) As Boolean
             Return Show(owner, text, MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = DialogResult.Yes
         End Function

@@ -69,9 +69,11 @@ Namespace GALRIRIX.GARTARO.Common.Validation
             Return Not isEmpty
         End Function
 
-        Public Sub ValidateListControlSelection(ByVal control As ListControl)
+        ''' <summary>True when a value of the list is chosen.</summary>
+        Public Function ValidateListControlSelection(ByVal control As ListControl) As Boolean
             Check(control, control.SelectedIndex < 0, "Выберите значение из списка")
-        End Sub
+            Return control.SelectedIndex >= 0
+        End Function
 
         Public Sub ValidatePercent(ByVal control As Control)
             ValidateDouble(control, 0, 100)

@@ -32,10 +32,10 @@ Namespace GALRIRIX.GARTARO.Data.BO
         ''' <summary>The manager's debtors: those linked in ManagerDeptor or by one of the manager's procedures.</summary>
         Public Shared Function GetByManagerId(ByVal managerId As Guid, ByVal showClosed As Boolean, Optional ByVal conn As IDbConnection = Nothing) As DeptorDS
             Dim ds As New DeptorDS()
-            ManagerProcedureBO.FillOn(ds.Deptor, "SELECT * FROM Deptor D WHERE (D.manager_id = @p0 OR " &
+            DataAccess.Fill(conn, ds.Deptor, "SELECT * FROM Deptor D WHERE (D.manager_id = @p0 OR " &
                 "EXISTS (SELECT 1 FROM ManagerDeptor MD WHERE MD.deptor_id = D.deptor_id AND MD.manager_id = @p0) OR " &
                 "EXISTS (SELECT 1 FROM ManagerProcedure MP WHERE MP.deptor_id = D.deptor_id AND MP.manager_id = @p0))" &
-                If(showClosed, "", " AND NOT COALESCE(D.closed, false)") & " ORDER BY D.name", conn, managerId)
+                If(showClosed, "", " AND NOT COALESCE(D.closed, false)") & " ORDER BY D.name", managerId)
             Return ds
         End Function
 

@@ -25,18 +25,13 @@ Namespace GALRIRIX.GARTARO.Data.BO
             End Try
         End Function
 
-        ''' <summary>Fills the table on the given connection (Nothing: g_Connection).</summary>
-        Friend Shared Function FillOn(Of T As DataTable)(ByVal table As T, ByVal sql As String, ByVal conn As IDbConnection, ByVal ParamArray args() As Object) As T
-            Return DataAccess.Fill(conn, table, sql, args)
-        End Function
-
         Public Shared Function GetAll(Optional ByVal showClosed As Boolean = True, Optional ByVal trans As IDbTransaction = Nothing) As ManagerProcedureDS
             Return Load(If(showClosed, "", "WHERE NOT COALESCE(MP.closed, false)"), trans)
         End Function
 
         Public Shared Function GetAll(ByVal conn As IDbConnection) As ManagerProcedureDS
             Dim ds As New ManagerProcedureDS()
-            FillOn(ds.ManagerProcedure, SelectSql & OrderSql, conn)
+            DataAccess.Fill(conn, ds.ManagerProcedure, SelectSql & OrderSql)
             Return ds
         End Function
 
@@ -54,7 +49,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
 
         Public Shared Function GetByManagerId(ByVal managerId As Guid, ByVal showClosed As Boolean, ByVal conn As IDbConnection) As ManagerProcedureDS
             Dim ds As New ManagerProcedureDS()
-            FillOn(ds.ManagerProcedure, SelectSql & "WHERE MP.manager_id = @p0" & If(showClosed, "", " AND NOT COALESCE(MP.closed, false)") & OrderSql, conn, managerId)
+            DataAccess.Fill(conn, ds.ManagerProcedure, SelectSql & "WHERE MP.manager_id = @p0" & If(showClosed, "", " AND NOT COALESCE(MP.closed, false)") & OrderSql, managerId)
             Return ds
         End Function
 

@@ -8,7 +8,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
 
         ''' <summary>The value stored under the name, Nothing when there is none; read on conn when given.</summary>
         Public Shared Function GetSystemTableValue(ByVal name As String, Optional ByVal conn As IDbConnection = Nothing) As String
-            Dim table = ManagerProcedureBO.FillOn(New DataTable(), "SELECT value FROM SystemTable WHERE name = @p0", conn, name)
+            Dim table = DataAccess.Fill(conn, New DataTable(), "SELECT value FROM SystemTable WHERE name = @p0", name)
             If table.Rows.Count = 0 OrElse IsDBNull(table.Rows(0)(0)) Then Return Nothing
             Return CStr(table.Rows(0)(0))
         End Function

@@ -33,8 +33,9 @@ Namespace GALRIRIX.GARTARO.Common
             End Get
         End Property
 
-        Private Shared Function Show(ByVal owner As IWin32Window, ByVal text As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon) As DialogResult
-            Return MessageBox.Show(owner, text, Caption, buttons, icon)
+        ''' <summary>An empty title gives the program's.</summary>
+        Private Shared Function Show(ByVal owner As IWin32Window, ByVal text As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon, Optional ByVal title As String = Nothing) As DialogResult
+            Return MessageBox.Show(owner, text, If(String.IsNullOrEmpty(title), Caption, title), buttons, icon)
         End Function
 
         Public Shared Sub Info(ByVal owner As IWin32Window, ByVal text As String)
@@ -49,9 +50,9 @@ Namespace GALRIRIX.GARTARO.Common
             Return Show(owner, text, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes
         End Function
 
-        ''' <summary>The question under its own title; an empty title gives the program's.</summary>
+        ''' <summary>The question under its own title.</summary>
         Public Shared Function YesNo(ByVal owner As IWin32Window, ByVal text As String, ByVal title As String) As Boolean
-            Return MessageBox.Show(owner, text, If(String.IsNullOrEmpty(title), Caption, title), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes
+            Return Show(owner, text, MessageBoxButtons.YesNo, MessageBoxIcon.Question, title) = DialogResult.Yes
         End Function
 
         Public Shared Function YesNoWarning(ByVal owner As IWin32Window, ByVal text As String) As Boolean

@@ -36,10 +36,14 @@ Namespace GALRIRIX.GARTARO.Data
         ''' <summary>Adds the rows of the query to the table (columns matched by name) and returns the table.</summary>
         Public Shared Function Fill(Of T As DataTable)(ByVal table As T, ByVal sql As String, ByVal trans As IDbTransaction, ByVal ParamArray args() As Object) As T
             Using command = CreateCommand(sql, trans, args)
-                Dim adapter = DbProviderFactories.GetFactory(command.Connection).CreateDataAdapter()
-                adapter.SelectCommand = command
-                adapter.Fill(table)
+                Return FillFrom(command, table)
             End Using
+        End Function
+
+        Private Shared Function FillFrom(Of T As DataTable)(ByVal command As DbCommand, ByVal table As T) As T
+            Dim adapter = DbProviderFactories.GetFactory(command.Connection).CreateDataAdapter()
+            adapter.SelectCommand = command
+            adapter.Fill(table)
             Return table
         End Function
 
@@ -50,11 +54,8 @@ Namespace GALRIRIX.GARTARO.Data
         Public Shared Function Fill(Of T As DataTable)(ByVal conn As IDbConnection, ByVal table As T, ByVal sql As String, ByVal ParamArray args() As Object) As T
             If conn Is Nothing Then Return Fill(table, sql, Nothing, args)
             Using command = CreateCommand(CType(conn, DbConnection), sql, Nothing, args)
-                Dim adapter = DbProviderFactories.GetFactory(command.Connection).CreateDataAdapter()
-                adapter.SelectCommand = command
-                adapter.Fill(table)
+                Return FillFrom(command, table)
             End Using
-            Return table
         End Function
 
         Public Shared Function Execute(ByVal sql As String, ByVal trans As IDbTransaction, ByVal ParamArray args() As Object) As Integer

@@ -5,6 +5,7 @@ set -euo pipefail
 root="$(cd "$(dirname "$0")/.." && pwd)"
 cd "$root"
 bash scripts/db.sh
+bash scripts/printer.sh
 dotnet restore GARTARO.sln -v q
 dotnet build GARTARO.sln --no-restore -nologo -v q
 # One test assembly at a time: they share the display, the database and the settings file.

@@ -38,6 +38,23 @@ namespace Services.Tests
             }
         }
 
+        [Fact]
+        public void PrintPreviewOpensOverTheEnvelopes()
+        {
+            string opened = null;
+            var timer = new System.Windows.Forms.Timer { Interval = 500 };
+            timer.Tick += (s, e) =>
+            {
+                foreach (System.Windows.Forms.Form form in System.Linq.Enumerable.ToList(System.Linq.Enumerable.Cast<System.Windows.Forms.Form>(System.Windows.Forms.Application.OpenForms))) if (form.GetType().Name == "FormPrintPreview") { opened = form.GetType().Name; form.Close(); }
+            };
+            timer.Start();
+            Data data = new Data();
+            data.FillSampleData();
+            GALRIRIX.PrintEnvelopeAPI.PrintEnvelope.ShowPrintPreview(null, new[] { data });
+            timer.Stop();
+            Assert.Equal("FormPrintPreview", opened);
+        }
+
         private static bool HasInk(Bitmap image)
         {
             for (int x = 0; x < image.Width; x += 2)

@@ -21,14 +21,7 @@ Partial Public Class DebtorPropertiesForm
 
     'Значения из базы, загруженные при открытии формы
 
-    <DllImport("user32", EntryPoint:="GetSystemMenu")>
-    Private Shared Function GetSystemMenu(ByVal hWnd As IntPtr, ByVal bRevert As Boolean) As IntPtr
-    End Function
-
-    <DllImport("user32", EntryPoint:="EnableMenuItem")>
-    Private Shared Function EnableMenuItem(ByVal hMenu As IntPtr, ByVal uIDEnableItem As Integer, ByVal uEnable As Integer) As Integer
-    End Function
-
+    ' GetSystemMenu and EnableMenuItem: DebtorPropertiesForm.vb.
     Friend WithEvents ctlPreviousFIO5 As PersonNameInput
     Friend WithEvents ctlPreviousFIO4 As PersonNameInput
     Friend WithEvents ctlPreviousFIO3 As PersonNameInput
@@ -286,9 +279,9 @@ Partial Public Class DebtorPropertiesForm
                 'информация о дебиторе
                 btnPrint.Enabled = True
                 llDeptorWorker.Visible = True
-                ' The name fields are editable only when eya is 0.
-                txtFullName.Enabled = StartupModule.PendingConfig.eya = 0
-                txtName.Enabled = StartupModule.PendingConfig.eya = 0
+                ' The name fields are editable only when the licence sets no debtor limit.
+                txtFullName.Enabled = StartupModule.PendingConfig.MaxDeptors = 0
+                txtName.Enabled = StartupModule.PendingConfig.MaxDeptors = 0
 
             End If
 

@@ -52,7 +52,7 @@ Public Class PauProfileUpdater
                 End If
             End If
 
-            pauProfile = New Client(Settings.Instance.AmapLink).Загрузить_свежий_профиль(oldRevision)
+            pauProfile = New gartaro.amaext.amap.Client(Settings.Instance.AmapLink).Загрузить_свежий_профиль(oldRevision)
             ' On Nothing the cache file and the setting stay unchanged.
             If pauProfile IsNot Nothing Then
                 File.WriteAllText(PAUProfilePath, JsonConvert.SerializeObject(pauProfile), Encoding.UTF8)

@@ -279,7 +279,7 @@ Public Class GARTAROSectionNotMaxDeptor
 
     Public Overrides ReadOnly Property IsVisible As Boolean
         Get
-            Return StartupModule.PendingConfig.eya = 0
+            Return StartupModule.PendingConfig.MaxDeptors = 0
         End Get
     End Property
 

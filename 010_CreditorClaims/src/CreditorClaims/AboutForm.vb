@@ -43,9 +43,9 @@ Public Class AboutForm
         If Not String.IsNullOrEmpty(StartupModule.PendingConfig.ContractNumber) Then
             sb.Append("Договор: " & StartupModule.PendingConfig.ContractNumber).Append(vbCrLf)
         End If
-        If Not String.IsNullOrEmpty(StartupModule.PendingConfig.EFRSBNumber) Then
+        If Not String.IsNullOrEmpty(StartupModule.PendingConfig.EfirNumber) Then
             ' This is the last line, so no line break follows it.
-            sb.Append("ЕФРСБ: " & StartupModule.PendingConfig.EFRSBNumber)
+            sb.Append("ЕФРСБ: " & StartupModule.PendingConfig.EfirNumber)
         End If
 
         Me.txtInfo.Text = sb.ToString()

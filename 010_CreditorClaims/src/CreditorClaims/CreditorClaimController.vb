@@ -439,7 +439,7 @@ Public Class CreditorClaimController
     End Sub
 
     Private Function IsLogEnabled() As Boolean
-        Return Settings.Instance.ASaveLog AndAlso StartupModule.CommandCounters.eya = 0
+        Return Settings.Instance.ASaveLog AndAlso StartupModule.PendingConfig.MaxDeptors = 0
     End Function
 
     ''' <summary>

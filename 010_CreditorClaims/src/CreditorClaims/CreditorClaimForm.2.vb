@@ -646,8 +646,8 @@ Partial Public Class CreditorClaimForm
             Me.SaveBuildingTotals(coOwnersExecuteByDates)
         End If
 
-        ' A log entry needs both ASaveLog and PendingConfig.Mode equal to 0.
-        If (GALRIRIX.GARTARO.Common.Settings.Instance.ASaveLog AndAlso StartupModule.PendingConfig.Mode = 0) Then
+        ' A log entry needs ASaveLog and no debtor limit in the licence.
+        If (GALRIRIX.GARTARO.Common.Settings.Instance.ASaveLog AndAlso StartupModule.PendingConfig.MaxDeptors = 0) Then
             WriteLog(creditorClaim)
         End If
 

@@ -131,7 +131,7 @@ Partial Public Class ItemEditForm
             Dim a_client = New Client(Settings.Instance.DatamartAPILink)
             Dim l_auth = New DatamartAuthHelper(DB.g_Connection)
 
-            If l_auth.TryAuthBySettings(a_client, GartaroState.Manager_ID, LicenseService.License.license_id, StartupModule.PendingConfig.ClientKey, GALRIRIX.GARTARO.Common.Common.g_IsEnterprise) Then
+            If l_auth.TryAuthBySettings(a_client, GartaroState.Manager_ID, LicenseService.License.license_id, StartupModule.PendingConfig.ContractNumber, GALRIRIX.GARTARO.Common.Common.g_IsEnterprise) Then
                 Return a_client.GetExposureRecipientProList()
             Else
                 Return Nothing

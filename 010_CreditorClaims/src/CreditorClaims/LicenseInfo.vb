@@ -62,6 +62,13 @@ Namespace CreditorClaims
       End Get
     End Property
 
+    ''' <summary>Normal for a registered full key, Trial while the key is a trial key (the menu offers the action log only in Normal).</summary>
+    Friend ReadOnly Property ProtectionMode() As ProtectionMode
+      Get
+        Return If(IsRegistered AndAlso Not IsTrial, CreditorClaims.ProtectionMode.Normal, CreditorClaims.ProtectionMode.Trial)
+      End Get
+    End Property
+
     Friend ReadOnly Property IsSupportExpired() As Boolean
       Get
         Return DateTime.Compare(DateTime.Now, SupportKeyDate) > 0

@@ -747,7 +747,7 @@ Public Class DictionaryMeasureDialog
             controller.SendDatamartStatistic(Interop.Datamart.DMStatisticSections.dmEnvelope)
         End If
 
-        If Settings.Instance.ASaveLog AndAlso CreditorClaims.StartupModule.PendingConfig.Result = 0 Then SaveLog()
+        If Settings.Instance.ASaveLog AndAlso CreditorClaims.StartupModule.PendingConfig.MaxDeptors = 0 Then SaveLog()
 
         For Each attachedFile As ItemListFile In _attachedFiles
             ' create=True makes the folder exist before the files are written.

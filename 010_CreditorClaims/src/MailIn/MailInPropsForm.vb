@@ -807,8 +807,8 @@ Partial Public Class MailInPropsForm
         Else
             MailInBO.Update(_mailDS, Nothing)
         End If
-        ' The change log is written only when logging is enabled and SuppressLogCount is zero.
-        If Settings.Instance.ASaveLog AndAlso StartupModule.PendingConfig.SuppressLogCount = 0 Then
+        ' The change log is written only when logging is enabled and the licence sets no debtor limit.
+        If Settings.Instance.ASaveLog AndAlso StartupModule.PendingConfig.MaxDeptors = 0 Then
             Logs()
         End If
         ' Attachments are written only here, into the folder created on demand for _mailInId.

@@ -342,7 +342,7 @@ Namespace App.Mail
                     ' The log entry must be written before Delete(), because a deleted DataRow
                     ' throws when its fields are read. It is also saved before the deletion
                     ' transaction begins, so it stays even if that transaction rolls back.
-                    If GALRIRIX.GARTARO.Common.Settings.Instance.ASaveLog AndAlso CreditorClaims.StartupModule.CommandCounters.eya = 0 Then RegistryUndoDeleting(registryRow)
+                    If GALRIRIX.GARTARO.Common.Settings.Instance.ASaveLog AndAlso CreditorClaims.StartupModule.PendingConfig.MaxDeptors = 0 Then RegistryUndoDeleting(registryRow)
 
                     registryRow.Delete()
                 Next registryRow

@@ -284,8 +284,8 @@ Partial Public Class CreditorClaimForm2
         ' The moved status is written whenever a registry row exists, whichever save path ran.
         If _registryData.CreditorRegistry.Count > 0 Then CreditorRegistryBO.SetCreditorStatusMoved(_registryData.CreditorRegistry(0).registry_id, _registryData.CreditorRegistry(0).is_moved, Nothing)
 
-        ' Logging is skipped while any pending configuration is active.
-        If Settings.Instance.ASaveLog AndAlso StartupModule.PendingConfig.ActiveCount = 0 Then LogClaimChange(row)
+        ' Logging is skipped under a licence with a debtor limit.
+        If Settings.Instance.ASaveLog AndAlso StartupModule.PendingConfig.MaxDeptors = 0 Then LogClaimChange(row)
     End Sub
 
 

@@ -1116,7 +1116,7 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
             Dim transaction As System.Data.IDbTransaction = Data.DB.g_Connection.BeginTransaction(System.Data.IsolationLevel.ReadCommitted)
             Dim registrationDs As Data.ContactDS = Data.BO.ContactBO.GetById(Data.BO.ContactBO.CreateContactOnBasisManager(manager, transaction), transaction)
             contactRow = registrationDs.Contact(0)
-            ContactLogger.SaveContact(registrationDs, "", _manProcId)
+            ContactLogger.LogContact(registrationDs, "", _manProcId)
         Else
             contactRow = newCr(0)
         End If
@@ -1227,7 +1227,7 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
 #Region "Функции логирования"
 
     Private Function IsLogEnabled() As Boolean
-        Return Common.Settings.Instance.ASaveLog AndAlso StartupModule.PendingConfig.VersionType = 0
+        Return Common.Settings.Instance.ASaveLog AndAlso StartupModule.PendingConfig.MaxDeptors = 0
     End Function
 
     Private Sub AddTransactionLog(ByVal logRow As DataRow, ByVal entryobj As Data.LogsController, ByVal isDeleted As Boolean, _

@@ -34,7 +34,7 @@ Public Class OptionsForm
         InitializeComponent()
 
         ' Добавьте все инициализирующие действия после вызова InitializeComponent().
-        If StartupModule.PendingConfig.PlatformType = 0 Then
+        If StartupModule.PendingConfig.MaxDeptors = 0 Then
             cbSaveLog.Enabled = GartaroState.IsAdmin
         Else
             cbSaveLog.Enabled = False

@@ -354,7 +354,7 @@ Partial Public Class TransactionEditForm
 					End If
 				End If
 			End If
-			If Settings.Instance.ASaveLog AndAlso StartupModule.PendingConfig.PendingCount = 0 Then
+			If Settings.Instance.ASaveLog AndAlso StartupModule.PendingConfig.MaxDeptors = 0 Then
 				LogTransactionChange(mainRow)
 			End If
 			' The queue names map to the numbers 11 to 15. A name that matches none leaves

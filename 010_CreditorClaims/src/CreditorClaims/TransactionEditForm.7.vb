@@ -172,7 +172,7 @@ Namespace CreditorClaims
             Me._creditorRegistryData.CreditorClaim.AddCreditorClaimRow(claimRow)
             CreditorClaimBO.Create(Me._creditorRegistryData, "", Nothing)
 
-            If Settings.Instance.ASaveLog AndAlso StartupModule.PendingConfig.Counter = 0 Then
+            If Settings.Instance.ASaveLog AndAlso StartupModule.PendingConfig.MaxDeptors = 0 Then
                 Me.WriteClaimChangeLog(claimRow.claim_id, True)
             End If
 

@@ -232,7 +232,7 @@ Public Class MailRegistryPropsForm
                 _noReturnTypes = New Dictionary(Of PostTracking.ReturnKind, String) From {
                     {PostTracking.ReturnKind.None, "По умолчанию"},
                     {PostTracking.ReturnKind.NoReturn, "Возврату не подлежат"},
-                    {PostTracking.ReturnKind.WithReturn, "Возврату подлежат"}}
+                    {PostTracking.ReturnKind.Return, "Возврату подлежат"}}
             End If
             Return _noReturnTypes
         End Get
@@ -1029,8 +1029,8 @@ Public Class MailRegistryPropsForm
                 Settings.Instance.AMailRegistryShippingPoint = CType(cbOps.SelectedItem, UserShippingPoint).OperatorPostAddress
             End If
             ' CreateBatch passes skipLog True, so its intermediate save writes no log entry. A
-            ' normal OK save writes one only when logging is on and no commands are active.
-            If Settings.Instance.ASaveLog And Not skipLog AndAlso CreditorClaims.StartupModule.CommandCounters.ActiveCount = 0 Then
+            ' normal OK save writes one only when logging is on and the licence sets no debtor limit.
+            If Settings.Instance.ASaveLog And Not skipLog AndAlso CreditorClaims.StartupModule.PendingConfig.MaxDeptors = 0 Then
                 SaveLog()
             End If
             Return

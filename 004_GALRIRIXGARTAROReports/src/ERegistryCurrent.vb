@@ -13,6 +13,16 @@ Public Class RegistryCurrentContext
     Public DateFinish As DateTime
     Public Data As CreditorRegistryDS
     Public IsPhysicalProcedure As Boolean
+    Public DeptorName As String
+    Public ManagerTitle As String
+    Public ManagerShortname As String
+    Public DateAssignedManager As DateTime
+    Public DateProcedureEnd As DateTime
+    Public ProcedureId As Guid
+    Public GroupAward As Boolean
+    Public PrintClaimDate As Boolean
+    Public PrintClaimProcedure As Boolean
+    Public OnlyNotPayedClaims As Boolean
 End Class
 
 ''' <summary>

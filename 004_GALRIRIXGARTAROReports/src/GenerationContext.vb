@@ -15,6 +15,10 @@ Public Class GenerationContext
     Public arAIIds As New ArrayList
     Public uchsobrRowNumber As Int32
     Public arClericalWork As New Generic.List(Of Guid)
+    ' The meeting members chosen for the document (one copy each, before the creditors of arCIds).
+    Public arCCIds As New Generic.List(Of GALRIRIX.GARTARO.Domain.CreditorMeetings.Document.PrintMemberInfo)
+    ' The recipients the generation form chose (010's RecipientsModel array, which this part can't name).
+    Public mailOutList As Object
 
     ''' <summary>
     ''' Resets only the three id ArrayLists, arAIds and both row numbers. paramCache, the Guid lists

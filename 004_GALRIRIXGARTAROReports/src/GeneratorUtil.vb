@@ -335,6 +335,15 @@ Public Module GeneratorUtil
         Return html.ToString
     End Function
 
+    ''' <summary>
+    ''' The VML shape (with an img for viewers without VML) that shows folderName\imageName at width x height px;
+    ''' shapeNumber makes the shape's id, unique within one document.
+    ''' </summary>
+    Public Function CreateShapeTagById(ByVal imageName As String, ByVal width As Integer, ByVal height As Integer, ByVal shapeNumber As String, ByVal folderName As String) As String
+        Dim shapeId As String = "_x0000_i" & shapeNumber.PadLeft(4, "0"c)
+        Return $"<!--[if gte vml 1]><v:shape id=""{shapeId}"" type=""#_x0000_t75"" style='width:{width}px;height:{height}px'><v:imagedata src=""{folderName}\{imageName}"" o:title=""{imageName}""/></v:shape><![endif]--><![if !vml]><img width={width} height={height} src=""{folderName}\{imageName}"" v:shapes=""{shapeId}""><![endif]>"
+    End Function
+
     Public Sub WriteImageManifest(ByVal ImageList As ArrayList, ByVal DocumentID As Guid, ByVal FolderName As String, ByVal FileName As String)
         Dim writer As IO.StreamWriter
         Dim img_relative_url As String
@@ -358,5 +367,14 @@ Public Module GeneratorUtil
             writer.Close()
         End If
     End Sub
+
+    ''' <summary>
+    ''' The size of the image fitted into maxWidth x maxHeight with its proportions kept; ratio is
+    ''' set to the scale used (for example 1260x900 in 630x630 gives 630x450 and 0.5).
+    ''' </summary>
+    Public Function ProportionalScaleImage(ByVal image As Drawing.Image, ByVal maxWidth As Integer, ByVal maxHeight As Integer, Optional ByRef ratio As Double = 0) As Drawing.Size
+        ratio = Math.Min(maxWidth / image.Width, maxHeight / image.Height)
+        Return New Drawing.Size(CInt(image.Width * ratio), CInt(image.Height * ratio))
+    End Function
 
 End Module

@@ -32,5 +32,21 @@ namespace GALRIRIX.GARTARO.Search
         [Description("Переводы")] Transfer = 20,
         [Description("Собрания")] Assembly = 21,
         [Description("Аналитика")] Analytics = 22,
+        // The names the search command of the program (SearchCommandHandler) reads the groups by;
+        // each stands for the group above that it opens.
+        [Description("Контакты")] contact = Contacts,
+        [Description("Действия")] manager_procedure = Action,
+        [Description("Процедуры")] procedure_step = Procedure,
+        [Description("Входящая корреспонденция")] mail_in = MailIn,
+        [Description("Исходящая корреспонденция")] mail_out = MailOut,
+        [Description("Образцы документов")] assembly_info = DocTemplate,
+        [Description("Реестр требований")] protocol = Registry,
+        [Description("Текущие платежи")] protocol_task = CurrRegistry,
+        [Description("Финансовый анализ")] finanaliz = Finanalyze,
+        [Description("Договоры")] arb_claim = Agreement,
+        [Description("Распоряжения")] credit_claim = Order,
+        [Description("Прочие документы")] meeting_protocol = OtherDoc,
+        [Description("Переводы")] transaction_daily = Transfer,
+        [Description("Графики погашения")] deb_repayment_plan = 23,
     }
 }

@@ -77,12 +77,14 @@ namespace GALRIRIX.Common
 				MarkError(control, message);
 		}
 
-		public void ValidateRequired(Control control)
+		/// <summary>
+		/// True when the field holds a value, so that the checks of the value may follow.
+		/// </summary>
+		public bool ValidateRequired(Control control)
 		{
-			if (Skip(control))
-				return;
-			if (IsEmpty(control.Text))
+			if (!Skip(control) && IsEmpty(control.Text))
 				MarkError(control, "Поле должно быть заполнено");
+			return !IsEmpty(control.Text);
 		}
 
 		public void ValidateDate(Control control)

@@ -21,6 +21,13 @@ Public Class GARTAROBaseController
         End Get
     End Property
 
+    ''' <summary>The program's state, kept by the view (the main window's GartaroState, above this part).</summary>
+    Public ReadOnly Property GARTAROState() As Object
+        Get
+            Return m_View.State
+        End Get
+    End Property
+
     Public Sub New(ByVal view As GALRIRIX.Common.UI.Base.IView)
         m_View = view
         ' The view must not be Nothing; this links it back to its controller.

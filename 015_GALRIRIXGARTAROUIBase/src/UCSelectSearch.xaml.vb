@@ -6,6 +6,8 @@ Partial Public Class UCSelectSearch
 
     Public Event ChangeSelectItemEvent(ByVal row As DataRow)
     Public Event TextChange()
+    ''' <summary>Raised when the list closes on a chosen item.</summary>
+    Public Event SelectItemCommit(ByVal row As DataRow)
 
     '--Variables for Group
     Private m_dsItemList As DataSet
@@ -49,6 +51,18 @@ Partial Public Class UCSelectSearch
             If cbSearch.Text = item.ToString() Then
                 cbSearch.SelectedItem = item
                 cbSearch.IsDropDownOpen = False
+                Exit Sub
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Selects the item whose row has this mail_id; an id not in the list leaves the selection as it is.
+    ''' </summary>
+    Public Sub SetMailId(mailId As Guid)
+        For Each item As SelectSearch In cbSearch.Items
+            If mailId.Equals(item.Item("mail_id")) Then
+                cbSearch.SelectedItem = item
                 Exit Sub
             End If
         Next
@@ -131,6 +145,12 @@ Partial Public Class UCSelectSearch
         ' Clearing the selection raises nothing, so listeners keep the last reported row.
         If Not IsNothing(cbSearch.SelectedItem) Then
             RaiseEvent ChangeSelectItemEvent(CType(cbSearch.SelectedItem, SelectSearch).Item)
+        End If
+    End Sub
+
+    Private Sub cbSearch_DropDownClosed(sender As Object, e As EventArgs) Handles cbSearch.DropDownClosed
+        If Not IsNothing(cbSearch.SelectedItem) Then
+            RaiseEvent SelectItemCommit(CType(cbSearch.SelectedItem, SelectSearch).Item)
         End If
     End Sub
 

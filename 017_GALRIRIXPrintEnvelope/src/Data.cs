@@ -22,6 +22,8 @@ namespace GALRIRIX.PrintEnvelope
 		public string ToPhone = string.Empty;
 
 		public string FromName = string.Empty;
+		public string FromNameGenitive = string.Empty;	// имя отправителя в родительном падеже
+		public string FromNameDative = string.Empty;	// в дательном
 		public string FromAddr = string.Empty;
 		public string FromIndex = string.Empty;
 		public string FromTypeAddr = string.Empty;

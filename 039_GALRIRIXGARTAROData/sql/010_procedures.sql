@@ -158,6 +158,7 @@ CREATE TABLE IF NOT EXISTS Deptor (
 );
 ALTER TABLE Deptor ADD COLUMN IF NOT EXISTS egrulexclusionnumber text, ADD COLUMN IF NOT EXISTS egrulexclusiondate timestamp,
     ADD COLUMN IF NOT EXISTS account text, ADD COLUMN IF NOT EXISTS manager_type integer, ADD COLUMN IF NOT EXISTS securitylevel integer;
+ALTER TABLE Deptor ADD COLUMN IF NOT EXISTS passport_code text, ADD COLUMN IF NOT EXISTS passport_date timestamp;
 
 CREATE TABLE IF NOT EXISTS Contact (
     contact_id uuid,
@@ -395,3 +396,6 @@ INSERT INTO ContactType (type_id, name, bank, tax) VALUES
     ('0000001b-0000-0000-0000-000000000000', 'Налоговая инспекция', false, true),
     ('0000001c-0000-0000-0000-000000000000', 'Печатное издание', false, false)
 ON CONFLICT DO NOTHING;
+
+-- The person's sex (ContactDS.sex: true a man), set by the import of creditors.
+ALTER TABLE Contact ADD COLUMN IF NOT EXISTS sex boolean;

@@ -175,3 +175,6 @@ CREATE TABLE IF NOT EXISTS Messages (
     date_created timestamp,
     is_readed boolean
 );
+
+-- The creditor's name and address as an imported registry of housing gives them (CreditorRegistryDS).
+ALTER TABLE CreditorRegistry ADD COLUMN IF NOT EXISTS name text, ADD COLUMN IF NOT EXISTS address text;

@@ -159,6 +159,8 @@ CREATE TABLE IF NOT EXISTS DeptorAccount (
     PRIMARY KEY (deptor_account_id)
 );
 
+ALTER TABLE DeptorAccount ADD COLUMN IF NOT EXISTS starting_balance numeric;
+
 -- AccountDS
 CREATE TABLE IF NOT EXISTS Account (
     account_id uuid,

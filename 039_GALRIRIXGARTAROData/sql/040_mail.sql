@@ -188,6 +188,8 @@ CREATE TABLE IF NOT EXISTS ActionList (
     deadline_base text,
     PRIMARY KEY (action_id)
 );
+-- The text of a deadline given by description only (deadline_type 2), shown in the action form.
+ALTER TABLE ActionList ADD COLUMN IF NOT EXISTS deadline_desc text;
 
 CREATE TABLE IF NOT EXISTS ActionStatus (
     manproc_id uuid,
@@ -256,7 +258,8 @@ CREATE OR REPLACE VIEW ViewMngProcAction AS
 SELECT MP.manproc_id, MP.manager_id, MP.procedure_id, MP.deptor_id, A.action_id, A.name AS a_name, A.priority AS a_priority,
        S.document_body AS a_document_body, A.name, P.shortname AS p_shortname, D.name AS d_name, A.type AS status, A.type,
        A.description AS notes, A.deadline_type, A.deadline_days, A.deadline_base, S.done_action, S.done_date, S.planned_date,
-       S.deadline_modified, S.is_hided
+       S.deadline_modified, S.is_hided, COALESCE(A.deadline_type, 0) AS a_deadline,
+       COALESCE(S.deadline_modified, false) AS a_deadline_modified, COALESCE(A.deadline_desc, '') AS a_deadline_desc
 FROM ManagerProcedure MP JOIN ActionList A ON A.procedure_id = MP.procedure_id
 LEFT JOIN ActionStatus S ON S.manproc_id = MP.manproc_id AND S.action_id = A.action_id
 LEFT JOIN ProcedureList P ON P.procedure_id = MP.procedure_id

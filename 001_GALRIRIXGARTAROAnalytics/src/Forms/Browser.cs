@@ -304,6 +304,19 @@ namespace GALRIRIX.GARTARO.Analytics.Forms
         }
 
         /// <summary>
+        /// Подключить обработчик ошибки перехода (когда отсутствует подключение к сети)
+        /// </summary>
+        public void SetErrorNavigate()
+        {
+            var ActiveX = this.ActiveXInstance as SHDocVw.WebBrowser;
+            if (ActiveX != null)
+            {
+                ActiveX.NavigateError -= OnNavigateError;
+                ActiveX.NavigateError += OnNavigateError;
+            }
+        }
+
+        /// <summary>
         /// Подключить обработчик перехода для страницы отключения
         /// </summary>
         public void SetEventHtmlErrorReconnect()

@@ -108,6 +108,15 @@ namespace GALRIRIX.GARTARO.Model.Assembly
             }
         }
 
+        /// <summary>
+        /// As (manProcId, dateAssembly), for a meeting of the given kind: a meeting not stored yet
+        /// takes that kind.
+        /// </summary>
+        public AssemblyAdapter(Guid manProcId, DateTime dateAssembly, AssemblyType type) : this(manProcId, dateAssembly)
+        {
+            if (_assemblyRow.RowState == DataRowState.Added) _assemblyRow.type = (int)type;
+        }
+
         public AssemblyAdapter(AssemblyDS assemblyDS) : this()
         {
             ds = assemblyDS;

@@ -1,3 +1,4 @@
+using System.Linq;
 using System.Web.Script.Serialization;
 using GALRIRIX.GARTARO.Data;
 
@@ -28,6 +29,15 @@ namespace GALRIRIX.GARTARO.Model.Base
 
         public AddressModel()
         {
+        }
+
+        /// <summary>
+        /// The street part (street, house, building, flat) joined with ", " as the address columns
+        /// hold it, empty parts left out: "Lenina, 5, 12".
+        /// </summary>
+        public string GetAAddress()
+        {
+            return string.Join(", ", new[] { улица.text, дом, корпус, квартира }.Where(part => !string.IsNullOrEmpty(part)));
         }
 
         /// <summary>

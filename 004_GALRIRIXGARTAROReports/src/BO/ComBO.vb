@@ -172,11 +172,12 @@ Namespace BO
 
         ''' <summary>
         ''' Изменяет расширение html файла на .doc и пересохраняет его в word
+        ''' (useHtmlSetting False: converts also when the HTML documents setting is on).
         ''' </summary>
-        Public Shared Function HtmlToWord(ByVal file_name As String) As String
+        Public Shared Function HtmlToWord(ByVal file_name As String, Optional ByVal useHtmlSetting As Boolean = True) As String
             Try
                 'если выбрана настройка формировать документ в HTML - не конвертируем и не проверяем Word
-                If Settings.Instance.AGenerateDocsInHtml Then
+                If useHtmlSetting AndAlso Settings.Instance.AGenerateDocsInHtml Then
                     Return file_name
                 End If
                 Dim msword As Object = CreateObject("Word.Application")
@@ -345,7 +346,7 @@ Namespace BO
         ''' Saves the opened HTML as .xls beside the source. Returns Nothing on failure, after the
         ''' user has been warned.
         ''' </summary>
-        Public Shared Function HtmlToExcel(ByVal file_name As String) As String
+        Public Shared Function HtmlToExcel(ByVal file_name As String, Optional ByVal fileFormat As Object = Nothing) As String
             Try
                 Dim mexcel As Object = CreateObject("Excel.Application")
                 If mexcel Is Nothing Then
@@ -358,7 +359,7 @@ Namespace BO
                         workbook = mexcel.Workbooks.Open(file_name)
                         ' e.g. "C:\r\list.html" gives "C:\r\list.xls".
                         Dim xls_file_name = Path.Combine(Path.GetDirectoryName(file_name), Path.GetFileNameWithoutExtension(file_name) + ".xls")
-                        workbook.SaveAs(xls_file_name)
+                        If fileFormat Is Nothing Then workbook.SaveAs(xls_file_name) Else workbook.SaveAs(xls_file_name, fileFormat)
                         Return xls_file_name
 
                     Catch ex As Exception

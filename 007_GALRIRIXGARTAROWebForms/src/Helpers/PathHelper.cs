@@ -165,5 +165,50 @@ namespace GALRIRIX.GARTARO.WebForms.Helpers
         public static string FastCreateProcedureHtmlPath { get { return Path.Combine(FormsPath, "FastCreateProcedure/index.html"); } }
 
         public static string FaPhysBancrDocIndexPath { get { return Path.Combine(FormsPath, "FaPhysBancrDoc/index.html"); } }
+
+        // The pages of the procedure, exchange and move screens.
+        public static string ManagerProcedureProps { get { return Path.Combine(FormsPath, "ManagerProcedureProps/index.html"); } }
+
+        public static string ManagerProcedureMove { get { return Path.Combine(FormsPath, "ManagerProcedureMove/index.html"); } }
+
+        public static string ManagerProcedureMoveRItoRD { get { return Path.Combine(FormsPath, "ManagerProcedureMoveRItoRD/index.html"); } }
+
+        public static string ProcedureContinueHistory { get { return Path.Combine(FormsPath, "ProcedureContinueHistory/index.html"); } }
+
+        public static string DataExchangeHtmlPath { get { return Path.Combine(FormsPath, "DataExchange/index.html"); } }
+
+        public static string ExchangeNewProcedureHtmlPath { get { return Path.Combine(FormsPath, "ExchangeNewProcedure/index.html"); } }
+
+        public static string CourtDocsHtmlPath { get { return Path.Combine(FormsPath, "CourtDocuments/index.html"); } }
+
+        public static string ManagerReportPreviewIndexPath { get { return Path.Combine(FormsPath, "ManagerReportPreview/index.html"); } }
+
+        // The pages of the debtor, deals and personal-data screens.
+        public static string DebtorIndex { get { return Path.Combine(FormsPath, "Debtor/index.html"); } }
+
+        public static string DebtorCardPropsIndexPath { get { return Path.Combine(FormsPath, "DebtorCardProps/index.html"); } }
+
+        public static string DealsIndex { get { return Path.Combine(FormsPath, "Deals/index.html"); } }
+
+        public static string FaPersonParamsIndexPath { get { return Path.Combine(FormsPath, "FaPersonParams/index.html"); } }
+
+        // The pages of the accounting, subscription and terms screens.
+        public static string AccountPropsIndex { get { return Path.Combine(FormsPath, "AccountProps/index.html"); } }
+
+        public static string AccountTransactionOutcomePath { get { return Path.Combine(FormsPath, "AccountTransactionOutcome/index.html"); } }
+
+        public static string SubscriptionExpiredIndexPath { get { return Path.Combine(FormsPath, "SubscriptionExpired/index.html"); } }
+
+        public static string TermsNewProcedureHtmlPath { get { return Path.Combine(FormsPath, "TermsNewProcedure/index.html"); } }
+
+        public static string FormationRegisterCreditorsClaimsHtmlPath { get { return Path.Combine(FormsPath, "FormationRegisterCreditorsClaims/index.html"); } }
+
+        public static string MassRepaymentHtmlPath { get { return Path.Combine(FormsPath, "MassRepayment/index.html"); } }
+
+        /// <summary>A page under the forms folder, given by its relative path.</summary>
+        public static string GetPath(string relativePath)
+        {
+            return Path.Combine(FormsPath, relativePath);
+        }
     }
 }

@@ -6,7 +6,7 @@ namespace GALRIRIX.GARTARO.WebForms.Interfaces
     /// <summary>
     /// Script bridge; its members are those the application's forms implement for the page.
     /// </summary>
-    public interface IManagerProcedureForm
+    public interface IManagerProcedureForm : IManagerProcedurePropsExternal
     {
         Guid ManProcId { get; }
 

@@ -20,7 +20,7 @@ Public Class RequestFormBrowser
         If AnalyticsAPI.Instance.CheckAuth() Then
             Me.LinkSite = New Uri(String.Format("{0}?token={1}", APIStorageLinks.ServerAddressPlusCustomPath("/user/personal/"), _token))
         Else
-            Me.LinkSite = New Uri(String.Format("{0}/?token={1}", APIStorageLinks.LinkUrl(), _token))
+            Me.LinkSite = New Uri(String.Format("{0}/?token={1}", APIStorageLinks.LinkUrl, _token))
         End If
 
         Me.ContentViewToolbar.Hide()

@@ -14,7 +14,7 @@ End Namespace
 
 Namespace Cases
 
-    Public Class SchedullerController : Inherits CreditorClaims.ArbitrMenuControllerBase
+    Public Class SchedullerController : Inherits CreditorClaims.ControllerBase2
 
 
         Private ReadOnly Log As ILog

@@ -446,7 +446,7 @@ Public Class AccountSummaryView
 
     Public Overrides ReadOnly Property FilterSpec As GALRIRIX.Filters.Interface.FilterItemsSpecs
         Get
-            Return AccountingFO.F
+            Return GALRIRIX.GARTARO.Data.FO.AccountingFO.F
         End Get
     End Property
 

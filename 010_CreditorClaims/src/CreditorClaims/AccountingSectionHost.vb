@@ -17,6 +17,13 @@ Public Class AccountingSectionHost
         s_controller = New AccountingAllController(view)
     End Sub
 
+    ''' <summary>The account the section's operations are entered on (that of its grids' state).</summary>
+    Protected Shared ReadOnly Property AccountingAccount As Guid
+        Get
+            Return AccountViewBase.AccountingAccount
+        End Get
+    End Property
+
     Public Shared ReadOnly Property AccountingControllerInstance As AccountingSectionHost
         Get
             Return s_controller

@@ -229,7 +229,7 @@ Namespace CreditorClaims
 
             Panel2.Controls.Add(filterableGrid)
 
-            ContentRightToolbar.Margin = New Padding(0, 0, 10, 0)
+            ContentViewToolbar.Margin = New Padding(0, 0, 10, 0)
 
             AddHandler Me.Resize, AddressOf OnControlResize
             ResumeLayout()

@@ -745,6 +745,19 @@ Namespace CreditorClaims
             Me.Cursor = Cursors.Arrow
         End Sub
 
+        ''' <summary>A click on a balance column's header opens the properties of that account group.</summary>
+        Private Sub OnHeaderCellClick(ByVal sender As Object, ByVal e As EventArgs)
+            Dim command As String = Nothing
+            Select Case DirectCast(sender, Cell).FieldName
+                Case "ManagerBalanceValue" : command = FormCommandNames.ManagerAccountProps
+                Case "DebtorBalanceValue" : command = FormCommandNames.DebtorAccountProps
+                Case "MakingsBalanceValue" : command = FormCommandNames.DepositAccountProps
+                Case "MortgageBalanceValue" : command = FormCommandNames.PledgeAccountProps
+                Case "CashBalanceValue" : command = FormCommandNames.CashAccountProps
+            End Select
+            If command IsNot Nothing Then Me.Controller.DoCommand(command)
+        End Sub
+
         Private Sub SubscribeHeaderCells()
             Dim head As ColumnManagerRow
             ' Sorting and reordering are disabled on the balance header, so a click on a header

@@ -482,7 +482,7 @@ Public Class ActionController
     ''' </summary>
     Public Shared Sub EditTemplate(row As DocumentGroupValuesDS.DocumentGroupValuesRow)
         Try
-            GALRIRIX.GARTARO.Reports.CS.ReportLib.MSWordEditor.EditTemplate(TemplatesFM.FullTemplateFileName(row.template, True))
+            GALRIRIX.ReportLib.MSWordEditor.EditTemplate(TemplatesFM.FullTemplateFileName(row.template, True))
         Catch ex As Exception
             Alert.ShowErrorBox(ex)
         End Try

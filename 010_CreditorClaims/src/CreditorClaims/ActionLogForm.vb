@@ -66,7 +66,7 @@ Public Class ActionLogForm
         Next
 
         'получение списка процедур
-        Dim liTemps As List(Of ManagerProcedureDS.ManagerProcedureRow) = ManagerProcedureBO.GetAll(Nothing).ManagerProcedure.ToList()
+        Dim liTemps As List(Of ManagerProcedureDS.ManagerProcedureRow) = ManagerProcedureBO.GetAll().ManagerProcedure.ToList()
         ' False sorts before True, so open procedures come first, then closed ones, each group
         ' ordered by name.
         Dim liTempsets As IOrderedEnumerable(Of ManagerProcedureDS.ManagerProcedureRow) = liTemps.OrderBy(Function(procRow) procRow.closed)

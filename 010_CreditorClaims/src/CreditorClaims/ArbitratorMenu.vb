@@ -13,15 +13,15 @@ Public Class ArbitratorMenu
     Protected WithEvents pnlTop As Panel
     Protected WithEvents Panel2 As Panel
     Protected WithEvents PanelStatusBottom As Panel
-    Protected WithEvents m_ToolBar As Xceed.SmartUI.Controls.ToolBar.SmartToolBar
-    Private lblProcedureAlert As Label
+    Protected WithEvents ContentViewToolbar As Xceed.SmartUI.Controls.ToolBar.SmartToolBar
+    Protected lblProcedureAlert As Label
     Private _controller As IController
     Private _state As IState
 
     Public Sub New()
         pnlTop = New Panel With {.Name = "pnlTop", .Dock = DockStyle.Top, .Height = 32}
-        m_ToolBar = New Xceed.SmartUI.Controls.ToolBar.SmartToolBar() With {.Dock = DockStyle.Fill}
-        pnlTop.Controls.Add(m_ToolBar)
+        ContentViewToolbar = New Xceed.SmartUI.Controls.ToolBar.SmartToolBar() With {.Dock = DockStyle.Fill}
+        pnlTop.Controls.Add(ContentViewToolbar)
         Panel2 = New Panel With {.Name = "Panel2", .Dock = DockStyle.Fill}
         PanelStatusBottom = New Panel With {.Name = "PanelStatusBottom", .Dock = DockStyle.Bottom, .Height = 26}
         lblProcedureAlert = New Label With {.Dock = DockStyle.Fill, .TextAlign = ContentAlignment.MiddleCenter, .Visible = False,
@@ -40,6 +40,13 @@ Public Class ArbitratorMenu
         Set(ByVal value As IController)
             _controller = value
         End Set
+    End Property
+
+    ''' <summary>The section's controller, as the main window's menus take it (Nothing for another kind).</summary>
+    Public ReadOnly Property ContentController As ControllerBase2
+        Get
+            Return TryCast(Controller, ControllerBase2)
+        End Get
     End Property
 
     Public Property State As IState Implements IView.State
@@ -86,8 +93,8 @@ Public Class ArbitratorMenu
     Public Overridable Sub InitToolbar()
         Dim sectionController = TryCast(Controller, ControllerBase2)
         If sectionController Is Nothing Then Return
-        m_ToolBar.Items.Clear()
-        ToolBarHelperGARTARO.SetUpToolBar(m_ToolBar, sectionController.ToolbarActions, Me, GetType(ArbitratorMenu))
+        ContentViewToolbar.Items.Clear()
+        ToolBarHelperGARTARO.SetUpToolBar(ContentViewToolbar, sectionController.ToolbarActions, Me, GetType(ArbitratorMenu))
     End Sub
 
     Public Overridable Sub LoadData()

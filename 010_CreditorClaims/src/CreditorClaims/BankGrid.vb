@@ -22,7 +22,7 @@ Public Class BankGrid
 
 
     Public Overrides Function CreateDialogNewObject() As System.Windows.Forms.Form
-        Return New BankAccountDialog(DeptorID, DeptorAccountBO.GetByDeptorId(DeptorID), Nothing, True, True, Guid.Empty, Nothing)
+        Return New Global.GARTARO.Data.CS.Debtor.Forms.FormDebtorAccount(LicenseService.License.license_id, GartaroState.MaxSupportDate, New DebtorAccountBridge(), DeptorAccountBO.GetByDeptorId(DeptorID), ManProcId, DeptorID, True)
     End Function
 End Class
 End Namespace

@@ -139,9 +139,9 @@ Namespace CreditorClaims
         Private ReadOnly Property GetEnableGroup() As Boolean
             Get
                 ' False when the group is inactive, or when there is no content view and the
-                ' controller is not an GartaroController.
+                ' controller is not the MainMenuController.
                 If Parent.IsActive Then
-                    If GARTAROState.ContentView IsNot Nothing OrElse TypeOf GALRIRIX.GARTARO.UIBase.GARTAROBaseController.Instance Is GartaroController Then
+                    If GARTAROState.ContentView IsNot Nothing OrElse TypeOf GALRIRIX.GARTARO.UIBase.GARTAROBaseController.Instance Is MainMenuController Then
                         Return GALRIRIX.GARTARO.UIBase.GARTAROBaseController.Instance.EnabledCommand(m_command)
                     End If
                 End If

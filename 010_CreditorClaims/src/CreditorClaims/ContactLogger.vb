@@ -17,5 +17,12 @@ Public NotInheritable Class ContactLogger
         logs.SaveLogsToDB(Nothing)
     End Sub
 
+    ''' <summary>One entry for the contact of the row.</summary>
+    Public Shared Sub LogContact(ByVal row As ContactDS.ContactRow, ByVal action As String, ByVal manProcId As Guid)
+        Dim logs As New LogsController()
+        logs.AddLogsToRow(row, action, row("ContactFullName").ToString(), GartaroState.CurrentUser2.Id, manProcId)
+        logs.SaveLogsToDB(Nothing)
+    End Sub
+
 End Class
 End Namespace

@@ -53,8 +53,20 @@ Public Class ControllerBase2
         End Get
     End Property
 
+    ''' <summary>The actions of a section's right-hand toolbar; the sections that have none return Nothing.</summary>
+    Public Overridable ReadOnly Property RightToolbarActions As Action()
+        Get
+            Return Nothing
+        End Get
+    End Property
+
     ''' <summary>Prints for a print action (the sections that print override it).</summary>
     Protected Overridable Sub DoPrint(ByVal command As String)
+        DoPrint()
+    End Sub
+
+    ''' <summary>Prints the section (the sections with one print action override this one).</summary>
+    Protected Overridable Sub DoPrint()
         GALRIRIX.Common.Alert.Warning(GARTAROState.MainForm, "Печать в разделе " & SectionName & " не предусмотрена.")
     End Sub
 

@@ -372,7 +372,7 @@ Partial Public Class CourtDocumentsForm : Inherits WebBrowserFormBase
 
     Public Function GetProcedureList() As String
         Dim procedures As ManagerProcedureDS = Nothing
-        procedures = ManagerProcedureBO.GetByManagerId(GartaroState.Manager_ID, Settings.Instance.AManagerProcedureShowClosed, Nothing)
+        procedures = ManagerProcedureBO.GetByManagerId(GartaroState.Manager_ID, Settings.Instance.AManagerProcedureShowClosed, CType(Nothing, IDbTransaction))
         Dim items As New List(Of ProcedureListItem)
         If procedures.ManagerProcedure.Count > 0 Then
             items.AddRange(procedures.ManagerProcedure.Rows.Cast(Of ManagerProcedureDS.ManagerProcedureRow)().Select(Function(row) New ProcedureListItem(row)))

@@ -338,13 +338,13 @@ Public Class CreditorClaimController
             Dim message As String = String.Format("У {0}требовани{1} {2} имеются связанные расходы. Удалить связанные записи?", IIf(transactionIds.Count = 0, "погашений ", ""), IIf(oneRecord, "я", "й"), IIf(transactionIds.Count = 0, outcomeText.ToString, transactionText.ToString))
             Dim oDialog As New FormCustomDialog(dialogTitle, message, onlyClaimsText, withExpensesText, SystemIcons.Information, 600, 0, True, True)
             oDialog.ShowDialog()
-            ' Apply deletes only the claims, and Yes also deletes the expenses. Any other result,
-            ' such as closing the dialog, deletes nothing.
+            ' Apply (the first button) deletes only the claims, and the second button also deletes
+            ' the expenses. Any other result, such as closing the dialog, deletes nothing.
             Select Case oDialog.CustomDialogResult
                 Case FormCustomDialog.CustomDialogResults.Apply
                     Me.DeleteSelectedClaims(oneRecord, transactionIds, outcomeIds, False)
                     Me.ResetTeamActions(teamIds)
-                Case FormCustomDialog.CustomDialogResults.Yes
+                Case FormCustomDialog.CustomDialogResults.Second
                     Me.DeleteSelectedClaims(oneRecord, transactionIds, outcomeIds, True)
                     Me.ResetTeamActions(teamIds)
             End Select

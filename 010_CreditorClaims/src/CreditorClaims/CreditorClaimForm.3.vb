@@ -314,12 +314,12 @@ Partial Public Class CreditorClaimForm
                     ' добавление
                     ownerDS.Contact.AddContactRow(regContactDr)
                     ContactBO.Create(ownerDS, Nothing)
-                    ContactLogger.A(regContactDr, "", _claimId)
+                    ContactLogger.LogContact(regContactDr, "", _claimId)
                 End If
             Else
                 ' изменение
                 ContactBO.Update(foundDS, regContactDr, Guid.Empty, Nothing)
-                ContactLogger.A(regContactDr, "", _claimId)
+                ContactLogger.LogContact(regContactDr, "", _claimId)
             End If
 
             If Not alertShow Then

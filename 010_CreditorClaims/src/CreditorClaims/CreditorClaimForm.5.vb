@@ -159,7 +159,7 @@ Partial Public Class CreditorClaimForm
     End Function
 
     Public Sub InitAjaxHelper(callback As Object) Implements IExternalCreditor.ajax
-        Dim helper = New CreditorAjaxHelper(UcCreditor1.Creditor, callback)
+        Dim helper = New CreditorAjaxHelper(UcCreditor1.Browser, callback)
     End Sub
 
     Public Function FindBank(query As String) As String Implements IExternalCreditor.FindBank
@@ -431,7 +431,7 @@ Partial Public Class CreditorClaimForm
 
             If flag Then
                 ContactBO.Update(contacts, contact, Guid.Empty, Nothing)
-                ContactLogger.ApplyCommon(contacts, "", _claimId)
+                ContactLogger.LogContact(contacts, "", _claimId)
             End If
 
             Return True

@@ -88,6 +88,8 @@ Namespace CreditorClaims
             Queue10_2 = 21
             Queue10_3 = 22
             Queue10_4 = 23
+            Queue12 = 24
+            Queue13 = 25
         End Enum
 
 #Region "Таб Примечания"

@@ -365,7 +365,7 @@ Partial Public Class CreditorClaimForm2
         ' cleared.
         If ((chkCreateArch.Checked AndAlso (claimRow.Isroot_idNull OrElse claimRow.root_id = claimRow.claim_id)) OrElse
         (Not claimRow.Isroot_idNull AndAlso Not claimRow.root_id = claimRow.claim_id)) AndAlso
-        GALRIRIX.GARTARO.Common.CS.ValidationContext.DateIsValid(mtbSaveChangedDate, False) Then
+        GALRIRIX.GARTARO.Common.Validation.ValidationContext.DateIsValid(mtbSaveChangedDate, False) Then
             DBCommon.SetDbValue(claimRow, "save_changed_date", mtbSaveChangedDate.Text, DBCommon.DBTypeEnum.DateTime)
         Else
             claimRow.Setsave_changed_dateNull()

@@ -212,11 +212,11 @@ Partial Public Class CreditorClaimForm2
                 If Not isExists Then
                     m_newDI.Contact.AddContactRow(ContactRow)
                     ContactBO.Create(m_newDI)
-                    ContactLogger.LogContactChange(ContactRow, "", ManprocId)
+                    ContactLogger.LogContact(ContactRow, "", ManprocId)
                 End If
             Else
                 ContactBO.Update(m_di, ContactRow)
-                ContactLogger.LogContactChange(ContactRow, "", ManprocId)
+                ContactLogger.LogContact(ContactRow, "", ManprocId)
             End If
             If Not isExists Then
                 If ContactRow.IsshortnameNull OrElse String.IsNullOrEmpty(ContactRow.shortname) Then

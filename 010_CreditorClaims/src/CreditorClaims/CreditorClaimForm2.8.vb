@@ -502,7 +502,7 @@ Partial Public Class CreditorClaimForm2
     Dim verdict_typeEnd As Boolean = String.IsNullOrEmpty(_registryData.CreditorClaim(0).reason)
     Dim assigned_manager_date As Date
     If _managerProcedureRow.Isassigned_manager_dateNull OrElse
-     CS.StringUtil.FormatDate(_managerProcedureRow.assigned_manager_date) = "01.01.1900" Then
+     GALRIRIX.Common.StringUtil.FormatDate(_managerProcedureRow.assigned_manager_date) = "01.01.1900" Then
       assigned_manager_date = Date.Now
     Else
       assigned_manager_date = _managerProcedureRow.assigned_manager_date

@@ -278,7 +278,7 @@ EXIT_METHOD:
 
                 If m_haschanges Then
                     ContactBO.Update(existingContacts, m_ContactDr, Guid.Empty, Nothing)
-                    ContactLogger.AddKKContactChangedToCaseBook(existingContacts, String.Empty, ManprocId)
+                    ContactLogger.LogContact(existingContacts, String.Empty, ManprocId)
                 End If
 
                 Return True
@@ -337,11 +337,11 @@ EXIT_METHOD:
             Return False
         End Function
 
-        Public Function IsNewClaim() As Boolean
+        Public Function IsNewClaim() As Boolean Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Creditor.IExternalCreditor.IsNewClaim
             Return Me.IsNew AndAlso Not _isEditing
         End Function
 
-        Public Function IsReadOnly() As Boolean
+        Public Function IsReadOnly() As Boolean Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Creditor.IExternalCreditor.IsReadOnly
             If _registryData.CreditorClaim.Count = 0 Then
                 Return False
             End If

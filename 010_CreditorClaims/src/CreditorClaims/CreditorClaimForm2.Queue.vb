@@ -10,6 +10,8 @@ Namespace CreditorClaims
                     Case 2 : Return CreditorQueue.Queue2
                     Case 41 : Return CreditorQueue.Queue41
                     Case 42 : Return CreditorQueue.Queue42
+                    Case 12 : Return CreditorQueue.Queue12
+                    Case 13 : Return CreditorQueue.Queue13
                     Case 3 : firstPart = CreditorQueue.Queue3_1
                     Case 43 : firstPart = CreditorQueue.Queue43_1
                     Case 44 : firstPart = CreditorQueue.Queue44_1

@@ -46,6 +46,10 @@ Public Class CreditorContactDialog
         Me.New(contactId, Guid.Empty, False, False)
     End Sub
 
+    Public Sub New(ByVal contactId As Guid, ByVal isReadOnly As Boolean)
+        Me.New(contactId, Guid.Empty, isReadOnly, False)
+    End Sub
+
     Public Sub New(ByVal contactId As Guid, ByVal sectionName As String)
         Me.New(contactId)
         Me.SectionName = sectionName

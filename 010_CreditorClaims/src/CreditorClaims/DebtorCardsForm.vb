@@ -290,7 +290,7 @@ Public Class DebtorCardsForm
             selectedRows.Add(row)
             ' One activated card among the selected rows is enough to enable blocking; once found,
             ' later rows are not checked.
-            If Not active AndAlso row("card_status") = CardStatus.Activetated Then
+            If Not active AndAlso row("card_status") = CardStatus.ACTIVE Then
                 active = True
             End If
         Next

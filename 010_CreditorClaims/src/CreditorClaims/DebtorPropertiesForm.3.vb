@@ -574,7 +574,7 @@ Partial Public Class DebtorPropertiesForm
                 If lastFioList(i).Lastname = physicalFio.Lastname Then
                     lastFioList.RemoveAt(i)
                 End If
-            ElseIf lastFioList.ToString = physicalFio.ToString Then
+            ElseIf lastFioList(i).ToString = physicalFio.ToString Then
                 lastFioList.RemoveAt(i)
             End If
         Next

@@ -231,7 +231,7 @@ Partial Public Class DebtorPropertiesForm
 			' touch folders. This runs after the data is saved; if a rename throws, the record
 			' stays saved and the error is shown.
 			If Util.NormalizeFileName(old_name) <> Util.NormalizeFileName(debtorName) Then
-				Dim mpDS As ManagerProcedureDS = ManagerProcedureBO.GetByDeptorId(deptorRow.deptor_id, Nothing)
+				Dim mpDS As ManagerProcedureDS = ManagerProcedureBO.GetByDeptorId(deptorRow.deptor_id, CType(Nothing, IDbTransaction))
 				For Each procedureRow As ManagerProcedureDS.ManagerProcedureRow In mpDS.ManagerProcedure
 					Dim oldProcPath As String = CommonFM.GetProcFolderPathByNameDeptor(procedureRow.manager_id, old_name, procedureRow.procedure_id)
 					' The new path uses the name now in the row, which for a person is the

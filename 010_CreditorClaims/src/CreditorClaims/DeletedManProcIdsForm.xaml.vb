@@ -8,7 +8,6 @@ Namespace CreditorClaims
 Partial Public Class DocumentGenerationForm
     Inherits System.Windows.Forms.Form
 
-    Private _continueReason As System.Enum
 
 #Region "GridControl"
 

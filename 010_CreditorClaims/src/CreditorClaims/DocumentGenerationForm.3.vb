@@ -1,4 +1,5 @@
 Imports GALRIRIX.GARTARO.Common
+Imports GALRIRIX.GARTARO.Common.Util
 Imports GALRIRIX.GARTARO.Common.CS
 Imports GALRIRIX.GARTARO.Data
 Imports GALRIRIX.GARTARO.Data.DBCommon

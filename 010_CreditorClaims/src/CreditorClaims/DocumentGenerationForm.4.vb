@@ -4,7 +4,6 @@ Namespace CreditorClaims
 Partial Public Class DocumentGenerationForm
     Inherits Form
 
-    Private _continueReason As System.Enum
 
 
     ''' <summary> Получение номера результативности решения собрания (N.0) </summary>

@@ -11,7 +11,6 @@ Namespace CreditorClaims
     Partial Public Class DocumentGenerationForm
         Inherits System.Windows.Forms.Form
 
-        Private _continueReason As [Enum]
 
         Private Sub GenerateSingleDocument(ByVal documentTemplateId As Guid, ByVal contactList As ArrayList, ByVal documentDate As DateTime, ByVal propList As ArrayList, ByVal linkedList As ArrayList, Optional ByVal arbitrMenu As String = "")
             Dim recipientRow As InternalDS.PropsRow = FindPropsRowByName(propList)

@@ -40,7 +40,7 @@ Partial Public Class DocumentGenerationForm
                     Dim currentDocId = ActionState.StateT.CurrentItemT.Id
                     ' Imported documents have no fill-in parameters, so the parameter grid and
                     ' both check boxes are hidden and the cache is emptied.
-                    If DocumentChecker.ImportedDocs(Util.ConvertGuidToLong(currentDocId), GARTAROState) Then
+                    If DocumentChecker.ImportedDocs(Util.ConvertGuidToLong(currentDocId), CurrentGartaroState) Then
                         cbCopyFile.Visible = False
                         cbMailOut.Visible = False
                         _generationContext.paramCache.Clear()
@@ -55,7 +55,7 @@ Partial Public Class DocumentGenerationForm
                             cbCopyFile.Checked = doc.Document(0).copy_file
                         _generationContext.paramCache.Clear()
                         ' Deal data is used on the page only in these four assembly sections.
-                        Dim use_deal_on_page As Boolean = IIf((GARTAROState.CurrentSection = "AssemblyCreditorSection" OrElse GARTAROState.CurrentSection = "AssemblyCommitteeCreditorSection" OrElse GARTAROState.CurrentSection = "AssemblyWorkerSection" OrElse GARTAROState.CurrentSection = "AssemblyDevelopers"), True, False)
+                        Dim use_deal_on_page As Boolean = IIf((CurrentGartaroState.CurrentSection = "AssemblyCreditorSection" OrElse CurrentGartaroState.CurrentSection = "AssemblyCommitteeCreditorSection" OrElse CurrentGartaroState.CurrentSection = "AssemblyWorkerSection" OrElse CurrentGartaroState.CurrentSection = "AssemblyDevelopers"), True, False)
                         _generator = New DocumentGenerator(currentDocId, _procedureId, _managerId, _procedureId2, ContextId, ActionId, ArchiveFolderId, False, use_deal_on_page)
                         _generator.PrepareParameters(currentDocId)
                         _generationContext.paramCache.Merge(_generator.Params)

@@ -199,8 +199,8 @@ Partial Public Class DocumentGenerationForm
 
             ' Takes the first debtor row. The current debtor must have a record here, or indexing
             ' row 0 fails.
-            Dim debtorArbitr As DeptorDS.DeptorRow = BO.DeptorBO.GetById(GARTAROState.DebtorID).Deptor(0)
-            Dim pod As New Hashing.RequestDescriptionBuilder(GARTAROState.ProcedureID, GARTAROState.ProcedureID)
+            Dim debtorArbitr As DeptorDS.DeptorRow = BO.DeptorBO.GetById(CurrentGartaroState.DebtorID).Deptor(0)
+            Dim pod As New Hashing.RequestDescriptionBuilder(CurrentGartaroState.ProcedureID, CurrentGartaroState.ProcedureID)
 
             r_Row.document_name = "Запрос должнику"
             r_Row.type_request = CStr(DBCommon.RequestTypeEnum.DataTM)

@@ -19,7 +19,7 @@ Namespace CreditorClaims
             Get
                 ' Always returns the host's controller; a value set is passed only to the base and
                 ' never returned here.
-                Return ActionControllerHost.ActionControllerInstance
+                Return ActionController.ActionControllerInstance
             End Get
             Set(ByVal value As GALRIRIX.Common.UI.Base.IController)
                 MyBase.Controller = value

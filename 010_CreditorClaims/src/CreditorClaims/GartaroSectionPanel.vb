@@ -154,7 +154,7 @@ Partial Public Class GartaroSectionPanel
         m_Groups = New ArrayList
 
         For Each sec As GALRIRIX.GARTARO.UI.GARTAROSection In m_actions
-            Dim ag = New GartaroSectionGroup(sec, CType(UIBase.GARTAROBaseController.Instance, UIBase.IController))
+            Dim ag = New GartaroSectionGroup(sec, CType(UIBase.GARTAROBaseController.Instance, IController))
             ' The active group is chosen the same way as in SelectCurrentGroup.
             If CurrentSection = sec.Command Then
                 CurrentGroup = ag
@@ -173,8 +173,8 @@ Partial Public Class GartaroSectionPanel
     End Sub
 
     Protected Sub LoadDefaultGroups()
-        ' An GartaroController uses its own fixed section list; any other controller asks the catalog.
-        If TypeOf UIBase.GARTAROBaseController.Instance Is GartaroController Then
+        ' A MainMenuController uses its own fixed section list; any other controller asks the catalog.
+        If TypeOf UIBase.GARTAROBaseController.Instance Is MainMenuController Then
             LoadGroups(GartaroSectionCatalog.Sections)
         Else
             LoadGroups(SectionCatalog.GetSections(Nothing))

@@ -14,6 +14,7 @@ Namespace CreditorClaims
     Friend WithEvents ContentViewGrid As GALRIRIX.GARTARO.UIBase.BaseXceedListControl
 
     Friend WithEvents CollapseButton As FormButton
+    Friend WithEvents pnlBodyBottom As System.Windows.Forms.Panel
 
     Friend WithEvents m_SearchPanel As New System.Windows.Forms.Integration.ElementHost
     Friend WithEvents m_SearchGrid As GALRIRIX.GARTARO.UI.SearchGrid
@@ -26,6 +27,7 @@ Namespace CreditorClaims
       Me.Components = New System.ComponentModel.Container
       Me.ContentViewGrid = New GALRIRIX.GARTARO.UIBase.BaseXceedListControl
       Me.CollapseButton = New FormButton
+      Me.pnlBodyBottom = New System.Windows.Forms.Panel
       Me.Panel2.SuspendLayout()
       Me.SuspendLayout()
       '
@@ -33,6 +35,7 @@ Namespace CreditorClaims
       '
       Me.Panel2.Controls.Add(Me.CollapseButton)
       Me.Panel2.Controls.Add(Me.ContentViewGrid)
+      Me.Panel2.Controls.Add(Me.pnlBodyBottom)
       Me.Panel2.Name = "Panel2"
       '
       'CollapseButton
@@ -56,6 +59,13 @@ Namespace CreditorClaims
       Me.ContentViewGrid.Name = "ContentViewGrid"
       Me.ContentViewGrid.Size = New System.Drawing.Size(664, 406)
       Me.ContentViewGrid.TabIndex = 4
+      '
+      'pnlBodyBottom
+      '
+      Me.pnlBodyBottom.Dock = System.Windows.Forms.DockStyle.Bottom
+      Me.pnlBodyBottom.Name = "pnlBodyBottom"
+      Me.pnlBodyBottom.Size = New System.Drawing.Size(664, 40)
+      Me.pnlBodyBottom.Visible = False
       '
       'm_SearchPanel
       '

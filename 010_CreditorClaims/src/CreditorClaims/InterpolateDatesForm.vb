@@ -65,7 +65,7 @@ Public Class InterpolateDatesForm
     ''' </summary>
     Private Sub btnInterpolate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnInterpolate.Click
         If Me.HasEnoughRows Then
-            Call GALRIRIX.GARTARO.Data.BO.FA.FinanalizDataBO.InterpolateRowData(Me._ds, Me.comboDate.SelectedIndex + 1)
+            Call GALRIRIX.GARTARO.Data.BO.FinanalizDataBO.InterpolateRowData(Me._ds, Me.comboDate.SelectedIndex + 1)
         End If
     End Sub
 

@@ -50,7 +50,7 @@ Partial Public Class ItemEditForm
 
     Private ReadOnly Property GARTAROState As GartaroState
         Get
-            Return DirectCast(GARTAROBaseController.Instance, IAMAApplication).GARTAROState
+            Return DirectCast(GARTAROBaseController.Instance, MainMenuController).GARTAROState
         End Get
     End Property
 
@@ -409,13 +409,13 @@ Partial Public Class ItemEditForm
         Me.txtPriceEstimation.Text = DBCommon.StringDBValue(ItemListRow, "price_estimation", DBCommon.DBTypeEnum.asMoney)
         Me.cbItemSold.Checked = DBCommon.BoolDBValue(ItemListRow, "item_sold")
         If cbItemSold.Checked Then
-            ' Account data is fetched only for sold items; otherwise FillFromItem gets whatever
+            ' Account data is fetched only for sold items; otherwise LoadFromItemRow gets whatever
             ' _accountData already holds.
             Me._accountData = BO.AccountTransactionBO.GetRecordForItemId(Me.ItemListRow.item_id, Nothing)
         End If
-        Me.ItemSold1.FillFromItem(Me.ItemListRow, Me._accountData)
+        Me.ItemSold1.LoadFromItemRow(Me.ItemListRow, Me._accountData)
 
-        Me.ItemOwnedbyMortgagee.FillFromItem(Me.ItemListRow)
+        Me.ItemOwnedbyMortgagee.LoadFromRow(Me.ItemListRow)
         Me.cbExclude.Checked = DBCommon.BoolDBValue(ItemListRow, "item_exclude")
         Me.cbItemDeposit.Checked = DBCommon.BoolDBValue(ItemListRow, "item_deposit")
         Me.txtComment.Text = DBCommon.StringDBValue(ItemListRow, "comment", DBCommon.DBTypeEnum.asItString)

@@ -113,10 +113,10 @@ Partial Public Class ItemEditForm
         End If
 
         If ItemSold1.Visible Then
-            ItemSold1.IsValid(validation)
+            ItemSold1.ValidateFields(validation)
         End If
         If ItemOwnedbyMortgagee.Visible() Then
-            ItemOwnedbyMortgagee.ValidateControl(validation)
+            ItemOwnedbyMortgagee.ValidateInput(validation)
         End If
 
         If panelRealEstate.Visible Then
@@ -400,7 +400,7 @@ Partial Public Class ItemEditForm
                 Next
                 BO.AccountTransactionBO.Delete(transactionIds, Nothing)
                 _accountData = BO.AccountTransactionBO.GetRecordForItemId(ItemListRow.item_id, Nothing)
-                ItemSold1.LoadData(ItemListRow, _accountData)
+                ItemSold1.LoadFromItemRow(ItemListRow, _accountData)
                 ' Resetting DialogResult to None keeps a modal form open if this ran while it was
                 ' closing.
                 DialogResult = DialogResult.None

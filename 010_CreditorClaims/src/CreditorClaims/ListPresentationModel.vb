@@ -53,7 +53,7 @@ Namespace CreditorClaims
                     Case "ActionNameSection"
                         ActionController.Create(Me._currentController.View)
                     Case "ActionGroupSection"
-                        ActionControllerHost.CreateInstance(Me._currentController.View)
+                        ActionController.Create(Me._currentController.View)
                     Case "RegistrySection"
                         RegistryController.CreateInstance(Me._currentController.View)
                     Case "RegistryClaimSection"

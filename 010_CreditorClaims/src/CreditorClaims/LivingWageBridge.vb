@@ -184,19 +184,19 @@ Namespace CreditorClaims
             Dim license_id As String = LicenseService.License.license_id
             Dim hash As String = LicenseService.ContractNumber
             Dim manager_row As ManagerDS.ManagerRow = Nothing
-            Dim manager As Client.Manager_for_auth = Nothing
+            Dim manager As gartaro.datamart.Client.Manager_for_auth = Nothing
             ' Manager details are sent only outside the Enterprise edition; there Nothing is
             ' passed instead.
             If GARTAROState.ProductEdition <> "Enterprise" Then
                 manager_row = BO.ManagerBO.GetById(GARTAROState.Manager_ID).Manager(0)
-                manager = New Client.Manager_for_auth()
+                manager = New gartaro.datamart.Client.Manager_for_auth()
                 manager.name = manager_row.firstname
                 manager.surname = manager_row.lastname
                 manager.patronymic = manager_row.middlename
                 manager.efrsb_number = manager_row.efir_regnum
                 manager.inn = manager_row.inn
             End If
-            Dim authstring As String = Client.PrepareUrlArgument_auth(license_id, hash, manager, Nothing)
+            Dim authstring As String = gartaro.datamart.Client.PrepareUrlArgument_auth(license_id, hash, manager, Nothing)
             Return authstring
         End Function
 

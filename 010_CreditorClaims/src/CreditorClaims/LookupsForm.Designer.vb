@@ -1,4 +1,3 @@
-Imports A = GALRIRIX.GARTARO.Data
 
 Namespace CreditorClaims
 Partial Class LookupsForm

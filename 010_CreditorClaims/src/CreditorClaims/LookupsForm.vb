@@ -1,4 +1,3 @@
-Imports A = GALRIRIX.GARTARO.Data
 Imports GALRIRIX.GARTARO.Data
 Imports GALRIRIX.GARTARO.Common
 Imports GALRIRIX.GARTARO.Data.BO
@@ -24,7 +23,7 @@ Public Class LookupsForm
 #Region " Form events "
 
     Private Sub FormLookups_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim typeID As A.AccountDS
+        Dim typeID As AccountDS
 
         ' The codes "I", "E", "D" and "P" must match those used in AddLookup and DeleteLookup,
         ' which reload with the same code.
@@ -36,7 +35,7 @@ Public Class LookupsForm
         FillList(lvDebit, typeID)
         typeID = AccountCategoryBO.GetByType("P")
         FillList(lvPassport, typeID)
-        Dim table As A.ItemGroupDS = ItemGroupBO.GetCustomGroupForPhysicList()
+        Dim table As ItemGroupDS = ItemGroupBO.GetCustomGroupForPhysicList()
         FillList(lvCustomGroupName, table)
 
         load_commitment()
@@ -157,11 +156,11 @@ Public Class LookupsForm
     End Sub
 
     Private Sub load_commitment()
-        Dim commitment As A.CommitmentDS
+        Dim commitment As CommitmentDS
         commitment = CommitmentBO.GetAll
         Me.lvCommitment.Items.Clear()
 
-        For Each r As A.CommitmentDS.CommitmentRow In commitment.Commitment
+        For Each r As CommitmentDS.CommitmentRow In commitment.Commitment
             Me.lvCommitment.Items.Add(r.commitment_name).Tag = r.commitment_id
         Next
     End Sub

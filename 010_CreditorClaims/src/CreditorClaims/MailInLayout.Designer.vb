@@ -79,7 +79,7 @@ Public Class MailInGridView
         MyBase.LoadInterface(inOtherState)
         MyBase.ContentViewGrid.Grid.Columns("_mail_no").CellViewer = New MailNumberCellViewer()
         If MyBase.ContentViewGrid.Grid.Columns("has_pinned_file") IsNot Nothing Then
-            MyBase.ContentViewGrid.Grid.Columns("has_pinned_file").CellViewer = New P7()
+            MyBase.ContentViewGrid.Grid.Columns("has_pinned_file").CellViewer = New LinkedImageCellViewer()
         End If
     End Sub
 

@@ -1559,6 +1559,51 @@ Partial Public Class MainForm2
 
 #End Region
 
+#Region "Вызовы контроллера"
+
+    ''' <summary>The procedure's tasks, shown beside the arbitration manager's menu.</summary>
+    Public Sub ProcTaskShowDialog()
+        Me.ShowManagerTaskPanel()
+    End Sub
+
+    Public Sub SetFormEnabled(ByVal enabled As Boolean)
+        Me.Enabled = enabled
+    End Sub
+
+    ''' <summary>The toolbar, whose state holds the manager's photo.</summary>
+    Public ReadOnly Property UserProfile As MainToolbar
+        Get
+            Return _mainToolbar
+        End Get
+    End Property
+
+    ''' <summary>After a change of database: the offline-mode menu items, title and state.</summary>
+    Public Sub RefreshViewBackup()
+        Me.RefreshMenuItem()
+    End Sub
+
+    ''' <summary>After the options dialog: the section menu and the main menu's items.</summary>
+    Public Sub InitBusinessMenu()
+        Controller.DoCommand("CreateSectionMenu")
+        Me.UpdateMenuEnabledState()
+    End Sub
+
+    ''' <summary>This main window has no database-size bar (the administration window shows the size).</summary>
+    Public Sub UpdateProgressBarDBSize()
+    End Sub
+
+    ''' <summary>The toolbar's menu reads the Word add-in's state while it is built.</summary>
+    Public Sub RefreshAddinButtons()
+        Me.RefreshToolbar()
+    End Sub
+
+    ''' <summary>After the options dialog opened by the proxy check.</summary>
+    Public Sub h()
+        Me.Refresh()
+    End Sub
+
+#End Region
+
     Public Delegate Sub ProcedureListRefreshHandler()
 
 End Class

@@ -433,10 +433,10 @@ Partial Public Class MainMenuController
             ' organization.
             If item.type_id = DBCommon.GetGuid(DBCommon.ContactType.Person) Then
                 Dim newPerson = New ContactExport.Person(item)
-                mes.Contragents.Add(newPerson)
+                mes.EconomicItems.Add(newPerson)
             Else
                 Dim newOrganization = New ContactExport.Organization(item)
-                mes.Contragents.Add(newOrganization)
+                mes.EconomicItems.Add(newOrganization)
             End If
         Next
 
@@ -466,7 +466,7 @@ Partial Public Class MainMenuController
             Return
         End If
 
-        Select Case ProcedureStateService.GetValidationState(GARTAROState.ManProcId)
+        Select Case LicenseChecker.GetProcedureState(GARTAROState.ManProcId)
             ' A procedure in the warning state only shows a message and the export still
             ' continues. Other validation states are not handled here.
             Case ValidationState.WarningState

@@ -186,7 +186,7 @@ Partial Public Class MainMenuController
                 Controller.StartImport(selectfilename, selecttypekm, selectitemgroup)
                 ' The progress form is shown only if the import is still running after StartImport
                 ' returns. An import that has already finished goes straight to the log.
-                If Controller.ProcArgs.State = Sys.State.InProgress Then
+                If Controller.ProcArgs.State = GALRIRIX.Common.Sys.State.InProgress Then
                     Dim fp As New FormProgress("Импорт данных инвентаризации.", Controller)
                     fp.ShowDialog()
                     fp.Dispose()
@@ -212,7 +212,7 @@ Partial Public Class MainMenuController
         ' continues.
         Select Case LicenseChecker.IsProcedureChanged(GARTAROState.ManProcId)
             Case ValidationState.ReadOnlyState
-                FormProcedureReadonlyMessage.Show(GARTAROState.MainForm)
+                ReadOnlyMessageForm.ShowOwned(GARTAROState.MainForm)
                 Exit Sub
             Case ValidationState.WarningState
                 Alert.Warning(GARTAROState.MainForm, Settings.Instance.ProcedureWarningOnlyMessage)

@@ -192,7 +192,7 @@ Partial Public Class MainMenuController
     Private Sub LoadProxySettingsAsync()
         If Settings.Instance.AUseProxy Then
             Dim bw = New BackgroundWorker
-            AddHandler bw.DoWork, AddressOf RunVerifyAccess
+            AddHandler bw.DoWork, AddressOf CachedHandlers.Instance.RunVerifyAccess
             AddHandler bw.RunWorkerCompleted, AddressOf OnProxyCheckCompleted
             bw.RunWorkerAsync()
         End If
@@ -271,7 +271,7 @@ Partial Public Class MainMenuController
 
     Public Sub OpenActionGroupSection()
         GARTAROState.CurrentSection = "ActionGroupSection"
-        GARTAROBaseController.m_Inst = New ActionControllerHost(Me.View)
+        GARTAROBaseController.m_Inst = New ActionController(Me.View)
         GARTAROState.ActionSectionMode = "ActionGroupSection"
         GARTAROState.ContentView = New DocumentsGroupView
         LoadContentView()
@@ -892,7 +892,7 @@ L:      DoCommand(GARTAROState.CurrentSection)
 
     Private Function IsProcessRunning() As Boolean
         ' Scans every running process and returns True as soon as one matches IsWordProcess.
-        Return Process.GetProcesses().FirstOrDefault(AddressOf IsWordProcess) IsNot Nothing
+        Return Process.GetProcesses().FirstOrDefault(AddressOf CachedHandlers.Instance.IsWordProcess) IsNot Nothing
     End Function
 #End Region
 End Class

@@ -34,5 +34,9 @@ Partial Class ManagerEditForm
     Friend WithEvents lblSROOgrn As Label
     Friend WithEvents tlpManagerContactInfo As TableLayoutPanel
     Friend WithEvents tlpManagerHomeAddress As TableLayoutPanel
+    Friend WithEvents GroupBoxDordador As System.Windows.Forms.GroupBox
+    Friend WithEvents lblDordadorPassword As System.Windows.Forms.Label
+    Friend WithEvents tbDordadorPassword As System.Windows.Forms.TextBox
+    Friend WithEvents tbDordadorLogin As System.Windows.Forms.TextBox
 End Class
 End Namespace

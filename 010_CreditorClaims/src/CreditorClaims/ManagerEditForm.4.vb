@@ -349,7 +349,7 @@ Namespace CreditorClaims
 				envArray(0).ToIndex = gartaro.индекс
 				envArray(0).ToAddr = StringUtils.GetFullSROAddressForEnvelope("", gartaro.субъект.text, gartaro.район.text, gartaro.город.text, gartaro.улица.text, gartaro.дом, gartaro.корпус, gartaro.квартира)
 			End If
-			PrintEnvelope.ShowPrintPreview(Me, envArray)
+			GALRIRIX.PrintEnvelopeAPI.PrintEnvelope.ShowPrintPreview(Me, envArray)
 		End Sub
 
 		Private Sub OnPhotoPictureClick(sender As System.Object, e As System.EventArgs) Handles pbManagerPhoto.Click

@@ -25,7 +25,7 @@ Partial Class ManagerFinReportForm
     Private Sub InitializeComponent()
         Me.tblReportDate = New System.Windows.Forms.TableLayoutPanel()
         Me.lblReportDate = New System.Windows.Forms.Label()
-        Me.dpReportDate = New GALRIRIX.GARTARO.Common.CS.UI.Controls.DatePickerWF()
+        Me.dpReportDate = New GALRIRIX.GARTARO.Common.DatePicker()
         Me.mtbReportDate = New System.Windows.Forms.MaskedTextBox()
         Me.cbSaveToFM = New System.Windows.Forms.CheckBox()
         Me.cbAddToMailOut = New System.Windows.Forms.CheckBox()
@@ -182,7 +182,7 @@ Partial Class ManagerFinReportForm
 
     Private WithEvents tblReportDate As TableLayoutPanel
     Private WithEvents lblReportDate As Label
-    Private WithEvents dpReportDate As GALRIRIX.GARTARO.Common.CS.UI.Controls.DatePickerWF
+    Private WithEvents dpReportDate As GALRIRIX.GARTARO.Common.DatePicker
     Private WithEvents mtbReportDate As MaskedTextBox
     Private WithEvents cbSaveToFM As CheckBox
     Private WithEvents cbAddToMailOut As CheckBox

@@ -87,7 +87,7 @@ Public Class ManagerFinReportForm
 #Region "EventHandlers"
 
     Private Sub GenerateManagerReport(sender As System.Object, e As EventArgs) Handles btnGenerate.Click
-        Dim isValid = ValidationContext.DateIsValid(mtbReportDate, False)
+        Dim isValid = Validation.ValidationContext.DateIsValid(mtbReportDate, False)
         EnabledCreation(isValid)
         If isValid Then
             TransferSumsWarning.ShowTransferSumsWarning(Me)
@@ -118,7 +118,7 @@ Public Class ManagerFinReportForm
         If changed Then
             mtbReportDate.BackColor = _initialMTBprojectColor
         Else
-            mtbReportDate.BackColor = ValidationContext.GetBadValueColor()
+            mtbReportDate.BackColor = Validation.ValidationContext.GetBadValueColor()
         End If
     End Sub
 

@@ -269,7 +269,7 @@ Public Class ManagerListForm
         End If
     End Sub
 
-    Public Sub RefreshManagers() Implements IView.UpdateControls
+    Public Sub RefreshManagers()
         LoadData()
 
         'отмечаем только что записанный

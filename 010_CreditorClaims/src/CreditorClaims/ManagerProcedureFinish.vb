@@ -76,7 +76,7 @@ Namespace CreditorClaims
                     contact = contactDs.Contact(0)
 
                     ' Запись в журнал
-                    ContactLogger.A(contactDs, "Создана запись ", _container.ManProcId)
+                    ContactLogger.LogContact(contactDs, "Создана запись ", _container.ManProcId)
                 Else
                     contact = contacts(0)
                 End If
@@ -317,6 +317,14 @@ Namespace CreditorClaims
 
             Return "finish"
         End Function
+
+        Public Overrides Function GetFormName() As String
+            Return "procedureFinish"
+        End Function
+
+        Public Overrides Sub CloseForm()
+            Close()
+        End Sub
 
         Public Function GetViewContent() As String Implements Interfaces.IProcedureRegisterFinishExternal.GetViewContent
             Dim serializer As New System.Web.Script.Serialization.JavaScriptSerializer()

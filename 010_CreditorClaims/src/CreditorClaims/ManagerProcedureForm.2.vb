@@ -69,7 +69,7 @@ Partial Public Class ManagerProcedureForm
 
 #Region "Объявление переменных и свойств формы"
 
-    Private LastCommand As ProcedureEvent = ProcedureEvent.None
+    Public LastCommand As ProcedureEvent = ProcedureEvent.None
 
     Private _cancelMoveOnMissingPhotos As Boolean = True
 

@@ -265,7 +265,7 @@ Partial Public Class ManagerProcedureForm
     Private Sub ResetProcedureForMove(currentMoveData As ManProcMoveProcedure)
         ' Сохрание тип деятельности для новой процедуры.
         Dim m_bind = Me._managerProcedureData.ManagerProcedure(0)
-        Dim procedure_type_id As Integer = m_bind.project_group_id
+        Dim procedure_type_id As Guid = m_bind.project_group_id
 
         Me._managerProcedureData = New ManagerProcedureDS
         Dim newManagerProcedure = ManagerProcedureBO.NewManagerProcedureRow(

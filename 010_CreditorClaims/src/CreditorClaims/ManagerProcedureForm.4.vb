@@ -84,9 +84,9 @@ Partial Public Class ManagerProcedureForm
         RemoveHandler MeasureList.DeleteMeasureEvent, AddressOf DeleteMeasure
         ' The clone event was bound to EditMeasure, so the same handler is removed for it.
         RemoveHandler MeasureList.CloneMeasureEvent, AddressOf EditMeasure
-        RemoveHandler MeasureList.OpenMailOutPropsEvent, AddressOf OpenMailOutProps
-        RemoveHandler MeasureList.OpenNewMailInFormEvent, AddressOf OpenNewMailInForm
-        RemoveHandler MeasureList.OpenMailInPropsEvent, AddressOf OpenMailInProps
+        RemoveHandler MeasureList.OpenMailOutPropsEvent, AddressOf AddLinkedMeasure
+        RemoveHandler MeasureList.OpenNewMailInFormEvent, AddressOf AddMeasureOfType
+        RemoveHandler MeasureList.OpenMailInPropsEvent, AddressOf EditMeasureOfType
         MeasureList.RemoveAllHandlers()
 
         Try
@@ -211,7 +211,7 @@ Partial Public Class ManagerProcedureForm
 
         ' project_group_id comes from the first loaded procedure row, not from the row being
         ' filled, so _managerProcedureData must hold at least one row.
-        SetDbValue(et_ArbitrMenu, "project_group_id", CStr(_managerProcedureData.ManagerProcedure(0).project_group_id), DBTypeEnum.IntegerType)
+        SetDbValue(et_ArbitrMenu, "project_group_id", _managerProcedureData.ManagerProcedure(0).project_group_id, DBTypeEnum.GuidType)
 
         Return et_ArbitrMenu
     End Function

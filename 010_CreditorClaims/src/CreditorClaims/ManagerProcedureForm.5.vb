@@ -50,7 +50,7 @@ Partial Public Class ManagerProcedureForm
 
       Dim newID As Guid = ContactBO.CreateContactOnBasisManager(managerDs.Manager(0), trans)
       Dim managerContactDs As ContactDS = ContactBO.GetById(newID, trans)
-      ContactLogger.A(managerContactDs, "", _manProcId)
+      ContactLogger.LogContact(managerContactDs, "", _manProcId)
       drContact = managerContactDs.Contact(0)
     Else
       drContact = contacts.Item(0)

@@ -63,7 +63,7 @@ Public Class ManagerTaskListPanel
 
     Public Sub CloseTaskPropsPanel() Implements IManagerTaskListExternal.CloseTaskPropsPanel
         Settings.Instance.AManagerTaskPropsIndex = -1
-        GARTAROState.MainForm.ClosePanelTaskProps()
+        GARTAROState.MainForm.ShowContentPanel()
     End Sub
 
     Public Function OpenTaskProps(ByVal actions As String, ByVal procedureId As String, ByVal generateMessage As Boolean) As Boolean Implements IManagerTaskListExternal.OpenTaskProps
@@ -152,7 +152,7 @@ Public Class ManagerTaskListPanel
             End If
             ' This runs with an empty message when generateMessage is False or the task type has
             ' no text.
-            GARTAROState.MainForm.OpenTaskProps(actions, message, procId)
+            GARTAROState.MainForm.ShowManagerTaskProps(actions, message, procId)
             result = True
         Catch ex As Exception
             ' Failures are logged and alerted, and False is returned to the page script.
@@ -165,7 +165,7 @@ Public Class ManagerTaskListPanel
 
     Public Sub CloseTaskListPanel() Implements IManagerTaskListExternal.CloseTaskListPanel
         Try
-            GARTAROState.MainForm.CloseManagerTaskList()
+            GARTAROState.MainForm.HideManagerTaskPanel()
 
             Settings.Instance.AShowManagerTaskPanel = False
             wbTasksList = New WebBrowser()
@@ -181,7 +181,7 @@ Public Class ManagerTaskListPanel
     End Sub
 
     Public Sub ShowFullTaskListPanel() Implements IManagerTaskListExternal.ShowFullTaskListPanel
-        GARTAROState.MainForm.ShowManagerTaskList()
+        GARTAROState.MainForm.ShowManagerTaskPanel()
     End Sub
 
     Public Sub OpenFedresursMessageLink(ByVal messageId As String) Implements IManagerTaskListExternal.OpenFedresursMessageLink

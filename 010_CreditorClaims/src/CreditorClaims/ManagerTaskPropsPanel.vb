@@ -275,7 +275,7 @@ Partial Public Class ManagerTaskPropsPanel
     ''' </summary>
     ''' <remarks></remarks>
     Public Sub DoUpdateManagerTasks() Implements IManagerTaskPropsExternal.DoUpdateManagerTasks
-        GARTAROState.MainForm.DoUpdateManagerTasks("")
+        GARTAROState.MainForm.RefreshManagerTaskList("")
     End Sub
 
     ''' <summary>
@@ -499,7 +499,7 @@ Partial Public Class ManagerTaskPropsPanel
     Public Function GetLastMailOutNumber() As String Implements IManagerTaskPropsExternal.GetLastMailOutNumber
         Try
             Dim manprocId = mProcedureIDForEFRSB
-            Dim timeProvider As ITimeProvider = New SimpleTimeProvider()
+            Dim timeProvider As GALRIRIX.Common.ITimeProvider = New GALRIRIX.Common.SimpleTimeProvider()
             ' One less than the next free number. The result is a JSON array [last, total, this
             ' year's count], e.g. [14,20,6].
             Dim lastNumber As Long = MailOutBO.GetNextMailNumberSimply(manprocId) - 1
@@ -885,7 +885,7 @@ Partial Public Class ManagerTaskPropsPanel
         ' The task list is reloaded only when the page asks for it. Either way the call returns
         ' True.
         If isHavePopulation Then
-            GARTAROState.MainForm.DoUpdateManagerTasks(fullName)
+            GARTAROState.MainForm.RefreshManagerTaskList(fullName)
         End If
 
         Return True
@@ -932,7 +932,7 @@ Partial Public Class ManagerTaskPropsPanel
         ' Same rule as in OnCompleteTask: the list is reloaded only on request, and the result is
         ' always True.
         If isHavePopulation Then
-            GARTAROState.MainForm.DoUpdateManagerTasks(fullName)
+            GARTAROState.MainForm.RefreshManagerTaskList(fullName)
         End If
 
         Return True

@@ -72,7 +72,7 @@ Namespace CreditorClaims
         Private ReadOnly Property GetEnableGroup() As Boolean
             Get
                 If Parent.IsActive Then
-                    If GARTAROState.ContentView IsNot Nothing OrElse TypeOf GALRIRIX.GARTARO.UIBase.GARTAROBaseController.Instance Is GartaroController Then
+                    If GARTAROState.ContentView IsNot Nothing OrElse TypeOf GALRIRIX.GARTARO.UIBase.GARTAROBaseController.Instance Is MainMenuController Then
                         Return GALRIRIX.GARTARO.UIBase.GARTAROBaseController.Instance.EnabledCommand(m_command)
                     End If
 

@@ -13,7 +13,7 @@ Public Class GartaroSectionGroup
 #Region "Fields"
     Private m_Caption As String
     Private m_Command As String
-    Private m_Controller As UIBase.IController
+    Private m_Controller As IController
     Private m_IsActive As Boolean
     Private m_Section As GALRIRIX.GARTARO.UI.GARTAROSection
     Private m_Actions() As MenuEntry
@@ -88,7 +88,7 @@ Public Class GartaroSectionGroup
         End Get
     End Property
 
-    Public ReadOnly Property Controller() As UIBase.IController
+    Public ReadOnly Property Controller() As IController
         Get
             Return SectionCatalog.GetControllerByTitle(m_Section.Name)
         End Get
@@ -102,7 +102,7 @@ Public Class GartaroSectionGroup
 #End Region
 
 #Region "Methods"
-    Public Sub New(ByVal sec As GALRIRIX.GARTARO.UI.GARTAROSection, ByVal controller As UIBase.IController)
+    Public Sub New(ByVal sec As GALRIRIX.GARTARO.UI.GARTAROSection, ByVal controller As IController)
         ' This must run first because it creates m_MenuItems, which InitMenu fills.
         MyClass.New()
         MyBase.Text = sec.Name

@@ -62,6 +62,14 @@ Namespace CreditorClaims
 
         End Sub
 
+        Public Overrides Function GetFormName() As String
+            Return "accountTransactionOutcome"
+        End Function
+
+        Public Overrides Sub CloseForm()
+            Me.Close()
+        End Sub
+
         Public Sub HandleLoad(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
             Me.WebBrowser.Navigate(PathHelper.AccountTransactionOutcomePath)
             MyBase.SetContextMenuItemForInputElement()
@@ -405,7 +413,7 @@ Namespace CreditorClaims
                 Else
                     mgr = ContactBO.GetById(ContactBO.CreateContactOnBasisManager(ManagerBO.GetById(GartaroState.Manager_ID).Manager.Item(0), Nothing), Nothing)
                     Me.m_defaultContractorId = mgr.Contact.Item(0).contact_id
-                    ContactLogger.createAMUFromManager(mgr, "", Me.m_manProcId)
+                    ContactLogger.LogContact(mgr, "", Me.m_manProcId)
                 End If
                 DBCommon.SetDbValue(arbitrRow, "claim", reason & ", оплата за счет средств АУ", DBCommon.DBTypeEnum.[String])
             Else

@@ -81,5 +81,7 @@ Public Class RequestBrowserPage
     End Property
 
     Public Delegate Sub RequestSentHandler(sender As Object, requestCode As Integer)
+
+    Public Delegate Sub ReloadHandler(page As Object)
 End Class
 End Namespace

@@ -264,6 +264,14 @@ Partial Public Class ProcedureExchangeForm
         Me.Close()
     End Sub
 
+    Public Overrides Function GetFormName() As String
+        Return "exchangeNewProcedure"
+    End Function
+
+    Public Overrides Sub CloseForm()
+        Me.Close()
+    End Sub
+
     Public Sub SkipExchange() Implements IExternalNewProcedureExchange.SkipExchange
         Me.DialogResult = DialogResult.OK
         _action = ProcedureStep.SkipExchange

@@ -39,7 +39,7 @@ Public Class ProcedureMoveForm
 
     Private Sub ProcedureMoveForm_Load(sender As Object, e As EventArgs) Handles Me.Load
 
-        Dim mpAssignPO As List(Of GALRIRIX.GARTARO.Data.ManagerProcedureView) = GALRIRIX.GARTARO.Data.BO.ManagerProcedureBO.GetById(m_debtorId, m_procedureId, m_oldManagerId).ManagerProcedure
+        Dim mpAssignPO As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureDataTable = GALRIRIX.GARTARO.Data.BO.ManagerProcedureBO.GetById(m_oldManagerId, m_procedureId, m_debtorId).ManagerProcedure
         ' With no procedure found, the list stays disabled and OK stays disabled from the
         ' designer, so the dialog can only be cancelled.
         If mpAssignPO.Count = 0 Then
@@ -52,7 +52,7 @@ Public Class ProcedureMoveForm
         lblCombo.Enabled = True
         cmbProcList.Enabled = True
 
-        Dim listProcForMoveFiltered As List(Of GALRIRIX.GARTARO.Data.ItemList) = GALRIRIX.GARTARO.Data.BO.ManagerProcedureBO.GetProceduresForMove(m_debtorId, m_oldManagerId, m_procedureId)
+        Dim listProcForMoveFiltered As List(Of GALRIRIX.GARTARO.Data.ItemList) = GALRIRIX.GARTARO.Data.BO.ManagerProcedureBO.GetProceduresForMove(m_oldManagerId, m_debtorId, m_procedureId)
         ' Получено 1 или более процедур
         If listProcForMoveFiltered.Count > 0 Then
             ' Binding the data source selects the first item and raises SelectedIndexChanged,

@@ -85,6 +85,14 @@ Public Class ProcedureMoveToRdForm
         DialogResult = DialogResult.Cancel
     End Sub
 
+    Public Overrides Function GetFormName() As String
+        Return "procedureMoveToRd"
+    End Function
+
+    Public Overrides Sub CloseForm()
+        CloseButton()
+    End Sub
+
     Public Function GetContentForForm() As String Implements IManagerProcedureMoveExternal(Of ManProcMoveProcedure).GetContentForForm, IManagerProcedureMoveToRDExternal.GetContentForForm
         Return JsonConvert.SerializeObject(_procedures)
     End Function

@@ -147,7 +147,7 @@ Namespace CreditorClaims
 
                                 Dim docsCount As Integer = 0
                                 If exchangeResult Then
-                                    docsCount = CourtDocumentsBO.GetCountByManprocId(newProcInfo.ManProcId)
+                                    docsCount = BO.CourtDocumentsBO.GetCountByManprocId(newProcInfo.ManProcId)
                                     If docsCount = 0 Then
                                         TraceRegister(debtorShortName, "Обмен данных завершился без ошибок, но судебные акты не были загружены. Временная процедура будет удалена.")
                                     End If

@@ -109,6 +109,14 @@ Namespace CreditorClaims
             Me.Close()
         End Sub
 
+        Public Overrides Function GetFormName() As String
+            Return "formationRegisterCreditorsClaims"
+        End Function
+
+        Public Overrides Sub CloseForm()
+            CloseButton()
+        End Sub
+
         ''' <summary>
         ''' Builds the JSON the page shows. Text fields come from the database only when no report
         ''' is saved; included counts and sums are worked out again on each call and replace saved

@@ -84,7 +84,7 @@ Public MustInherit Class RequestGridControl
 
         ' Every row needs a non-null "status" value. It is mapped to StatusRequest, and only
         ' Processing rows get a bold font.
-        If GALRIRIX.GARTARO.Common.CS.DataMap.CodeAndDescriptionAttribute.GetValueByCode(GetType(GALRIRIX.GARTARO.Data.StatusRequest), _
+        If GALRIRIX.Common.DataMap.CodeAndDescriptionAttribute.GetValueByCode(GetType(GALRIRIX.GARTARO.Data.StatusRequest), _
                                                                                  e.DataRow.Cells("status").Value.ToString()) = GALRIRIX.GARTARO.Data.StatusRequest.Processing Then
             For Each cell As Xceed.Grid.Cell In e.DataRow.Cells
                 cell.Font = New Font(_grid.Font, FontStyle.Bold)

@@ -339,7 +339,7 @@ Public Class SearchCommandHandler
     End Sub
 
     Private Sub OpenFinanaliz(finanalizId As Guid)
-        Dim fa As FinanalizDS = BO.FA.FinanalizBO.GetById(finanalizId)
+        Dim fa As FinanalizDS = BO.FinanalizBO.GetById(finanalizId)
         If (fa.Finanaliz.Count = 0) Then
             Return
         End If

@@ -13,7 +13,7 @@ Public Class SubscriptionExpiredBridge
     ''' <summary>
     ''' A single logger is shared by all bridge instances.
     ''' </summary>
-    Private Shared log As ILog = LogManager.GetLogger(GetType(SubscriptionExpiredBridge))
+    Private Shared log As log4net.ILog = LogManager.GetLogger(GetType(SubscriptionExpiredBridge))
 
     ''' <summary>
     ''' открыть сайт

@@ -1,4 +1,4 @@
-Imports gartaro = GALRIRIX.GARTARO.UIBase
+Imports GALRIRIX.Common.UI.Base
 
 Namespace CreditorClaims
     Public Class TemplateActions
@@ -22,14 +22,14 @@ Namespace CreditorClaims
             ''' Every field here is a single shared instance, so a change made to one is seen by
             ''' every user of the class.
             ''' </summary>
-            Public Shared EmptyAction As gartaro.Action = New gartaro.Action("", "", "", gartaro.ActionTypes.None)
-            Public Shared RefreshAction As gartaro.Action = New gartaro.Action(ActionNames.Refresh, "Обновить", "refresh.gif")
-            Public Shared GridSettingsAction As gartaro.Action = New gartaro.Action(ActionNames.EditGridSettings, "Свойства таблицы", "grouping.png")
-            Public Shared NewTemplateAction As gartaro.Action = New gartaro.Action(ActionNames.NewTemplate, "Новый шаблон", "new.gif")
-            Public Shared EditTemplateAction As gartaro.Action = New gartaro.Action(ActionNames.EditTemplate, "Открыть шаблон в MS Word", "Doc-Word.png")
-            Public Shared TemplatePropertiesAction As gartaro.Action = New gartaro.Action(ActionNames.TemplateProperties, "Свойства шаблона", "edit.gif")
-            Public Shared CloneTemplateAction As gartaro.Action = New gartaro.Action(ActionNames.CloneTemplate, "Клонировать шаблон", "clone_template.png")
-            Public Shared DeleteTemplateAction As gartaro.Action = New gartaro.Action(ActionNames.DeleteTemplate, "Удалить шаблон", "del.gif")
+            Public Shared EmptyAction As Action = New Action("", "", "", ActionTypes.None)
+            Public Shared RefreshAction As Action = New Action(ActionNames.Refresh, "Обновить", "refresh.gif")
+            Public Shared GridSettingsAction As Action = New Action(ActionNames.EditGridSettings, "Свойства таблицы", "grouping.png")
+            Public Shared NewTemplateAction As Action = New Action(ActionNames.NewTemplate, "Новый шаблон", "new.gif")
+            Public Shared EditTemplateAction As Action = New Action(ActionNames.EditTemplate, "Открыть шаблон в MS Word", "Doc-Word.png")
+            Public Shared TemplatePropertiesAction As Action = New Action(ActionNames.TemplateProperties, "Свойства шаблона", "edit.gif")
+            Public Shared CloneTemplateAction As Action = New Action(ActionNames.CloneTemplate, "Клонировать шаблон", "clone_template.png")
+            Public Shared DeleteTemplateAction As Action = New Action(ActionNames.DeleteTemplate, "Удалить шаблон", "del.gif")
         End Class
     End Class
 End Namespace

@@ -95,6 +95,14 @@ Namespace CreditorClaims
             Me.Close()
         End Sub
 
+        Public Overrides Function GetFormName() As String
+            Return "termsNewProcedure"
+        End Function
+
+        Public Overrides Sub CloseForm()
+            OkCloseForm()
+        End Sub
+
         ''' <summary>
         ''' If ShellExecute throws, the same url is opened with iexplore.exe. A failure of that
         ''' fallback reaches OpenSite, which passes its message to the page.

@@ -3,7 +3,6 @@ Imports GALRIRIX.GARTARO.Data
 Imports GALRIRIX.GARTARO.Data.DataBase
 Imports GALRIRIX.GARTARO.Model
 Imports GALRIRIX.GARTARO.UIBase
-Imports GARTARO = GALRIRIX.GARTARO
 Imports IDataObjectPresentation = GALRIRIX.GARTARO.Data.IDataObjectPresentation
 Imports GALRIRIX.GARTARO.Common.Logger
 Imports GALRIRIX.GARTARO.UIBase.Buttons

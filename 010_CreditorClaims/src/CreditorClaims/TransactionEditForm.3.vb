@@ -634,7 +634,7 @@ Partial Public Class TransactionEditForm
         If l_dataset.Contact.Count = 0 Then
             Dim contact_id As Guid
             contact_id = BO.ContactBO.CreateContactOnDeptor(l_deptor)
-            ContactLogger.A(BO.ContactBO.GetById(contact_id), "Создана запись ", Me._managerProcId)
+            ContactLogger.LogContact(BO.ContactBO.GetById(contact_id), "Создана запись ", Me._managerProcId)
             BO.DeptorContactsBO.Insert(deptor_account.deptor_id, contact_id)
             s = BO.ContactBO.GetContactName(contact_id, True, True)
         Else
@@ -661,7 +661,7 @@ Partial Public Class TransactionEditForm
             Me.ContactId = l_ContactDS.Contact(0).contact_id
             s = l_ContactDS.Contact(0).ContactFullName
         Else
-            For Each contragent As ContactLite In ContactAPI.Instance.SearchContragents(ogrn, New SearchOptions)
+            For Each contragent As ContactLite In ContactAPI.Instance.SearchContragents(ogrn, New ContactAPI.SearchOptions)
                 Dim contactRow As ContactDS.ContactRow = BO.ContactBO.NewContactRow(l_ContactDS)
                 contactRow.inn = contragent.inn
                 contactRow.ogrn = contragent.ogrn
@@ -679,7 +679,7 @@ Partial Public Class TransactionEditForm
 
                 Try
                     BO.ContactBO.Create(l_ContactDS)
-                    ContactLogger.A(l_ContactDS, "", Me._managerProcId)
+                    ContactLogger.LogContact(l_ContactDS, "", Me._managerProcId)
                     s = contragent.title
                     Return s
 

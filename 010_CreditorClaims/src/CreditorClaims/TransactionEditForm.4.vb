@@ -37,7 +37,7 @@ Partial Public Class TransactionEditForm
 
         Try
             BO.ContactBO.Create(ds)
-            ContactLogger.ContAr(ds, "", _managerProcId)
+            ContactLogger.LogContact(ds, "", _managerProcId)
         Catch ex As Exception
             Return False
         End Try
@@ -203,7 +203,7 @@ Partial Public Class TransactionEditForm
 
                             If IsCurClaimLinked = True AndAlso Not t.Iscur_claim_idNull() Then
 
-                                Dim reqDet = BO.CreditorClaimBO.GetById(t.cur_claim_id)
+                                Dim reqDet = BO.CreditorClaimBO.GetById(t.cur_claim_id).CreditorClaim.FindByclaim_id(t.cur_claim_id)
 
                                 If reqDet IsNot Nothing Then
                                     CurClaimId = t.cur_claim_id
@@ -242,7 +242,7 @@ Partial Public Class TransactionEditForm
 
                             If IsCopy = True Then
                                 If Not t.Iscur_claim_idNull Then
-                                    Dim reqDet = BO.CreditorClaimBO.GetById(t.cur_claim_id)
+                                    Dim reqDet = BO.CreditorClaimBO.GetById(t.cur_claim_id).CreditorClaim.FindByclaim_id(t.cur_claim_id)
                                     If reqDet IsNot Nothing Then
                                         Select Case reqDet._queue
                                             Case 11
@@ -310,7 +310,7 @@ Partial Public Class TransactionEditForm
 
                             If IsCopy = False AndAlso Not t.Iscur_claim_idNull Then
 
-                                Dim reqDet = BO.CreditorClaimBO.GetById(t.cur_claim_id)
+                                Dim reqDet = BO.CreditorClaimBO.GetById(t.cur_claim_id).CreditorClaim.FindByclaim_id(t.cur_claim_id)
                                 If reqDet IsNot Nothing Then
                                     CurClaimId = t.cur_claim_id
                                     CurClaimQueue = reqDet._queue
@@ -554,7 +554,7 @@ Partial Public Class TransactionEditForm
 
                 ValidateAccountCombo(ctx, cmbDebtorAccountTarget)
 
-                pvCurClaim.ControlValidate(ctx.ValidateRequiredCmbCurQueue(cmbCurClaimsQueue))
+                pvCurClaim.ControlValidate(ctx.ValidateListControlSelection(cmbCurClaimsQueue))
 
                 If Not cmbAccountTarget.Items.Count = 0 AndAlso cmbAccountTarget.SelectedItem IsNot Nothing AndAlso Not CType(cmbAccountTarget.SelectedItem, DataUtils.NameIdComboItem).Name.Equals("Собственные средства АУ") AndAlso Not cmbCurClaimsQueue.SelectedItem.Equals("не добавлять") Then
                     ctx.ValidateRequired(tbPayer)

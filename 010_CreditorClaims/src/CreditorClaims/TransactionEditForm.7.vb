@@ -24,7 +24,7 @@ Namespace CreditorClaims
                 If contacts.Rows.Count = 0 Then
                     Dim transaction As IDbTransaction = DB.g_Connection.BeginTransaction(IsolationLevel.ReadCommitted)
                     contact = ContactBO.GetById(ContactBO.CreateContactOnBasisManager(manager, transaction), transaction).Contact(0)
-                    ContactLogger.CreateCreditorFromContact(contact, "", _managerProcId)
+                    ContactLogger.LogContact(contact, "", _managerProcId)
                 Else
                     contact = contacts(0)
                 End If
@@ -128,7 +128,7 @@ Namespace CreditorClaims
 
                     Me.ContactId = contactByName.Contact(0).contact_id
 
-                    ContactLogger.CreateCreditorFromContact(contactByName, "", _managerProcId)
+                    ContactLogger.LogContact(contactByName, "", _managerProcId)
                 End If
 
                 If String.IsNullOrEmpty(osnovanie) Then

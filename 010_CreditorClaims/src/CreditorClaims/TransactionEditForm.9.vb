@@ -302,6 +302,7 @@ Namespace CreditorClaims
             TransactionPaymentDate = 1
             TransactionAmount = 2
             TransactionCategory = 3
+            AccountType = 4
         End Enum
 
         <Flags()>

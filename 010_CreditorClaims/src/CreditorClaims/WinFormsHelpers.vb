@@ -1,7 +1,7 @@
 Imports GALRIRIX.GARTARO.Common
-Imports GALRIRIX.GARTARO.Common.CS.Reports
+Imports GALRIRIX.Common.Reports
 Imports GALRIRIX.GARTARO.Data.ItemListDS
-Imports GALRIRIX.GARTARO.Reports.CS.ReportLib
+Imports GALRIRIX.ReportLib
 Imports GALRIRIX.GARTARO.UIBase
 Imports GALRIRIX.Common.UI.Base
 Imports GALRIRIX.GARTARO.Reports
@@ -83,7 +83,7 @@ Namespace CreditorClaims
 		''' Настраивает контекстное меню
 		''' </summary>
 		Public Shared Sub PopulateMenu(ctx As ToolStripMenuItem, ctrl As ControllerBase2)
-			PopulateMenuItems(ctx, ctrl.ContentPopupActions, ctrl)
+			PopulateMenuItems(ctx, ctrl.PopupActions, ctrl)
 
 		End Sub
 
@@ -166,7 +166,7 @@ Namespace CreditorClaims
 				CType(ctrl, FormState).FormActionTemplate.m_PanelNavigate.NextPage()
 			Else
 				' States other than FormState move to the next template of the main form.
-				ctrl.MainForm.NextTemplate()
+				ctrl.MainForm.RefreshPanels()
 			End If
 		End Sub
 

@@ -564,7 +564,7 @@ Partial Public Class WorkerPacketRequestForm
                         variable.ToName = name
                         ' Names with quote marks are left as typed. Other names are put into the
                         ' dative case when the morpher setting is on.
-                        If (Settings.Instance.AUseMorpher AndAlso name.IndexOf(""""c) = -1 AndAlso name.IndexOf("«"c) = -1 AndAlso name.IndexOf("»"c) = -1) Then
+                        If (GALRIRIX.GARTARO.Common.Settings.Instance.AUseMorpher AndAlso name.IndexOf(""""c) = -1 AndAlso name.IndexOf("«"c) = -1 AndAlso name.IndexOf("»"c) = -1) Then
                             Dim declinedName = (New Склонятель()).Проанализировать(name)
                             If (Not (declinedName Is Nothing)) Then
                                 Dim isFIO = (declinedName.ЯвляетсяФИО)
@@ -591,8 +591,8 @@ Partial Public Class WorkerPacketRequestForm
 
                     ' The sender is the debtor's short name for the Provider and DebtorFPName
                     ' settings, and the full name otherwise.
-                    Dim fromName = IIf(Settings.Instance.EnvelopeFrom = Settings.EnvelopeFromEnum.Provider _
-                        OrElse Settings.Instance.EnvelopeFrom = Settings.EnvelopeFromEnum.DebtorFPName, GARTAROState.DebtorShortName, GARTAROState.DebtorName).ToString()
+                    Dim fromName = IIf(GALRIRIX.GARTARO.Common.Settings.Instance.EnvelopeFrom = GALRIRIX.GARTARO.Common.Settings.EnvelopeFromEnum.Provider _
+                        OrElse GALRIRIX.GARTARO.Common.Settings.Instance.EnvelopeFrom = GALRIRIX.GARTARO.Common.Settings.EnvelopeFromEnum.DebtorFPName, GARTAROState.DebtorShortName, GARTAROState.DebtorName).ToString()
 
                     If DeptorBO.IsPhysical(Me._debtorRow) Then
                         EnvelopeBuilder.FillEnvelopeAddress(variable, Me._managerId, Me._procedureId, AddressKind.DefaultAddress, CStr(fromName), Me._debtorRow.sex)
@@ -618,7 +618,7 @@ Partial Public Class WorkerPacketRequestForm
     ''' </summary>
     Public Function GetFirstWorkDateForPeriod(ByVal dateJson As String) As String Implements IWorkersPacketRequestExternal.GetFirstWorkDateForPeriod
         Dim targetDate As DateTime = JsonConvert.DeserializeObject(Of DateTime)(dateJson)
-        Dim manager As New WorkCalendarManager(Settings.Instance.AConnectedFMRoot)
+        Dim manager As New WorkCalendarManager(GALRIRIX.GARTARO.Common.Settings.Instance.AConnectedFMRoot)
 
         Dim calendarIndex = manager.GetCalendarIndexByYear(targetDate.Year)
         If (calendarIndex = -1) Then
@@ -763,7 +763,7 @@ Partial Public Class WorkerPacketRequestForm
 
         ' type_envelope is written only when the setting is non-empty; otherwise the column keeps
         ' its default.
-        Dim mail_type_envelope = Settings.Instance.AMailRegistryTypeEnvelope
+        Dim mail_type_envelope = GALRIRIX.GARTARO.Common.Settings.Instance.AMailRegistryTypeEnvelope
         If (Not String.IsNullOrEmpty(mail_type_envelope)) Then
             DBCommon.SetDbValue(itemRow, "type_envelope", mail_type_envelope, DBCommon.DBTypeEnum.dbString)
         End If

@@ -20,13 +20,7 @@ Partial Public Class DebtorPropertiesForm
   Inherits System.Windows.Forms.Form
   Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Debtors.IExternalDebtor
 
-  <System.Runtime.InteropServices.DllImport("user32", EntryPoint:="GetSystemMenu")>
-  Private Shared Function GetSystemMenu(ByVal hWnd As IntPtr, ByVal bRevert As Boolean) As IntPtr
-  End Function
-
-  <System.Runtime.InteropServices.DllImport("user32", EntryPoint:="EnableMenuItem")>
-  Private Shared Function EnableMenuItem(ByVal hMenu As IntPtr, ByVal uIDEnableItem As Integer, ByVal uEnable As Integer) As Integer
-  End Function
+  ' GetSystemMenu and EnableMenuItem: DebtorPropertiesForm.vb.
 
   Friend WithEvents txtNote As System.Windows.Forms.TextBox
   Friend WithEvents btnAccountDel As System.Windows.Forms.Button
@@ -197,7 +191,7 @@ Partial Public Class DebtorPropertiesForm
 
   End Sub
 
-  Private Sub OnAddAccountClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAccountAdd.Click
+  Private Sub OnAddAccountClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AccountAddButton.Click
     Try
       ' In enterprise mode Create rights are required; any exception from the check is treated as
       ' insufficient access.

@@ -28,7 +28,7 @@ Partial Public Class MailInPropsForm
     Private Const WarningAboutIncludeReportOtherData As String = "Внимание! В Отчете АУ в таблице «Журнал исходящей и входящей корреспонденции» у связанного исходящего добавится автоматически сгенерированная формулировка"
     Private Const WarningAboutIncludeReportWhenBothIsSet As String = "Внимание! В Отчете АУ в таблицах «Меры по обеспечению сохранности имущества должника» и «Журнал исходящей и входящей корреспонденции» у связанного исходящего добавится автоматически сгенерированная формулировка."
 
-    Private ReadOnly _manProcProjectGroup As ProjectGroup
+    Private ReadOnly _manProcProjectGroup As GARTARO.Domain.ProjectGroup
     Private ReadOnly _manProcId As Guid
     Private ReadOnly _isNewMailIn As Boolean
     Private _mailInId As Guid
@@ -1456,6 +1456,13 @@ Partial Public Class MailInPropsForm
         Else
             btnSetEmptyReplyText.Text = "Имущество не зарегистрировано"
         End If
+    End Sub
+
+    ''' <summary>
+    ''' The link to the creditor claim made from this letter shows only while there is one.
+    ''' </summary>
+    Private Sub SetCreditorClaimLabel()
+        linkCreditorClaim.Visible = _mailInRow IsNot Nothing AndAlso Not _mailInRow.Isclaim_idNull() AndAlso _mailInRow.claim_id <> Guid.Empty
     End Sub
 
     Private Sub linkCreditorClaim_Click(sender As Object, e As EventArgs) Handles linkCreditorClaim.Click

@@ -39,20 +39,20 @@ Namespace MailViews
         ''' </summary>
         Public Overrides Property Controller() As IController
             Get
-                Return CreditorClaims.b9.MailAgreementControllerInstance
+                Return CreditorClaims.MailAgreementController.MailAgreementControllerInstance
             End Get
             Set(ByVal value As IController)
                 MyBase.Controller = value
             End Set
         End Property
 
-        Protected Overrides ReadOnly Property CurrentState() As CreditorClaims.N7
+        Protected Overrides ReadOnly Property CurrentState() As CreditorClaims.GridViewState
             Get
                 Return New Hashing.MailAgreementPage(Me)
             End Get
         End Property
 
-        Public Overrides ReadOnly Property ContentViewState() As CreditorClaims.N7
+        Public Overrides ReadOnly Property ContentViewState() As CreditorClaims.GridViewState
             Get
                 Return CType(State, Hashing.MailAgreementPage)
             End Get
@@ -98,7 +98,7 @@ Namespace MailViews
             ' The column may be absent from the grid, so the viewer is attached only when it
             ' exists.
             If Me.ContentViewGrid.Grid.Columns("has_pinned_file") IsNot Nothing Then
-                Me.ContentViewGrid.Grid.Columns("has_pinned_file").CellViewer = New CreditorClaims.P7
+                Me.ContentViewGrid.Grid.Columns("has_pinned_file").CellViewer = New CreditorClaims.LinkedImageCellViewer
             End If
         End Sub
 

@@ -48,20 +48,20 @@ Namespace MailViews
 
         Public Overrides Property Controller() As IController
             Get
-                Return Cases.E.MailOutControllerInstance
+                Return Cases.MailOutController.MailOutControllerInstance
             End Get
             Set(ByVal value As IController)
                 MyBase.Controller = value
             End Set
         End Property
 
-        Protected Overrides ReadOnly Property CurrentState() As CreditorClaims.N7
+        Protected Overrides ReadOnly Property CurrentState() As CreditorClaims.GridViewState
             Get
                 Return New App.ClipboardParsing.MailOutPage(Me)
             End Get
         End Property
 
-        Public Overrides ReadOnly Property ContentViewState() As CreditorClaims.N7
+        Public Overrides ReadOnly Property ContentViewState() As CreditorClaims.GridViewState
             Get
                 Return CType(State, App.ClipboardParsing.MailOutPage)
             End Get
@@ -102,7 +102,7 @@ Namespace MailViews
             MyBase.LoadInterface(m)
             Me.ContentViewGrid.Grid.Columns("_mail_no").CellViewer = New MailOutCellViewer
             If Me.ContentViewGrid.Grid.Columns("has_pinned_file") IsNot Nothing Then
-                Me.ContentViewGrid.Grid.Columns("has_pinned_file").CellViewer = New CreditorClaims.P7
+                Me.ContentViewGrid.Grid.Columns("has_pinned_file").CellViewer = New CreditorClaims.LinkedImageCellViewer
             End If
         End Sub
 

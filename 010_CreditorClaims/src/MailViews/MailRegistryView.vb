@@ -50,13 +50,13 @@ Namespace MailViews
             End Set
         End Property
 
-        Protected Overrides ReadOnly Property CurrentState() As CreditorClaims.N7
+        Protected Overrides ReadOnly Property CurrentState() As CreditorClaims.GridViewState
             Get
                 Return New App.ClipboardParsing.MailRegistryPage(Me)
             End Get
         End Property
 
-        Public Overrides ReadOnly Property ContentViewState() As CreditorClaims.N7
+        Public Overrides ReadOnly Property ContentViewState() As CreditorClaims.GridViewState
             Get
                 Return CType(State, App.ClipboardParsing.MailRegistryPage)
             End Get
@@ -98,6 +98,14 @@ Namespace MailViews
 
             Me.A(Me.DataSource.Rows.Count = 0)
 
+        End Sub
+
+        ''' <summary>
+        ''' The hint towards the outgoing mail shows only while the registry list is empty.
+        ''' </summary>
+        Private Sub A(ByVal isEmpty As Boolean)
+            Me.linkMailOut.Visible = isEmpty
+            Me.txtMailOut.Visible = isEmpty
         End Sub
 
         Public Overrides Sub RefreshView()

@@ -3,7 +3,7 @@ Imports System.Net
 ' Stands in for the client of the federal bankruptcy register's service (EFRSB: its list of the
 ' managers' self-regulating organisations). The service can't be had here, so every request fails as
 ' an unreachable server does (WebException, which the callers catch and log).
-Namespace efrsb
+Namespace Interop.Probili.efrsb
 
 ''' <summary>A self-regulating organisation of arbitration managers as the register lists it.</summary>
 Public Class СРО
@@ -13,6 +13,7 @@ Public Class СРО
     Public Property Дата_регистрации As String
     Public Property ИНН As String
     Public Property ОГРН As String
+    Public Property Адрес As String
 End Class
 
 ''' <summary>The register service's client.</summary>

@@ -25,6 +25,7 @@ Namespace Lookup
             Me.New(title)
             Filters = lookupFilters
             TypeOfLookup = type
+            IsMultiSelect = (type = TypeLookup.MultiSelect)
         End Sub
 
         Public IsBtnDelVisible As Boolean = False

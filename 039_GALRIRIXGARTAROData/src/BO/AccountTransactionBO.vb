@@ -79,7 +79,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
             End Try
         End Sub
 
-        Public Shared Sub Delete(ByVal transactionIds() As Guid, Optional ByVal trans As IDbTransaction = Nothing)
+        Public Shared Sub Delete(ByVal transactionIds As IEnumerable(Of Guid), Optional ByVal trans As IDbTransaction = Nothing)
             Try
                 For Each id In transactionIds
                     DataAccess.Execute("DELETE FROM AccountTransaction WHERE transaction_id = @p0", trans, id)

@@ -91,7 +91,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
         End Function
 
         ''' <summary>Saves the changes of the set; the changed contact records who changed it (author) when given.</summary>
-        Public Shared Sub Update(ByVal ds As ContactDS, ByVal row As ContactDS.ContactRow, ByVal changerId As Guid, Optional ByVal trans As IDbTransaction = Nothing)
+        Public Shared Sub Update(ByVal ds As ContactDS, ByVal row As ContactDS.ContactRow, Optional ByVal changerId As Guid = Nothing, Optional ByVal trans As IDbTransaction = Nothing)
             Try
                 If row IsNot Nothing AndAlso changerId <> Guid.Empty AndAlso row.RowState <> DataRowState.Deleted Then row.author = changerId
                 DataAccess.Update(ds.Contact, trans)

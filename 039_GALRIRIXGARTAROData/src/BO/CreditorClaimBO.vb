@@ -512,7 +512,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
                 newLine.manproc_id = manProcId
                 newLine.contact_id = line.contact_id
                 newLine.queue = queue
-                newLine.creditor_no = CreditorRegistryBO.GetNextCreditorNumber(manProcId, line.contact_id)
+                newLine.creditor_no = CreditorRegistryBO.GetNextCreditorNumber(manProcId, line.contact_id, Nothing)
                 newLine.number_line = CreditorRegistryBO.GetNextNumberLine(manProcId, queue, 0)
                 newLine.date_in = If(line.Isdate_inNull(), DateTime.Now, line.date_in)
                 target.CreditorRegistry.AddCreditorRegistryRow(newLine)

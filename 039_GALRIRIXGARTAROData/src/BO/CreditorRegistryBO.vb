@@ -81,7 +81,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
         End Function
 
         ''' <summary>The creditor's number in the registry: the one it already has, else the next free one.</summary>
-        Public Shared Function GetNextCreditorNumber(ByVal manProcId As Guid, ByVal contactId As Guid, Optional ByVal trans As IDbTransaction = Nothing) As Long
+        Public Shared Function GetNextCreditorNumber(ByVal manProcId As Guid, ByVal contactId As Guid, ByVal trans As IDbTransaction) As Long
             Dim existing = DataAccess.ExecuteScalar("SELECT MIN(creditor_no) FROM CreditorRegistry WHERE manproc_id = @p0 AND contact_id = @p1", trans, manProcId, contactId)
             If existing IsNot Nothing AndAlso Not IsDBNull(existing) Then Return CLng(existing)
             Return GetNextCreditorNumber(manProcId, trans)

@@ -21,8 +21,8 @@ Namespace GALRIRIX.GARTARO.Data.BO
         End Function
 
         ''' <summary>All debtors; without showClosed only the open ones.</summary>
-        Public Shared Function GetAll(ByVal showClosed As Boolean) As DeptorDS
-            Return Load(If(showClosed, "", "WHERE NOT COALESCE(D.closed, false)"), Nothing)
+        Public Shared Function GetAll(ByVal showClosed As Boolean, Optional ByVal trans As IDbTransaction = Nothing) As DeptorDS
+            Return Load(If(showClosed, "", "WHERE NOT COALESCE(D.closed, false)"), trans)
         End Function
 
         Public Shared Function GetOpened() As DeptorDS

@@ -9,10 +9,10 @@ Namespace GALRIRIX.GARTARO.Data.BO
         Private Const TemplateSql As String =
             "SELECT DG.document_id, DG.documentgroup_id, AD.procedure_id, AD.action_id, D.name AS documentname, D.name AS name, " &
             "D.custom AS customdoc, A.name AS actionname, D.extend, D.template, D.description AS docdescription, D.excluded, " &
-            "D.ref_document_id, AD.custom AS customactiondoc, G.name AS groupname, A.priority AS actionpriority " &
+            "D.ref_document_id, AD.custom AS customactiondoc, G.name AS groupname, A.priority AS actionpriority, P.name AS procname " &
             "FROM DocumentGroupValues DG JOIN Document D ON D.document_id = DG.document_id " &
             "LEFT JOIN DocumentGroup G ON G.documentgroup_id = DG.documentgroup_id " &
-            "LEFT JOIN ActionDocument AD ON AD.document_id = DG.document_id LEFT JOIN ActionList A ON A.action_id = AD.action_id "
+            "LEFT JOIN ActionDocument AD ON AD.document_id = DG.document_id LEFT JOIN ActionList A ON A.action_id = AD.action_id LEFT JOIN ProcedureList P ON P.procedure_id = AD.procedure_id "
         Private Const OrderSql As String = " ORDER BY A.priority, D.name"
 
         Private Sub New()
@@ -58,6 +58,11 @@ Namespace GALRIRIX.GARTARO.Data.BO
                 ds.DocumentGroupValues.Rows.Remove(row)
             Next
             Return ds
+        End Function
+
+        ''' <summary>Every template, with the excluded ones or without them.</summary>
+        Public Shared Function GetTemplates(ByVal withExcluded As Boolean) As DocumentGroupValuesDS
+            Return Load(TemplateSql & "WHERE @p0 OR NOT COALESCE(D.excluded, false)" & OrderSql, withExcluded)
         End Function
 
         Public Shared Function GetTemplatesByCustomDoc(ByVal custom As Boolean, ByVal excluded As Boolean) As DocumentGroupValuesDS

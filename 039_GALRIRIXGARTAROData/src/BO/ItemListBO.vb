@@ -144,6 +144,19 @@ Namespace GALRIRIX.GARTARO.Data.BO
                                                     "GROUP BY category_id ORDER BY COUNT(*) DESC, category_id LIMIT 1", Nothing, group.group_id), 0))
         End Function
 
+        ''' <summary>
+        ''' The bidding stage an object's flags give: written off, excluded, sold and missing come first;
+        ''' an object at hand is prepared for bidding when it is on the balance sheet.
+        ''' </summary>
+        Public Shared Function GetBiddingStageByItemState(ByVal isExcluded As Boolean, ByVal isSold As Boolean, ByVal isAvailable As Boolean,
+                                                          ByVal isOnBalanceSheet As Boolean, ByVal isWriteOff As Boolean) As Global.GARTARO.Domain.BiddingItemStages
+            If isWriteOff Then Return Global.GARTARO.Domain.BiddingItemStages.WrittenOff
+            If isExcluded Then Return Global.GARTARO.Domain.BiddingItemStages.Excluded
+            If isSold Then Return Global.GARTARO.Domain.BiddingItemStages.Sold
+            If Not isAvailable Then Return Global.GARTARO.Domain.BiddingItemStages.NotAvailable
+            Return If(isOnBalanceSheet, Global.GARTARO.Domain.BiddingItemStages.Preparation, Global.GARTARO.Domain.BiddingItemStages.NotOnBalance)
+        End Function
+
         ''' <summary>The classes of the federal register (a JSON list) that the group's items were last given, "[]" when none has any.</summary>
         Public Shared Function GetFedresursClassJsonByGroup(ByVal group As ItemGroupDS.ItemGroupRow) As String
             Dim json = DataAccess.ExecuteScalar("SELECT fedresurs_class_json FROM ItemList WHERE group_id = @p0 AND COALESCE(fedresurs_class_json, '') <> '' " &

@@ -25,7 +25,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
             Return If(value Is Nothing OrElse IsDBNull(value), Guid.Empty, CType(value, Guid))
         End Function
 
-        Friend Shared Function GetNextMailNumber(ByVal manProcId As Guid, ByVal documentType As MailOtherDS.document_enum) As Long
+        Public Shared Function GetNextMailNumber(ByVal manProcId As Guid, ByVal documentType As MailOtherDS.document_enum) As Long
             Return MailOutBO.MaxNumber("MailOther", manProcId, Nothing, " AND document_type = " & CShort(documentType).ToString()) + 1
         End Function
 
@@ -59,6 +59,19 @@ Namespace GALRIRIX.GARTARO.Data.BO
                     Fill(ds.MailOther, "WHERE mail_id = @p0", mailId)
             End Select
             Return ds
+        End Function
+
+        ''' <summary>The procedure's rows of one document type that pass the grid's filter.</summary>
+        Public Shared Function GetByFilter(ByVal manProcId As Guid, ByVal documentType As MailOtherDS.document_enum, ByVal filterWhere As String, ByVal filterParams As IEnumerable) As MailOtherDS
+            Try
+                Dim ds As New MailOtherDS()
+                MailOutBO.FillFiltered(ds.MailOther, "SELECT * FROM MailOther" &
+                                       MailOutBO.JoinWhere(filterWhere, "manproc_id = @p0 AND document_type = @p1") & " ORDER BY send_date",
+                                       filterParams, manProcId, CShort(documentType))
+                Return ds
+            Catch ex As Exception
+                Throw New BOException("Ошибка при получении прочей корреспонденции", ex)
+            End Try
         End Function
 
         Public Shared Function GetAllForSearch() As MailOtherDS

@@ -74,9 +74,12 @@ Namespace GALRIRIX.GARTARO.Data.BO
             Return Load("WHERE MP.deptor_id = @p0 AND (MP.procedure_id = @p1 OR P.parent_id = @p1)", trans, deptorId, parentId)
         End Function
 
-        ''' <summary>The other procedures of the manager and debtor, that this one can be moved into.</summary>
-        Public Shared Function GetProceduresForMove(ByVal managerId As Guid, ByVal deptorId As Guid, ByVal procedureId As Guid) As ManagerProcedureDS
-            Return Load("WHERE MP.manager_id = @p0 AND MP.deptor_id = @p1 AND MP.procedure_id <> @p2", Nothing, managerId, deptorId, procedureId)
+        ''' <summary>The procedure types this one can be moved into: the others that the manager has no procedure of for the debtor.</summary>
+        Public Shared Function GetProceduresForMove(ByVal managerId As Guid, ByVal deptorId As Guid, ByVal procedureId As Guid) As List(Of ItemList)
+            Dim table = DataAccess.Fill(New DataTable(), "SELECT P.procedure_id, P.name FROM ProcedureList P WHERE P.procedure_id <> @p2 AND NOT EXISTS " &
+                                        "(SELECT 1 FROM ManagerProcedure MP WHERE MP.manager_id = @p0 AND MP.deptor_id = @p1 AND MP.procedure_id = P.procedure_id) ORDER BY P.name",
+                                        Nothing, managerId, deptorId, procedureId)
+            Return table.Rows.Cast(Of DataRow)().Select(Function(r) New ItemList(CType(r("procedure_id"), Guid), CStr(r("name")))).ToList()
         End Function
 
         ''' <summary>The manproc_id of the procedure, Guid.Empty when there is none.</summary>

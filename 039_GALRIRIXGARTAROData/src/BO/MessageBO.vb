@@ -190,6 +190,13 @@ Namespace GALRIRIX.GARTARO.Data.BO
             If added > 0 AndAlso progress IsNot Nothing Then progress(sender, EventArgs.Empty)
         End Sub
 
+        ''' <summary>The user's messages, the newest first.</summary>
+        Public Shared Function GetByUser(ByVal userId As Guid) As MessagesDS
+            Dim ds As New MessagesDS()
+            DataAccess.Fill(ds.Messages, "SELECT * FROM Messages WHERE user_id = @p0 ORDER BY date_created DESC", Nothing, userId)
+            Return ds
+        End Function
+
         ''' <summary>Deletes the user's messages older than KeepDays.</summary>
         Public Shared Sub DeleteOldMessages(ByVal userId As Guid, ByVal conn As IDbConnection)
             DataAccess.Execute(conn, "DELETE FROM Messages WHERE user_id = @p0 AND date_created < @p1", userId, DateTime.Now.AddDays(-KeepDays))

@@ -46,6 +46,11 @@ Namespace GALRIRIX.GARTARO.Common
             Show(owner, text, MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Sub
 
+        ''' <summary>The warning under its own title.</summary>
+        Public Shared Sub Warning(ByVal owner As IWin32Window, ByVal text As String, ByVal title As String)
+            Show(owner, text, MessageBoxButtons.OK, MessageBoxIcon.Warning, title)
+        End Sub
+
         Public Shared Function YesNo(ByVal owner As IWin32Window, ByVal text As String) As Boolean
             Return Show(owner, text, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes
         End Function

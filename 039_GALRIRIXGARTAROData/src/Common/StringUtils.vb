@@ -316,7 +316,7 @@ Namespace GALRIRIX.GARTARO.Common
         ''' after which 3 is the fourth), 4, 41-44 out of the registry, 50 before the liquidation
         ''' quota; parts 1 secured by pledge, 2 not secured, 4 penalties.
         ''' </summary>
-        Public Shared Function CreditorQueueName2(ByVal queue As Byte, ByVal part As Byte, ByVal isBuilder As Boolean,
+        Public Shared Function CreditorQueueName2(ByVal queue As Byte, ByVal part As Byte, Optional ByVal isBuilder As Boolean = False,
                                                   Optional ByVal padezh As Padezh = Padezh.Именительный) As String
             Dim partName As String
             Select Case part

@@ -62,6 +62,7 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("passport_number", GetType(String))
                 AddColumn("passport_given", GetType(String))
                 AddColumn("author", GetType(Guid))
+                AddColumn("sex", GetType(Boolean))
                 Columns.Add("ContactFullName", GetType(String))
                 Columns.Add("ContactTypeName", GetType(String))
             End Sub
@@ -688,6 +689,18 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub SetauthorNull()
                 SetNull("author")
             End Sub
+            ''' <summary>The person's sex: True a man, False a woman.</summary>
+            Public Property sex As Boolean
+                Get
+                    Return GetValue(Of Boolean)("sex")
+                End Get
+                Set(ByVal value As Boolean)
+                    SetValue("sex", value)
+                End Set
+            End Property
+            Public Function IssexNull() As Boolean
+                Return IsNull("sex")
+            End Function
             Public Property ContactFullName As String
                 Get
                     Return If(IsContactFullNameNull(), String.Empty, GetValue(Of String)("ContactFullName"))

@@ -64,6 +64,8 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("prev_id", GetType(Guid))
                 AddColumn("next_id", GetType(Guid))
                 AddColumn("is_archive", GetType(Boolean))
+                AddColumn("name", GetType(String))
+                AddColumn("address", GetType(String))
                 ' Filled by the queries of the business object, not stored.
                 Columns.Add("_name", GetType(String))
                 Columns.Add("name_grid", GetType(String))
@@ -281,6 +283,29 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub SetrequisitesNull()
                 SetNull("requisites")
             End Sub
+            ''' <summary>The creditor's name and address as a registry of housing imported them.</summary>
+            Public Property name As String
+                Get
+                    Return GetValue(Of String)("name")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("name", value)
+                End Set
+            End Property
+            Public Function IsnameNull() As Boolean
+                Return IsNull("name")
+            End Function
+            Public Property address As String
+                Get
+                    Return GetValue(Of String)("address")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("address", value)
+                End Set
+            End Property
+            Public Function IsaddressNull() As Boolean
+                Return IsNull("address")
+            End Function
             Public Property is_moved As Boolean
                 Get
                     Return GetValue(Of Boolean)("is_moved")

@@ -34,6 +34,7 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("is_blocked", GetType(Boolean))
                 AddColumn("blocked_date", GetType(DateTime))
                 AddColumn("author", GetType(Guid))
+                AddColumn("starting_balance", GetType(Decimal))
                 Columns.Add("bank_fullname", GetType(String))
                 Columns.Add("bank_post_index", GetType(String))
                 Columns.Add("bank_region1", GetType(String))
@@ -226,6 +227,18 @@ Namespace GALRIRIX.GARTARO.Data
             End Property
             Public Function IsauthorNull() As Boolean
                 Return IsNull("author")
+            End Function
+            ''' <summary>The balance the account had when it was taken into the accounting.</summary>
+            Public Property starting_balance As Decimal
+                Get
+                    Return GetValue(Of Decimal)("starting_balance")
+                End Get
+                Set(ByVal value As Decimal)
+                    SetValue("starting_balance", value)
+                End Set
+            End Property
+            Public Function Isstarting_balanceNull() As Boolean
+                Return IsNull("starting_balance")
             End Function
             Public Property bank_fullname As String
                 Get

@@ -59,6 +59,8 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("passport_series", GetType(String))
                 AddColumn("passport_number", GetType(String))
                 AddColumn("passport_given", GetType(String))
+                AddColumn("passport_code", GetType(String))
+                AddColumn("passport_date", GetType(DateTime))
                 AddColumn("previous_fio_list", GetType(String))
                 AddColumn("previous_passport_info", GetType(String))
                 AddColumn("json", GetType(String))
@@ -629,6 +631,28 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub Setpassport_seriesNull()
                 SetNull("passport_series")
             End Sub
+            Public Property passport_code As String
+                Get
+                    Return GetValue(Of String)("passport_code")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("passport_code", value)
+                End Set
+            End Property
+            Public Function Ispassport_codeNull() As Boolean
+                Return IsNull("passport_code")
+            End Function
+            Public Property passport_date As DateTime
+                Get
+                    Return GetValue(Of DateTime)("passport_date")
+                End Get
+                Set(ByVal value As DateTime)
+                    SetValue("passport_date", value)
+                End Set
+            End Property
+            Public Function Ispassport_dateNull() As Boolean
+                Return IsNull("passport_date")
+            End Function
             Public Property passport_number As String
                 Get
                     Return GetValue(Of String)("passport_number")

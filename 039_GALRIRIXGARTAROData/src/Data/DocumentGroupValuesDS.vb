@@ -37,7 +37,8 @@ Namespace GALRIRIX.GARTARO.Data
                 Columns.Add("groupname", GetType(String))
                 Columns.Add("actionpriority", GetType(Integer))
                 Columns.Add("editable", GetType(Boolean))
-                Columns.Add("status", GetType(Integer))
+                Columns.Add("status", GetType(String))
+                Columns.Add("procname", GetType(String))
                 Columns.Add("manager_id", GetType(Guid))
                 Columns.Add("deptor_id", GetType(Guid))
                 Columns.Add("dd_document_custom", GetType(Boolean))
@@ -298,11 +299,11 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub SeteditableNull()
                 SetNull("editable")
             End Sub
-            Public Property status As Integer
+            Public Property status As String
                 Get
-                    Return GetValue(Of Integer)("status")
+                    Return GetValue(Of String)("status")
                 End Get
-                Set(ByVal value As Integer)
+                Set(ByVal value As String)
                     SetValue("status", value)
                 End Set
             End Property

@@ -27,6 +27,8 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("param_id", GetType(Guid))
                 AddColumn("cdata", GetType(Boolean))
                 AddColumn("visible", GetType(Boolean))
+                ' The context a parameter belongs to (empty for the document's general parameters).
+                AddColumn("context_name", GetType(String))
             End Sub
 
             Public Function NewPropsRow() As PropsRow
@@ -134,6 +136,14 @@ Namespace GALRIRIX.GARTARO.Data
                 End Get
                 Set(ByVal value As Boolean)
                     SetValue("visible", value)
+                End Set
+            End Property
+            Public Property context_name As String
+                Get
+                    Return GetValue(Of String)("context_name")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("context_name", value)
                 End Set
             End Property
         End Class

@@ -46,6 +46,10 @@ Namespace GALRIRIX.GARTARO.Data
                 Columns.Add("account_name", GetType(String))
                 Columns.Add("assembly_id", GetType(Guid))
                 Columns.Add("analytics_query_id", GetType(Guid))
+                ' The deadline as the action form shows it: its kind (0 default, 1 manual, 2 a description only), whether the manager set it, the description.
+                Columns.Add("a_deadline", GetType(Integer))
+                Columns.Add("a_deadline_modified", GetType(Boolean))
+                Columns.Add("a_deadline_desc", GetType(String))
             End Sub
 
             Public Function NewViewMngProcActionRow() As ViewMngProcActionRow
@@ -429,6 +433,30 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub Setanalytics_query_idNull()
                 SetNull("analytics_query_id")
             End Sub
+            Public Property a_deadline As Integer
+                Get
+                    Return GetValue(Of Integer)("a_deadline")
+                End Get
+                Set(ByVal value As Integer)
+                    SetValue("a_deadline", value)
+                End Set
+            End Property
+            Public Property a_deadline_modified As Boolean
+                Get
+                    Return GetValue(Of Boolean)("a_deadline_modified")
+                End Get
+                Set(ByVal value As Boolean)
+                    SetValue("a_deadline_modified", value)
+                End Set
+            End Property
+            Public Property a_deadline_desc As String
+                Get
+                    Return GetValue(Of String)("a_deadline_desc")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("a_deadline_desc", value)
+                End Set
+            End Property
         End Class
 
     End Class

@@ -77,11 +77,24 @@ namespace GALRIRIX.Common.UI.Grids
 		{
 		}
 
+		public ColumnInfo(string fieldName, string title, int width, bool readOnly, bool visible, GridColumnTypes columnType, SortDirection sortDir)
+			: this(fieldName, title, width, readOnly, visible, columnType, sortDir, 0)
+		{
+		}
+
 		public ColumnInfo(string fieldName, string title, int width, bool readOnly, bool visible, GridColumnTypes columnType, SortDirection sortDir, int sortIndex)
 			: this(fieldName, title, width, readOnly, visible, columnType)
 		{
 			SortDir = sortDir;
 			SortIndex = sortIndex;
+		}
+
+		/// <summary>
+		/// A read-only, visible column of a lookup page (GridPageBase.Columns); isSortBy makes it the first sort column.
+		/// </summary>
+		public ColumnInfo(string fieldName, string title = "", int width = 100, SortDirection isSortBy = SortDirection.None)
+			: this(fieldName, title, width, true, true, GridColumnTypes.Default, isSortBy, isSortBy == SortDirection.None ? -1 : 0)
+		{
 		}
 
 		public ColumnInfo(int defaultVisibleIndex, string fieldName, string title, int width, bool readOnly, bool visible)

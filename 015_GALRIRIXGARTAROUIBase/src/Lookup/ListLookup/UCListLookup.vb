@@ -87,6 +87,13 @@ Namespace Lookup.ListLookup
         End Sub
 
         ''' <summary>
+        ''' Инициализация объекта: title - первая колонка фильтра
+        ''' </summary>
+        Public Sub Init(ByVal filter As LookupFilter, ByVal read_only As Boolean)
+            Init(filter, read_only, String.Empty, New String() {})
+        End Sub
+
+        ''' <summary>
         ''' Очистить значение и тег
         ''' </summary>
         Public Sub SetEmpty()

@@ -1,4 +1,4 @@
-namespace PrintEnvelope.Properties {
+namespace GALRIRIX.PrintEnvelope.Properties {
     /// <summary>
     ///   A strongly-typed resource class, for looking up localized strings, etc.
     /// </summary>

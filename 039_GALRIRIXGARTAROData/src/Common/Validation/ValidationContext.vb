@@ -58,6 +58,15 @@ Namespace GALRIRIX.GARTARO.Common.Validation
             Check(control, Util.ParseDate(control.Text) > Util.ParseDate(laterControl.Text), message)
         End Sub
 
+        ''' <summary>The time (HH:mm) of the first field is not later than that of the second; each field gets its own message.</summary>
+        Public Sub ValidateTimeRange(ByVal control As Control, ByVal laterControl As Control, ByVal message As String, ByVal laterMessage As String)
+            Dim begin, [end] As DateTime
+            If Not DateTime.TryParseExact(control.Text, "HH:mm", Nothing, Globalization.DateTimeStyles.None, begin) OrElse
+               Not DateTime.TryParseExact(laterControl.Text, "HH:mm", Nothing, Globalization.DateTimeStyles.None, [end]) Then Return
+            Check(control, begin > [end], message)
+            Check(laterControl, begin > [end], laterMessage)
+        End Sub
+
         ''' <summary>
         ''' The field is filled (unless canBeEmpty) and holds at most maxLength characters (-1: any
         ''' number). True when it holds a value, so that the checks of the value may follow.
@@ -67,6 +76,19 @@ Namespace GALRIRIX.GARTARO.Common.Validation
             If Not canBeEmpty Then Check(control, isEmpty, "Поле должно быть заполнено")
             If maxLength >= 0 Then Check(control, control.Text.Length > maxLength, String.Format("Длина значения не должна превышать {0} символов", maxLength))
             Return Not isEmpty
+        End Function
+
+        ''' <summary>The field's value is filled; True when it is.</summary>
+        Public Overloads Function ValidateRequired(ByVal control As Control, ByVal value As String) As Boolean
+            Check(control, IsEmptyText(value), "Поле должно быть заполнено")
+            Return Not IsEmptyText(value)
+        End Function
+
+        ''' <summary>The field holds letters, spaces and hyphens only (a name); True when it does.</summary>
+        Public Function ValidateStringOnly(ByVal control As Control) As Boolean
+            Dim isError = Not Regex.IsMatch(control.Text, "^[\p{L}\s\-]*$")
+            Check(control, isError, "Допускаются только буквы")
+            Return Not isError
         End Function
 
         ''' <summary>True when a value of the list is chosen.</summary>

@@ -17,6 +17,8 @@ namespace GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Creditor
 
         string FindPerson(string query);
 
+        string SetContactId(string contactData);
+
         bool IsNewClaim();
 
         bool IsReadOnly();

@@ -39,6 +39,7 @@ Namespace GALRIRIX.GARTARO.Domain.Address
 ''' </summary>
 Public Class Address
     Public Property PostIndex As String
+    Public Property Country As String
     Public Property Subject As String
     Public Property City As String
     Public Property Street As String

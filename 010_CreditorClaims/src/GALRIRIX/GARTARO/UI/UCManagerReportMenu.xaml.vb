@@ -228,7 +228,7 @@ Partial Public Class UCManagerReportMenu
     Private Function CanContinueWithProcedureLicenseStatus() As Boolean
         Select Case LicenseChecker.GetProcedureState(AppState.ManProcId)
             Case ValidationState.ReadOnlyState
-                FormProcedureReadonlyMessage.Show(AppState.MainForm)
+                ReadOnlyMessageForm.ShowOwned(AppState.MainForm)
                 Return False
             Case ValidationState.WarningState
                 Alert.Warning(AppState.MainForm, GALRIRIX.GARTARO.Common.Settings.Instance.ProcedureWarningOnlyMessage)

@@ -67,7 +67,7 @@ Namespace GALRIRIX.GARTARO.UI
             If Common.Common.g_IsEnterprise Then
                 managerId = Guid.Empty
                 If PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, Global.GARTARO.Common.CS.AppCommands.ManagerProcedure.Create) = False Then
-                    Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel)
+                    Common.Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel)
                     on_type.Handled = True
                     Return
                 End If
@@ -87,12 +87,12 @@ Namespace GALRIRIX.GARTARO.UI
         Private Sub RegisterNewProcedure(managerId As Guid)
             'Не дать создать процедуру в автономном режиме - PHOENIX-175
             If Common.Settings.Instance.IsLocalDB Then
-                Alert.Warning(Nothing, "Регистрация процедуры недоступна в автономном режиме. Для регистрации процедуры перейдите в основной режим.")
+                Common.Alert.Warning(Nothing, "Регистрация процедуры недоступна в автономном режиме. Для регистрации процедуры перейдите в основной режим.")
                 Return
             End If
 
             If ManagerBO.GetAll(Nothing).Manager.Count = 0 Then
-                Alert.Info(Nothing, "Для регистрации процедуры необходимо указать данные арбитражного управляющего")
+                Common.Alert.Info(Nothing, "Для регистрации процедуры необходимо указать данные арбитражного управляющего")
                 Return
             Else
                 ' An empty manager id is replaced by the current procedure's manager when that one
@@ -180,12 +180,14 @@ Namespace GALRIRIX.GARTARO.UI
         Private Sub svContent_ScrollChanged(ableProjectGroup As Object, on_type As System.Windows.Controls.ScrollChangedEventArgs)
             Dim ovw = CType(ableProjectGroup, ScrollViewer)
             ' The search box is shown only while the list's vertical scrollbar is visible.
-            State.UpdateSearchVisible(ovw.ComputedVerticalScrollBarVisibility = Visibility.Visible)
+            State.UpdateSearchVisible(ovw.ComputedVerticalScrollBarVisibility = Windows.Visibility.Visible)
         End Sub
 
         Private Sub Print_Click(ableProjectGroup As Object, on_type As System.Windows.RoutedEventArgs)
             Dim controller = DirectCast(GARTAROBaseController.Instance, MainMenuController)
-            Reports.BO.ReportBO.PrintManagerProcedureList(controller.GARTAROState.MainForm.MainToolbar.ProceduresList)
+            ' The report takes the procedures' own rows (with the procedure's name and dates), not the list's view rows.
+            Reports.BO.ReportBO.PrintManagerProcedureList(controller.GARTAROState.MainForm._mainToolbar.ProceduresList.Where(Function(row) row IsNot Nothing).
+                Select(Function(row) ManagerProcedureBO.GetByManProcId(row.manproc_id).ManagerProcedure(0)).ToList())
             Analytics.GoogleAnalytics.Instance.SendAction("Процедура", "Печать списка процедур", "Таблица Excel")
             controller.SendDatamartStatistic(DMStatisticSections.dsProcListPrintedToExcel)
         End Sub
@@ -386,7 +388,7 @@ Namespace GALRIRIX.GARTARO.UI
             Analytics.GoogleAnalytics.Instance.SendAction("Модуль назначения", vel, vel)
         End Sub
 
-        Private Sub VirtualizingStackPanel_RequestBringIntoView(ableProjectGroup As Object, on_type As RequestBringIntoViewEventArgs)
+        Private Sub VirtualizingStackPanel_RequestBringIntoView(ableProjectGroup As Object, on_type As Windows.RequestBringIntoViewEventArgs)
             ' Handling this stops the scroll viewer from jumping to items as they get focus.
             on_type.Handled = True
         End Sub

@@ -32,6 +32,31 @@ namespace GARTARO.Domain.DebtorDebt
         public string Notes { get; set; } = string.Empty;
     }
 
+    /// <summary>The enforcement document of a receivable, as JSON in DeptorsDebt.debt_executive_documents (read by the document generation).</summary>
+    public class DebtExecutiveDocumentsData
+    {
+        public string DocSeries { get; set; } = string.Empty;
+        public string DocNumber { get; set; } = string.Empty;
+        public string DocDate { get; set; } = string.Empty;
+        public string NumberOfEnforcementProceedings { get; set; } = string.Empty;
+        public string DateOfInitiationOfEnforcementProceedings { get; set; } = string.Empty;
+        public string NameOfTheBailiff { get; set; } = string.Empty;
+    }
+
+    /// <summary>The court case on a receivable, as JSON in DeptorsDebt.debt_court.</summary>
+    public class DebtCourtData
+    {
+        public string CaseNumber { get; set; } = string.Empty;
+        public string CourtTitle { get; set; } = string.Empty;
+        public string SendDate { get; set; } = string.Empty;
+    }
+
+    /// <summary>The bankruptcy case of the receivable's debtor, as JSON in DeptorsDebt.debtor_bankruptcy.</summary>
+    public class DebitorBankruptcyData
+    {
+        public string CaseNumber { get; set; } = string.Empty;
+    }
+
     /// <summary>
     /// DeptorsDebt.DebtStatus, as the update SQL reads it: 1 exact, 2 written off, 3 sold; 0 a
     /// receivable with none of these.

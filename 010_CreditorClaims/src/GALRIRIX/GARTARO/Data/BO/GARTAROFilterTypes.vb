@@ -13,5 +13,7 @@ Public Enum GARTAROFilterTypes
     MailOut
     MailRegistry
     MailAgreement
+    MailOrder
+    MailOther
 End Enum
 End Namespace

@@ -61,6 +61,36 @@ Public Class MailAgreementFO
     End Sub
 End Class
 
+''' <summary>The fields of the orders' filters (the MailOther table) and their presets.</summary>
+Public Class MailOrderFO
+    Inherits PresetFilters
+
+    Public Shared ReadOnly F As FilterItemsSpecs = CreateSpecs("MailOther", "Приказы",
+        "mail_number", SqlDbType.NVarChar, "Номер", "document_name", SqlDbType.NVarChar, "Документ",
+        "send_date", SqlDbType.DateTime, "Дата", "notes", SqlDbType.NVarChar, "Примечание")
+
+    Public Shared ReadOnly Instance As New MailOrderFO()
+
+    Private Sub New()
+        MyBase.New(F)
+    End Sub
+End Class
+
+''' <summary>The fields of the other documents' filters (the MailOther table) and their presets.</summary>
+Public Class MailOtherFO
+    Inherits PresetFilters
+
+    Public Shared ReadOnly F As FilterItemsSpecs = CreateSpecs("MailOther", "Прочие документы",
+        "mail_number", SqlDbType.NVarChar, "Номер", "contact_name", SqlDbType.NVarChar, "Контрагент",
+        "document_name", SqlDbType.NVarChar, "Документ", "send_date", SqlDbType.DateTime, "Дата")
+
+    Public Shared ReadOnly Instance As New MailOtherFO()
+
+    Private Sub New()
+        MyBase.New(F)
+    End Sub
+End Class
+
 ''' <summary>The fields of the accounting's filters (the Account table).</summary>
 Public Class AccountingFO
     Inherits PresetFilters

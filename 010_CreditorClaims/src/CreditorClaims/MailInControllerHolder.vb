@@ -1,0 +1,54 @@
+Imports GALRIRIX.GARTARO.Common
+Imports GALRIRIX.GARTARO.Data
+Imports GALRIRIX.GARTARO.Data.BO.Mail
+
+Namespace CreditorClaims
+''' <summary>
+''' The incoming mail section: a letter opens in MailInPropsForm, deletion removes the selected letters.
+''' </summary>
+Public Class MailInControllerHolder
+    Inherits MailController
+
+    Public Sub New(ByVal view As IView)
+        MyBase.New(view)
+        MailInControllerInstance = Me
+    End Sub
+
+    Public Shared Property MailInControllerInstance As MailInControllerHolder
+
+    Public Overloads Shared Sub CreateInstance(ByVal view As IView)
+        MailInControllerInstance = New MailInControllerHolder(view)
+    End Sub
+
+    ''' <summary>
+    ''' After a letter was added from elsewhere: the incoming mail section, when it shows this procedure, reloads its list.
+    ''' </summary>
+    Public Shared Sub UpdateMailState(ByVal manProcId As Guid)
+        If MailInControllerInstance Is Nothing Then Return
+        Dim state = MailInControllerInstance.GARTAROState
+        If state.ManProcId = manProcId AndAlso TypeOf state.ContentView Is MailInGridView Then state.ContentView.RefreshView()
+    End Sub
+
+    Protected Overrides Sub DoMailProps(ByVal isNew As Boolean)
+        Dim mailId As Guid = Guid.Empty
+        If Not isNew Then mailId = CType(GARTAROState.CurrentRow, MailDS.MailInRow).mail_id
+        Using form As New MailIn.MailInPropsForm(GARTAROState.ManProcId, mailId, GartaroState.CurrentUser2.Id, Guid.Empty, False)
+            form.ShowDialog(GARTAROState.MainForm)
+        End Using
+        DoCommand("Refresh")
+    End Sub
+
+    Protected Overrides Sub DoDeleteMail()
+        If Not Alert.YesNo(GARTAROState.MainForm, "Вы уверены, что хотите удалить выбранные записи?") Then Return
+        Dim mailDS As New MailDS()
+        For Each row As MailDS.MailInRow In GARTAROState.SelectedRows
+            mailDS.MailIn.ImportRow(row)
+        Next
+        For Each row As MailDS.MailInRow In mailDS.MailIn
+            row.Delete()
+        Next
+        MailInBO.Update(mailDS, Nothing)
+        DoCommand("Refresh")
+    End Sub
+End Class
+End Namespace

@@ -297,6 +297,23 @@ Partial Public MustInherit Class BaseGenerator
     End Function
 
     ''' <summary>
+    ''' The creditor's current confirmed first-part claims in words, one sentence each: when the
+    ''' claim came in, to which queue and for what sum ("" when there are none).
+    ''' </summary>
+    Public Function GetCreditorClaims(ByVal contact_id As System.Guid) As String
+        Dim registryDS As New CreditorRegistryDS
+        Data.BO.CreditorClaimBO.GetListByCreditorID(ManProcID, contact_id, DBCommon.ClaimPartEnum.FirstPart, TimeProvider.Now, DBCommon.ClaimStatusEnum.Confirmed, 0, registryDS)
+        Dim creditor_name As String = ContactBO.GetContactName(contact_id, True, False).Replace("<br/>", " ")
+        Dim text As New StringBuilder
+        For Each row As CreditorRegistryDS.CreditorClaimRow In registryDS.CreditorClaim
+            Dim claimDate As Date = If(row.Isdate_inNull, If(row.Isclaim_dateNull, Util.MinDate, row.claim_date), row.date_in)
+            text.AppendFormat("{0} г. {1} направил в арбитражный суд требование о включении в {2}-ю очередь ", Util.GetDate(claimDate, Util.DateFormat.Short), creditor_name, row._queue)
+            text.AppendFormat("реестра требований кредиторов должника задолженности в общей сумме {0} рублей. ", Util.FormatCurrency(row.claim_sum))
+        Next
+        Return text.ToString().Trim()
+    End Function
+
+    ''' <summary>
     ''' Очередность удовлетворения в том числе с учетом ограничение по дате записей и текущим включением в реестр
     ''' </summary>
     Protected Friend Function GetQueueTable(ByVal bydate As DateTime) As String

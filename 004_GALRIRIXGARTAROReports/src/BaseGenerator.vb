@@ -66,6 +66,11 @@ Protected DocCopyFile As Boolean
     Protected DocIsCustom As Boolean
     Protected DocExtend As String
 
+    ''' <summary>The kind of the template ("word", "excel", ...), as the Document row gives it.</summary>
+    Public Function GetDocumentExtend() As String
+        Return DocExtend
+    End Function
+
     Protected Friend UserDocument As GARTARODocument = Nothing
     Protected HeaderDocumentID As Guid = Guid.Empty
     Protected HeaderFileName As String
@@ -79,11 +84,11 @@ Protected DocCopyFile As Boolean
         End Set
     End Property
 
-    Protected ManProcID As Guid = Guid.Empty
+    Protected Friend ManProcID As Guid = Guid.Empty
     Public ManagerID As Guid = Guid.Empty
-    Protected ProcedureID As Guid = Guid.Empty
-    Protected ActionID As Guid = Guid.Empty
-    Protected DeptorID As Guid = Guid.Empty
+    Protected Friend ProcedureID As Guid = Guid.Empty
+    Public ActionID As Guid = Guid.Empty
+    Protected Friend DeptorID As Guid = Guid.Empty
     Protected AuthorID As Guid = Guid.Empty
     Protected FolderName As String
     Protected DocumentFileName As String

@@ -75,6 +75,19 @@ Public Class DocumentGenerator
 
     End Sub
 
+    Sub New(ByVal ADocumentID As Guid, ByVal AManProcID As Guid, ByVal AManagerID As Guid, _
+            ByVal AProcedureID As Guid, ByVal ADeptorID As Guid, ByVal AActionID As Guid, _
+            ByVal AuthorID As Guid, ByVal isForTestNumbering As Boolean, ByVal useDealOnPage As Boolean)
+        Me.New(ADocumentID, AManProcID, AManagerID, AProcedureID, ADeptorID, AActionID, AuthorID, isForTestNumbering)
+        Me.UseDealOnPage = useDealOnPage
+    End Sub
+
+    ''' <summary> The date the document is made as of; Nothing means today. </summary>
+    Public Property DocumentOnDate As Date?
+
+    ''' <summary> Deal data is shown on the page (the assembly sections). </summary>
+    Public Property UseDealOnPage As Boolean
+
     Protected Overrides Sub CreateParamXmlParameters(ByVal xmldom As System.Xml.XmlDocument, ByVal nodeParameters As System.Xml.XmlElement)
         If DocAddReports Then
             Dim ActionStatus As ActionStatusDS = ActionStatusBO.GetByProcedure(Me.ManProcID)

@@ -20,9 +20,11 @@ namespace GALRIRIX.GARTARO.WebForms
 
         private readonly HtmlElementEventHandler _contextMenuHandler;
 
-        public abstract string GetFormName();
+        /// <summary>The form's name for the page; a form may give its own.</summary>
+        public virtual string GetFormName() { return Name; }
 
-        public abstract void CloseForm();
+        /// <summary>Closes the form when the page asks; a form may do more.</summary>
+        public virtual void CloseForm() { Close(); }
 
         public void ShowWarning(string messageText)
         {

@@ -44,7 +44,7 @@ Public Class ActionToolbar
     End Sub
 
     Public Sub New(ByVal command As String, ByVal title As String, ByVal imageName As String, _
-                        ByVal actionType As Base.ActionTypes, ByVal subActions As Base.Action())
+                        ByVal actionType As Base.ActionTypes, ByVal ParamArray subActions As Base.Action())
         MyBase.New(command, title, imageName, actionType, subActions)
     End Sub 'New
 

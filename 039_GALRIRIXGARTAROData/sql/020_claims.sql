@@ -151,6 +151,19 @@ CREATE TABLE IF NOT EXISTS Assembly (
     json text
 );
 CREATE INDEX IF NOT EXISTS ix_assembly_manproc ON Assembly (manproc_id);
+-- AssemblyAdapter.IsAbsentee and JsonParametersForAbsenteeAssembly (the absentee meeting's results).
+ALTER TABLE Assembly ADD COLUMN IF NOT EXISTS is_absentee boolean;
+ALTER TABLE Assembly ADD COLUMN IF NOT EXISTS absentee_json text;
+
+-- The representatives of the debtor's creditors (010 CreditorRepresentativeController): the page's JSON.
+CREATE TABLE IF NOT EXISTS CreditorRepresentative (
+    representative_id uuid PRIMARY KEY,
+    debtor_id uuid,
+    manproc_id uuid,
+    creditor_contact_id uuid,
+    json text
+);
+CREATE INDEX IF NOT EXISTS ix_creditor_representative_debtor ON CreditorRepresentative (debtor_id, creditor_contact_id);
 
 -- AssemblyRepresentativeDS
 CREATE TABLE IF NOT EXISTS AssemblyRepresentative (
@@ -175,6 +188,8 @@ CREATE TABLE IF NOT EXISTS Messages (
     date_created timestamp,
     is_readed boolean
 );
+-- The ids a message points to besides object_id, joined by ";" (SearchCommandHandler opens a task by them).
+ALTER TABLE Messages ADD COLUMN IF NOT EXISTS reference_id text;
 
 -- The creditor's name and address as an imported registry of housing gives them (CreditorRegistryDS).
 ALTER TABLE CreditorRegistry ADD COLUMN IF NOT EXISTS name text, ADD COLUMN IF NOT EXISTS address text;

@@ -190,6 +190,8 @@ CREATE TABLE IF NOT EXISTS ActionList (
 );
 -- The text of a deadline given by description only (deadline_type 2), shown in the action form.
 ALTER TABLE ActionList ADD COLUMN IF NOT EXISTS deadline_desc text;
+-- An action the user added to the procedure himself (the action grid's a_custom).
+ALTER TABLE ActionList ADD COLUMN IF NOT EXISTS custom boolean;
 
 CREATE TABLE IF NOT EXISTS ActionStatus (
     manproc_id uuid,
@@ -252,6 +254,7 @@ CREATE TABLE IF NOT EXISTS AnalyticsQuery (
 );
 -- type: the text code of TypeRequest (company, entrepreneur, person).
 ALTER TABLE AnalyticsQuery ALTER COLUMN type TYPE text;
+ALTER TABLE AnalyticsQuery ADD COLUMN IF NOT EXISTS code text;
 
 -- The actions of each manager's procedure with their state (ViewMngProcActionBO).
 CREATE OR REPLACE VIEW ViewMngProcAction AS

@@ -6,7 +6,7 @@ using System.Windows.Forms;
 
 namespace Xceed.Grid
 {
-    public abstract class Cell : GridElement
+    public abstract class Cell : VisualGridElement
     {
         internal Column m_column;
         internal CellRow m_row;
@@ -26,8 +26,6 @@ namespace Xceed.Grid
         public event EventHandler DoubleClick;
         public event MouseEventHandler MouseMove;
         public event MouseEventHandler MouseDown;
-        public event EventHandler MouseEnter;
-        public event EventHandler MouseLeave;
         public event EventHandler ValueChanged;
         public event KeyEventHandler KeyDown;
 
@@ -56,7 +54,7 @@ namespace Xceed.Grid
         private void CopyEvents(Cell t)
         {
             Click = t.Click; DoubleClick = t.DoubleClick; MouseMove = t.MouseMove; MouseDown = t.MouseDown;
-            MouseEnter = t.MouseEnter; MouseLeave = t.MouseLeave; ValueChanged = t.ValueChanged; KeyDown = t.KeyDown;
+            CopyMouseEvents(t); ValueChanged = t.ValueChanged; KeyDown = t.KeyDown;
         }
 
         internal override GridElement ParentElement { get { return m_row; } }
@@ -190,8 +188,6 @@ namespace Xceed.Grid
         internal void RaiseDoubleClick(EventArgs e) { DoubleClick?.Invoke(this, e); }
         internal void RaiseMouseMove(MouseEventArgs e) { MouseMove?.Invoke(this, e); }
         internal void RaiseMouseDown(MouseEventArgs e) { MouseDown?.Invoke(this, e); }
-        internal void RaiseMouseEnter(EventArgs e) { MouseEnter?.Invoke(this, e); }
-        internal void RaiseMouseLeave(EventArgs e) { MouseLeave?.Invoke(this, e); }
         internal void RaiseKeyDown(KeyEventArgs e) { KeyDown?.Invoke(this, e); }
     }
 

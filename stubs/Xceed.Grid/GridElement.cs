@@ -166,4 +166,21 @@ namespace Xceed.Grid
         {
         }
     }
+
+    /// <summary>A grid element that the mouse acts on: the base of the cells.</summary>
+    public abstract class VisualGridElement : GridElement
+    {
+        protected VisualGridElement() { }
+
+        protected VisualGridElement(VisualGridElement template) : base(template) { }
+
+        public event EventHandler MouseEnter;
+        public event EventHandler MouseLeave;
+
+        internal void CopyMouseEvents(VisualGridElement template) { MouseEnter = template.MouseEnter; MouseLeave = template.MouseLeave; }
+
+        internal void RaiseMouseEnter(EventArgs e) { MouseEnter?.Invoke(this, e); }
+
+        internal void RaiseMouseLeave(EventArgs e) { MouseLeave?.Invoke(this, e); }
+    }
 }

@@ -142,9 +142,10 @@ namespace GALRIRIX.GARTARO.Model.Assembly
             AssemblyBO.Update(this.ds);
         }
 
-        public void CreateToDB()
+        public AssemblyDS.AssemblyRow CreateToDB()
         {
             AssemblyBO.Create(ds);
+            return _assemblyRow;
         }
 
         public bool DeleteToDB()
@@ -549,6 +550,40 @@ namespace GALRIRIX.GARTARO.Model.Assembly
 
             }
         }
+        /// <summary>Whether the meeting is held in absentia (absentee or electronic voting).</summary>
+        public bool IsAbsentee
+        {
+            get { return !_assemblyRow.Isis_absenteeNull() && _assemblyRow.is_absentee; }
+            set { _assemblyRow.is_absentee = value; }
+        }
+
+        /// <summary>The results of an absentee meeting (the page's ViewResult) as JSON, kept apart from Json.</summary>
+        public string JsonParametersForAbsenteeAssembly
+        {
+            get { return _assemblyRow.Isabsentee_jsonNull() ? null : _assemblyRow.absentee_json; }
+            set { _assemblyRow.absentee_json = value; }
+        }
+
+        /// <summary>
+        /// The participants that did not register (creditors, representatives, the SRO, others, in
+        /// that order), numbered like AssemblyParticipantList, whose claim totals their shares use.
+        /// </summary>
+        public List<AssemblyParticipant> AssemblyParticipantNotRegisteredList
+        {
+            get
+            {
+                var registered = AssemblyParticipantList;
+                var dict = (Dictionary<string, object>)_dictionary["участники"];
+                var participants = ((ArrayList)dict["кредиторы"]).Cast<Dictionary<string, object>>().Concat(((ArrayList)dict["представители"]).Cast<Dictionary<string, object>>()).ToList();
+                var SRO = (Dictionary<string, object>)dict["СРО"];
+                if (SRO.Count > 0) participants.Add(SRO);
+                participants.AddRange(((ArrayList)dict["иные"]).Cast<Dictionary<string, object>>());
+                var list = new List<AssemblyParticipant>();
+                foreach (var participant in participants.Where(p => !(bool)p["зарегистрирован"]))
+                    AddAssemblyParticipant(ManProcId, participant, list);
+                return NumberParticipants(list);
+            }
+        }
         public decimal AssemblyParticipantClaimSum { get => claimSum; set => claimSum = value; }
         public decimal AssemblyPresentParticipantClaimSum { get => presentClaimSum; set => presentClaimSum = value; }
         public decimal AssemblyParticipantUnsecuredClaimSum { get => claimUnsecuredSum; set => claimUnsecuredSum = value; }
@@ -723,6 +758,25 @@ namespace GALRIRIX.GARTARO.Model.Assembly
                 + " минут по местному времени (кроме субботы, воскресенья и нерабочих праздничных дней), предварительно согласовав дату и время ознакомления по телефону: "
                 + phone + ". ");
 
+            return result.ToString();
+        }
+
+        /// <summary>
+        /// Builds the notice of a meeting held in absentia (a citizen debtor's, so by the financial
+        /// manager): the court foundation, the agenda, where and until when the ballots are taken
+        /// (the meeting's date), and where the documents can be reviewed from.
+        /// </summary>
+        public string GetMessageAgendaForAbsent(ManagerProcedureDS.ManagerProcedureRow managerProc, ManagerDS.ManagerRow manager, DeptorDS.DeptorRow deptor)
+        {
+            var result = new StringBuilder();
+            result.Append(ManagerProcedureBO.GetLongFoundation(managerProc.manproc_id, deptor.deptor_id, manager.manager_id, false));
+            result.Append(" Настоящим финансовый управляющий уведомляет о проведении собрания кредиторов " + StringUtils.GetTextToPadezh(deptor.name, Padezh.rp)
+                + " в форме заочного голосования со следующей повесткой дня: " + Environment.NewLine);
+            result.Append(GetAgendaText()
+                + "Бюллетени для голосования принимаются по адресу: " + GetPostAddress(АдресСобрания.полныйАдрес) + " до "
+                + AssemblyDate.ToShortDateString() + "г. " + AssemblyDate.Hour + " часов " + AssemblyDate.Minute.ToString().PadLeft(2, '0') + " минут по местному времени. "
+                + "С документами, представляемыми к собранию кредиторов, можно ознакомиться, начиная c " + AssemblyDocBegin.ToShortDateString()
+                + "г., по адресу: " + GetPostAddress(АдресОзнакомленияСМатериалами.полныйАдрес) + ". ");
             return result.ToString();
         }
 

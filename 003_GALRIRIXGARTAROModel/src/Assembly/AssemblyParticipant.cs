@@ -33,5 +33,7 @@ namespace GALRIRIX.GARTARO.Model.Assembly
         public decimal VoteUnsecuredPercent { get; set; }
         public decimal PresentVoteUnsecuredPercent { get; set; }
         public string PassportData { get; set; }
+        /// <summary>The participant votes with part of its claims only (the vote documents then check its claims).</summary>
+        public bool VoteNotAllClaims { get; set; }
     }
 }

@@ -20,6 +20,16 @@ namespace GALRIRIX.GARTARO.Model.Assembly
 	public static class JsonDBFactory
 	{
 	    private static ILog log = LogManager.GetLogger(typeof (JsonDBFactory));
+        /// <summary>
+        /// How a meeting's JSON is written back (Newtonsoft): dates as ISO 8601 text in their own kind,
+        /// which the Json setter of AssemblyAdapter parses again; a field the page did not send stays out.
+        /// </summary>
+        public static readonly Newtonsoft.Json.JsonSerializerSettings JsonDateSettings = new Newtonsoft.Json.JsonSerializerSettings
+        {
+            NullValueHandling = Newtonsoft.Json.NullValueHandling.Ignore,
+            DateFormatHandling = Newtonsoft.Json.DateFormatHandling.IsoDateFormat,
+            DateTimeZoneHandling = Newtonsoft.Json.DateTimeZoneHandling.RoundtripKind
+        };
         public static string AssembliesJson(Guid manProcId)
 		{
             var assemblies = new List<object>();
@@ -339,6 +349,136 @@ namespace GALRIRIX.GARTARO.Model.Assembly
             // variable and not a copy.
             creditorList = creditorsList.ToList();
         }
+        /// <summary>The procedure's meetings of one kind that have a date, latest first, as AssembliesJson lists them.</summary>
+        public static string GetAssemblyListByManProcByType(Guid manProcId, AssemblyType assemblyType)
+        {
+            var assemblies = AssemblyBO.GetAssembliesByTypeAndManProcID(manProcId, assemblyType).Rows.Cast<DataRow>()
+                .Where(row => row["assembly_date"] != DBNull.Value)
+                .Select(row => new { assemblyid = row["assembly_id"], assemblydate = ((DateTime)row["assembly_date"]).ToString("f", CultureInfo.InvariantCulture) });
+            return new JavaScriptSerializer().Serialize(assemblies.ToArray());
+        }
+
+        private const string WorkerStatus = "Работник должника";
+
+        /// <summary>The contacts of the debtor's workers employed at the date.</summary>
+        private static IEnumerable<ContactDS.ContactRow> GetWorkerContacts(Guid debtorId, DateTime date)
+        {
+            return WorkerBO.GetWorkerByDateDeptorId(debtorId, date).Worker.Where(worker => !worker.Iscontact_idNull())
+                .Select(worker => ContactBO.GetById(worker.contact_id, null).Contact).Where(table => table.Count > 0).Select(table => table[0]);
+        }
+
+        /// <summary>The debtor's workers employed at the meeting's date, as participants with a vote.</summary>
+        public static string GetWorkersForMembers(Guid debtorId, DateTime assemblyDate)
+        {
+            return new JavaScriptSerializer().Serialize(GetWorkerContacts(debtorId, assemblyDate).Select(contact => CreateCreditorViewNotification(contact, WorkerStatus, true, new AmountHolder())).ToArray());
+        }
+
+        /// <summary>The debtor's workers employed at the meeting's date, as persons to notify.</summary>
+        public static string GetWorkersForNotification(Guid debtorId, DateTime assemblyDate)
+        {
+            return new JavaScriptSerializer().Serialize(GetWorkerContacts(debtorId, assemblyDate).Select(contact => CreateCreditorViewNotification(contact, WorkerStatus)).ToArray());
+        }
+
+        /// <summary>How many of the debtor's workers are not dismissed.</summary>
+        public static string GetCountWorker(Guid debtorId, Guid manProcId)
+        {
+            return new JavaScriptSerializer().Serialize(WorkerBO.GetByDeptorId(debtorId).Worker.Count(worker => worker.IsfiredNull() || !worker.fired));
+        }
+
+        /// <summary>A citizen debtor's name parts and address.</summary>
+        public static string GetPhysicFIOAndAddress(Guid debtorId)
+        {
+            DeptorDS.DeptorRow debtor = DeptorBO.GetById(debtorId, null).Deptor[0];
+            return new JavaScriptSerializer().Serialize(new { lastname = debtor["last_name"] as string, firstname = debtor["first_name"] as string, middlename = debtor["middle_name"] as string, address = GetDebtorAddressModel(debtorId) });
+        }
+
+        /// <summary>The name parts of a company debtor's head and the debtor's address.</summary>
+        public static string GetFIODirectorAndAddress(Guid debtorId)
+        {
+            DeptorDS.DeptorRow debtor = DeptorBO.GetById(debtorId, null).Deptor[0];
+            return new JavaScriptSerializer().Serialize(new { lastname = debtor["manager_lastname"] as string, firstname = debtor["manager_firstname"] as string, middlename = debtor["manager_middlename"] as string, address = GetDebtorAddressModel(debtorId) });
+        }
+
+        /// <summary>The procedure's Rosreestr office as a person to notify; empty when the procedure names none.</summary>
+        public static string GetRosreestr(Guid debtorId, Guid manProcId)
+        {
+            ManagerProcedureDS.ManagerProcedureRow procedure = ManagerProcedureBO.GetByManProcId(manProcId, null).ManagerProcedure[0];
+            if (procedure.Isrosreestr_idNull()) return String.Empty;
+            ContactDS.ContactDataTable contacts = ContactBO.GetById(procedure.rosreestr_id, null).Contact;
+            return contacts.Count == 0 ? String.Empty : new JavaScriptSerializer().Serialize(CreateCreditorViewNotification(contacts[0], "иной"));
+        }
+
+        /// <summary>Stores the contact chosen as the procedure's Rosreestr office (its id as text).</summary>
+        public static void SaveRosreestr(Guid manProcId, string rosreestrId)
+        {
+            DataAccess.Execute("UPDATE ManagerProcedure SET rosreestr_id = @p0 WHERE manproc_id = @p1", null, new Guid(rosreestrId), manProcId);
+        }
+
+        /// <summary>As ContactByID, with the page's flags of the member: notified, its status and its vote.</summary>
+        public static string ContactByID(Guid contactId, bool selected, bool registered, bool isNotification, string status, bool canVote)
+        {
+            var view = (Dictionary<string, object>)new JavaScriptSerializer().DeserializeObject(ContactByID(contactId, selected, registered));
+            view["isNotification"] = isNotification;
+            view["status"] = status;
+            view["естьПравоГолоса"] = canVote;
+            return new JavaScriptSerializer().Serialize(view);
+        }
+
+        /// <summary>The procedure's objects of construction: id, name and address.</summary>
+        public static string GetBuildersObject(Guid manProcId)
+        {
+            return new JavaScriptSerializer().Serialize(BuildingBO.GetByManProc(manProcId).Building
+                .Select(building => new { id = building.building_id, name = building["name"] as string, address = building["fulladdress"] as string }).ToArray());
+        }
+
+        /// <summary>The participants of construction of the object with a claim included by the meeting's date, with a vote.</summary>
+        public static string GetBuilderCreditorsForMembers(Guid manProcId, Guid buildingId, DateTime assemblyDate)
+        {
+            string status = CodeAndDescriptionAttribute.GetDescription(StatusRepr.FinancialOrganization);
+            return new JavaScriptSerializer().Serialize(CreditorRegistryBO.GetIncludedByBuildingAndDate(manProcId, buildingId, assemblyDate).Cast<ContactDS.ContactRow>()
+                .Select(contact => CreateCreditorViewNotification(contact, status, true, new AmountHolder())).ToArray());
+        }
+
+        /// <summary>The participants of construction of the object with a claim included by the meeting's date, to notify.</summary>
+        public static string GetBuilderCreditorsForNotification(Guid manProcId, Guid buildingId, DateTime assemblyDate)
+        {
+            string status = CodeAndDescriptionAttribute.GetDescription(StatusRepr.FinancialOrganization);
+            return new JavaScriptSerializer().Serialize(CreditorRegistryBO.GetIncludedByBuildingAndDate(manProcId, buildingId, assemblyDate).Cast<ContactDS.ContactRow>()
+                .Select(contact => CreateCreditorViewNotification(contact, status)).ToArray());
+        }
+
+        /// <summary>How many participants of construction of the object have a claim included by the date.</summary>
+        public static string GetCountBuildersCreditors(Guid manProcId, Guid buildingId, DateTime assemblyDate)
+        {
+            return new JavaScriptSerializer().Serialize(CreditorRegistryBO.GetIncludedByBuildingAndDate(manProcId, buildingId, assemblyDate).Count);
+        }
+
+        /// <summary>The co-creditors (claims held together) of the third queue with a claim included by the meeting's date, with a vote.</summary>
+        public static string GetGroupClaimsThirdStageForMembers(Guid manProcId, DateTime assemblyDate)
+        {
+            return GroupClaimCreditorsJson(CreditorRegistryBO.GetIncludedGroupClaimCreditors(manProcId, assemblyDate, 3));
+        }
+
+        /// <summary>As GetGroupClaimsThirdStageForMembers, for a builder: the builders' queue (10) first, then the third.</summary>
+        public static string GetGroupClaimsBuildersForMembers(Guid manProcId, DateTime assemblyDate)
+        {
+            return GroupClaimCreditorsJson(CreditorRegistryBO.GetIncludedGroupClaimCreditors(manProcId, assemblyDate, 10), CreditorRegistryBO.GetIncludedGroupClaimCreditors(manProcId, assemblyDate, 3));
+        }
+
+        /// <summary>The co-creditors with a claim on the object of construction included by the meeting's date, with a vote.</summary>
+        public static string GetGroupClaimsBuildersCreditorsForMembers(Guid manProcId, Guid buildingId, DateTime assemblyDate)
+        {
+            return GroupClaimCreditorsJson(CreditorRegistryBO.GetIncludedGroupClaimCreditors(manProcId, assemblyDate, 0, buildingId));
+        }
+
+        /// <summary>Each creditor once, as a member with a vote.</summary>
+        private static string GroupClaimCreditorsJson(params ContactDS.ContactDataTable[] tables)
+        {
+            string status = CodeAndDescriptionAttribute.GetDescription(StatusRepr.Member);
+            return new JavaScriptSerializer().Serialize(tables.SelectMany(table => table.Cast<ContactDS.ContactRow>()).GroupBy(contact => contact.contact_id)
+                .Select(group => CreateCreditorViewNotification(group.First(), status, true, new AmountHolder())).ToArray());
+        }
+
         public static string GetRepresentatives(Guid manProcId)
         {
             AssemblyRepresentativeDS representativesTable = AssemblyRepresentativeBO.GetForProcedureByStatusPartyOwnerWorker(manProcId);
@@ -788,6 +928,65 @@ namespace GALRIRIX.GARTARO.Model.Assembly
             return json;
         }
 
+        /// <summary>
+        /// As the three-argument form, with the previous meeting taken among those of the kind; the debtor's
+        /// factual (second) address is added when useWorkedDebtorAddress is "true", its address again as
+        /// that of its management when useManagementDebtorAddress.
+        /// </summary>
+        public static string GetDefaultAddressesForAssembly(Guid managerID, Guid debtorID, Guid manProcId, AssemblyType assemblyType, string useWorkedDebtorAddress, bool useManagementDebtorAddress)
+        {
+            var serializer = new JavaScriptSerializer();
+            DataRow lastOfKind = AssemblyBO.GetAssembliesByTypeAndManProcID(manProcId, assemblyType).Rows.Cast<DataRow>().FirstOrDefault(row => row["json"] != DBNull.Value);
+            var addresses = new List<Dictionary<string, object>>
+            {
+                new Dictionary<string, object> { { "typeName", "Адрес АУ" }, { "address", GetAddress(managerID) } },
+                new Dictionary<string, object> { { "typeName", "Адрес должника" }, { "address", GetDebtorAddressModel(debtorID) } },
+                new Dictionary<string, object> { { "typeName", "Адрес предыдущего собрания" },
+                    { "address", lastOfKind == null ? null : ((Dictionary<string, object>)serializer.DeserializeObject(lastOfKind["json"].ToString()))["адресСобрания"] } }
+            };
+            bool worked;
+            if (bool.TryParse(useWorkedDebtorAddress, out worked) && worked)
+            {
+                DeptorDS.DeptorRow row = DeptorBO.GetById(debtorID, null).Deptor[0];
+                var factual = new AddressModel
+                {
+                    индекс = row["post_index2"] as string ?? "",
+                    субъект = new AddressField { id = "0", text = row["region2"] as string ?? "" },
+                    город = new AddressField { id = "0", text = row["city2"] as string ?? "" },
+                    улица = new AddressField { id = "0", text = row["a_address2"] as string ?? "" }
+                };
+                factual.полныйАдрес = CreateAddressString(factual);
+                addresses.Add(new Dictionary<string, object> { { "typeName", "Фактический адрес должника" }, { "address", factual } });
+            }
+            if (useManagementDebtorAddress)
+                addresses.Add(new Dictionary<string, object> { { "typeName", "Адрес органа управления должника" }, { "address", GetDebtorAddressModel(debtorID) } });
+            return serializer.Serialize(addresses);
+        }
+
+        /// <summary>The manager's reception hours: begin and end as "HH:mm" (empty when not set).</summary>
+        public static string GetDefaultReceptionTimeJson(Guid managerID)
+        {
+            ManagerDS.ManagerRow manager = ManagerBO.GetById(managerID, null).Manager[0];
+            return new JavaScriptSerializer().Serialize(new
+            {
+                begin = manager.Isreception_time_beginNull() ? "" : manager.reception_time_begin.ToString("HH:mm"),
+                end = manager.Isreception_time_endNull() ? "" : manager.reception_time_end.ToString("HH:mm")
+            });
+        }
+
+        /// <summary>
+        /// Stores the manager's reception hours, given as GetDefaultReceptionTimeJson returns them; longName, the
+        /// page's text of the hours, is not kept (the manager holds the times only).
+        /// </summary>
+        public static void SetDefaultReceptionTime(Guid managerID, string defaultAcceptanceTime, string longName)
+        {
+            var times = (Dictionary<string, object>)new JavaScriptSerializer().DeserializeObject(defaultAcceptanceTime);
+            DateTime begin, end;
+            DataAccess.Execute("UPDATE Manager SET reception_time_begin = @p1, reception_time_end = @p2 WHERE manager_id = @p0", null, managerID,
+                DateTime.TryParse(times["begin"] as string, out begin) ? (object)begin : DBNull.Value,
+                DateTime.TryParse(times["end"] as string, out end) ? (object)end : DBNull.Value);
+        }
+
         private static AddressModel GetAddress(Guid managerID)
         {
             AddressModel result = new AddressModel();
@@ -910,8 +1109,10 @@ namespace GALRIRIX.GARTARO.Model.Assembly
         /// Получение повестки для процедуры
         /// </summary>
         /// <param name="managerID"> Id арбитражного управляющего</param>
+        /// <param name="assemblyType">Only the meetings of this kind (None: all)</param>
+        /// <param name="manProcId">The procedure asking; its own meetings stay in the list</param>
         /// <returns></returns>
-        public static string GetProceduresAgenda(Guid managerID)
+        public static string GetProceduresAgenda(Guid managerID, AssemblyType assemblyType = AssemblyType.None, Guid manProcId = default(Guid))
         {
             JavaScriptSerializer jsSerializer = new JavaScriptSerializer();
             IDictionary<string,object> procAgendaMap = new Dictionary<string, object>();
@@ -924,6 +1125,8 @@ namespace GALRIRIX.GARTARO.Model.Assembly
                     IList<object> agenda = new List<object>();
                     foreach (AssemblyDS.AssemblyRow assembly in assemblies.Assembly)
                     {
+                        // With a kind given, only the meetings of that kind (the procedure's own included).
+                        if (assemblyType != AssemblyType.None && !Equals(assembly["type"], (int)assemblyType)) continue;
                         if (!string.IsNullOrEmpty(assembly.json))
                         {
                             var agendaProcedure = jsSerializer.Deserialize<Dictionary<string, object>>(assembly.json);

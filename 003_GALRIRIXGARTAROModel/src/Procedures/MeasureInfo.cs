@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 
 namespace GALRIRIX.GARTARO.Model.Procedures
 {
@@ -34,6 +35,25 @@ namespace GALRIRIX.GARTARO.Model.Procedures
         /// Из делопроизводства
         /// </summary>
         public bool ИзДелопроизводства { get; set; }
+
+        /// <summary>
+        /// Номер в списке мер (по порядку показа)
+        /// </summary>
+        public int Номер { get; set; }
+
+        /// <summary>
+        /// Исходящее письмо, которым принята мера (из делопроизводства): его номер и дата, id и получатель
+        /// </summary>
+        public string ДанныеОбИсходящем { get; set; }
+
+        public Guid IDИсходящего { get; set; }
+
+        public string НаименованиеПолучателя { get; set; }
+
+        /// <summary>
+        /// Входящие ответы на исходящее письмо
+        /// </summary>
+        public List<MeasureMailReply> Входящие { get; set; }
 
         #endregion
     }

@@ -17,9 +17,10 @@ Namespace BO
 
 
         ''' <summary>
-        ''' Открывает Word документ. Указанный файл должен существовать.
+        ''' Открывает Word документ. Указанный файл должен существовать. The optional flags are those
+        ''' of Word's Documents.Open.
         ''' </summary>
-        Public Shared Sub OpenWordDocument(ByVal file_name As String)
+        Public Shared Sub OpenWordDocument(ByVal file_name As String, Optional ByVal read_only As Boolean = False, Optional ByVal confirm_conversions As Boolean = False, Optional ByVal add_to_recent_files As Boolean = False, Optional ByVal revert As Boolean = False, Optional ByVal open_and_repair As Boolean = False, Optional ByVal password_document As String = "")
             ' Word is deliberately not quit here: the instance stays open and visible so the user
             ' can work with the document, and only the .NET reference to it is released.
             Dim msword As Object
@@ -46,7 +47,7 @@ Namespace BO
                     'opening doc file
                     log.Debug("Открывается документ")
 
-                    worddoc = msword.Documents.Open(file_name)
+                    worddoc = msword.Documents.Open(FileName:=file_name, ConfirmConversions:=confirm_conversions, ReadOnly:=read_only, AddToRecentFiles:=add_to_recent_files, PasswordDocument:=password_document, Revert:=revert, OpenAndRepair:=open_and_repair)
                     log.Debug("Документ открыт")
                     msword.Visible = True
                     worddoc.Activate()
@@ -72,7 +73,8 @@ Namespace BO
             End Try
         End Sub
 
-        Public Shared Sub PrintHtmlWordDocument(ByVal fileName As String)
+        ''' <summary>Prints the HTML file through Word; without the print dialog, on the default printer.</summary>
+        Public Shared Sub PrintHtmlWordDocument(ByVal fileName As String, Optional ByVal owner As IWin32Window = Nothing, Optional ByVal showPrintDialog As Boolean = True)
             Try
                 Dim msword As Object = CreateObject("Word.Application")
                 If msword Is Nothing Then
@@ -94,7 +96,7 @@ Namespace BO
 
                         log.Debug("Печать документа")
                         Dim printerDoalog As New PrintDialog()
-                        If printerDoalog.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                        If Not showPrintDialog OrElse printerDoalog.ShowDialog(owner) = Windows.Forms.DialogResult.OK Then
                             ' Sets the printer for this Word instance only.
                             ' DoNotSetAsSysDefault:=1 leaves the Windows default printer
                             ' unchanged.
@@ -169,6 +171,45 @@ Namespace BO
                 mssheel = Nothing
             End Try
         End Sub
+
+        ''' <summary>
+        ''' Пересохраняет документ Word в PDF (wdFormatPDF, 17); False, если Word этого не смог.
+        ''' </summary>
+        Public Shared Function TryConvertDocToPdf(ByVal doc_file_name As String, ByVal pdf_file_name As String) As Boolean
+            Dim msword As Object = Nothing
+            Dim worddoc As Object = Nothing
+            Try
+                msword = CreateObject("Word.Application")
+                worddoc = msword.Documents.Open(doc_file_name)
+                worddoc.SaveAs(pdf_file_name, 17)
+                Return True
+            Catch ex As Exception
+                log.Error("Ошибка при сохранении документа в PDF", ex)
+                Return False
+            Finally
+                Try
+                    If worddoc IsNot Nothing Then worddoc.Close()
+                    If msword IsNot Nothing Then msword.Quit()
+                Catch
+                End Try
+            End Try
+        End Function
+
+        ''' <summary>
+        ''' Shows a Word document as PDF only (read only): saved as PDF beside it and opened with the
+        ''' system's viewer; when Word can't convert it nothing is shown.
+        ''' </summary>
+        Public Shared Sub OpenDocumentInPDF(ByVal doc_file_name As String)
+            Dim pdf_file_name As String = IO.Path.ChangeExtension(doc_file_name, "pdf")
+            If TryConvertDocToPdf(doc_file_name, pdf_file_name) Then Process.Start(pdf_file_name)
+        End Sub
+
+        ''' <summary>
+        ''' Пересохраняет в PDF каждый документ (ключ) в свой файл (значение); False, если хоть один не удалось.
+        ''' </summary>
+        Public Shared Function TryConvertManyDocToPdf(ByVal files As IDictionary(Of String, String)) As Boolean
+            Return files.Aggregate(True, Function(converted, pair) TryConvertDocToPdf(pair.Key, pair.Value) AndAlso converted)
+        End Function
 
         ''' <summary>
         ''' Изменяет расширение html файла на .doc и пересохраняет его в word

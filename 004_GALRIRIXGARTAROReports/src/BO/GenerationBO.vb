@@ -42,6 +42,35 @@ Namespace BO
         End Sub
 
         ''' <summary>
+        ''' Opens an archived document. In a trial with the test manager a Word document is shown
+        ''' as PDF only.
+        ''' </summary>
+        Public Shared Sub OpenDocument(ByVal row_id As Guid, ByVal isTrial As Boolean, ByVal isTestManager As Boolean, ByVal read_only As Boolean, ByVal password_document As String)
+            Dim dataSource As DocumentArchiveDS = DocumentArchiveBO.GetByID(row_id)
+            If dataSource.DocumentArchive.Count = 0 Then Exit Sub
+            Dim row As DocumentArchiveDS.DocumentArchiveRow = dataSource.DocumentArchive(0)
+            If DocumentBO.GetById(row.document_id).Document(0).extend = "excel" Then
+                OpenDocument(row_id)
+                Exit Sub
+            End If
+            Dim manager_id = ManagerProcedureBO.GetByManProcId(row.manproc_id, Nothing).ManagerProcedure(0).manager_id
+            Dim fileName As String = GeneratorUtil.SaveDataDocumentToFolder(manager_id, row.document_id, GeneratorUtil.GenerateTmpFileName(row.document_name, True), row.document, row.zipped_data)
+            If isTrial AndAlso isTestManager Then
+                ComBO.OpenDocumentInPDF(fileName)
+            Else
+                ComBO.OpenWordDocument(fileName, read_only, password_document:=password_document)
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' GenerateDocument for the generator's own procedure, manager and debtor. A trial saves no
+        ''' free copy: the document is archived. A title, when given, names the document.
+        ''' </summary>
+        Public Shared Function GenerateDocument(ByVal action_id As Guid, ByVal document_id As Guid, ByVal gen As BaseGenerator, ByVal date_created As Date, ByVal param As InternalDS.PropsDataTable, ByVal copy_flag As Boolean, ByVal author_id As Guid, ByVal file_prefix As String, ByVal isTrial As Boolean, ByVal title As String) As Guid
+            Return GenerateDocument(gen.ManProcID, gen.ManagerID, gen.ProcedureID, action_id, document_id, gen.DeptorID, gen, date_created, param, copy_flag AndAlso Not isTrial, author_id, file_prefix, title)
+        End Function
+
+        ''' <summary>
         ''' Produces one document as Word, Excel or HTML. It either saves a copy where the user
         ''' chooses, returning Guid.Empty, or archives it and returns the new DocumentArchive id.
         ''' Guid.Empty also comes back on a refusal, a cancel or a caught I/O or access error.
@@ -57,11 +86,12 @@ Namespace BO
                                                 ByVal param As InternalDS.PropsDataTable, _
                                                 ByVal copy_flag As Boolean, _
                                                 ByVal author_id As Guid, _
-                                                Optional file_prefix As String = "") As Guid
+                                                Optional file_prefix As String = "", _
+                                                Optional title As String = "") As Guid
             Dim docDS As DocumentDS = DocumentBO.GetById(document_id)
             Dim document_row As DocumentDS.DocumentRow = docDS.Document(0)
 
-            Dim doc_name As String = NormalizeFileName(document_row.name, file_prefix)
+            Dim doc_name As String = If(String.IsNullOrEmpty(title), NormalizeFileName(document_row.name, file_prefix), title)
             Dim doc_type As Integer = document_row.type
 
             gen.Params.Clear()
@@ -298,7 +328,9 @@ Namespace BO
                                                 ByVal copy_flag As Boolean, _
                                                 ByVal author_id As Guid, ByVal isSomeContactInPackage As Boolean, _
                                                 ByVal isOpen As Boolean, _
-                                                Optional ByVal numDoc As Integer = 0) As List(Of Guid)
+                                                Optional ByVal numDoc As Integer = 0, _
+                                                Optional ByVal allowCopy As Boolean = True) As List(Of Guid)
+            copy_flag = copy_flag AndAlso allowCopy
             Dim documentGuids As New List(Of Guid)
             Dim documentId As Guid
             Dim documentDs As DocumentDS = DocumentBO.GetById(document_id)

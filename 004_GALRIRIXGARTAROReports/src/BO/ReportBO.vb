@@ -989,7 +989,7 @@ Public Class ReportBO
     Public Shared Sub PrintReestr(ByVal manproc_id As Guid, ByVal ReestrID As Guid, ByVal SortBy As String, _
                                   ByVal ReestrNo As String, ByVal ReestrTemplate As String, _
                                   ByVal FileName As String, ByVal save As Boolean, ByVal AuthorID As Guid, _
-                                  ByVal extension As String)
+                                  ByVal extension As String, Optional ByVal registry As GALRIRIX.GARTARO.Data.MailRegistryDS.MailRegistryRow = Nothing)
         Cursor.Current = Cursors.WaitCursor
         Try
             Dim xmldoc As XmlDocument
@@ -1006,10 +1006,10 @@ Public Class ReportBO
             Dim DeptorName As String = String.Empty
             Dim SecondManagerTitle_mailNo As String = String.Empty
             cnt = 1
-            Dim mds As GALRIRIX.GARTARO.Data.MailOutDS = MailOutBO.GetReestr(ReestrID)
+            Dim mds As GALRIRIX.GARTARO.Data.MailOutDS = If(registry Is Nothing, MailOutBO.GetReestr(ReestrID), MailOutBO.GetMailByMailRegistryID(manproc_id, ReestrID))
             If mds.MailOut.Count > 0 Then
 
-                Dim currMail As GALRIRIX.GARTARO.Data.MailOutDS.MailOutRow = MailOutBO.GetById(ReestrID).MailOut(0)
+                Dim sendDate As Object = If(registry Is Nothing, MailOutBO.GetById(ReestrID).MailOut(0)("send_date"), registry("send_date"))
                 Dim deptorDS As GALRIRIX.GARTARO.Data.DeptorDS = DeptorBO.GetById(mode.deptor_id, Nothing)
                 If procDS.Procedure.Count > 0 Then
                     secondManagerTitle = procDS.Procedure(0).managertitle
@@ -1024,9 +1024,9 @@ Public Class ReportBO
 
                 xmldoc = GeneratorUtil.CreateXmlHeader("", Guid.Empty)
                 rootNode = GeneratorUtil.GetXmlHeaderRoot(xmldoc)
-                If Not currMail.Issend_dateNull Then
-                    SecondManagerTitle_mailNo &= "от " & currMail.send_date.ToShortDateString
-                    appendTextNode(xmldoc, rootNode, "SendDate", currMail.send_date.ToShortDateString)
+                If Not IsDBNull(sendDate) Then
+                    SecondManagerTitle_mailNo &= "от " & CDate(sendDate).ToShortDateString
+                    appendTextNode(xmldoc, rootNode, "SendDate", CDate(sendDate).ToShortDateString)
                 End If
 
                 appendTextNode(xmldoc, rootNode, "ReestrNumber", ReestrNo)
@@ -1125,6 +1125,15 @@ Public Class ReportBO
         Finally
             Cursor.Current = Cursors.Default
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' The letters of a mail registry (mail_registry_id) printed as PrintReestr prints those of a registry
+    ''' letter (parent_id), headed by the registry's number and send date.
+    ''' </summary>
+    Public Shared Sub PrintMailRegistry(ByVal manproc_id As Guid, ByVal registry As GALRIRIX.GARTARO.Data.MailRegistryDS.MailRegistryRow, ByVal SortBy As String,
+                                        ByVal ReestrTemplate As String, ByVal FileName As String, ByVal save As Boolean, ByVal AuthorID As Guid, ByVal extension As String)
+        PrintReestr(manproc_id, registry.registry_id, SortBy, registry("registry_number").ToString(), ReestrTemplate, FileName, save, AuthorID, extension, registry)
     End Sub
 
     ''' <summary>

@@ -205,7 +205,26 @@ namespace GALRIRIX.GARTARO.WebForms.Helpers
 
         public static string MassRepaymentHtmlPath { get { return Path.Combine(FormsPath, "MassRepayment/index.html"); } }
 
+        // The pages of the manager's task list and of one task's details.
+        public static string ManagerTaskListHtmlPath { get { return Path.Combine(FormsPath, "ManagerTaskList/index.html"); } }
+
+        public static string ManagerTaskPropsHtmlPath { get { return Path.Combine(FormsPath, "ManagerTaskProps/index.html"); } }
+
         /// <summary>A page under the forms folder, given by its relative path.</summary>
+        public static string CommAssemblyIndex { get { return Path.Combine(FormsPath, "CommAssembly/index.html"); } }
+
+        public static string AssmblyWorkerIndex { get { return Path.Combine(FormsPath, "AssemblyWorker/index.html"); } }
+
+        public static string AssemblyDevelopersIndex { get { return Path.Combine(FormsPath, "AssemblyDevelopers/index.html"); } }
+
+        public static string CreditorMeetingNotification { get { return Path.Combine(FormsPath, "CreditorMeetingNotification/index.html"); } }
+
+        public static string CreditorsNotificationForm { get { return Path.Combine(FormsPath, "CreditorsNotification/index.html"); } }
+
+        public static string WorkersNotificationPath { get { return Path.Combine(FormsPath, "WorkersNotification/index.html"); } }
+
+        public static string PlanningSectionPath { get { return Path.Combine(FormsPath, "PlanningSection/index.html"); } }
+
         public static string GetPath(string relativePath)
         {
             return Path.Combine(FormsPath, relativePath);

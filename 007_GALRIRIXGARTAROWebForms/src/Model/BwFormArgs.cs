@@ -15,6 +15,10 @@ namespace GALRIRIX.GARTARO.WebForms.Model
 
         public string Data { get; set; }
 
+        public BwFormArgs()
+        {
+        }
+
         public BwFormArgs(Guid callbackId, string formName, string formOperation, string data)
         {
             CallbackId = callbackId;

@@ -204,7 +204,7 @@ Namespace Cases
                 cRow.author = CreditorClaims.GartaroState.CurrentUser2.Id
                 tblContact.Contact.AddContactRow(cRow)
                 ContactBO.Create(tblContact, Nothing)
-                CreditorClaims.Common.UpdateCntDocInfo(tblContact, "", _manProcId)
+                CreditorClaims.ContactLogger.LogContact(tblContact, "", _manProcId)
 
             Catch ex As Exception
 

@@ -71,22 +71,6 @@ Public Class RegistryCurController
                                  }) With {.IsVisibleText = True}
     End Function
 
-    Protected ReadOnly Property TypeDeptor() As BuilderMode
-        Get
-            ' The builder flag is tested first, so it takes precedence when the debtor is also
-            ' physical.
-            If GARTAROState.IsBuilderDeptor Then
-                Return BuilderMode.Builder
-            End If
-
-            If GARTAROState.IsPhysicalDeptor Then
-                Return BuilderMode.Physical
-            Else
-                Return BuilderMode.Standart
-            End If
-        End Get
-    End Property
-
     Public Overrides Function EnabledCommand(ByVal cmd As String) As Boolean
         Dim _enable As Boolean = GARTAROState.IsProcedureSelected
 
@@ -609,7 +593,7 @@ Public Class CreditorRegistryController
         If Not CreditorRow.Isnumber_lineNull Then
             column_claimNumberText = CreditorRow.number_line.ToString()
         End If
-        Dim form As New CreditorLineDialog(CreditorRow.registry_id, CreditorRow.queue, 0, column_claimNumberText)
+        Dim form As New CreditorEditDialog(CreditorRow.registry_id, CreditorRow.queue, 0, GARTAROState.ManProcId, column_claimNumberText)
         If form.ShowDialog() = DialogResult.OK Then
             DoCommand("Refresh")
         End If

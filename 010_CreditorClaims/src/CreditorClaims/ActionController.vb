@@ -424,7 +424,7 @@ Public Class ActionController
     Public Shared Sub ToggleActionStatus(row As ViewDocumentsDS.ViewDocumentsRow, manProcId As Guid)
         Try
             If Common.g_IsEnterprise Then
-                Dim g As ProjectGroup = ProjectGroupController.Instance.GetByManProcId(manProcId)
+                Dim g As GARTARO.Domain.ProjectGroup = ProjectGroupController.Instance.GetByManProcId(manProcId)
                 If Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, g, CommonEmployer.Update) Then
                     Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
                     Return

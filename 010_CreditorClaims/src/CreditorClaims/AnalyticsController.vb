@@ -7,7 +7,7 @@ Imports GALRIRIX.GARTARO.Analytics
 Imports GALRIRIX.GARTARO.Analytics.API
 Imports GALRIRIX.GARTARO.Analytics.Forms
 Imports GALRIRIX.GARTARO.Common
-Imports GALRIRIX.GARTARO.Common.CS.DataMap
+Imports GALRIRIX.Common.DataMap
 Imports GALRIRIX.GARTARO.Data
 Imports GALRIRIX.GARTARO.Data.BO
 Imports GALRIRIX.GARTARO.Reports.BO
@@ -391,7 +391,7 @@ Public Class AnalyticsController
 	''' the control hidden by ShowInRightPanel is shown again.
 	''' </summary>
 	Private Sub OnRequestHasBeenSent(sender As Object, e As Integer)
-		TaskScheduler.Instance.TaskCheckQueries.DoQueries()
+		TaskScheduler.Instance.TaskCheckQueries.RunNow()
 		Dim childControl = CType(sender, RequestBrowserPage)
 		GARTAROState.MainForm.pnlRightBottom.Controls.Remove(childControl)
 		GARTAROState.MainForm.pnlRightBottom.Controls(0).Show()

@@ -311,7 +311,7 @@ Namespace CreditorClaims
                     Log.WarnFormat("AssemblyController внутри UpdateMemberInfo - начали обновлять данные контрагента")
                     ContactBO.Update(contactData, contactRow, Nothing, Nothing)
                     'Запись реестр событий
-                    ContactLogger.LogEvent(contactData, "Изменена запись ", GARTAROState.ManProcId)
+                    ContactLogger.LogContact(contactData, "Изменена запись ", GARTAROState.ManProcId)
                     Log.WarnFormat("AssemblyController внутри UpdateMemberInfo - закончили обновлять данные контрагента")
 
                 End If
@@ -947,8 +947,8 @@ Namespace CreditorClaims
             Dim result As String
             Dim date1Members As Date = JsonConvert.DeserializeObject(Of Date)(dateMembers)
             If GARTAROState.IsBuilderDeptor Then
-                result = JsonDBFactory.GetCreditorsBuildersForMembersAsJson(GARTAROState.ManProcId, date1Members)
-            Else : result = JsonDBFactory.GetCreditorsThirdStageForMembersAsJson(GARTAROState.ManProcId, date1Members)
+                result = JsonDBFactory.GetCreditorsBuildersForMembers(GARTAROState.ManProcId, date1Members)
+            Else : result = JsonDBFactory.GetCreditorsThirdStageForMembers(GARTAROState.ManProcId, date1Members)
             End If
             Return result
 
@@ -1666,6 +1666,13 @@ Namespace CreditorClaims
             Next
 
             Return participants
+        End Function
+
+        ''' <summary>
+        ''' Данные для страницы уведомления: выбранные получатели и флаги её модели (пакетно, подпись АУ)
+        ''' </summary>
+        Public Function GetMeetingMembersJson(ByVal participants As List(Of ModelMeetingParticipantForMeetingNotification), ByVal package As Boolean, ByVal addSignature As Boolean) As String
+            Return JsonConvert.SerializeObject(New With {.выбранныеКредиторы = participants, .генерироватьПакетно = package, .добавитьПодписьАУ = addSignature})
         End Function
 
         ''' <summary>

@@ -48,7 +48,7 @@ Public Class BiddingDatamartExporter
         ' loaded above. Cash and VAT objects are dropped here even though the user selected them.
         selectedRows = selectedRows.Where(Function(row) Not IsPicturesGroup(row))
         If EnsureDataMartAccepted() Then
-            Dim client As New Client(Settings.Instance.DatamartAPILink)
+            Dim client As New gartaro.datamart.Client(Settings.Instance.DatamartAPILink)
             Dim recipients As New ExposureRecipients
             If IsAccessDatamart(client) Then
                 recipients.SelectedPro = GetDatamartSelectedPro(client)
@@ -154,7 +154,7 @@ Public Class BiddingDatamartExporter
         Return result
     End Function
 
-    Private Function IsAccessDatamart(ByVal client As Client) As Boolean
+    Private Function IsAccessDatamart(ByVal client As gartaro.datamart.Client) As Boolean
         Dim datamartAuthHelper As New DatamartAuthHelper(DB.g_Connection)
         Dim managerId = GartaroState.Manager_ID
         ' Password login is used when it is available. Otherwise the license id and contract
@@ -174,7 +174,7 @@ Public Class BiddingDatamartExporter
         Return False
     End Function
 
-    Private Function GetDatamartSelectedPro(client As Client) As List(Of ExposureRecipientPro)
+    Private Function GetDatamartSelectedPro(client As gartaro.datamart.Client) As List(Of ExposureRecipientPro)
         Try
             ' Any failure is logged and returns Nothing. ShowDatamartSettings treats Nothing the
             ' same as an empty organizer list.
@@ -370,7 +370,7 @@ Public Class BiddingDatamartExporter
         ' With no debts there is nothing to match, and no update is written.
         If debtors.Count = 0 Then Return
 
-        For Each debtor In debtors
+        For Each debtor As ItemsForBiddingDS.DebtorsDebtRecepientsRow In debtors
             If rows.FirstOrDefault(Function(row) row.item_id = debtor.ID) IsNot Nothing Then
                 Dim recepientDebtor As New ExposureRecipients
                 recepientDebtor.ToAll = debtor.recepients_to_all

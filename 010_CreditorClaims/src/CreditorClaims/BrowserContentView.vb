@@ -22,7 +22,7 @@ Namespace CreditorClaims
 Partial Public MustInherit Class BrowserContentView
     Inherits ArbitratorMenu
 
-    Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.IView, ILog, IAlert
+    Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.IView, ILog, IAlert, IBridge
 
     Private Shared _optimizationLog As log4net.ILog = GALRIRIX.GARTARO.Common.OptimizationLog.Log
 
@@ -133,7 +133,7 @@ Partial Public MustInherit Class BrowserContentView
     ''' <summary>
     ''' Always True; page scripts can call it through ObjectForScripting.
     ''' </summary>
-    Public Function IsGARTARO() As Boolean
+    Public Function IsGARTARO() As Boolean Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.IView.IsGARTARO
         Return True
     End Function
 

@@ -23,6 +23,23 @@ Public Class ControllerBase2
 
     Public Property SectionName As String = String.Empty
 
+    ''' <summary>The kind of the current debtor: builder, citizen or other.</summary>
+    Protected ReadOnly Property TypeDeptor() As BuilderMode
+        Get
+            ' The builder flag is tested first, so it takes precedence when the debtor is also
+            ' physical.
+            If GARTAROState.IsBuilderDeptor Then
+                Return BuilderMode.Builder
+            End If
+
+            If GARTAROState.IsPhysicalDeptor Then
+                Return BuilderMode.Physical
+            Else
+                Return BuilderMode.Standart
+            End If
+        End Get
+    End Property
+
     Public ReadOnly Property GARTAROState As GartaroState
         Get
             Return CType(View.State, GartaroState)

@@ -118,7 +118,7 @@ Partial Public Class CreditorClaimForm
             ' This is set before LoadBrowser so that window.external in the page reaches this form
             ' from the first script.
             UcCreditor1.webBrowser.ObjectForScripting = Me
-            UcCreditor1.PathToIndex = WebForms.Helpers.PathHelper.RegistryIndex
+            UcCreditor1.PathToIndex = GALRIRIX.GARTARO.WebForms.Helpers.PathHelper.RegistryIndex
             UcCreditor1.LoadBrowser()
         Catch ex As Exception
             ' Any failure while loading closes the dialog instead of leaving it half filled.

@@ -519,7 +519,7 @@ Partial Public Class CreditorClaimForm
         End If
 
         Dim ds As New AccountDS
-        Dim f As New RepaymentForm(hist_id, SenderId, _buildingId, ds, _projectGroup)
+        Dim f As New ClaimHistoryDialog(hist_id, SenderId, Nothing, ds, _claimId, Guid.Empty)
 
         If f.ShowDialog = DialogResult.OK Then
             LoadClaimHistory()

@@ -178,7 +178,7 @@ Partial Public Class CreditorClaimForm
         Return CreditorContactMapper.SearchContactsJson(query, True)
     End Function
 
-    Public Function SetContactId(json As String) As String
+    Public Function SetContactId(json As String) As String Implements IExternalCreditor.SetContactId
         Dim data As Dictionary(Of String, Object) = CType((New JavaScriptSerializer).DeserializeObject(json), Dictionary(Of String, Object))
         Dim id As String = data("id").ToString
         Dim name As String = data("shortname").ToString

@@ -118,7 +118,7 @@ Partial Public Class CreditorClaimForm2
     Private _logDetails As String = String.Empty
     Private _caseBookId As Guid = Guid.Empty
     Private _claimSumValue As Double = 1
-    Private _isForced As Boolean = False
+    Friend _isForced As Boolean = False
     Private _itemListData As ItemListDS = New ItemListDS()
     Private _itemInfos As List(Of GALRIRIX.GARTARO.Model.ItemInfo.ItemInfo) = New List(Of GALRIRIX.GARTARO.Model.ItemInfo.ItemInfo)
     Private _collateralId As Guid = Guid.Empty

@@ -26,7 +26,7 @@ Partial Public Class CreditorClaimForm2
         Dim contactId As Guid
         Dim claimsData As New CreditorRegistryDS
         Dim newGroupId = Guid.NewGuid()
-        contactId = GetCreditorContactId()
+        contactId = GetContactIdForClaim()
         If contactId = Guid.Empty AndAlso Not row Is Nothing AndAlso Not row.Is_contact_idNull() Then
             contactId = row._contact_id
         End If

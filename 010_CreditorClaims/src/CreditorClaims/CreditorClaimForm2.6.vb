@@ -381,7 +381,7 @@ Partial Public Class CreditorClaimForm2
             If cbInclude.Checked Then
                 ' A blank number greater than zero takes priority; zero or below falls back to the
                 ' next creditor number in the queue.
-                Dim creditor_no As Long = GetBlank(contact) 'сначала попробуем взять номер бланка
+                Dim creditor_no As Long = FindCreditorNumber(contact) 'сначала попробуем взять номер бланка
                 If creditor_no > 0 Then
                     registry_row.creditor_no = creditor_no 'если номер бланка существует, то берем его
                 Else

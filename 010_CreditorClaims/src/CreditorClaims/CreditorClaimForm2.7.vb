@@ -55,7 +55,7 @@ Namespace CreditorClaims
             tabMain.SelectedTab = IIf(Not _isPayerFromClaim AndAlso IsNew AndAlso ContactId = Guid.Empty, tbpCreditor, tbpGeneral)
             ' Called directly so the tab logic runs even when the assigned tab was already
             ' selected and no selection change is raised.
-            Me.OnTabSelected(Nothing, Nothing)
+            Me.OnMainTabChanged(Nothing, Nothing)
 
             Dim creditorClaimTable = _registryData.CreditorClaim
 

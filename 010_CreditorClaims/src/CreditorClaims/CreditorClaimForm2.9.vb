@@ -120,7 +120,7 @@ CREATE_NEW_CONTACT:
                 linkCreditor.SetValue(contactName, m_contactIdText)
             End If
 EXIT_METHOD:
-            RefreshComparisonContractor()
+            RefreshCreditorInfo()
             _contactData = Nothing
             Return ""
         End Function
@@ -428,7 +428,7 @@ EXIT_METHOD:
             End Try
             m_res = LicenseChecker.GetProcedureState(Me.ManprocId)
             If m_res = ValidationState.ReadOnlyState Then
-                Global.Client.MyComputer2.Forms.FormProcedureReadonlyMessage.Show(Me)
+                ReadOnlyMessageForm.ShowOwned(Me)
                 Exit Sub
             End If
             If m_res = ValidationState.WarningState Then

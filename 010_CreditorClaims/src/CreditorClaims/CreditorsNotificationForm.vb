@@ -29,7 +29,7 @@ Namespace CreditorClaims
     ''' IExternalPacketCreditorsNotification members, and data is exchanged as JSON.
     ''' </summary>
     Public Class CreditorsNotificationForm
-        Implements IExternalPacketCreditorsNotification, IUserPermissionChecker, IPdfForm
+        Implements IExternalPacketCreditorsNotification, IUserPermissionChecker
 
         Private ReadOnly Property AppState As GartaroState
             Get
@@ -152,7 +152,7 @@ Namespace CreditorClaims
 
 #Region "Свойства"
 
-        Public Property ImageDictionary As Dictionary(Of String, ImageWithSizeInfo) Implements IPdfForm.ImageDictionary
+        Public Property ImageDictionary As Dictionary(Of String, ImageWithSizeInfo)
             Get
                 ' Loaded lazily. When the manager has no signature, the dictionary stays empty and
                 ' the manager is read again on the next access.
@@ -609,7 +609,7 @@ Namespace CreditorClaims
 
         Public Function GetLastMailOutNumber() As String Implements IExternalPacketCreditorsNotification.GetLastMailOutNumber
             Try
-                Dim timep As Common.ITimeProvider = New Common.SimpleTimeProvider
+                Dim timep As GALRIRIX.Common.ITimeProvider = New GALRIRIX.Common.SimpleTimeProvider
                 Dim notifnumber As Long = MailOutBO.GetNextMailNumberSimply(_ManagerProcedureId) - 1L
                 Dim notifamount As Long = MailOutBO.GetCountMail(_ManagerProcedureId)
                 Dim notifamountYear As Long = MailOutBO.GetCountMailInYear(_ManagerProcedureId, timep)

@@ -242,9 +242,9 @@ Public Class DebtorDebtBridge
             Return datamartHelper.TryAuthByPassword(client, GartaroState.Manager_ID)
         End If
 
-        ' Token login identifies the caller by the license id and this computer's GUID.
+        ' Token login identifies the caller by the license id and the contract number as token.
         Dim licenseID As String = LicenseService.License.license_id
-        Dim managerID As String = StartupModule.PendingConfig.CurrentComputerGUID
+        Dim managerID As String = StartupModule.PendingConfig.ContractNumber
 
         Return datamartHelper.TryAuthByTokenWithManagerData(client, GartaroState.Manager_ID, licenseID, managerID)
     End Function

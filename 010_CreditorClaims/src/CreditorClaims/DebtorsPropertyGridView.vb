@@ -36,7 +36,7 @@ Public Class DebtorsPropertyGridView
     ''' </summary>
     Public Overrides Property Controller As IController
         Get
-            Return DebtorsPropertyControllerInstance
+            Return MassaDeptorsPropertyController.DebtorsPropertyControllerInstance
         End Get
         Set(value As IController)
             MyBase.Controller = value

@@ -109,7 +109,7 @@ Partial Public Class DocumentGenerationForm
         Dim paramSets As New ArrayList
         Dim docParams As New ArrayList
         Dim assemblyParams As New ArrayList
-        Dim assemblyType As GALRIRIX.GARTARO.Data.DocumentDS.AssemblyTypeRow = GALRIRIX.GARTARO.Data.BO.DocumentBO.GetAssemblyTypeByDocumentGroup(templateId)
+        Dim assemblyType As GALRIRIX.GARTARO.Data.BO.AssemblyType = GALRIRIX.GARTARO.Data.BO.DocumentBO.GetAssemblyTypeByDocumentGroup(templateId)
         Dim agendaList = GALRIRIX.GARTARO.Data.DBCommon.GetListAgendaByDocID(New GALRIRIX.GARTARO.Data.BO.AssemblyBO.AgendaItem() {}, templateId)
         'Фильтруем повесточки по выделенному пункту в бюллетене
         Dim selectedAgenda As New ArrayList

@@ -5,6 +5,7 @@ Imports GALRIRIX.GARTARO.Domain
 
 Imports GALRIRIX.GARTARO.UIBase
 Imports GALRIRIX.GARTARO.Common
+Imports GALRIRIX.GARTARO.Common.Validation
 Imports GALRIRIX.GARTARO.Data.DBCommon
 Imports GALRIRIX.GARTARO.Common.Util
 Imports GALRIRIX.GARTARO.Reports

@@ -230,11 +230,11 @@ Partial Public Class DocumentGenerationForm
                 VariableInitialized = True
             End If
             If Not doc.Isr_nameNull AndAlso Not VariableInitialized Then
-                dic = ParamBO.GetByParamId(doc.r_name)
+                dic = ParamBO.GetByParamId(New Guid(doc.r_name))
                 userPropField = dic.Params(0).datasource.ToLower + "." + dic.Params(0).dataname.ToLower
             End If
             If Not doc.Isr_addrNull AndAlso Not VariableInitialized Then
-                dic = ParamBO.GetByParamId(doc.r_addr)
+                dic = ParamBO.GetByParamId(New Guid(doc.r_addr))
                 deptorPropField = dic.Params(0).datasource.ToLower + "." + dic.Params(0).dataname.ToLower
             End If
 

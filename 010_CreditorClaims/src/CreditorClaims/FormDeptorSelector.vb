@@ -26,21 +26,21 @@ Public Class DeptorSelectorForm
         _ownerControl = ownerControl
     End Sub
 
-    Public Property Controller() As UIBase.IController Implements UIBase.IView.Controller
+    Public Property Controller() As IController Implements IView.Controller
         Get
             Return _controller
         End Get
-        Set(ByVal Value As UIBase.IController)
+        Set(ByVal Value As IController)
             ' Only a SelectorController is accepted; other types throw InvalidCastException.
             _controller = CType(Value, SelectorController)
         End Set
     End Property
 
-    Public Property State() As UIBase.IState Implements UIBase.IView.State
+    Public Property State() As IState Implements IView.State
         Get
             Return _state
         End Get
-        Set(ByVal Value As UIBase.IState)
+        Set(ByVal Value As IState)
             _state = CType(Value, SelectorState)
         End Set
     End Property

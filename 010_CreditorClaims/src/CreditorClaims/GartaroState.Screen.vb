@@ -86,6 +86,12 @@ Partial Public Class GartaroState
     End Property
 
     Public Property CurrentSection As String = String.Empty
+    ''' <summary>The section the main window shows (CurrentSection of the program's state).</summary>
+    Public Shared ReadOnly Property ActiveSection As String
+        Get
+            Return CType(GALRIRIX.GARTARO.UIBase.GARTAROBaseController.Instance.View.State, GartaroState).CurrentSection
+        End Get
+    End Property
     Public Property ProcedureID As Guid
     Public Property DebtorID As Guid
     Public Property ProjectGroup As GARTARO.Domain.ProjectGroup

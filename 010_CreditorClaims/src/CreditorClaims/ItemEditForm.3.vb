@@ -128,7 +128,7 @@ Partial Public Class ItemEditForm
     ''' </summary>
     Private Function GetExposureRecipients() As List(Of ExposureRecipientPro)
         Try
-            Dim a_client = New Client(Settings.Instance.DatamartAPILink)
+            Dim a_client = New gartaro.datamart.Client(Settings.Instance.DatamartAPILink)
             Dim l_auth = New DatamartAuthHelper(DB.g_Connection)
 
             If l_auth.TryAuthBySettings(a_client, GartaroState.Manager_ID, LicenseService.License.license_id, StartupModule.PendingConfig.ContractNumber, GALRIRIX.GARTARO.Common.Common.g_IsEnterprise) Then

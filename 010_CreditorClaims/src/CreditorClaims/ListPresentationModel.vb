@@ -55,9 +55,9 @@ Namespace CreditorClaims
                     Case "ActionGroupSection"
                         ActionController.Create(Me._currentController.View)
                     Case "RegistrySection"
-                        RegistryController.CreateInstance(Me._currentController.View)
+                        RegistryClaimController.CreateInstance(Me._currentController.View)
                     Case "RegistryClaimSection"
-                        RegistryController.CreateInstance(Me._currentController.View)
+                        RegistryClaimController.CreateInstance(Me._currentController.View)
                     Case "RegistryCreditorSection"
                         RegistryCreditorController.Create(Me._currentController.View)
                     Case "MailSection"
@@ -98,7 +98,7 @@ Namespace CreditorClaims
                     Case "MassaAllSectionByList"
                         ItemController.CreateInstance(Me._currentController.View)
                     Case "MassaDeptorsPropertySection"
-                        MassaDeptorsController.CreateInstance(Me._currentController.View)
+                        MassaDeptorsPropertyController.CreateInstance(Me._currentController.View)
                     Case "FASection"
                         FinancialAnalysisHost.CreateInstance(Me._currentController.View)
                     Case "AccountingSection"
@@ -144,7 +144,7 @@ Namespace CreditorClaims
                     Case "RegistryCreditorCurSection"
                         CreditorRegistryController.CreateInstance(Me._currentController.View)
                     Case "RegistryClaimBuildingsSection"
-                        ClaimBuildingsController.CreateInstance(Me._currentController.View)
+                        RegistryClaimBuildingsController.CreateInstance(Me._currentController.View)
                     Case "RegistryCreditorBuildingsSection"
                         RegistryCreditorBuildingsController.CreateInstance(Me._currentController.View)
                     Case "RegistryObjectBuildingsSection"

@@ -396,7 +396,7 @@ Partial Public Class MainMenuController
         If man.Manager.Count > 0 Then
             ' The name is built in the order last, first, middle name.
             Dim ArbitrManagerName As String = String.Format("{0} {1} {2}", man.Manager.Item(0).lastname, man.Manager.Item(0).firstname, man.Manager.Item(0).middlename)
-            Dim ImportProcedure As New FormImportProcedure(ProductInfo.ProductRelease, GARTAROState.DebtorID, CreditorClaims.GartaroState.Manager_ID, CreditorClaims.GartaroState.DBMasterVersion.Version.ToString, CreditorClaims.GartaroState.CurrentUser2, ArbitrManagerName)
+            Dim ImportProcedure As New FormImportProcedure(ProductInfo.ProductRelease, GARTAROState.DebtorID, CreditorClaims.GartaroState.Manager_ID, CreditorClaims.GartaroState.DBMasterVersion.Version.ToString, ArbitrManagerName)
             ImportProcedure.ShowDialog()
             ' The program switches procedures only when the form returns an imported procedure.
             ' The read-only state is then set up again for the new manager and procedure.

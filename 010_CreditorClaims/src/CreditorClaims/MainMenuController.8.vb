@@ -687,7 +687,7 @@ L:      DoCommand(GARTAROState.CurrentSection)
 
     Public Sub OpenAccountingAllSection()
         GARTAROState.CurrentSection = "AccountingAllSection"
-        GARTAROBaseController.m_Inst = New AccountingAllSectionController(Me.View)
+        GARTAROBaseController.m_Inst = New AccountingListController(Me.View)
 
         GARTAROState.CurrentAccountingMode = "AccountingAllSection"
         ' Accounting subsections set both modes, so the Accounting and Cash operations sections

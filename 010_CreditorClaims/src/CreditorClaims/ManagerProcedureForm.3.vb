@@ -398,7 +398,7 @@ Partial Public Class ManagerProcedureForm
     End Sub
 
     Private Sub ShowNewProcedure()
-        Dim proceduresDs = ProcedureBO.GetAllExceptOld()
+        Dim proceduresDs = ProcedureBO.GetAll()
         Dim managerDs = ManagerBO.GetById(Me._managerId)
         If managerDs.Manager.Rows.Count > 0 Then
             Dim managerRow As ManagerDS.ManagerRow = managerDs.Manager(0)
@@ -536,7 +536,7 @@ Partial Public Class ManagerProcedureForm
             ' folder already exists, so files are never moved into it. It then returns without the
             ' general save below.
             If Me._formMode = DialogType.Merge AndAlso Me._isMeasuresLoaded Then
-                UpdateProcedureRow(manproc)
+                FillProcedureRow(manproc)
 
                 Dim deptor_path As String = FileStorageBO.GetProcedureFolderPath(manproc.manager_id,
                                                                                  manproc.deptor_id,
@@ -577,12 +577,12 @@ Partial Public Class ManagerProcedureForm
             ' A Rosreestr contact is created only when the tab has an INN but no contact id yet.
             If Me._additionalTab.Rosreestr.ContactId = Guid.Empty AndAlso Not String.IsNullOrEmpty(Me._additionalTab.Rosreestr.INN) Then
                 'Создаем контакт-Росреестр
-                CreateRosreestrContact(Me._additionalTab.Rosreestr)
+                FindOrCreateContact(Me._additionalTab.Rosreestr)
             End If
 
             Dim TRN As System.Data.IDbTransaction = DB.g_Connection.BeginTransaction(System.Data.IsolationLevel.ReadCommitted)
 
-            manproc = UpdateProcedureRow(manproc)
+            manproc = FillProcedureRow(manproc)
             ' Holds the id as it was before Create replaces _manProcId, so the move steps below
             ' receive both the previous and the new procedure id.
             Dim ProjectGroupId As Guid = _manProcId
@@ -606,7 +606,7 @@ Partial Public Class ManagerProcedureForm
 
                 Try
                     ' A failure to create accounts only warns, and the procedure stays saved.
-                    Create_Accounts(ProjectGroupId, _manProcId)
+                    CreateDefaultAccounts(ProjectGroupId, _manProcId)
                 Catch ex As Exception
                     _log.Error("Ошибка при создании счетов учета", ex)
                     Alert.Warning(Me, "Ошибка при создании счетов учета")
@@ -627,7 +627,7 @@ Partial Public Class ManagerProcedureForm
                 If _isGeneralTabLoaded OrElse _isTeamTabLoaded OrElse _isPublishTabLoaded OrElse _isAppealsLoaded Then
                     CopySubsidiaryData(ProjectGroupId, _manProcId)
                 End If
-                MoveRelatedData(ProjectGroupId, _manProcId)
+                CopyAttachedFiles(ProjectGroupId, _manProcId)
             End If
 
             Try

@@ -477,7 +477,7 @@ Namespace CreditorClaims
                 End If
             Next
 
-            _measures = (From e4 In _measures Order By e4.СодержаниеМеры Ascending, e4.ДатаМеры).ToList
+            _measures = (From e4 In _measures Order By e4.ПринятаяМера Ascending, e4.ДатаПринятойМеры).ToList
 
             _managerProcedureData.ManagerProcedure(0).measure = New System.Web.Script.Serialization.JavaScriptSerializer().Serialize(Me.ToReportItems(_measures))
         End Sub
@@ -548,7 +548,7 @@ Namespace CreditorClaims
             ' Own measures are numbered first, and document measures continue the count. With 3
             ' own and 2 document measures, the numbers are 1, 2, 3 and then 4, 5.
             _appealsBindingSource.Clear()
-            _measures = (From e4 In _measures Order By e4.СодержаниеМеры Ascending, e4.ДатаМеры).ToList
+            _measures = (From e4 In _measures Order By e4.ПринятаяМера Ascending, e4.ДатаПринятойМеры).ToList
 
             shMeas = 1
 
@@ -557,14 +557,14 @@ Namespace CreditorClaims
                 shMeas += 1
             Next
 
-            _measures.ForEach(AddressOf Me.OnMeasureAdded)
+            _measures.ForEach(AddressOf _appealsBindingSource.Add)
 
             For Each meas In _documentMeasures
                 meas.Номер = shMeas
                 shMeas += 1
             Next
 
-            _documentMeasures.ForEach(AddressOf Me.ChangeMeasure)
+            _documentMeasures.ForEach(AddressOf _appealsBindingSource.Add)
 
             Me.MeasureList.UpdateMeasureList(_appealsBindingSource)
             MeasureList.UpdateLayout()
@@ -584,13 +584,13 @@ Namespace CreditorClaims
                 Me._appealsBindingSource.Clear()
                 ' Numbering is 1-based and follows the sorted order, so it changes when content or
                 ' date changes.
-                Me._measures = (From e4 In _measures Order By e4.СодержаниеМеры Ascending, e4.ДатаМеры).ToList
+                Me._measures = (From e4 In _measures Order By e4.ПринятаяМера Ascending, e4.ДатаПринятойМеры).ToList
                 For i As Integer = 0 To _measures.Count - 1
                     _measures(i).Номер = i + 1
                 Next
 
-                _measures.ForEach(AddressOf Me.OnMeasureRemoved)
-                _documentMeasures.ForEach(AddressOf Me.OnMeasureChanged)
+                _measures.ForEach(AddressOf _appealsBindingSource.Add)
+                _documentMeasures.ForEach(AddressOf _appealsBindingSource.Add)
             Catch e As Exception
                 Throw New BOException("Ошибка при получении мер по обеспечению сохранности", e)
             End Try

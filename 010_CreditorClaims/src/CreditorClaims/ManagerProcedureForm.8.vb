@@ -419,7 +419,7 @@ Partial Public Class ManagerProcedureForm
     ''' the window really closes.
     ''' </summary>
     Private Sub OnRefreshRequested(sender As Object, e As EventArgs) Handles Me.Closed
-        OnFormClosed()
+        UnsubscribeEvents()
     End Sub
 
     Private Sub HandleContextMenuRequest(sender As Object, e As HtmlElementEventArgs)

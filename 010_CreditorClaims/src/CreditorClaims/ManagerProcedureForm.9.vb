@@ -187,6 +187,15 @@ Partial Public Class ManagerProcedureForm
         End Sub
     End Class
 
+    ''' <summary>Opens the dialog the page names and returns its answer for the page (FormOpenContext).</summary>
+    Private Function OpenFormAndGetStringData(formName As String) As String
+        Dim context As New FormOpenContext With {.Args = New GALRIRIX.GARTARO.WebForms.Model.BwFormArgs(Guid.Empty, formName, String.Empty, String.Empty),
+            .ResultArgs = New GALRIRIX.GARTARO.WebForms.Model.BwFormArgs(Guid.Empty, formName, String.Empty, String.Empty),
+            .WorkArgs = New DoWorkEventArgs(Nothing), .Owner = Me}
+        context.ProcessFormRequest()
+        Return context.ResultJson
+    End Function
+
 #Region "Внешние лист. Нужно свойства обрабатывать"
     Private Enum ProcedureAction2
         NewProcedure = 1

@@ -130,7 +130,7 @@ Public Class ManagerSearchBridge
             If String.IsNullOrEmpty(LicenseService.License.trial_date_start) And ManagerBO.GetManagersCount() > 1 Then
                 safManagerSearchForm.Visible = False
                 Dim frmMess As New KeyRenewalForm(safLicenseAPI)
-                frmMess.Z(safManagerSearchForm)
+                frmMess.ShowDialog(safManagerSearchForm)
                 safIsManagerCreated = False
             End If
         End If

@@ -137,7 +137,7 @@ Namespace CreditorClaims
                 Alert.Warning(Me, "Для создания погашений требований необходимо наличие учётной группы средств АУ под названием ""Собственные средства АУ"". Обратитесь в тех. поддержку, чтобы её добавить.")
                 Return
             End If
-            If Not _massPaymentBO.CheckIfManagerAccountGroupExists(_AMArbitrManagerID) Then
+            If Not _massPaymentBO.CheckIfDebtorAccountGroupExists(_AMArbitrManagerID) Then
                 Alert.Warning(Me, "Для создания погашений требований необходимо наличие учётной группы средств должника под названием ""Основной"". Обратитесь в тех. поддержку, чтобы её добавить.")
                 Return
             End If

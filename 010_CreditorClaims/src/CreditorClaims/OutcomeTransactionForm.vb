@@ -314,7 +314,7 @@ Namespace CreditorClaims
             Dim arbitrRow As CreditorRegistryDS.CreditorClaimRow
             If Not row.Iscur_claim_idNull() Then
 
-                arbitrRow = CreditorClaimBO.GetById(row.cur_claim_id, Nothing)
+                arbitrRow = CreditorClaimBO.GetById(row.cur_claim_id, Nothing).CreditorClaim.FindByclaim_id(row.cur_claim_id)
                 If arbitrRow IsNot Nothing Then
                     Select Case arbitrRow._queue
                         Case 11
@@ -504,8 +504,8 @@ Namespace CreditorClaims
         End Sub
 
         Public Function NewBankAccount() As Boolean Implements IAccountTransactionOutcome.NewBankAccount
-            Dim dlg = New BankAccountDialog(CurrentState.DebtorID, DeptorAccountBO.GetByDeptorId(CurrentState.DebtorID),
-                                          Nothing, True, False, Guid.Empty, Me.m_manProcId)
+            Dim dlg = New Global.GARTARO.Data.CS.Debtor.Forms.FormDebtorAccount(LicenseService.License.license_id, GartaroState.MaxSupportDate, New DebtorAccountBridge,
+                                          DeptorAccountBO.GetByDeptorId(CurrentState.DebtorID), Me.m_manProcId, CurrentState.DebtorID, True)
             Return dlg.ShowDialog(Me) = 1
         End Function
     End Class

@@ -1522,7 +1522,7 @@ Namespace CreditorClaims
                 ' Names are compared after NormalizeFileName, so a change that does not alter the
                 ' folder name moves nothing.
                 If (Util.NormalizeFileName(fullFileNameOldDebtor) <> Util.NormalizeFileName(fullFileNameNewDebtor)) Then
-                    Dim debtorMangProcs = ManagerProcedureBO.GetByDeptorId(deptor_row.deptor_id, Nothing)
+                    Dim debtorMangProcs = ManagerProcedureBO.GetByDeptorId(deptor_row.deptor_id, CType(Nothing, IDbTransaction))
 
                     ' Folders are renamed for every procedure of this debtor, under every manager,
                     ' not only the current one.

@@ -251,5 +251,12 @@ Namespace CreditorClaims
         Public Sub New(ByVal view As IView)
             MyBase.New(view)
         End Sub
+
+        ''' <summary>The procedure's inventory record (a new blank one while it has none).</summary>
+        Public Overrides ReadOnly Property Adapter As GALRIRIX.GARTARO.Model.Base.BaseAdapter
+            Get
+                Return New GALRIRIX.GARTARO.Model.PersonalItem.PersonalItemAdapter(GARTAROState.ManProcId, Guid.Empty)
+            End Get
+        End Property
     End Class
 End Namespace

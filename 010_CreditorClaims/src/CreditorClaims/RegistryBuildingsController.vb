@@ -185,7 +185,7 @@ Namespace CreditorClaims
                     defaultFileName = Util.NormalizeFileName(defaultFileName).Replace(".doc", "")
                     Dim newFileName As String = Nothing
                     'в ФМ  Создаем файл
-                    If GALRIRIX.GARTARO.FM.CommonFM.SelectFileName(GALRIRIX.GARTARO.FM.ApplicationId.fas, GARTAROState.ProcedureID, GARTAROState.DebtorID, Guid.Empty, _
+                    If GALRIRIX.GARTARO.FM.CommonFM.SelectFileName(GartaroState.Manager_ID, GARTAROState.ProcedureID, GARTAROState.DebtorID, Guid.Empty, _
                                             defaultFileName & "_" & Path.GetRandomFileName(), _
                                             newFileName, _
                                             String.Empty, "doc") Then

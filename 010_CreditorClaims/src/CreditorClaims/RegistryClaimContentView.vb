@@ -40,7 +40,7 @@ Partial Public Class RegistryClaimContentView
         Get
             ' Reads always return the shared registry controller. A value that is set goes only to
             ' the base property.
-            Return ControllerBase.RegistryControllerInstance
+            Return RegistryClaimController.RegistryControllerInstance
         End Get
         Set(ByVal value As IController)
             MyBase.Controller = value

@@ -126,7 +126,7 @@ Namespace CreditorClaims
             If Not CreditorRow.Isnumber_lineNull Then
                 numberLine = CreditorRow.number_line.ToString()
             End If
-            Dim idlg As New CreditorPropsDialog(CreditorRow.registry_id, CreditorRow.queue, CreditorRow.part, numberLine)
+            Dim idlg As New CreditorEditDialog(CreditorRow.registry_id, CreditorRow.queue, CreditorRow.part, CreditorRow.manproc_id, numberLine)
             If idlg.ShowDialog() = DialogResult.OK Then
                 DoCommand("Refresh")
             End If

@@ -100,7 +100,7 @@ Public Class SearchCommandHandler
             Case DBCommon.MessageObjectType.Task
                 PostEfirMessage(message)
             Case DBCommon.MessageObjectType.News
-                Dim newsInfo As NewsDS = NewsBO.GetById(message.MessageRow.object_id)
+                Dim newsInfo As NewsDS = BO.NewsBO.GetById(message.MessageRow.object_id)
                 If newsInfo.News.Count > 0 Then
                     Dim row As NewsDS.NewsRow = newsInfo.News.Item(0)
                     ShowNews(row)

@@ -104,7 +104,7 @@ Public Class SelectQueueForm
         ' When opened from the claim properties form, that form is closed once this one has
         ' loaded.
         If (_isFromCreditorClaimProps) Then
-            My.Forms.FormCreditorClaimProps.Close()
+            My.Forms.CreditorClaimForm2.Close()
         End If
         Cursor = Cursors.Default
     End Sub

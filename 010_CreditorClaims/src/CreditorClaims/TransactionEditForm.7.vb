@@ -331,7 +331,7 @@ Namespace CreditorClaims
                 formSettings.AddSettingFlag(CreditorClaimForm3.FormSettingOptions.DontSaveInDB)
                 Dim dataSources As ClaimDataSources = ClaimLinkDialogs.OpenClaim(Me._managerProcId, Me._creditorRegistryData, Me.CurClaimId, Me.TransactionId, formSettings, Me)
                 If dataSources IsNot Nothing Then
-                    If ClaimLinkDialogs.SaveClaim(dataSources.RegistryDS, dataSources.AccDS) Then
+                    If ClaimLinkDialogs.SaveChanges(dataSources.RegistryDS, dataSources.AccDS) Then
                         Me.CheckLinkedExpenseChanges()
                     End If
                 End If

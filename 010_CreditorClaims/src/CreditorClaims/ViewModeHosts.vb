@@ -3,7 +3,7 @@ Imports GALRIRIX.GARTARO.UIBase
 Namespace CreditorClaims
 
     Public Class ViewModeHost
-        Inherits s8
+        Inherits ContactsSectionView
 
         Protected Overrides ReadOnly Property CurrentState() As GridViewState
             Get
@@ -14,7 +14,7 @@ Namespace CreditorClaims
     End Class
 
     Public Class ViewModeState
-        Inherits U8
+        Inherits ContactsSectionState
 
         Public Sub New(ByVal et_ArbitrMenu As IView)
             MyBase.New(et_ArbitrMenu, False)
@@ -32,7 +32,7 @@ Namespace CreditorClaims
     End Class
 
     Public Class EditModeHost
-        Inherits s8
+        Inherits ContactsSectionView
 
         Protected Overrides ReadOnly Property CurrentState() As GridViewState
             Get
@@ -43,7 +43,7 @@ Namespace CreditorClaims
     End Class
 
     Public Class EditModeState
-        Inherits U8
+        Inherits ContactsSectionState
 
         Public Sub New(ByVal et_ArbitrMenu As IView)
             MyBase.New(et_ArbitrMenu, True)

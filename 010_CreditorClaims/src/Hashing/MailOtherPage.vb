@@ -35,7 +35,7 @@ Namespace Hashing
                     Dim fw As New CustomFilterParams(CurrentFilter.First, " WHERE ")
                     _MailOther = MailOtherBO.GetByFilter(GARTAROState.ManProcId, _documentType, fw.FilterWhere, fw.FilterParams)
                     For Each mail As MailOtherDS.MailOtherRow In _MailOther.MailOther
-                        mail._mail_no = StringUtil.CastStrToLong(mail.mail_number)
+                        mail._mail_no = StringUtil.CastStrToLong(mail("mail_number").ToString())
                     Next
                 End If
                 Return _MailOther

@@ -70,9 +70,9 @@ Namespace Hashing
             ' _arData limits every appointment query in this section: all procedures in the
             ' enterprise edition, only the current manager's otherwise.
             If Common.g_IsEnterprise Then
-                _arData = ManagerProcedureBO.GetAll(Nothing)
+                _arData = ManagerProcedureBO.GetAll(CType(Nothing, IDbConnection))
             Else
-                _arData = ManagerProcedureBO.GetByManagerId(GartaroState.Manager_ID, Nothing)
+                _arData = ManagerProcedureBO.GetByManagerId(GartaroState.Manager_ID, CType(Nothing, IDbTransaction))
             End If
 
             m_workCalendarManager = New WorkCalendarManager(Settings.Instance.AConnectedFMRoot)
@@ -670,7 +670,7 @@ Namespace Hashing
                         Case Else
                             If Not appointmentRow.Ismanproc_idNull AndAlso appointmentRow.manproc_id <> Guid.Empty Then
                                 Dim logsController As LogsController = New LogsController()
-                                logsController.AddLogsToRow(appointmentRow, BuildDeletedMessage(appointmentRow, GartaroState.CurrentUser2), "Удалена запись", GartaroState.CurrentUser2, appointmentDS.Appointments.Item(0).manproc_id)
+                                logsController.AddLogsToRow(appointmentRow, BuildDeletedMessage(appointmentRow, GartaroState.CurrentUser2), "Удалена запись", GartaroState.CurrentUser2.Id, appointmentDS.Appointments.Item(0).manproc_id)
                                 logsController.SaveLogsToDB(Nothing)
                             End If
                     End Select
@@ -828,7 +828,7 @@ Namespace Hashing
                 ElseIf options.ContainsKey("selectedManager") And Not String.IsNullOrEmpty(options.Item("selectedManager")) _
                     And options.ContainsKey("selectedProcedure") And String.IsNullOrEmpty(options.Item("selectedProcedure")) Then
 
-                    procedureManagerDataSet = ManagerProcedureBO.GetByManagerId(New Guid(options.Item("selectedManager")), Nothing)
+                    procedureManagerDataSet = ManagerProcedureBO.GetByManagerId(New Guid(options.Item("selectedManager")), CType(Nothing, IDbTransaction))
 
                     exportData = AppendProcedureAppointments(procedureManagerDataSet, exportData, startDate, endDate)
                 ElseIf options.ContainsKey("selectedManager") And String.IsNullOrEmpty(options.Item("selectedManager")) _

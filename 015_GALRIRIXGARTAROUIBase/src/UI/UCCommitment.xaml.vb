@@ -10,6 +10,7 @@ Partial Public Class UCCommitment
 
     Private m_filter As LookupFilter
     Private m_columnsTitle() As String
+    Private m_showVote As Boolean = True
     ''' <summary>
     ''' Holds the last loaded commitments without the trailing new-entry item. PopulateData compares
     ''' against it to find a newly created commitment, and the search refills the list from it.
@@ -38,10 +39,12 @@ Partial Public Class UCCommitment
         End Get
     End Property
 
+    ''' <param name="showVote">Whether a commitment that does not vote says so ("не голосует") in the list.</param>
     Public Sub Init(columnsTitle() As String,
-                    filter As LookupFilter)
+                    filter As LookupFilter, Optional showVote As Boolean = True)
         m_columnsTitle = columnsTitle
         m_filter = filter
+        m_showVote = showVote
         PopulateData()
     End Sub
 
@@ -95,7 +98,9 @@ Partial Public Class UCCommitment
             cbSearch.Items.Add(New SelectCommitment With {.IsNewObject = True})
             Exit Sub
         Else
-            cbSearch.Items.Add(New SelectCommitment(row, m_columnsTitle))
+            Dim item As New SelectCommitment(row, m_columnsTitle)
+            If Not m_showVote Then item.VoteText = String.Empty
+            cbSearch.Items.Add(item)
         End If
     End Sub
 

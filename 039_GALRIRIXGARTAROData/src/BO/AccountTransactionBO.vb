@@ -165,8 +165,8 @@ Namespace GALRIRIX.GARTARO.Data.BO
         Private Const SelectAll As String =
             "SELECT T.transaction_id, T.account_id, A.account_name, A.inreport, T.transaction_type, T.transaction_date, T.payment_date, " &
             "CASE WHEN T.amount > 0 THEN T.amount END AS income, CASE WHEN T.amount < 0 THEN -T.amount END AS outcome, " &
-            "T.category, T.subcategory, T.notes, T.docnum, T.docdate, T.doctype, T.payer, T.payment_basing, T.deptor_account_id, T.merge_id, T.amount " &
-            "FROM AccountTransaction T JOIN Account A ON A.account_id = T.account_id WHERE A.manproc_id = @p0 "
+            "T.category, T.subcategory, T.notes, T.docnum, T.docdate, T.doctype, T.payer, T.payment_basing, T.deptor_account_id, T.merge_id, T.amount, " &
+            "SUM(T.amount) OVER (PARTITION BY T.account_id) AS balance FROM AccountTransaction T JOIN Account A ON A.account_id = T.account_id WHERE A.manproc_id = @p0 "
 
         ''' <summary>
         ''' The procedure's transactions (of one account unless accountId is empty) with income and

@@ -32,6 +32,23 @@ Namespace GALRIRIX.GARTARO.Data.BO
             End Try
         End Sub
 
+        ''' <summary>
+        ''' Adds an action of the user's own (custom) to the procedure type, planned for the procedure
+        ''' manProcId only, last in priority; plannedDate set is the deadline the manager chose.
+        ''' </summary>
+        Public Shared Function InsertCustom(ByVal procedureId As Guid, ByVal manProcId As Guid, ByVal name As String, ByVal plannedDate As DateTime?) As Guid
+            Dim actionId As Guid = Guid.NewGuid()
+            Try
+                DataAccess.Execute("INSERT INTO ActionList (action_id, procedure_id, name, priority, type, custom) " &
+                                   "SELECT @p0, @p1, @p2, COALESCE(MAX(priority), 0) + 1, 0, true FROM ActionList WHERE procedure_id = @p1", Nothing, actionId, procedureId, name)
+                DataAccess.Execute("INSERT INTO ActionStatus (manproc_id, action_id, done_action, is_hided, deadline_modified, planned_date) VALUES (@p0, @p1, false, false, @p2, @p3)",
+                                   Nothing, manProcId, actionId, plannedDate.HasValue, If(plannedDate.HasValue, CObj(plannedDate.Value), DBNull.Value))
+                Return actionId
+            Catch ex As Exception
+                Throw New BOException("Ошибка при создании мероприятия", ex)
+            End Try
+        End Function
+
     End Class
 
 End Namespace

@@ -29,6 +29,15 @@ Namespace GALRIRIX.GARTARO.Data
             Return Load("WHERE access = @p0 AND user_email = @p1", access, email)
         End Function
 
+        ''' <summary>Writes the changed requests (a completed one's date and cache file).</summary>
+        Public Shared Sub Update(ByVal ds As AnalyticsQueryDS, Optional ByVal trans As IDbTransaction = Nothing)
+            Try
+                DataAccess.Update(ds.AnalyticsQuery, trans)
+            Catch ex As Exception
+                Throw New BOException("Ошибка при сохранении запроса аналитики", ex)
+            End Try
+        End Sub
+
     End Class
 
 End Namespace

@@ -13,17 +13,21 @@ Namespace GALRIRIX.GARTARO.Data.BO
         KREDIT = 1
         OnMainAssembly = 1
         Неэлектронное = 1
+        PublicDeveloper = 1
         CommitteeCreditor = 2
         Comittee = 2
+        Committee = 2
         WorkerAssembly = 3
         Worker = 3
         EmployeeWorking = 3
         BuilderAssembly = 4
+        BuilderDeveloper = 4
         Builder = 4
         Restruct = 4
         Victims = 4
         SRO = 4
         DevelopersAssembly = 5
+        Developers = 5
     End Enum
 
     ''' <summary>

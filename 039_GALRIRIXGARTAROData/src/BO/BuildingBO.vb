@@ -45,6 +45,11 @@ Namespace GALRIRIX.GARTARO.Data.BO
             End Try
         End Sub
 
+        ''' <summary>Deletes the object unless a line of the registry stands on it; False when one does.</summary>
+        Public Shared Function Delete(ByVal buildingId As Guid) As Boolean
+            Return DataAccess.Execute("DELETE FROM Building WHERE building_id = @p0 AND NOT EXISTS (SELECT 1 FROM CreditorRegistry WHERE building_id = @p0)", Nothing, buildingId) > 0
+        End Function
+
     End Class
 
 End Namespace

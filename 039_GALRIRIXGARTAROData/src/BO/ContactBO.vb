@@ -52,6 +52,11 @@ Namespace GALRIRIX.GARTARO.Data.BO
             Return Load("WHERE TRIM(C.inn) = TRIM(@p0) AND C.contact_id <> @p1", Nothing, If(inn, ""), excludeId)
         End Function
 
+        ''' <summary>The banks whose contact holds the BIK (bank_bik).</summary>
+        Public Shared Function GetByBankBik(ByVal bik As String) As ContactDS
+            Return Load("WHERE COALESCE(TRIM(C.bank_bik), '') <> '' AND TRIM(C.bank_bik) = TRIM(@p0)", Nothing, If(bik, ""))
+        End Function
+
         Public Shared Function GetContactByInn(ByVal inn As String) As ContactDS
             Return ExistsByINN(inn)
         End Function

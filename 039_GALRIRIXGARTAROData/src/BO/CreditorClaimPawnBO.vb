@@ -43,6 +43,15 @@ Namespace GALRIRIX.GARTARO.Data.BO
             Return Load(ds, "WHERE cc.manproc_id = @p0", Nothing, manProcId)
         End Function
 
+        ''' <summary>Writes the added and changed pledges of the table.</summary>
+        Public Shared Sub Update(ByVal ds As CreditorRegistryDS)
+            Try
+                DataAccess.Update(ds.CreditorClaimPawn)
+            Catch ex As Exception
+                Throw New BOException("Ошибка при сохранении залога", ex)
+            End Try
+        End Sub
+
         Public Shared Sub Delete(ByVal pawnId As Guid)
             Try
                 DataAccess.Execute("DELETE FROM CreditorClaimPawn WHERE pawn_id = @p0 OR root_id = @p0", Nothing, pawnId)

@@ -125,6 +125,24 @@ Namespace GALRIRIX.GARTARO.Data.BO
                                 manProcId, [date])
         End Function
 
+        ''' <summary>The creditors with a claim on a registry line of the object of construction included by the date.</summary>
+        Public Shared Function GetIncludedByBuildingAndDate(ByVal manProcId As Guid, ByVal buildingId As Guid, ByVal [date] As DateTime) As ContactDS.ContactDataTable
+            Return LoadContacts("WHERE cr.manproc_id = @p0 AND cr.building_id = @p2 AND NOT COALESCE(cr.is_archive, FALSE) AND " & IncludedClaimAt,
+                                manProcId, [date], buildingId)
+        End Function
+
+        ''' <summary>
+        ''' The co-creditors (claims held together, claim_group_id) with such a claim included by the date, in the
+        ''' queue, or on the object of construction when buildingId is given.
+        ''' </summary>
+        Public Shared Function GetIncludedGroupClaimCreditors(ByVal manProcId As Guid, ByVal [date] As DateTime, ByVal queue As Byte, Optional ByVal buildingId As Guid? = Nothing) As ContactDS.ContactDataTable
+            Dim included As String = IncludedClaimAt.Replace(" AND x.include", " AND x.claim_group_id IS NOT NULL AND x.include")
+            If buildingId.HasValue Then
+                Return LoadContacts("WHERE cr.manproc_id = @p0 AND cr.building_id = @p2 AND NOT COALESCE(cr.is_archive, FALSE) AND " & included, manProcId, [date], buildingId.Value)
+            End If
+            Return LoadContacts("WHERE cr.manproc_id = @p0 AND cr.queue = @p2 AND NOT COALESCE(cr.is_archive, FALSE) AND " & included, manProcId, [date], CShort(queue))
+        End Function
+
         ''' <summary>How many creditors have a claim included in the registry by the date.</summary>
         Public Shared Function GetIncludedCreditorCountByDate(ByVal manProcId As Guid, ByVal [date] As DateTime) As Integer
             Return CInt(DataAccess.ExecuteScalar("SELECT COUNT(DISTINCT cr.contact_id) FROM CreditorRegistry cr JOIN CreditorClaim x ON x.registry_id = cr.registry_id " &
@@ -219,6 +237,13 @@ Namespace GALRIRIX.GARTARO.Data.BO
         Public Shared Function GetNextAvailableCreditorNumberForBuilding(ByVal manProcId As Guid, ByVal buildingId As Guid, Optional ByVal trans As IDbTransaction = Nothing) As Long
             Return CLng(DataAccess.ExecuteScalar("SELECT COALESCE(MAX(creditor_no), 0) + 1 FROM CreditorRegistry WHERE manproc_id = @p0 AND building_id = @p1",
                                                  trans, manProcId, buildingId))
+        End Function
+
+        ''' <summary>The number the creditor already has in the queue's list, or -1 when it has none there.</summary>
+        Public Shared Function GetCreditorNumberByQueue(ByVal manProcId As Guid, ByVal contactId As Guid, ByVal queue As Byte, Optional ByVal trans As IDbTransaction = Nothing) As Long
+            Dim existing = DataAccess.ExecuteScalar("SELECT MIN(creditor_no) FROM CreditorRegistry WHERE manproc_id = @p0 AND contact_id = @p1 AND queue = @p2",
+                                                    trans, manProcId, contactId, CShort(queue))
+            Return If(existing Is Nothing OrElse IsDBNull(existing), -1L, CLng(existing))
         End Function
 
         ''' <summary>The next creditor number in the queue.</summary>

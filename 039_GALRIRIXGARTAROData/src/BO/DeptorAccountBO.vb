@@ -34,6 +34,13 @@ Namespace GALRIRIX.GARTARO.Data.BO
             Return Load("WHERE DA.deptor_id = @p0", trans, deptorId)
         End Function
 
+        ''' <summary>The debtor's open accounts for a page: the number, the bank's name and its address, one object each.</summary>
+        Public Shared Function GetDebtorAccountsInfo(ByVal deptorId As Guid) As List(Of Object)
+            Return GetByDeptorIdOpen(deptorId).DeptorAccount.Select(Function(r) CObj(New With {
+                .номерСчета = DBCommon.StringDBValue(r, "account"), .банк = DBCommon.StringDBValue(r, "bank_fullname"),
+                .адресБанка = String.Join(", ", {"bank_post_index", "bank_region1", "bank_city", "bank_a_address"}.Select(Function(c) DBCommon.StringDBValue(r, c)).Where(Function(v) v <> ""))})).ToList()
+        End Function
+
         ''' <summary>The debtor's accounts that are not closed.</summary>
         Public Shared Function GetByDeptorIdOpen(ByVal deptorId As Guid) As DeptorAccountDS
             Return Load("WHERE DA.deptor_id = @p0 AND NOT COALESCE(DA.is_close, false)", Nothing, deptorId)

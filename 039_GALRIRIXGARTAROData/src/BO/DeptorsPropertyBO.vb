@@ -16,6 +16,20 @@ Namespace GALRIRIX.GARTARO.Data.BO
             Return ds
         End Function
 
+        ''' <summary>A new property record of the procedure, numbered after its last one; not yet added to the table.</summary>
+        Public Shared Function NewDeptorsPropertyRow(ByVal ds As DeptorsPropertyDS, ByVal manprocId As Guid) As DeptorsPropertyDS.DeptorsPropertyRow
+            Dim row = ds.DeptorsProperty.NewDeptorsPropertyRow()
+            row.ID = Guid.NewGuid()
+            row.manproc_id = manprocId
+            row.PropNumber = CInt(DataAccess.ExecuteScalar("SELECT COALESCE(MAX(PropNumber), 0) FROM DeptorsProperty WHERE manproc_id = @p0", Nothing, manprocId)) + 1
+            Return row
+        End Function
+
+        ''' <summary>Writes the added, changed and deleted records of the set.</summary>
+        Public Shared Sub Update(ByVal ds As DeptorsPropertyDS)
+            DataAccess.Update(ds.DeptorsProperty)
+        End Sub
+
     End Class
 
 End Namespace

@@ -64,6 +64,18 @@ Namespace GALRIRIX.GARTARO.Data.BO
             End Try
         End Sub
 
+        ''' <summary>A new template of the user's own (custom, Word) of the name and stored file; returns its id.</summary>
+        Public Shared Function InsertCustom(ByVal name As String, ByVal template As String) As Guid
+            Dim documentId As Guid = Guid.NewGuid()
+            Try
+                DataAccess.Execute("INSERT INTO Document (document_id, type, name, template, copy_file, add_reports, custom, extend, excluded) " &
+                                   "VALUES (@p0, 0, @p1, @p2, false, false, true, 'word', false)", Nothing, documentId, name, template)
+                Return documentId
+            Catch ex As Exception
+                Throw New BOException("Ошибка при сохранении шаблона документа", ex)
+            End Try
+        End Function
+
     End Class
 
 End Namespace

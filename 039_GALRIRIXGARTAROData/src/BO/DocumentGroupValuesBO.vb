@@ -36,6 +36,11 @@ Namespace GALRIRIX.GARTARO.Data.BO
             Return Load("SELECT * FROM DocumentGroupValues WHERE document_id = @p0", documentId)
         End Function
 
+        ''' <summary>Puts the template into the group (once).</summary>
+        Public Shared Sub Insert(ByVal documentId As Guid, ByVal groupId As Guid)
+            DataAccess.Execute("INSERT INTO DocumentGroupValues (document_id, documentgroup_id) VALUES (@p0, @p1) ON CONFLICT DO NOTHING", Nothing, documentId, groupId)
+        End Sub
+
         ''' <summary>The template's first group row, with its action; Nothing if it is in no group.</summary>
         Public Shared Function GetRowByDocumentId(ByVal documentId As Guid) As DocumentGroupValuesDS.DocumentGroupValuesRow
             Return Load(TemplateSql & "WHERE DG.document_id = @p0" & OrderSql, documentId).DocumentGroupValues.FirstOrDefault()

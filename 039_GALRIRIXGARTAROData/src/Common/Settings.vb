@@ -242,6 +242,8 @@ Namespace GALRIRIX.GARTARO.Common
         Public Property AmapLink As String = ""
         Public Property RsitLink As String = ""
         Public Property RsitProfileLink As String = ""
+        ''' <summary>The Bankro.TECH account registration service (AccountRegistrationHelper posts to it).</summary>
+        Public Property BankrotechLink As String = ""
         Public Property ALinkToDiagnostic As String = ""
         Public Property FedresursLink As String = "https://fedresurs.ru"
         Public Property ALinkArbitr As String = "https://kad.arbitr.ru"

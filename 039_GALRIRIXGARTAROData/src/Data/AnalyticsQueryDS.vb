@@ -32,6 +32,7 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("date_complete", GetType(DateTime))
                 AddColumn("cache_file", GetType(String))
                 AddColumn("query_json", GetType(String))
+                AddColumn("code", GetType(String))
             End Sub
 
             Public Function NewAnalyticsQueryRow() As AnalyticsQueryRow
@@ -148,6 +149,18 @@ Namespace GALRIRIX.GARTARO.Data
             End Property
             Public Function IsogrnNull() As Boolean
                 Return IsNull("ogrn")
+            End Function
+            ''' <summary>The request's code at the analytics service (its result is asked for by it).</summary>
+            Public Property code As String
+                Get
+                    Return GetValue(Of String)("code")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("code", value)
+                End Set
+            End Property
+            Public Function IscodeNull() As Boolean
+                Return IsNull("code")
             End Function
             Public Sub SetogrnNull()
                 SetNull("ogrn")

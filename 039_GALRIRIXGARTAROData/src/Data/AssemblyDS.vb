@@ -36,6 +36,8 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("msgInFedresursDate", GetType(DateTime))
                 AddColumn("msgInFedresursNumber", GetType(String))
                 AddColumn("json", GetType(String))
+                AddColumn("is_absentee", GetType(Boolean))
+                AddColumn("absentee_json", GetType(String))
             End Sub
 
             Public Function NewAssemblyRow() As AssemblyRow
@@ -272,6 +274,28 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub SetjsonNull()
                 SetNull("json")
             End Sub
+            Public Property is_absentee As Boolean
+                Get
+                    Return GetValue(Of Boolean)("is_absentee")
+                End Get
+                Set(ByVal value As Boolean)
+                    SetValue("is_absentee", value)
+                End Set
+            End Property
+            Public Function Isis_absenteeNull() As Boolean
+                Return IsNull("is_absentee")
+            End Function
+            Public Property absentee_json As String
+                Get
+                    Return GetValue(Of String)("absentee_json")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("absentee_json", value)
+                End Set
+            End Property
+            Public Function Isabsentee_jsonNull() As Boolean
+                Return IsNull("absentee_json")
+            End Function
         End Class
 
     End Class

@@ -65,6 +65,8 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("payment_basing", GetType(String))
                 AddColumn("deptor_account_id", GetType(Guid))
                 AddColumn("merge_id", GetType(Guid))
+                ' The balance of the row's account, all its transactions summed.
+                AddColumn("balance", GetType(Decimal))
             End Sub
 
             Public Function NewAccountingAllRow() As AccountingAllRow
@@ -289,6 +291,14 @@ Namespace GALRIRIX.GARTARO.Data
             Public Function Ismerge_idNull() As Boolean
                 Return IsNull("merge_id")
             End Function
+            Public Property balance As Decimal
+                Get
+                    Return GetValue(Of Decimal)("balance")
+                End Get
+                Set(ByVal value As Decimal)
+                    SetValue("balance", value)
+                End Set
+            End Property
         End Class
 
         Public Class AccountingIncomeDataTable

@@ -27,6 +27,7 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("title", GetType(String))
                 AddColumn("date_created", GetType(DateTime))
                 AddColumn("is_readed", GetType(Boolean))
+                AddColumn("reference_id", GetType(String))
             End Sub
 
             Public Function NewMessagesRow() As MessagesRow
@@ -109,6 +110,15 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub Setobject_typeNull()
                 SetNull("object_type")
             End Sub
+            ''' <summary>The ids the message points to besides object_id, joined by ";" (for a task: procedure, step and task).</summary>
+            Public Property reference_id As String
+                Get
+                    Return GetValue(Of String)("reference_id")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("reference_id", value)
+                End Set
+            End Property
             Public Property title As String
                 Get
                     Return GetValue(Of String)("title")

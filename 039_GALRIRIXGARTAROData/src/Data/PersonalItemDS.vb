@@ -63,7 +63,7 @@ Namespace GALRIRIX.GARTARO.Data
             End Function
             Public Property json As String
                 Get
-                    Return GetValue(Of String)("json")
+                    Return If(IsjsonNull(), String.Empty, GetValue(Of String)("json"))
                 End Get
                 Set(ByVal value As String)
                     SetValue("json", value)

@@ -41,6 +41,8 @@ Namespace GALRIRIX.GARTARO.Data
                 Columns.Add("dd_document_id", GetType(Guid))
                 Columns.Add("dd_document_custom", GetType(Boolean))
                 Columns.Add("template", GetType(String))
+                Columns.Add("dd_document_name", GetType(String))
+                Columns.Add("g_groupname", GetType(String))
             End Sub
         End Class
 
@@ -226,6 +228,28 @@ Namespace GALRIRIX.GARTARO.Data
             End Property
             Public Function IstemplateNull() As Boolean
                 Return IsNull("template")
+            End Function
+            Public Property dd_document_name As String
+                Get
+                    Return GetValue(Of String)("dd_document_name")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("dd_document_name", value)
+                End Set
+            End Property
+            Public Function Isdd_document_nameNull() As Boolean
+                Return IsNull("dd_document_name")
+            End Function
+            Public Property g_groupname As String
+                Get
+                    Return GetValue(Of String)("g_groupname")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("g_groupname", value)
+                End Set
+            End Property
+            Public Function Isg_groupnameNull() As Boolean
+                Return IsNull("g_groupname")
             End Function
         End Class
 

@@ -10,6 +10,7 @@ Namespace GARTARO.Domain
         ActionStatusOgm = 2
         ActionStatusIsh = 3
         BackupDatabase = 4
+        ExpiredSupport = 5
     End Enum
 
     ''' <summary>AppointmentTypeEnum under the name the backup reminder and AppointmentBO's filter use.</summary>
@@ -19,6 +20,7 @@ Namespace GARTARO.Domain
         ActionStatusOgm = AppointmentTypeEnum.ActionStatusOgm
         ActionStatusIsh = AppointmentTypeEnum.ActionStatusIsh
         BackupDatabase = AppointmentTypeEnum.BackupDatabase
+        ExpiredSupport = AppointmentTypeEnum.ExpiredSupport
     End Enum
 
     ''' <summary>Where a task stands (Appointments.task_status).</summary>

@@ -51,13 +51,13 @@ Public Class AssemblyContentView
         End Get
     End Property
 
-    Protected Overrides ReadOnly Property CurrentState As ViewStateBase
+    Protected Overrides ReadOnly Property CurrentState As GridViewState
         Get
             Return New AssemblySource(Me)
         End Get
     End Property
 
-    Public Overrides ReadOnly Property ContentViewState As ViewStateBase
+    Public Overrides ReadOnly Property ContentViewState As GridViewState
         Get
             Return DirectCast(State, AssemblySource)
         End Get
@@ -778,10 +778,10 @@ Public Class AssemblyContentView
     Private Function GetAuthDatamartParams() As String
         Dim LicenceID As String = LicenseService.License.license_id
         Dim LicenceGuid = LicenseService.ContractNumber
-        Dim ManParam As Client.Manager_for_auth = Nothing
+        Dim ManParam As gartaro.datamart.Client.Manager_for_auth = Nothing
         If Not CreditorClaims.GartaroState.ProductEdition = "Enterprise" Then
             Dim man = ManagerBO.GetById(CreditorClaims.GartaroState.Manager_ID).Manager(0)
-            ManParam = New Client.Manager_for_auth
+            ManParam = New gartaro.datamart.Client.Manager_for_auth
             ManParam.name = man.firstname
             ManParam.surname = man.lastname
             ManParam.patronymic = man.middlename
@@ -844,7 +844,7 @@ Public Class AssemblyContentView
     Public Function CreateNewAssemblyOnDatamart(json As String) As String Implements IExternalEfirSub.CreateNewAssemblyOnDatamart
         Log.DebugFormat("...ЭлектроКК - Назначение нового заседания комитета кредиторов и регистрация его на витрине")
 
-        Dim _AssemblyResponse As New Client.CreateAssemblyResponse()
+        Dim _AssemblyResponse As New gartaro.datamart.Client.CreateAssemblyResponse()
         Try
             Dim LicenceID As String = LicenseService.License.license_id
             Dim LicenceGuid = LicenseService.ContractNumber
@@ -861,7 +861,7 @@ Public Class AssemblyContentView
                 Dim _DebtorInfo As DebtorInfo = DeptorBO.GetShortDebtorInfo(GARTAROState.DebtorID)
 
                 ' Обрабатываем информацию по собранию
-                Dim _ObjMeetingInfo As New Client.MeetingInfo()
+                Dim _ObjMeetingInfo As New gartaro.datamart.Client.MeetingInfo()
                 With _ObjMeetingInfo
                     .debtor.inn = _DebtorInfo.INN
                     .debtor.ogrn = _DebtorInfo.OGRN
@@ -940,7 +940,7 @@ Public Class AssemblyContentView
     End Sub
 
     Public Function DeleteAssemblyOnDatamart(json As String) As String Implements IExternalEfirSub.DeleteAssemblyOnDatamart
-        Dim _AssemblyResponse As New Client.DeleteAssemblyResponse()
+        Dim _AssemblyResponse As New gartaro.datamart.Client.DeleteAssemblyResponse()
         Try
             Dim LicenceID As String = LicenseService.License.license_id
             Dim LicenceGuid = LicenseService.ContractNumber
@@ -961,9 +961,9 @@ Public Class AssemblyContentView
             _AssemblyResponse.ok = False
             _AssemblyResponse.message = ex.Message
             _AssemblyResponse.id_Meeting_can_be_forgotten = False
-        Catch ex As Client.Failed_to_execute
+        Catch ex As gartaro.datamart.Client.Failed_to_execute
             Log.Error(ex.Message, ex)
-            _AssemblyResponse = DirectCast(ex.response, Client.DeleteAssemblyResponse)
+            _AssemblyResponse = DirectCast(ex.response, gartaro.datamart.Client.DeleteAssemblyResponse)
             _AssemblyResponse.ok = False
         Catch ex As Exception
             Log.Error(ex.Message, ex)
@@ -985,12 +985,12 @@ Public Class AssemblyContentView
                                                                          v1)
     End Function
 
-    Public Function GetSupportIsActive() As Boolean Implements IUserPermissionChecker.GetSupportIsActive
+    Public Function GetSupportIsActive() As Boolean
         Call CreditorClaims.GartaroState.RefreshLicenseData()
         Return CreditorClaims.GartaroState.MaxSupportDate.Date >= Now.Date
     End Function
 
-    Public Function OpenSite(json As String) As String Implements IUserPermissionChecker.OpenSite
+    Public Function OpenSite(json As String) As String
 
         Dim serializer As New JavaScriptSerializer()
         Dim msg As String = String.Empty
@@ -1010,7 +1010,7 @@ Public Class AssemblyContentView
         Return serializer.Serialize(New CardIndex.Outcome(Of Boolean, String)(False, msg))
     End Function
 
-    Public Sub OpenSupportLink(article_id As String) Implements IUserPermissionChecker.OpenSupportLink
+    Public Sub OpenSupportLink(article_id As String)
         Try
             Dim id As Integer = 0
             If Int32.TryParse(article_id, id) Then
@@ -1046,11 +1046,11 @@ err:
         Process.Start("iexplore.exe", url)
     End Sub
 
-    Public Sub MailToSupport() Implements IUserPermissionChecker.MailToSupport
+    Public Sub MailToSupport()
         Process.Start("mailto:" & Settings.Instance.SupportEmail)
     End Sub
 
-    Public Sub ShowActivateSupport() Implements IUserPermissionChecker.ShowActivateSupport
+    Public Sub ShowActivateSupport()
         LicenseChecker.ShowSupportActivation()
     End Sub
 

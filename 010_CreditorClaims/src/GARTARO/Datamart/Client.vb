@@ -27,6 +27,77 @@ Public Class Client
         Throw New WebException(String.Format("Витрина данных недоступна: {0} ({1})", method, Url), WebExceptionStatus.ConnectFailure)
     End Function
 
+    ''' <summary>A creditors' committee meeting registered with the service: the debtor, where and when.</summary>
+    Public Class MeetingInfo
+        Public Property debtor As New MeetingDebtor
+        Public Property review As New MeetingReview
+        Public Property [date] As String
+        Public Property time As String
+        Public Property procedure_type As String
+        Public Property debtor_address As String
+        Public Property manager_phone As String
+        Public Property case_number As String
+    End Class
+
+    Public Class MeetingDebtor
+        Public Property inn As String
+        Public Property ogrn As String
+        Public Property snils As String
+        Public Property name As String
+    End Class
+
+    ''' <summary>Where and when the meeting's materials (data) and its results (result) can be read.</summary>
+    Public Class MeetingReview
+        Public Property data As New MeetingReviewPlace
+        Public Property result As New MeetingReviewPlace
+    End Class
+
+    Public Class MeetingReviewPlace
+        Public Property [date] As String
+        Public Property address As String
+        Public Property time As New MeetingTime
+    End Class
+
+    Public Class MeetingTime
+        Public Property start As String
+        Public Property [end] As String
+    End Class
+
+    ''' <summary>The answer to the meeting page on registering a meeting.</summary>
+    Public Class CreateAssemblyResponse
+        Public Property ok As Boolean
+        Public Property message As String
+        Public Property id_Meeting As String
+    End Class
+
+    ''' <summary>The answer to the meeting page on removing a meeting.</summary>
+    Public Class DeleteAssemblyResponse
+        Public Property ok As Boolean
+        Public Property message As String
+        Public Property id_Meeting_can_be_forgotten As Boolean
+    End Class
+
+    ''' <summary>The service refused a request; response is its answer.</summary>
+    Public Class Failed_to_execute
+        Inherits Exception
+        Public Property response As Object
+    End Class
+
+    ''' <summary>Registers the meeting, its id with the service: the request goes to the service.</summary>
+    Public Function CreateAssembly(ByVal meeting As MeetingInfo) As String
+        Return Request("create_assembly")
+    End Function
+
+    ''' <summary>Removes the meeting: the request goes to the service.</summary>
+    Public Sub DeleteAssembly(ByVal meetingId As String)
+        Request("delete_assembly")
+    End Sub
+
+    ''' <summary>The professional bidding organisers exposed objects can be shown to: the request goes to the service.</summary>
+    Public Function GetExposureRecipientProList() As List(Of ExposureRecipientPro)
+        Return Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of ExposureRecipientPro))(Request("exposure_recipients_pro"))
+    End Function
+
     ''' <summary>The sign-in arguments a page of the service is opened with: licence, password and the manager.</summary>
     Public Shared Function PrepareUrlArgument_auth(ByVal license As String, ByVal password As String, ByVal manager As Manager_for_auth, ByVal token As String) As String
         Dim args As New List(Of String) From {"license=" & Uri.EscapeDataString(If(license, "")), "password=" & Uri.EscapeDataString(If(password, ""))}
@@ -82,6 +153,21 @@ Public Class DatamartAuthHelper
     ''' <summary>Signs in with the licence and its contract number (the settings' token).</summary>
     Public Function TryAuthBySettings(ByVal client As gartaro.datamart.Client, ByVal managerId As Guid, ByVal license As String, ByVal token As String, ByVal isEnterprise As Boolean) As Boolean
         Return Not String.IsNullOrEmpty(client.Request("auth"))
+    End Function
+
+    ''' <summary>Whether the manager signs in with the service's password: no such password is kept for a manager here.</summary>
+    Public Function CanAuthByPassword(ByVal managerId As Guid) As Boolean
+        Return False
+    End Function
+
+    ''' <summary>Signs in with the manager's password.</summary>
+    Public Function TryAuthByPassword(ByVal client As gartaro.datamart.Client, ByVal managerId As Guid) As Boolean
+        Return Not String.IsNullOrEmpty(client.Request("auth_by_password"))
+    End Function
+
+    ''' <summary>Signs in with the licence and a token, giving the manager's data.</summary>
+    Public Function TryAuthByTokenWithManagerData(ByVal client As gartaro.datamart.Client, ByVal managerId As Guid, ByVal license As String, ByVal token As String) As Boolean
+        Return Not String.IsNullOrEmpty(client.Request("auth_by_token"))
     End Function
 
     ''' <summary>Signs in with the licence and this computer's token.</summary>

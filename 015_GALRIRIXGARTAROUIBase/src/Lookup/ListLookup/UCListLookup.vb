@@ -89,6 +89,14 @@ Namespace Lookup.ListLookup
         ''' <summary>
         ''' Инициализация объекта: title - первая колонка фильтра
         ''' </summary>
+        ''' <param name="sorted">Whether the list is kept in alphabetical order.</param>
+        ''' <param name="selectedIndex">The entry chosen at first; -1 chooses none.</param>
+        Public Sub Init(ByVal filter As LookupFilter, ByVal read_only As Boolean, ByVal formatTitle As String, ByVal columnsFormatTitle As String(), ByVal sorted As Boolean, ByVal selectedIndex As Integer)
+            Init(filter, read_only, formatTitle, columnsFormatTitle)
+            cbItemsList.Sorted = sorted
+            cbItemsList.SelectedIndex = selectedIndex
+        End Sub
+
         Public Sub Init(ByVal filter As LookupFilter, ByVal read_only As Boolean)
             Init(filter, read_only, String.Empty, New String() {})
         End Sub

@@ -58,6 +58,13 @@ Namespace GALRIRIX.GARTARO.Common.Validation
             Check(control, Util.ParseDate(control.Text) > Util.ParseDate(laterControl.Text), message)
         End Sub
 
+        ''' <summary>The date of the first field is not later than that of the second; each field gets its own message.</summary>
+        Public Sub ValidateDateRangeGT(ByVal control As Control, ByVal laterControl As Control, ByVal message As String, ByVal laterMessage As String)
+            ValidateDateRangeGT(control, laterControl, message)
+            If IsEmptyText(control.Text) OrElse IsEmptyText(laterControl.Text) OrElse Not DateIsValid(control) OrElse Not DateIsValid(laterControl) Then Return
+            Check(laterControl, Util.ParseDate(control.Text) > Util.ParseDate(laterControl.Text), laterMessage)
+        End Sub
+
         ''' <summary>The time (HH:mm) of the first field is not later than that of the second; each field gets its own message.</summary>
         Public Sub ValidateTimeRange(ByVal control As Control, ByVal laterControl As Control, ByVal message As String, ByVal laterMessage As String)
             Dim begin, [end] As DateTime

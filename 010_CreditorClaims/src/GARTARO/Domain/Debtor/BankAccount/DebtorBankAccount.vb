@@ -8,6 +8,9 @@ Public Class DebtorBankAccount
     Public Property DebtorBankAccountId As String = String.Empty
     Public Property BankContactId As String = String.Empty
     Public Property BankName As String = String.Empty
+    Public Property BankBik As String = String.Empty
+    ''' <summary>The bank is liquidated (as the bank directory tells on import).</summary>
+    Public Property IsBankLiquidated As Boolean
     Public Property AccountNumber As String = String.Empty
     ''' <summary>The purpose (DeptorAccount.account_type) as a number.</summary>
     Public Property BankAccountPurpose As String = "0"

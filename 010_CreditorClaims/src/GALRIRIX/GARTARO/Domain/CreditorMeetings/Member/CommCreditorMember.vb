@@ -6,7 +6,7 @@ Namespace GALRIRIX.GARTARO.Domain.CreditorMeetings.Member
     Public Class CommCreditorMember
         Inherits MeetingJsonObject
 
-        <JsonProperty("id")>
+        <JsonProperty("id", NullValueHandling:=NullValueHandling.Include)>
         Public Property Id As Guid?
         <JsonProperty("наименованиеУчастника")>
         Public Property FullName As String

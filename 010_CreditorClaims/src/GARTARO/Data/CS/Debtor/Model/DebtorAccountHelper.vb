@@ -63,6 +63,17 @@ Public NotInheritable Class DebtorAccountHelper
         row.account_note = account.Note
     End Sub
 
+    ''' <summary>Adds the accounts to the debtor's account set as new rows.</summary>
+    Public Shared Sub FillByDebtorAccounts(ByVal accounts As DeptorAccountDS, ByVal debtorAccounts As IEnumerable(Of DebtorBankAccount), ByVal debtorId As Guid)
+        For Each account As DebtorBankAccount In debtorAccounts
+            Dim row = BO.DeptorAccountBO.NewDeptorAccountRow(accounts)
+            row.deptor_id = debtorId
+            FillDebtorAccountRow(account, row)
+            accounts.DeptorAccount.AddDeptorAccountRow(row)
+            account.DebtorBankAccountId = row.deptor_account_id.ToString()
+        Next
+    End Sub
+
     ''' <summary>The bank of a contact: its name (lastname), BIK, correspondent account and address.</summary>
     Public Shared Function ConstructBankModel(ByVal contact As ContactDS.ContactRow) As BankInfo
         Return New BankInfo With {

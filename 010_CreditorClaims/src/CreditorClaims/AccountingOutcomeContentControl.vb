@@ -1,0 +1,27 @@
+Imports GALRIRIX.Common.UI.Grids
+Imports GALRIRIX.GARTARO.Data.BO
+
+Namespace CreditorClaims
+''' <summary>The outcomes of the procedure.</summary>
+Public Class AccountingOutcomeContentControl
+    Inherits AccountingListView
+
+    Protected Overrides ReadOnly Property CurrentState As GridViewState
+        Get
+            Return New AccountingListState(Me, Function(manProcId) AccountTransactionBO.GetOutcome(manProcId).AccountingOutcome)
+        End Get
+    End Property
+
+    Public Overrides ReadOnly Property DefaultColumns As IList
+        Get
+            Return AmountColumns
+        End Get
+    End Property
+
+    Public Overrides ReadOnly Property GridName As String
+        Get
+            Return "AccountingOutcome grid"
+        End Get
+    End Property
+End Class
+End Namespace

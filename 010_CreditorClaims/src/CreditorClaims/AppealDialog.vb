@@ -1,0 +1,48 @@
+Imports GALRIRIX.GARTARO.Model.Procedures
+
+Namespace CreditorClaims
+''' <summary>
+''' A complaint against the manager (AppealItem): who filed it, its content and article, its
+''' examination and the decision. In view mode nothing can be changed. On OK cri holds the values.
+''' </summary>
+Public Class AppealDialog
+    Inherits Form
+
+    Public cri As AppealItem
+    Private ReadOnly _fields As New List(Of KeyValuePair(Of String, TextBox))
+
+    Public Sub New(isViewMode As Boolean, appeal As AppealItem)
+        cri = If(appeal, New AppealItem())
+        Dim layout As New TableLayoutPanel() With {.Dock = DockStyle.Fill, .ColumnCount = 2, .Padding = New Padding(8)}
+        For Each pair In {New KeyValuePair(Of String, String)("Сведения о заявителе:", cri.СведенияОЗаявителе), New KeyValuePair(Of String, String)("Содержание жалобы:", cri.СодержаниеЖалобы),
+                          New KeyValuePair(Of String, String)("Статья:", cri.Статья), New KeyValuePair(Of String, String)("Сведения о рассмотрении:", cri.СведенияОРассмотрении),
+                          New KeyValuePair(Of String, String)("Дата рассмотрения:", cri.ДатаРассмотрения), New KeyValuePair(Of String, String)("Номер документа по итогам:", cri.НомерДокументаПоИтогам),
+                          New KeyValuePair(Of String, String)("Принятое решение:", cri.ПриятоеРешение), New KeyValuePair(Of String, String)("Сведения о пересмотре:", cri.СведенияОПересмотре)}
+            Dim box As New TextBox() With {.Text = pair.Value, .Width = 320, .ReadOnly = isViewMode}
+            layout.Controls.Add(New Label() With {.Text = pair.Key, .AutoSize = True, .Anchor = AnchorStyles.Left})
+            layout.Controls.Add(box)
+            _fields.Add(New KeyValuePair(Of String, TextBox)(pair.Key, box))
+        Next
+        Dim buttons As New FlowLayoutPanel() With {.Dock = DockStyle.Bottom, .FlowDirection = FlowDirection.RightToLeft, .AutoSize = True}
+        Dim btnCancel As New Button() With {.Text = "Отмена", .DialogResult = DialogResult.Cancel}
+        Dim btnOk As New Button() With {.Text = "OK", .DialogResult = DialogResult.OK, .Enabled = Not isViewMode}
+        buttons.Controls.AddRange({btnCancel, btnOk})
+        Controls.Add(layout)
+        Controls.Add(buttons)
+        AcceptButton = btnOk
+        CancelButton = btnCancel
+        Text = "Жалоба на действия арбитражного управляющего"
+        ClientSize = New Size(520, 330)
+        StartPosition = FormStartPosition.CenterParent
+    End Sub
+
+    Protected Overrides Sub OnFormClosed(e As FormClosedEventArgs)
+        If DialogResult = DialogResult.OK Then
+            cri = New AppealItem() With {.СведенияОЗаявителе = _fields(0).Value.Text, .СодержаниеЖалобы = _fields(1).Value.Text, .Статья = _fields(2).Value.Text,
+                .СведенияОРассмотрении = _fields(3).Value.Text, .ДатаРассмотрения = _fields(4).Value.Text, .НомерДокументаПоИтогам = _fields(5).Value.Text,
+                .ПриятоеРешение = _fields(6).Value.Text, .СведенияОПересмотре = _fields(7).Value.Text}
+        End If
+        MyBase.OnFormClosed(e)
+    End Sub
+End Class
+End Namespace

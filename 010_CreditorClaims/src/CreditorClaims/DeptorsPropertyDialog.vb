@@ -1,0 +1,73 @@
+Imports GALRIRIX.GARTARO.Common
+Imports GALRIRIX.GARTARO.Data
+
+Namespace CreditorClaims
+''' <summary>A record of the debtor's property: number, name, who uses it, its market, residual and initial value, note. OK writes it into the row.</summary>
+Public Class DeptorsPropertyDialog
+    Inherits Form
+
+    Private ReadOnly _row As DeptorsPropertyDS.DeptorsPropertyRow
+    Private ReadOnly NumberBox As New TextBox With {.Width = 80}
+    Private ReadOnly NameBox As New TextBox With {.Width = 330}
+    Private ReadOnly OwnerBox As New TextBox With {.Width = 330}
+    Private ReadOnly EstimationBox As New TextBox With {.Width = 120}
+    Private ReadOnly PermanentBox As New TextBox With {.Width = 120}
+    Private ReadOnly BalanceBox As New TextBox With {.Width = 120}
+    Private ReadOnly NoteBox As New TextBox With {.Width = 330, .Height = 60, .Multiline = True}
+
+    Public Sub New(ByVal row As DeptorsPropertyDS.DeptorsPropertyRow)
+        _row = row
+        Text = "Имущество должника"
+        FormBorderStyle = FormBorderStyle.FixedDialog
+        MaximizeBox = False
+        MinimizeBox = False
+        StartPosition = FormStartPosition.CenterParent
+        AutoSize = True
+        AutoSizeMode = AutoSizeMode.GrowAndShrink
+        Dim okButton As New Button With {.Text = "ОК"}
+        Dim cancelButton As New Button With {.Text = "Отмена", .DialogResult = DialogResult.Cancel}
+        Dim table As New TableLayoutPanel With {.ColumnCount = 2, .AutoSize = True, .Padding = New Padding(8)}
+        For Each field In {Tuple.Create("Номер", CType(NumberBox, Control)), Tuple.Create("Имущество", CType(NameBox, Control)),
+                           Tuple.Create("В пользовании", CType(OwnerBox, Control)), Tuple.Create("Рыночная стоимость", CType(EstimationBox, Control)),
+                           Tuple.Create("Остаточная стоимость", CType(PermanentBox, Control)), Tuple.Create("Первоначальная стоимость", CType(BalanceBox, Control)),
+                           Tuple.Create("Примечание", CType(NoteBox, Control))}
+            table.Controls.Add(New Label With {.Text = field.Item1, .AutoSize = True, .Padding = New Padding(0, 5, 0, 0)})
+            table.Controls.Add(field.Item2)
+        Next
+        Dim buttons As New FlowLayoutPanel With {.AutoSize = True, .FlowDirection = FlowDirection.RightToLeft, .Dock = DockStyle.Fill}
+        buttons.Controls.AddRange({cancelButton, okButton})
+        table.Controls.Add(buttons)
+        table.SetColumnSpan(buttons, 2)
+        Controls.Add(table)
+        AcceptButton = okButton
+        CancelButton = cancelButton
+        AddHandler okButton.Click, AddressOf OnOkClick
+        NumberBox.Text = DBCommon.StringDBValue(row, "PropNumber")
+        NameBox.Text = DBCommon.StringDBValue(row, "PropName")
+        OwnerBox.Text = DBCommon.StringDBValue(row, "PropOwner")
+        EstimationBox.Text = DBCommon.StringDBValue(row, "PropPriceEstimation")
+        PermanentBox.Text = DBCommon.StringDBValue(row, "PropPricePermanent")
+        BalanceBox.Text = DBCommon.StringDBValue(row, "PropPriceBalance")
+        NoteBox.Text = DBCommon.StringDBValue(row, "PropNote")
+    End Sub
+
+    Private Sub OnOkClick(ByVal sender As Object, ByVal e As EventArgs)
+        Dim context As New Validation.ValidationContext()
+        context.StartValidation()
+        context.ValidateRequired(NameBox)
+        context.ValidateInteger(NumberBox)
+        For Each box In {EstimationBox, PermanentBox, BalanceBox}
+            context.ValidateDouble(box, 0, Double.MaxValue)
+        Next
+        If Not context.Validated Then Return
+        _row.PropNumber = CInt(Val(NumberBox.Text))
+        _row.PropName = NameBox.Text.Trim()
+        _row.PropOwner = OwnerBox.Text.Trim()
+        _row.PropNote = NoteBox.Text
+        For Each pair In {Tuple.Create("PropPriceEstimation", EstimationBox), Tuple.Create("PropPricePermanent", PermanentBox), Tuple.Create("PropPriceBalance", BalanceBox)}
+            _row(pair.Item1) = If(pair.Item2.Text.Trim() = String.Empty, CObj(DBNull.Value), CDbl(pair.Item2.Text.Trim()))
+        Next
+        DialogResult = DialogResult.OK
+    End Sub
+End Class
+End Namespace

@@ -1,0 +1,115 @@
+Imports GALRIRIX.GARTARO.Common
+Imports GALRIRIX.GARTARO.Data
+Imports GALRIRIX.GARTARO.Data.BO
+Imports GARTARO.UserPermission
+
+Namespace CreditorClaims
+	''' <summary>
+	''' Controller for the registry of premises listed by claim (RegistryClaimBuildingsContentControl):
+	''' registers, shows, copies and deletes the claims for the transfer of premises in their form
+	''' (CreditorClaimForm). Every other command goes to RegistryBuildingsController.
+	''' </summary>
+	Public Class RegistryClaimBuildingsController
+        Inherits RegistryBuildingsController
+
+        Private Shared _registryClaimBuildingsControllerInstance As RegistryClaimBuildingsController = Nothing
+
+        Public Sub New(ByVal view As GALRIRIX.Common.UI.Base.IView)
+            MyBase.New(view)
+            _registryClaimBuildingsControllerInstance = Me
+        End Sub
+
+        Public Shared ReadOnly Property RegistryClaimBuildingsControllerInstance() As RegistryClaimBuildingsController
+            Get
+                Return _registryClaimBuildingsControllerInstance
+            End Get
+        End Property
+
+        Public Shared Shadows Sub CreateInstance(ByVal view As GALRIRIX.Common.UI.Base.IView)
+            _registryClaimBuildingsControllerInstance = New RegistryClaimBuildingsController(view)
+        End Sub
+
+        Private ReadOnly Property ClaimRow() As CreditorRegistryDS.CreditorClaimRow
+            Get
+                Return TryCast(GARTAROState.CurrentRow, CreditorRegistryDS.CreditorClaimRow)
+            End Get
+        End Property
+
+        Public Overrides Function EnabledCommand(ByVal Command As String) As Boolean
+            Dim isBuilderDeptor As Boolean = GARTAROState.IsBuilderDeptor
+            Select Case Command
+                Case CommandNames2.AddClaimCommand, "BInsert"
+                    Return isBuilderDeptor
+                Case CommandNames2.ShowClaimPropsCommand, CommandNames2.CloneClaimCommand, "BEnter", "DClick"
+                    Return isBuilderDeptor AndAlso GARTAROState.IsSingle AndAlso ClaimRow IsNot Nothing
+                Case CommandNames2.DeleteClaimCommand, "BDelete"
+                    Return isBuilderDeptor AndAlso GARTAROState.IsHasSelection
+            End Select
+            Return MyBase.EnabledCommand(Command)
+        End Function
+
+        Public Overrides Sub DoCommand(ByVal Command As String)
+            If Not EnabledCommand(Command) Then Return
+            Try
+                Select Case Command
+                    Case CommandNames2.ShowArchiveCommand
+                        MyBase.EnableArchive()
+                    Case CommandNames2.HideArchiveCommand
+                        MyBase.DisableArchive()
+                    Case CommandNames2.AddClaimCommand, "BInsert"
+                        If IsAllowed(GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then ShowClaim(New CreditorClaimForm(GARTAROState.ManProcId, Guid.Empty))
+                    Case CommandNames2.ShowClaimPropsCommand, "BEnter", "DClick"
+                        ShowClaim(New CreditorClaimForm(ClaimRow.claim_id, GARTAROState.ManProcId, False, False))
+                    Case CommandNames2.CloneClaimCommand
+                        If IsAllowed(GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then ShowClaim(New CreditorClaimForm(ClaimRow.claim_id, GARTAROState.ManProcId, True, False))
+                    Case CommandNames2.DeleteClaimCommand, "BDelete"
+                        DeleteClaims()
+                    Case Else
+                        MyBase.DoCommand(Command)
+                End Select
+            Catch ex As Exception
+                Alert.ShowErrorBox(ex)
+            End Try
+        End Sub
+
+        Public Overrides ReadOnly Property ToolbarActions() As GALRIRIX.Common.UI.Base.Action()
+            Get
+                Return New GALRIRIX.Common.UI.Base.Action() {RegistryBuildingActions.AddClaim, RegistryBuildingActions.PrintRegistry, RegistryBuildingActions.DeleteClaim, RegistryBuildingActions.OtherClaimMenu}
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property PopupActions() As GALRIRIX.Common.UI.Base.Action()
+            Get
+                Return New GALRIRIX.Common.UI.Base.Action() {RegistryBuildingActions.ShowClaimProps, RegistryBuildingActions.CloneClaim, RegistryBuildingActions.DeleteClaim}
+            End Get
+        End Property
+
+        Private Function IsAllowed(ByVal operation As String) As Boolean
+            If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, GARTAROState.ProjectGroup, operation) Then
+                Alert.Warning(GARTAROState.MainForm, PermissionChecker.NotEnoughEmplAccessLevel())
+                Return False
+            End If
+            Return True
+        End Function
+
+        ''' <summary>The claim's form; the list reloads on OK.</summary>
+        Private Sub ShowClaim(ByVal form As CreditorClaimForm)
+            Using form
+                If form.ShowDialog(GARTAROState.MainForm) = DialogResult.OK Then DoCommand("Refresh")
+            End Using
+        End Sub
+
+        ''' <summary>Deletes the selected claims after a question; claims with repayments only after a second one.</summary>
+        Private Sub DeleteClaims()
+            If Not IsAllowed(GARTARO.Common.CS.AppCommands.CommonEmployer.Delete) Then Return
+            Dim claims = GARTAROState.SelectedRows.OfType(Of CreditorRegistryDS.CreditorClaimRow)().ToList()
+            If claims.Count = 0 OrElse Not Alert.YesNo(GARTAROState.MainForm, If(claims.Count = 1, "Удалить выделенное требование из реестра?", "Удалить выделенные требования из реестра?")) Then Return
+            If Not CreditorClaimBO.Delete(claims, False) Then
+                If Not Alert.YesNo(GARTAROState.MainForm, "По требованиям есть погашения. Удалить требования вместе с погашениями?") Then Return
+                CreditorClaimBO.Delete(claims, True)
+            End If
+            DoCommand("Refresh")
+        End Sub
+
+    End Class
+End Namespace

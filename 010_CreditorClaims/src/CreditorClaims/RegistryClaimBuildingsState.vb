@@ -1,0 +1,29 @@
+Imports GALRIRIX.GARTARO.Data
+Imports GALRIRIX.GARTARO.Data.BO
+
+Namespace CreditorClaims
+''' <summary>The claims for the transfer of premises of every construction object of the procedure (RegistryClaimBuildingsContentControl).</summary>
+Public Class RegistryClaimBuildingsState
+    Inherits GridViewState
+
+    Public Sub New(ByVal view As GALRIRIX.Common.UI.Base.IView)
+        MyBase.New(view)
+    End Sub
+
+    Public Overrides ReadOnly Property DataSource() As DataTable
+        Get
+            Dim ds As New CreditorRegistryDS()
+            For Each building As BuildingDS.BuildingRow In BuildingBO.GetByManProc(GARTAROState.ManProcId).Building
+                CreditorClaimBO.GetByBuilding(building.building_id, ds, Nothing)
+            Next
+            Return ds.CreditorClaim
+        End Get
+    End Property
+
+    Public Overrides ReadOnly Property IndexColumnName() As String
+        Get
+            Return "claim_id"
+        End Get
+    End Property
+End Class
+End Namespace

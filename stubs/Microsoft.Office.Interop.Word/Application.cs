@@ -7,6 +7,11 @@ using System.Collections;
 using System.Collections.Generic;
 using System.IO;
 using System.Runtime.InteropServices;
+#if OLD_NAMESPACE
+using WordApplication = Word.Application;
+#else
+using WordApplication = Microsoft.Office.Interop.Word.Application;
+#endif
 
 #if OLD_NAMESPACE
 namespace Word
@@ -69,9 +74,9 @@ namespace Microsoft.Office.Interop.Word
 			return !cancel;
 		}
 
-		public void Quit(ref object SaveChanges, ref object OriginalFormat, ref object RouteDocument) { Quit(SaveChanges, OriginalFormat, RouteDocument); }
-		/// <summary>Closes every document, saving them only when SaveChanges is true.</summary>
-		public void Quit(object SaveChanges = null, object OriginalFormat = null, object RouteDocument = null)
+		/// <summary>Closes every document, saving them only when SaveChanges is true. One method with optional
+		/// ByRef arguments, as Word's own: Visual Basic calls it without arguments, C# with ref (by value: the extension at the end).</summary>
+		public void Quit([Optional] ref object SaveChanges, [Optional] ref object OriginalFormat, [Optional] ref object RouteDocument)
 		{
 			foreach (Document doc in new List<Document>(_documents.All)) doc.Close(SaveChanges);
 		}
@@ -122,5 +127,19 @@ namespace Microsoft.Office.Interop.Word
 			All.Add(doc);
 			return doc;
 		}
+	}
+}
+
+/// <summary>Quit with its arguments by value, as C# passes them where Word's interop would take them so;
+/// outside any namespace, so that a caller finds it without a using.</summary>
+#if OLD_NAMESPACE
+public static class WordQuitExtension
+#else
+public static class InteropWordQuitExtension
+#endif
+{
+	public static void Quit(this WordApplication application, object SaveChanges, object OriginalFormat, object RouteDocument)
+	{
+		application.Quit(ref SaveChanges, ref OriginalFormat, ref RouteDocument);
 	}
 }

@@ -1639,6 +1639,11 @@ Namespace CreditorClaims
 
 #Region "Support"
 #Region "view data"
+        ''' <summary>The request kinds the page offers when the caller names none: every kind of the catalogue but "Другое".</summary>
+        Private Shared Function GetDefaultRequestTypes() As DBCommon.RequestTypeEnum()
+            Return App.Mail.LetterCatalog.RequestLabels.Where(Function(label) label.Key <> 0).Select(Function(label) CType(label.Key, DBCommon.RequestTypeEnum)).ToArray()
+        End Function
+
         Private Function GetViewState() As Object
             Dim mpRow As ManagerProcedureDS.ManagerProcedureRow = ManagerProcedureBO.GetByManProcId(manproc_id).ManagerProcedure(0)
             Dim mailOutMask As String = String.Empty

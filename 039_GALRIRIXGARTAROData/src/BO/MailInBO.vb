@@ -106,6 +106,25 @@ Namespace GALRIRIX.GARTARO.Data.BO.Mail
             DataAccess.Execute("UPDATE MailIn SET has_pinned_file = @p0 WHERE mail_id = @p1", trans, hasPinnedFile, mailId)
         End Sub
 
+        ''' <summary>
+        ''' The procedure's answers to its requests (the incoming letters whose reply_id names an outgoing
+        ''' letter), each with its request, by the request's send date. A request whose name says it asks
+        ''' about the debtor's spouse (" по супругу/супруге должника", as MailInPropsForm reads it) gets
+        ''' RequestItemModel.SpouseRequestType.
+        ''' </summary>
+        Public Shared Function GetWithReplyWithRequestType(ByVal manProcId As Guid) As List(Of GALRIRIX.GARTARO.Domain.FA.PhysBanruptcyDoc.RequestItemModel)
+            Dim rows = DataAccess.Fill(New DataTable(), "SELECT O.type_request, O.document_name, O.sender, O.send_date, I.receipt_date, I.notes " &
+                "FROM MailIn I JOIN MailOut O ON O.mail_id = I.reply_id WHERE I.manproc_id = @p0 ORDER BY O.send_date, I.receipt_date", Nothing, manProcId)
+            Dim text = Function(value As Object) If(IsDBNull(value), String.Empty, CStr(value))
+            Dim day = Function(value As Object) If(IsDBNull(value), String.Empty, CDate(value).ToString("dd.MM.yyyy"))
+            Return rows.Rows.Cast(Of DataRow)().Select(Function(row) New GALRIRIX.GARTARO.Domain.FA.PhysBanruptcyDoc.RequestItemModel With {
+                .RequestType = If(text(row("document_name")).Contains(" по супругу должника") OrElse text(row("document_name")).Contains(" по супруге должника"),
+                    GALRIRIX.GARTARO.Domain.FA.PhysBanruptcyDoc.RequestItemModel.SpouseRequestType,
+                    If(IsDBNull(row("type_request")), GALRIRIX.GARTARO.Domain.FA.PhysBanruptcyDoc.RequestItemModel.UnknownType, CInt(row("type_request")))),
+                .Title = text(row("document_name")), .Sender = text(row("sender")), .SendDate = day(row("send_date")),
+                .ReceiptDate = day(row("receipt_date")), .Notes = text(row("notes"))}).ToList()
+        End Function
+
         ''' <summary>Fills _reply of each letter with the number of the outgoing letter its reply_id names.</summary>
         Public Shared Sub SetReplyForMailIn(ByVal manProcId As Guid, ByVal ds As MailDS)
             Dim letters = MailOutBO.GetByManProcId(manProcId)

@@ -35,6 +35,19 @@ Public Class PersonalPropertyController
         Return row.item_id
     End Function
 
+    Public Function GetPersonalPropertyList(ByVal manprocId As Guid) As IList(Of GALRIRIX.GARTARO.Domain.PersonalProperty.PersonalPropertyItem) Implements IPersonalPropertyController.GetPersonalPropertyList
+        Dim serializer As New System.Web.Script.Serialization.JavaScriptSerializer()
+        Return ItemListBO.GetByManprocIdAndisPersonal(manprocId).ItemList.Select(Function(row) New GALRIRIX.GARTARO.Domain.PersonalProperty.PersonalPropertyItem With {
+            .Id = row.item_id, .GroupId = If(row.Isgroup_idNull(), Guid.Empty, row.group_id), .Number = If(row.Isitem_numberNull(), 0, row.item_number),
+            .Name = If(row.IsnameNull(), String.Empty, row.name), .IsExcluded = Not row.Isitem_excludeNull() AndAlso row.item_exclude,
+            .Item = If(row.IsjsonNull() OrElse String.IsNullOrEmpty(row.json), Nothing, serializer.DeserializeObject(row.json))}).ToList()
+    End Function
+
+    Public Function GetPersonalPropertyGroups() As List(Of GALRIRIX.GARTARO.Domain.PersonalProperty.PersonalPropertyGroup) Implements IPersonalPropertyController.GetPersonalPropertyGroups
+        Dim groups = DataAccess.Fill(_connection, New ItemGroupDS().ItemGroup, "SELECT * FROM ItemGroup WHERE COALESCE(is_personal_property_group, false) ORDER BY report_order_by, name")
+        Return groups.Select(Function(row) New GALRIRIX.GARTARO.Domain.PersonalProperty.PersonalPropertyGroup With {.Id = row.group_id, .Title = row.Name}).ToList()
+    End Function
+
     ''' <summary>The property group of the id; Nothing when there is none.</summary>
     Public Function GetPersonalPropertyGroupById(ByVal groupId As Guid) As GALRIRIX.GARTARO.Domain.PersonalProperty.PersonalPropertyGroup
         Dim groups = ItemGroupBO.GetById(groupId).ItemGroup

@@ -92,6 +92,7 @@ Public Class MassPaymentBO
             line.claim_id = claim.claim_id
             line.manproc_id = manProcId
             line.date_paid = info.RepaymentDate
+            line.number_line = CreditorClaimHistoryBO.GetNextNumberLineAndExclude(info.RepaymentDate, claim.claim_id, Nothing)
             line.sum_paid = payment.Sum
             line.sum_rest = rest - payment.Sum
             line.outcome_id = expense.transaction_id

@@ -58,27 +58,31 @@ Public Class FormLoadingBankStatement
 
     Private Sub OnOpen(ByVal sender As Object, ByVal e As EventArgs)
         Using dialog As New OpenFileDialog With {.Filter = "Выписка (*.txt)|*.txt|Все файлы|*.*"}
-            If dialog.ShowDialog(Me) <> DialogResult.OK Then Return
-            _documents.Clear()
-            _grid.Rows.Clear()
-            Dim document As Dictionary(Of String, String) = Nothing
-            For Each line In IO.File.ReadAllLines(dialog.FileName, System.Text.Encoding.GetEncoding(1251))
-                Dim pair = line.Split(New Char() {"="c}, 2)
-                If pair(0) = "СекцияДокумент" Then
-                    document = New Dictionary(Of String, String) From {{"Вид", If(pair.Length > 1, pair(1), "")}}
-                ElseIf pair(0) = "КонецДокумента" AndAlso document IsNot Nothing Then
-                    Dim income As Boolean
-                    If DebtorAccountOf(document, income) IsNot Nothing Then
-                        _documents.Add(document)
-                        _grid.Rows.Add(Value(document, "Дата"), Value(document, "Номер"), If(income, "Поступление", "Списание"), Value(document, "Сумма"),
-                                       Value(document, If(income, "Плательщик1", "Получатель1")), Value(document, "НазначениеПлатежа"))
-                    End If
-                    document = Nothing
-                ElseIf document IsNot Nothing AndAlso pair.Length = 2 AndAlso Not document.ContainsKey(pair(0)) Then
-                    document.Add(pair(0), pair(1))
-                End If
-            Next
+            If dialog.ShowDialog(Me) = DialogResult.OK Then LoadStatement(dialog.FileName)
         End Using
+    End Sub
+
+    ''' <summary>Reads the statement's documents that touch the debtor's accounts into the list (the earlier ones are dropped).</summary>
+    Public Sub LoadStatement(ByVal fileName As String)
+        _documents.Clear()
+        _grid.Rows.Clear()
+        Dim document As Dictionary(Of String, String) = Nothing
+        For Each line In IO.File.ReadAllLines(fileName, System.Text.Encoding.GetEncoding(1251))
+            Dim pair = line.Split(New Char() {"="c}, 2)
+            If pair(0) = "СекцияДокумент" Then
+                document = New Dictionary(Of String, String) From {{"Вид", If(pair.Length > 1, pair(1), "")}}
+            ElseIf pair(0) = "КонецДокумента" AndAlso document IsNot Nothing Then
+                Dim income As Boolean
+                If DebtorAccountOf(document, income) IsNot Nothing Then
+                    _documents.Add(document)
+                    _grid.Rows.Add(Value(document, "Дата"), Value(document, "Номер"), If(income, "Поступление", "Списание"), Value(document, "Сумма"),
+                                   Value(document, If(income, "Плательщик1", "Получатель1")), Value(document, "НазначениеПлатежа"))
+                End If
+                document = Nothing
+            ElseIf document IsNot Nothing AndAlso pair.Length = 2 AndAlso Not document.ContainsKey(pair(0)) Then
+                document.Add(pair(0), pair(1))
+            End If
+        Next
     End Sub
 
     ''' <summary>Shows the counterparty a row names, when the user picks one in the contacts' list.</summary>

@@ -3,8 +3,7 @@ Imports System.Windows.Forms
 Imports CreditorClaims
 Imports GALRIRIX.GARTARO.Data
 Imports GALRIRIX.GARTARO.Data.BO
-Imports GARTARO.Data.CS
-Imports GARTARO.Data.CS.MassPayment.Model
+Imports Newtonsoft.Json.Linq
 
 ' The registry's and the accounting's jobs: the queue a new claim goes to, the current payments'
 ' totals, an accounting group, the mass repayment.
@@ -127,45 +126,51 @@ Public Class ClaimJobTests
         Assert.Equal(0, CInt(queues(1).Количество_требований))
     End Sub
 
-    ' The mass repayment spends the debtor's main account on the registry's claims still owed (not
-    ' the current payments): each payment
-    ' is a numbered line of its claim's history and an expense of the account; a paid-off claim leaves the
-    ' list; a payment above a claim's rest or above the balance is refused and books nothing.
-    <Fact>
-    Public Sub MassRepaymentSpendsTheMainAccount()
+    Private Sub NewAccountGroup(ByVal group As GARTARO.Domain.AccountingGroupsEnum, ByVal balance As Decimal)
         Dim accounts As New AccountDS()
         Dim account = AccountBO.NewAccountRow(accounts)
         account.manproc_id = _manProcId
-        account.account_name = "Основной"
-        account.account_group = CInt(GARTARO.Domain.AccountingGroupsEnum.DeptorAccount)
+        account.account_group = CInt(group)
         accounts.Account.AddAccountRow(account)
-        AccountBO.Create(accounts, 1000D)
+        AccountBO.Create(accounts, balance)
+    End Sub
+
+    Private Shared Function Decision(ByVal ParamArray payments() As Object) As String
+        Return "{""RepaymentDate"":""2024-05-01T00:00:00"",""Payments"":[" &
+               String.Join(",", Enumerable.Range(0, payments.Length \ 2).Select(Function(i) String.Format(Globalization.CultureInfo.InvariantCulture, "{{""ClaimId"":""{0}"",""Sum"":{1}}}", payments(2 * i), payments(2 * i + 1)))) & "]}"
+    End Function
+
+    ' The mass repayment page: its form hands the page the debtor's main balance and the registry's
+    ' claims still owed (not the current payments), and books the page's decision, each payment a
+    ' numbered line of its claim's history and an expense of the account; a paid-off claim leaves
+    ' the list. A payment above a claim's rest or above the balance is refused and books nothing.
+    <Fact>
+    Public Sub MassRepaymentBooksThePagesDecision()
+        Dim deptorId = Guid.NewGuid()
+        DataAccess.Execute("INSERT INTO ManagerProcedure (manproc_id, deptor_id) VALUES (@p0, @p1)", Nothing, _manProcId, deptorId)
+        DataAccess.Execute("INSERT INTO DeptorAccount (deptor_account_id, deptor_id, account, is_active) VALUES (@p0, @p1, '40702810000000000001', TRUE)", Nothing, Guid.NewGuid(), deptorId)
+        NewAccountGroup(GARTARO.Domain.AccountingGroupsEnum.ManagerAccount, 0D)
+        NewAccountGroup(GARTARO.Domain.AccountingGroupsEnum.DeptorAccount, 1000D)
         Dim second = RegisterClaim("ООО Второй", 3, 800D)
         Dim first = RegisterClaim("ООО Первый", 1, 600D)
         RegisterClaim("ООО Текущий", 11, 50D)
-        Dim bo As New MassPaymentBO(DBCommon.g_Connection, _manProcId)
-        Assert.Equal(1000D, bo.GetDebtorBalance())
-        Assert.Equal({first, second}, bo.GetClaimsByCreditors(_manProcId).Select(Function(c) c.ClaimId))
+        Using page As New MassRepaymentForm(_manProcId, Guid.Empty)
+            Assert.Equal("1000", page.GetDebtorBalance())
+            Assert.Equal({first, second}, JArray.Parse(page.GetClaims()).Select(Function(c) New Guid(c("ClaimId").ToString())))
 
-        Dim info As New MassRepaymentInfo With {.RepaymentDate = New Date(2024, 5, 1)}
-        info.Payments.AddRange({New MassRepaymentPayment With {.ClaimId = first, .Sum = 600D}, New MassRepaymentPayment With {.ClaimId = second, .Sum = 300D}})
-        bo.AddClaimPayments(info, _manProcId)
-        Assert.Equal(100D, bo.GetDebtorBalance())
-        Dim rest = bo.GetClaimsByCreditors(_manProcId).Single()
-        Assert.Equal(second, rest.ClaimId)
-        Assert.Equal({300D, 500D}, {rest.PaidSum, rest.RestSum})
-        Dim line = CreditorClaimHistoryBO.GetListByClaimID(second, Date.MaxValue).CreditorClaimHistory.Single()
-        Assert.Equal(1L, CLng(line.number_line))
-        Assert.Equal(-300D, AccountTransactionBO.GetById(line.outcome_id).AccountTransaction.Single().amount)
+            ProcedureJobTests.ClosingWindows(Sub() page.SaveClaimPayments(Decision(first, 600, second, 300)))
+            Assert.Equal("100", page.GetDebtorBalance())
+            Dim rest = JArray.Parse(page.GetClaims()).Single()
+            Assert.Equal({second.ToString(), "500"}, {rest("ClaimId").ToString(), rest("RestSum").ToString()})
+            Dim line = CreditorClaimHistoryBO.GetListByClaimID(second, Date.MaxValue).CreditorClaimHistory.Single()
+            Assert.Equal(1L, CLng(line.number_line))
+            Assert.Equal(-300D, AccountTransactionBO.GetById(line.outcome_id).AccountTransaction.Single().amount)
 
-        info.Payments.Clear()
-        info.Payments.Add(New MassRepaymentPayment With {.ClaimId = second, .Sum = 100.01D})
-        Assert.Throws(Of InvalidOperationException)(Sub() bo.AddClaimPayments(info, _manProcId))
-        info.Payments(0).Sum = 50D
-        info.Payments.Add(New MassRepaymentPayment With {.ClaimId = first, .Sum = 10D})
-        Assert.Throws(Of InvalidOperationException)(Sub() bo.AddClaimPayments(info, _manProcId))
-        Assert.Equal(100D, bo.GetDebtorBalance())
-        Assert.Equal(300D, CreditorClaimHistoryBO.GetSumPaid(second, Date.MaxValue, Guid.Empty, False))
+            ProcedureJobTests.ClosingWindows(Sub() page.SaveClaimPayments(Decision(second, 100.01D)))
+            ProcedureJobTests.ClosingWindows(Sub() page.SaveClaimPayments(Decision(second, 50, first, 10)))
+            Assert.Equal("100", page.GetDebtorBalance())
+            Assert.Equal(300D, CreditorClaimHistoryBO.GetSumPaid(second, Date.MaxValue, Guid.Empty, False))
+        End Using
     End Sub
 
 End Class

@@ -50,7 +50,7 @@ Public Class ProcedureJobTests
     End Sub
 
     ' Runs the work while a timer closes the windows it opens (a message, a preview), each seen first.
-    Private Shared Sub ClosingWindows(ByVal work As System.Action, Optional ByVal seen As Action(Of Form) = Nothing)
+    Friend Shared Sub ClosingWindows(ByVal work As System.Action, Optional ByVal seen As Action(Of Form) = Nothing)
         Using closer As New System.Windows.Forms.Timer With {.Interval = 300}
             AddHandler closer.Tick, Sub() Application.OpenForms.Cast(Of Form)().ToList().ForEach(Sub(f)
                                                                                             If seen IsNot Nothing Then seen(f)
@@ -196,7 +196,8 @@ Public Class ProcedureJobTests
     End Sub
 
     ' The template list's filters: a procedure type keeps its own templates, the user's filter the
-    ' user's templates (the excluded ones only when asked), the unlinked filter those of no action.
+    ' user's templates (the excluded ones only when asked), the unlinked filter those of no action;
+    ' the list's menu offers each procedure type.
     <Fact>
     Public Sub TemplateFiltersKeepTheirTemplates()
         Dim procedureId = Guid.NewGuid(), actionId = Guid.NewGuid(), groupId = Guid.NewGuid()

@@ -60,10 +60,24 @@ Public Class EstateListsTests
 
         Assert.True(DeptorAccountBO.HasMainDeptorAccount(manprocId))
         Assert.Equal("ПАО Сбербанк", DeptorAccountBO.GetByDeptorId(deptorId).DeptorAccount.Single().bank_fullname)
+        Assert.Equal("ПАО Сбербанк", CStr(CallByName(DeptorAccountBO.GetDebtorAccountsInfo(deptorId).Single(), "банк", CallType.Get)))
         account.is_close = True
         DeptorAccountBO.UpdateAll(ds)
         Assert.False(DeptorAccountBO.HasMainDeptorAccount(manprocId))
         Assert.Empty(DeptorAccountBO.GetByDeptorIdOpen(deptorId).DeptorAccount)
+        Assert.Empty(DeptorAccountBO.GetDebtorAccountsInfo(deptorId))
+    End Sub
+
+    ' An object's bidding stage: written off before excluded before sold before missing; one at hand is
+    ' prepared for bidding only when it is on the balance sheet.
+    <Fact>
+    Public Sub BiddingStageFollowsTheObjectsState()
+        Assert.Equal(GARTARO.Domain.BiddingItemStages.WrittenOff, ItemListBO.GetBiddingStageByItemState(True, True, False, True, True))
+        Assert.Equal(GARTARO.Domain.BiddingItemStages.Excluded, ItemListBO.GetBiddingStageByItemState(True, True, False, True, False))
+        Assert.Equal(GARTARO.Domain.BiddingItemStages.Sold, ItemListBO.GetBiddingStageByItemState(False, True, False, True, False))
+        Assert.Equal(GARTARO.Domain.BiddingItemStages.NotAvailable, ItemListBO.GetBiddingStageByItemState(False, False, False, True, False))
+        Assert.Equal(GARTARO.Domain.BiddingItemStages.Preparation, ItemListBO.GetBiddingStageByItemState(False, False, True, True, False))
+        Assert.Equal(GARTARO.Domain.BiddingItemStages.NotOnBalance, ItemListBO.GetBiddingStageByItemState(False, False, True, False, False))
     End Sub
 
     ' A category is added once per name and type, renamed and deleted.

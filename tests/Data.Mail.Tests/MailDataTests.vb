@@ -81,6 +81,10 @@ Public Class MailDataTests
         Dim incoming = MailInBO.GetByManProcId(manProcId)
         MailInBO.SetReplyForMailIn(manProcId, incoming)
         Assert.Equal(request.mail_number, incoming.MailIn(0)._reply)
+        ' The answered request is listed for the debtor's report with its type (none given: unknown).
+        Dim answered = MailInBO.GetWithReplyWithRequestType(manProcId).Single()
+        Assert.Equal("Запрос", answered.Title)
+        Assert.Equal(GALRIRIX.GARTARO.Domain.FA.PhysBanruptcyDoc.RequestItemModel.UnknownType, answered.RequestType)
     End Sub
 
     <Fact>

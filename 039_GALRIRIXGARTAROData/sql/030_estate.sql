@@ -66,6 +66,10 @@ CREATE TABLE IF NOT EXISTS ItemList (
     PRIMARY KEY (item_id)
 );
 
+ALTER TABLE ItemList ADD COLUMN IF NOT EXISTS owned_by_mortgagee boolean;
+ALTER TABLE ItemList ADD COLUMN IF NOT EXISTS owned_by_price double precision;
+ALTER TABLE ItemList ADD COLUMN IF NOT EXISTS owned_by_reason text;
+
 -- PersonalItemDS
 CREATE TABLE IF NOT EXISTS PersonalItem (
     item_id uuid,

@@ -89,6 +89,8 @@ CREATE TABLE IF NOT EXISTS MailRegistry (
     PRIMARY KEY (registry_id)
 );
 
+ALTER TABLE MailRegistry ADD COLUMN IF NOT EXISTS mail_count integer;
+
 CREATE TABLE IF NOT EXISTS MailOther (
     mail_id uuid,
     manproc_id uuid,

@@ -296,6 +296,8 @@ namespace Xceed.Grid
             m_loading = true;
             try
             {
+                // The old source's rows go first: a column added below reads its value from each row.
+                m_dataRows.Clear();
                 if (columns && m_props != null)
                     foreach (PropertyDescriptor p in m_props)
                     {
@@ -304,7 +306,6 @@ namespace Xceed.Grid
                     }
                 m_rowsPending = m_initializing > 0;
                 if (m_rowsPending) return;
-                m_dataRows.Clear();
                 if (list != null)
                     for (int i = 0; i < list.Count; i++)
                     {

@@ -205,7 +205,7 @@ Public Class ProcedureJobTests
         DataAccess.Execute("INSERT INTO ProcedureList (procedure_id, name) VALUES (@p0, @p1)", Nothing, procedureId, "Процедура " & procedureId.ToString("N"))
         DataAccess.Execute("INSERT INTO ActionList (action_id, procedure_id, name, priority) VALUES (@p0, @p1, 'Мероприятие', 1)", Nothing, actionId, procedureId)
         For Each doc In {({system, False, False}), ({user, True, False}), ({excluded, True, True})}
-            DataAccess.Execute("INSERT INTO Document (document_id, name, custom, excluded) VALUES (@p0, 'Шаблон', @p1, @p2)", Nothing, doc(0), doc(1), doc(2))
+            DataAccess.Execute("INSERT INTO Document (document_id, name, template, extend, onblank, custom, excluded) VALUES (@p0, 'Шаблон', 'tpl.doc', 'word', FALSE, @p1, @p2)", Nothing, doc(0), doc(1), doc(2))
             DocumentGroupValuesBO.Insert(CType(doc(0), Guid), groupId)
         Next
         DataAccess.Execute("INSERT INTO ActionDocument (procedure_id, action_id, document_id, custom) VALUES (@p0, @p1, @p2, FALSE)", Nothing, procedureId, actionId, system)

@@ -1,5 +1,3 @@
-Imports GALRIRIX.GARTARO.Common
-Imports GALRIRIX.GARTARO.Data
 Imports GALRIRIX.GARTARO.Data.BO
 
 Namespace Cases
@@ -7,7 +5,7 @@ Namespace Cases
 ''' The outgoing mail section: a letter opens in DictionaryMeasureDialog, deletion removes the selected letters.
 ''' </summary>
 Public Class MailOutController
-    Inherits CreditorClaims.MailController
+    Inherits CreditorClaims.MailDocumentController
 
     Public Sub New(ByVal view As IView)
         MyBase.New(view)
@@ -20,21 +18,12 @@ Public Class MailOutController
         MailOutControllerInstance = New MailOutController(view)
     End Sub
 
-    Protected Overrides Sub DoMailProps(ByVal isNew As Boolean)
-        Dim mailId As Guid = Guid.Empty
-        If Not isNew Then mailId = CType(GARTAROState.CurrentRow, MailOutDS.MailOutRow).mail_id
-        Using form As New MailIn.DictionaryMeasureDialog(GARTAROState.ManProcId, mailId, CreditorClaims.GartaroState.CurrentUser2.Id, Nothing, False, False)
-            form.ShowDialog(GARTAROState.MainForm)
-        End Using
-        DoCommand("Refresh")
-    End Sub
+    Protected Overrides Function CreatePropsDialog(ByVal mailId As Guid) As Form
+        Return New MailIn.DictionaryMeasureDialog(GARTAROState.ManProcId, mailId, CreditorClaims.GartaroState.CurrentUser2.Id, Nothing, False, False)
+    End Function
 
-    Protected Overrides Sub DoDeleteMail()
-        If Not Alert.YesNo(GARTAROState.MainForm, "Вы уверены, что хотите удалить выбранные записи?") Then Return
-        For Each row As MailOutDS.MailOutRow In GARTAROState.SelectedRows
-            MailOutBO.Delete(row.mail_id)
-        Next
-        DoCommand("Refresh")
+    Protected Overrides Sub DeleteRecord(ByVal mailId As Guid)
+        MailOutBO.Delete(mailId)
     End Sub
 End Class
 End Namespace

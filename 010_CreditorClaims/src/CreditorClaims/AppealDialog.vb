@@ -23,14 +23,8 @@ Public Class AppealDialog
             layout.Controls.Add(box)
             _fields.Add(New KeyValuePair(Of String, TextBox)(pair.Key, box))
         Next
-        Dim buttons As New FlowLayoutPanel() With {.Dock = DockStyle.Bottom, .FlowDirection = FlowDirection.RightToLeft, .AutoSize = True}
-        Dim btnCancel As New Button() With {.Text = "Отмена", .DialogResult = DialogResult.Cancel}
         Dim btnOk As New Button() With {.Text = "OK", .DialogResult = DialogResult.OK, .Enabled = Not isViewMode}
-        buttons.Controls.AddRange({btnCancel, btnOk})
-        Controls.Add(layout)
-        Controls.Add(buttons)
-        AcceptButton = btnOk
-        CancelButton = btnCancel
+        DialogLayout.AddButtons(Me, btnOk, layout)
         Text = "Жалоба на действия арбитражного управляющего"
         ClientSize = New Size(520, 330)
         StartPosition = FormStartPosition.CenterParent

@@ -57,27 +57,14 @@ Public Class ClaimHistoryDialog
         _createExpense.Visible = _isNew
 
         Text = If(_isNew, "Новое погашение требования", "Погашение требования")
-        FormBorderStyle = FormBorderStyle.FixedDialog
-        MaximizeBox = False
-        MinimizeBox = False
-        ShowInTaskbar = False
-        StartPosition = FormStartPosition.CenterParent
         Dim layout As New TableLayoutPanel With {.ColumnCount = 2, .AutoSize = True, .Dock = DockStyle.Fill, .Padding = New Padding(8)}
         layout.Controls.Add(New Label With {.Text = "Дата погашения:", .AutoSize = True}) : layout.Controls.Add(_datePaid)
         layout.Controls.Add(New Label With {.Text = "Сумма погашения, руб.:", .AutoSize = True}) : layout.Controls.Add(_sumPaid)
         layout.Controls.Add(New Label With {.Text = "Примечание:", .AutoSize = True}) : layout.Controls.Add(_note)
         layout.Controls.Add(New Label()) : layout.Controls.Add(_createExpense)
         Dim ok As New Button With {.Text = "OK"}
-        Dim cancel As New Button With {.Text = "Отмена", .DialogResult = DialogResult.Cancel}
         AddHandler ok.Click, AddressOf OnOkClick
-        Dim buttons As New FlowLayoutPanel With {.FlowDirection = FlowDirection.RightToLeft, .Dock = DockStyle.Bottom, .AutoSize = True}
-        buttons.Controls.AddRange(New Control() {cancel, ok})
-        Controls.Add(layout)
-        Controls.Add(buttons)
-        AcceptButton = ok
-        CancelButton = cancel
-        AutoSize = True
-        AutoSizeMode = AutoSizeMode.GrowAndShrink
+        DialogLayout.Arrange(Me, layout, ok)
     End Sub
 
     ''' <summary>Stores the line with the rest of the claim after it; the dialog stays open on a wrong date or sum.</summary>

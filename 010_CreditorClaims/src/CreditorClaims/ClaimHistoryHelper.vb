@@ -20,11 +20,22 @@ Public NotInheritable Class ClaimHistoryHelper
         Return LiveRows(ds).Where(Function(row) Not row.Issum_paidNull()).Sum(Function(row) row.sum_paid)
     End Function
 
+    Private Shared Function PaidDates(ByVal ds As CreditorRegistryDS) As List(Of Date)
+        Return LiveRows(ds).Where(Function(row) Not row.Isdate_paidNull()).Select(Function(row) row.date_paid).ToList()
+    End Function
+
     ''' <summary>The date of the claim's last repayment; none without repayments.</summary>
     Public Shared Function GetLastPaidDate(ByVal ds As CreditorRegistryDS) As Date?
-        Dim dates = LiveRows(ds).Where(Function(row) Not row.Isdate_paidNull()).Select(Function(row) row.date_paid).ToList()
+        Dim dates = PaidDates(ds)
         If dates.Count = 0 Then Return Nothing
         Return dates.Max()
+    End Function
+
+    ''' <summary>The date of the claim's earliest repayment; none without repayments.</summary>
+    Public Shared Function GetMinDatePaid(ByVal ds As CreditorRegistryDS) As Date?
+        Dim dates = PaidDates(ds)
+        If dates.Count = 0 Then Return Nothing
+        Return dates.Min()
     End Function
 
     ''' <summary>What the repayment takes over from its linked expense (SyncHistoryWithTransaction); empty when nothing.</summary>
@@ -69,14 +80,12 @@ Public NotInheritable Class ClaimHistoryHelper
         Dim datePaid As New MaskedTextBox With {.Mask = "00/00/0000", .Width = 90, .Text = If(isNew OrElse row.Isdate_paidNull(), Date.Today, row.date_paid).ToString("dd.MM.yyyy")}
         Dim sumPaid As New TextBox With {.Width = 120, .Text = If(isNew OrElse row.Issum_paidNull(), "", row.sum_paid.ToString("0.00"))}
         Dim addOutcome As New CheckBox With {.Text = "Создать связанный расход", .AutoSize = True, .Visible = isNew}
-        Using dialog As New Form With {.Text = "Погашение текущего требования", .FormBorderStyle = FormBorderStyle.FixedDialog, .MaximizeBox = False, .MinimizeBox = False,
-                                       .ShowInTaskbar = False, .StartPosition = FormStartPosition.CenterParent, .AutoSize = True, .AutoSizeMode = AutoSizeMode.GrowAndShrink}
+        Using dialog As New Form With {.Text = "Погашение текущего требования"}
             Dim layout As New TableLayoutPanel With {.ColumnCount = 2, .AutoSize = True, .Dock = DockStyle.Fill, .Padding = New Padding(8)}
             layout.Controls.Add(New Label With {.Text = "Дата погашения:", .AutoSize = True}) : layout.Controls.Add(datePaid)
             layout.Controls.Add(New Label With {.Text = "Сумма погашения, руб.:", .AutoSize = True}) : layout.Controls.Add(sumPaid)
             layout.Controls.Add(New Label()) : layout.Controls.Add(addOutcome)
             Dim ok As New Button With {.Text = "OK"}
-            Dim cancel As New Button With {.Text = "Отмена", .DialogResult = DialogResult.Cancel}
             Dim paidDate As Date
             Dim paidSum As Decimal
             AddHandler ok.Click, Sub()
@@ -86,12 +95,7 @@ Public NotInheritable Class ClaimHistoryHelper
                                          dialog.DialogResult = DialogResult.OK
                                      End If
                                  End Sub
-            Dim buttons As New FlowLayoutPanel With {.FlowDirection = FlowDirection.RightToLeft, .Dock = DockStyle.Bottom, .AutoSize = True}
-            buttons.Controls.AddRange(New Control() {cancel, ok})
-            dialog.Controls.Add(layout)
-            dialog.Controls.Add(buttons)
-            dialog.AcceptButton = ok
-            dialog.CancelButton = cancel
+            DialogLayout.Arrange(dialog, layout, ok)
             If dialog.ShowDialog(owner) <> DialogResult.OK Then Return Nothing
 
             If isNew Then

@@ -4,10 +4,12 @@ Namespace CreditorClaims
 ''' <summary>
 ''' The controller of a section (a content view of the main window): its toolbar, popup, grid and
 ''' print actions, and the commands every section has (Refresh, Print). It works on the main
-''' window's view, so its GARTAROState is the program's state.
+''' window's view, so its GARTAROState is the program's state. It extends the main menu's controller:
+''' while the section is open it is GARTAROBaseController.Instance, which the forms take for the
+''' MainMenuController, and the commands it doesn't handle go on to the main menu's.
 ''' </summary>
 Public Class ControllerBase2
-    Inherits GARTAROBaseController
+    Inherits MainMenuController
 
     ''' <summary>The print actions every section may offer.</summary>
     Public NotInheritable Class PrintActionSet

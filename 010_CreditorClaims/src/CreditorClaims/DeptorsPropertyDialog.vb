@@ -18,29 +18,12 @@ Public Class DeptorsPropertyDialog
     Public Sub New(ByVal row As DeptorsPropertyDS.DeptorsPropertyRow)
         _row = row
         Text = "Имущество должника"
-        FormBorderStyle = FormBorderStyle.FixedDialog
-        MaximizeBox = False
-        MinimizeBox = False
-        StartPosition = FormStartPosition.CenterParent
-        AutoSize = True
-        AutoSizeMode = AutoSizeMode.GrowAndShrink
+        DialogLayout.MakeFixedDialog(Me)
         Dim okButton As New Button With {.Text = "ОК"}
-        Dim cancelButton As New Button With {.Text = "Отмена", .DialogResult = DialogResult.Cancel}
-        Dim table As New TableLayoutPanel With {.ColumnCount = 2, .AutoSize = True, .Padding = New Padding(8)}
-        For Each field In {Tuple.Create("Номер", CType(NumberBox, Control)), Tuple.Create("Имущество", CType(NameBox, Control)),
+        DialogLayout.AddFieldsTable(Me, {Tuple.Create("Номер", CType(NumberBox, Control)), Tuple.Create("Имущество", CType(NameBox, Control)),
                            Tuple.Create("В пользовании", CType(OwnerBox, Control)), Tuple.Create("Рыночная стоимость", CType(EstimationBox, Control)),
                            Tuple.Create("Остаточная стоимость", CType(PermanentBox, Control)), Tuple.Create("Первоначальная стоимость", CType(BalanceBox, Control)),
-                           Tuple.Create("Примечание", CType(NoteBox, Control))}
-            table.Controls.Add(New Label With {.Text = field.Item1, .AutoSize = True, .Padding = New Padding(0, 5, 0, 0)})
-            table.Controls.Add(field.Item2)
-        Next
-        Dim buttons As New FlowLayoutPanel With {.AutoSize = True, .FlowDirection = FlowDirection.RightToLeft, .Dock = DockStyle.Fill}
-        buttons.Controls.AddRange({cancelButton, okButton})
-        table.Controls.Add(buttons)
-        table.SetColumnSpan(buttons, 2)
-        Controls.Add(table)
-        AcceptButton = okButton
-        CancelButton = cancelButton
+                           Tuple.Create("Примечание", CType(NoteBox, Control))}, okButton)
         AddHandler okButton.Click, AddressOf OnOkClick
         NumberBox.Text = DBCommon.StringDBValue(row, "PropNumber")
         NameBox.Text = DBCommon.StringDBValue(row, "PropName")

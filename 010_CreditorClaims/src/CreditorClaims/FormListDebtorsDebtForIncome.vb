@@ -28,14 +28,8 @@ Public Class FormListDebtorsDebtForIncome
             item.SubItems.Add(If(debt.IsDebtDateNull(), "", debt.DebtDate.ToShortDateString()))
             _list.Items.Add(item)
         Next
-        Dim buttons As New FlowLayoutPanel With {.Dock = DockStyle.Bottom, .FlowDirection = FlowDirection.RightToLeft, .AutoSize = True}
-        Dim cancel As New Button With {.Text = "Отмена", .DialogResult = DialogResult.Cancel}
         Dim ok As New Button With {.Text = "Выбрать", .DialogResult = DialogResult.OK}
-        buttons.Controls.AddRange(New Control() {cancel, ok})
-        Controls.Add(_list)
-        Controls.Add(buttons)
-        AcceptButton = ok
-        CancelButton = cancel
+        DialogLayout.AddButtons(Me, ok, _list)
         AddHandler _list.DoubleClick, Sub() If _list.SelectedItems.Count > 0 Then DialogResult = DialogResult.OK
     End Sub
 

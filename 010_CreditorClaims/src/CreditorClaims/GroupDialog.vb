@@ -13,24 +13,11 @@ Public Class GroupDialog
         _data = ItemGroupBO.GetById(groupId)
         If _data.ItemGroup.Count > 0 AndAlso Not _data.ItemGroup(0).IsnameNull() Then _name.Text = _data.ItemGroup(0).name
         Text = "Группа имущества"
-        FormBorderStyle = FormBorderStyle.FixedDialog
-        MaximizeBox = False
-        MinimizeBox = False
-        ShowInTaskbar = False
-        StartPosition = FormStartPosition.CenterParent
         Dim layout As New TableLayoutPanel With {.ColumnCount = 2, .AutoSize = True, .Dock = DockStyle.Fill, .Padding = New Padding(8)}
         layout.Controls.Add(New Label With {.Text = "Наименование:", .AutoSize = True}) : layout.Controls.Add(_name)
         Dim ok As New Button With {.Text = "OK", .Enabled = _data.ItemGroup.Count > 0}
-        Dim cancel As New Button With {.Text = "Отмена", .DialogResult = DialogResult.Cancel}
         AddHandler ok.Click, AddressOf OnOkClick
-        Dim buttons As New FlowLayoutPanel With {.FlowDirection = FlowDirection.RightToLeft, .Dock = DockStyle.Bottom, .AutoSize = True}
-        buttons.Controls.AddRange(New Control() {cancel, ok})
-        Controls.Add(layout)
-        Controls.Add(buttons)
-        AcceptButton = ok
-        CancelButton = cancel
-        AutoSize = True
-        AutoSizeMode = AutoSizeMode.GrowAndShrink
+        DialogLayout.Arrange(Me, layout, ok)
     End Sub
 
     Private Sub OnOkClick(sender As Object, e As EventArgs)

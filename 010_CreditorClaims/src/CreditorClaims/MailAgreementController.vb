@@ -1,16 +1,14 @@
-Imports GALRIRIX.GARTARO.Common
 Imports GALRIRIX.GARTARO.Data
-Imports GALRIRIX.GARTARO.Data.BO
 
 Namespace CreditorClaims
 ''' <summary>
 ''' The agreements section of the mail: an agreement opens in MailOtherDialog (document_type 3), deletion removes the selected ones.
 ''' </summary>
 Public Class MailAgreementController
-    Inherits MailController
+    Inherits MailDocumentController
 
     Public Sub New(ByVal view As IView)
-        MyBase.New(view)
+        MyBase.New(view, MailOtherDS.document_enum.agreement)
         MailAgreementControllerInstance = Me
     End Sub
 
@@ -18,23 +16,6 @@ Public Class MailAgreementController
 
     Public Overloads Shared Sub CreateInstance(ByVal view As IView)
         MailAgreementControllerInstance = New MailAgreementController(view)
-    End Sub
-
-    Protected Overrides Sub DoMailProps(ByVal isNew As Boolean)
-        Dim mailId As Guid = Guid.Empty
-        If Not isNew Then mailId = CType(GARTAROState.CurrentRow, MailOtherDS.MailOtherRow).mail_id
-        Using form As New MailIn.MailOtherDialog(GARTAROState.ManProcId, mailId, MailOtherDS.document_enum.agreement, Global.CreditorClaims.GartaroState.CurrentUser2.Id, False)
-            form.ShowDialog(GARTAROState.MainForm)
-        End Using
-        DoCommand("Refresh")
-    End Sub
-
-    Protected Overrides Sub DoDeleteMail()
-        If Not Alert.YesNo(GARTAROState.MainForm, "Вы уверены, что хотите удалить выбранные записи?") Then Return
-        For Each row As MailOtherDS.MailOtherRow In GARTAROState.SelectedRows
-            MailOtherBO.Delete(row.mail_id)
-        Next
-        DoCommand("Refresh")
     End Sub
 End Class
 End Namespace

@@ -7,7 +7,7 @@ Namespace CreditorClaims
 ''' The incoming mail section: a letter opens in MailInPropsForm, deletion removes the selected letters.
 ''' </summary>
 Public Class MailInControllerHolder
-    Inherits MailController
+    Inherits MailDocumentController
 
     Public Sub New(ByVal view As IView)
         MyBase.New(view)
@@ -29,14 +29,9 @@ Public Class MailInControllerHolder
         If state.ManProcId = manProcId AndAlso TypeOf state.ContentView Is MailInGridView Then state.ContentView.RefreshView()
     End Sub
 
-    Protected Overrides Sub DoMailProps(ByVal isNew As Boolean)
-        Dim mailId As Guid = Guid.Empty
-        If Not isNew Then mailId = CType(GARTAROState.CurrentRow, MailDS.MailInRow).mail_id
-        Using form As New MailIn.MailInPropsForm(GARTAROState.ManProcId, mailId, GartaroState.CurrentUser2.Id, Guid.Empty, False)
-            form.ShowDialog(GARTAROState.MainForm)
-        End Using
-        DoCommand("Refresh")
-    End Sub
+    Protected Overrides Function CreatePropsDialog(ByVal mailId As Guid) As Form
+        Return New MailIn.MailInPropsForm(GARTAROState.ManProcId, mailId, GartaroState.CurrentUser2.Id, Guid.Empty, False)
+    End Function
 
     Protected Overrides Sub DoDeleteMail()
         If Not Alert.YesNo(GARTAROState.MainForm, "Вы уверены, что хотите удалить выбранные записи?") Then Return

@@ -1,4 +1,3 @@
-Imports GALRIRIX.GARTARO.Common
 Imports GALRIRIX.Common.UI.Grids
 Imports GALRIRIX.GARTARO.Data
 Imports GALRIRIX.GARTARO.UIBase
@@ -8,7 +7,7 @@ Namespace CreditorClaims
     ''' <summary>
     ''' Grid of the procedure's orders (the MailOther rows of document_type 4), as MailAgreementView.
     ''' </summary>
-    Public Class MailOrderContentControl : Inherits GridSectionControl
+    Public Class MailOrderContentControl : Inherits MailDocumentContentControl
 
         Private Shared m_groupingInfo As GroupingInfo() =
         {
@@ -24,6 +23,10 @@ Namespace CreditorClaims
             New ColumnInfo("has_pinned_file", "Файл", 50, True, True, GridColumnTypes.BoolColumn)
         }
 
+        Public Sub New()
+            MyBase.New(MailOtherDS.document_enum.order, "MailOrder grid", m_groupingInfo, m_columnsInfo)
+        End Sub
+
         Public Overrides Property Controller() As IController
             Get
                 Return MailOrderController.MailOrderControllerInstance
@@ -32,48 +35,6 @@ Namespace CreditorClaims
                 MyBase.Controller = value
             End Set
         End Property
-
-        Protected Overrides ReadOnly Property CurrentState() As GridViewState
-            Get
-                Return New Hashing.MailOtherPage(Me, MailOtherDS.document_enum.order)
-            End Get
-        End Property
-
-        Public Overrides ReadOnly Property ContentViewState() As GridViewState
-            Get
-                Return CType(State, Hashing.MailOtherPage)
-            End Get
-        End Property
-
-        Public Overrides ReadOnly Property DefaultGroups() As System.Collections.IList
-            Get
-                Return m_groupingInfo
-            End Get
-        End Property
-
-        Public Overrides ReadOnly Property DefaultColumns() As System.Collections.IList
-            Get
-                Return m_columnsInfo
-            End Get
-        End Property
-
-        Public Overrides ReadOnly Property GridName() As String
-            Get
-                Return "MailOrder grid"
-            End Get
-        End Property
-
-        ''' <summary>Mail numbers sort integer by integer (MailNumberComparer), not as text.</summary>
-        Protected Overrides Sub OnBeforeDataLoad()
-            Me.ContentViewGrid.Grid.Columns("mail_number").DataComparer = New CourtRecords.MailNumberComparer
-        End Sub
-
-        Public Overrides Sub LoadInterface(ByVal m As Boolean)
-            MyBase.LoadInterface(m)
-            If Me.ContentViewGrid.Grid.Columns("has_pinned_file") IsNot Nothing Then
-                Me.ContentViewGrid.Grid.Columns("has_pinned_file").CellViewer = New LinkedImageCellViewer
-            End If
-        End Sub
 
     End Class
 End Namespace

@@ -47,15 +47,9 @@ Public Class ManagerProcedureTeamEdit
             layout.Controls.Add(New Label() With {.Text = pair.Key, .AutoSize = True, .Anchor = AnchorStyles.Left})
             layout.Controls.Add(pair.Value)
         Next
-        Dim buttons As New FlowLayoutPanel() With {.Dock = DockStyle.Bottom, .FlowDirection = FlowDirection.RightToLeft, .AutoSize = True}
-        Dim btnCancel As New Button() With {.Text = "Отмена", .DialogResult = DialogResult.Cancel}
         Dim btnOk As New Button() With {.Text = "OK"}
         AddHandler btnOk.Click, AddressOf OnOk
-        buttons.Controls.AddRange({btnCancel, btnOk})
-        Controls.Add(layout)
-        Controls.Add(buttons)
-        AcceptButton = btnOk
-        CancelButton = btnCancel
+        DialogLayout.AddButtons(Me, btnOk, layout)
         Text = "Свойства привлеченного специалиста"
         ClientSize = New Size(480, 380)
         StartPosition = FormStartPosition.CenterParent

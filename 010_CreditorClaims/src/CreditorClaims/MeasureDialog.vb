@@ -39,14 +39,8 @@ Public Class MeasureDialog
             layout.Controls.Add(New Label() With {.Text = pair.Key, .AutoSize = True, .Anchor = AnchorStyles.Left})
             layout.Controls.Add(pair.Value)
         Next
-        Dim buttons As New FlowLayoutPanel() With {.Dock = DockStyle.Bottom, .FlowDirection = FlowDirection.RightToLeft, .AutoSize = True}
-        Dim btnCancel As New Button() With {.Text = "Отмена", .DialogResult = DialogResult.Cancel}
         Dim btnOk As New Button() With {.Text = "OK", .DialogResult = DialogResult.OK, .Enabled = Not isViewMode}
-        buttons.Controls.AddRange({btnCancel, btnOk})
-        Controls.Add(layout)
-        Controls.Add(buttons)
-        AcceptButton = btnOk
-        CancelButton = btnCancel
+        DialogLayout.AddButtons(Me, btnOk, layout)
         Text = "Принятая мера"
         ClientSize = New Size(540, 260)
         StartPosition = FormStartPosition.CenterParent

@@ -30,26 +30,13 @@ Public Class PawnForm
         _note.Text = If(_row.IsnoteNull(), "", _row.note)
 
         Text = "Залог"
-        FormBorderStyle = FormBorderStyle.FixedDialog
-        MaximizeBox = False
-        MinimizeBox = False
-        ShowInTaskbar = False
-        StartPosition = FormStartPosition.CenterParent
         Dim layout As New TableLayoutPanel With {.ColumnCount = 2, .AutoSize = True, .Dock = DockStyle.Fill, .Padding = New Padding(8)}
         layout.Controls.Add(New Label With {.Text = "Реквизиты договора залога:", .AutoSize = True}) : layout.Controls.Add(_contract)
         layout.Controls.Add(New Label With {.Text = "Размер залога, руб.:", .AutoSize = True}) : layout.Controls.Add(_pawnSum)
         layout.Controls.Add(New Label With {.Text = "Примечание:", .AutoSize = True}) : layout.Controls.Add(_note)
         Dim ok As New Button With {.Text = "OK"}
-        Dim cancel As New Button With {.Text = "Отмена", .DialogResult = DialogResult.Cancel}
         AddHandler ok.Click, AddressOf OnOkClick
-        Dim buttons As New FlowLayoutPanel With {.FlowDirection = FlowDirection.RightToLeft, .Dock = DockStyle.Bottom, .AutoSize = True}
-        buttons.Controls.AddRange(New Control() {cancel, ok})
-        Controls.Add(layout)
-        Controls.Add(buttons)
-        AcceptButton = ok
-        CancelButton = cancel
-        AutoSize = True
-        AutoSizeMode = AutoSizeMode.GrowAndShrink
+        DialogLayout.Arrange(Me, layout, ok)
     End Sub
 
     ''' <summary>Stores the pledge; the dialog stays open without an agreement or with a wrong sum.</summary>

@@ -38,27 +38,14 @@ Public Class PercentRateDialog
         _rate.Text = If(claim.Isperc_rateNull(), "", (claim.perc_rate * 100).ToString("0.####"))
 
         Text = "Расчёт процентов"
-        FormBorderStyle = FormBorderStyle.FixedDialog
-        MaximizeBox = False
-        MinimizeBox = False
-        ShowInTaskbar = False
-        StartPosition = FormStartPosition.CenterParent
         Dim layout As New TableLayoutPanel With {.ColumnCount = 2, .AutoSize = True, .Dock = DockStyle.Fill, .Padding = New Padding(8)}
         layout.Controls.Add(New Label With {.Text = "Сумма требования, руб.:", .AutoSize = True}) : layout.Controls.Add(New Label With {.Text = _baseSum.ToString("N2"), .AutoSize = True})
         layout.Controls.Add(New Label With {.Text = "Ставка, % годовых:", .AutoSize = True}) : layout.Controls.Add(_rate)
         layout.Controls.Add(New Label With {.Text = "С даты:", .AutoSize = True}) : layout.Controls.Add(_dateFrom)
         layout.Controls.Add(New Label With {.Text = "По дату:", .AutoSize = True}) : layout.Controls.Add(_dateTo)
         Dim ok As New Button With {.Text = "Рассчитать"}
-        Dim cancel As New Button With {.Text = "Отмена", .DialogResult = DialogResult.Cancel}
         AddHandler ok.Click, AddressOf OnOkClick
-        Dim buttons As New FlowLayoutPanel With {.FlowDirection = FlowDirection.RightToLeft, .Dock = DockStyle.Bottom, .AutoSize = True}
-        buttons.Controls.AddRange(New Control() {cancel, ok})
-        Controls.Add(layout)
-        Controls.Add(buttons)
-        AcceptButton = ok
-        CancelButton = cancel
-        AutoSize = True
-        AutoSizeMode = AutoSizeMode.GrowAndShrink
+        DialogLayout.Arrange(Me, layout, ok)
     End Sub
 
     ''' <summary>Sum × rate × days / 365, rounded to kopecks; the dialog stays open on a wrong rate or dates.</summary>

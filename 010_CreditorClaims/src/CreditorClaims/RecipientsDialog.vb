@@ -19,14 +19,9 @@ Public Class RecipientsDialog
             _candidates.Add(New RecipientsModel() With {.Contact_id = item.ContactId, .Address = item.Address, .SenderName = item.Title,
                                                         .Title = If(item.RecipientType = "category", "Кредитор", item.Value)})
         Next
-        Dim buttons As New FlowLayoutPanel() With {.Dock = DockStyle.Bottom, .AutoSize = True, .FlowDirection = FlowDirection.RightToLeft}
-        Dim btnCancel As New Button() With {.Text = "Отмена", .DialogResult = DialogResult.Cancel}
         Dim btnOk As New Button() With {.Text = "OK"}
         AddHandler btnOk.Click, AddressOf OnOk
-        buttons.Controls.AddRange(New Control() {btnCancel, btnOk})
-        Controls.AddRange(New Control() {lstRecipients, buttons})
-        AcceptButton = btnOk
-        CancelButton = btnCancel
+        DialogLayout.AddButtons(Me, btnOk, lstRecipients)
         Text = "Получатели"
         ClientSize = New Size(520, 360)
         StartPosition = FormStartPosition.CenterParent

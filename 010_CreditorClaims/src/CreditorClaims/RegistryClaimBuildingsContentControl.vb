@@ -3,7 +3,7 @@ Imports GALRIRIX.Common.UI.Grids
 Namespace CreditorClaims
 ''' <summary>The registry of premises listed by claim (section RegistryClaimBuildingsSection).</summary>
 Public Class RegistryClaimBuildingsContentControl
-    Inherits LegendGridForm
+    Inherits RegistryBuildingsContentControl
 
     Public Const GridNameText As String = "RegistryClaimBuildings grid"
 
@@ -19,10 +19,8 @@ Public Class RegistryClaimBuildingsContentControl
             New ColumnInfo("note", "Отметки", 150, True, False)
         }
 
-    Private Shared DefaultGroupsList As GroupingInfo() = {New GroupingInfo("Одним списком", "WithoutGroupingSettings")}
-
     Public Sub New()
-        MyBase.New(False)
+        MyBase.New(GridNameText, DefaultColumnsList)
     End Sub
 
     Public Overrides Property Controller As GALRIRIX.Common.UI.Base.IController
@@ -43,24 +41,6 @@ Public Class RegistryClaimBuildingsContentControl
     Public Overrides ReadOnly Property ContentViewState As GridViewState
         Get
             Return CType(State, RegistryClaimBuildingsState)
-        End Get
-    End Property
-
-    Public Overrides ReadOnly Property DefaultColumns As IList
-        Get
-            Return DefaultColumnsList
-        End Get
-    End Property
-
-    Public Overrides ReadOnly Property GridName As String
-        Get
-            Return GridNameText
-        End Get
-    End Property
-
-    Public Overrides ReadOnly Property DefaultGroups As IList
-        Get
-            Return DefaultGroupsList
         End Get
     End Property
 End Class

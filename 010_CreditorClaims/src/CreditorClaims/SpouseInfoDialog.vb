@@ -21,17 +21,12 @@ Public Class SpouseInfoDialog
             Next
         End If
         AddHandler lstSpouses.Format, Sub(sender, e) e.Value = SpouseFormatter.FullName(CType(e.ListItem, Spouse))
-        Dim buttons As New FlowLayoutPanel() With {.Dock = DockStyle.Bottom, .AutoSize = True, .FlowDirection = FlowDirection.RightToLeft}
-        Dim btnCancel As New Button() With {.Text = "Отмена", .DialogResult = DialogResult.Cancel}
         Dim btnOk As New Button() With {.Text = "OK"}
         AddHandler btnOk.Click, Sub()
                                     Spouse = TryCast(lstSpouses.SelectedItem, Spouse)
                                     DialogResult = DialogResult.OK
                                 End Sub
-        buttons.Controls.AddRange(New Control() {btnCancel, btnOk})
-        Controls.AddRange(New Control() {lstSpouses, buttons})
-        AcceptButton = btnOk
-        CancelButton = btnCancel
+        DialogLayout.AddButtons(Me, btnOk, lstSpouses)
         Text = "Супруг(а) должника"
         ClientSize = New Size(400, 240)
         StartPosition = FormStartPosition.CenterParent

@@ -233,7 +233,7 @@ Namespace CreditorClaims
                                               Where(Function(row) row.RowState <> DataRowState.Deleted).
                                               FirstOrDefault(Function(pay) Not pay.IsNull("outcome_id") AndAlso pay.outcome_id = ARow.transaction_id)
             Dim changeAMount As Decimal = Decimal.Parse(tbAmount.Text.Trim, NumberStyles.Currency)
-            Dim sumPaidByPayments As Decimal = CreditorClaimHistoryUtils.GetSumPaid(_creditorRegistryData)
+            Dim sumPaidByPayments As Decimal = ClaimHistoryHelper.GetPaidSum(_creditorRegistryData)
             Dim countPayments As Integer = _creditorRegistryData.CreditorClaimHistory.Count
 
             ' A repayment is an expense that is not the claim's own originating transaction and
@@ -261,7 +261,7 @@ Namespace CreditorClaims
                 ElseIf payment Is Nothing Then
                     ' The claim's own date cannot be later than its earliest repayment. The check
                     ' is skipped when no repayments exist.
-                    Dim minDatePaid As Date? = CreditorClaimHistoryUtils.GetMinDatePaid(_creditorRegistryData)
+                    Dim minDatePaid As Date? = ClaimHistoryHelper.GetMinDatePaid(_creditorRegistryData)
                     If minDatePaid.HasValue Then
                         If minDatePaid < CDate(mtbPaymentDate.Text) Then
                             Alert.Info(Me, "Дата платежа и возникновения требования не может быть позже, чем дата погашения требования.")
@@ -369,7 +369,7 @@ Namespace CreditorClaims
                         ' This must run before sum_paid is overwritten, because it uses the old
                         ' value. Example: 700 paid in total, this row 300, new 500, so sum_rest =
                         ' 900.
-                        payment.sum_rest = (CreditorClaimHistoryUtils.GetSumPaid(_creditorRegistryData) - payment.sum_paid) + Math.Abs(ARegistryRow.amount)
+                        payment.sum_rest = (ClaimHistoryHelper.GetPaidSum(_creditorRegistryData) - payment.sum_paid) + Math.Abs(ARegistryRow.amount)
                         payment.sum_paid = Math.Abs(ARegistryRow.amount)
                     End If
                     If payment.RowState = DataRowState.Modified Then

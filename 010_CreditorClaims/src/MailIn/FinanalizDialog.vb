@@ -22,26 +22,13 @@ Public Class FinanalizDialog
         _rate.Text = If(row.Isrefinancing_rateNull(), "", row.refinancing_rate.ToString())
         Dim period As String = If(row.Isdate_startNull(), "", row.date_start.ToShortDateString()) & " – " & If(row.Isdate_finishNull(), "", row.date_finish.ToShortDateString())
         Text = "Финансовый анализ"
-        FormBorderStyle = FormBorderStyle.FixedDialog
-        MaximizeBox = False
-        MinimizeBox = False
-        ShowInTaskbar = False
-        StartPosition = FormStartPosition.CenterParent
         Dim layout As New TableLayoutPanel With {.ColumnCount = 2, .AutoSize = True, .Dock = DockStyle.Fill, .Padding = New Padding(8)}
         layout.Controls.Add(New Label With {.Text = "Наименование:", .AutoSize = True}) : layout.Controls.Add(_name)
         layout.Controls.Add(New Label With {.Text = "Период:", .AutoSize = True}) : layout.Controls.Add(New Label With {.Text = period, .AutoSize = True})
         layout.Controls.Add(New Label With {.Text = "Ставка рефинансирования, %:", .AutoSize = True}) : layout.Controls.Add(_rate)
         Dim ok As New Button With {.Text = "OK"}
-        Dim cancel As New Button With {.Text = "Отмена", .DialogResult = DialogResult.Cancel}
         AddHandler ok.Click, AddressOf OnOkClick
-        Dim buttons As New FlowLayoutPanel With {.FlowDirection = FlowDirection.RightToLeft, .Dock = DockStyle.Bottom, .AutoSize = True}
-        buttons.Controls.AddRange(New Control() {cancel, ok})
-        Controls.Add(layout)
-        Controls.Add(buttons)
-        AcceptButton = ok
-        CancelButton = cancel
-        AutoSize = True
-        AutoSizeMode = AutoSizeMode.GrowAndShrink
+        CreditorClaims.DialogLayout.Arrange(Me, layout, ok)
     End Sub
 
     ''' <summary>Stores the name and the rate; a rate that is no number keeps the dialog open.</summary>

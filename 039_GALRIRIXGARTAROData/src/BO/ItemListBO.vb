@@ -80,6 +80,13 @@ Namespace GALRIRIX.GARTARO.Data.BO
             row.item_exclude = False
             row.item_deposit = False
             row.is_write_off = False
+            ' The item's card reads the bidding data (category, stage, who sees the exposure) of every item.
+            row.category_id = 0
+            row.bidding_stage_id = 0
+            row.fedresurs_class_json = String.Empty
+            row.recepient_all = False
+            row.recepient_pro = False
+            row.recepient_pro_json = String.Empty
             Return row
         End Function
 

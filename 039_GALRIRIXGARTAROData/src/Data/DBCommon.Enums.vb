@@ -10,7 +10,7 @@ Namespace GALRIRIX.GARTARO.Data
             [Any] = 2
             [Assets] = 3
             [BOOLEAN] = 4
-            [Bit] = 5
+            [DB_STRING] = 5 ' the text code the screens pass by number (CType(5, DBTypeEnum))
             [Bool] = 6
             [BooleanType] = 7
             [C] = 8
@@ -21,7 +21,7 @@ Namespace GALRIRIX.GARTARO.Data
             [DB_CURRENCY] = 13
             [DB_GUID] = 14
             [DB_LONG] = 15
-            [DB_STRING] = 16
+            [Bit] = 16
             [DB_UNIQUEIDENTIFIER] = 17
             [Date] = 18
             [DateTime] = 19

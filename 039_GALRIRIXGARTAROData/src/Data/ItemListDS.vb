@@ -47,6 +47,9 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("item_sold", GetType(Boolean))
                 AddColumn("date_sold", GetType(DateTime))
                 AddColumn("sold_contract_number", GetType(String))
+                AddColumn("owned_by_mortgagee", GetType(Boolean))
+                AddColumn("owned_by_price", GetType(Double))
+                AddColumn("owned_by_reason", GetType(String))
                 AddColumn("is_write_off", GetType(Boolean))
                 AddColumn("write_off_date", GetType(DateTime))
                 AddColumn("write_off_reason", GetType(String))
@@ -387,6 +390,31 @@ Namespace GALRIRIX.GARTARO.Data
             Public Function Issold_contract_numberNull() As Boolean
                 Return IsNull("sold_contract_number")
             End Function
+            ' Declared in the columns' order: the procedure export pairs the row's properties with its values by position.
+            Public Property owned_by_mortgagee As Boolean
+                Get
+                    Return GetValue(Of Boolean)("owned_by_mortgagee")
+                End Get
+                Set(ByVal value As Boolean)
+                    SetValue("owned_by_mortgagee", value)
+                End Set
+            End Property
+            Public Property owned_by_price As Double
+                Get
+                    Return GetValue(Of Double)("owned_by_price")
+                End Get
+                Set(ByVal value As Double)
+                    SetValue("owned_by_price", value)
+                End Set
+            End Property
+            Public Property owned_by_reason As String
+                Get
+                    Return GetValue(Of String)("owned_by_reason")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("owned_by_reason", value)
+                End Set
+            End Property
             Public Property is_write_off As Boolean
                 Get
                     Return GetValue(Of Boolean)("is_write_off")

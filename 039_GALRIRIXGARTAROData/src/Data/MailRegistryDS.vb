@@ -32,6 +32,7 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("type_notification", GetType(String))
                 AddColumn("no_return", GetType(Integer))
                 AddColumn("notes", GetType(String))
+                AddColumn("mail_count", GetType(Integer))
                 AddColumn("transaction_id", GetType(Guid))
                 AddColumn("russian_post_id", GetType(String))
                 AddColumn("russian_post_batch_amount", GetType(Decimal))

@@ -7,22 +7,12 @@ Public Class DataMartAcceptanceDialog
 
     Public Sub New()
         Text = "Витрина данных"
-        FormBorderStyle = FormBorderStyle.FixedDialog
-        MaximizeBox = False
-        MinimizeBox = False
-        StartPosition = FormStartPosition.CenterParent
-        AutoSize = True
-        AutoSizeMode = AutoSizeMode.GrowAndShrink
+        Global.CreditorClaims.DialogLayout.MakeFixedDialog(Me)
         Dim hint As New Label With {.AutoSize = True, .MaximumSize = New Size(440, 0), .Padding = New Padding(8), .Dock = DockStyle.Top,
             .Text = "Для подготовки имущества к торгам сведения об объектах конкурсной массы передаются на Витрину данных, где их увидят выбранные организаторы торгов."}
         Dim okButton As New Button With {.Text = "ОК", .DialogResult = DialogResult.OK, .Enabled = False}
-        Dim cancelButton As New Button With {.Text = "Отмена", .DialogResult = DialogResult.Cancel}
-        Dim buttons As New FlowLayoutPanel With {.AutoSize = True, .FlowDirection = FlowDirection.RightToLeft, .Dock = DockStyle.Bottom}
-        buttons.Controls.AddRange({cancelButton, okButton})
         AddHandler AcceptCheck.CheckedChanged, Sub() okButton.Enabled = AcceptCheck.Checked
-        Controls.AddRange({AcceptCheck, hint, buttons})
-        AcceptButton = okButton
-        CancelButton = cancelButton
+        Global.CreditorClaims.DialogLayout.AddButtons(Me, okButton, AcceptCheck, hint)
     End Sub
 
     Public ReadOnly Property IsAcceptDatamart As Boolean

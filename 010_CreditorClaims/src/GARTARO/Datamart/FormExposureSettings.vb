@@ -17,12 +17,7 @@ Public Class FormExposureSettings
         MinimizeBox = False
         StartPosition = FormStartPosition.CenterParent
         Dim okButton As New Button With {.Text = "Передать", .DialogResult = DialogResult.OK}
-        Dim cancelButton As New Button With {.Text = "Отмена", .DialogResult = DialogResult.Cancel}
-        Dim buttons As New FlowLayoutPanel With {.AutoSize = True, .FlowDirection = FlowDirection.RightToLeft, .Dock = DockStyle.Bottom}
-        buttons.Controls.AddRange({cancelButton, okButton})
-        Controls.AddRange({Recipients, AllRadio, SelectedRadio, ProcedureLabel, buttons})
-        AcceptButton = okButton
-        CancelButton = cancelButton
+        Global.CreditorClaims.DialogLayout.AddButtons(Me, okButton, Recipients, AllRadio, SelectedRadio, ProcedureLabel)
     End Sub
 
     Public Property Settings As Exposure_settings

@@ -21,30 +21,13 @@ Public Class FormAddress
         Me.Address = If(address, New GALRIRIX.GARTARO.Domain.Address.Address())
         _options = If(options, New AddressOptions())
         Text = "Адрес"
-        FormBorderStyle = FormBorderStyle.FixedDialog
-        MaximizeBox = False
-        MinimizeBox = False
-        StartPosition = FormStartPosition.CenterParent
-        AutoSize = True
-        AutoSizeMode = AutoSizeMode.GrowAndShrink
+        Global.CreditorClaims.DialogLayout.MakeFixedDialog(Me)
         RegionCombo.Items.AddRange(RegionAddressDictionary.AllAddressRegion.Select(Function(r) r.Name).ToArray())
         Dim okButton As New Button With {.Text = "ОК"}
-        Dim cancelButton As New Button With {.Text = "Отмена", .DialogResult = DialogResult.Cancel}
-        Dim table As New TableLayoutPanel With {.ColumnCount = 2, .AutoSize = True, .Padding = New Padding(8)}
         Dim fields As New List(Of Tuple(Of String, Control)) From {Tuple.Create("Индекс", CType(PostIndexBox, Control))}
         If _options.ShowCountrySection Then fields.Add(Tuple.Create("Страна", CType(CountryBox, Control)))
         fields.AddRange({Tuple.Create("Регион", CType(RegionCombo, Control)), Tuple.Create("Город", CType(CityBox, Control)), Tuple.Create("Улица, дом", CType(StreetBox, Control))})
-        For Each field In fields
-            table.Controls.Add(New Label With {.Text = field.Item1, .AutoSize = True, .Padding = New Padding(0, 5, 0, 0)})
-            table.Controls.Add(field.Item2)
-        Next
-        Dim buttons As New FlowLayoutPanel With {.AutoSize = True, .FlowDirection = FlowDirection.RightToLeft, .Dock = DockStyle.Fill}
-        buttons.Controls.AddRange({cancelButton, okButton})
-        table.Controls.Add(buttons)
-        table.SetColumnSpan(buttons, 2)
-        Controls.Add(table)
-        AcceptButton = okButton
-        CancelButton = cancelButton
+        Global.CreditorClaims.DialogLayout.AddFieldsTable(Me, fields, okButton)
         AddHandler okButton.Click, AddressOf OnOkClick
         PostIndexBox.Text = Me.Address.PostIndex
         CountryBox.Text = Me.Address.Country

@@ -7,13 +7,8 @@ Public Class FormMessageWithCheckBox
 
     Public Sub New(ByVal message As String, ByVal caption As String, ByVal icon As MessageBoxIcon, ByVal buttons As MessageBoxButtons, ByVal width As Integer)
         Text = If(caption, String.Empty)
-        FormBorderStyle = FormBorderStyle.FixedDialog
-        StartPosition = FormStartPosition.CenterParent
-        MaximizeBox = False
-        MinimizeBox = False
+        Global.CreditorClaims.DialogLayout.MakeFixedDialog(Me)
         ShowInTaskbar = False
-        AutoSize = True
-        AutoSizeMode = AutoSizeMode.GrowAndShrink
         Dim picture As New PictureBox With {.Location = New Point(15, 15), .Size = New Size(32, 32), .Image = GetIcon(icon)}
         Dim label As New Label With {.Text = message, .AutoSize = True, .MaximumSize = New Size(width - 75, 0), .Location = New Point(60, 15)}
         Dim panel As New FlowLayoutPanel With {.FlowDirection = FlowDirection.RightToLeft, .AutoSize = True, .Width = width - 20}

@@ -9,13 +9,8 @@ Public Class LinkMessageBox
     Private Sub New(ByVal message As String, ByVal start As Integer, ByVal length As Integer, ByVal target As String,
                     ByVal caption As String, ByVal icon As MessageBoxIcon, ByVal buttons As MessageBoxButtons, ByVal width As Integer)
         Text = If(caption, String.Empty)
-        FormBorderStyle = FormBorderStyle.FixedDialog
-        StartPosition = FormStartPosition.CenterParent
-        MaximizeBox = False
-        MinimizeBox = False
+        Global.CreditorClaims.DialogLayout.MakeFixedDialog(Me)
         ShowInTaskbar = False
-        AutoSize = True
-        AutoSizeMode = AutoSizeMode.GrowAndShrink
         ' The icons and buttons are those of the check-box message box.
         Dim model As New FormMessageWithCheckBox(String.Empty, caption, icon, buttons, width)
         Dim picture As New PictureBox With {.Location = New Point(15, 15), .Size = New Size(32, 32), .Image = model.Controls.OfType(Of PictureBox)().First().Image}

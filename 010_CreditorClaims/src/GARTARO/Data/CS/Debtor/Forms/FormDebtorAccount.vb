@@ -49,35 +49,18 @@ Public Class FormDebtorAccount
 
     Private Sub InitializeComponent()
         Text = "Счёт должника"
-        FormBorderStyle = FormBorderStyle.FixedDialog
-        MaximizeBox = False
-        MinimizeBox = False
-        StartPosition = FormStartPosition.CenterParent
-        AutoSize = True
-        AutoSizeMode = AutoSizeMode.GrowAndShrink
+        Global.CreditorClaims.DialogLayout.MakeFixedDialog(Me)
         PurposeCombo.Items.AddRange(Purposes.Cast(Of Object).ToArray())
         StatusCombo.Items.AddRange({DebtorBankAccountStatus.Open, DebtorBankAccountStatus.Blocked, DebtorBankAccountStatus.Closed})
         Dim okButton As New Button With {.Text = "ОК", .DialogResult = DialogResult.None}
-        Dim cancelButton As New Button With {.Text = "Отмена", .DialogResult = DialogResult.Cancel}
-        Dim table As New TableLayoutPanel With {.ColumnCount = 2, .AutoSize = True, .Padding = New Padding(8)}
         Dim bankPanel As New FlowLayoutPanel With {.AutoSize = True, .Margin = Padding.Empty}
         bankPanel.Controls.AddRange({BankBox, BankButton})
         Dim statusPanel As New FlowLayoutPanel With {.AutoSize = True, .Margin = Padding.Empty}
         statusPanel.Controls.AddRange({StatusCombo, New Label With {.Text = "с", .AutoSize = True, .Padding = New Padding(0, 5, 0, 0)}, StatusDateBox})
-        Dim buttons As New FlowLayoutPanel With {.AutoSize = True, .FlowDirection = FlowDirection.RightToLeft, .Dock = DockStyle.Fill}
-        buttons.Controls.AddRange({cancelButton, okButton})
-        For Each pair In {Tuple.Create("Банк", CType(bankPanel, Control)), Tuple.Create("Номер счёта", CType(AccountBox, Control)),
+        Global.CreditorClaims.DialogLayout.AddFieldsTable(Me, {Tuple.Create("Банк", CType(bankPanel, Control)), Tuple.Create("Номер счёта", CType(AccountBox, Control)),
                           Tuple.Create("Назначение", CType(PurposeCombo, Control)), Tuple.Create("Состояние", CType(statusPanel, Control)),
                           Tuple.Create("Дата открытия", CType(OpenDateBox, Control)), Tuple.Create("", CType(MainCheck, Control)),
-                          Tuple.Create("Примечание", CType(NoteBox, Control))}
-            table.Controls.Add(New Label With {.Text = pair.Item1, .AutoSize = True, .Padding = New Padding(0, 5, 0, 0)})
-            table.Controls.Add(pair.Item2)
-        Next
-        table.Controls.Add(buttons)
-        table.SetColumnSpan(buttons, 2)
-        Controls.Add(table)
-        AcceptButton = okButton
-        CancelButton = cancelButton
+                          Tuple.Create("Примечание", CType(NoteBox, Control))}, okButton)
         AddHandler BankButton.Click, AddressOf OnBankClick
         AddHandler okButton.Click, AddressOf OnOkClick
         AddHandler StatusCombo.SelectedIndexChanged, Sub() StatusDateBox.Enabled = StatusCombo.SelectedIndex > 0

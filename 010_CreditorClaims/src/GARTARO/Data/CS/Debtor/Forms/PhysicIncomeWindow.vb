@@ -29,13 +29,7 @@ Public Class PhysicIncomeWindow
         grid.DataSource = _incomes
         AddHandler grid.UserAddedRow, Sub() RaiseEvent AddedIncome()
         Dim okButton As New Button With {.Text = "ОК", .DialogResult = DialogResult.OK}
-        Dim cancelButton As New Button With {.Text = "Отмена", .DialogResult = DialogResult.Cancel}
-        Dim buttons As New FlowLayoutPanel With {.Dock = DockStyle.Bottom, .AutoSize = True, .FlowDirection = FlowDirection.RightToLeft}
-        buttons.Controls.AddRange({cancelButton, okButton})
-        Controls.Add(grid)
-        Controls.Add(buttons)
-        AcceptButton = okButton
-        CancelButton = cancelButton
+        Global.CreditorClaims.DialogLayout.AddButtons(Me, okButton, grid)
     End Sub
 
     Public Function GetFormData() As List(Of PhysicIncomes)

@@ -28,14 +28,8 @@ Public Class FormInsuranceMain
         grid.Columns.Add(New DataGridViewTextBoxColumn() With {.DataPropertyName = "DateEnd", .HeaderText = "Действует по"})
         grid.DataSource = _insurances
 
-        Dim buttons As New FlowLayoutPanel() With {.Dock = DockStyle.Bottom, .FlowDirection = FlowDirection.RightToLeft, .AutoSize = True}
-        Dim btnCancel As New Button() With {.Text = "Отмена", .DialogResult = DialogResult.Cancel}
         Dim btnOk As New Button() With {.Text = "OK", .DialogResult = DialogResult.OK}
-        buttons.Controls.AddRange({btnCancel, btnOk})
-        Controls.Add(grid)
-        Controls.Add(buttons)
-        AcceptButton = btnOk
-        CancelButton = btnCancel
+        Global.CreditorClaims.DialogLayout.AddButtons(Me, btnOk, grid)
         Text = "Договоры страхования ответственности"
         ClientSize = New Size(640, 300)
         StartPosition = FormStartPosition.CenterParent

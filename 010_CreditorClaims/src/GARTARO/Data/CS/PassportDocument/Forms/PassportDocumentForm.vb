@@ -21,15 +21,8 @@ Public Class PassportDocumentForm
     Public Sub New(ByVal passport As PassportInfo, ByVal token As String, ByVal supportIsActive As Boolean, ByVal isShortMode As Boolean)
         PassportInfo = If(passport, New PassportInfo())
         Text = "Паспорт"
-        FormBorderStyle = FormBorderStyle.FixedDialog
-        MaximizeBox = False
-        MinimizeBox = False
-        StartPosition = FormStartPosition.CenterParent
-        AutoSize = True
-        AutoSizeMode = AutoSizeMode.GrowAndShrink
+        Global.CreditorClaims.DialogLayout.MakeFixedDialog(Me)
         Dim okButton As New Button With {.Text = "ОК"}
-        Dim cancelButton As New Button With {.Text = "Отмена", .DialogResult = DialogResult.Cancel}
-        Dim table As New TableLayoutPanel With {.ColumnCount = 2, .AutoSize = True, .Padding = New Padding(8)}
         Dim fields As New List(Of Tuple(Of String, Control)) From {
             Tuple.Create("Серия", CType(SerialBox, Control)), Tuple.Create("Номер", CType(NumberBox, Control)),
             Tuple.Create("Кем выдан", CType(GivenByBox, Control)), Tuple.Create("Код подразделения", CType(GivenCodeBox, Control)),
@@ -38,17 +31,7 @@ Public Class PassportDocumentForm
             fields.Add(Tuple.Create("Дата рождения", CType(BirthDateBox, Control)))
             fields.Add(Tuple.Create("Место рождения", CType(BirthPlaceBox, Control)))
         End If
-        For Each field In fields
-            table.Controls.Add(New Label With {.Text = field.Item1, .AutoSize = True, .Padding = New Padding(0, 5, 0, 0)})
-            table.Controls.Add(field.Item2)
-        Next
-        Dim buttons As New FlowLayoutPanel With {.AutoSize = True, .FlowDirection = FlowDirection.RightToLeft, .Dock = DockStyle.Fill}
-        buttons.Controls.AddRange({cancelButton, okButton})
-        table.Controls.Add(buttons)
-        table.SetColumnSpan(buttons, 2)
-        Controls.Add(table)
-        AcceptButton = okButton
-        CancelButton = cancelButton
+        Global.CreditorClaims.DialogLayout.AddFieldsTable(Me, fields, okButton)
         AddHandler okButton.Click, AddressOf OnOkClick
         SerialBox.Text = PassportInfo.Serial
         NumberBox.Text = PassportInfo.Number

@@ -30,14 +30,9 @@ Public Class FormManagerReportSettings
             page.Controls.Add(boxes)
             tabs.TabPages.Add(page)
         Next
-        Dim buttons As New FlowLayoutPanel() With {.Dock = DockStyle.Bottom, .AutoSize = True, .FlowDirection = FlowDirection.RightToLeft}
-        Dim btnCancel As New Button() With {.Text = "Отмена", .DialogResult = DialogResult.Cancel}
         Dim btnOk As New Button() With {.Text = "OK"}
         AddHandler btnOk.Click, AddressOf OnOk
-        buttons.Controls.AddRange(New Control() {btnCancel, btnOk})
-        Controls.AddRange(New Control() {tabs, buttons})
-        AcceptButton = btnOk
-        CancelButton = btnCancel
+        Global.CreditorClaims.DialogLayout.AddButtons(Me, btnOk, tabs)
         Text = "Разделы отчёта арбитражного управляющего"
         ClientSize = New Size(420, 300)
         StartPosition = FormStartPosition.CenterParent

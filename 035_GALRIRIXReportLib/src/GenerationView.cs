@@ -102,10 +102,21 @@ namespace GALRIRIX.ReportLib {
 				progressBar.Value += 1;
 		}
 
+		private volatile bool _finished;
+
 		private void _OnGenerationFinish(object sender, EventArgs e) {
 			// Closing with OK separates a normal end from Cancel, so Generate does not abort.
+			// A generation that ends before the dialog is up leaves the closing to OnShown
+			// (closing a form with no window yet disposes it, and ShowDialog then throws).
+			_finished = true;
+			if (!IsHandleCreated) return;
 			DialogResult = DialogResult.OK;
 			Close();
+		}
+
+		protected override void OnShown(EventArgs e) {
+			base.OnShown(e);
+			if (_finished) { DialogResult = DialogResult.OK; Close(); }
 		}
  	}
 }

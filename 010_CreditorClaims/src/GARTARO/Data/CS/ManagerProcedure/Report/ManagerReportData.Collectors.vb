@@ -49,7 +49,7 @@ Partial Public Class ManagerReportData
 
     Public Shared Function MeasureDataCollect(procedure As ManagerProcedureDS.ManagerProcedureRow) As List(Of MeasureInfo)
         If procedure.IsmeasureNull OrElse String.IsNullOrEmpty(procedure.measure) Then Return New List(Of MeasureInfo)
-        Return New System.Web.Script.Serialization.JavaScriptSerializer().Deserialize(Of List(Of MeasureInfo))(procedure.measure)
+        Return JsonConvert.DeserializeObject(Of List(Of MeasureInfo))(procedure.measure)
     End Function
 
     ''' <summary>The holder of the debtor's shareholders register (the procedure's owner contact); Nothing without one.</summary>

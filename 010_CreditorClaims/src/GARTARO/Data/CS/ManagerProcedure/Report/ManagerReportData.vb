@@ -15,7 +15,7 @@ Partial Public Class ManagerReportData
         Dim report = Global.GALRIRIX.GARTARO.CaseBook.Report.Xml.ReportInfoXmlBuilder.Fill(New Информация_для_отчета_АУ(), manProcId, True)
         Dim procedure = ManagerProcedureBO.GetByManProcId(manProcId).ManagerProcedure(0)
         If Not procedure.IsmeasureNull AndAlso Not String.IsNullOrEmpty(procedure.measure) Then
-            report.Меры = New System.Web.Script.Serialization.JavaScriptSerializer().Deserialize(Of List(Of MeasureInfo))(procedure.measure)
+            report.Меры = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of MeasureInfo))(procedure.measure)
         End If
         Dim showSubsidiary = Not applySectionSettings OrElse ManagerReportSettingHelper.GetManagerReportSettings(procedure).ShowSubsidiarySection
         If showSubsidiary AndAlso Not procedure.IssubsidiaryNull AndAlso Not String.IsNullOrEmpty(procedure.subsidiary) Then

@@ -3,6 +3,6 @@
 # PDF printer (cups-pdf, writing to ~/PDF) as the default destination.
 set -euo pipefail
 SUDO=""; [ "$(id -u)" = 0 ] || SUDO="sudo"
-lpstat -r >/dev/null 2>&1 || { $SUDO cupsd; sleep 2; }
+LC_ALL=C lpstat -r 2>/dev/null | grep -q "scheduler is running" || { $SUDO cupsd; sleep 2; }
 lpstat -p PDF >/dev/null 2>&1 || $SUDO lpadmin -p PDF -v cups-pdf:/ -E -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd 2>/dev/null
 $SUDO lpadmin -d PDF

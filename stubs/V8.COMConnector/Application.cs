@@ -1,6 +1,6 @@
 // Stand-in for 1C:Enterprise 7.7 automation (v1centerprise.application): Initialize opens the
 // infobase folder named by /d, or else by the setting V1CENTERPRISE_INFOBASE in the environment
-// (see V8/InfoBase.cs); CreateObject makes catalogs, enumerations and accounting totals; it runs
+// (see V8/InfoBase.cs); CreateObject makes catalogs, enumerations, accounting totals and operations; it runs
 // no 1C language.
 using System;
 using System.Data;
@@ -45,6 +45,7 @@ namespace V1CEnterprise
             if (name.StartsWith(InfoBase.CatalogPrefix)) return new Catalog(infoBase, infoBase.Table(name), -1);
             if (name.StartsWith(InfoBase.EnumPrefix)) return new EnumValue(infoBase.Table(name), -1);
             if (name == "BookkeepingTotals") return new BookkeepingTotals(infoBase);
+            if (name == "Operation") return new Operation(infoBase);
             throw new NotSupportedException("Тип не определен: " + name);
         }
 

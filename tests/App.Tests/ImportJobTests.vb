@@ -106,6 +106,38 @@ Public Class ImportJobTests
                                                          CDate(r("transaction_date")).ToString("dd.MM.yyyy"), r("payer"), r("deptor_account_id"))))
     End Sub
 
+    ' The 1C import (MainMenuController's): of the operations of the period in the 1C infobase, an
+    ' entry debiting the chosen 1C account becomes an income, one crediting it an outcome, each on
+    ' the procedure's account and the debtor's bank account; entries of other accounts are left out.
+    <Fact>
+    Public Sub AccountingEntriesOf1CBecomeIncomeAndOutcome()
+        Dim deptorId = Guid.NewGuid(), deptorAccountId = Guid.NewGuid(), accountId = Guid.NewGuid()
+        DataAccess.Execute("INSERT INTO Deptor (deptor_id, name, sex) VALUES (@p0, 'ООО Луч', 0)", Nothing, deptorId)
+        Dim manProcId = NewProcedure(deptorId, "")
+        DataAccess.Execute("INSERT INTO Account (account_id, manproc_id, account_name) VALUES (@p0, @p1, 'Основной счет')", Nothing, accountId, manProcId)
+        Dim folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Dim infobase As New DataSet("ИнформационнаяБаза")
+        Dim entries = infobase.Tables.Add("Проводки")
+        entries.Columns.AddRange({New DataColumn("Операция"), New DataColumn("Дата"), New DataColumn("Содержание"), New DataColumn("Дебет"), New DataColumn("Кредит"), New DataColumn("Сумма")})
+        entries.Rows.Add("1", "2024-03-05", "Оплата от покупателя", "51", "62.1", "1500.5")
+        entries.Rows.Add("1", "2024-03-05", "НДС с аванса", "76", "68", "250")
+        entries.Rows.Add("2", "2024-03-20", "Оплата поставщику", "60.1", "51", "200")
+        entries.Rows.Add("3", "2024-04-02", "Оплата за апрель", "51", "62.1", "999")
+        infobase.WriteXml(Path.Combine(folder, "infobase.xml"))
+        Environment.SetEnvironmentVariable("V1CENTERPRISE_INFOBASE", folder)
+        CreditorClaims.GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = Guid.NewGuid()}
+
+        Dim importer As New CreditorClaims.AccountTransactionImporter1C(manProcId, deptorId)
+        importer.Import(Nothing, #3/1/2024#, #3/31/2024#, "51", accountId, deptorAccountId)
+
+        Dim rows = DataAccess.Fill(New DataTable(), "SELECT * FROM AccountTransaction WHERE account_id = @p0 ORDER BY transaction_type", Nothing, accountId).Rows.Cast(Of DataRow)()
+        Assert.Equal({"1 1500.5 05.03.2024 Оплата от покупателя " & deptorAccountId.ToString(), "2 200 20.03.2024 Оплата поставщику " & deptorAccountId.ToString()},
+                     rows.Select(Function(r) String.Join(" ", r("transaction_type"), CDec(r("amount")).ToString(Globalization.CultureInfo.InvariantCulture),
+                                                         CDate(r("transaction_date")).ToString("dd.MM.yyyy"), r("payment_basing"), r("deptor_account_id"))))
+        Assert.StartsWith("Импортировано операций из 1С: 2 (должник ООО Луч)", IO.File.ReadAllText(importer.LogFileName))
+    End Sub
+
     ' A document of an action (DocumentGenerationForm): the generator of the template gathers its
     ' parameters, GenerationBO fills the template's merge field with the debtor's name and keeps
     ' the document in the procedure's archive.

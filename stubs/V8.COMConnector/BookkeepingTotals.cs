@@ -25,21 +25,10 @@ namespace V1CEnterprise
             this.infoBase = infoBase;
         }
 
-        private static IEnumerable<DataRow> Rows(InfoBase infoBase)
-        {
-            DataTable table = infoBase.Data.Tables[TableName];
-            return table == null ? (IEnumerable<DataRow>)new DataRow[0] : table.Rows.Cast<DataRow>();
-        }
-
-        private static DateTime Date(DataRow row)
-        {
-            return XmlConvert.ToDateTime(InfoBase.Text(row, "Дата"), XmlDateTimeSerializationMode.Unspecified).Date;
-        }
-
         /// <summary>The end of the month of the latest entry (of this month when there is none).</summary>
         internal static DateTime EndOfCalculatedPeriod(InfoBase infoBase)
         {
-            DateTime last = Rows(infoBase).Select(Date).DefaultIfEmpty(DateTime.Today).Max();
+            DateTime last = infoBase.Rows(TableName).Select(InfoBase.Date).DefaultIfEmpty(DateTime.Today).Max();
             return new DateTime(last.Year, last.Month, 1).AddMonths(1).AddDays(-1);
         }
 
@@ -59,10 +48,10 @@ namespace V1CEnterprise
             var sums = new Dictionary<string, double>();
             var order = new List<string>();
             bool found = false;
-            foreach (DataRow row in Rows(infoBase))
+            foreach (DataRow row in infoBase.Rows(TableName))
             {
                 string code = InfoBase.Text(row, "Счет");
-                if ((code != account && !code.StartsWith(account + ".")) || Date(row) > end.Date) continue;
+                if ((code != account && !code.StartsWith(account + ".")) || InfoBase.Date(row) > end.Date) continue;
                 double sum = XmlConvert.ToDouble(InfoBase.Text(row, "Сумма"));
                 found = true;
                 balance += sum;

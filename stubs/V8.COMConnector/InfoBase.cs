@@ -7,6 +7,7 @@ using System.Collections.Generic;
 using System.Data;
 using System.IO;
 using System.Linq;
+using System.Xml;
 
 namespace V8
 {
@@ -33,6 +34,19 @@ namespace V8
             DataTable table = Data.Tables[name];
             if (table == null) throw new ArgumentException("В информационной базе нет объекта " + name);
             return table;
+        }
+
+        /// <summary>The rows of a table; none when the infobase has no such table.</summary>
+        public IEnumerable<DataRow> Rows(string name)
+        {
+            DataTable table = Data.Tables[name];
+            return table == null ? (IEnumerable<DataRow>)new DataRow[0] : table.Rows.Cast<DataRow>();
+        }
+
+        /// <summary>The date of a row of the accounting tables (its column Дата, an XML date).</summary>
+        public static DateTime Date(DataRow row)
+        {
+            return XmlConvert.ToDateTime(Text(row, "Дата"), XmlDateTimeSerializationMode.Unspecified).Date;
         }
 
         /// <summary>Names of the tables of one kind, without the kind prefix.</summary>

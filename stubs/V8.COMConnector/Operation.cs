@@ -25,17 +25,10 @@ namespace V1CEnterprise
             this.infoBase = infoBase;
         }
 
-        private static DateTime Date(DataRow row)
-        {
-            return XmlConvert.ToDateTime(InfoBase.Text(row, "Дата"), XmlDateTimeSerializationMode.Unspecified).Date;
-        }
-
         /// <summary>Selects the operations dated within the period; 1 when there are any.</summary>
         public double SelectOpers(DateTime start, DateTime end)
         {
-            DataTable table = infoBase.Data.Tables[TableName];
-            IEnumerable<DataRow> rows = table == null ? new DataRow[0] : table.Rows.Cast<DataRow>();
-            operations = rows.Where(r => Date(r) >= start.Date && Date(r) <= end.Date)
+            operations = infoBase.Rows(TableName).Where(r => InfoBase.Date(r) >= start.Date && InfoBase.Date(r) <= end.Date)
                 .GroupBy(r => InfoBase.Text(r, "Операция")).Select(g => g.ToArray()).ToList();
             operation = -1;
             entries = new DataRow[0];
@@ -65,7 +58,7 @@ namespace V1CEnterprise
 
         public DateTime OperDate
         {
-            get { return Date(operations[operation][0]); }
+            get { return InfoBase.Date(operations[operation][0]); }
         }
 
         public double Sum

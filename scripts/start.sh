@@ -1,6 +1,6 @@
 #!/usr/bin/env bash
 # Starts one of the programs from bin/ under Mono: the main program by default,
-# or the one named (AppErrors: the settlements directory editor; Collectors: the report collector).
+# or the one named (AppErrors: the settlements directory editor; UserInfo: the diagnostics collector).
 # Builds first when the exe is missing, makes sure PostgreSQL runs with the schema,
 # and uses xvfb-run when there is no display.
 set -euo pipefail

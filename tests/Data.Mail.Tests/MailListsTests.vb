@@ -83,17 +83,17 @@ Public Class MailListsTests
     <Fact>
     Public Sub TemplateIsTiedToAnActionOnce()
         Dim procedureId = Guid.NewGuid()
-        Dim action = DataAccess.Fill(New DataTable(), "SELECT action_id, name FROM ActionList LIMIT 1", Nothing).Rows(0)
-        Dim document = DataAccess.Fill(New DataTable(), "SELECT document_id, name FROM Document LIMIT 1", Nothing).Rows(0)
-        Dim actionId = CType(action("action_id"), Guid), documentId = CType(document("document_id"), Guid)
+        Dim actionId = Guid.NewGuid(), documentId = Guid.NewGuid()
+        DataAccess.Execute("INSERT INTO ActionList (action_id, name) VALUES (@p0, 'Опись имущества')", Nothing, actionId)
+        DataAccess.Execute("INSERT INTO Document (document_id, name, extend) VALUES (@p0, 'Акт описи', 'word')", Nothing, documentId)
         Dim message As String = Nothing
 
         Assert.True(ActionDocumentBO.AddDocumentToAction(procedureId, actionId, documentId, message))
         Assert.False(ActionDocumentBO.AddDocumentToAction(procedureId, actionId, documentId, message))
         Assert.Equal("Документ уже добавлен к этому мероприятию", message)
         Dim tied = ActionDocumentBO.GetByAction(procedureId, actionId).ActionDocument.Single()
-        Assert.Equal(CStr(action("name")), tied("a_name"))
-        Assert.Equal(CStr(document("name")), tied("d_name"))
+        Assert.Equal("Опись имущества", tied("a_name"))
+        Assert.Equal("Акт описи", tied("d_name"))
         ActionDocumentBO.Delete(procedureId, actionId, documentId)
         Assert.Empty(ActionDocumentBO.GetByDocumentAndProcedure(procedureId, documentId).ActionDocument)
     End Sub

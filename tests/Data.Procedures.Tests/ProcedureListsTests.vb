@@ -111,7 +111,8 @@ Public Class ProcedureListsTests
 
         Dim data As New HeaderBO.GetManagerData With {.ProcedureTitle = "Конкурсный управляющий", .ManagerName = "Кузнецов К.К.", .ManagerPhone = " ", .DeptorINN = "ИНН 7701000000"}
         Assert.Equal("", HeaderBO.GetTableByDocumentId(Guid.NewGuid(), data))
-        Dim documentId = CType(DataAccess.ExecuteScalar("SELECT document_id FROM Document LIMIT 1", Nothing), Guid)
+        Dim documentId = Guid.NewGuid()
+        DataAccess.Execute("INSERT INTO Document (document_id, name, extend) VALUES (@p0, 'Бланк', 'word')", Nothing, documentId)
         Assert.Equal("Конкурсный управляющий" & vbCrLf & "Кузнецов К.К." & vbCrLf & "ИНН 7701000000", HeaderBO.GetTableByDocumentId(documentId, data))
     End Sub
 

@@ -1,22 +1,41 @@
+using System;
+using System.Diagnostics;
 using System.IO;
 using System.IO.Packaging;
-using System.Linq;
+using GALRIRIX.GARTARO.Data;
 using Xunit;
 
 namespace Programs.Tests
 {
     public class CollectorsTests
     {
+        // The program starts the collector as UserInfo.exe from its own folder and waits for it
+        // (DiagnosticsSendTask); every database report of the package holds its rows.
         [Fact]
-        public void Collector_packs_its_reports_into_the_diagnostic_zip()
+        public void Collector_started_as_the_program_starts_it_packs_the_database_reports()
         {
             var package = Path.Combine(Path.GetTempPath(), "diagnostic.zip");
             File.Delete(package);
+            var documentId = Guid.NewGuid();
+            DBCommon.OpenDatabaseConnection(false);
+            DataAccess.Execute("INSERT INTO Document (document_id, name, extend) VALUES (@p0, 'Диагностика', 'word')", null, documentId);
+            DataAccess.Execute("INSERT INTO Manager (manager_id, lastname) VALUES (@p0, 'Диагностов')", null, Guid.NewGuid());
 
-            typeof(Collectors.ReportBase).Assembly.EntryPoint.Invoke(null, new object[] { new string[0] });
+            using (var collector = Process.Start(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "UserInfo.exe")))
+                collector.WaitForExit();
 
             using (var zip = Package.Open(package, FileMode.Open, FileAccess.Read))
-                Assert.Contains("/GARTAROInfo.txt", zip.GetParts().Select(p => p.Uri.ToString()));
+            {
+                Assert.Contains(documentId.ToString(), Read(zip, "/Documents.txt"));
+                Assert.Contains("Диагностов", Read(zip, "/Managers.txt"));
+                Assert.Contains("ActionList ", Read(zip, "/StatDB.txt"));
+            }
+        }
+
+        private static string Read(Package zip, string name)
+        {
+            using (var reader = new StreamReader(zip.GetPart(new Uri(name, UriKind.Relative)).GetStream()))
+                return reader.ReadToEnd();
         }
     }
 }

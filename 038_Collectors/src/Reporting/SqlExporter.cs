@@ -19,6 +19,7 @@ namespace Reporting {
                 }
                 writer.WriteLine(String.Join(";", row.ToArray()));
             }
+            reader.Close();
         }
     }
 }

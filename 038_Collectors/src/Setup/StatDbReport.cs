@@ -36,10 +36,8 @@ namespace Setup
 			// closes it, so the connection must already be open before Execute runs.
 			var cmd = DBCommon.g_Connection.CreateCommand();
 			cmd.CommandText = sql;
-			// The reader is not disposed here, so each call leaves it to the connection and
-			// provider to release; a provider that allows only one open reader per connection may
-			// reject the next query.
-			var rec = cmd.ExecuteReader();
+			// The reader is closed before the next query: a provider allows one open reader per connection.
+			using (var rec = cmd.ExecuteReader()) {
 			// Only the first row is read; a query with no rows gives an empty string, which
 			// Execute writes as a blank line.
 			if (rec == null || !rec.Read())
@@ -50,6 +48,7 @@ namespace Setup
 			for (var i = 0; i < rec.FieldCount; i++)
 				ss.Add(rec[i].ToString());
 			return string.Join(" ", ss.ToArray());
+			}
 		}
 
 		/// <summary>

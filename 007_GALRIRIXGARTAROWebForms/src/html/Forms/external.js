@@ -94,3 +94,21 @@ function contentOfPage() {
 var baseCommands = [["GetFormName"], ["CloseForm"], ["ShowWarning", [{ name: "messageText" }]], ["ShowInfo", [{ name: "messageText" }]],
     ["ShowYesNo", [{ name: "messageText" }]], ["ShowError", [{ name: "message" }, { name: "ex" }]], ["IsGARTARO"], ["GetToken"],
     ["GetTextToPadezh", [{ name: "text" }, { name: "padezh" }]], ["AjaxRequest", [{ name: "url" }]], ["SendScreenToGoogleAnalitycs", [{ name: "screenName" }]]];
+
+// What every view built on 010's BrowserContentView offers its page besides its own members.
+var viewCommands = [["GetViewName"], ["IsGARTARO"], ["SaveToGARTARO", [{ name: "json", content: true }]], ["LogError", [{ name: "message" }, { name: "ex" }]],
+    ["LogDebug", [{ name: "message" }]], ["LogInfo", [{ name: "message" }]], ["AlertInfo", [{ name: "message" }]], ["AlertWarning", [{ name: "message" }]],
+    ["AlertYesNo", [{ name: "message" }]], ["AlertError", [{ name: "message" }, { name: "ex" }]], ["GetToken"], ["GetSupportEmail"], ["GetInfoEmail"], ["GetVersion"]];
+
+// A request the form's ajax helper (006) sends for the page: the options object it reads (url,
+// type, data); the answer comes back through ajax_callback(status, text).
+function addAjaxCommand(name) {
+    addCommand(name, [{ name: "url" }, { name: "type", value: "GET" }, { name: "data" }], false);
+    var line = document.getElementById("commands").lastChild;
+    line.firstChild.onclick = function () {
+        var fields = line.getElementsByTagName("input");
+        callBridge(name, [{ url: fields[0].value, type: fields[1].value, data: fields[2].value }]);
+    };
+}
+
+window.ajax_callback = function (status, text) { show(status + ": " + text); };

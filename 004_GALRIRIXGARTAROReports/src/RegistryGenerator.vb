@@ -47,6 +47,9 @@ Public Class RegistryGenerator
 	Public Const Queue4 As Byte = 8
 	Public Const QueueB As Byte = 16
 
+	''' <summary>The registry's document (its template and parameters: 039's sql, Templates/registry.xslt).</summary>
+	Public Shared ReadOnly RegistryDocumentID As Guid = Util.ConvertLongToGuid(100)
+
 	Private format As CreditorRegistryFormat
 
 	Private part As CreditorRegistryOption
@@ -68,6 +71,25 @@ Public Class RegistryGenerator
 
 	Public CreditorName As String
 	Public CreditorId As String
+
+	''' <summary>
+	''' The registry of the procedure as the document ADocumentID prints it: registryDates (at
+	''' least one), the format, the queues REGISTRY.TOTAL adds up (part) and those REGISTRY.SHOWQUEUE
+	''' shows (flagShow), the manager who sends it (Nothing: none) and the date after which payments
+	''' are left out (dateChoice).
+	''' </summary>
+	Public Sub New(ByVal ADocumentID As Guid, ByVal AManProcID As Guid, ByVal AManagerID As Guid, ByVal ADeptorID As Guid, ByVal AProcedureID As Guid, _
+				   ByVal registryDates() As DateTime, ByVal format As CreditorRegistryFormat, ByVal part As CreditorRegistryOption, _
+				   ByVal senderManager As String, ByVal flagShow As Byte, ByVal dateChoice As DateTime)
+		MyBase.New(ADocumentID, AManProcID, AManagerID, ADeptorID, AProcedureID)
+		Me.registry_date = registryDates
+		Me.format = format
+		Me.part = part
+		Me.sender_manager = senderManager
+		Me.flag_show = flagShow
+		Me.date_choice = dateChoice
+		Me.procedure = ProcedureName
+	End Sub
 
 	''' <summary>
 	''' Order matters: the list from CreditorBO.GetCreditorInfo is read by index 0 to 5, and

@@ -21,5 +21,26 @@ Public NotInheritable Class ActionRegistry
         Return ControllerBase2.PrintActionSet.Print
     End Function
 
+    ''' <summary>
+    ''' Prints the registry of the procedure manProcId (every queue, as of today) through 004's
+    ''' RegistryGenerator into the procedure's documents and opens it; gives the document's id in
+    ''' the archive (Guid.Empty when none was made).
+    ''' </summary>
+    Public Shared Function PrintRegistry(ByVal manProcId As Guid) As Guid
+        Dim procedure = GALRIRIX.GARTARO.Data.BO.ManagerProcedureBO.GetByManProcId(manProcId).ManagerProcedure(0)
+        Dim documentId = GALRIRIX.GARTARO.Reports.RegistryGenerator.RegistryDocumentID
+        Dim generator As New GALRIRIX.GARTARO.Reports.RegistryGenerator(documentId, manProcId, procedure.manager_id, procedure.deptor_id, procedure.procedure_id,
+            {Date.Today}, GALRIRIX.GARTARO.Reports.RegistryGenerator.CreditorRegistryFormat.New, GALRIRIX.GARTARO.Reports.RegistryGenerator.CreditorRegistryOption.All, Nothing,
+            GALRIRIX.GARTARO.Reports.RegistryGenerator.Queue1 Or GALRIRIX.GARTARO.Reports.RegistryGenerator.Queue2 Or GALRIRIX.GARTARO.Reports.RegistryGenerator.Queue3 Or
+            GALRIRIX.GARTARO.Reports.RegistryGenerator.Queue4 Or GALRIRIX.GARTARO.Reports.RegistryGenerator.QueueB, Date.Today)
+        generator.PrepareParameters(documentId)
+        Dim parameters As New GALRIRIX.GARTARO.Data.InternalDS()
+        parameters.Merge(generator.Params)
+        Dim author = If(GartaroState.CurrentUser2 Is Nothing, Guid.Empty, GartaroState.CurrentUser2.Id)
+        Dim archiveId = GALRIRIX.GARTARO.Reports.BO.GenerationBO.GenerateDocument(Guid.Empty, documentId, generator, Date.Today, parameters.Props, False, author, "", False, "")
+        If archiveId <> Guid.Empty Then GALRIRIX.GARTARO.Reports.BO.GenerationBO.OpenDocument(archiveId)
+        Return archiveId
+    End Function
+
 End Class
 End Namespace

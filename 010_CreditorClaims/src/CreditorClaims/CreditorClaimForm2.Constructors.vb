@@ -7,7 +7,7 @@ Namespace CreditorClaims
 
         ''' <summary>
         ''' Opens the stored claim claimId of the procedure manprocId. forceCreate saves the edits as
-        ''' a new claim cloned from it; ableProjectGroup names the queues as for a project group and
+        ''' a new claim cloned from it; ableProjectGroup
         ''' keeps the creditor; readOnlyView shows the claim locked; openedOutcomeId is the expense
         ''' whose window is already open (its repayment can't be deleted here).
         ''' </summary>
@@ -15,7 +15,6 @@ Namespace CreditorClaims
             Me.New(manprocId)
             Me.ClaimId = claimId
             _forceCreate = forceCreate
-            _isAmountValid = ableProjectGroup
             _isCreditorLocked = ableProjectGroup
             _isHistoryLoaded = readOnlyView
             _collateralId = openedOutcomeId
@@ -59,6 +58,8 @@ Namespace CreditorClaims
             Me.ManprocId = manprocId
             _managerProcedureRow = ManagerProcedureBO.GetByManProcId(manprocId).ManagerProcedure(0)
             _creditorIdentifier = _managerProcedureRow.procedure_id
+            ' The debtor is a builder: the claim's title, repayment category and queue choice read it.
+            _isAmountValid = DeptorBO.IsBuilder(_managerProcedureRow.deptor_id)
             If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then
                 _projectGroup = GARTARO.Data.CS.UserPermission.ProjectGroupController.Instance.GetByManProcId(manprocId)
             End If

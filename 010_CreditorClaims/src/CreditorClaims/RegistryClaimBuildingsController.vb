@@ -6,7 +6,7 @@ Imports GARTARO.UserPermission
 Namespace CreditorClaims
 	''' <summary>
 	''' Controller for the registry of premises listed by claim (RegistryClaimBuildingsContentControl):
-	''' registers, shows, copies and deletes the claims for the transfer of premises in their form
+	''' registers, shows, copies, deletes, imports and moves into the registry of monetary claims the claims for the transfer of premises in their form
 	''' (CreditorClaimForm). Every other command goes to RegistryBuildingsController.
 	''' </summary>
 	Public Class RegistryClaimBuildingsController
@@ -40,7 +40,7 @@ Namespace CreditorClaims
             Select Case Command
                 Case CommandNames2.AddClaimCommand, "BInsert"
                     Return isBuilderDeptor
-                Case CommandNames2.ShowClaimPropsCommand, CommandNames2.CloneClaimCommand, "BEnter", "DClick"
+                Case CommandNames2.ShowClaimPropsCommand, CommandNames2.CloneClaimCommand, CommandNames2.MoveClaimCommand, "BEnter", "DClick"
                     Return isBuilderDeptor AndAlso GARTAROState.IsSingle AndAlso ClaimRow IsNot Nothing
                 Case CommandNames2.DeleteClaimCommand, "BDelete"
                     Return isBuilderDeptor AndAlso GARTAROState.IsHasSelection
@@ -64,6 +64,16 @@ Namespace CreditorClaims
                         If IsAllowed(GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then ShowClaim(New CreditorClaimForm(ClaimRow.claim_id, GARTAROState.ManProcId, True, False))
                     Case CommandNames2.DeleteClaimCommand, "BDelete"
                         DeleteClaims()
+                    Case CommandNames2.MoveClaimCommand
+                        MoveClaim()
+                    Case "BImport", CommandNames2.ImportClipboardCommand
+                        If IsAllowed(GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
+                            Dim importer As New RegistryClipboardImporter()
+                            importer.ImportFromClipboard()
+                        End If
+                    Case CommandNames2.OpenTemplateCommand
+                        Dim importer As New RegistryClipboardImporter()
+                        importer.OpenSampleFile()
                     Case Else
                         MyBase.DoCommand(Command)
                 End Select
@@ -97,6 +107,50 @@ Namespace CreditorClaims
             Using form
                 If form.ShowDialog(GARTAROState.MainForm) = DialogResult.OK Then DoCommand("Refresh")
             End Using
+        End Sub
+
+        ''' <summary>
+        ''' Moves the claim for premises into the registry of monetary claims: in the queue and part
+        ''' chosen in the registration dialog (a builder's), on the creditor's line there, as a claim
+        ''' with the same content. Its line in the premises' registry is marked as moved, with a note
+        ''' of where to.
+        ''' </summary>
+        Private Sub MoveClaim()
+            If Not IsAllowed(GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then Return
+            Dim queue, part As Byte
+            Using dialog As New ClaimRegistrationForm(True)
+                If dialog.ShowDialog(GARTAROState.MainForm) <> DialogResult.OK Then Return
+                queue = dialog.GetSelectedQueue
+                part = dialog.GetSelectedPart
+            End Using
+            Dim manProcId = GARTAROState.ManProcId
+            Dim source = CreditorClaimBO.GetById(ClaimRow.claim_id)
+            Dim claim = source.CreditorClaim(0)
+            Dim line = source.CreditorRegistry.FindByregistry_id(claim.registry_id)
+            Dim target = CreditorRegistryBO.GetByCreditor(manProcId, queue, part, line.contact_id)
+            If target.CreditorRegistry.Count = 0 Then
+                Dim newLine = CreditorRegistryBO.NewCreditorRegistryRow(target)
+                newLine.manproc_id = manProcId
+                newLine.contact_id = line.contact_id
+                newLine.queue = queue
+                newLine.part = part
+                newLine.creditor_no = CreditorRegistryBO.GetNextCreditorNumber(manProcId, line.contact_id, Nothing)
+                newLine.number_line = CreditorRegistryBO.GetNextNumberLine(manProcId, queue, part)
+                If Not claim.Isdate_inNull() Then newLine.date_in = claim.date_in
+                target.CreditorRegistry.AddCreditorRegistryRow(newLine)
+            End If
+            Dim moved = CreditorClaimBO.NewCreditorClaimRow(target)
+            CreditorClaimBO.CloneFieldValue(claim, moved)
+            moved.registry_id = target.CreditorRegistry(0).registry_id
+            moved.manproc_id = manProcId
+            moved.claim_no = CreditorClaimBO.GetNextNumber(manProcId, Guid.Empty, queue)
+            moved.number_line = CreditorClaimBO.GetNextNumberLine(manProcId, queue, part, Guid.Empty)
+            target.CreditorClaim.AddCreditorClaimRow(moved)
+            CreditorClaimBO.Create(target, "", Nothing)
+            line.is_moved = True
+            line.move_note = "Требование перенесено в реестр требований кредиторов: " & StringUtils.CreditorQueueName2(queue, part, True)
+            CreditorRegistryBO.Update(line, line, False, source)
+            DoCommand("Refresh")
         End Sub
 
         ''' <summary>Deletes the selected claims after a question; claims with repayments only after a second one.</summary>

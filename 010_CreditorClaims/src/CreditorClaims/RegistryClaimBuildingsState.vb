@@ -12,9 +12,10 @@ Public Class RegistryClaimBuildingsState
 
     Public Overrides ReadOnly Property DataSource() As DataTable
         Get
-            Dim ds As New CreditorRegistryDS()
-            For Each building As BuildingDS.BuildingRow In BuildingBO.GetByManProc(GARTAROState.ManProcId).Building
-                CreditorClaimBO.GetByBuilding(building.building_id, ds, Nothing)
+            ' The archived versions too while the archive is shown (ARegistryBShowArch).
+            Dim ds = CreditorClaimBO.GetAllByManProcId(GARTAROState.ManProcId, GALRIRIX.GARTARO.Common.Settings.Instance.ARegistryBShowArch)
+            For Each claim In ds.CreditorClaim.Where(Function(row) row.Isbuilding_idNull()).ToList()
+                ds.CreditorClaim.Rows.Remove(claim)
             Next
             Return ds.CreditorClaim
         End Get

@@ -60,7 +60,7 @@ Public Class RegistryClaimController
                 Case "NewClaim", "BInsert"
                     If IsAllowed(GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
                         ' The queue and part are chosen first, then the claim is entered in its form.
-                        If ClaimDialogs.PickClaimFromQueue(GARTAROState.ManProcId, True, owner:=GARTAROState.MainForm) IsNot Nothing Then DoCommand("Refresh")
+                        If ClaimDialogs.PickClaimFromQueue(GARTAROState.ManProcId, GARTAROState.IsBuilderDeptor, owner:=GARTAROState.MainForm) IsNot Nothing Then DoCommand("Refresh")
                     End If
                 Case "ClaimProps", "DClick", "BEnter"
                     OpenClaim(False)
@@ -87,6 +87,11 @@ Public Class RegistryClaimController
             Return New GALRIRIX.Common.UI.Base.Action() {ClaimPropsAction, CloneClaimAction, DelClaimAction}
         End Get
     End Property
+
+    ''' <summary>The section's print: the registry's document (ActionRegistry.PrintRegistry).</summary>
+    Protected Overrides Sub DoPrint()
+        ActionRegistry.PrintRegistry(GARTAROState.ManProcId)
+    End Sub
 
     Private Function IsAllowed(ByVal operation As String) As Boolean
         If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, GARTAROState.ProjectGroup, operation) Then

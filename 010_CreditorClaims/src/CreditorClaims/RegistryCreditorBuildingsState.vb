@@ -12,7 +12,8 @@ Public Class RegistryCreditorBuildingsState
 
     Public Overrides ReadOnly Property DataSource() As DataTable
         Get
-            Dim ds = CreditorRegistryBO.GetAllByManProcId(GARTAROState.ManProcId)
+            ' The archived versions too while the archive is shown (ARegistryBShowArch).
+            Dim ds = CreditorRegistryBO.GetList(GARTAROState.ManProcId, 0, 0, withArchive:=GALRIRIX.GARTARO.Common.Settings.Instance.ARegistryBShowArch)
             For Each line In ds.CreditorRegistry.Where(Function(row) row.Isbuilding_idNull()).ToList()
                 ds.CreditorRegistry.Rows.Remove(line)
             Next

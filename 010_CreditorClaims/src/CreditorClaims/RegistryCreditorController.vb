@@ -109,6 +109,11 @@ Public Class RegistryCreditorController
 
     End Property
 
+    ''' <summary>The section's print: the registry's document (ActionRegistry.PrintRegistry).</summary>
+    Protected Overrides Sub DoPrint()
+        ActionRegistry.PrintRegistry(GARTAROState.ManProcId)
+    End Sub
+
     Private Sub CreditorCard()
         Dim number_line As String = String.Empty
         If Not CreditorRow.Isnumber_lineNull Then

@@ -2,18 +2,19 @@ Namespace GALRIRIX.GARTARO.Data.BO
 
     ''' <summary>
     ''' The kinds of meeting (Assembly.type). The files name each kind in several ways; the
-    ''' names of one kind share its value. 2 is the committee of creditors (013's update steps).
+    ''' names of one kind share its value. 0 is the creditors' meeting and 2 the committee of
+    ''' creditors (013's update steps); None (no kind) stands apart from them.
     ''' </summary>
     Public Enum AssemblyType
-        None = 0
-        CreditorAssembly = 1
-        Creditors = 1
-        Assembly = 1
-        Bankrupt = 1
-        KREDIT = 1
-        OnMainAssembly = 1
-        Неэлектронное = 1
-        PublicDeveloper = 1
+        None = -1
+        CreditorAssembly = 0
+        Creditors = 0
+        Assembly = 0
+        Bankrupt = 0
+        KREDIT = 0
+        OnMainAssembly = 0
+        Неэлектронное = 0
+        PublicDeveloper = 0
         CommitteeCreditor = 2
         Comittee = 2
         Committee = 2

@@ -981,7 +981,7 @@ Public Class AssemblyContentView
     Public Function IsOperationAvailable(action_id As String) As Boolean Implements IUserPermissionChecker.IsOperationAvailable
         If Not GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then Return True
         Dim v1 As String = CommonEmployer.Create
-        Return GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.Manager_ID, GARTAROState.ProjectGroup,
+        Return GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup,
                                                                          v1)
     End Function
 

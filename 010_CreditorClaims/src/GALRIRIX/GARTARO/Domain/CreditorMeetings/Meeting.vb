@@ -8,6 +8,7 @@ Namespace GALRIRIX.GARTARO.Domain.CreditorMeetings
 
         <JsonProperty("idСобрания")>
         Public Property Id As Guid
+        <JsonProperty("видСобрания")>
         Public Property MeetingKind As String
         <JsonProperty("вопросы")>
         Public Property Questions As MeetingQuestions

@@ -75,8 +75,8 @@
   <!-- One queue or part: its creditors, then its claims; left out when it has neither. -->
   <xsl:template name="part">
     <xsl:param name="title"/>
-    <xsl:param name="info"/>
-    <xsl:param name="claims"/>
+    <xsl:param name="info" select="/.."/>
+    <xsl:param name="claims" select="/.."/>
     <xsl:if test="$info/row or $claims/row">
       <h2><xsl:value-of select="$title"/></h2>
       <xsl:if test="$info/row">

@@ -65,7 +65,7 @@ Namespace CreditorClaims
                     Case CommandNames2.DeleteClaimCommand, "BDelete"
                         DeleteClaims()
                     Case CommandNames2.MoveClaimCommand
-                        MoveClaim()
+                        MoveClaim(ClaimRow.claim_id)
                     Case "BImport", CommandNames2.ImportClipboardCommand
                         If IsAllowed(GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
                             Dim importer As New RegistryClipboardImporter()
@@ -115,16 +115,16 @@ Namespace CreditorClaims
         ''' with the same content. Its line in the premises' registry is marked as moved, with a note
         ''' of where to.
         ''' </summary>
-        Private Sub MoveClaim()
+        Friend Sub MoveClaim(ByVal claimId As Guid)
             If Not IsAllowed(GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then Return
             Dim queue, part As Byte
             Using dialog As New ClaimRegistrationForm(True)
-                If dialog.ShowDialog(GARTAROState.MainForm) <> DialogResult.OK Then Return
+                If dialog.ShowDialog(GAppContext.Instance.MainForm) <> DialogResult.OK Then Return
                 queue = dialog.GetSelectedQueue
                 part = dialog.GetSelectedPart
             End Using
             Dim manProcId = GARTAROState.ManProcId
-            Dim source = CreditorClaimBO.GetById(ClaimRow.claim_id)
+            Dim source = CreditorClaimBO.GetById(claimId)
             Dim claim = source.CreditorClaim(0)
             Dim line = source.CreditorRegistry.FindByregistry_id(claim.registry_id)
             Dim target = CreditorRegistryBO.GetByCreditor(manProcId, queue, part, line.contact_id)

@@ -60,7 +60,7 @@ Public Class RegistryClaimController
                 Case "NewClaim", "BInsert"
                     If IsAllowed(GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
                         ' The queue and part are chosen first, then the claim is entered in its form.
-                        If ClaimDialogs.PickClaimFromQueue(GARTAROState.ManProcId, GARTAROState.IsBuilderDeptor, owner:=GARTAROState.MainForm) IsNot Nothing Then DoCommand("Refresh")
+                        If ClaimDialogs.PickClaimFromQueue(GARTAROState.ManProcId, GARTAROState.IsBuilderDeptor, owner:=GALRIRIX.GARTARO.Common.GAppContext.Instance.MainForm) IsNot Nothing Then DoCommand("Refresh")
                     End If
                 Case "ClaimProps", "DClick", "BEnter"
                     OpenClaim(False)

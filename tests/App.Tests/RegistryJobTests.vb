@@ -1,0 +1,225 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports CreditorClaims
+Imports GALRIRIX.GARTARO.Common
+Imports GALRIRIX.GARTARO.Data
+Imports GALRIRIX.GARTARO.Data.BO
+Imports GALRIRIX.GARTARO.Model.Assembly
+
+' The claims registry's and the creditors' meetings' jobs through the sections' controllers, made
+' as the main window makes them (on its state): the registration of a claim, the registry's
+' print, the premises' claims moved into the registry, their archive, a meeting's kind.
+Public Class RegistryJobTests
+    Implements IClassFixture(Of DatabaseFixture)
+
+    Private ReadOnly _managerId As Guid = Guid.NewGuid()
+    Private ReadOnly _procedureId As Guid = Guid.NewGuid()
+    Private _state As GartaroState
+
+    Public Sub New(ByVal fixture As DatabaseFixture)
+        DataAccess.Execute("INSERT INTO Manager (manager_id, lastname, firstname, middlename, sex) VALUES (@p0, 'Петров', 'Иван', 'Ильич', TRUE)", Nothing, _managerId)
+        DataAccess.Execute("INSERT INTO ProcedureList (procedure_id, name) VALUES (@p0, 'Конкурсное производство')", Nothing, _procedureId)
+        If GAppContext.Instance.MainForm Is Nothing Then GAppContext.Instance.MainForm = New Form()
+    End Sub
+
+    ' The main window as the section controllers see it: its state holds the procedure chosen.
+    Private Class MainView
+        Implements GALRIRIX.Common.UI.Base.IView
+        Public Property Controller As GALRIRIX.Common.UI.Base.IController Implements GALRIRIX.Common.UI.Base.IView.Controller
+        Public Property State As GALRIRIX.Common.UI.Base.IState Implements GALRIRIX.Common.UI.Base.IView.State
+    End Class
+
+    ' The section's controller joined to the main window as MainMenuController's constructor joins
+    ' it (its view, and the shared instance the sections' states read). The constructor itself can't
+    ' run here: SectionNavigator tests the view for MainForm2, whose WPF fields Mono can't load.
+    Private Shared Function Joined(Of T As GALRIRIX.GARTARO.UIBase.GARTAROBaseController)(ByVal view As MainView) As T
+        Dim controller = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(T)), T)
+        Dim baseType = GetType(GALRIRIX.GARTARO.UIBase.GARTAROBaseController)
+        baseType.GetConstructor({GetType(GALRIRIX.Common.UI.Base.IView)}).Invoke(controller, {view})
+        baseType.GetField("m_Inst", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, controller)
+        Return controller
+    End Function
+
+    ' A procedure of a new debtor (a builder or not) chosen in the main window.
+    Private Function ChooseProcedure(ByVal builder As Boolean) As MainView
+        Dim deptorId = Guid.NewGuid()
+        DataAccess.Execute("INSERT INTO Deptor (deptor_id, name, sex, category) VALUES (@p0, @p1, 0, @p2)", Nothing, deptorId, "ООО Должник", If(builder, DeptorBO.BuilderCategory, ""))
+        DataAccess.Execute("INSERT INTO ManagerProcedure (manproc_id, manager_id, deptor_id, procedure_id, closed) VALUES (@p0, @p1, @p2, @p3, FALSE)", Nothing,
+                           Guid.NewGuid(), _managerId, deptorId, _procedureId)
+        Dim view As New MainView()
+        _state = New GartaroState(view) With {.ProcedureID = _procedureId, .DebtorID = deptorId}
+        GartaroState.Manager_ID = _managerId
+        Return view
+    End Function
+
+    ' A claim as the claim card saves it: the creditor's line in the queue and part, then the claim.
+    Private Function RegisterClaim(ByVal creditor As String, ByVal queue As Byte, ByVal part As Byte, ByVal sum As Decimal, Optional ByVal buildingId As Guid = Nothing) As Guid
+        Dim manProcId = _state.ManProcId
+        Dim contacts As New ContactDS()
+        ContactBO.NewContactRow(contacts).shortname = creditor
+        Dim contactId = ContactBO.Create(contacts)
+        Dim ds As New CreditorRegistryDS()
+        Dim line = CreditorRegistryBO.NewCreditorRegistryRow(ds)
+        line.manproc_id = manProcId
+        line.contact_id = contactId
+        line.queue = queue
+        line.part = part
+        line.creditor_no = CreditorRegistryBO.GetNextCreditorNumber(manProcId, contactId, Nothing)
+        line.number_line = CreditorRegistryBO.GetNextNumberLine(manProcId, queue, part)
+        If buildingId <> Guid.Empty Then line.building_id = buildingId
+        ds.CreditorRegistry.AddCreditorRegistryRow(line)
+        Dim claim = CreditorClaimBO.NewCreditorClaimRow(ds)
+        claim.registry_id = line.registry_id
+        claim.manproc_id = manProcId
+        claim.claim_no = CreditorClaimBO.GetNextNumber(manProcId, Guid.Empty, queue)
+        claim.number_line = CreditorClaimBO.GetNextNumberLine(manProcId, queue, part, Guid.Empty)
+        claim.claim_sum = sum
+        claim.claim = "Договор поставки"
+        claim.include = True
+        claim.date_in = New Date(2024, 1, 10)
+        If buildingId <> Guid.Empty Then
+            claim.building_id = buildingId
+            claim.building_info = "Квартира 12"
+        End If
+        ds.CreditorClaim.AddCreditorClaimRow(claim)
+        CreditorClaimBO.Create(ds, "", Nothing)
+        Return claim.claim_id
+    End Function
+
+    Private Shared Sub Click(ByVal link As LinkLabel)
+        GetType(LinkLabel).GetMethod("OnLinkClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(link, {New LinkLabelLinkClickedEventArgs(Nothing)})
+    End Sub
+
+    ' "Зарегистрировать требование" opens the queue choice of the debtor: a builder's has the fourth
+    ' queue, and its third queue is 10; an ordinary debtor's has none.
+    <Fact>
+    Public Sub NewClaimOffersTheDebtorsQueues()
+        For Each builder In {False, True}
+            Dim controller = Joined(Of RegistryClaimController)(ChooseProcedure(builder))
+            Dim dialogs As New List(Of String)
+            ProcedureJobTests.ClosingWindows(Sub() controller.DoCommand("NewClaim"),
+                                             Sub(f)
+                                                 Dim dialog = TryCast(f, ClaimRegistrationForm)
+                                                 dialogs.Add(If(dialog Is Nothing, f.Text, dialog.linkQ4P1.Visible.ToString()))
+                                             End Sub)
+            Assert.Equal({builder.ToString()}, dialogs)
+        Next
+    End Sub
+
+    ' The registry's print (the creditors' list): the document of the registry, kept in the
+    ' procedure's documents, lists each queue's creditors and claims; a builder's queue 10 is its
+    ' third queue and its queue 3 the fourth.
+    <Fact>
+    Public Sub RegistryIsPrintedWithItsClaims()
+        Dim view = ChooseProcedure(False)
+        RegisterClaim("ООО Первый", 1, 0, 600D)
+        RegisterClaim("ООО Третий", 3, 2, 800D)
+        Dim content = Print(view)
+        Assert.Contains("<h2>Первая очередь</h2>", content)
+        Assert.Contains("<h2>Третья очередь. Требования, не обеспеченные залогом</h2>", content)
+        Assert.Contains("ООО Первый", content)
+        Assert.Contains("ООО Третий", content)
+        Assert.Contains("Договор поставки", content)
+
+        view = ChooseProcedure(True)
+        RegisterClaim("ООО Дольщик", 10, 2, 1200D)
+        RegisterClaim("ООО Подрядчик", 3, 2, 300D)
+        content = Print(view)
+        Assert.Contains("<h2>Третья очередь. Требования, не обеспеченные залогом</h2>", content)
+        Assert.Contains("<h2>Четвёртая очередь. Требования, не обеспеченные залогом</h2>", content)
+        Assert.True(content.IndexOf("ООО Дольщик") < content.IndexOf("Четвёртая очередь"))
+        Assert.True(content.IndexOf("ООО Подрядчик") > content.IndexOf("Четвёртая очередь"))
+    End Sub
+
+    Private Function Print(ByVal view As MainView) As String
+        Dim controller = Joined(Of RegistryCreditorController)(view)
+        Dim windows As New List(Of String)
+        ProcedureJobTests.ClosingWindows(Sub() controller.DoCommand("Print"), Sub(f) windows.Add(f.Text))
+        Dim archived = DataAccess.Fill(New DataTable(), "SELECT document FROM DocumentArchive WHERE manproc_id = @p0 AND document_id = @p1", Nothing,
+                                       _state.ManProcId, GALRIRIX.GARTARO.Reports.RegistryGenerator.RegistryDocumentID).Rows.Cast(Of DataRow)().ToList()
+        Assert.True(archived.Count = 1, String.Join("; ", windows))
+        Return Net.WebUtility.HtmlDecode(Text.Encoding.UTF8.GetString(ZippedData.Extract(CType(archived(0)("document"), Byte()))))
+    End Function
+
+    ' "Перенести требование в реестр требований кредиторов" on the claim for premises chosen in the
+    ' list (the grid can't be built here: its search panel is WPF): the claim becomes a claim of the
+    ' queue and part picked in the queue choice (a builder's third queue is 10), with its sum and
+    ' text, on the creditor's line there; its line in the premises' registry is marked as moved.
+    <Fact>
+    Public Sub BuildingClaimIsMovedIntoTheRegistry()
+        Dim view = ChooseProcedure(True)
+        Dim buildingId = Guid.NewGuid()
+        DataAccess.Execute("INSERT INTO Building (building_id, manproc_id, name) VALUES (@p0, @p1, 'Дом 1')", Nothing, buildingId, _state.ManProcId)
+        Dim claimId = RegisterClaim("Иванов И. И.", 100, 0, 1500D, buildingId)
+        Dim controller = Joined(Of RegistryClaimBuildingsController)(view)
+        Dim registryId = CreditorClaimBO.GetById(claimId).CreditorClaim(0).registry_id
+
+        ProcedureJobTests.ClosingWindows(Sub() controller.MoveClaim(claimId), Sub(f) If TypeOf f Is ClaimRegistrationForm Then Click(CType(f, ClaimRegistrationForm).linkQ3P2))
+
+        Dim moved = CreditorClaimBO.GetList(_state.ManProcId, 10, 2).CreditorClaim.Single()
+        Assert.Equal(1500D, moved.claim_sum)
+        Assert.True(moved.Isbuilding_idNull())
+        Assert.Equal("Договор поставки", moved.claim)
+        Assert.Equal("Иванов И. И.", moved._name)
+        Dim line = CreditorRegistryBO.GetById(registryId).CreditorRegistry.Single()
+        Assert.True(line.is_moved)
+        Assert.Equal("Требование перенесено в реестр требований кредиторов: 3-я очередь. Требования, не обеспеченные залогом", line.move_note)
+    End Sub
+
+    ' The premises' registry (its lists by claim and by creditor) shows the archived versions only
+    ' while "Показывать архивные записи" is on.
+    <Fact>
+    Public Sub BuildingRegistryShowsTheArchiveWhenAsked()
+        Dim view = ChooseProcedure(True)
+        Dim buildingId = Guid.NewGuid()
+        DataAccess.Execute("INSERT INTO Building (building_id, manproc_id, name) VALUES (@p0, @p1, 'Дом 2')", Nothing, buildingId, _state.ManProcId)
+        Dim current = RegisterClaim("Петрова А. А.", 100, 0, 900D, buildingId)
+        Dim archived = RegisterClaim("Сидоров В. В.", 100, 0, 700D, buildingId)
+        DataAccess.Execute("UPDATE CreditorClaim SET is_archive = TRUE WHERE claim_id = @p0", Nothing, archived)
+        DataAccess.Execute("UPDATE CreditorRegistry SET is_archive = TRUE WHERE registry_id = (SELECT registry_id FROM CreditorClaim WHERE claim_id = @p0)", Nothing, archived)
+        Dim controller = Joined(Of RegistryClaimBuildingsController)(view)
+        Dim claims As New RegistryClaimBuildingsState(New MainView())
+        Dim creditors As New RegistryCreditorBuildingsState(New MainView())
+        Dim shown = Function() claims.DataSource.Rows.Cast(Of CreditorRegistryDS.CreditorClaimRow)().Select(Function(c) c.claim_id).OrderBy(Function(id) id <> current).ToList()
+        Try
+            controller.DoCommand("HideArch")
+            Assert.Equal({current}, shown())
+            Assert.Equal({"Петрова А. А."}, creditors.DataSource.Rows.Cast(Of CreditorRegistryDS.CreditorRegistryRow)().Select(Function(r) r._name))
+            controller.DoCommand("ShowArch")
+            Assert.Equal({current, archived}, shown())
+            Assert.Equal(2, creditors.DataSource.Rows.Count)
+        Finally
+            Settings.Instance.ARegistryBShowArch = False
+        End Try
+    End Sub
+
+    ' The meeting page saves its meeting through the section's controller: the kind the page
+    ' writes ("видСобрания") makes an absentee meeting; a creditors' meeting is stored as type 0,
+    ' the number 013's update steps select them by.
+    <Fact>
+    Public Sub MeetingIsSavedWithItsKind()
+        Dim view = ChooseProcedure(False)
+        Dim id = Guid.NewGuid()
+        Dim page = Function(kind As String) "{""idСобрания"":""" & id.ToString() & """,""видСобрания"":""" & kind & """,""датаСобрания"":""2025-03-10T10:00:00""," &
+                   """началоОзнакомленияСМатериалами"":""2025-03-01T09:00:00"",""окончаниеОзнакомленияСМатериалами"":""2025-03-09T18:00:00""," &
+                   """началоРегистрации"":""2025-03-10T09:00:00"",""окончаниеРегистрации"":""2025-03-10T09:55:00""," &
+                   """статусСобрания"":{""собраниеПроведено"":false,""собраниеНеСостоялось"":false},""адресСобрания"":{""полныйАдрес"":""г. Тверь, ул. Мира, 1""}}"
+        Dim meeting As New AssemblyAdapter With {.ManProcId = _state.ManProcId, .Type = AssemblyType.CreditorAssembly, .Json = page("очное")}
+        meeting.CreateToDB()
+        ManagerProcedureBO.SetCurrentAssemblyIdByType(_managerId, _procedureId, _state.DebtorID, id, AssemblyType.CreditorAssembly)
+        Dim controller = Joined(Of AssemblyController)(view)
+        controller.AssemblyType = AssemblyType.CreditorAssembly
+        Dim section As New ArbitratorMenu()
+        section.State = New AssemblySource(section)
+        _state.ContentView = section
+        _state.CurrentSection = "AssemblyCreditorSection"
+
+        controller.GetCurrentAssemblyJson()
+        controller.SaveAssemblyJson(page("заочное"))
+        Assert.True(New AssemblyAdapter(id).IsAbsentee)
+        controller.SaveAssemblyJson(page("очное"))
+        Assert.False(New AssemblyAdapter(id).IsAbsentee)
+        Assert.Equal(0, CInt(DataAccess.ExecuteScalar("SELECT type FROM Assembly WHERE assembly_id = @p0", Nothing, id)))
+    End Sub
+
+End Class

@@ -11,6 +11,7 @@ Imports GALRIRIX.GARTARO.Model.Assembly
 ' print, the premises' claims moved into the registry, their archive, a meeting's kind.
 Public Class RegistryJobTests
     Implements IClassFixture(Of DatabaseFixture)
+    Implements IDisposable
 
     Private ReadOnly _managerId As Guid = Guid.NewGuid()
     Private ReadOnly _procedureId As Guid = Guid.NewGuid()
@@ -20,6 +21,12 @@ Public Class RegistryJobTests
         DataAccess.Execute("INSERT INTO Manager (manager_id, lastname, firstname, middlename, sex) VALUES (@p0, 'Петров', 'Иван', 'Ильич', TRUE)", Nothing, _managerId)
         DataAccess.Execute("INSERT INTO ProcedureList (procedure_id, name) VALUES (@p0, 'Конкурсное производство')", Nothing, _procedureId)
         If GAppContext.Instance.MainForm Is Nothing Then GAppContext.Instance.MainForm = New Form()
+    End Sub
+
+    ' The controller joined last leaves the program's shared state as it found it.
+    Public Sub Dispose() Implements IDisposable.Dispose
+        GetType(GALRIRIX.GARTARO.UIBase.GARTAROBaseController).GetField("m_Inst", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
+        GartaroState.Manager_ID = Guid.Empty
     End Sub
 
     ' The main window as the section controllers see it: its state holds the procedure chosen.

@@ -6,8 +6,9 @@ Imports GARTARO.UserPermission
 Namespace CreditorClaims
 	''' <summary>
 	''' Controller for the registry of premises listed by claim (RegistryClaimBuildingsContentControl):
-	''' registers, shows, copies, deletes, imports and moves into the registry of monetary claims the claims for the transfer of premises in their form
-	''' (CreditorClaimForm). Every other command goes to RegistryBuildingsController.
+	''' registers, shows, copies and deletes the claims for the transfer of premises in their form
+	''' (CreditorClaimForm), imports them from the clipboard and moves one into the registry of
+	''' monetary claims. Every other command goes to RegistryBuildingsController.
 	''' </summary>
 	Public Class RegistryClaimBuildingsController
         Inherits RegistryBuildingsController

@@ -1,8 +1,12 @@
+Imports GALRIRIX.GARTARO.Common
+Imports GALRIRIX.GARTARO.Data
 Imports GALRIRIX.GARTARO.Data.BO
+Imports GALRIRIX.GARTARO.Data.BO.Mail
 
 Namespace Cases
 ''' <summary>
-''' The outgoing mail section: a letter opens in DictionaryMeasureDialog, deletion removes the selected letters.
+''' The outgoing mail section: a letter opens in DictionaryMeasureDialog, deletion removes the selected letters,
+''' "Реестр писем" makes a postal registry of the selected letters and opens its card, "Печать" prints the journal.
 ''' </summary>
 Public Class MailOutController
     Inherits CreditorClaims.MailDocumentController
@@ -18,6 +22,29 @@ Public Class MailOutController
         MailOutControllerInstance = New MailOutController(view)
     End Sub
 
+    Public Overrides ReadOnly Property ToolbarActions As GALRIRIX.Common.UI.Base.Action()
+        Get
+            Return New GALRIRIX.Common.UI.Base.Action() {FirstAction, MailActions.DeleteAction, MailActions.MailRegistryAction}
+        End Get
+    End Property
+
+    Public Overrides Function EnabledCommand(ByVal command As String) As Boolean
+        If command = "CreateMailRegistry" Then Return GARTAROState.IsProcedureSelected AndAlso GARTAROState.IsHasSelection
+        Return MyBase.EnabledCommand(command)
+    End Function
+
+    Public Overrides Sub DoCommand(ByVal command As String)
+        If command <> "CreateMailRegistry" Then
+            MyBase.DoCommand(command)
+        ElseIf EnabledCommand(command) Then
+            Try
+                CreateMailRegistry()
+            Catch ex As Exception
+                Alert.ShowErrorBox(ex)
+            End Try
+        End If
+    End Sub
+
     Protected Overrides Function CreatePropsDialog(ByVal mailId As Guid) As Form
         Return New MailIn.DictionaryMeasureDialog(GARTAROState.ManProcId, mailId, CreditorClaims.GartaroState.CurrentUser2.Id, Nothing, False, False)
     End Function
@@ -25,5 +52,80 @@ Public Class MailOutController
     Protected Overrides Sub DeleteRecord(ByVal mailId As Guid)
         MailOutBO.Delete(mailId)
     End Sub
+
+    Protected Overrides Sub DoPrint()
+        GALRIRIX.GARTARO.Reports.BO.ReportBO.PrintMailOutList(GARTAROState.SelectedRows)
+    End Sub
+
+    ''' <summary>
+    ''' The selected letters that are in no registry yet become a new postal registry, whose card opens;
+    ''' the registry cancelled in its card goes again and its letters are free once more.
+    ''' </summary>
+    Private Sub CreateMailRegistry()
+        Dim manProcId = GARTAROState.ManProcId
+        Dim registry = MakeMailRegistry(manProcId, GARTAROState.SelectedRows.OfType(Of MailOutDS.MailOutRow)())
+        If registry Is Nothing Then
+            Alert.Warning(GARTAROState.MainForm, "Выбранные письма уже включены в почтовый реестр.")
+            Return
+        End If
+        Using card As New MailIn.MailRegistryPropsForm(manProcId, Guid.Empty, registry, True)
+            If card.ShowDialog(GARTAROState.MainForm) <> DialogResult.OK Then
+                Dim letters = MailOutBO.GetMailByMailRegistryID(manProcId, registry.registry_id)
+                For Each letter As MailOutDS.MailOutRow In letters.MailOut
+                    letter.Setmail_registry_idNull()
+                Next
+                MailOutBO.Update(letters, Nothing)
+                Dim registries = MailRegistryBO.GetById(manProcId, registry.registry_id)
+                registries.MailRegistry(0).Delete()
+                MailRegistryBO.Update(registries)
+            End If
+        End Using
+        DoCommand("Refresh")
+    End Sub
+
+    ''' <summary>
+    ''' Stores a new postal registry of the letters that are in none yet (their mail_registry_id names it), numbered
+    ''' on from the procedure's registries, sent today, with the envelope, payment and post office last chosen.
+    ''' Nothing when every letter is in a registry already.
+    ''' </summary>
+    Public Shared Function MakeMailRegistry(ByVal manProcId As Guid, ByVal letters As IEnumerable(Of MailOutDS.MailOutRow)) As MailRegistryDS.MailRegistryRow
+        Dim free = letters.Where(Function(letter) letter.Ismail_registry_idNull() OrElse letter.mail_registry_id = Guid.Empty).ToList()
+        If free.Count = 0 Then Return Nothing
+        Dim registries As New MailRegistryDS()
+        Dim registry = registries.MailRegistry.NewMailRegistryRow()
+        registry.registry_id = Guid.NewGuid()
+        registry.manproc_id = manProcId
+        registry.registry_number = (MailRegistryBO.GetByFilter(manProcId, String.Empty, Nothing).MailRegistry.Count + 1).ToString()
+        registry.registry_name = "Реестр писем"
+        registry.send_date = Date.Today
+        registry.notes = String.Empty
+        registry("mail_count") = free.Count
+        registry.type_notification = "without_notice"
+        registry.type_payment = Settings.Instance.AMailRegistryTypePayment
+        registry.type_envelope = Settings.Instance.AMailRegistryTypeEnvelope
+        registry.postoffice_address = Settings.Instance.AMailRegistryShippingPoint
+        registry.no_return = 0
+        registry.russian_post_id = String.Empty
+        registry.russian_post_batch_name = String.Empty
+        registry.russian_post_batch_amount = 0
+        registries.MailRegistry.AddMailRegistryRow(registry)
+        Dim mail As New MailOutDS()
+        For Each letter In free
+            mail.MailOut.ImportRow(letter)
+        Next
+        For Each letter As MailOutDS.MailOutRow In mail.MailOut
+            letter.mail_registry_id = registry.registry_id
+        Next
+        Dim tran = DB.g_Connection.BeginTransaction(IsolationLevel.ReadCommitted)
+        Try
+            MailRegistryBO.UpdateAll(registries, tran)
+            MailOutBO.UpdateAll(mail, tran)
+            tran.Commit()
+        Catch
+            tran.Rollback()
+            Throw
+        End Try
+        Return registry
+    End Function
 End Class
 End Namespace

@@ -107,18 +107,19 @@ Partial Public Class GartaroState
     Public Property MainFormIsInitialized As Boolean
     Public ReadOnly Property DebtorListItems As New List(Of DeviceIdentity)
 
-    ' The sub-section last opened in each group of the menu, and whether the group is being entered.
+    ' The sub-section last opened in each group of the menu (before any, the group's first, which the
+    ' group's entry opens), and whether the group is being entered.
     Public Property RegistrySectionMode As String = String.Empty
     Public Property AssemblySectionMode As String = String.Empty
-    Public Property ActionSectionMode As String = String.Empty
-    Public Property CurrentMailMode As String = String.Empty
-    Public Property CurrentAccountingMode As String = String.Empty
-    Public Property CurrentCashOperationsMode As String = String.Empty
-    Public Property CurrentAnalyticsMode As String = String.Empty
-    Public Property CurrentRegistryContact As String = String.Empty
-    Public Property CurrentREstrClaimContact As String = String.Empty
-    Public Property CurrentREstrClaimCur As String = String.Empty
-    Public Property CurrentREstrClaimBuild As String = String.Empty
+    Public Property ActionSectionMode As String = "ActionNameSection"
+    Public Property CurrentMailMode As String = "MailInSection"
+    Public Property CurrentAccountingMode As String = "AccountingAllSection"
+    Public Property CurrentCashOperationsMode As String = "AccountingAllSection"
+    Public Property CurrentAnalyticsMode As String = "AnalyticsCardIndex"
+    Public Property CurrentRegistryContact As String = "ContactSectionByType"
+    Public Property CurrentREstrClaimContact As String = "RegistryClaimSection"
+    Public Property CurrentREstrClaimCur As String = "RegistryClaimCurSection"
+    Public Property CurrentREstrClaimBuild As String = "RegistryObjectBuildingsSection"
     Public Property IsRegistrySectionEnter As Boolean
     Public Property IsRegistryCurSectionEnter As Boolean
     Public Property IsRegistryBuildingsSectionEnter As Boolean

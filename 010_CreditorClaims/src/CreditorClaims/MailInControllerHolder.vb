@@ -4,7 +4,7 @@ Imports GALRIRIX.GARTARO.Data.BO.Mail
 
 Namespace CreditorClaims
 ''' <summary>
-''' The incoming mail section: a letter opens in MailInPropsForm, deletion removes the selected letters.
+''' The incoming mail section: a letter opens in MailInPropsForm, deletion removes the selected letters, "Печать" prints the journal.
 ''' </summary>
 Public Class MailInControllerHolder
     Inherits MailDocumentController
@@ -34,7 +34,9 @@ Public Class MailInControllerHolder
     End Function
 
     Protected Overrides Sub DoDeleteMail()
+        If Not MayDelete() Then Return
         If Not Alert.YesNo(GARTAROState.MainForm, "Вы уверены, что хотите удалить выбранные записи?") Then Return
+        If Settings.Instance.ASaveLog AndAlso StartupModule.PendingConfig.MaxDeptors = 0 Then LogDeleted(GARTAROState.ManProcId, GARTAROState.SelectedRows.Cast(Of DataRow)())
         Dim mailDS As New MailDS()
         For Each row As MailDS.MailInRow In GARTAROState.SelectedRows
             mailDS.MailIn.ImportRow(row)
@@ -44,6 +46,10 @@ Public Class MailInControllerHolder
         Next
         MailInBO.Update(mailDS, Nothing)
         DoCommand("Refresh")
+    End Sub
+
+    Protected Overrides Sub DoPrint()
+        GALRIRIX.GARTARO.Reports.BO.ReportBO.PrintMailInList(GARTAROState.SelectedRows)
     End Sub
 End Class
 End Namespace

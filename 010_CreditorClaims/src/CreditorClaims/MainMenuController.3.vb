@@ -47,6 +47,11 @@ Partial Public Class MainMenuController
                     ApplyActionMenu()
                 Case "CheckProxy"
                     LoadProxySettingsAsync()
+                ' Sent after each switch of section (and by the section controllers, which hand it on here):
+                ' the main window's toolbar and menu follow the section opened.
+                Case "StateChanged"
+                    GARTAROState.MainForm.RefreshToolbar()
+                    GARTAROState.MainForm.UpdateMenuEnabledState()
 
                 Case "ShowLeftPanel"
                     EnableMainForm()

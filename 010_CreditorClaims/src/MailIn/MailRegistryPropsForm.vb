@@ -177,6 +177,7 @@ Public Class MailRegistryPropsForm
                    Optional isCreating As Boolean = True)
         Me.New()
         Me._manProcId = manProcId
+        Me._registryId = registryRow.registry_id
         _parentId = parentId
         _registryRow = registryRow
         Me._isCreating = isCreating

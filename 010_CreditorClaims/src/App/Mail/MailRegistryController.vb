@@ -471,7 +471,9 @@ Namespace App.Mail
                 LOG.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
                 Return
             End Try
-            GALRIRIX.GARTARO.Reports.BO.ReportBO.PrintMailOutList(GARTAROState.SelectedRows)
+            For Each registry As MailRegistryDS.MailRegistryRow In GARTAROState.SelectedRows
+                GALRIRIX.GARTARO.Reports.BO.ReportBO.PrintMailRegistry(GARTAROState.ManProcId, registry, "_mail_no", "MailOutReestr", String.Format("Реестр №{0}", registry.registry_number), False, Guid.Empty, "doc")
+            Next
 
         End Sub
 

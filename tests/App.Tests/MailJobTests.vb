@@ -158,4 +158,25 @@ Public Class MailJobTests
         Assert.Equal(groups, modes.Select(Function(mode) SectionCatalog.GetSectionName(mode)))
     End Sub
 
+    ' An agreement's file in the correspondence's folder of agreements shows in its dialog, and the
+    ' agreement saved is marked as having a file.
+    <Fact>
+    Public Sub AgreementKeepsItsFiles()
+        Dim agreement As Guid
+        Using dialog As New MailIn.MailOtherDialog(_manProcId, Guid.Empty, MailOtherDS.document_enum.agreement, Guid.Empty, False)
+            dialog.Show()
+            dialog.txtDocumentName.Text = "Договор хранения"
+            dialog.btnOk.PerformClick()
+        End Using
+        agreement = MailAgreementBO.GetByFilter(_manProcId, "", New Object() {}).MailAgreement.Single().mail_id
+        Dim folder = Correspondence.MailFolderLocator.GetOrCreateMailFolder(_manProcId, agreement, DBCommon.MailTypeEnum.Contract, True)
+        File.WriteAllText(Path.Combine(folder, "договор.txt"), "Договор")
+        Using dialog As New MailIn.MailOtherDialog(_manProcId, agreement, MailOtherDS.document_enum.agreement, Guid.Empty, False)
+            dialog.Show()
+            Assert.Equal({"договор.txt"}, dialog.lstFiles.Items.Cast(Of Object)().Select(Function(f) f.ToString()))
+            dialog.btnOk.PerformClick()
+        End Using
+        Assert.True(MailOtherBO.GetById(agreement).MailOther.Single().has_pinned_file)
+    End Sub
+
 End Class

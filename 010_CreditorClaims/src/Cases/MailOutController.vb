@@ -6,7 +6,9 @@ Imports GALRIRIX.GARTARO.Data.BO.Mail
 Namespace Cases
 ''' <summary>
 ''' The outgoing mail section: a letter opens in DictionaryMeasureDialog, deletion removes the selected letters,
-''' "Реестр писем" makes a postal registry of the selected letters and opens its card, "Печать" prints the journal.
+''' "Клонировать" opens a new letter filled from the selected one (the dialog's isRegistry mode), "Реестр писем" makes
+''' a postal registry of the selected letters and opens its card, "Зарегистрировать ответ" opens a new incoming letter
+''' answering the selected one, "Пометить как возврат" marks the selected letters returned, "Печать" prints the journal.
 ''' </summary>
 Public Class MailOutController
     Inherits CreditorClaims.MailDocumentController
@@ -24,25 +26,60 @@ Public Class MailOutController
 
     Public Overrides ReadOnly Property ToolbarActions As GALRIRIX.Common.UI.Base.Action()
         Get
-            Return New GALRIRIX.Common.UI.Base.Action() {FirstAction, MailActions.DeleteAction, MailActions.MailRegistryAction}
+            Return New GALRIRIX.Common.UI.Base.Action() {FirstAction, MailActions.DeleteAction, MailActions.CopyAction, MailActions.MailRegistryAction, MailActions.ResponseAction}
+        End Get
+    End Property
+
+    Public Overrides ReadOnly Property PopupActions As GALRIRIX.Common.UI.Base.Action()
+        Get
+            Return New GALRIRIX.Common.UI.Base.Action() {MailActions.ShowProps, MailActions.DeleteAction, MailActions.CopyAction, MailActions.ReturnAction}
         End Get
     End Property
 
     Public Overrides Function EnabledCommand(ByVal command As String) As Boolean
-        If command = "CreateMailRegistry" Then Return GARTAROState.IsProcedureSelected AndAlso GARTAROState.IsHasSelection
+        Select Case command
+            Case "CopyMail", "ResponseToMailOut"
+                Return GARTAROState.IsProcedureSelected AndAlso GARTAROState.IsSingle
+            Case "CreateMailRegistry", "IsReturn"
+                Return GARTAROState.IsProcedureSelected AndAlso GARTAROState.IsHasSelection
+        End Select
         Return MyBase.EnabledCommand(command)
     End Function
 
     Public Overrides Sub DoCommand(ByVal command As String)
-        If command <> "CreateMailRegistry" Then
+        If command <> "CopyMail" AndAlso command <> "CreateMailRegistry" AndAlso command <> "ResponseToMailOut" AndAlso command <> "IsReturn" Then
             MyBase.DoCommand(command)
         ElseIf EnabledCommand(command) Then
             Try
-                CreateMailRegistry()
+                Select Case command
+                    Case "CopyMail"
+                        ShowDialogAndRefresh(New MailIn.DictionaryMeasureDialog(GARTAROState.ManProcId, CType(GARTAROState.CurrentRow("mail_id"), Guid), CreditorClaims.GartaroState.CurrentUser2.Id, Nothing, True, False))
+                    Case "CreateMailRegistry"
+                        CreateMailRegistry()
+                    Case "ResponseToMailOut"
+                        ShowDialogAndRefresh(New MailIn.MailInPropsForm(GARTAROState.ManProcId, Guid.Empty, CreditorClaims.GartaroState.CurrentUser2.Id, CType(GARTAROState.CurrentRow("mail_id"), Guid), False))
+                    Case "IsReturn"
+                        Dim mail As New MailOutDS()
+                        For Each letter In GARTAROState.SelectedRows.OfType(Of MailOutDS.MailOutRow)()
+                            mail.MailOut.ImportRow(letter)
+                        Next
+                        For Each letter As MailOutDS.MailOutRow In mail.MailOut
+                            letter.is_return = True
+                        Next
+                        MailOutBO.Update(mail, Nothing)
+                        DoCommand("Refresh")
+                End Select
             Catch ex As Exception
                 Alert.ShowErrorBox(ex)
             End Try
         End If
+    End Sub
+
+    Private Sub ShowDialogAndRefresh(ByVal dialog As Form)
+        Using dialog
+            dialog.ShowDialog(GARTAROState.MainForm)
+        End Using
+        DoCommand("Refresh")
     End Sub
 
     Protected Overrides Function CreatePropsDialog(ByVal mailId As Guid) As Form

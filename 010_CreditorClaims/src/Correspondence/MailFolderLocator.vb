@@ -15,8 +15,8 @@ Namespace Correspondence
         Public Shared Function GetMailFolderPath(case_id As Guid, docInTypeID As GALRIRIX.GARTARO.Data.DBCommon.MailTypeEnum) As String
             Dim curCorrespondenceFolder = FileStorageBO.CreateCorespondenceFolder(case_id, Nothing)
             Select Case docInTypeID
-                Case GALRIRIX.GARTARO.Data.DBCommon.MailTypeEnum.Recieved : Return Path.Combine(curCorrespondenceFolder, "Входящие")
-                Case GALRIRIX.GARTARO.Data.DBCommon.MailTypeEnum.Sent : Return Path.Combine(curCorrespondenceFolder, "Исходящие")
+                Case GALRIRIX.GARTARO.Data.DBCommon.MailTypeEnum.Recieved, GALRIRIX.GARTARO.Data.DBCommon.MailTypeEnum.MailIn : Return Path.Combine(curCorrespondenceFolder, "Входящие")
+                Case GALRIRIX.GARTARO.Data.DBCommon.MailTypeEnum.Sent, GALRIRIX.GARTARO.Data.DBCommon.MailTypeEnum.MailOut : Return Path.Combine(curCorrespondenceFolder, "Исходящие")
                 Case GALRIRIX.GARTARO.Data.DBCommon.MailTypeEnum.Contract : Return Path.Combine(curCorrespondenceFolder, "Договоры")
                 Case GALRIRIX.GARTARO.Data.DBCommon.MailTypeEnum.Bill : Return Path.Combine(curCorrespondenceFolder, "Приказы")
                 Case GALRIRIX.GARTARO.Data.DBCommon.MailTypeEnum.Other : Return Path.Combine(curCorrespondenceFolder, "Прочие")
@@ -27,8 +27,8 @@ Namespace Correspondence
 
         ''' <summary>
         ''' Returns the folder named after docOutId inside the mail-type folder. When it is missing,
-        ''' the folder is created only if m_actions is True; otherwise an empty string is returned.
-        ''' GetDirectories requires the mail-type folder to exist already.
+        ''' the folder (and the mail-type folder above it) is created only if m_actions is True; otherwise an
+        ''' empty string is returned.
         ''' </summary>
         Public Shared Function GetOrCreateMailFolder(case_id As Guid, docOutId As Guid, docInTypeID As GALRIRIX.GARTARO.Data.DBCommon.MailTypeEnum, m_actions As Boolean) As String
             Dim docInPath As String = GetMailFolderPath(case_id, docInTypeID)
@@ -37,7 +37,7 @@ Namespace Correspondence
 
             ' The search pattern is the exact GUID text, and the Name check keeps only an exact
             ' match.
-            Dim docOutDI = documentsDI.GetDirectories(docOutId.ToString).FirstOrDefault(Function(di) di.Name = docOutId.ToString)
+            Dim docOutDI = If(documentsDI.Exists, documentsDI.GetDirectories(docOutId.ToString).FirstOrDefault(Function(di) di.Name = docOutId.ToString), Nothing)
             If docOutDI Is Nothing Then
                 If m_actions Then
                     documentsDI.CreateSubdirectory(docOutId.ToString)

@@ -24,9 +24,13 @@ Partial Class MailOtherDialog
         Me.lblDocumentName = New System.Windows.Forms.Label()
         Me.txtDocumentName = New System.Windows.Forms.TextBox()
         Me.lblContactName = New System.Windows.Forms.Label()
-        Me.txtContactName = New System.Windows.Forms.TextBox()
+        Me.linkContact = New GALRIRIX.GARTARO.UIBase.UCObjectPicker()
         Me.lblNotes = New System.Windows.Forms.Label()
         Me.txtNotes = New System.Windows.Forms.TextBox()
+        Me.lblFiles = New System.Windows.Forms.Label()
+        Me.lstFiles = New System.Windows.Forms.ListBox()
+        Me.lnkAddFile = New System.Windows.Forms.LinkLabel()
+        Me.lnkDeleteFile = New System.Windows.Forms.LinkLabel()
         Me.btnOk = New System.Windows.Forms.Button()
         Me.btnCancel = New System.Windows.Forms.Button()
         Me.SuspendLayout()
@@ -72,10 +76,10 @@ Partial Class MailOtherDialog
         Me.lblContactName.Size = New System.Drawing.Size(110, 20)
         Me.lblContactName.Text = "Контрагент"
         '
-        'txtContactName
+        'linkContact
         '
-        Me.txtContactName.Location = New System.Drawing.Point(128, 90)
-        Me.txtContactName.Size = New System.Drawing.Size(300, 20)
+        Me.linkContact.Location = New System.Drawing.Point(128, 90)
+        Me.linkContact.Size = New System.Drawing.Size(300, 21)
         '
         'lblNotes
         '
@@ -89,16 +93,39 @@ Partial Class MailOtherDialog
         Me.txtNotes.Multiline = True
         Me.txtNotes.Size = New System.Drawing.Size(300, 60)
         '
+        'lblFiles
+        '
+        Me.lblFiles.Location = New System.Drawing.Point(12, 185)
+        Me.lblFiles.Size = New System.Drawing.Size(110, 20)
+        Me.lblFiles.Text = "Файлы"
+        '
+        'lstFiles
+        '
+        Me.lstFiles.Location = New System.Drawing.Point(128, 182)
+        Me.lstFiles.Size = New System.Drawing.Size(300, 60)
+        '
+        'lnkAddFile
+        '
+        Me.lnkAddFile.Location = New System.Drawing.Point(128, 246)
+        Me.lnkAddFile.Size = New System.Drawing.Size(70, 20)
+        Me.lnkAddFile.Text = "Добавить"
+        '
+        'lnkDeleteFile
+        '
+        Me.lnkDeleteFile.Location = New System.Drawing.Point(204, 246)
+        Me.lnkDeleteFile.Size = New System.Drawing.Size(70, 20)
+        Me.lnkDeleteFile.Text = "Удалить"
+        '
         'btnOk
         '
-        Me.btnOk.Location = New System.Drawing.Point(272, 188)
+        Me.btnOk.Location = New System.Drawing.Point(272, 276)
         Me.btnOk.Size = New System.Drawing.Size(75, 23)
         Me.btnOk.Text = "OK"
         '
         'btnCancel
         '
         Me.btnCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
-        Me.btnCancel.Location = New System.Drawing.Point(353, 188)
+        Me.btnCancel.Location = New System.Drawing.Point(353, 276)
         Me.btnCancel.Size = New System.Drawing.Size(75, 23)
         Me.btnCancel.Text = "Отмена"
         '
@@ -106,8 +133,8 @@ Partial Class MailOtherDialog
         '
         Me.AcceptButton = Me.btnOk
         Me.CancelButton = Me.btnCancel
-        Me.ClientSize = New System.Drawing.Size(440, 223)
-        Me.Controls.AddRange(New System.Windows.Forms.Control() {Me.lblMailNumber, Me.txtMailNumber, Me.lblSendDate, Me.dtpSendDate, Me.lblDocumentName, Me.txtDocumentName, Me.lblContactName, Me.txtContactName, Me.lblNotes, Me.txtNotes, Me.btnOk, Me.btnCancel})
+        Me.ClientSize = New System.Drawing.Size(440, 311)
+        Me.Controls.AddRange(New System.Windows.Forms.Control() {Me.lblMailNumber, Me.txtMailNumber, Me.lblSendDate, Me.dtpSendDate, Me.lblDocumentName, Me.txtDocumentName, Me.lblContactName, Me.linkContact, Me.lblNotes, Me.txtNotes, Me.lblFiles, Me.lstFiles, Me.lnkAddFile, Me.lnkDeleteFile, Me.btnOk, Me.btnCancel})
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
         Me.MinimizeBox = False
@@ -123,9 +150,13 @@ Partial Class MailOtherDialog
     Friend WithEvents lblDocumentName As System.Windows.Forms.Label
     Friend WithEvents txtDocumentName As System.Windows.Forms.TextBox
     Friend WithEvents lblContactName As System.Windows.Forms.Label
-    Friend WithEvents txtContactName As System.Windows.Forms.TextBox
+    Friend WithEvents linkContact As GALRIRIX.GARTARO.UIBase.UCObjectPicker
     Friend WithEvents lblNotes As System.Windows.Forms.Label
     Friend WithEvents txtNotes As System.Windows.Forms.TextBox
+    Friend WithEvents lblFiles As System.Windows.Forms.Label
+    Friend WithEvents lstFiles As System.Windows.Forms.ListBox
+    Friend WithEvents lnkAddFile As System.Windows.Forms.LinkLabel
+    Friend WithEvents lnkDeleteFile As System.Windows.Forms.LinkLabel
     Friend WithEvents btnOk As System.Windows.Forms.Button
     Friend WithEvents btnCancel As System.Windows.Forms.Button
 End Class

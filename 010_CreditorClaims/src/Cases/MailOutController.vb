@@ -47,32 +47,34 @@ Public Class MailOutController
     End Function
 
     Public Overrides Sub DoCommand(ByVal command As String)
-        If command <> "CopyMail" AndAlso command <> "CreateMailRegistry" AndAlso command <> "ResponseToMailOut" AndAlso command <> "IsReturn" Then
-            MyBase.DoCommand(command)
-        ElseIf EnabledCommand(command) Then
-            Try
-                Select Case command
-                    Case "CopyMail"
-                        ShowDialogAndRefresh(New MailIn.DictionaryMeasureDialog(GARTAROState.ManProcId, CType(GARTAROState.CurrentRow("mail_id"), Guid), CreditorClaims.GartaroState.CurrentUser2.Id, Nothing, True, False))
-                    Case "CreateMailRegistry"
-                        CreateMailRegistry()
-                    Case "ResponseToMailOut"
-                        ShowDialogAndRefresh(New MailIn.MailInPropsForm(GARTAROState.ManProcId, Guid.Empty, CreditorClaims.GartaroState.CurrentUser2.Id, CType(GARTAROState.CurrentRow("mail_id"), Guid), False))
-                    Case "IsReturn"
-                        Dim mail As New MailOutDS()
-                        For Each letter In GARTAROState.SelectedRows.OfType(Of MailOutDS.MailOutRow)()
-                            mail.MailOut.ImportRow(letter)
-                        Next
-                        For Each letter As MailOutDS.MailOutRow In mail.MailOut
-                            letter.is_return = True
-                        Next
-                        MailOutBO.Update(mail, Nothing)
-                        DoCommand("Refresh")
-                End Select
-            Catch ex As Exception
-                Alert.ShowErrorBox(ex)
-            End Try
-        End If
+        Select Case command
+            Case "CopyMail", "CreateMailRegistry", "ResponseToMailOut", "IsReturn"
+                If Not EnabledCommand(command) Then Return
+                Try
+                    Select Case command
+                        Case "CopyMail"
+                            ShowDialogAndRefresh(New MailIn.DictionaryMeasureDialog(GARTAROState.ManProcId, CType(GARTAROState.CurrentRow("mail_id"), Guid), CreditorClaims.GartaroState.CurrentUser2.Id, Nothing, True, False))
+                        Case "CreateMailRegistry"
+                            CreateMailRegistry()
+                        Case "ResponseToMailOut"
+                            ShowDialogAndRefresh(New MailIn.MailInPropsForm(GARTAROState.ManProcId, Guid.Empty, CreditorClaims.GartaroState.CurrentUser2.Id, CType(GARTAROState.CurrentRow("mail_id"), Guid), False))
+                        Case "IsReturn"
+                            Dim mail As New MailOutDS()
+                            For Each letter In GARTAROState.SelectedRows.OfType(Of MailOutDS.MailOutRow)()
+                                mail.MailOut.ImportRow(letter)
+                            Next
+                            For Each letter As MailOutDS.MailOutRow In mail.MailOut
+                                letter.is_return = True
+                            Next
+                            MailOutBO.Update(mail, Nothing)
+                            DoCommand("Refresh")
+                    End Select
+                Catch ex As Exception
+                    Alert.ShowErrorBox(ex)
+                End Try
+            Case Else
+                MyBase.DoCommand(command)
+        End Select
     End Sub
 
     Private Sub ShowDialogAndRefresh(ByVal dialog As Form)

@@ -101,7 +101,7 @@ Public Class ImportJobTests
         End Using
         IO.File.Delete(file)
         Dim rows = DataAccess.Fill(New DataTable(), "SELECT * FROM AccountTransaction WHERE account_id = @p0 ORDER BY transaction_type", Nothing, accountId).Rows.Cast(Of DataRow)()
-        Assert.Equal({"1 1500.50 06.03.2024 ООО Покупатель " & deptorAccountId.ToString(), "2 200.00 07.03.2024 ООО Поставщик " & deptorAccountId.ToString()},
+        Assert.Equal({"1 1500.50 06.03.2024 ООО Покупатель " & deptorAccountId.ToString(), "2 -200.00 07.03.2024 ООО Поставщик " & deptorAccountId.ToString()},
                      rows.Select(Function(r) String.Join(" ", r("transaction_type"), CDec(r("amount")).ToString(Globalization.CultureInfo.InvariantCulture),
                                                          CDate(r("transaction_date")).ToString("dd.MM.yyyy"), r("payer"), r("deptor_account_id"))))
     End Sub
@@ -132,7 +132,7 @@ Public Class ImportJobTests
         importer.Import(Nothing, #3/1/2024#, #3/31/2024#, "51", accountId, deptorAccountId)
 
         Dim rows = DataAccess.Fill(New DataTable(), "SELECT * FROM AccountTransaction WHERE account_id = @p0 ORDER BY transaction_type", Nothing, accountId).Rows.Cast(Of DataRow)()
-        Assert.Equal({"1 1500.5 05.03.2024 Оплата от покупателя " & deptorAccountId.ToString(), "2 200 20.03.2024 Оплата поставщику " & deptorAccountId.ToString()},
+        Assert.Equal({"1 1500.5 05.03.2024 Оплата от покупателя " & deptorAccountId.ToString(), "2 -200 20.03.2024 Оплата поставщику " & deptorAccountId.ToString()},
                      rows.Select(Function(r) String.Join(" ", r("transaction_type"), CDec(r("amount")).ToString(Globalization.CultureInfo.InvariantCulture),
                                                          CDate(r("transaction_date")).ToString("dd.MM.yyyy"), r("payment_basing"), r("deptor_account_id"))))
         Assert.StartsWith("Импортировано операций из 1С: 2 (должник ООО Луч)", IO.File.ReadAllText(importer.LogFileName))

@@ -42,14 +42,14 @@ Public Class AccountTransactionImporter1C
         IO.File.WriteAllText(LogFileName, log.ToString(), Text.Encoding.UTF8)
     End Sub
 
-    ''' <summary>A new transaction of the account in the set (an income is type 1, an outcome TransactionType.Outcome).</summary>
+    ''' <summary>A new transaction of the account in the set (an income is type 1, an outcome TransactionType.Outcome, kept negative as the program keeps outcomes).</summary>
     Friend Shared Sub AddTransaction(ByVal ds As AccountDS, ByVal accountId As Guid, ByVal type As Short, ByVal [date] As Date, ByVal amount As Decimal, ByVal docnum As String, ByVal doctype As String,
                                      ByVal payer As String, ByVal basing As String, ByVal deptorAccountId As Guid, ByVal author As Guid)
         Dim row = AccountTransactionBO.NewAccountTransactionRow(ds)
         row("account_id") = accountId
         row("transaction_type") = type
         row("transaction_date") = [date]
-        row("amount") = amount
+        row("amount") = If(type = CShort(TransactionType.Outcome), -amount, amount)
         row("docnum") = docnum
         row("docdate") = [date]
         row("doctype") = doctype

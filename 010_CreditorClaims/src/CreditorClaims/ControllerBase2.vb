@@ -92,6 +92,8 @@ Public Class ControllerBase2
     Public Overrides Sub DoCommand(ByVal command As String)
         Select Case command
             Case "Refresh"
+                ' A grid's state keeps its rows until cleared, so they are read again after a save.
+                If GARTAROState.GridContentView IsNot Nothing Then GARTAROState.GridContentView.ContentViewState.ClearDataSource()
                 If GARTAROState.ContentView IsNot Nothing Then GARTAROState.ContentView.RefreshView()
             Case "Print", "PrintList", "PrintRegistryCurrentAction", "ReportParams"
                 DoPrint(command)

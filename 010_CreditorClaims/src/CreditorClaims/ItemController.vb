@@ -13,6 +13,8 @@ Public Class ItemController
     Private Const ItemPropsCommand As String = "ItemProps"
     Private Shared ReadOnly NewAction As New GALRIRIX.Common.UI.Base.Action(NewItemCommand, "Добавить объект", "TAddButton.png")
     Private Shared ReadOnly PropsAction As New GALRIRIX.Common.UI.Base.Action(ItemPropsCommand, "Свойства", "TOpenInfo.png")
+    Private Const BiddingCommand As String = "PrepareForBidding"
+    Private Shared ReadOnly BiddingAction As New GALRIRIX.Common.UI.Base.Action(BiddingCommand, "Подготовка к торгам", "TExport.png")
 
     Public Sub New(ByVal view As IView)
         MyBase.New(view)
@@ -27,7 +29,7 @@ Public Class ItemController
 
     Public Overrides ReadOnly Property ToolbarActions As GALRIRIX.Common.UI.Base.Action()
         Get
-            Return {NewAction, PropsAction}
+            Return {NewAction, PropsAction, BiddingAction}
         End Get
     End Property
 
@@ -45,12 +47,20 @@ Public Class ItemController
                 Dim state = TryCast(GARTAROState.ContentView?.ContentViewState, ItemListState)
                 If state Is Nothing OrElse state.CurrentRow Is Nothing Then Return
                 EditItem(CType(state.CurrentRow("item_id"), Guid), If(IsDBNull(state.CurrentRow("group_id")), Guid.Empty, CType(state.CurrentRow("group_id"), Guid)))
+            Case "BDelete"
+                Dim state = TryCast(GARTAROState.ContentView?.ContentViewState, ItemListState)
+                If state Is Nothing OrElse state.CurrentRow Is Nothing Then Return
+                If Not Alert.YesNo(GARTAROState.MainForm, String.Format("Удалить объект «{0}»?", state.CurrentRow("name"))) Then Return
+                GALRIRIX.GARTARO.Data.BO.ItemListBO.Delete(CType(state.CurrentRow("item_id"), Guid))
+                DoCommand("Refresh")
+            Case BiddingCommand
+                Call New BiddingDatamartExporter().ExportSelectedObjects(GARTAROState)
             Case Else
                 MyBase.DoCommand(command)
         End Select
     End Sub
 
-    ''' <summary>Renames the custom group of the item (the group's properties dialog).</summary>
+    ''' <summary>The custom group of the item (the group's properties dialog): its name, parent group and asset type.</summary>
     Public Sub EditCustomGroupManager(ByVal row As GALRIRIX.GARTARO.Data.ItemListDS.ItemListRow)
         If row.Isgroup_idNull() Then Return
         Dim groups = GALRIRIX.GARTARO.Data.BO.ItemGroupBO.GetById(row.group_id)
@@ -59,16 +69,19 @@ Public Class ItemController
             dialog.LoadGroup(groups.ItemGroup(0))
             If dialog.ShowDialog(GARTAROState.MainForm) <> DialogResult.OK Then Return
             groups.ItemGroup(0).name = dialog.GroupName
+            groups.ItemGroup(0).parent_group_id = dialog.ParentGroup.group_id
+            groups.ItemGroup(0).group_type = dialog.ParentGroup.group_type
+            groups.ItemGroup(0).kind = CInt(dialog.Kind)
         End Using
         GALRIRIX.GARTARO.Data.BO.ItemGroupBO.Update(groups)
-        GARTAROState.ContentView.RefreshView()
+        DoCommand("Refresh")
     End Sub
 
     Private Sub EditItem(ByVal itemId As Guid, ByVal groupId As Guid)
         Using dialog As New ItemEditForm(itemId, groupId, GARTAROState.ManProcId)
             If dialog.ShowDialog(GARTAROState.MainForm) <> DialogResult.OK Then Return
         End Using
-        GARTAROState.ContentView.RefreshView()
+        DoCommand("Refresh")
     End Sub
 End Class
 End Namespace

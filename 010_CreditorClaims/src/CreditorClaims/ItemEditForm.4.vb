@@ -569,6 +569,108 @@ Partial Public Class ItemEditForm
         Return accountItem
     End Function
 
+    ''' <summary>
+    ''' OK stores the fields into the item's row (a new one is created) with its photos; with
+    ''' "continue creation" the form is cleared for the next item and stays open.
+    ''' </summary>
+    Private Sub OnOkClick(sender As Object, e As EventArgs) Handles btnOk.Click
+        If Not ValidateForm() Then
+            DialogResult = DialogResult.None
+            Return
+        End If
+        Dim row = ItemListRow
+        row.group_id = GroupIds(comboGroups.SelectedIndex)
+        row.item_number = CShort(txtItemNumber.Text)
+        row.name = txtName.Text
+        row.comment = txtComment.Text
+        row.item_exclude = cbExclude.Checked
+        If GroupType < 5 Then
+            row.inventory_number = txtInventoryNumber.Text
+            If txtMadeYear.Text.Trim() <> "" Then row.made_year = CShort(txtMadeYear.Text) Else row("made_year") = DBNull.Value
+            If txtQuantity.Text.Trim() <> "" Then row.quantity = CDbl(Util.ParseDecimal(txtQuantity.Text))
+            row.valuta = cbQuantityUnit.Text
+            row.price_balance = CDbl(Util.ParseCurrency(txtPriceBalance.Text))
+            row.price_permanent = CDbl(Util.ParseCurrency(txtPricePermanent.Text))
+            row.price_estimation = CDbl(Util.ParseCurrency(txtPriceEstimation.Text))
+            row.item_deposit = cbItemDeposit.Checked
+            Dim claim = TryCast(cmbClaim.SelectedItem, CreditorClaimComboItem)
+            If cbItemDeposit.Checked AndAlso claim IsNot Nothing Then row.claim_id = claim.ClaimID Else row("claim_id") = DBNull.Value
+            row.owned_by_mortgagee = cbItemDeposit.Checked AndAlso cbOwnedByMortgagee.Checked
+            If row.owned_by_mortgagee Then
+                row.owned_by_price = CDbl(Util.ParseCurrency(ItemOwnedbyMortgagee.PriceOwned))
+                row.owned_by_reason = ItemOwnedbyMortgagee.ReasonOwned
+            End If
+            row.item_sold = cbItemSold.Checked
+            If cbItemSold.Checked Then
+                row.price_sold = CDbl(Util.ParseCurrency(ItemSold1.PriceSold))
+                If ItemSold1.SoldDate.Trim(" "c, "."c) <> "" Then row.date_sold = CDate(ItemSold1.SoldDate)
+                row.sold_contract_number = ItemSold1.SoldContractNumber
+            End If
+            row.is_write_off = cbIsWriteOff.Checked
+            row.write_off_reason = If(cbIsWriteOff.Checked, txtWriteOffReason.Text, String.Empty)
+            If cbIsWriteOff.Checked Then row.write_off_date = CDate(mtbWriteOffDate.Text) Else row("write_off_date") = DBNull.Value
+            row.is_available = cbIsAvailable.Checked
+            row.at_balance = cbAtBalance.Checked
+            Dim tag = TryCast(cmbAssestTag.SelectedItem, AssetsTagItem)
+            If tag IsNot Nothing Then row.tag = CInt(tag.Value)
+            If panelRealEstate.Visible Then
+                _realEstateInfo.Address = txtAddressObject.Text
+                _realEstateInfo.FoundationGosReg = txtFoundationReg.Text
+                _realEstateInfo.KadastrNumber = txtKadastNumber.Text
+                _realEstateInfo.NumberGosReg = txtNumberReg.Text
+                _realEstateInfo.DateGosReg = If(mtbDateReg.MaskCompleted, mtbDateReg.Text, Nothing)
+                _realEstateInfo.DateTerminationRight = If(mtbDateRegTerminationRight.MaskCompleted, mtbDateRegTerminationRight.Text, Nothing)
+                _realEstateInfo.Appointment = CStr(comboAppointmentObject.SelectedItem)
+                _realEstateInfo.RestrictionRight = CStr(comboRestrictionRight.SelectedItem)
+                _realEstateInfo.VidRight = CStr(comboVidRight.SelectedItem)
+                _realEstateInfo.SquareObject = If(txtSquareObject.Text.Trim() = "", 0, CDbl(Util.ParseDecimal(txtSquareObject.Text)))
+                row.json = Newtonsoft.Json.JsonConvert.SerializeObject(_realEstateInfo)
+            End If
+            SaveBiddingData(row)
+        Else
+            row.item_sum = CDbl(Util.ParseCurrency(txtSum.Text))
+            If GroupType = 6 Then
+                row.type6 = comboType6Types.SelectedIndex
+                If comboType6Types.SelectedIndex = 1 Then
+                    row.valuta = comboValuta.Text
+                    row.bank = DirectCast(lstAccount.SelectedItem, AccountChoice).DebtorAccount.deptor_account_id
+                    row.report_string = BuildAccountItem().ReportString
+                End If
+            End If
+        End If
+
+        Dim isNew = ItemGuid = Guid.Empty
+        row.has_pinned_file = _attachedFile.FileList.Count > 0
+        BO.ItemListBO.Update(_itemData)
+        _attachedFile.ApplyChanges()
+        If isNew Then _attachedFile.CopyFilesToNewItem(row.item_id)
+        IsConfirmed = True
+
+        If isNew AndAlso cbContinueCreation.Checked Then
+            _isContinueCreating = True
+            DialogResult = DialogResult.None
+            PrepareNewItem()
+            txtItemNumber.Select()
+        End If
+    End Sub
+
+    ''' <summary>The bidding tab's category, stage, classification, recipients and region kept on the item.</summary>
+    Private Sub SaveBiddingData(row As ItemListDS.ItemListRow)
+        Dim exposure As New gartaro.datamart.Данные_вкладки_экспозиция_объекта_КМ
+        biddingPreparationPage.DataSave(exposure)
+        Dim serializer As New System.Web.Script.Serialization.JavaScriptSerializer()
+        For Each category As BiddingItemCategories In [Enum].GetValues(GetType(BiddingItemCategories))
+            If category.GetNameByValue() = exposure.Категория Then row.category_id = CInt(category)
+        Next
+        row.bidding_stage_id = CInt(BO.ItemListBO.GetBiddingStageByItemState(cbExclude.Checked, cbItemSold.Checked, cbIsAvailable.Checked, cbAtBalance.Checked, cbIsWriteOff.Checked))
+        row.fedresurs_class_json = serializer.Serialize(exposure.КлассификацияЕФРСБ)
+        row.recepient_all = exposure.Круг_лиц_с_доступом.ToAll
+        row.recepient_pro = exposure.Круг_лиц_с_доступом.ToSelectedPro
+        row.recepient_pro_json = serializer.Serialize(exposure.Круг_лиц_с_доступом.SelectedPro)
+        Dim code = FindRegionCode(cmbRegion.Text)
+        If code >= 0 Then row.region_code = CStr(code) Else row("region_code") = DBNull.Value
+    End Sub
+
     Private Sub OnFormClosing(sender As Object, e As CancelEventArgs) Handles Me.Closing
         ' Once confirmed, closing by any means reports OK to the caller.
         If IsConfirmed Then

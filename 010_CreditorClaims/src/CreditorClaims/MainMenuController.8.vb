@@ -634,7 +634,7 @@ L:      DoCommand(GARTAROState.CurrentSection)
         GARTAROBaseController.m_Inst = New MassaAllSectionByListController(Me.View)
         GARTAROState.RegistrySectionMode = "MassaAllSectionByList"
 
-        GARTAROState.ContentView = New MassaAllSectionByListContentControl
+        GARTAROState.ContentView = New PledgedItemsView
         LoadContentView()
     End Sub
 

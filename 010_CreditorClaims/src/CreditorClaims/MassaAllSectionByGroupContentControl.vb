@@ -1,15 +1,21 @@
 Imports GALRIRIX.Common.UI.Grids
 
 Namespace CreditorClaims
-''' <summary>The grid of the estate's items grouped by the items' groups.</summary>
+''' <summary>The estate's list (PledgedItemsView) grouped by the items' groups.</summary>
 Public Class MassaAllSectionByGroupContentControl
-    Inherits MassaAllSectionByListContentControl
+    Inherits PledgedItemsView
 
     Private Shared ReadOnly _defaultGroups As GroupingInfo() = {New GroupingInfo("По группам", "g_name")}
 
     Public Overrides ReadOnly Property DefaultGroups As IList
         Get
             Return _defaultGroups
+        End Get
+    End Property
+
+    Public Overrides ReadOnly Property DefaultGroupColumn As String
+        Get
+            Return "g_name"
         End Get
     End Property
 

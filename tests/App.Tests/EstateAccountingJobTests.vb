@@ -1,0 +1,70 @@
+Imports System.Windows.Forms
+Imports CreditorClaims
+Imports GALRIRIX.GARTARO.Data
+Imports GALRIRIX.GARTARO.Data.BO
+
+' The estate's, the accounting's and the financial analysis' jobs, through the sections' own
+' forms and the states of their views (the main window, the sections' controllers and grids hold
+' WPF, which Mono lacks).
+Public Class EstateAccountingJobTests
+    Implements IClassFixture(Of DatabaseFixture)
+
+    Private ReadOnly _view As New GALRIRIX.Common.UI.Base.BaseView()
+    Private ReadOnly _state As GartaroState
+    Private ReadOnly _manProcId As Guid = Guid.NewGuid()
+    Private ReadOnly _deptorId As Guid = Guid.NewGuid()
+
+    Public Sub New(ByVal fixture As DatabaseFixture)
+        Dim managerId = Guid.NewGuid(), procedureId = Guid.NewGuid()
+        DataAccess.Execute("INSERT INTO ProcedureList (procedure_id, name) VALUES (@p0, @p1)", Nothing, procedureId, "Процедура " & procedureId.ToString("N"))
+        DataAccess.Execute("INSERT INTO Manager (manager_id, lastname, firstname, middlename, sex) VALUES (@p0, 'Петров', 'Иван', 'Ильич', TRUE)", Nothing, managerId)
+        DataAccess.Execute("INSERT INTO Deptor (deptor_id, name, sex) VALUES (@p0, 'ООО Механика', 0)", Nothing, _deptorId)
+        DataAccess.Execute("INSERT INTO ManagerProcedure (manproc_id, manager_id, deptor_id, procedure_id, closed) VALUES (@p0, @p1, @p2, @p3, FALSE)", Nothing, _manProcId, managerId, _deptorId, procedureId)
+        _state = New GartaroState(_view)
+        _view.State = _state
+        GartaroState.Manager_ID = managerId
+        _state.ProcedureID = procedureId
+        _state.DebtorID = _deptorId
+        Dim program As New ProgramView(_view)
+    End Sub
+
+    ' The program's controller as the sections' states reach it (GARTAROBaseController.Instance).
+    Private Class ProgramView
+        Inherits GALRIRIX.GARTARO.UIBase.GARTAROBaseController
+
+        Public Sub New(ByVal view As GALRIRIX.Common.UI.Base.IView)
+            MyBase.New(view)
+            m_Inst = Me
+        End Sub
+    End Class
+
+    Private Shared Function Find(Of T As Control)(ByVal parent As Control, ByVal name As String) As T
+        Return parent.Controls.Find(name, True).OfType(Of T)().Single()
+    End Function
+
+    ' An item entered in its card (the estate's "Добавить объект") is stored with its fields, and
+    ' the rows of the estate's list (PledgedItemsView's state) give it with its group.
+    <Fact>
+    Public Sub ItemEnteredIsListedWithItsGroup()
+        Dim groupId = Guid.NewGuid(), groupName = "Станки " & groupId.ToString("N").Substring(0, 6)
+        DataAccess.Execute("INSERT INTO ItemGroup (group_id, name, group_type, manproc_id, kind, iscustom) VALUES (@p0, @p1, 3, @p2, 0, FALSE)", Nothing, groupId, groupName, _manProcId)
+        Using card As New ItemEditForm(Guid.Empty, Guid.Empty, _manProcId)
+            ProcedureJobTests.ClosingWindows(Sub() card.Show())
+            Dim groups = Find(Of ComboBox)(card, "comboGroups")
+            groups.SelectedIndex = groups.Items.IndexOf(groupName)
+            Find(Of TextBox)(card, "txtName").Text = "Токарный станок"
+            Find(Of TextBox)(card, "txtMadeYear").Text = "2019"
+            Find(Of TextBox)(card, "txtQuantity").Text = "2"
+            Find(Of TextBox)(card, "txtPriceBalance").Text = "1500"
+            Dim ok = Find(Of Button)(card, "btnOk")
+            Assert.True(ok.Enabled)
+            ok.PerformClick()
+            Assert.Equal(DialogResult.OK, card.DialogResult)
+        End Using
+        Dim item = ItemListBO.GetList(_manProcId).ItemList.Single()
+        Assert.Equal({CObj("Токарный станок"), groupId, CShort(1), CShort(2019), 2.0, 1500.0}, {item.name, item.group_id, item.item_number, item.made_year, item.quantity, item.price_balance})
+        Dim rows = New ItemListState(New GALRIRIX.Common.UI.Base.BaseView()).DataSource.Rows.Cast(Of DataRow)()
+        Assert.Equal({"Токарный станок " & groupName}, rows.Select(Function(r) r("name") & " " & r("g_name")))
+    End Sub
+
+End Class

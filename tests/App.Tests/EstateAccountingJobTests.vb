@@ -67,4 +67,34 @@ Public Class EstateAccountingJobTests
         Assert.Equal({"Токарный станок " & groupName}, rows.Select(Function(r) r("name") & " " & r("g_name")))
     End Sub
 
+
+    ' A company's analysis made in the section's new-analysis dialog (FinanalizDialog) has a row of
+    ' figures a date of its period; with its total assets the section's report (FAGeneratorNG over
+    ' the seed's document FINANALIZ_CODE_2 and its template) shows their table and chart.
+    <Fact>
+    Public Sub CompanyAnalysisIsGeneratedWithItsChart()
+        Using dialog As New MailIn.FinanalizDialog(Guid.Empty, _manProcId, Guid.Empty)
+            dialog.Show()
+            Find(Of TextBox)(dialog, "txtName").Text = "Анализ 2021–2023"
+            Find(Of DateTimePicker)(dialog, "dtpStart").Value = New Date(2021, 1, 1)
+            Find(Of DateTimePicker)(dialog, "dtpFinish").Value = New Date(2023, 1, 1)
+            Find(Of NumericUpDown)(dialog, "numStep").Value = 12
+            Find(Of Button)(dialog, "btnOk").PerformClick()
+        End Using
+        Dim analysis = FinanalizBO.GetList(_manProcId).Finanaliz.Single()
+        Dim figures = FinanalizDataBO.GetList(analysis.finanaliz_id).FinanalizData
+        Assert.Equal({New Date(2021, 1, 1), New Date(2022, 1, 1), New Date(2023, 1, 1)}, figures.Select(Function(f) f.date_pick))
+        For Each pair In figures.Zip({1000.0, 1750.0, 1250.0}, Function(f, v) Tuple.Create(f.data_id, v))
+            DataAccess.Execute("UPDATE Finanaliz_data SET b300 = @p1 WHERE data_id = @p0", Nothing, pair.Item1, pair.Item2)
+        Next
+
+        Dim archiveId = FinancialAnalysisHost.GenerateCompanyAnalysis(_manProcId, analysis.finanaliz_id, Guid.Empty)
+        Dim archived = DocumentArchiveBO.GetByID(archiveId).DocumentArchive.Single()
+        Dim html = Text.Encoding.UTF8.GetString(GALRIRIX.GARTARO.Common.ZippedData.Extract(archived.document))
+        Assert.Contains("Совокупные активы", html)
+        Assert.Contains(">1750</td>", html.Replace(" ", ""))
+        Dim chart = Text.RegularExpressions.Regex.Match(html, "<img src=""([^""]+\.png)""").Groups(1).Value
+        Assert.True(IO.File.Exists(chart.Replace("\"c, IO.Path.DirectorySeparatorChar)), chart)
+    End Sub
+
 End Class

@@ -57,7 +57,16 @@ Partial Public Class DocumentGenerationForm
                         _generationContext.paramCache.Clear()
                         ' Deal data is used on the page only in these four assembly sections.
                         Dim use_deal_on_page As Boolean = IIf((CurrentGartaroState.CurrentSection = "AssemblyCreditorSection" OrElse CurrentGartaroState.CurrentSection = "AssemblyCommitteeCreditorSection" OrElse CurrentGartaroState.CurrentSection = "AssemblyWorkerSection" OrElse CurrentGartaroState.CurrentSection = "AssemblyDevelopers"), True, False)
-                        _generator = New DocumentGenerator(currentDocId, _procedureId, _managerId, _procedureId2, ContextId, ActionId, ArchiveFolderId, False, use_deal_on_page)
+                        ' The financial analysis' documents have their own generators (the procedure's latest analysis).
+                        If currentDocId = Settings.FINANALIZ_CODE_2 Then
+                            _generator = New FAGeneratorNG(_procedureId, _managerId, _procedureId2, ContextId, Guid.Empty)
+                        ElseIf currentDocId = Settings.FICTBANKRUPT Then
+                            _generator = New FBGenerator(_procedureId, _managerId, _procedureId2, ContextId, Guid.Empty)
+                        ElseIf currentDocId = Settings.VUPLAN Then
+                            _generator = New VUGenerator(_procedureId, _managerId, _procedureId2, ContextId, Guid.Empty)
+                        Else
+                            _generator = New DocumentGenerator(currentDocId, _procedureId, _managerId, _procedureId2, ContextId, ActionId, ArchiveFolderId, False, use_deal_on_page)
+                        End If
                         _generator.PrepareParameters(currentDocId)
                         _generationContext.paramCache.Merge(_generator.Params)
                         'Получения объект  должника

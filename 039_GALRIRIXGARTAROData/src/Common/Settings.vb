@@ -28,6 +28,12 @@ Namespace GALRIRIX.GARTARO.Common
         Private Shared _instance As Settings
         Private Shared _settingsFileName As String
 
+        ''' <summary>The documents the financial analysis' generators make (Document rows of 080_finanaliz.sql): the company's
+        ''' analysis, the signs of fictitious bankruptcy, the external management plan.</summary>
+        Public Shared ReadOnly FINANALIZ_CODE_2 As Guid = Util.ConvertLongToGuid(9101)
+        Public Shared ReadOnly FICTBANKRUPT As Guid = Util.ConvertLongToGuid(9102)
+        Public Shared ReadOnly VUPLAN As Guid = Util.ConvertLongToGuid(9103)
+
         ''' <summary>Who a letter's envelope names as its sender.</summary>
         Public Enum EnvelopeFromEnum
             DebtorFPName

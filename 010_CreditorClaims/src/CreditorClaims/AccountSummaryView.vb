@@ -369,7 +369,7 @@ Public Class AccountSummaryView
         _SystemAmounts = Nothing
     End Sub
 
-    Private Function GetAccountSummarySettingColumns() As AccountSummarySettings
+    Friend Shared Function GetAccountSummarySettingColumns() As AccountSummarySettings
         Dim res As AccountSummarySettings = Nothing
         Dim ds = UserBO.GetById(Global.CreditorClaims.GartaroState.CurrentUser2.Id)
         If ds.User.Count > 0 Then

@@ -128,22 +128,23 @@ Public Class AccountingAllController
 
 #Region "Filter"
 
-    Private Sub B_OpenFormAccountSummaryFiltersDialog()
+    ''' <summary>The filter of the records ("Итоги" and the lists of all, incomes, outcomes); True when it was changed.</summary>
+    Private Function B_OpenFormAccountSummaryFiltersDialog() As Boolean
         ' Changing the summary filter needs Update rights, while creating records needs Create
         ' rights. The check applies only in enterprise builds.
         If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Update) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
-            Return
+            Return False
         End If
-        ' DirectCast throws if the grid is not showing the account summary view. DoCommand turns
-        ' that into an error box.
-        Dim controllerState As AccountSummaryView = DirectCast(GARTAROState.GridContentView.ContentViewState, AccountSummaryView)
-        Dim settings As AccountSummarySettings = controllerState.AccountsFilterSettings
+        ' The summary ("Итоги") and the lists keep the same user's settings, each in its own state.
+        Dim controllerState As AccountSummaryView = TryCast(GARTAROState.GridContentView.ContentViewState, AccountSummaryView)
+        Dim listState As AccountingListState = TryCast(GARTAROState.GridContentView.ContentViewState, AccountingListState)
+        Dim settings As AccountSummarySettings = If(controllerState IsNot Nothing, controllerState.AccountsFilterSettings, listState.AccountsFilterSettings)
         ' In all-time mode the form gets an open start and the last operation date as its end.
         ' These writes go to the stored settings object itself, before the dialog result is known.
         If settings.ShowForAllTime Then
             settings.DateBegin = Nothing
-            settings.DateEnd = controllerState.LastOperationDate
+            settings.DateEnd = If(controllerState IsNot Nothing, controllerState.LastOperationDate, listState.LastOperationDate)
         End If
         Dim formSettings As New AccountSummaryFilterForm(settings)
         If formSettings.ShowDialog(s_arbitrMenu) = DialogResult.OK Then
@@ -153,14 +154,16 @@ Public Class AccountingAllController
             ' state is updated before Refresh is issued.
             ds.User(0).account_summary_settings = JsonConvert.SerializeObject(settings)
             UserBO.Update(ds)
-            controllerState.AccountsFilterSettings = settings
+            If controllerState IsNot Nothing Then controllerState.AccountsFilterSettings = settings Else listState.AccountsFilterSettings = settings
             ' Order matters: reload the grid first, then size the comment column to the reloaded
             ' columns, then select the first row of the new data.
             DoCommand("Refresh")
             DoCommand("ResizeCtrl")
             B_HighlightFirstGridRow()
+            Return True
         End If
-    End Sub
+        Return False
+    End Function
 
 #End Region
 
@@ -559,11 +562,15 @@ Public Class AccountingAllController
     End Sub
 
     Private Sub PresentPledgeAccount()
+        ' Only the first pledge account is edited; without one the group is to be made first (the
+        ' list of the groups).
+        Dim pledgeAccount As AccountDS = AccountBO.GetByGroupAndManprocId(GARTAROState.ManProcId, AccountingGroupsEnum.PledgeAccount)
+        If pledgeAccount.Account.Count = 0 Then
+            Alert.Warning(GARTAROState.MainForm, $"Учётная группа ""{GetAccountName(AccountingGroupsEnum.PledgeAccount)}"" отсутствует в выбранной процедуре, для начала необходимо её создать")
+            Return
+        End If
         Dim credDeptAcc As DeptorAccountDS = DeptorAccountBO.GetByDeptorId(Me.GARTAROState.DebtorID)
         Dim formPledgeAccountProps As New AccountGroupPropsForm(LicenseService.License.license_id, Global.CreditorClaims.GartaroState.MaxSupportDate, credDeptAcc, Me.GARTAROState.DebtorID)
-        ' This assumes the procedure has a pledge account: with none, Account(0) throws and
-        ' DoCommand shows the error box. Only the first pledge account is edited.
-        Dim pledgeAccount As AccountDS = AccountBO.GetByGroupAndManprocId(GARTAROState.ManProcId, AccountingGroupsEnum.PledgeAccount)
         Dim pledgeAccountRow As AccountDS.AccountRow = pledgeAccount.Account(0)
         formPledgeAccountProps.Text = $"{formPledgeAccountProps.Text} Залоговый"
         formPledgeAccountProps.AccountGroupInfo = AccountGroupInfoHelper.GetAccountGroupInfo(pledgeAccountRow, credDeptAcc)
@@ -654,7 +661,7 @@ Public Class AccountingAllController
         End Try
         ' Lite builds skip the export options form and print the plain grid report.
         If GALRIRIX.GARTARO.Common.Common.g_IsLite Then
-            MyBase.DoCommand("GridReport")
+            DoPrint("GridReport")
             Return
         End If
         Dim export As New GARTARO.Data.CS.Documents.ExportExcel.FormExportExcel
@@ -662,7 +669,7 @@ Public Class AccountingAllController
             ' An export type of "0" falls back to the grid report, and any other value builds the
             ' transaction workbook.
             If export.exportExcelModel.ExportType = "0" Then
-                MyBase.DoCommand("GridReport")
+                DoPrint("GridReport")
                 Return
             End If
             ' DirectCast requires the base controller instance to be the MainMenuController, and
@@ -676,6 +683,12 @@ Public Class AccountingAllController
             exportExcelController.StartGeneratingProcess()
             progress.ShowDialog(GARTAROState.MainForm)
         End If
+    End Sub
+
+    ''' <summary>The list as the grid's report ("Параметры отчёта": its records chosen in the filter first).</summary>
+    Protected Overrides Sub DoPrint(ByVal command As String)
+        If command = "ReportParams" AndAlso Not B_OpenFormAccountSummaryFiltersDialog() Then Return
+        WinFormsHelpers.ExportGridReport(GARTAROState.GridContentView.ContentViewGrid.Grid)
     End Sub
 
     Public Overrides Sub DoCommand(commandName As String)
@@ -735,6 +748,15 @@ Public Class AccountingAllController
 
                 Case "OpenPledgeAccountProps"
                     PresentPledgeAccount()
+
+                Case "AccountGroupList"
+                    Using groups As New AccountGroupListForm(GARTAROState.ManProcId)
+                        groups.ShowDialog(GARTAROState.MainForm)
+                    End Using
+                    DoCommand("Refresh")
+
+                Case "ResetSearch"
+                    GARTAROState.GridContentView.ResetSearch()
 
                 Case "HighlightFirstGridRow"
                     B_HighlightFirstGridRow()

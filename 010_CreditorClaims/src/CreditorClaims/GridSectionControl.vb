@@ -313,6 +313,11 @@ Namespace CreditorClaims
       End If
     End Sub
 
+    ''' <summary>Ends the quick search: the grid shows all its rows again.</summary>
+    Public Sub ResetSearch()
+      If m_SearchGrid IsNot Nothing Then m_SearchGrid.ResetSearch()
+    End Sub
+
     ' Начало быстрого поиска
     Public Overridable Sub OnKeyPressSearch(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
       ' Control characters such as Backspace, Enter and Escape do not start a search. m_SearchGrid

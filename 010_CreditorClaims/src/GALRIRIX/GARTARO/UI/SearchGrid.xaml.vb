@@ -48,5 +48,11 @@ Public Class SearchGrid
     Sub RestoreSearch()
         If State.IsSearch Then BeginSearch(State.SearchText)
     End Sub
+
+    ''' <summary>Clears the search text and closes the search, as its close button does.</summary>
+    Sub ResetSearch()
+        State.SearchText = String.Empty
+        State.IsSearch = False
+    End Sub
 End Class
 End Namespace

@@ -27,6 +27,7 @@ Public NotInheritable Class AccountingCommands
     Public Shared ReadOnly Undo As New Action("AccountTransactionCopy", "Клонировать", "TCopy.png")
     Public Shared ReadOnly Complex As New Action("AccountTransactionCopy", "Клонировать", "TCopy.png")
     Public Shared ReadOnly AccBalance As New Action("AccBalance", "Учётные группы", String.Empty, ActionTypes.Menu, New Action() {
+        New Action("AccountGroupList", "Список учётных групп"),
         New Action("OpenCashAccountProps", "Касса"),
         New Action("OpenDebtorAccountProps", "Основной"),
         New Action("OpenDepositAccountProps", "Задатки"),

@@ -18,7 +18,8 @@ Public Class ClaimJobTests
     ' A claim entered as the claim form saves it: the creditor's registry line, then the claim.
     Private Function RegisterClaim(ByVal creditor As String, ByVal queue As Byte, ByVal sum As Decimal) As Guid
         Dim contacts As New ContactDS()
-        ContactBO.NewContactRow(contacts).shortname = creditor
+        contacts.Contact.AddContactRow(ContactBO.NewContactRow(contacts))
+        contacts.Contact(contacts.Contact.Count - 1).shortname = creditor
         Dim contactId = ContactBO.Create(contacts)
         Dim ds As New CreditorRegistryDS()
         Dim line = CreditorRegistryBO.NewCreditorRegistryRow(ds)

@@ -139,6 +139,7 @@ Public Class ProcedureJobTests
         Dim bik = Guid.NewGuid().ToString("N").Substring(0, 9)
         Dim banks As New ContactDS()
         Dim bank = ContactBO.NewContactRow(banks)
+        banks.Contact.AddContactRow(bank)
         bank.lastname = "ПАО Банк"
         bank("bank_bik") = bik
         Dim bankId = ContactBO.Create(banks)

@@ -8,7 +8,8 @@ Public Class BuildingRegistryTests
 
     Private Shared Function NewCreditor(ByVal name As String) As Guid
         Dim ds As New ContactDS()
-        ContactBO.NewContactRow(ds).shortname = name
+        ds.Contact.AddContactRow(ContactBO.NewContactRow(ds))
+        ds.Contact(ds.Contact.Count - 1).shortname = name
         Return ContactBO.Create(ds)
     End Function
 

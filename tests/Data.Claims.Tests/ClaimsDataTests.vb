@@ -22,6 +22,7 @@ Public Class ClaimsDataTests
     Private Shared Function NewCreditor(ByVal name As String) As Guid
         Dim ds As New ContactDS()
         Dim row = ContactBO.NewContactRow(ds)
+        ds.Contact.AddContactRow(row)
         row.shortname = name
         Return ContactBO.Create(ds)
     End Function
@@ -302,6 +303,7 @@ Public Class ClaimsDataTests
     Public Sub ComingMeetingIsNotifiedOnce()
         Dim procedures As New ManagerProcedureDS()
         Dim procedure = ManagerProcedureBO.NewManagerProcedureRow(procedures)
+        procedures.ManagerProcedure.AddManagerProcedureRow(procedure)
         procedure.manproc_id = _manProcId
         procedure.deptor_id = Guid.NewGuid()
         Dim meetings As New AssemblyDS()

@@ -9,7 +9,8 @@ Public Class ClaimsListsTests
 
     Private Function NewRegistryLine(ByVal creditorName As String, Optional ByVal buildingId As Object = Nothing) As Guid
         Dim contacts As New ContactDS()
-        ContactBO.NewContactRow(contacts).shortname = creditorName
+        contacts.Contact.AddContactRow(ContactBO.NewContactRow(contacts))
+        contacts.Contact(contacts.Contact.Count - 1).shortname = creditorName
         Dim registryId = Guid.NewGuid()
         DataAccess.Execute("INSERT INTO CreditorRegistry (registry_id, manproc_id, contact_id, creditor_no, number_line, queue, part, building_id) VALUES (@p0, @p1, @p2, 1, 1, 3, 1, @p3)",
                            Nothing, registryId, _manProcId, ContactBO.Create(contacts), If(buildingId, DBNull.Value))

@@ -10,6 +10,7 @@ Public Class CurrentAndQueuesTests
     Private Function EnterClaim(ByVal name As String, ByVal queue As Byte, ByVal part As Byte, ByVal sum As Decimal, ByVal include As Boolean) As Guid
         Dim contacts As New ContactDS()
         Dim contact = ContactBO.NewContactRow(contacts)
+        contacts.Contact.AddContactRow(contact)
         contact.shortname = name
         Dim contactId = ContactBO.Create(contacts)
         Dim ds As New CreditorRegistryDS()

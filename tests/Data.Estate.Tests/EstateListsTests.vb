@@ -47,7 +47,8 @@ Public Class EstateListsTests
         Dim deptorId = Guid.NewGuid()
         Dim manprocId = NewProcedure(deptorId, Guid.NewGuid())
         Dim banks As New ContactDS()
-        ContactBO.NewContactRow(banks).lastname = "ПАО Сбербанк"
+        banks.Contact.AddContactRow(ContactBO.NewContactRow(banks))
+        banks.Contact(banks.Contact.Count - 1).lastname = "ПАО Сбербанк"
         Dim bankId = ContactBO.Create(banks)
         Dim ds As New DeptorAccountDS()
         Dim account = DeptorAccountBO.NewDeptorAccountRow(ds)

@@ -8,9 +8,11 @@ Public Class AppointmentTests
 
     Private Shared Function NewProcedure(ByVal deptorName As String) As ManagerProcedureDS
         Dim deptors As New DeptorDS()
-        DeptorBO.NewDeptorRow(deptors).name = deptorName
+        deptors.Deptor.AddDeptorRow(DeptorBO.NewDeptorRow(deptors))
+        deptors.Deptor(deptors.Deptor.Count - 1).name = deptorName
         Dim ds As New ManagerProcedureDS()
         Dim row = ManagerProcedureBO.NewManagerProcedureRow(ds)
+        ds.ManagerProcedure.AddManagerProcedureRow(row)
         row.manager_id = Guid.NewGuid()
         row.deptor_id = DeptorBO.Create(deptors)
         row.procedure_id = Guid.NewGuid()

@@ -11,10 +11,12 @@ Public Class LogsTests
     Private Shared Function NewProcedure(ByVal deptorName As String) As Guid
         Dim deptors As New DeptorDS()
         Dim deptor = DeptorBO.NewDeptorRow(deptors)
+        deptors.Deptor.AddDeptorRow(deptor)
         deptor.name = deptorName
         Dim deptorId = DeptorBO.Create(deptors)
         Dim ds As New ManagerProcedureDS()
         Dim row = ManagerProcedureBO.NewManagerProcedureRow(ds)
+        ds.ManagerProcedure.AddManagerProcedureRow(row)
         row.deptor_id = deptorId
         row.procedure_id = DBCommon.GetGuid(DBCommon.ManagerProcedureType.Nabludenie)
         Return ManagerProcedureBO.Create(ds)

@@ -27,10 +27,12 @@ Public Class MailDataTests
         ManagerBO.Update(managers)
         Dim deptors As New DeptorDS()
         Dim deptor = DeptorBO.NewDeptorRow(deptors)
+        deptors.Deptor.AddDeptorRow(deptor)
         deptor.name = deptorName
         Dim deptorId = DeptorBO.Create(deptors)
         Dim ds As New ManagerProcedureDS()
         Dim row = ManagerProcedureBO.NewManagerProcedureRow(ds)
+        ds.ManagerProcedure.AddManagerProcedureRow(row)
         row.manager_id = manager.manager_id
         row.deptor_id = deptorId
         row.procedure_id = DBCommon.GetGuid(type)

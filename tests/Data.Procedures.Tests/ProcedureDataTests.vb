@@ -31,6 +31,7 @@ Public Class ProcedureDataTests
     Private Shared Function NewDeptor(ByVal name As String) As Guid
         Dim ds As New DeptorDS()
         Dim row = DeptorBO.NewDeptorRow(ds)
+        ds.Deptor.AddDeptorRow(row)
         row.name = name
         row.inn = "7701000000"
         Return DeptorBO.Create(ds)
@@ -39,6 +40,7 @@ Public Class ProcedureDataTests
     Private Shared Function NewProcedure(ByVal managerId As Guid, ByVal deptorId As Guid, ByVal type As DBCommon.ManagerProcedureType) As Guid
         Dim ds As New ManagerProcedureDS()
         Dim row = ManagerProcedureBO.NewManagerProcedureRow(ds)
+        ds.ManagerProcedure.AddManagerProcedureRow(row)
         row.manager_id = managerId
         row.deptor_id = deptorId
         row.procedure_id = DBCommon.GetGuid(type)
@@ -101,6 +103,7 @@ Public Class ProcedureDataTests
     Public Sub ContactIsFoundByNameIgnoringCaseButNotWhenExcluded()
         Dim ds As New ContactDS()
         Dim row = ContactBO.NewContactRow(ds)
+        ds.Contact.AddContactRow(row)
         Dim name = "Банк " & Guid.NewGuid().ToString("N")
         row.type_id = DBCommon.GetGuid(DBCommon.ContactType.Bank)
         row.lastname = name
@@ -142,6 +145,7 @@ Public Class ProcedureDataTests
     Private Shared Function NewCourt() As Guid
         Dim ds As New ContactDS()
         Dim row = ContactBO.NewContactRow(ds)
+        ds.Contact.AddContactRow(row)
         row.type_id = DBCommon.GetGuid(DBCommon.ContactType.Court)
         row.lastname = "Арбитражный суд города Москвы"
         Return ContactBO.Create(ds)

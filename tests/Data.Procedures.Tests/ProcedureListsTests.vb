@@ -16,9 +16,11 @@ Public Class ProcedureListsTests
 
     Private Shared Function NewProcedure(ByVal managerId As Guid, ByVal deptorName As String, ByVal type As DBCommon.ManagerProcedureType) As ManagerProcedureDS.ManagerProcedureRow
         Dim deptors As New DeptorDS()
-        DeptorBO.NewDeptorRow(deptors).name = deptorName
+        deptors.Deptor.AddDeptorRow(DeptorBO.NewDeptorRow(deptors))
+        deptors.Deptor(deptors.Deptor.Count - 1).name = deptorName
         Dim ds As New ManagerProcedureDS()
         Dim row = ManagerProcedureBO.NewManagerProcedureRow(ds)
+        ds.ManagerProcedure.AddManagerProcedureRow(row)
         row.manager_id = managerId
         row.deptor_id = DeptorBO.Create(deptors)
         row.procedure_id = DBCommon.GetGuid(type)

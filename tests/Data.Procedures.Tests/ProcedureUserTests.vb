@@ -10,6 +10,7 @@ Public Class ProcedureUserTests
         Dim userId = Guid.NewGuid()
         Dim ds As New ManagerProcedureDS()
         Dim row = ManagerProcedureBO.NewManagerProcedureRow(ds)
+        ds.ManagerProcedure.AddManagerProcedureRow(row)
         row.procedure_id = DBCommon.GetGuid(DBCommon.ManagerProcedureType.Nabludenie)
         Dim trans = DBCommon.GetConnection().BeginTransaction()
         Dim manProcId = ManagerProcedureBO.Create(ds, New With {.Id = userId}, trans)

@@ -42,6 +42,7 @@ Public Class PhotoTests
     Private Shared Function NewDeptor(ByVal name As String) As Guid
         Dim ds As New DeptorDS()
         Dim row = DeptorBO.NewDeptorRow(ds)
+        ds.Deptor.AddDeptorRow(row)
         row.name = name
         row.inn = "7701000000"
         Return DeptorBO.Create(ds)
@@ -50,6 +51,7 @@ Public Class PhotoTests
     Private Shared Function NewProcedure(ByVal managerId As Guid, ByVal deptorId As Guid, ByVal type As DBCommon.ManagerProcedureType) As Guid
         Dim ds As New ManagerProcedureDS()
         Dim row = ManagerProcedureBO.NewManagerProcedureRow(ds)
+        ds.ManagerProcedure.AddManagerProcedureRow(row)
         row.manager_id = managerId
         row.deptor_id = deptorId
         row.procedure_id = DBCommon.GetGuid(type)

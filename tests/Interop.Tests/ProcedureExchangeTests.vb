@@ -23,10 +23,12 @@ Public Class ProcedureExchangeTests
     Public Sub ProcedureExportedToXmlIsImportedBack()
         Dim deptors As New DeptorDS()
         Dim deptor = DeptorBO.NewDeptorRow(deptors)
+        deptors.Deptor.AddDeptorRow(deptor)
         deptor.name = "ООО Обмен " & Guid.NewGuid().ToString("N").Substring(0, 6)
         deptor.inn = "7701000001"
         Dim procedures As New ManagerProcedureDS()
         Dim procedure = ManagerProcedureBO.NewManagerProcedureRow(procedures)
+        procedures.ManagerProcedure.AddManagerProcedureRow(procedure)
         procedure.manager_id = NewManager("Петров")
         procedure.deptor_id = DeptorBO.Create(deptors)
         procedure.procedure_id = DBCommon.GetGuid(DBCommon.ManagerProcedureType.Konkurs)

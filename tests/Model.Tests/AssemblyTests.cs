@@ -44,11 +44,13 @@ namespace Model.Tests
             managerId = manager.manager_id;
 
             var deptors = new DeptorDS();
-            DeptorBO.NewDeptorRow(deptors).name = "ООО Ромашка";
+            deptors.Deptor.AddDeptorRow(DeptorBO.NewDeptorRow(deptors));
+            deptors.Deptor[deptors.Deptor.Count - 1].name = "ООО Ромашка";
             var deptorId = DeptorBO.Create(deptors);
 
             var procedures = new ManagerProcedureDS();
             var procedure = ManagerProcedureBO.NewManagerProcedureRow(procedures);
+            procedures.ManagerProcedure.AddManagerProcedureRow(procedure);
             procedure.manager_id = managerId;
             procedure.deptor_id = deptorId;
             procedure.procedure_id = DBCommon.GetGuid(DBCommon.ManagerProcedureType.Konkurs);
@@ -120,6 +122,7 @@ namespace Model.Tests
         {
             var contacts = new ContactDS();
             var contact = ContactBO.NewContactRow(contacts);
+            contacts.Contact.AddContactRow(contact);
             contact.lastname = name;
             contact.firstname = contact.middlename = "";
             contact.post_index = contact.region1 = contact.city = contact.a_address = "";

@@ -51,11 +51,13 @@ Public Class DocumentGenerationTests
         managerDs.Manager.AddManagerRow(manager)
         ManagerBO.Update(managerDs)
         Dim deptorDs As New DeptorDS()
-        DeptorBO.NewDeptorRow(deptorDs).name = "ООО Ромашка"
+        deptorDs.Deptor.AddDeptorRow(DeptorBO.NewDeptorRow(deptorDs))
+        deptorDs.Deptor(deptorDs.Deptor.Count - 1).name = "ООО Ромашка"
         Dim deptorId = DeptorBO.Create(deptorDs)
         Dim procedureId = DBCommon.GetGuid(DBCommon.ManagerProcedureType.Konkurs)
         Dim procedureDs As New ManagerProcedureDS()
         Dim procedure = ManagerProcedureBO.NewManagerProcedureRow(procedureDs)
+        procedureDs.ManagerProcedure.AddManagerProcedureRow(procedure)
         procedure.manager_id = manager.manager_id
         procedure.deptor_id = deptorId
         procedure.procedure_id = procedureId

@@ -36,6 +36,7 @@ Public Class LookupFormTests
         Dim ds As New ContactDS()
         Dim mark = Guid.NewGuid().ToString("N").Substring(0, 10)
         Dim row = ContactBO.NewContactRow(ds)
+        ds.Contact.AddContactRow(row)
         row.type_id = DBCommon.GetGuid(DBCommon.ContactType.Bank)
         row.lastname = "Банк Лукап " & mark
         Dim id = ContactBO.Create(ds)

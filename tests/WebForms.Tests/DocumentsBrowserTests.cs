@@ -19,9 +19,11 @@ namespace WebForms.Tests
             managers.Manager.AddManagerRow(manager);
             ManagerBO.Update(managers);
             var deptors = new DeptorDS();
-            DeptorBO.NewDeptorRow(deptors).name = "ООО Ромашка";
+            deptors.Deptor.AddDeptorRow(DeptorBO.NewDeptorRow(deptors));
+            deptors.Deptor[deptors.Deptor.Count - 1].name = "ООО Ромашка";
             var procedures = new ManagerProcedureDS();
             var procedure = ManagerProcedureBO.NewManagerProcedureRow(procedures);
+            procedures.ManagerProcedure.AddManagerProcedureRow(procedure);
             procedure.deptor_id = DeptorBO.Create(deptors);
             procedure.manager_id = manager.manager_id;
             procedure.procedure_id = DBCommon.GetGuid(DBCommon.ManagerProcedureType.Konkurs);

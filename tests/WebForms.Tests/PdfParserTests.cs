@@ -49,7 +49,8 @@ namespace WebForms.Tests
             // The court contact, made once in the test database.
             var contacts = ContactBO.ExistsByName("Арбитражный суд города Москвы");
             if (contacts.Contact.Count == 0)
-                ContactBO.NewContactRow(contacts).lastname = "Арбитражный суд города Москвы";
+                contacts.Contact.AddContactRow(ContactBO.NewContactRow(contacts));
+                contacts.Contact[contacts.Contact.Count - 1].lastname = "Арбитражный суд города Москвы";
             Guid courtId = contacts.Contact.Count == 1 && contacts.Contact[0].RowState == DataRowState.Added
                 ? ContactBO.Create(contacts) : contacts.Contact[0].contact_id;
 

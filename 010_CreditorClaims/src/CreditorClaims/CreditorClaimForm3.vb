@@ -1115,6 +1115,7 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
         If newCr.Rows.Count = 0 Then
             Dim transaction As System.Data.IDbTransaction = Data.DB.g_Connection.BeginTransaction(System.Data.IsolationLevel.ReadCommitted)
             Dim registrationDs As Data.ContactDS = Data.BO.ContactBO.GetById(Data.BO.ContactBO.CreateContactOnBasisManager(manager, transaction), transaction)
+            transaction.Commit()
             contactRow = registrationDs.Contact(0)
             ContactLogger.LogContact(registrationDs, "", _manProcId)
         Else

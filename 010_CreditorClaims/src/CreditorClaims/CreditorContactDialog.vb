@@ -37,6 +37,7 @@ Public Class CreditorContactDialog
     Public Sub New(ByVal contactType As DBCommon.ContactType)
         ContactCache = New ContactDS()
         Dim row = ContactBO.NewContactRow(ContactCache)
+        ContactCache.Contact.AddContactRow(row)
         If contactType <> DBCommon.ContactType.None Then row.type_id = DBCommon.GetGuid(contactType)
         _isNew = True
         Build(False)

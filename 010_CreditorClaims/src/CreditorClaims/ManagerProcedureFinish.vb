@@ -73,6 +73,7 @@ Namespace CreditorClaims
                 If contacts.Rows.Count = 0 Then
                     transaction = DB.g_Connection.BeginTransaction(IsolationLevel.ReadCommitted)
                     Dim contactDs As ContactDS = ContactBO.GetById(ContactBO.CreateContactOnBasisManager(managerDs.Manager(0), transaction), transaction)
+                    transaction.Commit()
                     contact = contactDs.Contact(0)
 
                     ' Запись в журнал
@@ -200,6 +201,7 @@ Namespace CreditorClaims
             registryDs.CreditorClaim.AddCreditorClaimRow(cc_row)
 
             CreditorClaimBO.Create(registryDs, "", transaction)
+            transaction.Commit()
 
         End Sub
 

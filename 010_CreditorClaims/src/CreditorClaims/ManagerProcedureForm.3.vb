@@ -601,6 +601,7 @@ Partial Public Class ManagerProcedureForm
                 ' Пересохраняем встречи, чтобы обновились данные в календаре.
                 AppointmentBO.UpdateAppointmentsByManagerProcedure(manproc, Nothing)
             End If
+            TRN.Commit()
 
             If Me._formMode = DialogType.Creating OrElse Me._formMode = DialogType.Merge Then
 

@@ -50,6 +50,7 @@ Partial Public Class ManagerProcedureForm
 
       Dim newID As Guid = ContactBO.CreateContactOnBasisManager(managerDs.Manager(0), trans)
       Dim managerContactDs As ContactDS = ContactBO.GetById(newID, trans)
+      trans.Commit()
       ContactLogger.LogContact(managerContactDs, "", _manProcId)
       drContact = managerContactDs.Contact(0)
     Else
@@ -212,6 +213,7 @@ Partial Public Class ManagerProcedureForm
     newCreditorRow._queue = rs.CreditorRegistry(0).queue
     rs.CreditorClaim.AddCreditorClaimRow(newCreditorRow)
     CreditorClaimBO.Create(rs, String.Empty, trans)
+    trans.Commit()
   End Sub
 
   Private Sub EnsureProcedureFolders(procedureRow As ManagerProcedureDS.ManagerProcedureRow, isManagerChanged As Boolean, oldManagerId As Guid)

@@ -24,6 +24,7 @@ Namespace CreditorClaims
                 If contacts.Rows.Count = 0 Then
                     Dim transaction As IDbTransaction = DB.g_Connection.BeginTransaction(IsolationLevel.ReadCommitted)
                     contact = ContactBO.GetById(ContactBO.CreateContactOnBasisManager(manager, transaction), transaction).Contact(0)
+                    transaction.Commit()
                     ContactLogger.LogContact(contact, "", _managerProcId)
                 Else
                     contact = contacts(0)

@@ -77,11 +77,10 @@ Namespace GALRIRIX.GARTARO.Data.BO
                         If(onlyBanks, " AND C.type_id = @p1", ""), Nothing, If(text, ""), DBCommon.GetGuid(DBCommon.ContactType.Bank))
         End Function
 
-        ''' <summary>A new contact row with its own id, added to the table.</summary>
+        ''' <summary>A new contact row with its own id, not yet added to the table.</summary>
         Public Shared Function NewContactRow(ByVal ds As ContactDS) As ContactDS.ContactRow
             Dim row = ds.Contact.NewContactRow()
             row.contact_id = Guid.NewGuid()
-            ds.Contact.AddContactRow(row)
             Return row
         End Function
 
@@ -276,6 +275,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
         Public Shared Function CreateContactOnBasisManager(ByVal manager As ManagerDS.ManagerRow, Optional ByVal trans As IDbTransaction = Nothing) As Guid
             Dim ds As New ContactDS()
             Dim row = NewContactRow(ds)
+            ds.Contact.AddContactRow(row)
             row.type_id = DBCommon.GetGuid(DBCommon.ContactType.Physical)
             For Each pair In {({"lastname", "lastname"}), ({"firstname", "firstname"}), ({"middlename", "middlename"}), ({"inn", "inn"}), ({"email", "email"}),
                               ({"phone", "phone"}), ({"celphone", "celphone"}), ({"fax", "fax"}), ({"post_index", "a_index"}), ({"region1", "a_region"}),
@@ -290,6 +290,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
         Public Shared Function CreateContactOnDeptor(ByVal deptor As DeptorDS.DeptorRow, Optional ByVal trans As IDbTransaction = Nothing) As Guid
             Dim ds As New ContactDS()
             Dim row = NewContactRow(ds)
+            ds.Contact.AddContactRow(row)
             Dim citizen = DBCommon.StringDBValue(deptor, "last_name") <> ""
             row.type_id = DBCommon.GetGuid(If(citizen, DBCommon.ContactType.Physical, DBCommon.ContactType.Legal))
             If citizen Then

@@ -43,12 +43,11 @@ Namespace GALRIRIX.GARTARO.Data.BO
             Return Load("WHERE D.deptor_id = (SELECT MP.deptor_id FROM ManagerProcedure MP WHERE MP.manproc_id = @p0)", trans, manprocId)
         End Function
 
-        ''' <summary>A new debtor row with its own id, added to the table.</summary>
+        ''' <summary>A new debtor row with its own id, not yet added to the table.</summary>
         Public Shared Function NewDeptorRow(ByVal ds As DeptorDS) As DeptorDS.DeptorRow
             Dim row = ds.Deptor.NewDeptorRow()
             row.deptor_id = Guid.NewGuid()
             row.closed = False
-            ds.Deptor.AddDeptorRow(row)
             Return row
         End Function
 

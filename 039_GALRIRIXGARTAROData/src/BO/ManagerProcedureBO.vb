@@ -88,12 +88,11 @@ Namespace GALRIRIX.GARTARO.Data.BO
             Return If(ds.ManagerProcedure.Count > 0, ds.ManagerProcedure(0).manproc_id, Guid.Empty)
         End Function
 
-        ''' <summary>A new procedure row with its own id, added to the table.</summary>
+        ''' <summary>A new procedure row with its own id, not yet added to the table.</summary>
         Public Shared Function NewManagerProcedureRow(ByVal ds As ManagerProcedureDS) As ManagerProcedureDS.ManagerProcedureRow
             Dim row = ds.ManagerProcedure.NewManagerProcedureRow()
             row.manproc_id = Guid.NewGuid()
             row.closed = False
-            ds.ManagerProcedure.AddManagerProcedureRow(row)
             Return row
         End Function
 

@@ -54,6 +54,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
                 For Each row In ds.Worker.Where(Function(w) w.RowState = DataRowState.Added)
                     If Not row.Iscontact_idNull() AndAlso ContactBO.GetById(row.contact_id, trans).Contact.Count > 0 Then Continue For
                     Dim contact = ContactBO.NewContactRow(contacts)
+                    contacts.Contact.AddContactRow(contact)
                     If Not row.Iscontact_idNull() Then contact.contact_id = row.contact_id
                     contact.type_id = DBCommon.GetGuid(DBCommon.ContactType.Physical)
                     For Each column In {"firstname", "lastname", "middlename", "post_index", "region1", "city", "a_address"}

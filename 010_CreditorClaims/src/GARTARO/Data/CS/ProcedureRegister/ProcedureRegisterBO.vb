@@ -22,11 +22,13 @@ Public Class ProcedureRegisterBO
     Public Function CreateTempRecords(managerId As Guid) As TempRecordsContainer
         Dim debtors As New DeptorDS()
         Dim debtor = DeptorBO.NewDeptorRow(debtors)
+        debtors.Deptor.AddDeptorRow(debtor)
         debtor.manager_id = managerId
         debtor.name = "Регистрируемая процедура"
         DeptorBO.Create(debtors)
         Dim procedures As New ManagerProcedureDS()
         Dim procedure = ManagerProcedureBO.NewManagerProcedureRow(procedures)
+        procedures.ManagerProcedure.AddManagerProcedureRow(procedure)
         procedure.manager_id = managerId
         procedure.deptor_id = debtor.deptor_id
         procedure.procedure_id = DBCommon.GetGuid(DBCommon.ManagerProcedureType.Temp)
@@ -81,11 +83,13 @@ Public Class ProcedureRegisterBO
         Try
             Dim debtors As New DeptorDS()
             Dim debtor = DeptorBO.NewDeptorRow(debtors)
+            debtors.Deptor.AddDeptorRow(debtor)
             debtor.manager_id = info.ManagerId
             FillDebtor(debtor, info)
             DeptorBO.Create(debtors, trans)
             Dim procedures As New ManagerProcedureDS()
             Dim procedure = ManagerProcedureBO.NewManagerProcedureRow(procedures)
+            procedures.ManagerProcedure.AddManagerProcedureRow(procedure)
             procedure.manager_id = info.ManagerId
             procedure.deptor_id = debtor.deptor_id
             FillProcedure(procedure, info, isEnterprise)

@@ -185,8 +185,8 @@ Namespace GALRIRIX.GARTARO.Data.BO
             DataAccess.Execute("UPDATE ManagerProcedure SET subsidiary = @p0 WHERE manproc_id = @p1", trans, subsidiary, manprocId)
         End Sub
 
-        Public Shared Sub UpdateGARTAROProcedureCloseDate(ByVal manprocId As Guid, ByVal closeDate As Date)
-            DataAccess.Execute("UPDATE ManagerProcedure SET close_date = @p1 WHERE manproc_id = @p0", Nothing, manprocId, closeDate)
+        Public Shared Sub UpdateGARTAROProcedureCloseDate(ByVal manprocId As Guid, ByVal closeDate As Date?)
+            DataAccess.Execute("UPDATE ManagerProcedure SET close_date = @p1 WHERE manproc_id = @p0", Nothing, manprocId, If(closeDate.HasValue, CObj(closeDate.Value), DBNull.Value))
         End Sub
 
         Public Shared Sub UpdateGARTAROProcedureSwitchDate(ByVal manprocId As Guid, ByVal switchDate As Date)
@@ -205,7 +205,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
             Select Case type
                 Case AssemblyType.CommitteeCreditor : column = "comm_assembly_id"
                 Case AssemblyType.WorkerAssembly : column = "worker_assembly_id"
-                Case AssemblyType.BuilderAssembly, AssemblyType.DevelopersAssembly : column = "builder_assembly_id"
+                Case AssemblyType.DevelopersAssembly : column = "builder_assembly_id"
                 Case Else : column = "assembly_id"
             End Select
             DataAccess.Execute("UPDATE ManagerProcedure SET " & column & " = @p3 WHERE manager_id = @p0 AND procedure_id = @p1 AND deptor_id = @p2",

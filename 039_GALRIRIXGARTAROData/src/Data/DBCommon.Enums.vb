@@ -106,6 +106,7 @@ Namespace GALRIRIX.GARTARO.Data
             [ВведениеНаблюдения] = 5
             [Наблюдение] = 5
             [Процедура_наблюдения] = 5
+            [Preliminary] = 5
             [Bankruptcy] = 6
             [CONCURSE] = 6
             [CaretakerActivityMonitoring] = 6
@@ -118,6 +119,8 @@ Namespace GALRIRIX.GARTARO.Data
             [Remuneration] = 6
             [Конкурсное_производство] = 6
             [КонкурсноеПроизводство] = 6
+            [Bankrotstvo] = 6
+            [ПроцедураБанкротства] = 6
             [ExtControl] = 7
             [External] = 7
             [ExternalAdministration] = 7
@@ -131,6 +134,7 @@ Namespace GALRIRIX.GARTARO.Data
             [Внешнее_управление] = 7
             [ВнешнееУправление] = 7
             [КонтролируемоеВнешнееУправление] = 7
+            [Administration] = 7
             [Absconded] = 8
             [AbsenceControl] = 8
             [AbsentDebtor] = 8
@@ -142,7 +146,6 @@ Namespace GALRIRIX.GARTARO.Data
             [DebtRestructuring] = 9
             [RD] = 9
             [RestructurDebetor] = 9
-            [Restructure] = 9
             [RestructureIndebtedness] = 9
             [RestructuringOfDebt] = 9
             [RestructuringOfInd] = 9
@@ -162,16 +165,16 @@ Namespace GALRIRIX.GARTARO.Data
             [Реализация_имущества_должника] = 10
             [РеализацияИмущества] = 10
             [РеализацияИмуществаДолжника] = 10
+            [Protection] = 10
+            [Restructure] = 10
             [Extrajudicial] = 11
             [Adjournment] = 100
-            [Administration] = 101
             [ApartmentBuilding] = 102
             [ApartmentBuildingSimplifiedBankruptcy] = 103
             [AppointProcedureBankrupt] = 104
             [AppointProcedureSubsidiary] = 105
             [AutomaticSimplifiedBankruptcy] = 106
             [BankrotBankPredzayavitel] = 107
-            [Bankrotstvo] = 108
             [BankruptcyExpertise] = 109
             [BankruptcyNotFound] = 110
             [BaseProcedure] = 111
@@ -236,7 +239,6 @@ Namespace GALRIRIX.GARTARO.Data
             [Physical] = 170
             [PorjectGroup] = 171
             [PravoOsp_suda] = 172
-            [Preliminary] = 173
             [ProcedureFinAct] = 174
             [ProcedureOfTheSelection] = 175
             [ProcedureStop] = 176
@@ -245,7 +247,6 @@ Namespace GALRIRIX.GARTARO.Data
             [ProceedingsofImplementation] = 179
             [ProceedingsonNominationmanager] = 180
             [ProjectGroupXML] = 181
-            [Protection] = 182
             [PublicPropertySale] = 183
             [RD_DSPIFK] = 184
             [ReallyCrediting] = 185
@@ -255,7 +256,7 @@ Namespace GALRIRIX.GARTARO.Data
             [SAFizface] = 189
             [SAFizul] = 190
             [ShareBuilding] = 191
-            [SimpleAdministration] = 192
+            [SimpleAdministration] = 7
             [SimplifiedBankruptcy] = 193
             [SoprovRazbirat] = 194
             [Stages] = 195
@@ -287,7 +288,6 @@ Namespace GALRIRIX.GARTARO.Data
             [ОбязательстваПередОАО] = 221
             [ПРИВЛЕЧЕНИЕ_ЗАМКР_УПРАВЛЯЮЩЕГО_КО] = 222
             [ПодитогВознаграждения] = 223
-            [ПроцедураБанкротства] = 224
             [ПрочаяПроцедура] = 225
             [РеализацияИноеИмущество] = 226
             [СonsultObserv] = 227
@@ -493,29 +493,35 @@ Namespace GALRIRIX.GARTARO.Data
             [SpecialAccount] = 10
         End Enum
 
+        ''' <summary>
+        ''' The kinds of an accounting operation as AccountTransaction.transaction_type stores them
+        ''' (AccountDS.transaction_type_enum): 1 an income, 2 an outcome, 3 a transfer (two rows),
+        ''' 5 an account's start balance; the screens' names stand for these. The last names are
+        ''' the screens' own marks, never stored.
+        ''' </summary>
         Public Enum AccountingTypeEnum
-            [AccountProperty] = 0
-            [AccountingAccount] = 1
-            [BothMinority] = 2
-            [Cancellation] = 3
-            [Cost] = 4
-            [Expense] = 5
-            [ExpensesAccount] = 6
-            [Income] = 7
-            [IncomeAccount] = 8
-            [Mailing] = 9
-            [Majority] = 10
-            [Minority] = 11
-            [Move] = 12
-            [Outcome] = 13
-            [Outgo] = 14
-            [Reservation] = 15
-            [Revenue] = 16
-            [Transfer] = 17
-            [TransferAccount] = 18
-            [deposit] = 19
-            [deptor_account] = 20
-            [transfer_in] = 21
+            [Income] = 1
+            [IncomeAccount] = 1
+            [Revenue] = 1
+            [Majority] = 1
+            [Expense] = 2
+            [ExpensesAccount] = 2
+            [Outcome] = 2
+            [Outgo] = 2
+            [Cost] = 2
+            [Minority] = 2
+            [Mailing] = 2
+            [Transfer] = 3
+            [TransferAccount] = 3
+            [Move] = 3
+            [BothMinority] = 3
+            [AccountProperty] = 5
+            [transfer_in] = 5
+            [AccountingAccount] = 10
+            [Cancellation] = 11
+            [Reservation] = 12
+            [deposit] = 13
+            [deptor_account] = 14
         End Enum
 
         Public Enum AnalyticTypeEnum

@@ -193,3 +193,8 @@ ALTER TABLE Messages ADD COLUMN IF NOT EXISTS reference_id text;
 
 -- The creditor's name and address as an imported registry of housing gives them (CreditorRegistryDS).
 ALTER TABLE CreditorRegistry ADD COLUMN IF NOT EXISTS name text, ADD COLUMN IF NOT EXISTS address text;
+
+-- The construction object's sums and full address are read unguarded (BuildingDS gives new rows the same defaults).
+ALTER TABLE Building ALTER COLUMN building_sum SET DEFAULT 0, ALTER COLUMN building_rest SET DEFAULT 0, ALTER COLUMN fulladdress SET DEFAULT '';
+UPDATE Building SET building_sum = COALESCE(building_sum, 0), building_rest = COALESCE(building_rest, 0), fulladdress = COALESCE(fulladdress, '')
+    WHERE building_sum IS NULL OR building_rest IS NULL OR fulladdress IS NULL;

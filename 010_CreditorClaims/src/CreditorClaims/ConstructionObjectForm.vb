@@ -48,6 +48,7 @@ Public Class ConstructionObjectForm
         End If
         _row.name = txtName.Text.Trim()
         _row.address = txtAddress.Text.Trim()
+        _row.fulladdress = _row.address
         BuildingBO.Update(_data)
         DialogResult = DialogResult.OK
     End Sub

@@ -7,7 +7,8 @@ Namespace GALRIRIX.GARTARO.Data.BO
         End Sub
 
         Private Const SelectAccounts As String =
-            "SELECT DA.*, C.lastname AS bank_fullname, C.post_index AS bank_post_index, C.region1 AS bank_region1, C.city AS bank_city, C.a_address AS bank_a_address " &
+            "SELECT DA.*, C.lastname AS bank_fullname, C.post_index AS bank_post_index, C.region1 AS bank_region1, C.city AS bank_city, C.a_address AS bank_a_address, " &
+            "COALESCE(DA.account_type, 0) AS index_type, COALESCE(DA.is_close, FALSE) AS remote, COALESCE(DA.is_close, FALSE) AS deleted " &
             "FROM DeptorAccount DA LEFT JOIN Contact C ON C.contact_id = DA.account_contact_id "
 
         Private Const OfProcedure As String = "DA.deptor_id = (SELECT MP.deptor_id FROM ManagerProcedure MP WHERE MP.manproc_id = @p0)"

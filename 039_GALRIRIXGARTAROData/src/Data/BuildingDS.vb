@@ -25,9 +25,9 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("number", GetType(Integer))
                 AddColumn("name", GetType(String))
                 AddColumn("address", GetType(String))
-                AddColumn("fulladdress", GetType(String))
-                AddColumn("building_sum", GetType(Decimal))
-                AddColumn("building_rest", GetType(Decimal))
+                AddColumn("fulladdress", GetType(String)).DefaultValue = ""
+                AddColumn("building_sum", GetType(Decimal)).DefaultValue = 0D
+                AddColumn("building_rest", GetType(Decimal)).DefaultValue = 0D
                 AddColumn("author", GetType(Guid))
             End Sub
 

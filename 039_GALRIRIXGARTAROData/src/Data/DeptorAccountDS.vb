@@ -40,9 +40,9 @@ Namespace GALRIRIX.GARTARO.Data
                 Columns.Add("bank_region1", GetType(String))
                 Columns.Add("bank_city", GetType(String))
                 Columns.Add("bank_a_address", GetType(String))
-                Columns.Add("index_type", GetType(Integer))
-                Columns.Add("remote", GetType(Boolean))
-                Columns.Add("deleted", GetType(Boolean))
+                Columns.Add("index_type", GetType(Integer)).DefaultValue = 0
+                Columns.Add("remote", GetType(Boolean)).DefaultValue = False
+                Columns.Add("deleted", GetType(Boolean)).DefaultValue = False
             End Sub
 
             Public Function NewDeptorAccountRow() As DeptorAccountRow

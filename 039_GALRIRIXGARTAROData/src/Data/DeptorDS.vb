@@ -26,7 +26,7 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("last_name", GetType(String))
                 AddColumn("first_name", GetType(String))
                 AddColumn("middle_name", GetType(String))
-                AddColumn("sex", GetType(Integer))
+                AddColumn("sex", GetType(Integer)).DefaultValue = 0
                 AddColumn("manager_lastname", GetType(String))
                 AddColumn("manager_firstname", GetType(String))
                 AddColumn("manager_middlename", GetType(String))
@@ -61,11 +61,11 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("passport_given", GetType(String))
                 AddColumn("passport_code", GetType(String))
                 AddColumn("passport_date", GetType(DateTime))
-                AddColumn("previous_fio_list", GetType(String))
+                AddColumn("previous_fio_list", GetType(String)).DefaultValue = ""
                 AddColumn("previous_passport_info", GetType(String))
                 AddColumn("json", GetType(String))
-                AddColumn("is_employable", GetType(Boolean))
-                AddColumn("is_pensioner", GetType(Boolean))
+                AddColumn("is_employable", GetType(Boolean)).DefaultValue = False
+                AddColumn("is_pensioner", GetType(Boolean)).DefaultValue = False
                 AddColumn("use_fact_region_for_living_wage", GetType(Boolean))
                 AddColumn("territoryfactor", GetType(Double))
                 AddColumn("date_dismissal_workers", GetType(DateTime))

@@ -35,8 +35,8 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("type_reply", GetType(Integer))
                 AddColumn("number_reply", GetType(String))
                 AddColumn("notes", GetType(String))
-                AddColumn("include_report", GetType(Boolean))
-                AddColumn("include_report_other_data", GetType(Boolean))
+                AddColumn("include_report", GetType(Boolean)).DefaultValue = False
+                AddColumn("include_report_other_data", GetType(Boolean)).DefaultValue = False
                 AddColumn("report_string", GetType(String))
                 AddColumn("has_pinned_file", GetType(Boolean))
                 AddColumn("claim_id", GetType(Guid))

@@ -32,7 +32,7 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("is_list", GetType(Boolean))
                 AddColumn("parent_id", GetType(Guid))
                 AddColumn("author", GetType(Guid))
-                AddColumn("is_return", GetType(Boolean))
+                AddColumn("is_return", GetType(Boolean)).DefaultValue = False
                 AddColumn("notes", GetType(String))
                 AddColumn("type_request", GetType(Integer))
                 AddColumn("reply_id", GetType(Guid))
@@ -51,11 +51,11 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("has_pinned_file", GetType(Boolean))
                 AddColumn("personList_json", GetType(String))
                 AddColumn("measure_report_type", GetType(Integer))
-                AddColumn("russian_post_id", GetType(String))
+                AddColumn("russian_post_id", GetType(String)).DefaultValue = ""
                 AddColumn("russian_post_shipment_amount", GetType(Decimal))
-                AddColumn("weight", GetType(Integer))
+                AddColumn("weight", GetType(Integer)).DefaultValue = 0
                 AddColumn("declared_amount", GetType(Decimal))
-                AddColumn("type_envelope", GetType(String))
+                AddColumn("type_envelope", GetType(String)).DefaultValue = ""
                 AddColumn("russian_post_comment", GetType(String))
                 AddColumn("comment", GetType(String))
                 Columns.Add("_mail_no", GetType(Long))

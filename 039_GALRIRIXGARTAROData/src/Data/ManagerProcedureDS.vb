@@ -61,7 +61,7 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("registryclose_date", GetType(DateTime))
                 AddColumn("managerfee", GetType(Decimal))
                 AddColumn("managerfee_date", GetType(DateTime))
-                AddColumn("measure", GetType(String))
+                AddColumn("measure", GetType(String)).DefaultValue = ""
                 AddColumn("subsidiary", GetType(String))
                 AddColumn("mask_mail_in", GetType(String))
                 AddColumn("mask_mail_out", GetType(String))
@@ -72,9 +72,10 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("inventory_data", GetType(String))
                 AddColumn("description", GetType(String))
                 AddColumn("notes", GetType(String))
-                AddColumn("project_group_id", GetType(Guid))
+                ' A procedure outside a chosen group is in the default one (050_projectgroups.sql).
+                AddColumn("project_group_id", GetType(Guid)).DefaultValue = New Guid("5d3c1f0e-8a51-4c36-9b1e-0f6a2c7d4e01")
                 AddColumn("rd_plan_is_approved", GetType(Boolean))
-                AddColumn("appeals", GetType(String))
+                AddColumn("appeals", GetType(String)).DefaultValue = ""
                 AddColumn("ensurence_dop_name", GetType(String))
                 AddColumn("ensurence_dop_number", GetType(String))
                 AddColumn("switch_date", GetType(DateTime))

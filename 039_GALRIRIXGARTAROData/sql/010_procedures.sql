@@ -412,3 +412,6 @@ ALTER TABLE Deptor ALTER COLUMN sex SET DEFAULT 0, ALTER COLUMN is_employable SE
 UPDATE Deptor SET sex = COALESCE(sex, 0), is_employable = COALESCE(is_employable, false), is_pensioner = COALESCE(is_pensioner, false),
     previous_fio_list = COALESCE(previous_fio_list, '')
     WHERE sex IS NULL OR is_employable IS NULL OR is_pensioner IS NULL OR previous_fio_list IS NULL;
+
+-- The debtor's registration numbers in the social insurance and pension funds (the debtor card).
+ALTER TABLE Deptor ADD COLUMN IF NOT EXISTS fss_reg text, ADD COLUMN IF NOT EXISTS pfr_reg text;

@@ -198,3 +198,6 @@ ALTER TABLE CreditorRegistry ADD COLUMN IF NOT EXISTS name text, ADD COLUMN IF N
 ALTER TABLE Building ALTER COLUMN building_sum SET DEFAULT 0, ALTER COLUMN building_rest SET DEFAULT 0, ALTER COLUMN fulladdress SET DEFAULT '';
 UPDATE Building SET building_sum = COALESCE(building_sum, 0), building_rest = COALESCE(building_rest, 0), fulladdress = COALESCE(fulladdress, '')
     WHERE building_sum IS NULL OR building_rest IS NULL OR fulladdress IS NULL;
+
+-- The kind of obligation (Commitment) the claim card chose.
+ALTER TABLE CreditorClaim ADD COLUMN IF NOT EXISTS commitment_id uuid;

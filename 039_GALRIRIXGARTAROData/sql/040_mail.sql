@@ -293,3 +293,6 @@ ALTER TABLE MailOut ALTER COLUMN is_return SET DEFAULT false, ALTER COLUMN weigh
 UPDATE MailOut SET is_return = COALESCE(is_return, false), weight = COALESCE(weight, 0), type_envelope = COALESCE(type_envelope, ''),
     russian_post_id = COALESCE(russian_post_id, '')
     WHERE is_return IS NULL OR weight IS NULL OR type_envelope IS NULL OR russian_post_id IS NULL;
+
+-- The sum of an agreement (MailAgreementDS, the agreements' list).
+ALTER TABLE MailOther ADD COLUMN IF NOT EXISTS summ numeric;

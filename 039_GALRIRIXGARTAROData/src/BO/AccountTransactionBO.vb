@@ -203,7 +203,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
         Private Shared Sub FillPart(ByVal table As DataTable, ByVal amount As String, ByVal transactionType As Short, ByVal manprocId As Guid,
                                     ByVal accountId As Guid?, ByVal dateFrom As DateTime?, ByVal dateTo As DateTime?,
                                     Optional ByVal condition As String = "")
-            Dim sql = "SELECT T.transaction_id, T.account_id, T.transaction_date, T.payment_date, T.category, T.subcategory, T.notes, T.docnum, T.docdate, T.doctype, T.payer, " &
+            Dim sql = "SELECT T.transaction_id, T.account_id, T.transaction_type, T.transaction_date, T.payment_date, T.category, T.subcategory, T.notes, T.docnum, T.docdate, T.doctype, T.payer, " &
                       amount & " AS amount FROM AccountTransaction T JOIN Account A ON A.account_id = T.account_id WHERE A.manproc_id = @p0 AND T.transaction_type = @p1" & condition
             Dim args As New List(Of Object) From {manprocId, transactionType}
             If accountId.HasValue Then sql &= " AND T.account_id = @p" & args.Count : args.Add(accountId.Value)
@@ -226,7 +226,13 @@ Namespace GALRIRIX.GARTARO.Data.BO
             If settings.ShowDepositAccountGroup Then groups.Add(4)
             If settings.ShowPledgeAccountGroup Then groups.Add(3)
             Dim sql = "SELECT T.transaction_id, T.transaction_date, T.category, T.amount, " &
-                      "CASE WHEN A.account_group = 4 THEN T.amount END AS deposit_amount, CASE WHEN A.account_group = 3 THEN T.amount END AS pledge_amount " &
+                      "CASE WHEN A.account_group = 4 THEN T.amount END AS deposit_amount, CASE WHEN A.account_group = 3 THEN T.amount END AS pledge_amount, " &
+                      "CASE WHEN A.account_group = 0 THEN T.amount END AS manager_amount, CASE WHEN COALESCE(A.account_group, 1) IN (1, 2) THEN T.amount END AS debtor_amount, " &
+                      "T.account_id, T.transaction_type, T.date_created, T.payer, COALESCE(T.payment_basing, '') AS information_note, " &
+                      "COALESCE((SELECT cr.queue::text FROM CreditorClaim cc JOIN CreditorRegistry cr ON cr.registry_id = cc.registry_id WHERE cc.claim_id = T.cur_claim_id LIMIT 1), '') AS info_about_queue, " &
+                      "CASE T.transaction_type WHEN 1 THEN 'Доход' WHEN 2 THEN 'Расход' WHEN 3 THEN 'Перенос ДС' ELSE '' END AS op, T.subcategory AS _subcategory, " &
+                      "T.notes, T.docnum, T.doctype, COALESCE(T.income_is_confirmed, TRUE) AS income_is_confirmed, COALESCE(T.outcome_is_confirmed, TRUE) AS outcome_is_confirmed, " &
+                      "T.cur_claim_id, T.debtor_debt_id, COALESCE(T.has_pinned_file, FALSE) AS has_pinned_file " &
                       "FROM AccountTransaction T JOIN Account A ON A.account_id = T.account_id " &
                       "WHERE A.manproc_id = @p0 AND T.transaction_type <> 5 AND COALESCE(A.account_group, 1) = ANY(@p1)"
             Dim args As New List(Of Object) From {manprocId, groups.ToArray()}

@@ -15,6 +15,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
             "cr.contact_id AS _contact_id, cr.creditor_no AS _creditor_no, cr.queue AS _queue, cr.part AS _part, " &
             "lpad(cr.queue::text, 3, '0') || '.' || cr.part AS _queueString, " &
             RegistryStateSql & " AS _registry_state, " &
+            "EXISTS (SELECT 1 FROM CreditorClaim p WHERE p.registry_id = cr.registry_id AND p.perc_rate IS NOT NULL) AS _isPercent, " &
             "COALESCE(t.claim_sum, 0) AS _claim_sum, COALESCE(t.paid, 0) AS _paid_sum, " &
             "COALESCE(t.claim_sum, 0) - COALESCE(t.paid, 0) AS _sum_rest, " &
             "CASE WHEN COALESCE(t.claim_sum, 0) = 0 THEN 0 ELSE round(COALESCE(t.paid, 0) * 100 / t.claim_sum, 2) END AS _paid_percent, " &

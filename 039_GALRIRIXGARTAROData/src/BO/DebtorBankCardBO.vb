@@ -9,7 +9,9 @@ Namespace GALRIRIX.GARTARO.Data.BO
         Private Shared Function Load(ByVal where As String, ByVal ParamArray args() As Object) As DebtorBankCardDS
             Try
                 Dim ds As New DebtorBankCardDS()
-                DataAccess.Fill(ds.DebtorBankCard, "SELECT * FROM DebtorBankCard " & where & " ORDER BY bank_name, card_num", Nothing, args)
+                DataAccess.Fill(ds.DebtorBankCard, "SELECT *, bank_card_id AS card_id, " &
+                                "CASE card_status WHEN '0' THEN 'Активна' WHEN '1' THEN 'Приостановлена' WHEN '2' THEN 'Заблокирована' ELSE '' END AS _card_state " &
+                                "FROM DebtorBankCard " & where & " ORDER BY bank_name, card_num", Nothing, args)
                 Return ds
             Catch ex As Exception
                 Throw New BOException("Ошибка при получении банковских карт должника", ex)

@@ -15,7 +15,8 @@ Namespace GALRIRIX.GARTARO.Data.BO
         Public Shared Function GetAll(Optional ByVal trans As IDbTransaction = Nothing) As ManagerDS
             Try
                 Dim ds As New ManagerDS()
-                DataAccess.Fill(ds.Manager, "SELECT * FROM Manager ORDER BY lastname, firstname, middlename", trans)
+                DataAccess.Fill(ds.Manager, "SELECT *, CONCAT_WS(', ', NULLIF(a_index, ''), NULLIF(a_region, ''), NULLIF(a_city, ''), NULLIF(a_address, '')) AS full_address " &
+                                "FROM Manager ORDER BY lastname, firstname, middlename", trans)
                 Return ds
             Catch ex As Exception
                 Throw New BOException("Ошибка при получении списка арбитражных управляющих", ex)

@@ -670,6 +670,7 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("claim_no", GetType(Long))
                 AddColumn("number_line", GetType(Long))
                 AddColumn("commitment", GetType(String))
+                AddColumn("commitment_id", GetType(Guid))
                 AddColumn("claim", GetType(String))
                 AddColumn("reason", GetType(String))
                 AddColumn("note", GetType(String))

@@ -31,6 +31,8 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("status_changed_date", GetType(DateTime))
                 AddColumn("transfer_date", GetType(DateTime))
                 AddColumn("comments", GetType(String))
+                Columns.Add("card_id", GetType(Guid))
+                Columns.Add("_card_state", GetType(String))
             End Sub
 
             Public Function NewDebtorBankCardRow() As DebtorBankCardRow

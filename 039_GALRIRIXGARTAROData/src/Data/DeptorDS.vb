@@ -38,6 +38,8 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("ogrn", GetType(String))
                 AddColumn("okpo", GetType(String))
                 AddColumn("okved", GetType(String))
+                AddColumn("fss_reg", GetType(String))
+                AddColumn("pfr_reg", GetType(String))
                 AddColumn("snils", GetType(String))
                 AddColumn("phone_code", GetType(String))
                 AddColumn("phone", GetType(String))

@@ -34,6 +34,7 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("notes", GetType(String))
                 AddColumn("author", GetType(Guid))
                 AddColumn("has_pinned_file", GetType(Boolean))
+                AddColumn("summ", GetType(Decimal))
                 Columns.Add("_mail_no", GetType(Long))
             End Sub
 

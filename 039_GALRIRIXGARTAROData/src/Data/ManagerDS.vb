@@ -98,6 +98,7 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("deptor_check_sum", GetType(String))
                 AddColumn("foto_image", GetType(Byte()))
                 AddColumn("sign_image", GetType(Byte()))
+                Columns.Add("full_address", GetType(String))
             End Sub
 
             Public Function NewManagerRow() As ManagerRow

@@ -126,4 +126,19 @@ Public Class EstateAccountingJobTests
                      totals.Select(Function(r) String.Join(" ", r("transaction_type"), r("op"), CDec(r("amount")).ToString(Globalization.CultureInfo.InvariantCulture))))
     End Sub
 
+
+    ' The section's interpolation (InterpolateDatesForm over the analysis' figures): the date chosen
+    ' gets the average of the dates beside it, stored.
+    <Fact>
+    Public Sub InterpolatedDateIsStored()
+        Dim analysisId = Guid.NewGuid()
+        DataAccess.Execute("INSERT INTO Finanaliz (finanaliz_id, manproc_id, name, date_created) VALUES (@p0, @p1, 'Анализ', now())", Nothing, analysisId, _manProcId)
+        For Each pair In {Tuple.Create(New Date(2021, 1, 1), 100.0), Tuple.Create(New Date(2022, 1, 1), 0.0), Tuple.Create(New Date(2023, 1, 1), 300.0)}
+            DataAccess.Execute("INSERT INTO Finanaliz_data (data_id, finanaliz_id, date_pick, b300) VALUES (@p0, @p1, @p2, @p3)", Nothing, Guid.NewGuid(), analysisId, pair.Item1, pair.Item2)
+        Next
+        ProcedureJobTests.ClosingWindows(Sub() FinancialAnalysisHost.Interpolate(Nothing, analysisId),
+                                         Sub(dialog) Find(Of Button)(dialog, "btnInterpolate").PerformClick())
+        Assert.Equal({100.0, 200.0, 300.0}, FinanalizDataBO.GetList(analysisId).FinanalizData.Select(Function(f) f.b300))
+    End Sub
+
 End Class

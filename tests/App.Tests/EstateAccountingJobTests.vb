@@ -1,0 +1,144 @@
+Imports System.Windows.Forms
+Imports CreditorClaims
+Imports GALRIRIX.GARTARO.Data
+Imports GALRIRIX.GARTARO.Data.BO
+
+' The estate's, the accounting's and the financial analysis' jobs, through the sections' own
+' forms and the states of their views (the main window, the sections' controllers and grids hold
+' WPF, which Mono lacks).
+Public Class EstateAccountingJobTests
+    Implements IClassFixture(Of DatabaseFixture)
+
+    Private ReadOnly _view As New GALRIRIX.Common.UI.Base.BaseView()
+    Private ReadOnly _state As GartaroState
+    Private ReadOnly _manProcId As Guid = Guid.NewGuid()
+    Private ReadOnly _deptorId As Guid = Guid.NewGuid()
+
+    Public Sub New(ByVal fixture As DatabaseFixture)
+        Dim managerId = Guid.NewGuid(), procedureId = Guid.NewGuid()
+        DataAccess.Execute("INSERT INTO ProcedureList (procedure_id, name) VALUES (@p0, @p1)", Nothing, procedureId, "Процедура " & procedureId.ToString("N"))
+        DataAccess.Execute("INSERT INTO Manager (manager_id, lastname, firstname, middlename, sex) VALUES (@p0, 'Петров', 'Иван', 'Ильич', TRUE)", Nothing, managerId)
+        DataAccess.Execute("INSERT INTO Deptor (deptor_id, name, sex) VALUES (@p0, 'ООО Механика', 0)", Nothing, _deptorId)
+        DataAccess.Execute("INSERT INTO ManagerProcedure (manproc_id, manager_id, deptor_id, procedure_id, closed) VALUES (@p0, @p1, @p2, @p3, FALSE)", Nothing, _manProcId, managerId, _deptorId, procedureId)
+        _state = New GartaroState(_view)
+        _view.State = _state
+        GartaroState.Manager_ID = managerId
+        _state.ProcedureID = procedureId
+        _state.DebtorID = _deptorId
+        Dim program As New ProgramView(_view)
+    End Sub
+
+    ' The program's controller as the sections' states reach it (GARTAROBaseController.Instance).
+    Private Class ProgramView
+        Inherits GALRIRIX.GARTARO.UIBase.GARTAROBaseController
+
+        Public Sub New(ByVal view As GALRIRIX.Common.UI.Base.IView)
+            MyBase.New(view)
+            m_Inst = Me
+        End Sub
+    End Class
+
+    Private Shared Function Find(Of T As Control)(ByVal parent As Control, ByVal name As String) As T
+        Return parent.Controls.Find(name, True).OfType(Of T)().Single()
+    End Function
+
+    ' An item entered in its card (the estate's "Добавить объект") is stored with its fields, and
+    ' the rows of the estate's list (PledgedItemsView's state) give it with its group.
+    <Fact>
+    Public Sub ItemEnteredIsListedWithItsGroup()
+        Dim groupId = Guid.NewGuid(), groupName = "Станки " & groupId.ToString("N").Substring(0, 6)
+        DataAccess.Execute("INSERT INTO ItemGroup (group_id, name, group_type, manproc_id, kind, iscustom) VALUES (@p0, @p1, 3, @p2, 0, FALSE)", Nothing, groupId, groupName, _manProcId)
+        Using card As New ItemEditForm(Guid.Empty, Guid.Empty, _manProcId)
+            ProcedureJobTests.ClosingWindows(Sub() card.Show())
+            Dim groups = Find(Of ComboBox)(card, "comboGroups")
+            groups.SelectedIndex = groups.Items.IndexOf(groupName)
+            Find(Of TextBox)(card, "txtName").Text = "Токарный станок"
+            Find(Of TextBox)(card, "txtMadeYear").Text = "2019"
+            Find(Of TextBox)(card, "txtQuantity").Text = "2"
+            Find(Of TextBox)(card, "txtPriceBalance").Text = "1500"
+            Dim ok = Find(Of Button)(card, "btnOk")
+            Assert.True(ok.Enabled)
+            ok.PerformClick()
+            Assert.Equal(DialogResult.OK, card.DialogResult)
+        End Using
+        Dim item = ItemListBO.GetList(_manProcId).ItemList.Single()
+        Assert.Equal({CObj("Токарный станок"), groupId, CShort(1), CShort(2019), 2.0, 1500.0}, {item.name, item.group_id, item.item_number, item.made_year, item.quantity, item.price_balance})
+        Dim rows = New ItemListState(New GALRIRIX.Common.UI.Base.BaseView()).DataSource.Rows.Cast(Of DataRow)()
+        Assert.Equal({"Токарный станок " & groupName}, rows.Select(Function(r) r("name") & " " & r("g_name")))
+    End Sub
+
+
+    ' A company's analysis made in the section's new-analysis dialog (FinanalizDialog) has a row of
+    ' figures a date of its period; with its total assets the section's report (FAGeneratorNG over
+    ' the seed's document FINANALIZ_CODE_2 and its template) shows their table and chart.
+    <Fact>
+    Public Sub CompanyAnalysisIsGeneratedWithItsChart()
+        Using dialog As New MailIn.FinanalizDialog(Guid.Empty, _manProcId, Guid.Empty)
+            dialog.Show()
+            Find(Of TextBox)(dialog, "txtName").Text = "Анализ 2021–2023"
+            Find(Of DateTimePicker)(dialog, "dtpStart").Value = New Date(2021, 1, 1)
+            Find(Of DateTimePicker)(dialog, "dtpFinish").Value = New Date(2023, 1, 1)
+            Find(Of NumericUpDown)(dialog, "numStep").Value = 12
+            Find(Of Button)(dialog, "btnOk").PerformClick()
+        End Using
+        Dim analysis = FinanalizBO.GetList(_manProcId).Finanaliz.Single()
+        Dim figures = FinanalizDataBO.GetList(analysis.finanaliz_id).FinanalizData
+        Assert.Equal({New Date(2021, 1, 1), New Date(2022, 1, 1), New Date(2023, 1, 1)}, figures.Select(Function(f) f.date_pick))
+        For Each pair In figures.Zip({1000.0, 1750.0, 1250.0}, Function(f, v) Tuple.Create(f.data_id, v))
+            DataAccess.Execute("UPDATE Finanaliz_data SET b300 = @p1 WHERE data_id = @p0", Nothing, pair.Item1, pair.Item2)
+        Next
+
+        Dim archiveId = FinancialAnalysisHost.GenerateCompanyAnalysis(_manProcId, analysis.finanaliz_id, Guid.Empty)
+        Dim archived = DocumentArchiveBO.GetByID(archiveId).DocumentArchive.Single()
+        Dim html = Text.Encoding.UTF8.GetString(GALRIRIX.GARTARO.Common.ZippedData.Extract(archived.document))
+        Assert.Contains("Совокупные активы", html)
+        Assert.Contains(">1750</td>", html.Replace(" ", ""))
+        Dim chart = Text.RegularExpressions.Regex.Match(html, "<img src=""([^""]+\.png)""").Groups(1).Value
+        Assert.True(IO.File.Exists(chart.Replace("\"c, IO.Path.DirectorySeparatorChar)), chart)
+    End Sub
+
+
+    ' A bank statement imported (MainMenuController's import, FormLoadingBankStatement) stores the
+    ' document paid to the debtor as an income (code 1) and the one it paid as an outcome (code 2,
+    ' negative), and the accounting's "Итоги" (AccountSummaryView) list both with their kind.
+    <Fact>
+    Public Sub ImportedIncomeAndOutcomeShowInTheTotals()
+        Dim deptorAccountId = Guid.NewGuid(), accountId = Guid.NewGuid()
+        Dim own = "40702810" & Guid.NewGuid().ToString("N").Substring(0, 12)
+        DataAccess.Execute("INSERT INTO DeptorAccount (deptor_account_id, deptor_id, account) VALUES (@p0, @p1, @p2)", Nothing, deptorAccountId, _deptorId, own)
+        DataAccess.Execute("INSERT INTO Account (account_id, manproc_id, account_name, account_group) VALUES (@p0, @p1, 'Основной', 1)", Nothing, accountId, _manProcId)
+        Dim file = IO.Path.GetTempFileName()
+        IO.File.WriteAllLines(file, {"1CClientBankExchange", "ВерсияФормата=1.02",
+            "СекцияДокумент=Платежное поручение", "Номер=3", "Дата=05.03.2024", "Сумма=900.00", "ПлательщикСчет=40702810999999999999", "Плательщик1=ООО Покупатель",
+            "ПолучательСчет=" & own, "НазначениеПлатежа=Оплата", "КонецДокумента",
+            "СекцияДокумент=Платежное поручение", "Номер=4", "Дата=07.03.2024", "Сумма=300.00", "ПлательщикСчет=" & own,
+            "ПолучательСчет=40702810888888888888", "Получатель1=ООО Поставщик", "НазначениеПлатежа=Услуги", "КонецДокумента", "КонецФайла"}, Text.Encoding.GetEncoding(1251))
+        Using form As New Global.GARTARO.Data.CS.ImportBankStatement.Forms.FormLoadingBankStatement(Guid.NewGuid(), _manProcId, DBCommon.g_Connection, New BankStatementBridge())
+            form.Show()
+            form.LoadStatement(file)
+            form.Controls.OfType(Of FlowLayoutPanel)().Single().Controls.OfType(Of Button)().Single(Function(b) b.Text = "Загрузить").PerformClick()
+        End Using
+        IO.File.Delete(file)
+
+        GartaroState.CurrentUser2 = New Global.GARTARO.Domain.User With {.Id = Guid.NewGuid()}
+        Dim totals = New AccountSummaryView(New GALRIRIX.Common.UI.Base.BaseView()).DataSource.Rows.Cast(Of DataRow)()
+        Assert.Equal({"1 Доход 900.00", "2 Расход -300.00"},
+                     totals.Select(Function(r) String.Join(" ", r("transaction_type"), r("op"), CDec(r("amount")).ToString(Globalization.CultureInfo.InvariantCulture))))
+    End Sub
+
+
+    ' The section's interpolation (InterpolateDatesForm over the analysis' figures): the date chosen
+    ' gets the average of the dates beside it, stored.
+    <Fact>
+    Public Sub InterpolatedDateIsStored()
+        Dim analysisId = Guid.NewGuid()
+        DataAccess.Execute("INSERT INTO Finanaliz (finanaliz_id, manproc_id, name, date_created) VALUES (@p0, @p1, 'Анализ', now())", Nothing, analysisId, _manProcId)
+        For Each pair In {Tuple.Create(New Date(2021, 1, 1), 100.0), Tuple.Create(New Date(2022, 1, 1), 0.0), Tuple.Create(New Date(2023, 1, 1), 300.0)}
+            DataAccess.Execute("INSERT INTO Finanaliz_data (data_id, finanaliz_id, date_pick, b300) VALUES (@p0, @p1, @p2, @p3)", Nothing, Guid.NewGuid(), analysisId, pair.Item1, pair.Item2)
+        Next
+        ProcedureJobTests.ClosingWindows(Sub() FinancialAnalysisHost.Interpolate(Nothing, analysisId),
+                                         Sub(dialog) Find(Of Button)(dialog, "btnInterpolate").PerformClick())
+        Assert.Equal({100.0, 200.0, 300.0}, FinanalizDataBO.GetList(analysisId).FinanalizData.Select(Function(f) f.b300))
+    End Sub
+
+End Class

@@ -258,7 +258,8 @@ CREATE TABLE IF NOT EXISTS AnalyticsQuery (
 ALTER TABLE AnalyticsQuery ALTER COLUMN type TYPE text;
 ALTER TABLE AnalyticsQuery ADD COLUMN IF NOT EXISTS code text;
 
--- The actions of each manager's procedure with their state (ViewMngProcActionBO).
+-- The actions of each manager's procedure with their state (ViewMngProcActionBO); a custom action
+-- only for the procedure that planned it (has its ActionStatus row).
 CREATE OR REPLACE VIEW ViewMngProcAction AS
 SELECT MP.manproc_id, MP.manager_id, MP.procedure_id, MP.deptor_id, A.action_id, A.name AS a_name, A.priority AS a_priority,
        S.document_body AS a_document_body, A.name, P.shortname AS p_shortname, D.name AS d_name, A.type AS status, A.type,
@@ -268,7 +269,8 @@ SELECT MP.manproc_id, MP.manager_id, MP.procedure_id, MP.deptor_id, A.action_id,
 FROM ManagerProcedure MP JOIN ActionList A ON A.procedure_id = MP.procedure_id
 LEFT JOIN ActionStatus S ON S.manproc_id = MP.manproc_id AND S.action_id = A.action_id
 LEFT JOIN ProcedureList P ON P.procedure_id = MP.procedure_id
-LEFT JOIN Deptor D ON D.deptor_id = MP.deptor_id;
+LEFT JOIN Deptor D ON D.deptor_id = MP.deptor_id
+WHERE NOT COALESCE(A.custom, false) OR S.manproc_id IS NOT NULL;
 
 -- The log of the users' changes (LogsDS, LogsController; 013 reads the last change per procedure).
 CREATE TABLE IF NOT EXISTS Logs (

@@ -1,7 +1,7 @@
 // Stand-in for Word's application objects (Microsoft.Office.Interop.Word; also built as the older
 // namespace "Word"). No Word runs here: the application keeps its open documents (see Document),
-// shows no window and prints nothing; what Word would draw (views, toolbars, colours) is kept as
-// plain values.
+// shows no window and prints through CUPS (see Document.PrintOut); what Word would draw (views,
+// toolbars, colours) is kept as plain values.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -26,7 +26,7 @@ namespace Microsoft.Office.Interop.Word
 	public class View { public WdViewType Type { get; set; } }
 	public class Window { public string Caption { get; set; } public View View { get; } = new View(); }
 
-	/// <summary>Word's old macro interface; a printer choice is only remembered, there is no printer here.</summary>
+	/// <summary>Word's old macro interface: the printer chosen, which Document.PrintOut prints on.</summary>
 	public class WordBasic
 	{
 		public string Printer { get; private set; }

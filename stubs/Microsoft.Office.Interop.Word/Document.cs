@@ -3,7 +3,8 @@
 // program writes its .doc files), RTF, or plain text. Positions count characters of that text.
 // Merge fields and bookmarks are read from the file's own markup (Word's HTML field comments and
 // <a name>, RTF \field and \bkmkstart); tables are HTML tables. Saving writes the text back in the
-// format it has (or plain text / RTF when asked); PDF can't be written here.
+// format it has (or plain text / RTF when asked); PDF can't be written here. Printing sends the
+// document's text to CUPS (lp).
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -68,8 +69,28 @@ namespace Microsoft.Office.Interop.Word
 		public Bookmarks Bookmarks { get { return new Bookmarks(this); } }
 		public Tables Tables { get { return Range().Tables; } }
 		public void Activate() { }
-		/// <summary>There is no printer here; nothing is printed.</summary>
-		public void PrintOut() { }
+		/// <summary>
+		/// Prints the document's text through CUPS (lp) on the printer WordBasic.FilePrintSetup chose,
+		/// else on the default one; throws when lp is missing or refuses the job.
+		/// </summary>
+		public void PrintOut()
+		{
+			string file = System.IO.Path.Combine(System.IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".txt");
+			File.WriteAllText(file, Plain(Content), new UTF8Encoding(false));
+			try
+			{
+				string printer = _app.WordBasic.Printer;
+				var start = new System.Diagnostics.ProcessStartInfo("lp", (string.IsNullOrEmpty(printer) ? "" : "-d \"" + printer + "\" ") + "-t \"" + Name + "\" \"" + file + "\"")
+				{ UseShellExecute = false, RedirectStandardError = true, RedirectStandardOutput = true };
+				System.Diagnostics.Process lp;
+				try { lp = System.Diagnostics.Process.Start(start); }
+				catch (Exception ex) { throw new COMException("There is no printing here (lp): " + ex.Message, ex); }
+				string error = lp.StandardError.ReadToEnd();
+				lp.WaitForExit();
+				if (lp.ExitCode != 0) throw new COMException("The document was not printed: " + error.Trim());
+			}
+			finally { File.Delete(file); }
+		}
 
 		public Range Range(ref object Start, ref object End) { return Range(Start, End); }
 		public Range Range(object Start = null, object End = null)

@@ -286,6 +286,7 @@ Public Class ActionController
             ' A False result with an empty message shows no warning. Only OleDbException is
             ' handled here; other exceptions propagate to the caller.
             If ActionDocumentBO.AddDocumentToAction(proc_id, act_id, doc_id, error_message) Then
+                DocumentChanges.RaiseDocumentsChanged()
                 DoCommand("Refresh")
             Else
                 If String.IsNullOrEmpty(error_message) = False Then
@@ -383,6 +384,7 @@ Public Class ActionController
             For Each viewdoc In CustomDocuments
                 ActionDocumentBO.Delete(viewdoc.procedure_id, viewdoc.action_id, viewdoc.dd_document_id)
             Next
+            DocumentChanges.RaiseDocumentsChanged()
             DoCommand("Refresh")
         End If
 

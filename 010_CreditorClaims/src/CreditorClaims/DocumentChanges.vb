@@ -10,6 +10,11 @@ Public Class DocumentChanges
 
     Public Shared Event DocumentsChangeEvent As System.Action
 
+    ''' <summary>Tells the open lists that templates were linked to an action, unlinked or deleted.</summary>
+    Public Shared Sub RaiseDocumentsChanged()
+        RaiseEvent DocumentsChangeEvent()
+    End Sub
+
     Public Sub New()
         FlowDirection = FlowDirection.TopDown
         WrapContents = False

@@ -33,6 +33,8 @@ Public Class ProcedureTemplateForm
         buttons.Controls.AddRange({previous, [next]})
         Controls.Add(m_PanelNavigate)
         Controls.Add(buttons)
+        ' As the template list does: the navigator opens a new window once this one is closed.
+        AddHandler Closed, Sub() SectionNavigator.Instance._listWindow = Nothing
     End Sub
 
     Public Property Controller As IController Implements IView.Controller

@@ -5,7 +5,8 @@ Imports GALRIRIX.GARTARO.Reports
 Namespace CreditorClaims
 ''' <summary>
 ''' The controller of the template list form: its toolbar (filters, refresh, editing a template in
-''' MS Word, the grouping combo), the grouping of the grid and the filter the templates are read by.
+''' MS Word, the user's own templates made, renamed, cloned and deleted, the grouping combo), the
+''' grouping of the grid and the filter the templates are read by.
 ''' </summary>
 Public Class TemplateController
     Inherits BaseController
@@ -19,7 +20,8 @@ Public Class TemplateController
     End Class
 
     Public maxGroup() As Action = New Action() {New ProcedureFilters.FilterActions()._rootAction, TemplateActions.ActionDefinitions.RefreshAction,
-        TemplateActions.ActionDefinitions.EditTemplateAction, Commands.GroupByMenu}
+        TemplateActions.ActionDefinitions.EditTemplateAction, TemplateActions.ActionDefinitions.NewTemplateAction, TemplateActions.ActionDefinitions.TemplatePropertiesAction,
+        TemplateActions.ActionDefinitions.CloneTemplateAction, TemplateActions.ActionDefinitions.DeleteTemplateAction, Commands.GroupByMenu}
 
     Public Sub New(ByVal view As IView)
         MyBase.New(view)
@@ -42,7 +44,14 @@ Public Class TemplateController
     End Function
 
     Public Overrides Function EnabledCommand(ByVal command As String) As Boolean
-        If command = TemplateActions.ActionNames.EditTemplate Then Return State.CurrentTemplate IsNot Nothing
+        Dim current = State.CurrentTemplate
+        Select Case command
+            Case TemplateActions.ActionNames.EditTemplate : Return current IsNot Nothing
+            ' The grid's "Клонируемый" column.
+            Case TemplateActions.ActionNames.CloneTemplate : Return current IsNot Nothing AndAlso Not current.IseditableNull AndAlso current.editable
+            Case TemplateActions.ActionNames.TemplateProperties, TemplateActions.ActionNames.DeleteTemplate
+                Return current IsNot Nothing AndAlso Not current.IscustomdocNull AndAlso current.customdoc
+        End Select
         Return True
     End Function
 
@@ -63,6 +72,21 @@ Public Class TemplateController
                     Form.PopulateGrid()
                 Case TemplateActions.ActionNames.EditTemplate
                     If State.CurrentTemplate IsNot Nothing Then GALRIRIX.ReportLib.MSWordEditor.EditTemplate(TemplatesFM.FullTemplateFileName(State.CurrentTemplate.template, State.CurrentTemplate.customdoc))
+                Case TemplateActions.ActionNames.NewTemplate
+                    ShowTemplateForm(New TemplateDocumentForm.Parameters(Nothing, TemplateDocumentForm.OpenMode.NewTemplate, ""))
+                Case TemplateActions.ActionNames.CloneTemplate
+                    If EnabledCommand(command) Then ShowTemplateForm(New TemplateDocumentForm.Parameters(State.CurrentTemplate, TemplateDocumentForm.OpenMode.CloneTemplate, State.CurrentTemplate.documentname))
+                Case TemplateActions.ActionNames.TemplateProperties
+                    If EnabledCommand(command) Then ShowTemplateForm(New TemplateDocumentForm.Parameters(State.CurrentTemplate, TemplateDocumentForm.OpenMode.TemplateProperties, State.CurrentTemplate.documentname))
+                Case TemplateActions.ActionNames.DeleteTemplate
+                    If EnabledCommand(command) AndAlso GALRIRIX.GARTARO.Common.Alert.YesNo(Form, "Удалить шаблон «" & State.CurrentTemplate.documentname & "»?") Then
+                        Dim template = State.CurrentTemplate
+                        GALRIRIX.GARTARO.Data.BO.DocumentBO.DeleteCustom(template.document_id)
+                        If IO.File.Exists(TemplatesFM.FullTemplateFileName(template.template)) Then TemplatesFM.RemoveTemplate(template.template)
+                        State.CurrentTemplate = Nothing
+                        DocumentChanges.RaiseDocumentsChanged()
+                        Form.PopulateGrid()
+                    End If
                 Case "AllFilter", "SystemDocumentFilter", "UserDocumentFilter", "UnlinkedDocumentFilter"
                     State.CurrentFilter = command
                     Form.PopulateGrid()
@@ -75,6 +99,18 @@ Public Class TemplateController
         Catch ex As Exception
             GALRIRIX.GARTARO.Common.Alert.ShowErrorBox(ex)
         End Try
+    End Sub
+
+    ''' <summary>The template's dialog; on OK the list is read again and a new template opened in Word when asked.</summary>
+    Private Sub ShowTemplateForm(ByVal parameters As TemplateDocumentForm.Parameters)
+        Using dialog As New TemplateDocumentForm(parameters)
+            If dialog.ShowDialog(Form) <> DialogResult.OK Then Return
+            Form.PopulateGrid()
+            If dialog.IsOpenDocument Then
+                Dim row = GALRIRIX.GARTARO.Data.BO.DocumentGroupValuesBO.GetRowByDocumentId(dialog.DocumentID)
+                If row IsNot Nothing Then ActionController.EditTemplate(row)
+            End If
+        End Using
     End Sub
 End Class
 End Namespace

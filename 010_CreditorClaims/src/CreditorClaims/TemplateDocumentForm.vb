@@ -6,16 +6,19 @@ Imports GALRIRIX.GARTARO.Reports
 Namespace CreditorClaims
 ''' <summary>
 ''' Makes a template of the user's own: its name and file (the empty template or a Word file the
-''' user loads). On OK DocumentID is the new template and IsOpenDocument whether to edit it now.
+''' user loads, or a copy of the base template's file when cloning); or renames one (its properties).
+''' On OK DocumentID is the template and IsOpenDocument whether to edit it now.
 ''' </summary>
 Public Class TemplateDocumentForm
     Inherits Form
 
     Public Enum OpenMode
         NewTemplate
+        CloneTemplate
+        TemplateProperties
     End Enum
 
-    ''' <summary>The template the new one goes beside (its group; Nothing: none), the mode and the name offered.</summary>
+    ''' <summary>The template the new one goes beside (its group; Nothing: none), is cloned from or renamed; the mode and the name offered.</summary>
     Public Class Parameters
         Public ReadOnly BaseTemplate As DocumentGroupValuesDS.DocumentGroupValuesRow
         Public ReadOnly Mode As OpenMode
@@ -51,6 +54,13 @@ Public Class TemplateDocumentForm
         AcceptButton = btnOk
         CancelButton = btnCancel
         Text = "Новый шаблон документа"
+        If parameters.Mode <> OpenMode.NewTemplate Then _fromFile.Visible = False
+        If parameters.Mode = OpenMode.CloneTemplate Then Text = "Клонирование шаблона"
+        If parameters.Mode = OpenMode.TemplateProperties Then
+            Text = "Свойства шаблона"
+            _openDocument.Checked = False
+            _openDocument.Visible = False
+        End If
         FormBorderStyle = FormBorderStyle.FixedDialog
         MaximizeBox = False
         MinimizeBox = False
@@ -64,10 +74,25 @@ Public Class TemplateDocumentForm
             Alert.Warning(Me, "Укажите название шаблона.")
             Return
         End If
-        Dim template As String = If(_fromFile.Checked, TemplatesFM.LoadTemplate(name), TemplatesFM.CreateNewTemplateFile(name))
+        Dim base = _parameters.BaseTemplate
+        If _parameters.Mode = OpenMode.TemplateProperties Then
+            Dim document = DocumentBO.GetById(base.document_id)
+            document.Document(0).name = name
+            DocumentBO.Update(document)
+            DocumentID = base.document_id
+            DialogResult = DialogResult.OK
+            Return
+        End If
+        Dim template As String
+        If _parameters.Mode = OpenMode.CloneTemplate Then
+            template = TemplatesFM.CloneTemplate(name, base)
+        Else
+            template = If(_fromFile.Checked, TemplatesFM.LoadTemplate(name), TemplatesFM.CreateNewTemplateFile(name))
+        End If
         If String.IsNullOrEmpty(template) Then Return
         DocumentID = DocumentBO.InsertCustom(name, template)
-        If _parameters.BaseTemplate IsNot Nothing AndAlso Not _parameters.BaseTemplate.Isdocumentgroup_idNull Then DocumentGroupValuesBO.Insert(DocumentID, _parameters.BaseTemplate.documentgroup_id)
+        ' The template lists read templates by their group rows: one without a base goes into no category (Guid.Empty).
+        DocumentGroupValuesBO.Insert(DocumentID, If(base IsNot Nothing AndAlso Not base.Isdocumentgroup_idNull, base.documentgroup_id, Guid.Empty))
         DialogResult = DialogResult.OK
     End Sub
 End Class

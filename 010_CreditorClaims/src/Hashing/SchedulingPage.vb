@@ -670,7 +670,7 @@ Namespace Hashing
                         Case Else
                             If Not appointmentRow.Ismanproc_idNull AndAlso appointmentRow.manproc_id <> Guid.Empty Then
                                 Dim logsController As LogsController = New LogsController()
-                                logsController.AddLogsToRow(appointmentRow, BuildDeletedMessage(appointmentRow, GartaroState.CurrentUser2), "Удалена запись", GartaroState.CurrentUser2.Id, appointmentDS.Appointments.Item(0).manproc_id)
+                                logsController.AddLogsToRow(appointmentRow, "Удалена запись", BuildDeletedMessage(appointmentRow, GartaroState.CurrentUser2), GartaroState.CurrentUser2.Id, appointmentDS.Appointments.Item(0).manproc_id)
                                 logsController.SaveLogsToDB(Nothing)
                             End If
                     End Select

@@ -76,6 +76,17 @@ Namespace GALRIRIX.GARTARO.Data.BO
             End Try
         End Function
 
+        ''' <summary>Deletes a template of the user's own (only such) with its groups and its links to actions.</summary>
+        Public Shared Sub DeleteCustom(ByVal documentId As Guid)
+            Try
+                DataAccess.Execute("WITH D AS (DELETE FROM Document WHERE document_id = @p0 AND custom RETURNING document_id), " &
+                                   "G AS (DELETE FROM DocumentGroupValues WHERE document_id IN (SELECT document_id FROM D)) " &
+                                   "DELETE FROM ActionDocument WHERE document_id IN (SELECT document_id FROM D)", Nothing, documentId)
+            Catch ex As Exception
+                Throw New BOException("Ошибка при удалении шаблона документа", ex)
+            End Try
+        End Sub
+
     End Class
 
 End Namespace

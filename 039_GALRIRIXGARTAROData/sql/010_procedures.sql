@@ -65,6 +65,8 @@ CREATE TABLE IF NOT EXISTS ManagerProcedure (
     close_date timestamp,
     PRIMARY KEY (manproc_id)
 );
+-- The screens read the closed flag of every procedure unguarded (the action log's list of procedures).
+ALTER TABLE ManagerProcedure ALTER COLUMN closed SET DEFAULT false;
 
 CREATE TABLE IF NOT EXISTS ManagerProcedureTeam (
     team_id uuid,

@@ -68,8 +68,8 @@ Namespace GALRIRIX.GARTARO.Data.BO
         Public Shared Function InsertCustom(ByVal name As String, ByVal template As String) As Guid
             Dim documentId As Guid = Guid.NewGuid()
             Try
-                DataAccess.Execute("INSERT INTO Document (document_id, type, name, template, copy_file, add_reports, custom, extend, onblank, excluded) " &
-                                   "VALUES (@p0, 0, @p1, @p2, false, false, true, 'word', false, false)", Nothing, documentId, name, template)
+                DataAccess.Execute("INSERT INTO Document (document_id, type, name, template, copy_file, add_reports, mail_type, custom, extend, onblank, excluded) " &
+                                   "VALUES (@p0, 0, @p1, @p2, false, false, 0, true, 'word', false, false)", Nothing, documentId, name, template)
                 Return documentId
             Catch ex As Exception
                 Throw New BOException("Ошибка при сохранении шаблона документа", ex)

@@ -19,7 +19,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
                                              Optional ByVal trans As IDbTransaction = Nothing) As LogsDS
             Try
                 Dim args As New List(Of Object)
-                Dim sql = "SELECT L.*, U.login AS _user_name, " & ProcedureNameSql & " AS _procedure_name" & FromSql & WhereSql(filter, args) &
+                Dim sql = "SELECT L.*, COALESCE(U.login, '') AS _user_name, " & ProcedureNameSql & " AS _procedure_name" & FromSql & WhereSql(filter, args) &
                           " ORDER BY " & OrderSql(filter) & " LIMIT @p" & args.Count & " OFFSET @p" & (args.Count + 1)
                 args.Add(rowsPerPage)
                 args.Add(Math.Max(pageNum - 1, 0) * rowsPerPage)

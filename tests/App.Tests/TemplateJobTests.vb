@@ -1,0 +1,180 @@
+Imports System.Windows.Forms
+Imports CreditorClaims
+Imports GALRIRIX.GARTARO.Common
+Imports GALRIRIX.GARTARO.Data
+Imports GALRIRIX.GARTARO.Data.BO
+
+' The windows of these tests (and of the other classes' window tests) are closed by timers that
+' close every open window, so the classes run one after another.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+' The jobs of the documents and actions section (ActionController's dialogs), the template list
+' and the action log: a template of the user's own made, listed, cloned and deleted,
+' a document generated from it, the work plan, a deleted task found in the log.
+Public Class TemplateJobTests
+    Implements IClassFixture(Of DatabaseFixture)
+
+    Private ReadOnly _managerId As Guid = Guid.NewGuid()
+    Private ReadOnly _procedureId As Guid = Guid.NewGuid()
+    Private ReadOnly _actionId As Guid = Guid.NewGuid()
+    Private ReadOnly _deptorId As Guid = Guid.NewGuid()
+    Private ReadOnly _manProcId As Guid
+
+    Public Sub New(ByVal fixture As DatabaseFixture)
+        DataAccess.Execute("INSERT INTO Manager (manager_id, lastname, firstname, middlename, sex) VALUES (@p0, 'Сидоров', 'Олег', 'Ильич', TRUE)", Nothing, _managerId)
+        DataAccess.Execute("INSERT INTO ProcedureList (procedure_id, name, shortname) VALUES (@p0, @p1, 'КП')", Nothing, _procedureId, "Процедура " & _procedureId.ToString("N"))
+        DataAccess.Execute("INSERT INTO ActionList (action_id, procedure_id, name, priority) VALUES (@p0, @p1, 'Инвентаризация', 1)", Nothing, _actionId, _procedureId)
+        _manProcId = NewProcedure(_deptorId)
+        GartaroState.Manager_ID = _managerId
+        Dim userId = Guid.NewGuid()
+        DataAccess.Execute("INSERT INTO UserList (user_id, login, accesslevel) VALUES (@p0, @p1, 1)", Nothing, userId, "tpl-" & userId.ToString("N"))
+        GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = userId}
+    End Sub
+
+    Private Function NewProcedure(ByVal deptorId As Guid) As Guid
+        Dim manProcId = Guid.NewGuid()
+        DataAccess.Execute("INSERT INTO Deptor (deptor_id, name, sex) VALUES (@p0, @p1, 0)", Nothing, deptorId, "ООО Должник " & deptorId.ToString("N"))
+        DataAccess.Execute("INSERT INTO ManagerProcedure (manproc_id, manager_id, deptor_id, procedure_id, closed) VALUES (@p0, @p1, @p2, @p3, FALSE)", Nothing, manProcId, _managerId, deptorId, _procedureId)
+        Return manProcId
+    End Function
+
+    Private Shared Sub Fill(ByVal dialog As Form, ByVal name As String)
+        dialog.Controls.OfType(Of TextBox)().First().Text = name
+        dialog.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
+    End Sub
+
+    Private Shared Function TemplateFile(ByVal documentId As Guid) As String
+        Return GALRIRIX.GARTARO.Reports.TemplatesFM.FullTemplateFileName(DocumentBO.GetRowById(documentId).template)
+    End Function
+
+    ''' <summary>
+    ''' "Создать шаблон" of the action section as ActionController.CreateCustomDocument runs it (the
+    ''' section controllers can't be made under Mono: their constructor reaches the main window's
+    ''' WPF): the dialog, then the new template linked to the current action.
+    ''' </summary>
+    Private Function MakeTemplate(ByVal name As String) As Guid
+        Using dialog As New TemplateDocumentForm(New TemplateDocumentForm.Parameters(Nothing, TemplateDocumentForm.OpenMode.NewTemplate, ""))
+            Dim result As DialogResult
+            ProcedureJobTests.ClosingWindows(Sub() result = dialog.ShowDialog(), Sub(f) If f Is dialog Then Fill(f, name))
+            Assert.Equal(DialogResult.OK, result)
+            Assert.True(dialog.IsOpenDocument)
+            Dim message As String = Nothing
+            Assert.True(ActionDocumentBO.AddDocumentToAction(_procedureId, _actionId, dialog.DocumentID, message))
+            Return dialog.DocumentID
+        End Using
+    End Function
+
+    ' "Создать шаблон" of the action section: the template of the user's own starts as the empty
+    ' template, is linked to the action and has a group row (so it opens for editing and is listed);
+    ' the template list shows it, clones it into a template of its own file and deletes the clone.
+    <Fact>
+    Public Sub CustomTemplateIsMadeListedClonedAndDeleted()
+        Dim name = "Мой шаблон " & _actionId.ToString("N")
+        Dim documentId = MakeTemplate(name)
+        Assert.True(DocumentBO.GetRowById(documentId).custom)
+        ' The row the controller opens the template for editing by, and the file it opens.
+        Dim row = DocumentGroupValuesBO.GetRowByDocumentId(documentId)
+        Assert.True(File.Exists(GALRIRIX.GARTARO.Reports.TemplatesFM.FullTemplateFileName(row.template, True)))
+        Assert.Equal({documentId}, ActionDocumentBO.GetByAction(_procedureId, _actionId).ActionDocument.Select(Function(r) r.document_id))
+
+        ProcedureJobTests.ClosingWindows(Sub() SectionNavigator.Instance.ShowDetailWindow())
+        Dim list = Application.OpenForms.OfType(Of TemplateListForm)().Single()
+        Try
+            Dim grid = list.Controls.Find("BaseXceedListControl1", True).OfType(Of GALRIRIX.GARTARO.UIBase.BaseXceedListControl)().Single().Grid
+            Dim rows = Function() grid.DataRows.Cast(Of Xceed.Grid.DataRow)().Where(Function(r) r.Cells("documentname").Value.ToString().StartsWith(name)).ToList()
+            grid.CurrentRow = rows().Single()
+            Assert.True(list.Controller.EnabledCommand(TemplateActions.ActionNames.EditTemplate))
+            Assert.True(list.Controller.EnabledCommand(TemplateActions.ActionNames.DeleteTemplate))
+            ProcedureJobTests.ClosingWindows(Sub() list.Controller.DoCommand(TemplateActions.ActionNames.CloneTemplate),
+                                             Sub(f) If TypeOf f Is TemplateDocumentForm Then Fill(f, name & " копия"))
+            Dim clone = DocumentBO.GetByName(name & " копия").Document.Single()
+            Assert.True(clone.custom)
+            Assert.NotEqual(TemplateFile(documentId), TemplateFile(clone.document_id))
+            Assert.True(File.Exists(TemplateFile(clone.document_id)))
+            Assert.Equal(2, rows().Count)
+
+            Dim cloneFile = TemplateFile(clone.document_id)
+            grid.CurrentRow = rows().Single(Function(r) r.Cells("documentname").Value.ToString().EndsWith("копия"))
+            ProcedureJobTests.ClosingWindows(Sub() list.Controller.DoCommand(TemplateActions.ActionNames.DeleteTemplate), Sub(box) box.DialogResult = DialogResult.Yes)
+            Assert.Empty(DocumentBO.GetByName(name & " копия").Document)
+            Assert.False(File.Exists(cloneFile))
+            Assert.Single(rows())
+        Finally
+            list.Close()
+        End Try
+    End Sub
+
+    ' A document of the action generated from the user's template: the merge field written into the
+    ' template's file is filled with the debtor's name.
+    <Fact>
+    Public Sub DocumentIsGeneratedFromTheCustomTemplate()
+        Dim documentId = MakeTemplate("Письмо " & _actionId.ToString("N"))
+        File.WriteAllText(TemplateFile(documentId), "<html><body><p>Должник: " &
+            "<!--[if supportFields]><span style='mso-element:field-begin'></span> MERGEFIELD ПАУ.ПРЕДПРИЯТИЕ.Наименование \* MERGEFORMAT <span style='mso-element:field-separator'></span><![endif]-->" &
+            "«Должник»<!--[if supportFields]><span style='mso-element:field-end'></span><![endif]--></p></body></html>")
+        DataAccess.Execute("INSERT INTO Params (param_id, name, datasource, dataname, type, visible) SELECT @p0, 'Наименование должника', 'Deptor', 'name', 1, TRUE " &
+                           "WHERE NOT EXISTS (SELECT 1 FROM Params WHERE param_id = @p0)", Nothing, Util.ConvertLongToGuid(28))
+        GALRIRIX.ReportLib.Config.TheInstance.AppPrefix = "ПАУ" ' as StartupModule.InitReportLib sets them
+        GALRIRIX.ReportLib.Config.TheInstance.TplCustomDir = Settings.Instance.UserTemplateFolder
+        GALRIRIX.ReportLib.Config.TheInstance.TmpDir = Settings.Instance.TempFolder
+        GALRIRIX.GARTARO.Reports.Documents.TheInstance.Init()
+        Dim generator As New GALRIRIX.GARTARO.Reports.DocumentGenerator(documentId, _manProcId, _managerId, _procedureId, _deptorId, _actionId, Guid.Empty, False, False)
+        generator.PrepareParameters(documentId)
+        Dim cache As New InternalDS()
+        cache.Merge(generator.Params)
+        Dim archiveId = GALRIRIX.GARTARO.Reports.BO.GenerationBO.GenerateDocument(_actionId, documentId, generator, Date.Today, cache.Props, False, Guid.Empty, "", False, "")
+        Dim archived = DataAccess.Fill(New DataTable(), "SELECT * FROM DocumentArchive WHERE row_id = @p0", Nothing, archiveId).Rows.Cast(Of DataRow)().Single()
+        Dim content = Text.Encoding.UTF8.GetString(ZippedData.Extract(CType(archived("document"), Byte())))
+        Assert.Contains("Должник: ООО Должник " & _deptorId.ToString("N"), Net.WebUtility.HtmlDecode(content))
+    End Sub
+
+    ' "Создать мероприятие" in one procedure: its action with a deadline gets its task in the
+    ' scheduler; the work plan of another procedure of the same type doesn't list it.
+    <Fact>
+    Public Sub CustomActionStaysInItsProcedure()
+        Dim otherDeptor = Guid.NewGuid()
+        Dim otherManProc = NewProcedure(otherDeptor)
+        Dim deadline = Date.Today.AddDays(20)
+        Dim name = "Своё мероприятие " & otherDeptor.ToString("N")
+        ' ActionController.CreateAction's dialog.
+        Using dialog As New ProcedureAddDocument("ActionSection", _procedureId, otherDeptor, Guid.Empty, True)
+            ProcedureJobTests.ClosingWindows(Sub() dialog.ShowDialog(),
+                                             Sub(f)
+                                                 If f Is dialog Then
+                                                     Dim picker = f.Controls.OfType(Of DateTimePicker)().Single()
+                                                     picker.Checked = True
+                                                     picker.Value = deadline
+                                                     Fill(f, name)
+                                                 End If
+                                             End Sub)
+        End Using
+        Dim plan = Function(deptorId As Guid) ViewMngProcActionBO.GetById(_managerId, _procedureId, deptorId).ViewMngProcAction.Select(Function(r) r.a_name).ToList()
+        Assert.Equal({"Инвентаризация", name}.OrderBy(Function(s) s), plan(otherDeptor).OrderBy(Function(s) s))
+        Assert.Equal({"Инвентаризация"}, plan(_deptorId))
+        Dim actionId = ActionBO.GetByProcedureId(_procedureId, Nothing).Action.Single(Function(a) a.name = name).action_id
+        Dim task = DataAccess.Fill(New DataTable(), "SELECT * FROM Appointments WHERE manproc_id = @p0 AND ref_id = @p1", Nothing, otherManProc, actionId).Rows.Cast(Of DataRow)().Single()
+        Assert.Equal(deadline, CDate(task("appointment_date")))
+    End Sub
+
+    ' A task of the procedure deleted in the scheduler: the action log finds its entry by the
+    ' event "Удалена запись", with the task's description.
+    <Fact>
+    Public Sub DeletedTaskIsFoundInTheLogByItsEvent()
+        Dim appointmentId = Guid.NewGuid()
+        DataAccess.Execute("INSERT INTO Appointments (appointment_id, manproc_id, type, short_description, appointment_date) VALUES (@p0, @p1, 0, 'Собрание кредиторов', @p2)", Nothing, appointmentId, _manProcId, Date.Today)
+        Using page As New Hashing.SchedulingPage()
+            page.DeleteTask("{""id"":""" & appointmentId.ToString() & """}")
+        End Using
+        ' The log window's filter as its button sets it from the event and procedure chosen (the
+        ' button's handler can't run under Mono: MaskedTextBox.ValidateText isn't implemented there).
+        Dim filter As New GARTARO.Domain.UserActionLogFilter With {.ActEvent = "Удалена запись", .ProcedureName = "ООО Должник " & _deptorId.ToString("N") & " КП"}
+        Using log As New ActionLogForm()
+            Assert.Contains(filter.ProcedureName, CType(log.Controls.Find("cmbProcedure", True).Single(), ComboBox).Items.Cast(Of String)())
+            Assert.Contains(filter.ActEvent, CType(log.Controls.Find("cmbTypeAction", True).Single(), ComboBox).Items.Cast(Of String)())
+        End Using
+        Dim entries = LogsBO.GetLogsByPage(1, 10, filter).Logs
+        Assert.Equal("Задача ""Собрание кредиторов"" удалена", entries.Single().description)
+        Assert.Equal("Планирование", entries.Single().name_section)
+    End Sub
+
+End Class

@@ -76,7 +76,8 @@ namespace Microsoft.Office.Interop.Word
 		public void PrintOut()
 		{
 			string file = System.IO.Path.Combine(System.IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".txt");
-			File.WriteAllText(file, Plain(Content), new UTF8Encoding(false));
+			// Word's paragraph and cell marks as lines and tabs (CUPS takes text with bare CRs for binary).
+			File.WriteAllText(file, Plain(Content).Replace("\r\u0007", "\t").Replace("\r\n", "\n").Replace('\r', '\n'), new UTF8Encoding(false));
 			try
 			{
 				string printer = _app.WordBasic.Printer;

@@ -177,4 +177,27 @@ Public Class TemplateJobTests
         Assert.Equal("Планирование", entries.Single().name_section)
     End Sub
 
+    ' A document printed through Word (ComBO.PrintHtmlWordDocument, without the printer dialog)
+    ' reaches the default printer: the PDF printer scripts/printer.sh sets up writes it to ~/PDF.
+    <Fact>
+    Public Sub DocumentIsPrintedOnTheDefaultPrinter()
+        Dim name = "letter" & _actionId.ToString("N")
+        Dim html = Path.Combine(Path.GetTempPath(), name & ".html")
+        File.WriteAllText(html, "<html><body><p>Уведомление кредитору</p></body></html>")
+        Dim seen As New List(Of String)
+        ProcedureJobTests.ClosingWindows(Sub() GALRIRIX.GARTARO.Reports.BO.ComBO.PrintHtmlWordDocument(html, Nothing, False), Sub(f) seen.Add(f.Text))
+        Assert.Empty(seen)
+        Dim folder = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF")
+        Dim printed As String() = {}
+        For i = 1 To 40
+            If Directory.Exists(folder) Then printed = Directory.GetFiles(folder, name & "*.pdf")
+            If printed.Length > 0 Then Exit For
+            Threading.Thread.Sleep(250)
+        Next
+        Assert.Single(printed)
+        File.Delete(printed(0))
+        File.Delete(html)
+        File.Delete(Path.ChangeExtension(html, ".doc"))
+    End Sub
+
 End Class

@@ -200,4 +200,18 @@ Public Class TemplateJobTests
         File.Delete(Path.ChangeExtension(html, ".doc"))
     End Sub
 
+    ' The menu's action templates (Service.ActionTemplate hands on to the navigator) show the
+    ' actions of the chosen procedure's type, and open again once their window was closed.
+    <Fact>
+    Public Sub ActionTemplatesOpenAgainAfterClosing()
+        Dim view = GALRIRIX.GARTARO.UIBase.GARTAROBaseController.Instance.View
+        view.State = New GartaroState(view) With {.ProcedureID = _procedureId}
+        For Each attempt In {1, 2}
+            ProcedureJobTests.ClosingWindows(Sub() SectionNavigator.Instance.ShowListWindow())
+            Dim window = Application.OpenForms.OfType(Of ProcedureTemplateForm)().Single()
+            Assert.StartsWith("Инвентаризация", window.Controls.OfType(Of Control)().SelectMany(Function(c) c.Controls.OfType(Of TextBox)()).First().Text)
+            window.Close()
+        Next
+    End Sub
+
 End Class

@@ -66,7 +66,8 @@ Public Class TemplateJobTests
 
     ' "Создать шаблон" of the action section: the template of the user's own starts as the empty
     ' template, is linked to the action and has a group row (so it opens for editing and is listed);
-    ' the template list shows it, clones it into a template of its own file and deletes the clone.
+    ' the template list shows it, clones it into a template of its own file, deletes the clone and
+    ' renames the template (its properties).
     <Fact>
     Public Sub CustomTemplateIsMadeListedClonedAndDeleted()
         Dim name = "Мой шаблон " & _actionId.ToString("N")
@@ -99,6 +100,12 @@ Public Class TemplateJobTests
             Assert.Empty(DocumentBO.GetByName(name & " копия").Document)
             Assert.False(File.Exists(cloneFile))
             Assert.Single(rows())
+
+            grid.CurrentRow = rows().Single()
+            ProcedureJobTests.ClosingWindows(Sub() list.Controller.DoCommand(TemplateActions.ActionNames.TemplateProperties),
+                                             Sub(f) If TypeOf f Is TemplateDocumentForm Then Fill(f, name & " (письмо)"))
+            Assert.Equal(name & " (письмо)", DocumentBO.GetNameById(documentId))
+            Assert.Equal(name & " (письмо)", rows().Single().Cells("documentname").Value)
         Finally
             list.Close()
         End Try

@@ -22,8 +22,8 @@ Public Class TemplateJobTests
 
     Public Sub New(ByVal fixture As DatabaseFixture)
         DataAccess.Execute("INSERT INTO Manager (manager_id, lastname, firstname, middlename, sex) VALUES (@p0, 'Сидоров', 'Олег', 'Ильич', TRUE)", Nothing, _managerId)
-        DataAccess.Execute("INSERT INTO ProcedureList (procedure_id, name, shortname) VALUES (@p0, @p1, 'КП')", Nothing, _procedureId, "Процедура " & _procedureId.ToString("N"))
-        DataAccess.Execute("INSERT INTO ActionList (action_id, procedure_id, name, priority) VALUES (@p0, @p1, 'Инвентаризация', 1)", Nothing, _actionId, _procedureId)
+        DataAccess.Execute("INSERT INTO ProcedureList (procedure_id, name, shortname, managertitle) VALUES (@p0, @p1, 'КП', 'Конкурсный управляющий')", Nothing, _procedureId, "Процедура " & _procedureId.ToString("N"))
+        DataAccess.Execute("INSERT INTO ActionList (action_id, procedure_id, name, description, priority) VALUES (@p0, @p1, 'Инвентаризация', 'Провести инвентаризацию имущества', 1)", Nothing, _actionId, _procedureId)
         _manProcId = NewProcedure(_deptorId)
         GartaroState.Manager_ID = _managerId
         Dim userId = Guid.NewGuid()
@@ -33,8 +33,11 @@ Public Class TemplateJobTests
 
     Private Function NewProcedure(ByVal deptorId As Guid) As Guid
         Dim manProcId = Guid.NewGuid()
-        DataAccess.Execute("INSERT INTO Deptor (deptor_id, name, sex) VALUES (@p0, @p1, 0)", Nothing, deptorId, "ООО Должник " & deptorId.ToString("N"))
-        DataAccess.Execute("INSERT INTO ManagerProcedure (manproc_id, manager_id, deptor_id, procedure_id, closed) VALUES (@p0, @p1, @p2, @p3, FALSE)", Nothing, manProcId, _managerId, deptorId, _procedureId)
+        Dim courtId = Guid.NewGuid()
+        DataAccess.Execute("INSERT INTO Contact (contact_id, lastname) VALUES (@p0, 'Арбитражный суд Тверской области')", Nothing, courtId)
+        DataAccess.Execute("INSERT INTO Deptor (deptor_id, name, sex, post_index, region1, city, a_address) VALUES (@p0, @p1, 0, '170100', 'Тверская обл.', 'г. Тверь', 'ул. Мира, 1')", Nothing, deptorId, "ООО Должник " & deptorId.ToString("N"))
+        DataAccess.Execute("INSERT INTO ManagerProcedure (manproc_id, manager_id, deptor_id, procedure_id, closed, contact_id, procedure_finish) VALUES (@p0, @p1, @p2, @p3, FALSE, @p4, @p5)",
+                           Nothing, manProcId, _managerId, deptorId, _procedureId, courtId, New Date(2026, 6, 1))
         Return manProcId
     End Function
 
@@ -136,7 +139,8 @@ Public Class TemplateJobTests
     End Sub
 
     ' "Создать мероприятие" in one procedure: its action with a deadline gets its task in the
-    ' scheduler; the work plan of another procedure of the same type doesn't list it.
+    ' scheduler; the work plan ("Печать плана работ", printed from the section's rows) of another
+    ' procedure of the same type doesn't list it.
     <Fact>
     Public Sub CustomActionStaysInItsProcedure()
         Dim otherDeptor = Guid.NewGuid()
@@ -155,9 +159,19 @@ Public Class TemplateJobTests
                                                  End If
                                              End Sub)
         End Using
-        Dim plan = Function(deptorId As Guid) ViewMngProcActionBO.GetById(_managerId, _procedureId, deptorId).ViewMngProcAction.Select(Function(r) r.a_name).ToList()
-        Assert.Equal({"Инвентаризация", name}.OrderBy(Function(s) s), plan(otherDeptor).OrderBy(Function(s) s))
-        Assert.Equal({"Инвентаризация"}, plan(_deptorId))
+        Dim plan = Function(manProcId As Guid) As String
+                       Dim folder = Settings.Instance.TempFolder
+                       Dim before = Directory.GetFiles(folder, "ActionPlan_*.html")
+                       ProcedureJobTests.ClosingWindows(Sub() GALRIRIX.GARTARO.Reports.BO.ReportBO.PrintActionPlan(ViewDocumentsBO.GetByManProcId(manProcId, ActionGridViewState.AddTemplateRowName).ViewDocuments))
+                       Return File.ReadAllText(Directory.GetFiles(folder, "ActionPlan_*.html").Except(before).Single())
+                   End Function
+        Dim otherPlan = plan(otherManProc)
+        Assert.Contains("Провести инвентаризацию имущества", otherPlan)
+        Assert.Contains(name, otherPlan)
+        Assert.Contains(deadline.ToString("dd.MM.yyyy"), otherPlan)
+        Dim ownPlan = plan(_manProcId)
+        Assert.Contains("Провести инвентаризацию имущества", ownPlan)
+        Assert.DoesNotContain(name, ownPlan)
         Dim actionId = ActionBO.GetByProcedureId(_procedureId, Nothing).Action.Single(Function(a) a.name = name).action_id
         Dim task = DataAccess.Fill(New DataTable(), "SELECT * FROM Appointments WHERE manproc_id = @p0 AND ref_id = @p1", Nothing, otherManProc, actionId).Rows.Cast(Of DataRow)().Single()
         Assert.Equal(deadline, CDate(task("appointment_date")))

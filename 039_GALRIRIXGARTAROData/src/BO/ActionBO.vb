@@ -39,8 +39,9 @@ Namespace GALRIRIX.GARTARO.Data.BO
         Public Shared Function InsertCustom(ByVal procedureId As Guid, ByVal manProcId As Guid, ByVal name As String, ByVal plannedDate As DateTime?) As Guid
             Dim actionId As Guid = Guid.NewGuid()
             Try
-                DataAccess.Execute("INSERT INTO ActionList (action_id, procedure_id, name, priority, type, custom) " &
-                                   "SELECT @p0, @p1, @p2, COALESCE(MAX(priority), 0) + 1, 0, true FROM ActionList WHERE procedure_id = @p1", Nothing, actionId, procedureId, name)
+                ' The name is its description too: the work plan prints an action by its description.
+                DataAccess.Execute("INSERT INTO ActionList (action_id, procedure_id, name, description, priority, type, custom) " &
+                                   "SELECT @p0, @p1, @p2, @p2, COALESCE(MAX(priority), 0) + 1, 0, true FROM ActionList WHERE procedure_id = @p1", Nothing, actionId, procedureId, name)
                 DataAccess.Execute("INSERT INTO ActionStatus (manproc_id, action_id, done_action, is_hided, deadline_modified, planned_date) VALUES (@p0, @p1, false, false, @p2, @p3)",
                                    Nothing, manProcId, actionId, plannedDate.HasValue, If(plannedDate.HasValue, CObj(plannedDate.Value), DBNull.Value))
                 Return actionId

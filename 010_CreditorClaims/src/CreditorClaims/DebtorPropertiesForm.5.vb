@@ -37,6 +37,12 @@ Partial Public Class DebtorPropertiesForm
 		Try
 			' check the need to create with exists by name and INN
 			If IsLoaded Then
+				' A new debtor counts against the licence's limit of the manager's debtors.
+				If Not ProcedureSelectionForm.IsCheckLicenzeLimit(DebtorId) Then
+					Alert.Warning(Me, ProcedureSelectionForm.LicenceLimitWarning)
+					Me.DialogResult = DialogResult.None
+					Return
+				End If
 				' check exists by name and INN
 				Dim foundByInn As DeptorDS = DeptorBO.GetByNameByInn(DebtorId, debtorName, txtINN.Text.Trim(), Nothing)
 				' Declining returns before any field is written, so the row stays as loaded.

@@ -279,19 +279,19 @@ Partial Public Class ManagerEditForm
             ' removed for display, and the matching button is checked. Any other login is shown
             ' whole and leaves the buttons as they are.
             If manRow.rsit_login.StartsWith(CStr(rbManager.Tag)) OrElse manRow.rsit_login.StartsWith(CStr(rbCustomer.Tag)) Then
-                tbRsitLogin.Text = Data.DBCommon.StringDBValue(manRow, "rsit_login").Substring(5)
+                tbDordadorLogin.Text = Data.DBCommon.StringDBValue(manRow, "rsit_login").Substring(5)
 
                 rbManager.Checked = manRow.rsit_login.StartsWith(CStr(rbManager.Tag))
                 rbCustomer.Checked = manRow.rsit_login.StartsWith(CStr(rbCustomer.Tag))
             Else
-                tbRsitLogin.Text = Data.DBCommon.StringDBValue(manRow, "rsit_login")
+                tbDordadorLogin.Text = Data.DBCommon.StringDBValue(manRow, "rsit_login")
             End If
         End If
 
         If (manRow.Isrsit_passwordNull OrElse String.IsNullOrEmpty(manRow.rsit_password)) Then
-            tbRsitPassword.Text = String.Empty
+            tbDordadorPassword.Text = String.Empty
         Else
-            tbRsitPassword.Text = Common.Util.DecriptString(Data.DBCommon.StringDBValue(manRow, "rsit_password"))
+            tbDordadorPassword.Text = Common.Util.DecriptString(Data.DBCommon.StringDBValue(manRow, "rsit_password"))
         End If
         tbManagerEfirRegNum.Text = Data.DBCommon.StringDBValue(manRow, "efir_regnum")
 

@@ -100,9 +100,9 @@ Namespace CreditorClaims
 				DBCommon.SetDbValue(manager, "arbitr_pass", arbp, DBCommon.DBTypeEnum.String)
 
 				'Реквезиты новой аналитики
-				Dim rsitLogin = CStr(IIf(rbCustomer.Checked, rbCustomer.Tag, rbManager.Tag)) & tbRsitLogin.Text.Trim()
+				Dim rsitLogin = CStr(IIf(rbCustomer.Checked, rbCustomer.Tag, rbManager.Tag)) & tbDordadorLogin.Text.Trim()
 				DBCommon.SetDbValue(manager, "rsit_login", rsitLogin, DBCommon.DBTypeEnum.String)
-				Dim arr = Util.EncriptString(tbRsitPassword.Text)
+				Dim arr = Util.EncriptString(tbDordadorPassword.Text)
 				DBCommon.SetDbValue(manager, "rsit_password", arr, DBCommon.DBTypeEnum.String)
 
 				DBCommon.SetDbValue(manager, "efir_regnum", tbManagerEfirRegNum.Text, DBCommon.DBTypeEnum.String)

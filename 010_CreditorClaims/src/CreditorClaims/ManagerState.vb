@@ -16,11 +16,11 @@ Public Class ManagerState
         MyBase.New(view)
     End Sub
 
-    ''' <summary>The manager of the current row; Guid.Empty when no row is current.</summary>
+    ''' <summary>The manager of the current row, read from the bound table (the grid keeps only its configured columns); Guid.Empty when no row is current.</summary>
     Public ReadOnly Property ManagerID() As Guid
         Get
             If CurrentRow Is Nothing Then Return Guid.Empty
-            Return DirectCast(CType(CurrentRow, CellRow).Cells("manager_id").Value, Guid)
+            Return CType(CurrentRow.GridControl.DataSource, GALRIRIX.GARTARO.Data.ManagerDS.ManagerDataTable).Item(CurrentRow.Index).manager_id
         End Get
     End Property
 End Class

@@ -22,6 +22,7 @@ Public Class ProcedureCreateForm
     Private ReadOnly txtInn As New TextBox() With {.Width = 160}
     Private ReadOnly txtOgrn As New TextBox() With {.Width = 160}
     Private ReadOnly txtSnils As New TextBox() With {.Width = 160}
+    Private ReadOnly txtAddress As New TextBox() With {.Width = 320}
     Private ReadOnly txtCaseNumber As New TextBox() With {.Width = 160}
     Private ReadOnly txtOrderDate As New TextBox() With {.Width = 160}
     Private ReadOnly txtCourt As New TextBox() With {.Width = 320}
@@ -41,6 +42,7 @@ Public Class ProcedureCreateForm
         txtInn.Text = info.Debtor.Inn
         txtOgrn.Text = info.Debtor.Ogrn
         txtSnils.Text = info.Debtor.Snils
+        If info.Debtor.Address IsNot Nothing Then txtAddress.Text = info.Debtor.Address.AddressString
         txtCaseNumber.Text = info.OrderNumber
         txtOrderDate.Text = info.OrderDate
         txtCourt.Text = info.CourtName
@@ -52,8 +54,8 @@ Public Class ProcedureCreateForm
 
         Dim fields As New TableLayoutPanel() With {.ColumnCount = 2, .AutoSize = True, .Dock = DockStyle.Top}
         If skipExchange Then fields.Controls.Add(New Label() With {.AutoSize = True, .Text = "Данные из картотеки не загружены, заполните сведения о процедуре."}, 0, 0)
-        Dim captions = {"Тип процедуры", "Должник", "Полное наименование", "ИНН", "ОГРН", "СНИЛС", "Номер дела", "Дата судебного акта", "Суд", "Судья", "Следующее заседание"}
-        Dim inputs As Control() = {cmbProcedureType, txtShortName, txtFullName, txtInn, txtOgrn, txtSnils, txtCaseNumber, txtOrderDate, txtCourt, txtJudge, txtNextSession}
+        Dim captions = {"Тип процедуры", "Должник", "Полное наименование", "ИНН", "ОГРН", "СНИЛС", "Адрес", "Номер дела", "Дата судебного акта", "Суд", "Судья", "Следующее заседание"}
+        Dim inputs As Control() = {cmbProcedureType, txtShortName, txtFullName, txtInn, txtOgrn, txtSnils, txtAddress, txtCaseNumber, txtOrderDate, txtCourt, txtJudge, txtNextSession}
         For i = 0 To captions.Length - 1
             fields.Controls.Add(New Label() With {.AutoSize = True, .Text = captions(i)}, 0, i + 1)
             fields.Controls.Add(inputs(i), 1, i + 1)
@@ -91,8 +93,12 @@ Public Class ProcedureCreateForm
             .Debtor.Inn = txtInn.Text.Trim()
             .Debtor.Ogrn = txtOgrn.Text.Trim()
             .Debtor.Snils = txtSnils.Text.Trim()
+            If .Debtor.Address Is Nothing OrElse .Debtor.Address.AddressString <> txtAddress.Text.Trim() Then
+                .Debtor.Address = ProcedureSelectionForm.ParseProcedureAddress(txtAddress.Text.Trim())
+            End If
             .OrderNumber = txtCaseNumber.Text.Trim()
             .OrderDate = txtOrderDate.Text.Trim()
+            If .CourtName <> txtCourt.Text.Trim() Then .CourtID = Guid.Empty
             .CourtName = txtCourt.Text.Trim()
             .JudgeName = txtJudge.Text.Trim()
             .NextSessionDate = txtNextSession.Text.Trim()

@@ -93,6 +93,11 @@ Namespace CreditorClaims
                         ' Процедуры не оказалось в списке. Необходимо открыть форму регистрации из PDF
                         TraceRegister(debtorShortName, "Нажали на кнопку ""Зарегистрировать процедуру, " + _
                                                        "которой нет в списке"" - будет открыта форма регистрации процедуры из PDF")
+                        ' A debtor typed in is a new debtor: the licence's limit holds here as on the list.
+                        If Not ProcedureSelectionForm.IsCheckLicenzeLimit(_managerId) Then
+                            Alert.Warning(GARTAROState.MainForm, ProcedureSelectionForm.LicenceLimitWarning)
+                            Exit While
+                        End If
                         needCreateNewProcedure = True
                         skipExchange = False
                     ElseIf searchProcedureResult = RegistrationStep.None OrElse _
@@ -451,6 +456,10 @@ Namespace CreditorClaims
 
             ' This runs after the save, so the mark uses the ManProcId that was stored.
             LicenseChecker.SetManprocLastUpdate(info.ManagerId, info.ManProcId)
+
+            ' The registered procedure's action statuses, appointments, folders and the manager's fee claims.
+            Call New ManagerProcedureSetup(New GARTARO.Data.CS.ProcedureRegister.Model.TempRecordsContainer() With {
+                .ManProcId = info.ManProcId, .ManagerId = info.ManagerId, .DebtorId = info.Debtor.Id}).Execute()
         End Sub
 
         ''' <summary>

@@ -284,12 +284,14 @@ Public Class ProcedureSelectionForm
         Return Nothing
     End Function
 
+    Friend Const LicenceLimitWarning As String = "ВНИМАНИЕ! В текущей регистрации программы исчерпано максимальное число предприятий." & vbCrLf & "Создание нового предприятия ЗАПРЕЩЕНО! Обратитесь в сервисный центр."
+
     ''' <summary>
     ''' Returns False only when a positive limit is configured and the manager already has at least
     ''' that many debtors. For example, a limit of 10 with 10 debtors blocks registration; a limit
     ''' of 0 or no configuration allows it.
     ''' </summary>
-    Private Function IsCheckLicenzeLimit(managerId As Guid) As Boolean
+    Friend Shared Function IsCheckLicenzeLimit(managerId As Guid) As Boolean
         If Not StartupModule.PendingConfig Is Nothing Then
             If StartupModule.PendingConfig.MaxDeptors > 0 Then
                 Dim manDTCount = BO.DeptorBO.GetByManagerId(managerId, True)
@@ -893,7 +895,7 @@ Public Class ProcedureSelectionForm
 
                 ' When the limit is reached the page gets a failure and the form stays open.
                 If (Not IsCheckLicenzeLimit(info.ManagerId)) Then
-                    Alert.Warning(Me, "ВНИМАНИЕ! В текущей регистрации программы исчерпано максимальное число предприятий." & vbCrLf & "Создание нового предприятия ЗАПРЕЩЕНО! Обратитесь в сервисный центр.")
+                    Alert.Warning(Me, LicenceLimitWarning)
                     e.Result = New BwArgs(args.CallbackId, Boolean.FalseString)
                     Return
                 End If
@@ -1114,7 +1116,7 @@ Public Class ProcedureSelectionForm
         Return cost
     End Function
 
-    Private Function ParseProcedureAddress(str As String) As GALRIRIX.GARTARO.Domain.Address.Address
+    Friend Shared Function ParseProcedureAddress(str As String) As GALRIRIX.GARTARO.Domain.Address.Address
         If str Is Nothing Then
             Return New GALRIRIX.GARTARO.Domain.Address.Address()
         End If

@@ -77,6 +77,10 @@ Public Class ProcedureRegisterBO
 
     ''' <summary>Creates the debtor and the procedure from the form's data; their ids go back into info.</summary>
     Public Sub RegisterNewProcedure(info As CourtProcedureInfo, userId As Guid, isEnterprise As Boolean)
+        ' The new debtor counts against the licence's limit of the manager's debtors.
+        If Not Global.CreditorClaims.ProcedureSelectionForm.IsCheckLicenzeLimit(info.ManagerId) Then
+            Throw New InvalidOperationException(Global.CreditorClaims.ProcedureSelectionForm.LicenceLimitWarning)
+        End If
         Dim trans = _connection.BeginTransaction()
         Try
             Dim debtors As New DeptorDS()
@@ -132,6 +136,12 @@ Public Class ProcedureRegisterBO
         debtor.manager_lastname = d.LeaderLastName
         debtor.manager_firstname = d.LeaderFirstName
         debtor.manager_middlename = d.LeaderMiddleName
+        If d.Address IsNot Nothing Then
+            debtor.post_index = d.Address.PostIndex
+            debtor.region1 = d.Address.Subject
+            debtor.city = d.Address.City
+            debtor.a_address = If(String.IsNullOrEmpty(d.Address.Street), d.Address.AddressString, d.Address.Street)
+        End If
     End Sub
 
     ''' <summary>The dates come as text (dd.MM.yyyy); one that doesn't read as a date is left unset.</summary>
@@ -139,6 +149,7 @@ Public Class ProcedureRegisterBO
         procedure.procedure_id = info.ProcedureType
         procedure.verdict_id = info.OrderNumber
         procedure.judge_name = info.JudgeName
+        If info.CourtID = Guid.Empty AndAlso Not String.IsNullOrWhiteSpace(info.CourtName) Then info.CourtID = FindOrCreateCourt(info.CourtName.Trim())
         If info.CourtID <> Guid.Empty Then procedure.contact_id = info.CourtID
         Dim value As Date
         If TryParseDate(info.OrderDate, value) Then procedure.procedure_start = value
@@ -151,6 +162,18 @@ Public Class ProcedureRegisterBO
             If group IsNot Nothing Then procedure.project_group_id = group.Id
         End If
     End Sub
+
+    ''' <summary>The court of the name (the one so named before one whose name holds it); a court contact of that name when there is none.</summary>
+    Private Shared Function FindOrCreateCourt(name As String) As Guid
+        Dim courts = ContactBO.GetContactByNameByType(name, DBCommon.ContactType.court).Contact
+        Dim court = If(courts.FirstOrDefault(Function(c) String.Equals(c.lastname, name, StringComparison.OrdinalIgnoreCase)), courts.FirstOrDefault())
+        If court IsNot Nothing Then Return court.contact_id
+        Dim contacts As New ContactDS()
+        Dim row = ContactBO.NewContactRow(contacts)
+        row.type_id = DBCommon.GetGuid(DBCommon.ContactType.court)
+        row.lastname = name
+        Return ContactBO.Create(contacts)
+    End Function
 
     Private Shared Function TryParseDate(text As String, ByRef value As Date) As Boolean
         Return Date.TryParse(text, Globalization.CultureInfo.GetCultureInfo("ru-RU"), Globalization.DateTimeStyles.None, value)

@@ -9,7 +9,7 @@ namespace GARTARO.Data.CS.UserPermission.Forms
 {
     /// <summary>
     /// The users and their role in each project group (the enterprise edition: every group; else
-    /// the group given). Choosing a role in a cell gives it to the user at once; an empty cell
+    /// the group given, or the default one). Choosing a role in a cell gives it to the user at once; an empty cell
     /// takes him out of the group.
     /// </summary>
     public class FormUserListEnterprise : Form
@@ -28,6 +28,13 @@ namespace GARTARO.Data.CS.UserPermission.Forms
             _controller = new UserPermissionController(conn);
             _users = _controller.GetUserList();
             _groups = _controller.GetProjectGroups().Where(g => isEnterprise || g.Id == projectGroupId).ToList();
+            // Outside the enterprise edition the callers give the manager's id, which names no
+            // group: the users' roles are then those of the default group.
+            if (!isEnterprise && _groups.Count == 0)
+            {
+                ProjectGroup defaultGroup = ProjectGroupController.Instance.GetDefaultProjectGroup();
+                if (defaultGroup != null) _groups.Add(defaultGroup);
+            }
             _roles = _controller.GetRoles();
             Text = "Список пользователей";
             Width = 720;

@@ -15,19 +15,20 @@ Public Class ProcedureCreateForm
 
     Public ReadOnly Property CourtProcInfo As CourtProcedureInfo
     Public Property NextAction As FormStep = FormStep.None
+    Friend ReadOnly btnRegister As New Button() With {.Text = "Зарегистрировать", .AutoSize = True}
 
-    Private ReadOnly cmbProcedureType As New ComboBox() With {.DropDownStyle = ComboBoxStyle.DropDownList, .Width = 320}
-    Private ReadOnly txtShortName As New TextBox() With {.Width = 320}
-    Private ReadOnly txtFullName As New TextBox() With {.Width = 320}
-    Private ReadOnly txtInn As New TextBox() With {.Width = 160}
-    Private ReadOnly txtOgrn As New TextBox() With {.Width = 160}
-    Private ReadOnly txtSnils As New TextBox() With {.Width = 160}
-    Private ReadOnly txtAddress As New TextBox() With {.Width = 320}
-    Private ReadOnly txtCaseNumber As New TextBox() With {.Width = 160}
-    Private ReadOnly txtOrderDate As New TextBox() With {.Width = 160}
-    Private ReadOnly txtCourt As New TextBox() With {.Width = 320}
-    Private ReadOnly txtJudge As New TextBox() With {.Width = 320}
-    Private ReadOnly txtNextSession As New TextBox() With {.Width = 160}
+    Friend ReadOnly cmbProcedureType As New ComboBox() With {.DropDownStyle = ComboBoxStyle.DropDownList, .Width = 320}
+    Friend ReadOnly txtShortName As New TextBox() With {.Width = 320}
+    Friend ReadOnly txtFullName As New TextBox() With {.Width = 320}
+    Friend ReadOnly txtInn As New TextBox() With {.Width = 160}
+    Friend ReadOnly txtOgrn As New TextBox() With {.Width = 160}
+    Friend ReadOnly txtSnils As New TextBox() With {.Width = 160}
+    Friend ReadOnly txtAddress As New TextBox() With {.Width = 320}
+    Friend ReadOnly txtCaseNumber As New TextBox() With {.Width = 160}
+    Friend ReadOnly txtOrderDate As New TextBox() With {.Width = 160}
+    Friend ReadOnly txtCourt As New TextBox() With {.Width = 320}
+    Friend ReadOnly txtJudge As New TextBox() With {.Width = 320}
+    Friend ReadOnly txtNextSession As New TextBox() With {.Width = 160}
 
     Public Sub New(info As CourtProcedureInfo, managerId As Guid, skipChanged As Boolean, skipExchange As Boolean)
         CourtProcInfo = info
@@ -62,7 +63,6 @@ Public Class ProcedureCreateForm
         Next
         Dim buttons As New FlowLayoutPanel() With {.Dock = DockStyle.Bottom, .AutoSize = True, .FlowDirection = FlowDirection.RightToLeft}
         Dim btnCancel As New Button() With {.Text = "Отмена", .DialogResult = DialogResult.Cancel, .AutoSize = True}
-        Dim btnRegister As New Button() With {.Text = "Зарегистрировать", .AutoSize = True}
         Dim btnBack As New Button() With {.Text = "К списку процедур", .AutoSize = True}
         AddHandler btnRegister.Click, AddressOf OnRegister
         AddHandler btnBack.Click, Sub()

@@ -441,7 +441,7 @@ Namespace CreditorClaims
         ''' <summary>
         ''' Сохранение данных по процедуре
         ''' </summary>
-        Private Sub SaveProcedure(ByRef info As CourtProcedureInfo)
+        Friend Sub SaveProcedure(ByRef info As CourtProcedureInfo)
             Dim procRegistorBO As New GARTARO.Data.CS.ProcedureRegister.ProcedureRegisterBO(DB.g_Connection, info.ManagerId)
             ' An empty ManProcId means no temporary records exist, either on the new-procedure
             ' path or after a dropped exchange, so a fresh procedure is registered. Otherwise the

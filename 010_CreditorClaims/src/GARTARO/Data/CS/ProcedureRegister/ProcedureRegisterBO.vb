@@ -174,6 +174,7 @@ Public Class ProcedureRegisterBO
         If court IsNot Nothing Then Return court.contact_id
         Dim contacts As New ContactDS()
         Dim row = ContactBO.NewContactRow(contacts)
+        contacts.Contact.AddContactRow(row)
         row.type_id = DBCommon.GetGuid(DBCommon.ContactType.court)
         row.lastname = name
         Return ContactBO.Create(contacts)

@@ -60,6 +60,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
         Private Shared Sub GetLines(ByVal ds As CreditorRegistryDS, ByVal where As String, ByVal ParamArray args() As Object)
             Try
                 DataAccess.Fill(ds.CreditorRegistry, CreditorRegistryBO.SelectSql & where & " ORDER BY cr.queue, cr.part, cr.number_line", Nothing, args)
+                CreditorClaimBO.NameQueues(ds.CreditorRegistry, Nothing)
                 For Each line In ds.CreditorRegistry
                     Dim contact = ContactBO.GetById(line.contact_id).Contact.FirstOrDefault()
                     If contact Is Nothing Then Continue For

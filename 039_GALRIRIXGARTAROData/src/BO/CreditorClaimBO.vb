@@ -14,7 +14,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
         ' The claim with its creditor (from the registry line) and what was paid on it.
         Private Const SelectSql As String =
             "SELECT cc.*, " & ContactNameSql & " AS _name, cr.contact_id AS _contact_id, cr.creditor_no AS _creditor_no, " &
-            "cr.queue AS _queue, cr.part AS _part, lpad(cr.queue::text, 3, '0') || '.' || cr.part AS _queueString, " &
+            "cr.queue AS _queue, cr.part AS _part, " &
             "COALESCE(h.paid, 0) AS _sum_paid, COALESCE(cc.claim_sum, 0) - COALESCE(h.paid, 0) AS _sum_rest, " &
             "CASE WHEN COALESCE(cc.claim_sum, 0) = 0 THEN 0 ELSE round(COALESCE(h.paid, 0) * 100 / cc.claim_sum, 2) END AS _paid_percent, " &
             "CASE WHEN COALESCE(cc.claim_sum, 0) = 0 THEN 0 ELSE 100 - round(COALESCE(h.paid, 0) * 100 / cc.claim_sum, 2) END AS _rest_percent, " &
@@ -36,6 +36,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
             Try
                 If ds Is Nothing Then ds = New CreditorRegistryDS()
                 DataAccess.Fill(ds.CreditorClaim, SelectSql & where & " ORDER BY cr.queue, cr.part, cc.number_line, cc.claim_no", trans, args)
+                NameQueues(ds.CreditorClaim, trans)
                 Return ds
             Catch ex As Exception
                 Throw New BOException("Ошибка при получении требований кредиторов", ex)
@@ -363,6 +364,27 @@ Namespace GALRIRIX.GARTARO.Data.BO
                 adapter.SelectCommand = command
                 adapter.Fill(table)
             End Using
+            If table.Columns.Contains("_queueString") Then NameQueues(table, Nothing)
+        End Sub
+
+        ''' <summary>
+        ''' Gives each row its queue's name (_queueString) as the registry's column and groups show
+        ''' it: CreditorQueueName2 of its queue and part, for the builder debtor of its procedure
+        ''' with the third queue as the fourth. A row unchanged before stays unchanged.
+        ''' </summary>
+        Friend Shared Sub NameQueues(ByVal table As DataTable, ByVal trans As IDbTransaction)
+            Dim builders As New Dictionary(Of Guid, Boolean)
+            For Each row As DataRow In table.Rows
+                If row.RowState = DataRowState.Deleted OrElse row.IsNull("_queue") OrElse row.IsNull("_part") OrElse row.IsNull("manproc_id") Then Continue For
+                Dim manprocId = CType(row("manproc_id"), Guid)
+                If Not builders.ContainsKey(manprocId) Then
+                    builders(manprocId) = CBool(DataAccess.ExecuteScalar("SELECT EXISTS (SELECT 1 FROM ManagerProcedure MP JOIN Deptor D ON D.deptor_id = MP.deptor_id " &
+                        "WHERE MP.manproc_id = @p0 AND lower(trim(D.category)) = @p1)", trans, manprocId, DeptorBO.BuilderCategory))
+                End If
+                Dim unchanged = row.RowState = DataRowState.Unchanged
+                row("_queueString") = Common.StringUtils.CreditorQueueName2(CByte(row("_queue")), CByte(row("_part")), builders(manprocId))
+                If unchanged Then row.AcceptChanges()
+            Next
         End Sub
 
         ''' <summary>
@@ -386,7 +408,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
             Try
                 If ds Is Nothing Then ds = New CreditorRegistryDS()
                 FillFiltered(ds.CreditorClaim, SelectSql & "WHERE cc.manproc_id = @p0 AND (@p1 = 0 OR cr.queue = @p1) AND (@p2 = 0 OR cr.part = @p2) " &
-                             "AND (@p3 OR cr.queue NOT BETWEEN 11 AND 15) AND NOT (@p4 AND COALESCE(cc.is_archive, FALSE))",
+                             "AND (@p3 OR cr.queue NOT BETWEEN 11 AND 15) AND cr.queue <> 100 AND NOT (@p4 AND COALESCE(cc.is_archive, FALSE))",
                              "_queue, _part, number_line, claim_no", filter, manProcId, CShort(queue), CShort(part), withCurrent, noArchive)
                 Return ds
             Catch ex As Exception

@@ -13,9 +13,8 @@ Namespace GALRIRIX.GARTARO.Data.BO
         Friend Const SelectSql As String =
             "SELECT cr.*, " & CreditorClaimBO.ContactNameSql & " AS _name, " & CreditorClaimBO.ContactNameSql & " AS name_grid, " &
             "cr.contact_id AS _contact_id, cr.creditor_no AS _creditor_no, cr.queue AS _queue, cr.part AS _part, " &
-            "lpad(cr.queue::text, 3, '0') || '.' || cr.part AS _queueString, " &
             RegistryStateSql & " AS _registry_state, " &
-            "EXISTS (SELECT 1 FROM CreditorClaim p WHERE p.registry_id = cr.registry_id AND p.perc_rate IS NOT NULL) AS _isPercent, " &
+            "(cr.part = 3 OR EXISTS (SELECT 1 FROM CreditorClaim p WHERE p.registry_id = cr.registry_id AND p.perc_rate IS NOT NULL)) AS _isPercent, " &
             "COALESCE(t.claim_sum, 0) AS _claim_sum, COALESCE(t.paid, 0) AS _paid_sum, " &
             "COALESCE(t.claim_sum, 0) - COALESCE(t.paid, 0) AS _sum_rest, " &
             "CASE WHEN COALESCE(t.claim_sum, 0) = 0 THEN 0 ELSE round(COALESCE(t.paid, 0) * 100 / t.claim_sum, 2) END AS _paid_percent, " &
@@ -32,6 +31,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
             Try
                 If ds Is Nothing Then ds = New CreditorRegistryDS()
                 DataAccess.Fill(ds.CreditorRegistry, SelectSql & where & " ORDER BY cr.queue, cr.part, cr.number_line", trans, args)
+                CreditorClaimBO.NameQueues(ds.CreditorRegistry, trans)
                 Return ds
             Catch ex As Exception
                 Throw New BOException("Ошибка при получении списка кредиторов", ex)
@@ -288,18 +288,19 @@ Namespace GALRIRIX.GARTARO.Data.BO
         ''' <summary>
         ''' The creditors list of the registry page: the queue and part (0: any), the state of the
         ''' lines (_registry_state; Nothing or a negative value: any) and the grid's filter;
-        ''' noArchive leaves out archived lines, withCurrent adds the creditors of current payments.
+        ''' noArchive leaves out archived lines, registryOnly those of current payments; the lines of
+        ''' the building participants (queue 100) never show.
         ''' The paid sums are always read (withPaid only says whether the grid shows them).
         ''' </summary>
         Public Shared Function GetList2(ByVal manProcId As Guid, ByVal ds As CreditorRegistryDS, ByVal queue As Byte, ByVal part As Byte, ByVal withPaid As Boolean,
                                         ByVal registryState As Object, ByVal trans As IDbTransaction, ByVal noArchive As Boolean, ByVal filter As Object,
-                                        ByVal withCurrent As Boolean) As CreditorRegistryDS
+                                        ByVal registryOnly As Boolean) As CreditorRegistryDS
             Try
                 If ds Is Nothing Then ds = New CreditorRegistryDS()
                 Dim state = If(registryState Is Nothing OrElse Not IsNumeric(registryState), -1, CInt(registryState))
                 CreditorClaimBO.FillFiltered(ds.CreditorRegistry, SelectSql & "WHERE cr.manproc_id = @p0 AND (@p1 = 0 OR cr.queue = @p1) AND (@p2 = 0 OR cr.part = @p2) " &
-                                             "AND (@p3 OR cr.queue NOT BETWEEN 11 AND 15) AND NOT (@p4 AND COALESCE(cr.is_archive, FALSE)) AND (@p5 < 0 OR " & RegistryStateSql & " = @p5)",
-                                             "_queue, _part, number_line", filter, manProcId, CShort(queue), CShort(part), withCurrent, noArchive, state)
+                                             "AND NOT (@p3 AND cr.queue BETWEEN 11 AND 15) AND cr.queue <> 100 AND NOT (@p4 AND COALESCE(cr.is_archive, FALSE)) AND (@p5 < 0 OR " & RegistryStateSql & " = @p5)",
+                                             "_queue, _part, number_line", filter, manProcId, CShort(queue), CShort(part), registryOnly, noArchive, state)
                 Return ds
             Catch ex As Exception
                 Throw New BOException("Ошибка при получении списка кредиторов", ex)

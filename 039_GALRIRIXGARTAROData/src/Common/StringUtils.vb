@@ -313,8 +313,8 @@ Namespace GALRIRIX.GARTARO.Common
 
         ''' <summary>
         ''' The name of a registry queue and part: 1, 2, 3 (10 for the building debtor's third queue,
-        ''' after which 3 is the fourth), 4, 41-44 out of the registry, 50 before the liquidation
-        ''' quota; parts 1 secured by pledge, 2 not secured, 4 penalties.
+        ''' after which 3 is the fourth), 4, 11-15 the current payments, 41-44 out of the registry, 50
+        ''' before the liquidation quota; parts 1 secured by pledge, 2 not secured, 3 interest, 4 penalties.
         ''' </summary>
         Public Shared Function CreditorQueueName2(ByVal queue As Byte, ByVal part As Byte, Optional ByVal isBuilder As Boolean = False,
                                                   Optional ByVal padezh As Padezh = Padezh.Именительный) As String
@@ -322,6 +322,7 @@ Namespace GALRIRIX.GARTARO.Common
             Select Case part
                 Case 1 : partName = ". Требования, обеспеченные залогом"
                 Case 2 : partName = ". Требования, не обеспеченные залогом"
+                Case 3 : partName = ". Проценты"
                 Case 4 : partName = ". Штрафные санкции"
                 Case Else : partName = ""
             End Select
@@ -329,6 +330,7 @@ Namespace GALRIRIX.GARTARO.Common
                 Case 1, 2 : Return QueueWord(queue, padezh)
                 Case 3 : Return QueueWord(If(isBuilder, 4, 3), padezh) & partName
                 Case 10 : Return QueueWord(3, padezh) & partName
+                Case 11 To 15 : Return QueueWord(queue - 10, padezh) & " текущих платежей"
                 Case 41 To 44 : Return "За реестром, " & QueueWord(queue - 40, padezh) & partName
                 Case 50 : Return "Перед распределением ликвидационной квоты (" & part & "-я часть)"
                 Case Else : Return QueueWord(queue, padezh) & partName

@@ -402,11 +402,13 @@ ALTER TABLE Contact ADD COLUMN IF NOT EXISTS sex boolean;
 
 -- Columns the screens read unguarded get a value in every row (ManagerProcedureDS and DeptorDS
 -- give new rows the same defaults, and an emptied field takes it). A procedure without a project group is in the default one.
-ALTER TABLE ManagerProcedure ALTER COLUMN appeals SET DEFAULT '', ALTER COLUMN measure SET DEFAULT '',
+ALTER TABLE ManagerProcedure ALTER COLUMN appeals SET DEFAULT '', ALTER COLUMN measure SET DEFAULT '', ALTER COLUMN closed SET DEFAULT false,
+    ALTER COLUMN mask_mail_in SET DEFAULT '', ALTER COLUMN mask_mail_out SET DEFAULT '',
     ALTER COLUMN project_group_id SET DEFAULT '5d3c1f0e-8a51-4c36-9b1e-0f6a2c7d4e01';
-UPDATE ManagerProcedure SET appeals = COALESCE(appeals, ''), measure = COALESCE(measure, ''),
+UPDATE ManagerProcedure SET appeals = COALESCE(appeals, ''), measure = COALESCE(measure, ''), closed = COALESCE(closed, false),
+    mask_mail_in = COALESCE(mask_mail_in, ''), mask_mail_out = COALESCE(mask_mail_out, ''),
     project_group_id = COALESCE(project_group_id, '5d3c1f0e-8a51-4c36-9b1e-0f6a2c7d4e01')
-    WHERE appeals IS NULL OR measure IS NULL OR project_group_id IS NULL;
+    WHERE appeals IS NULL OR measure IS NULL OR closed IS NULL OR mask_mail_in IS NULL OR mask_mail_out IS NULL OR project_group_id IS NULL;
 ALTER TABLE Deptor ALTER COLUMN sex SET DEFAULT 0, ALTER COLUMN is_employable SET DEFAULT false,
     ALTER COLUMN is_pensioner SET DEFAULT false, ALTER COLUMN previous_fio_list SET DEFAULT '';
 UPDATE Deptor SET sex = COALESCE(sex, 0), is_employable = COALESCE(is_employable, false), is_pensioner = COALESCE(is_pensioner, false),

@@ -5,7 +5,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
 
         ' The procedure with the names the screens show beside it: debtor, procedure type, manager.
         Private Const SelectSql As String =
-            "SELECT MP.*, D.name AS d_name, P.name AS p_name, P.shortname AS p_shortname, P.parent_id AS p_parent_id, " &
+            "SELECT MP.*, COALESCE(D.name, '') AS d_name, P.name AS p_name, COALESCE(P.shortname, '') AS p_shortname, P.parent_id AS p_parent_id, " &
             "P.readablename AS p_readablename, M.firstname AS m_firstname, M.lastname AS m_lastname, M.middlename AS m_middlename, " &
             "TRIM(COALESCE(M.lastname, '') || ' ' || COALESCE(LEFT(M.firstname, 1) || '.', '') || COALESCE(LEFT(M.middlename, 1) || '.', '')) AS m_shortname " &
             "FROM ManagerProcedure MP LEFT JOIN Deptor D ON D.deptor_id = MP.deptor_id " &

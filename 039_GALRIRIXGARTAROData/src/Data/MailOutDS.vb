@@ -52,9 +52,9 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("personList_json", GetType(String))
                 AddColumn("measure_report_type", GetType(Integer))
                 AddColumn("russian_post_id", GetType(String)).DefaultValue = ""
-                AddColumn("russian_post_shipment_amount", GetType(Decimal))
+                AddColumn("russian_post_shipment_amount", GetType(Decimal)).DefaultValue = 0D
                 AddColumn("weight", GetType(Integer)).DefaultValue = 0
-                AddColumn("declared_amount", GetType(Decimal))
+                AddColumn("declared_amount", GetType(Decimal)).DefaultValue = 0D
                 AddColumn("type_envelope", GetType(String)).DefaultValue = ""
                 AddColumn("russian_post_comment", GetType(String))
                 AddColumn("comment", GetType(String))

@@ -63,8 +63,8 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("managerfee_date", GetType(DateTime))
                 AddColumn("measure", GetType(String)).DefaultValue = ""
                 AddColumn("subsidiary", GetType(String))
-                AddColumn("mask_mail_in", GetType(String))
-                AddColumn("mask_mail_out", GetType(String))
+                AddColumn("mask_mail_in", GetType(String)).DefaultValue = ""
+                AddColumn("mask_mail_out", GetType(String)).DefaultValue = ""
                 AddColumn("json_biddings", GetType(String))
                 AddColumn("deal_json", GetType(String))
                 AddColumn("registry_report_data", GetType(String))

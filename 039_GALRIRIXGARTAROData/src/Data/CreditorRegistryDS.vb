@@ -845,6 +845,20 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub SetcommitmentNull()
                 SetNull("commitment")
             End Sub
+            Public Property commitment_id As Guid
+                Get
+                    Return GetValue(Of Guid)("commitment_id")
+                End Get
+                Set(ByVal value As Guid)
+                    SetValue("commitment_id", value)
+                End Set
+            End Property
+            Public Function Iscommitment_idNull() As Boolean
+                Return IsNull("commitment_id")
+            End Function
+            Public Sub Setcommitment_idNull()
+                SetNull("commitment_id")
+            End Sub
             Public Property claim As String
                 Get
                     Return GetValue(Of String)("claim")

@@ -367,6 +367,34 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub SetokvedNull()
                 SetNull("okved")
             End Sub
+            Public Property fss_reg As String
+                Get
+                    Return GetValue(Of String)("fss_reg")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("fss_reg", value)
+                End Set
+            End Property
+            Public Function Isfss_regNull() As Boolean
+                Return IsNull("fss_reg")
+            End Function
+            Public Sub Setfss_regNull()
+                SetNull("fss_reg")
+            End Sub
+            Public Property pfr_reg As String
+                Get
+                    Return GetValue(Of String)("pfr_reg")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("pfr_reg", value)
+                End Set
+            End Property
+            Public Function Ispfr_regNull() As Boolean
+                Return IsNull("pfr_reg")
+            End Function
+            Public Sub Setpfr_regNull()
+                SetNull("pfr_reg")
+            End Sub
             Public Property snils As String
                 Get
                     Return GetValue(Of String)("snils")

@@ -17,7 +17,8 @@ Public Class CardJobTests
     Private ReadOnly _procedureId As Guid = Guid.NewGuid()
 
     Public Sub New(ByVal fixture As DatabaseFixture)
-        DataAccess.Execute("INSERT INTO Manager (manager_id, lastname, firstname, middlename, sex, inn) VALUES (@p0, 'Карточкин', 'Павел', 'Ильич', TRUE, @p1)", Nothing, _managerId, _managerId.ToString("N").Substring(0, 12))
+        DataAccess.Execute("INSERT INTO Manager (manager_id, lastname, firstname, middlename, sex, inn, a_index, a_city, h_index, memberof, member_no, efir_regnum, sro_address) " &
+                           "VALUES (@p0, 'Карточкин', 'Павел', 'Ильич', TRUE, '772200112206', '170100', 'г. Тверь', '170100', 'СРО АУ', '77', '12345', 'г. Москва')", Nothing, _managerId)
         DataAccess.Execute("INSERT INTO UserList (user_id, login, accesslevel, manager_id) VALUES (@p0, @p1, 1, @p2)", Nothing, _userId, "card-" & _userId.ToString("N"), _managerId)
         DataAccess.Execute("INSERT INTO ProcedureList (procedure_id, name) VALUES (@p0, @p1)", Nothing, _procedureId, "Наблюдение " & _procedureId.ToString("N"))
         DataAccess.Execute("INSERT INTO ActionList (action_id, procedure_id, name, priority) VALUES (@p0, @p1, 'Опубликовать сообщение', 1)", Nothing, Guid.NewGuid(), _procedureId)
@@ -27,6 +28,23 @@ Public Class CardJobTests
     Private Shared Function Row(ByVal sql As String, ByVal ParamArray args() As Object) As DataRow
         Return DataAccess.Fill(New DataTable(), sql, Nothing, args).Rows.Cast(Of DataRow)().Single()
     End Function
+
+    ' What the login leaves for the cards: the licence (its id is the services' token), its debtor
+    ' limit (none here) and the Russian system's culture the masks and pickers read.
+    Private Shared Sub AsLoggedIn(ByVal work As System.Action)
+        Dim saved = StartupModule.PendingConfig
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        LicenseService.License = New GARTARO.ServerLicense.Models.license_unpacked()
+        StartupModule.PendingConfig = New LicenseInfo("Карточкин", "Ильич", "Павел", "", Date.Today.AddYears(1), True, 0, Date.Today.AddYears(1), "", "")
+        Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.GetCultureInfo("ru-RU")
+        Try
+            work()
+        Finally
+            LicenseService.License = Nothing
+            StartupModule.PendingConfig = saved
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
 
     ' The typed-in procedure (ProcedureRegistrar's ProcedureCreateForm, then its SaveProcedure).
     Private Function RegisterTyped(ByVal debtorName As String, ByVal address As String, ByVal court As String) As CourtProcedureInfo
@@ -79,6 +97,122 @@ Public Class CardJobTests
         Finally
             StartupModule.PendingConfig = saved
         End Try
+    End Sub
+
+    ' The debtor's card (UCMainDebtorProps opens it for the procedure): built with its button
+    ' images, it shows the registered debtor and keeps what is changed on OK.
+    <Fact>
+    Public Sub DebtorCardIsSaved()
+        Dim info = RegisterTyped("ООО Карта", "170100, Тверская обл., г. Тверь, ул. Мира, д. 1", "")
+        Dim messages As New List(Of String)
+        AsLoggedIn(Sub()
+                       Using card As New DebtorPropertiesForm(info.ManProcId)
+                           ProcedureJobTests.ClosingWindows(Sub()
+                                                                card.Show()
+                                                                Assert.Equal("ООО Карта", card.txtName.Text)
+                                                                card.txtCity.Text = "г. Ржев"
+                                                                card.txtINN.Text = "6901000007"
+                                                                Assert.True(card.btnOk.Enabled)
+                                                                card.btnOk.PerformClick()
+                                                            End Sub, Sub(f) If f IsNot card Then messages.Add(f.Text))
+                       End Using
+                   End Sub)
+        Assert.Empty(messages)
+        Dim debtor = Row("SELECT city, inn FROM Deptor WHERE deptor_id = @p0", info.Debtor.Id)
+        Assert.Equal({"г. Ржев", "6901000007"}, {debtor("city"), debtor("inn")})
+    End Sub
+
+    ' The manager's card loads the data showcase's login and password into the boxes the designer
+    ' made and saves them back with what was changed.
+    <Fact>
+    Public Sub ManagerCardIsLoadedAndSaved()
+        DataAccess.Execute("UPDATE Manager SET rsit_login = 'cst:_kabinet', rsit_password = @p1 WHERE manager_id = @p0", Nothing, _managerId, Util.EncriptString("секрет"))
+        Dim loaded As String() = Nothing, messages As New List(Of String)
+        AddHandler Alert.SendError, Sub(o, e) messages.Add(CType(e, Alert.ErrorEventArgs).Exception.ToString())
+        AsLoggedIn(Sub()
+                       Using card As New ManagerEditForm(_managerId, False)
+                           AddHandler card.Shown, Sub()
+                                                      loaded = {card.tbDordadorLogin.Text, card.tbDordadorPassword.Text}
+                                                      card.tbDordadorLogin.Text = "kabinet2"
+                                                      card.tbPhone.Text = "8-4822-000000"
+                                                      card.btnOk.PerformClick()
+                                                  End Sub
+                           Dim result As DialogResult
+                           ProcedureJobTests.ClosingWindows(Sub() result = card.ShowDialog(), Sub(f) If f IsNot card Then messages.Add(f.Text & ":" & CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f))))
+                           Assert.Equal(DialogResult.OK, result)
+                       End Using
+                   End Sub)
+        Assert.Equal("", String.Join(vbLf, messages))
+        Assert.Equal({"kabinet", "секрет"}, loaded)
+        Dim manager = Row("SELECT rsit_login, phone FROM Manager WHERE manager_id = @p0", _managerId)
+        Assert.Equal({"cst:_kabinet2", "8-4822-000000"}, {manager("rsit_login"), manager("phone")})
+    End Sub
+
+    ' The managers' list ("Свойства" on the current row) opens the card of the row's manager.
+    <Fact>
+    Public Sub ManagerListOpensTheCurrentManager()
+        Dim opened As Guid = Guid.Empty
+        AsLoggedIn(Sub()
+                       Using list As New ManagerListForm(False)
+                           Dim errs As New List(Of String)
+                           AddHandler Alert.SendError, Sub(o, e) errs.Add(CType(e, Alert.ErrorEventArgs).Exception.ToString())
+                           ProcedureJobTests.ClosingWindows(Sub() list.Show())
+                           Assert.Empty(errs)
+                           Dim grid = list.ManagerList.Grid
+                           grid.CurrentRow = grid.DataRows.Cast(Of Xceed.Grid.DataRow)().Single(Function(r) CType(grid.DataSource, ManagerDS.ManagerDataTable)(r.Index).manager_id = _managerId)
+                           ProcedureJobTests.ClosingWindows(Sub() list.Controller.DoCommand("EditManager"),
+                                                            Sub(f) If TypeOf f Is ManagerEditForm Then opened = CType(f, ManagerEditForm).ManagerGuid)
+                       End Using
+                   End Sub)
+        Assert.Equal(_managerId, opened)
+    End Sub
+
+    ' "Сменить пароль": the profile takes the current password and the new one twice; the login's
+    ' check then accepts the new one and no longer the old.
+    <Fact>
+    Public Sub PasswordIsChanged()
+        DataAccess.Execute("UPDATE UserList SET password = @p1 WHERE user_id = @p0", Nothing, _userId, Util.ComputeHashValue(Settings.Instance.DefaultUserPassword))
+        Dim login = "card-" & _userId.ToString("N")
+        Using profile As New UserProfileForm(_userId, True)
+            profile.Show()
+            profile.txtOldPassword.Text = Settings.Instance.DefaultUserPassword
+            profile.txtNewPassword.Text = "Новый-пароль-1"
+            profile.txtConfirmPassword.Text = "Новый-пароль-1"
+            profile.btnChangePassword.PerformClick()
+            Assert.Equal(DialogResult.OK, profile.DialogResult)
+        End Using
+        Assert.True(UserBO.IsValidLoginPassword(login, Util.ComputeHashValue("Новый-пароль-1")))
+        Assert.False(UserBO.IsValidLoginPassword(login, Util.ComputeHashValue(Settings.Instance.DefaultUserPassword)))
+    End Sub
+
+    ' A wrong current password changes nothing.
+    <Fact>
+    Public Sub PasswordIsKeptWithoutTheCurrentOne()
+        Dim hash = Util.ComputeHashValue("старый")
+        DataAccess.Execute("UPDATE UserList SET password = @p1 WHERE user_id = @p0", Nothing, _userId, hash)
+        Using profile As New UserProfileForm(_userId, False)
+            profile.Show()
+            profile.txtOldPassword.Text = "не тот"
+            profile.txtNewPassword.Text = "новый"
+            profile.txtConfirmPassword.Text = "новый"
+            ProcedureJobTests.ClosingWindows(Sub() profile.btnChangePassword.PerformClick())
+        End Using
+        Assert.True(UserBO.IsValidLoginPassword("card-" & _userId.ToString("N"), hash))
+    End Sub
+
+    ' The users' list outside the enterprise edition (UserListForm, given the manager's id): a
+    ' role chosen for a user is given in the default group.
+    <Fact>
+    Public Sub UserListGivesARole()
+        GartaroState.Manager_ID = _managerId
+        Using list As New UserListForm()
+            list.Show()
+            Dim grid = list.Controls.OfType(Of DataGridView)().Single()
+            Assert.Equal(3, grid.Columns.Count)
+            Dim row = grid.Rows.Cast(Of DataGridViewRow)().Single(Function(r) CStr(r.Cells(0).Value) = "card-" & _userId.ToString("N"))
+            row.Cells(2).Value = CType(grid.Columns(2), DataGridViewComboBoxColumn).Items(1)
+        End Using
+        Assert.Equal(1L, CLng(DataAccess.ExecuteScalar("SELECT COUNT(*) FROM ProjectGroupUserRole r JOIN ProjectGroup g ON g.project_group_id = r.project_group_id WHERE r.user_id = @p0 AND g.is_default", Nothing, _userId)))
     End Sub
 
 End Class

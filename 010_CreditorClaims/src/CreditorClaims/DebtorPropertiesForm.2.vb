@@ -58,6 +58,11 @@ Partial Public Class DebtorPropertiesForm
 
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
+        ' The designer creates these controls under other names than the code uses.
+        AccountsList = lstAccounts
+        btnAccountDel = AccountDeleteButton
+        tbSearchDebtorAccount = SearchAccountBox
+        txtNote = NoteBox
 
         ' Add any initialization after the InitializeComponent() call.
         lnkPreviousPassport.SupportIsActive = (GartaroState.MaxSupportDate >= Date.Now)

@@ -147,7 +147,8 @@ Partial Public Class DebtorPropertiesForm
 				DBCommon.SetDbValue(deptorRow, "ifns_id", Util.FormatGuid(CType(linkIFNS.Tag, Guid)), DBCommon.DBTypeEnum.DbGuid)
 			End If
 			DBCommon.SetDbValue(deptorRow, "egrulexclusionnumber", txtEGRULExclusionNumber.Text.Trim(), DBCommon.DBTypeEnum.DbString)
-			DBCommon.SetDbValue(deptorRow, "egrulexclusiondate", CStr(mtbEGRULExclusionDate.ValidateText()), DBCommon.DBTypeEnum.DBDate)
+			' The masks' dates are read as the validation reads them (Mono's MaskedTextBox has no ValidateText).
+			DBCommon.SetDbValue(deptorRow, "egrulexclusiondate", If(GALRIRIX.GARTARO.Common.Validation.ValidationContext.DateIsValid(mtbEGRULExclusionDate, False), mtbEGRULExclusionDate.Text, String.Empty), DBCommon.DBTypeEnum.DBDate)
 			DBCommon.SetDbValue(deptorRow, "territoryfactor", txtTerritoryFactor.Text.Trim(), DBCommon.DBTypeEnum.DbCurrency)
 			Dim securityLevel As DBCommon.SecurityLevels
 			' An empty or unknown selection falls back to Open instead of aborting the save.
@@ -176,7 +177,7 @@ Partial Public Class DebtorPropertiesForm
 			DBCommon.SetDbValue(deptorRow, "passport_given", lnkPassport.Passport.GivenBy, DBCommon.DBTypeEnum.DbString)
 			' An empty string is passed when the passport has no issue date.
 			DBCommon.SetDbValue(deptorRow, "passport_date", If(lnkPassport.Passport.GivenDate.HasValue, lnkPassport.Passport.GivenDate.GetValueOrDefault().ToShortDateString(), String.Empty), DBCommon.DBTypeEnum.DBDate)
-			DBCommon.SetDbValue(deptorRow, "date_birth", If(mtbPhysicalDateBirth.ValidateText() IsNot Nothing, mtbPhysicalDateBirth.Text, String.Empty), DBCommon.DBTypeEnum.DBDate)
+			DBCommon.SetDbValue(deptorRow, "date_birth", If(GALRIRIX.GARTARO.Common.Validation.ValidationContext.DateIsValid(mtbPhysicalDateBirth, False), mtbPhysicalDateBirth.Text, String.Empty), DBCommon.DBTypeEnum.DBDate)
 			DBCommon.SetDbValue(deptorRow, "place_birth", tbPhysicalPlaceBirth.Text, DBCommon.DBTypeEnum.DbString)
 			DBCommon.SetDbValue(deptorRow, "email", ctlPhonePicker.Email, DBCommon.DBTypeEnum.DbString)
 			Dim previousFioJson As String = New JavaScriptSerializer().Serialize(CollectPreviousFios())

@@ -1373,7 +1373,7 @@ Partial Class ManagerEditForm
         Me.tlpManagerPhoto.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
         Me.tlpManagerPhoto.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
         Me.tlpManagerPhoto.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 50.00001!))
-        Me.tlpManagerPhoto.Controls.Add(Me.linkManagerPhoto, 1, 3)
+        Me.tlpManagerPhoto.Controls.Add(Me.linkManagerPhoto, 0, 3)
         Me.tlpManagerPhoto.Controls.Add(Me.pbManagerPhoto, 1, 1)
         Me.tlpManagerPhoto.Dock = System.Windows.Forms.DockStyle.Fill
         Me.tlpManagerPhoto.Location = New System.Drawing.Point(3, 17)

@@ -360,15 +360,16 @@ Partial Public Class ManagerEditForm
 
     Private Sub SetReceptionTimes(row As Data.ManagerDS.ManagerRow)
         ' A stored time whose short form is 00:00 counts as unset and is replaced by the 10:00
-        ' default. The end time below defaults to 18:00 the same way.
+        ' default. The end time below defaults to 18:00 the same way. The pickers take the time as
+        ' their value (Mono's DateTimePicker parses Text with its custom format only).
         If row.Isreception_time_beginNull OrElse
             row.reception_time_begin.ToShortTimeString().Equals("00:00") Then
             Me.dtpReceptionTimeBegin.Format = DateTimePickerFormat.Custom
             Me.dtpReceptionTimeBegin.CustomFormat = "HH:mm tt"
-            Me.dtpReceptionTimeBegin.Text = "10:00"
+            Me.dtpReceptionTimeBegin.Value = Date.Today.AddHours(10)
             Me.tbReceptionTimeBegin.Text = "10:00"
         Else
-            Me.dtpReceptionTimeBegin.Text = Format(row.reception_time_begin, "HH:mm tt")
+            Me.dtpReceptionTimeBegin.Value = Date.Today.Add(row.reception_time_begin.TimeOfDay)
             Me.tbReceptionTimeBegin.Text = Format(row.reception_time_begin, "HH:mm tt")
         End If
 
@@ -376,10 +377,10 @@ Partial Public Class ManagerEditForm
             row.reception_time_end.ToShortTimeString().Equals("00:00") Then
             Me.dtpReceptionTimeEnd.Format = DateTimePickerFormat.Custom
             Me.dtpReceptionTimeEnd.CustomFormat = "HH:mm tt"
-            Me.dtpReceptionTimeEnd.Text = "18:00"
+            Me.dtpReceptionTimeEnd.Value = Date.Today.AddHours(18)
             Me.tbReceptionTimeEnd.Text = "18:00"
         Else
-            Me.dtpReceptionTimeEnd.Text = Format(row.reception_time_end, "HH:mm tt")
+            Me.dtpReceptionTimeEnd.Value = Date.Today.Add(row.reception_time_end.TimeOfDay)
             Me.tbReceptionTimeEnd.Text = Format(row.reception_time_end, "HH:mm tt")
         End If
     End Sub

@@ -25,7 +25,7 @@ Namespace GALRIRIX.GARTARO.Common.Validation
         End Sub
 
         Private Shared Function IsEmptyText(ByVal text As String) As Boolean
-            Return If(text, "").Replace(".", "").Replace("_", "").Replace(",", "").Trim() = ""
+            Return If(text, "").Replace(".", "").Replace("_", "").Replace(",", "").Replace("-", "").Trim() = ""
         End Function
 
         ''' <summary>The field holds a date (dd.MM.yyyy); an empty field passes only with canBeEmpty.</summary>

@@ -215,4 +215,49 @@ Public Class CardJobTests
         Assert.Equal(1L, CLng(DataAccess.ExecuteScalar("SELECT COUNT(*) FROM ProjectGroupUserRole r JOIN ProjectGroup g ON g.project_group_id = r.project_group_id WHERE r.user_id = @p0 AND g.is_default", Nothing, _userId)))
     End Sub
 
+    ' Runs the work while a timer hands each window it opens to answer (a card to fill, a question).
+    Private Shared Sub Answering(ByVal answer As Action(Of Form), ByVal work As System.Action)
+        Using timer As New Timer With {.Interval = 200}
+            AddHandler timer.Tick, Sub() Application.OpenForms.Cast(Of Form)().ToList().ForEach(answer)
+            timer.Start()
+            work()
+        End Using
+    End Sub
+
+    ' Yes to a question box (Mono's MessageBoxForm).
+    Private Shared Sub SayYes(ByVal f As Form)
+        If f.GetType().Name = "MessageBoxForm" Then f.Controls.OfType(Of Button)().First(Function(b) {"Yes", "&Yes", "Да"}.Contains(b.Text)).PerformClick()
+    End Sub
+
+    ' The debtor's workers (MainMenuController.OpenDebtorCard): a worker added through his card,
+    ' edited, dismissed and deleted from the window's toolbar, each kept in the database.
+    <Fact>
+    Public Sub WorkersAreAddedEditedDismissedAndDeleted()
+        Dim info = RegisterTyped("ООО Работа", "", "")
+        Dim fill = Sub(f As Form)
+                       Dim card = TryCast(f, C.WorkerCard)
+                       If card Is Nothing Then Return
+                       If card.txtLastName.Text = "" Then card.txtLastName.Text = "Трудов"
+                       card.txtFirstName.Text = "Пётр"
+                       card.txtPosition.Text = If(card.txtPosition.Text = "", "Бухгалтер", "Главный бухгалтер")
+                       card.btnOk.PerformClick()
+                   End Sub
+        Dim worker = Function() Row("SELECT w.worker_id, w.position, w.fired, w.date_fired, c.lastname FROM Worker w JOIN Contact c ON c.contact_id = w.contact_id WHERE w.deptor_id = @p0", info.Debtor.Id)
+        Using window As New C.ArbitrMainForm(info.Debtor.Id, info.ManProcId)
+            window.Show()
+            Dim press = Sub(key As String) Answering(Sub(f)
+                                                          fill(f)
+                                                          SayYes(f)
+                                                      End Sub, Sub() window.toolBarWorker.Items(key).PerformClick())
+            press(WorkerNames.NewWorkerKey)
+            Assert.Equal({"Бухгалтер", "Трудов"}, {worker()("position"), worker()("lastname")})
+            press(WorkerNames.WorkerPropertiesKey)
+            Assert.Equal("Главный бухгалтер", worker()("position"))
+            press(WorkerNames.FiredWorkersKey)
+            Assert.Equal({CObj(True), Date.Today}, {worker()("fired"), worker()("date_fired")})
+            press(WorkerNames.DeleteWorkerKey)
+        End Using
+        Assert.Equal(0L, CLng(DataAccess.ExecuteScalar("SELECT COUNT(*) FROM Worker WHERE deptor_id = @p0", Nothing, info.Debtor.Id)))
+    End Sub
+
 End Class

@@ -69,6 +69,28 @@ Namespace GALRIRIX.GARTARO.Data.BO
             End Try
         End Sub
 
+        ''' <summary>Saves the workers' changes (a deleted row is deleted); a worker's name and address are his contact's.</summary>
+        Public Shared Sub Update(ByVal ds As WorkerDS, Optional ByVal trans As IDbTransaction = Nothing)
+            Try
+                For Each row In ds.Worker.Where(Function(w) w.RowState = DataRowState.Modified AndAlso Not w.Iscontact_idNull())
+                    DataAccess.Execute("UPDATE Contact SET firstname = @p1, lastname = @p2, middlename = @p3, post_index = @p4, region1 = @p5, city = @p6, a_address = @p7 WHERE contact_id = @p0",
+                                       trans, row.contact_id, row("firstname"), row("lastname"), row("middlename"), row("post_index"), row("region1"), row("city"), row("a_address"))
+                Next
+                DataAccess.Update(ds.Worker, trans)
+            Catch ex As Exception
+                Throw New BOException("Ошибка при сохранении работника", ex)
+            End Try
+        End Sub
+
+        ''' <summary>Deletes the worker (his contact stays).</summary>
+        Public Shared Sub Delete(ByVal workerId As Guid, Optional ByVal trans As IDbTransaction = Nothing)
+            Try
+                DataAccess.Execute("DELETE FROM Worker WHERE worker_id = @p0", trans, workerId)
+            Catch ex As Exception
+                Throw New BOException("Ошибка при удалении работника", ex)
+            End Try
+        End Sub
+
         ''' <summary>Records the date of the order of dismissal of the workers.</summary>
         Public Shared Sub DismissWorkersByDate(ByVal workerIds As IEnumerable(Of Guid), ByVal orderDate As DateTime)
             For Each workerId In workerIds

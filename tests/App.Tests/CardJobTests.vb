@@ -260,4 +260,38 @@ Public Class CardJobTests
         Assert.Equal(0L, CLng(DataAccess.ExecuteScalar("SELECT COUNT(*) FROM Worker WHERE deptor_id = @p0", Nothing, info.Debtor.Id)))
     End Sub
 
+    ' The debtor's bank cards (the debtor card's "Карты"): a card added through its card's page
+    ' bridge, blocked, its handover act printed (the act's file names the card) and deleted with the
+    ' grid's Delete key.
+    <Fact>
+    Public Sub BankCardsAreSavedBlockedPrintedAndDeleted()
+        Dim info = RegisterTyped("ООО Банковские карты", "", "")
+        Dim bankruptcy = DBCommon.GetGuid(DBCommon.ManagerProcedureType.Bankruptcy)
+        Dim card = "{""bankName"":""ПАО Банк"",""bankAddress"":"""",""bankAccount"":""40817810000000000009"",""cardNumber"":""4276 0000 0000 0001""," &
+                   """cardValidDate"":""12/27"",""cardStatus"":""0"",""isCardVirtual"":false,""cardGivenDate"":"""",""isCardGiven"":false,""notes"":""""}"
+        Dim stored = Function() Row("SELECT card_num, card_status FROM DebtorBankCard WHERE debtor_id = @p0", info.Debtor.Id)
+        Dim folder = Settings.Instance.TempFolder
+        Dim started = Date.Now.AddSeconds(-1)
+        Using cards As New DebtorCardsForm(info.Debtor.Id, bankruptcy, info.ManProcId)
+            Dim answer = Sub(f As Form)
+                             If TypeOf f Is DebtorBankCardForm Then CType(f, DebtorBankCardForm).SaveDebtorCardExternal(card)
+                             SayYes(f)
+                         End Sub
+            Answering(answer, Sub()
+                                  cards.Show()
+                                  cards.btnAddDebtorCard.PerformClick()
+                              End Sub)
+            Assert.Equal({"4276 0000 0000 0001", "0"}, {stored()("card_num"), stored()("card_status")})
+            cards.CardGrid.Grid.SelectedRows.Add(cards.CardGrid.Grid.DataRows(0))
+            Answering(answer, Sub() cards.btnBlockCard.PerformClick())
+            Assert.Equal("2", stored()("card_status"))
+            Answering(answer, Sub() cards.btnBankTransferCertificate.PerformClick())
+            Dim act = Directory.GetFiles(folder, "BankCardTransferAct_*").Where(Function(f) File.GetLastWriteTime(f) >= started).Single()
+            Assert.Contains("4276 0000 0000 0001", File.ReadAllText(act))
+            cards.CardGrid.Grid.SelectedRows.Add(cards.CardGrid.Grid.DataRows(0))
+            Answering(answer, Sub() cards.Controller.DoCommand("BDelete"))
+        End Using
+        Assert.Equal(0L, CLng(DataAccess.ExecuteScalar("SELECT COUNT(*) FROM DebtorBankCard WHERE debtor_id = @p0", Nothing, info.Debtor.Id)))
+    End Sub
+
 End Class

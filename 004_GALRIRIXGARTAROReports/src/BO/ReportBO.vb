@@ -744,6 +744,37 @@ Public Class ReportBO
 
     End Sub
 
+    ''' <summary>
+    ''' The act of handover of the debtor's bank cards to the manager (the bank cards' list): the
+    ''' debtor, the manager and each card with its expiry, bank and account.
+    ''' </summary>
+    Public Shared Sub PrintBankCardTransferAct(ByVal manProcId As Guid, ByVal debtorId As Guid)
+        Cursor.Current = Cursors.WaitCursor
+        Try
+            Dim xmldoc As XmlDocument = GeneratorUtil.CreateXmlHeader("", Guid.Empty)
+            Dim rootNode As XmlNode = GeneratorUtil.GetXmlHeaderRoot(xmldoc)
+            appendTextNode(xmldoc, rootNode, "Header", "Акт приёма-передачи банковских карт")
+            appendTextNode(xmldoc, rootNode, "ActDate", Date.Today.ToString("dd.MM.yyyy"))
+            appendInfoDeptor(xmldoc, rootNode, debtorId)
+            Dim procedure = ManagerProcedureBO.GetByManProcId(manProcId).ManagerProcedure.FirstOrDefault()
+            If procedure IsNot Nothing Then appendTextNode(xmldoc, rootNode, "ManagerName", ManagerBO.GetManagerName(procedure.manager_id, False, Nothing, False))
+            Dim number As Integer = 1
+            For Each card As DebtorBankCardDS.DebtorBankCardRow In DebtorBankCardBO.GetByDebtorId(debtorId).DebtorBankCard
+                Dim cardNode As XmlNode = rootNode.AppendChild(xmldoc.CreateElement("card"))
+                appendTextNode(xmldoc, cardNode, "RecordNumber", number)
+                For Each column In {"card_num", "card_exp_date", "bank_name", "account_num"}
+                    appendTextNode(xmldoc, cardNode, column, DBCommon.StringDBValue(card, column))
+                Next
+                number += 1
+            Next
+            OpenWordXmlDocument(xmldoc, "BankCardTransferAct", "")
+        Catch ex As Exception
+            Common.Alert.Error("Ошибка при печати акта приёма-передачи банковских карт", ex)
+        Finally
+            Cursor.Current = Cursors.Default
+        End Try
+    End Sub
+
     Public Shared Sub PrintDeptorList(ByVal debtorsDS As DeptorDS)
         Cursor.Current = Cursors.WaitCursor
         Try

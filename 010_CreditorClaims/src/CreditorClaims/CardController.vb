@@ -5,7 +5,9 @@ Imports GALRIRIX.GARTARO.Data.BO
 Namespace CreditorClaims
 ''' <summary>
 ''' The commands of DebtorCardsForm (CardActions): a new card and a card's properties in
-''' DebtorBankCardForm, blocking and deleting the selected cards; the list is reloaded after each.
+''' DebtorBankCardForm, blocking and deleting the selected cards (the grid's double click, Enter,
+''' Insert and Delete keys among them), printing the act of the cards' handover; the list is
+''' reloaded after each change.
 ''' </summary>
 Public Class CardController
     Inherits GALRIRIX.Common.UI.Base.BaseController
@@ -28,16 +30,18 @@ Public Class CardController
 
     Public Overrides Sub DoCommand(ByVal command As String)
         Select Case command
-            Case CardActions.NewCardCommand
+            Case CardActions.NewCardCommand, "BInsert"
                 ShowCard(Guid.Empty, True)
-            Case CardActions.CardPropertiesCommand
+            Case CardActions.CardPropertiesCommand, "DClick", "BEnter"
                 If State.CurrentCard IsNot Nothing Then ShowCard(State.CurrentCard.bank_card_id, False)
             Case CardActions.BlockCardCommand, CardActions.BlockCardsCommand
                 BlockSelectedCards()
-            Case CardActions.DeleteCardCommand, CardActions.DeleteCardsCommand
+            Case CardActions.DeleteCardCommand, CardActions.DeleteCardsCommand, "BDelete"
                 DeleteSelectedCards()
-            Case CardActions.ResizeCommand
-                ' The grid keeps the column widths of its settings; nothing to fit here.
+            Case CardActions.ResizeCommand, "ResizeCtrl", "RClick"
+                ' The grid keeps the column widths of its settings and offers no menu; nothing to do here.
+            Case CardActions.PrintTransferCertificateCommand
+                GALRIRIX.GARTARO.Reports.BO.ReportBO.PrintBankCardTransferAct(State.ManProcID, State.DebtorID)
             Case Else
                 MyBase.DoCommand(command)
         End Select

@@ -204,14 +204,19 @@ Public Class CardJobTests
     ' role chosen for a user is given in the default group.
     <Fact>
     Public Sub UserListGivesARole()
+        Dim managerId = GartaroState.Manager_ID
         GartaroState.Manager_ID = _managerId
-        Using list As New UserListForm()
-            list.Show()
-            Dim grid = list.Controls.OfType(Of DataGridView)().Single()
-            Assert.Equal(3, grid.Columns.Count)
-            Dim row = grid.Rows.Cast(Of DataGridViewRow)().Single(Function(r) CStr(r.Cells(0).Value) = "card-" & _userId.ToString("N"))
-            row.Cells(2).Value = CType(grid.Columns(2), DataGridViewComboBoxColumn).Items(1)
-        End Using
+        Try
+            Using list As New UserListForm()
+                list.Show()
+                Dim grid = list.Controls.OfType(Of DataGridView)().Single()
+                Assert.Equal(3, grid.Columns.Count)
+                Dim row = grid.Rows.Cast(Of DataGridViewRow)().Single(Function(r) CStr(r.Cells(0).Value) = "card-" & _userId.ToString("N"))
+                row.Cells(2).Value = CType(grid.Columns(2), DataGridViewComboBoxColumn).Items(1)
+            End Using
+        Finally
+            GartaroState.Manager_ID = managerId
+        End Try
         Assert.Equal(1L, CLng(DataAccess.ExecuteScalar("SELECT COUNT(*) FROM ProjectGroupUserRole r JOIN ProjectGroup g ON g.project_group_id = r.project_group_id WHERE r.user_id = @p0 AND g.is_default", Nothing, _userId)))
     End Sub
 

@@ -299,4 +299,16 @@ Public Class CardJobTests
         Assert.Equal(0L, CLng(DataAccess.ExecuteScalar("SELECT COUNT(*) FROM DebtorBankCard WHERE debtor_id = @p0", Nothing, info.Debtor.Id)))
     End Sub
 
+    ' The creditors' import from Excel (MainMenuController's import) opens at its first step, with
+    ' the three stage images (running, done, failed) its progress shows.
+    <Fact>
+    Public Sub CreditorImportWindowOpens()
+        Using import As New GALRIRIX.GARTARO.Interop.FormCreditorImport()
+            import.Show()
+            Assert.True(import.Controls.Find("pnlPage1", True).Single().Visible)
+            Dim images = CType(import.GetType().GetProperty("ImageList1", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(import), ImageList)
+            Assert.Equal(3, images.Images.Count)
+        End Using
+    End Sub
+
 End Class

@@ -31,11 +31,11 @@ Public Class CardJobTests
 
     ' What the login leaves for the cards: the licence (its id is the services' token), its debtor
     ' limit (none here) and the Russian system's culture the masks and pickers read.
-    Private Shared Sub AsLoggedIn(ByVal work As System.Action)
+    Private Shared Sub AsLoggedIn(ByVal work As System.Action, Optional ByVal maxDebtors As Integer = 0)
         Dim saved = StartupModule.PendingConfig
         Dim culture = Threading.Thread.CurrentThread.CurrentCulture
         LicenseService.License = New GARTARO.ServerLicense.Models.license_unpacked()
-        StartupModule.PendingConfig = New LicenseInfo("Карточкин", "Ильич", "Павел", "", Date.Today.AddYears(1), True, 0, Date.Today.AddYears(1), "", "")
+        StartupModule.PendingConfig = New LicenseInfo("Карточкин", "Ильич", "Павел", "", Date.Today.AddYears(1), True, maxDebtors, Date.Today.AddYears(1), "", "")
         Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.GetCultureInfo("ru-RU")
         Try
             work()
@@ -309,6 +309,27 @@ Public Class CardJobTests
             Dim images = CType(import.GetType().GetProperty("ImageList1", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(import), ImageList)
             Assert.Equal(3, images.Images.Count)
         End Using
+    End Sub
+
+    ' A new debtor entered in the debtor card (the procedure card's debtor link) counts against the
+    ' licence's limit as well: at the limit the card warns and stores nothing.
+    <Fact>
+    Public Sub NewDebtorOverTheLicenceLimitIsRefused()
+        RegisterTyped("ООО Единственное", "", "")
+        Dim messages As New List(Of String)
+        AsLoggedIn(Sub()
+                       Using card As New DebtorPropertiesForm(_managerId, Guid.Empty, _procedureId)
+                           ProcedureJobTests.ClosingWindows(Sub()
+                                                                card.Show()
+                                                                card.txtName.Text = "ООО Второе"
+                                                                card.txtFullName.Text = "ООО Второе"
+                                                                card.txtINN.Text = "6901000007"
+                                                                card.btnOk.PerformClick()
+                                                            End Sub, Sub(f) If f IsNot card Then messages.Add(CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f))))
+                       End Using
+                   End Sub, 1)
+        Assert.Equal({ProcedureSelectionForm.LicenceLimitWarning}, messages)
+        Assert.Equal(1, DeptorBO.GetByManagerId(_managerId, True).Deptor.Count)
     End Sub
 
 End Class

@@ -313,9 +313,9 @@ Partial Public Class DebtorPropertiesForm
      txtFullName.TextChanged, txtOkpo.TextChanged, txtOgrn.TextChanged, txtActivity.TextChanged, txtINN.TextChanged, txtName.TextChanged, _
      txtEmployer.TextChanged, cmbCategory.TextChanged, rbTypeFizlico.Click, txtManagerLastName.TextChanged, txtManagerFirstName.TextChanged, rbTypeUrlico.Click
 
-        ' ValidateText returns Nothing when the masked text does not parse as a date, so the age
-        ' check is skipped for partial or empty input.
-        If IsLoaded AndAlso mtbPhysicalDateBirth.ValidateText IsNot Nothing Then
+        ' The age check is skipped for partial or empty input (the date read as the validation
+        ' reads it: Mono's MaskedTextBox has no ValidateText).
+        If IsLoaded AndAlso ValidationContext.DateIsValid(mtbPhysicalDateBirth, False) Then
             ' DateDiff with DateInterval.Year counts calendar-year boundaries, not full years. For
             ' a birth date of 31.12.1960 it gives 65 on 01.01.2025, although the person is still
             ' 64.

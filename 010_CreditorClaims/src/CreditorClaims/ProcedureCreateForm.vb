@@ -15,18 +15,20 @@ Public Class ProcedureCreateForm
 
     Public ReadOnly Property CourtProcInfo As CourtProcedureInfo
     Public Property NextAction As FormStep = FormStep.None
+    Friend ReadOnly btnRegister As New Button() With {.Text = "Зарегистрировать", .AutoSize = True}
 
-    Private ReadOnly cmbProcedureType As New ComboBox() With {.DropDownStyle = ComboBoxStyle.DropDownList, .Width = 320}
-    Private ReadOnly txtShortName As New TextBox() With {.Width = 320}
-    Private ReadOnly txtFullName As New TextBox() With {.Width = 320}
-    Private ReadOnly txtInn As New TextBox() With {.Width = 160}
-    Private ReadOnly txtOgrn As New TextBox() With {.Width = 160}
-    Private ReadOnly txtSnils As New TextBox() With {.Width = 160}
-    Private ReadOnly txtCaseNumber As New TextBox() With {.Width = 160}
-    Private ReadOnly txtOrderDate As New TextBox() With {.Width = 160}
-    Private ReadOnly txtCourt As New TextBox() With {.Width = 320}
-    Private ReadOnly txtJudge As New TextBox() With {.Width = 320}
-    Private ReadOnly txtNextSession As New TextBox() With {.Width = 160}
+    Friend ReadOnly cmbProcedureType As New ComboBox() With {.DropDownStyle = ComboBoxStyle.DropDownList, .Width = 320}
+    Friend ReadOnly txtShortName As New TextBox() With {.Width = 320}
+    Friend ReadOnly txtFullName As New TextBox() With {.Width = 320}
+    Friend ReadOnly txtInn As New TextBox() With {.Width = 160}
+    Friend ReadOnly txtOgrn As New TextBox() With {.Width = 160}
+    Friend ReadOnly txtSnils As New TextBox() With {.Width = 160}
+    Friend ReadOnly txtAddress As New TextBox() With {.Width = 320}
+    Friend ReadOnly txtCaseNumber As New TextBox() With {.Width = 160}
+    Friend ReadOnly txtOrderDate As New TextBox() With {.Width = 160}
+    Friend ReadOnly txtCourt As New TextBox() With {.Width = 320}
+    Friend ReadOnly txtJudge As New TextBox() With {.Width = 320}
+    Friend ReadOnly txtNextSession As New TextBox() With {.Width = 160}
 
     Public Sub New(info As CourtProcedureInfo, managerId As Guid, skipChanged As Boolean, skipExchange As Boolean)
         CourtProcInfo = info
@@ -41,6 +43,7 @@ Public Class ProcedureCreateForm
         txtInn.Text = info.Debtor.Inn
         txtOgrn.Text = info.Debtor.Ogrn
         txtSnils.Text = info.Debtor.Snils
+        If info.Debtor.Address IsNot Nothing Then txtAddress.Text = info.Debtor.Address.AddressString
         txtCaseNumber.Text = info.OrderNumber
         txtOrderDate.Text = info.OrderDate
         txtCourt.Text = info.CourtName
@@ -52,15 +55,14 @@ Public Class ProcedureCreateForm
 
         Dim fields As New TableLayoutPanel() With {.ColumnCount = 2, .AutoSize = True, .Dock = DockStyle.Top}
         If skipExchange Then fields.Controls.Add(New Label() With {.AutoSize = True, .Text = "Данные из картотеки не загружены, заполните сведения о процедуре."}, 0, 0)
-        Dim captions = {"Тип процедуры", "Должник", "Полное наименование", "ИНН", "ОГРН", "СНИЛС", "Номер дела", "Дата судебного акта", "Суд", "Судья", "Следующее заседание"}
-        Dim inputs As Control() = {cmbProcedureType, txtShortName, txtFullName, txtInn, txtOgrn, txtSnils, txtCaseNumber, txtOrderDate, txtCourt, txtJudge, txtNextSession}
+        Dim captions = {"Тип процедуры", "Должник", "Полное наименование", "ИНН", "ОГРН", "СНИЛС", "Адрес", "Номер дела", "Дата судебного акта", "Суд", "Судья", "Следующее заседание"}
+        Dim inputs As Control() = {cmbProcedureType, txtShortName, txtFullName, txtInn, txtOgrn, txtSnils, txtAddress, txtCaseNumber, txtOrderDate, txtCourt, txtJudge, txtNextSession}
         For i = 0 To captions.Length - 1
             fields.Controls.Add(New Label() With {.AutoSize = True, .Text = captions(i)}, 0, i + 1)
             fields.Controls.Add(inputs(i), 1, i + 1)
         Next
         Dim buttons As New FlowLayoutPanel() With {.Dock = DockStyle.Bottom, .AutoSize = True, .FlowDirection = FlowDirection.RightToLeft}
         Dim btnCancel As New Button() With {.Text = "Отмена", .DialogResult = DialogResult.Cancel, .AutoSize = True}
-        Dim btnRegister As New Button() With {.Text = "Зарегистрировать", .AutoSize = True}
         Dim btnBack As New Button() With {.Text = "К списку процедур", .AutoSize = True}
         AddHandler btnRegister.Click, AddressOf OnRegister
         AddHandler btnBack.Click, Sub()
@@ -91,8 +93,12 @@ Public Class ProcedureCreateForm
             .Debtor.Inn = txtInn.Text.Trim()
             .Debtor.Ogrn = txtOgrn.Text.Trim()
             .Debtor.Snils = txtSnils.Text.Trim()
+            If .Debtor.Address Is Nothing OrElse .Debtor.Address.AddressString <> txtAddress.Text.Trim() Then
+                .Debtor.Address = ProcedureSelectionForm.ParseProcedureAddress(txtAddress.Text.Trim())
+            End If
             .OrderNumber = txtCaseNumber.Text.Trim()
             .OrderDate = txtOrderDate.Text.Trim()
+            If .CourtName <> txtCourt.Text.Trim() Then .CourtID = Guid.Empty
             .CourtName = txtCourt.Text.Trim()
             .JudgeName = txtJudge.Text.Trim()
             .NextSessionDate = txtNextSession.Text.Trim()

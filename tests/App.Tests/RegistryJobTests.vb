@@ -63,7 +63,9 @@ Public Class RegistryJobTests
     Private Function RegisterClaim(ByVal creditor As String, ByVal queue As Byte, ByVal part As Byte, ByVal sum As Decimal, Optional ByVal buildingId As Guid = Nothing) As Guid
         Dim manProcId = _state.ManProcId
         Dim contacts As New ContactDS()
-        ContactBO.NewContactRow(contacts).shortname = creditor
+        Dim contact = ContactBO.NewContactRow(contacts)
+        contact.shortname = creditor
+        contacts.Contact.AddContactRow(contact)
         Dim contactId = ContactBO.Create(contacts)
         Dim ds As New CreditorRegistryDS()
         Dim line = CreditorRegistryBO.NewCreditorRegistryRow(ds)

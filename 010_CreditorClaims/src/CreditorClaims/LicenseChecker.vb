@@ -53,6 +53,21 @@ Partial Friend Class LicenseChecker
     End Function
 
     ''' <summary>
+    ''' The workplace's transfer (the main window's BlockingWorkplace): with a licence its page
+    ''' opens; the server's refusal is shown.
+    ''' </summary>
+    Friend Shared Sub TransferWorkplace(ByVal owner As IWin32Window)
+        Dim license = CheckLicense(owner)
+        If Not String.IsNullOrEmpty(license.error) Then
+            GALRIRIX.GARTARO.Common.Alert.Warning(owner, license.error)
+            Return
+        End If
+        Using form As New ManagerSearchForm2(ManagerSearchForm2.SearchPage.BlockingWorkplace)
+            form.ShowDialog(owner)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The licence list of this computer: with the online licence active and checkServer set,
     ''' only the managers that licence names.
     ''' </summary>

@@ -387,7 +387,7 @@ Partial Public Class MainMenuController
     End Sub
 
     Private Sub RunKvgAction()
-        LicenseChecker.CheckLicense()
+        LicenseChecker.TransferWorkplace(GAppContext.Instance.MainForm)
     End Sub
 
     Private Sub RebuildProcedureList()

@@ -5,15 +5,20 @@ Imports System.Xml
 
 Namespace GALRIRIX.GARTARO.Common
 
-    ''' <summary>How the program starts: the start dialog to show.</summary>
+    ''' <summary>
+    ''' How the program starts: the start dialog to show. The licence manager's names stand for the
+    ''' start's modes it opens in: ANone (from the login) shows the manager and the help, Checked
+    ''' (the manager alone, closing it ends the program) the manager only, Login (from the
+    ''' settings window) the help only.
+    ''' </summary>
     Public Enum StartUpMode
         ANone = 0
         Checked = 1
         Login = 2
         AutoMode = 3
-        ShowManagerAndShowHelp = 4
-        ShowManagerButNotHelp = 5
-        ShowHelpButNotManager = 6
+        ShowManagerAndShowHelp = ANone
+        ShowManagerButNotHelp = Checked
+        ShowHelpButNotManager = Login
     End Enum
 
     ''' <summary>

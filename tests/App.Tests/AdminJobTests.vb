@@ -1,0 +1,221 @@
+Imports System.Windows.Forms
+Imports CreditorClaims
+Imports GALRIRIX.GARTARO.Common
+Imports GALRIRIX.GARTARO.Data
+Imports GALRIRIX.GARTARO.Data.BO
+Imports GALRIRIX.GARTARO.ServiceAdmin
+Imports Npgsql
+
+' The settings window's commands as AdminForm hands them to AdminController (the form itself
+' holds WPF), the licence manager in the start's modes and the main window's workplace transfer.
+Public Class AdminJobTests
+    Implements IClassFixture(Of DatabaseFixture)
+
+    ' The settings window: a plain form standing for AdminForm as the controller's view.
+    Private Class AdminView
+        Inherits Form
+        Implements GALRIRIX.Common.UI.Base.IView
+        Public Property Controller As GALRIRIX.Common.UI.Base.IController Implements GALRIRIX.Common.UI.Base.IView.Controller
+        Public Property State As GALRIRIX.Common.UI.Base.IState Implements GALRIRIX.Common.UI.Base.IView.State
+    End Class
+
+    Private ReadOnly _controller As AdminController
+
+    Public Sub New(ByVal fixture As DatabaseFixture)
+        _controller = New AdminController(New AdminView())
+    End Sub
+
+    ' Each tick, every open form that the answer lets go is closed.
+    Private Shared Sub Answering(ByVal work As System.Action, ByVal answer As Func(Of Form, Boolean))
+        Using closer As New Timer With {.Interval = 300}
+            AddHandler closer.Tick, Sub() Application.OpenForms.Cast(Of Form)().ToList().ForEach(Sub(f) If answer(f) Then f.Close())
+            closer.Start()
+            work()
+        End Using
+    End Sub
+
+    ' The texts a window shows (a message box keeps its text in a field).
+    Friend Shared Function Shown(ByVal f As Form) As String
+        Return String.Join(" ", f.GetType().GetFields(Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                           Where(Function(fi) fi.FieldType Is GetType(String)).Select(Function(fi) fi.GetValue(f)))
+    End Function
+
+    Private Shared Function Connection(ByVal database As String) As String
+        Return "Host=localhost;Port=5432;Username=gartaro;Password=gartaro;Pooling=false;Database=" & database
+    End Function
+
+    ' The database settings dialog (OpenFormDBSettings): the connection entered is checked on the
+    ' database, kept in the settings file and the program reconnected to it.
+    <Fact>
+    Public Sub ConnectionSettingsAreSavedAndChecked()
+        Dim s = Settings.Instance
+        Try
+            Answering(Sub() _controller.DoCommand(AdminCommands.OpenFormDBSettings),
+                      Function(f)
+                          Dim dialog = TryCast(f, SettingsFieldsForm)
+                          If dialog Is Nothing OrElse dialog.Fields(0).Text = "127.0.0.1" Then Return True
+                          dialog.Fields(0).Text = "127.0.0.1"
+                          dialog.OkButton.PerformClick()
+                          Return False
+                      End Function)
+            Assert.Equal("127.0.0.1", s.PGDBServer)
+            Assert.Contains("<PGDBServer>127.0.0.1</PGDBServer>", IO.File.ReadAllText(Settings.SettingsFileName))
+            Assert.Equal(DB.StatusDB.Full, GartaroState.GetStatusDB(False))
+            Assert.Equal(ConnectionState.Open, DB.g_Connection.State)
+        Finally
+            _controller.ApplyDBSettings(New GALRIRIX.GARTARO.DBUpdate.Models.PostgreSQLSetting("localhost", 5432, "gartaro", "gartaro", "gartaro"))
+        End Try
+        Assert.Equal("localhost", s.PGDBServer)
+    End Sub
+
+    ' A connection that can't be opened is refused with its reason; the settings stay.
+    <Fact>
+    Public Sub WrongPasswordIsRefused()
+        Dim warning As String = Nothing
+        Answering(Sub() Assert.False(_controller.ApplyDBSettings(New GALRIRIX.GARTARO.DBUpdate.Models.PostgreSQLSetting("localhost", 5432, "gartaro", "gartaro", "wrong"))),
+                  Function(f)
+                      warning = Shown(f)
+                      Return True
+                  End Function)
+        Assert.Contains("Не удалось подключиться", warning)
+        Assert.Equal("gartaro", Settings.Instance.PGDBPassword)
+    End Sub
+
+    ' A backup written with pg_dump (its date kept) and restored with pg_restore into the
+    ' database the settings name: the restored database holds the rows of the backed-up one.
+    <Fact>
+    Public Sub BackupIsWrittenAndRestored()
+        Dim mark = "backup-" & Guid.NewGuid().ToString("N")
+        DataAccess.Execute("INSERT INTO SystemTable (name, value) VALUES (@p0, 'x')", Nothing, mark)
+        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), mark & ".backup")
+        Dim scratch = "gartaro_" & mark.Replace("-", "_")
+        Try
+            Assert.True(_controller.BackupDB(file))
+            Assert.True(New IO.FileInfo(file).Length > 0)
+            Assert.Equal(Date.Today, Date.Parse(SystemBO.GetSystemTableValue("DATEBACKUP", Nothing), Globalization.CultureInfo.GetCultureInfo("ru-RU")).Date)
+
+            DataAccess.Execute("CREATE DATABASE " & scratch, Nothing)
+            Settings.Instance.PGDBName = scratch
+            Assert.True(_controller.RestoreBackupDB(file))
+            Using conn As New NpgsqlConnection(Connection(scratch))
+                conn.Open()
+                Assert.Equal(1L, CLng(DataAccess.Fill(conn, New DataTable(), "SELECT count(*) FROM SystemTable WHERE name = @p0", mark).Rows(0)(0)))
+            End Using
+            Assert.Equal(scratch, DB.g_Connection.Database)
+        Finally
+            _controller.ApplyDBSettings(New GALRIRIX.GARTARO.DBUpdate.Models.PostgreSQLSetting("localhost", 5432, "gartaro", "gartaro", "gartaro"))
+            DataAccess.Execute("DROP DATABASE IF EXISTS " & scratch & " WITH (FORCE)", Nothing)
+            DataAccess.Execute("DELETE FROM SystemTable WHERE name = @p0", Nothing, mark)
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
+    ' A file that is no backup is refused with pg_restore's reason, and the program stays connected.
+    <Fact>
+    Public Sub BrokenBackupIsRefused()
+        Dim file = IO.Path.GetTempFileName()
+        IO.File.WriteAllText(file, "no backup")
+        Answering(Sub() Assert.False(_controller.RestoreBackupDB(file)), Function(f) True)
+        IO.File.Delete(file)
+        Assert.Equal(ConnectionState.Open, DB.g_Connection.State)
+        Assert.Equal("gartaro", DB.g_Connection.Database)
+    End Sub
+
+    ' The maintenance (OpenMaintenanceForm): its form backs the database up into the backup folder,
+    ' compacts it, lets go of the maintenance file and sets the next maintenance a month on.
+    <Fact>
+    Public Sub MaintenanceFormBacksUpAndCompacts()
+        Dim before = If(IO.Directory.Exists(AdminController.BackupFolder), IO.Directory.GetFiles(AdminController.BackupFolder).Length, 0)
+        Dim status As String = Nothing
+        Answering(Sub() _controller.DoCommand("OpenMaintenanceForm"),
+                  Function(f)
+                      Dim form = TryCast(f, MaintenanceForm)
+                      If form IsNot Nothing Then
+                          form.RunButton.PerformClick()
+                          status = form.StatusLabel.Text
+                      End If
+                      Return True
+                  End Function)
+        Assert.StartsWith("Обслуживание базы данных завершено", status)
+        Assert.Equal(before + 1, IO.Directory.GetFiles(AdminController.BackupFolder).Length)
+        Assert.False(IO.File.Exists(Settings.Instance.MaintenancePath))
+        Assert.Equal(Date.Today.AddMonths(1), Settings.Instance.NextMaintenanceRunDate)
+    End Sub
+
+    ' The licence manager in the start's modes (ANone from the login, Checked alone, Login from the
+    ' settings window) lists the computer's keys, none of them valid, and asks for an activation.
+    <Fact>
+    Public Sub LicenceManagerListsKeysInEachStartMode()
+        Dim mode = Settings.Instance.AStartUpMode
+        ' As the start (StartupModule.Main) joins them.
+        LicenseService.ListFilter = New LicenseService.FilterListDelegate(Function(list) LicenseChecker.FilterList(list, True))
+        ContractStorage.initialCheck()
+        Dim manager = LicenseService.AddManager("Ключев", "Петрович", "Пётр", "")
+        Try
+            For Each startMode In {StartUpMode.ANone, StartUpMode.Checked, StartUpMode.Login}
+                Settings.Instance.AStartUpMode = startMode
+                Dim keys As List(Of String) = Nothing
+                Dim form As New LicenceManagerForm()
+                Answering(Sub()
+                              Try
+                                  form.Show()
+                                  Dim until = Date.Now.AddSeconds(10)
+                                  While Not form.IsDisposed AndAlso Date.Now < until
+                                      Application.DoEvents()
+                                      Threading.Thread.Sleep(20)
+                                  End While
+                              Catch ex As ObjectDisposedException
+                              End Try
+                          End Sub,
+                          Function(f)
+                              If TypeOf f Is ManagerSearchForm2 Then
+                                  keys = form.lbLicence.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text & ": " & i.ImageIndex).ToList()
+                              End If
+                              Return f IsNot form
+                          End Function)
+                ' The activation refused (its question answered "Отмена"), the program ends.
+                Assert.True(form.IsDisposed)
+                Application.DoEvents()
+                Assert.Contains("Ключев Пётр Петрович: 1", keys)
+                Assert.All(keys, Sub(k) Assert.EndsWith(": 1", k))
+            Next
+        Finally
+            Settings.Instance.AStartUpMode = mode
+            LicenseService.DeleteManager(manager.RegistrarName)
+        End Try
+    End Sub
+
+    ' Opened alone (Checked), closing the licence manager ends the program: its other windows close.
+    <Fact>
+    Public Sub LicenceManagerAloneEndsTheProgram()
+        Dim mode = Settings.Instance.AStartUpMode
+        Settings.Instance.AStartUpMode = StartUpMode.Checked
+        Dim other As New Form()
+        Try
+            other.Show()
+            Dim form As New LicenceManagerForm()
+            form.Show()
+            form.btnClose.PerformClick()
+            Assert.True(other.IsDisposed)
+            Application.DoEvents()
+        Finally
+            Settings.Instance.AStartUpMode = mode
+            other.Dispose()
+        End Try
+    End Sub
+
+    ' The main window's "Перенести это рабочее место" (BlockingWorkplace, MainMenuController's
+    ' RunKvgAction): the licence server's refusal is shown, and no transfer page opens.
+    <Fact>
+    Public Sub WorkplaceTransferShowsTheRefusal()
+        Dim seen As New List(Of String)
+        Answering(Sub() LicenseChecker.TransferWorkplace(Nothing),
+                  Function(f)
+                      seen.Add(f.GetType().Name & ": " & Shown(f))
+                      Return True
+                  End Function)
+        Assert.Single(seen)
+        Assert.Contains("Сервер лицензий отклонил запрос", seen(0))
+    End Sub
+
+End Class

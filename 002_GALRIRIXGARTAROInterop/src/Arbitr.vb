@@ -6,11 +6,19 @@ Imports GALRIRIX.WBI.Arbitr
 Imports GALRIRIX.WBI.Base
 Namespace GALRIRIX.GARTARO.Interop
 Public Module Arbitr
+    Private _bi As ArbitrActionController
+
     ''' <summary>
     ''' This controller loads its actions from ActionConfigArbitr.xml and owns the single browser
-    ''' form used by every method in this module.
+    ''' form used by every method in this module. It is made at its first use, so the case-card
+    ''' link (OpenPageOfActOnArbitr) needs no robot.
     ''' </summary>
-    Dim bi As ArbitrActionController = New ArbitrActionController("ActionConfigArbitr.xml")
+    Private ReadOnly Property bi As ArbitrActionController
+        Get
+            If _bi Is Nothing Then _bi = New ArbitrActionController("ActionConfigArbitr.xml")
+            Return _bi
+        End Get
+    End Property
     Private Logger As ILog = LogManager.GetLogger(GetType(Arbitr))
     ''' <summary>
     ''' Входим на вэб-портал арбитр в качестве УПРАВЛЯЮЩЕГО, ЕСЛИ ЛОГИН И ПАРОЛЬ ЗАПОЛНЕНЫ
@@ -372,14 +380,8 @@ Public Module Arbitr
 
     End Sub
 
-    ''' <summary>
-    ''' This opens the case card for a case number in the system browser, not in the built-in form.
-    ''' </summary>
-    Public Sub OpenPageOfActOnArbitr(verict_def_id As String)
-
-        Dim DocFullName As String = System.Windows.Forms.Application.ExecutablePath
-        Dim startstring As String
-
+    ''' <summary>The address of the case's card on the court site.</summary>
+    Public Function CaseCardAddress(verict_def_id As String) As String
         Dim startstringBuidler As New System.Text.StringBuilder()
         ' The setting is joined to "Card?number=" with nothing in between, so any trailing slash
         ' has to come from the setting.
@@ -388,7 +390,18 @@ Public Module Arbitr
         ' Null becomes an empty number, because Uri.EscapeDataString throws on Nothing. Reserved
         ' characters are percent-encoded, so "A40-1/20" is sent as "A40-1%2F20".
         startstringBuidler.Append(Uri.EscapeDataString(If(verict_def_id, String.Empty)))
-        startstring = startstringBuidler.ToString
+        Return startstringBuidler.ToString
+    End Function
+
+    ''' <summary>
+    ''' This opens the case card for a case number in the system browser, not in the built-in form.
+    ''' </summary>
+    Public Sub OpenPageOfActOnArbitr(verict_def_id As String)
+
+        Dim DocFullName As String = System.Windows.Forms.Application.ExecutablePath
+        Dim startstring As String
+
+        startstring = CaseCardAddress(verict_def_id)
 
         Try
             ' If the shell launch throws, the error is logged and the page is opened in

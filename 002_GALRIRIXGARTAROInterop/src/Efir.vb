@@ -41,11 +41,11 @@ Namespace GALRIRIX.GARTARO.Interop
 
         Private Sub OpenFormOrSendActToBrowserForm(ByVal actionName As String)
             ' A single browser form is shared by every message type. A new form is opened only
-            ' when none exists or its Text is empty. Otherwise the existing form is just shown and
+            ' when none exists, it was closed, or its Text is empty. Otherwise the existing form is just shown and
             ' focused, and actionName is not passed to it.
             If CurrentBrowserForm Is Nothing Then
                 CurrentBrowserForm = actionCntrl.OpenFormWithAction(actionName)
-            ElseIf CurrentBrowserForm.Text = String.Empty Then
+            ElseIf CurrentBrowserForm.IsDisposed OrElse CurrentBrowserForm.Text = String.Empty Then
                 CurrentBrowserForm = actionCntrl.OpenFormWithAction(actionName)
             Else
                 CurrentBrowserForm.Show()

@@ -32,7 +32,14 @@ namespace GALRIRIX.WBI.Base
         /// </summary>
         public void ChangeUserAgent(string Agent)
         {
-            UrlMkSetSessionOption(UAGENT_SET, Agent, Agent.Length, 0);
+            try
+            {
+                UrlMkSetSessionOption(UAGENT_SET, Agent, Agent.Length, 0);
+            }
+            catch (DllNotFoundException)
+            {
+                // Without Internet Explorer's urlmon (outside Windows) the browser keeps its own agent.
+            }
         }
 
   

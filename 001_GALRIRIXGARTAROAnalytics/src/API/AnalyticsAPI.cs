@@ -81,7 +81,14 @@ namespace GALRIRIX.GARTARO.Analytics.API
         {
             int nSize = 1024;
             StringBuilder cookieData = new StringBuilder(nSize);
-            Browser.InternetGetCookie(APIStorageLinks.LinkUrl, null, cookieData, ref nSize);
+            try
+            {
+                Browser.InternetGetCookie(APIStorageLinks.LinkUrl, null, cookieData, ref nSize);
+            }
+            catch (DllNotFoundException)
+            {
+                // Without Internet Explorer's wininet (outside Windows) there is no browser cookie to take.
+            }
             if (String.Compare(Cookie, cookieData.ToString()) != 0)
                 Cookie = cookieData.ToString();
         }

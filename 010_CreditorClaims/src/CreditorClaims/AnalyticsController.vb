@@ -213,6 +213,44 @@ Public Class AnalyticsController
 		End If
 		Return False
 	End Function
+	''' <summary>
+	''' Takes the request's result from the service and keeps it in the cache folder; the request
+	''' gets its completion date and cache file. The cached file's path comes back.
+	''' </summary>
+	Public Shared Function CacheResult(row As AnalyticsQueryDS.AnalyticsQueryRow) As String
+		Dim paramType = CodeAndDescriptionAttribute.GetDescriptionByCode(row.type, GetType(TypeRequest))
+		Dim apiThread = AnalyticsAPI.Instance.GetCurrentId()
+		Dim response = AnalyticsAPI.Instance.GetRequestResult(row.code.ToString, apiThread, row.type, "text")
+		Dim a_Fm_BO = New AnalyticsQueryBO()
+		Dim b_dS = AnalyticsQueryBO.GetById(row.analytics_query_id)
+		Dim b_dateProgress = DateTime.Now
+		Dim b_subject = String.Empty
+		If Not row.IsnameNull() Then
+			b_subject = row.name
+		End If
+		If b_subject.Length > 100 Then
+			b_subject = b_subject.Substring(0, 100)
+		End If
+		Dim b_user_email = String.Empty
+		If Not row.Isuser_emailNull() Then
+			b_user_email = row.user_email
+		End If
+		Dim b_ogrn = String.Empty
+		If Not row.IscodeNull() Then
+			b_ogrn = row.code.ToString()
+		End If
+		Dim b_access = row.access
+		' Order matters. The completion date and cache file
+		' name go into the row before Update persists it, so
+		' HasCachedResult finds the file next time. The path
+		' is rebuilt from the stored access and user_email
+		' so it matches GetCacheFolder.
+		b_dS.AnalyticsQuery(0).date_complete = b_dateProgress
+		b_dS.AnalyticsQuery(0).cache_file = AnalyticsFM.SaveRequestResult(b_subject, b_access, paramType, Browser.HtmlDecode(response.data.message), b_user_email, b_ogrn, row.type, b_dateProgress.ToString)
+		Dim localResult = Path.Combine(AnalyticsFM.GetCacheFolder(b_dS.AnalyticsQuery(0).access, b_dS.AnalyticsQuery(0).user_email), b_dS.AnalyticsQuery(0).cache_file)
+		a_Fm_BO.Update(b_dS, Nothing)
+		Return localResult
+	End Function
 	Public Sub OpenAnalyticsQuery(sourceRow As DataRow)
 		Dim row = CType(sourceRow, AnalyticsQueryDS.AnalyticsQueryRow)
 		' Rows whose request is not ready or found nothing stop here, before any page or worker is
@@ -225,7 +263,6 @@ Public Class AnalyticsController
 			Alert.Warning(Nothing, "Не найдено!")
 			Exit Sub
 		End If
-		Dim paramType = CodeAndDescriptionAttribute.GetDescriptionByCode(row.type, GetType(TypeRequest))
 		Dim localResult = String.Empty
 		If Not row.Iscache_fileNull() Then
 			localResult = Path.Combine(AnalyticsFM.GetCacheFolder(row.access, row.user_email), row.cache_file)
@@ -257,36 +294,7 @@ Public Class AnalyticsController
 		AddHandler backgroundWorker.DoWork, Sub(sender As Object, e As DoWorkEventArgs)
 												If Not File.Exists(localResult) Then
 													Try
-														Dim apiThread = AnalyticsAPI.Instance.GetCurrentId()
-														Dim response = AnalyticsAPI.Instance.GetRequestResult(row.code.ToString, apiThread, row.type, "text")
-														Dim a_Fm_BO = New AnalyticsQueryBO()
-														Dim b_dS = AnalyticsQueryBO.GetById(row.analytics_query_id)
-														Dim b_dateProgress = DateTime.Now
-														Dim b_subject = String.Empty
-														If Not row.IsnameNull() Then
-															b_subject = row.name
-														End If
-														If b_subject.Length > 100 Then
-															b_subject = b_subject.Substring(0, 100)
-														End If
-														Dim b_user_email = String.Empty
-														If Not row.Isuser_emailNull() Then
-															b_user_email = row.user_email
-														End If
-														Dim b_ogrn = String.Empty
-														If Not row.IscodeNull() Then
-															b_ogrn = row.code.ToString()
-														End If
-														Dim b_access = row.access
-														' Order matters. The completion date and cache file
-														' name go into the row before Update persists it, so
-														' HasCachedResult finds the file next time. The path
-														' is rebuilt from the stored access and user_email
-														' so it matches GetCacheFolder.
-														b_dS.AnalyticsQuery(0).date_complete = b_dateProgress
-														b_dS.AnalyticsQuery(0).cache_file = AnalyticsFM.SaveRequestResult(b_subject, b_access, paramType, Browser.HtmlDecode(response.data.message), b_user_email, b_ogrn, row.type, b_dateProgress.ToString)
-														localResult = Path.Combine(AnalyticsFM.GetCacheFolder(b_dS.AnalyticsQuery(0).access, b_dS.AnalyticsQuery(0).user_email), b_dS.AnalyticsQuery(0).cache_file)
-														a_Fm_BO.Update(b_dS, Nothing)
+														localResult = CacheResult(row)
 														backgroundWorker.ReportProgress(0, True)
 													Catch ex As Exception
 														' Any failure in fetching, saving or updating is

@@ -58,6 +58,7 @@ Public Class QueryCheckTask
                 Using conn As IDbConnection = DB.GetConnectionByConfig()
                     DB.OpenDbConnection(conn)
 
+                    TakeRequests(email, conn)
                     MessageBO.CheckQuery(email, AddressOf OnQueryProgress, Me, GartaroState.CurrentUser2.Id, conn)
 
                     conn.Close()
@@ -74,10 +75,55 @@ Public Class QueryCheckTask
 
 
     ''' <summary>
+    ''' Takes the user's requests from the analytics service into AnalyticsQuery: all of them the
+    ''' first time, then the codes with their states, each new or changed request read by its code.
+    ''' A request done (StatusRequest.CompletedSuccessfully) gets its completion date.
+    ''' </summary>
+    Friend Shared Sub TakeRequests(ByVal email As String, ByVal conn As IDbConnection)
+        Dim known As New Dictionary(Of String, Integer)
+        For Each row As DataRow In DataAccess.Fill(conn, New DataTable(), "SELECT code, status FROM AnalyticsQuery WHERE lower(user_email) = lower(@p0) AND code IS NOT NULL", email).Rows
+            known(row("code").ToString()) = If(IsDBNull(row("status")), -1, CInt(row("status")))
+        Next
+        Dim firstTime = known.Count = 0
+        Dim listed = If(firstTime, AnalyticsAPI.Instance.GetAllRequestByEmail(email, RequestAccessType.All), AnalyticsAPI.Instance.GetCodesByEmail(email, RequestAccessType.All))
+        If listed Is Nothing OrElse listed.requests Is Nothing Then Return
+        For Each listedRequest In listed.requests
+            Dim status = ToInteger(listedRequest.status)
+            If known.ContainsKey(listedRequest.code) AndAlso known(listedRequest.code) = status Then Continue For
+            Dim request = listedRequest
+            If Not firstTime Then
+                Dim one = AnalyticsAPI.Instance.GetRequestByCode(email, listedRequest.code)
+                If one Is Nothing OrElse one.requests Is Nothing OrElse one.requests.Count = 0 Then Continue For
+                request = one.requests(0)
+                status = ToInteger(request.status)
+            End If
+            Dim completed As Object = If(status = StatusRequest.CompletedSuccessfully, CObj(Date.Now), DBNull.Value)
+            If known.ContainsKey(request.code) Then
+                DataAccess.Execute(conn, "UPDATE AnalyticsQuery SET status = @p2, date_complete = COALESCE(date_complete, @p3) WHERE lower(user_email) = lower(@p0) AND code = @p1",
+                                   email, request.code, status, completed)
+            Else
+                Dim started As Date
+                DataAccess.Execute(conn, "INSERT INTO AnalyticsQuery (analytics_query_id, user_email, access, type, name, inn, ogrn, status, date_start, date_complete, code) " &
+                                   "VALUES (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9, @p10)",
+                                   Guid.NewGuid(), email, ToInteger(request.access), request.type, request.name, request.inn, request.ogrn, status,
+                                   If(Date.TryParse(request.date_start, Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, started), CObj(started), DBNull.Value),
+                                   completed, request.code)
+            End If
+        Next
+    End Sub
+
+    Private Shared Function ToInteger(ByVal text As String) As Integer
+        Dim value As Integer
+        Return If(Integer.TryParse(text, value), value, 0)
+    End Function
+
+    ''' <summary>
     ''' Производим обновления запросов
     ''' </summary>
     Private Sub UpdateCurrentQueries()
-        Dim ams As GartaroState = CType(GARTAROBaseController.Instance, MainMenuController).GARTAROState
+        ' Without the main window's controller there is no view to refresh.
+        Dim main = TryCast(GARTAROBaseController.Instance, MainMenuController)
+        Dim ams As GartaroState = If(main Is Nothing, Nothing, main.GARTAROState)
         If Not ams Is Nothing Then
             ' The request history section is refreshed in full. Any other section only updates its
             ' toolbar.

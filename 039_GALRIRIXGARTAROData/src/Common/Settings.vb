@@ -251,7 +251,7 @@ Namespace GALRIRIX.GARTARO.Common
         Public Property BankrotechLink As String = ""
         Public Property ALinkToDiagnostic As String = ""
         Public Property FedresursLink As String = "https://fedresurs.ru"
-        Public Property ALinkArbitr As String = "https://kad.arbitr.ru"
+        Public Property ALinkArbitr As String = "https://kad.arbitr.ru/"
         Public Property BaseEfrsbUrl As String = "https://bankrot.fedresurs.ru"
         Public Property RussianPostLink As String = "https://www.pochta.ru/"
         Public Property RussianPostSendingLink As String = "https://otpravka.pochta.ru/"

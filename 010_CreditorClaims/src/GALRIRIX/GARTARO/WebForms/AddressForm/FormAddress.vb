@@ -5,7 +5,7 @@ Namespace GALRIRIX.GARTARO.WebForms.AddressForm
 ''' <summary>
 ''' Asks for an address in parts: post index, country (AddressOptions.ShowCountrySection), region
 ''' (from the list of regions or typed), city and street. After OK, Address holds it with the
-''' region's code; its text is the parts joined.
+''' region's code; its text (AddressString) stays while the parts do, else it is the parts joined.
 ''' </summary>
 Public Class FormAddress
     Inherits Form
@@ -44,9 +44,19 @@ Public Class FormAddress
             Alert.Warning(Me, "Выберите регион из списка.")
             Return
         End If
-        Address = New GALRIRIX.GARTARO.Domain.Address.Address With {
+        Dim entered As New GALRIRIX.GARTARO.Domain.Address.Address With {
             .PostIndex = PostIndexBox.Text.Trim(), .Country = CountryBox.Text.Trim(), .Subject = RegionCombo.Text.Trim(),
             .City = CityBox.Text.Trim(), .Street = StreetBox.Text.Trim(), .RegionCode = If(regionCode, String.Empty)}
+        ' An address kept as text keeps it while its parts stay as they were; changed parts are its text.
+        Dim old = Address
+        Dim same = Function(a As String, b As String) If(a, String.Empty).Trim() = If(b, String.Empty).Trim()
+        If same(old.PostIndex, entered.PostIndex) AndAlso same(old.Country, entered.Country) AndAlso same(old.Subject, entered.Subject) AndAlso
+           same(old.City, entered.City) AndAlso same(old.Street, entered.Street) Then
+            entered.AddressString = old.AddressString
+        Else
+            entered.AddressString = entered.ToReadblestring()
+        End If
+        Address = entered
         DialogResult = DialogResult.OK
     End Sub
 End Class

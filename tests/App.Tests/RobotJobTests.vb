@@ -146,6 +146,50 @@ Public Class RobotJobTests
         End Try
     End Sub
 
+    ' A request still being prepared comes in without its completion; once the service reports it
+    ' done, the next check (by its code) completes the same row and posts its message.
+    <Fact>
+    Public Sub RequestDoneLaterIsCompleted()
+        Const prefix = "http://127.0.0.1:18792/"
+        Dim email = "h27-" & Guid.NewGuid().ToString("N") & "@localhost"
+        Dim userId = Guid.NewGuid()
+        Dim analytics = Settings.Instance.ALinkAnalytics
+        Settings.Instance.ALinkAnalytics = prefix.TrimEnd("/"c)
+        GALRIRIX.GARTARO.Analytics.API.APIStorageLinks.LinkUrl = Settings.Instance.ALinkAnalytics
+        GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = userId}
+        Dim rows = Function() DataAccess.Fill(New DataTable(), "SELECT status, date_complete, (SELECT count(*) FROM Messages M WHERE M.object_id = Q.analytics_query_id AND M.user_id = @p1) AS posted FROM AnalyticsQuery Q WHERE user_email = @p0", Nothing, email, userId).Rows.Cast(Of DataRow)().
+                              Select(Function(r) r("status").ToString() & " " & (Not IsDBNull(r("date_complete"))).ToString() & " " & r("posted").ToString()).ToList()
+        Try
+            CheckAgainst(prefix, email, "2")
+            Assert.Equal({"2 False 0"}, rows())
+            CheckAgainst(prefix, email, "1")
+            Assert.Equal({"1 True 1"}, rows())
+        Finally
+            Settings.Instance.ALinkAnalytics = analytics
+            GALRIRIX.GARTARO.Analytics.API.APIStorageLinks.LinkUrl = analytics
+        End Try
+    End Sub
+
+    ' QueryCheckTask run once against the service holding one request of the user in the state given.
+    Private Shared Sub CheckAgainst(ByVal prefix As String, ByVal email As String, ByVal status As String)
+        Dim data = IO.Path.GetTempFileName()
+        IO.File.WriteAllText(data, "{""user"": {""id"": ""7"", ""email"": """ & email & """}, ""companies"": [], ""sro"": [], ""requests"": [" &
+                             "{""code"": ""R-" & email & """, ""type"": ""person"", ""inn"": ""500100732259"", ""status"": """ & status & """, ""date_start"": ""2024-02-01"", ""access"": ""3"", ""name"": ""Иванов И. И."", ""email"": """ & email & """}]}")
+        Try
+            Using New AnalyticsService.AnalyticsServer(prefix, data)
+                Dim task As New QueryCheckTask()
+                task.RunNow()
+                Dim until = Date.Now.AddSeconds(20)
+                While task.IsBusy AndAlso Date.Now < until
+                    Application.DoEvents()
+                    Threading.Thread.Sleep(20)
+                End While
+            End Using
+        Finally
+            IO.File.Delete(data)
+        End Try
+    End Sub
+
     ' The address dialog (FormAddress): an address kept only as text keeps it on OK; changed parts
     ' make the text anew.
     <Fact>

@@ -450,7 +450,7 @@ Partial Public Class MainMenuController
             re.StartMaintenanceForm = StartMaintenanceForm
             re.Show()
             ' The admin form becomes the context's main form before the current main form closes.
-            GAppContext.Instance.MainForm = My.Forms.AdminForm
+            GAppContext.Instance.MainForm = re
             GARTAROState.MainFormIsInitialized = False
             GARTAROState.MainForm.Close()
         End If

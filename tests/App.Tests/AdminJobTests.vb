@@ -25,12 +25,24 @@ Public Class AdminJobTests
         _controller = New AdminController(New AdminView())
     End Sub
 
-    ' Each tick, every open form that the answer lets go is closed.
+    ' Each tick, every open form that the answer lets go is closed
+    ' (also when idle: a window opened inside another timer's tick may hold the timers back).
     Private Shared Sub Answering(ByVal work As System.Action, ByVal answer As Func(Of Form, Boolean))
+        Dim last = Date.MinValue
+        Dim handle As EventHandler = Sub()
+                                         If Date.Now < last.AddMilliseconds(250) Then Return
+                                         last = Date.Now
+                                         Application.OpenForms.Cast(Of Form)().ToList().ForEach(Sub(f) If answer(f) Then f.Close())
+                                     End Sub
         Using closer As New Timer With {.Interval = 300}
-            AddHandler closer.Tick, Sub() Application.OpenForms.Cast(Of Form)().ToList().ForEach(Sub(f) If answer(f) Then f.Close())
+            AddHandler closer.Tick, handle
+            AddHandler Application.Idle, handle
             closer.Start()
-            work()
+            Try
+                work()
+            Finally
+                RemoveHandler Application.Idle, handle
+            End Try
         End Using
     End Sub
 
@@ -39,6 +51,14 @@ Public Class AdminJobTests
         Return String.Join(" ", f.GetType().GetFields(Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
                            Where(Function(fi) fi.FieldType Is GetType(String)).Select(Function(fi) fi.GetValue(f)))
     End Function
+
+    ' Application.Exit leaves its quit for the next message loop: a window that closes itself takes it.
+    Private Shared Sub AbsorbExit()
+        Using absorb As New Form With {.ShowInTaskbar = False}
+            AddHandler absorb.Shown, Sub() absorb.BeginInvoke(New System.Action(AddressOf absorb.Close))
+            absorb.ShowDialog()
+        End Using
+    End Sub
 
     Private Shared Function Connection(ByVal database As String) As String
         Return "Host=localhost;Port=5432;Username=gartaro;Password=gartaro;Pooling=false;Database=" & database
@@ -55,7 +75,7 @@ Public Class AdminJobTests
                           Dim dialog = TryCast(f, SettingsFieldsForm)
                           If dialog Is Nothing OrElse dialog.Fields(0).Text = "127.0.0.1" Then Return True
                           dialog.Fields(0).Text = "127.0.0.1"
-                          dialog.OkButton.PerformClick()
+                          dialog.BeginInvoke(New System.Action(AddressOf dialog.OkButton.PerformClick))
                           Return False
                       End Function)
             Assert.Equal("127.0.0.1", s.PGDBServer)
@@ -66,6 +86,29 @@ Public Class AdminJobTests
             _controller.ApplyDBSettings(New GALRIRIX.GARTARO.DBUpdate.Models.PostgreSQLSetting("localhost", 5432, "gartaro", "gartaro", "gartaro"))
         End Try
         Assert.Equal("localhost", s.PGDBServer)
+    End Sub
+
+    ' The database's creation (RunWizardDB): a database named that isn't on the server is made
+    ' there, empty, and the program connects to it.
+    <Fact>
+    Public Sub DatabaseWizardCreatesTheDatabase()
+        Dim scratch = "gartaro_wizard_" & Guid.NewGuid().ToString("N")
+        Try
+            Answering(Sub() _controller.DoCommand(AdminCommands.RunWizardDB),
+                      Function(f)
+                          Dim dialog = TryCast(f, SettingsFieldsForm)
+                          If dialog Is Nothing OrElse dialog.Fields(2).Text = scratch Then Return True
+                          dialog.Fields(2).Text = scratch
+                          dialog.BeginInvoke(New System.Action(AddressOf dialog.OkButton.PerformClick))
+                          Return False
+                      End Function)
+            Assert.Equal(scratch, Settings.Instance.PGDBName)
+            Assert.Equal(scratch, DB.g_Connection.Database)
+            Assert.Equal(DB.StatusDB.Old, GartaroState.GetStatusDB(True))
+        Finally
+            _controller.ApplyDBSettings(New GALRIRIX.GARTARO.DBUpdate.Models.PostgreSQLSetting("localhost", 5432, "gartaro", "gartaro", "gartaro"))
+            DataAccess.Execute("DROP DATABASE IF EXISTS " & scratch & " WITH (FORCE)", Nothing)
+        End Try
     End Sub
 
     ' A connection that can't be opened is refused with its reason; the settings stay.
@@ -175,7 +218,8 @@ Public Class AdminJobTests
                           End Function)
                 ' The activation refused (its question answered "Отмена"), the program ends.
                 Assert.True(form.IsDisposed)
-                Application.DoEvents()
+                AbsorbExit()
+                Assert.True(keys IsNot Nothing, startMode.ToString())
                 Assert.Contains("Ключев Пётр Петрович: 1", keys)
                 Assert.All(keys, Sub(k) Assert.EndsWith(": 1", k))
             Next
@@ -197,7 +241,7 @@ Public Class AdminJobTests
             form.Show()
             form.btnClose.PerformClick()
             Assert.True(other.IsDisposed)
-            Application.DoEvents()
+            AbsorbExit()
         Finally
             Settings.Instance.AStartUpMode = mode
             other.Dispose()

@@ -35,7 +35,8 @@ Public Class AdminController
             Case AdminCommands.DialogFMFolder : DialogFMFolder()
             Case AdminCommands.RunManagerKeys : RunManagerKeys()
             Case AdminCommands.ServiceCenter, AdminCommands.MailToSupport : DoMailToSupport()
-            Case AdminCommands.OpenFormDBSettings, AdminCommands.DialogDBFile, AdminCommands.RunWizardDB : DoOpenFormDbSettings()
+            Case AdminCommands.OpenFormDBSettings, AdminCommands.DialogDBFile : DoOpenFormDbSettings()
+            Case AdminCommands.RunWizardDB : RunWizardDB()
             Case AdminCommands.ResetDefault : DoResetDefault()
             Case AdminCommands.ResetMasterDB : DoResetMasterDB()
             Case AdminCommands.MoveData : DoMoveData()
@@ -142,8 +143,8 @@ Public Class AdminController
         CType(View, CreditorClaims.AdminForm).RefreshAllInfo()
     End Sub
 
-    ''' <summary>The connection of the database: asked in a dialog, checked and kept.</summary>
-    Public Sub DoOpenFormDbSettings()
+    ''' <summary>The connection of the database: asked in a dialog, checked and kept (with createMissing, a database not there is made).</summary>
+    Public Sub DoOpenFormDbSettings(Optional ByVal createMissing As Boolean = False)
         Dim s = Settings.Instance
         Using form As New SettingsFieldsForm("Настройки подключения к базе данных")
             form.AddField("Сервер PostgreSQL", s.PGDBServer)
@@ -157,7 +158,7 @@ Public Class AdminController
                                   Alert.Warning(form, "Порт должен быть числом")
                                   Return False
                               End If
-                              Return ApplyDBSettings(New PostgreSQLSetting(v(0), port, v(2), v(3), v(4), s.PGSSL))
+                              Return ApplyDBSettings(New PostgreSQLSetting(v(0), port, v(2), v(3), v(4), s.PGSSL), createMissing)
                           End Function
             form.ShowDialog(Owner)
         End Using
@@ -168,11 +169,15 @@ Public Class AdminController
     ''' the shared connection reopened on it and its state read anew. False (with the reason shown)
     ''' when it can't be opened; the settings stay as they were.
     ''' </summary>
-    Public Function ApplyDBSettings(ByVal setting As PostgreSQLSetting) As Boolean
+    Public Function ApplyDBSettings(ByVal setting As PostgreSQLSetting, Optional ByVal createMissing As Boolean = False) As Boolean
         Try
-            Using conn = DB.GetPostgresqlConnection(setting.Server, setting.Port, setting.Database, setting.Username, setting.Password, setting.SSL)
-                conn.Open()
-            End Using
+            Try
+                Using conn = DB.GetPostgresqlConnection(setting.Server, setting.Port, setting.Database, setting.Username, setting.Password, setting.SSL)
+                    conn.Open()
+                End Using
+            Catch ex As Npgsql.PostgresException When ex.SqlState = "3D000" AndAlso createMissing
+                CreateDatabase(setting)
+            End Try
         Catch ex As Exception
             log.Error(ex)
             Alert.Warning(Owner, "Не удалось подключиться к базе данных: " & ex.Message)
@@ -214,8 +219,20 @@ Public Class AdminController
         ApplyDBSettings(New PostgreSQLSetting(defaults.PGDBServer, defaults.PGDBPort, defaults.PGDBName, defaults.PGDBUser, defaults.PGDBPassword, defaults.PGSSL))
     End Sub
 
+    ''' <summary>The database's creation: the connection asked as for the settings, its database made when it isn't there.</summary>
     Public Sub RunWizardDB()
-        DoOpenFormDbSettings()
+        DoOpenFormDbSettings(True)
+    End Sub
+
+    ''' <summary>Makes the (empty) database on the server, through the server's own "postgres" database.</summary>
+    Private Shared Sub CreateDatabase(ByVal setting As PostgreSQLSetting)
+        Using conn = DB.GetPostgresqlConnection(setting.Server, setting.Port, "postgres", setting.Username, setting.Password, setting.SSL)
+            conn.Open()
+            Using cmd = conn.CreateCommand()
+                cmd.CommandText = "CREATE DATABASE " & New Npgsql.NpgsqlCommandBuilder().QuoteIdentifier(setting.Database)
+                cmd.ExecuteNonQuery()
+            End Using
+        End Using
     End Sub
 
     ''' <summary>The database of the computer's settings (the main database) again.</summary>

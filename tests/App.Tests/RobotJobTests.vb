@@ -103,7 +103,7 @@ Public Class RobotJobTests
         Dim code = "R-" & Guid.NewGuid().ToString("N")
         Dim data = IO.Path.GetTempFileName()
         IO.File.WriteAllText(data, "{""user"": {""id"": ""7"", ""email"": """ & email & """}, ""companies"": [], ""sro"": [], ""requests"": [" &
-                             "{""code"": """ & code & """, ""type"": ""company"", ""inn"": ""7707083893"", ""ogrn"": ""1027700132195"", ""status"": ""1"", ""date_start"": ""2024-01-10"", ""access"": ""2"", ""name"": ""ПАО Банк"", ""email"": """ & email & """, ""message"": ""<p>Сведения о ПАО Банк</p>""}]}")
+                             "{""code"": """ & code & """, ""type"": ""company"", ""inn"": ""7707083893"", ""ogrn"": ""1027700132195"", ""status"": ""1"", ""date_start"": ""2024-01-10"", ""access"": ""1"", ""name"": ""ПАО Банк"", ""email"": """ & email & """, ""message"": ""<p>Сведения о ПАО Банк</p>""}]}")
         Dim analytics = Settings.Instance.ALinkAnalytics, lastEmail = Settings.Instance.ALastUserEmail
         Dim userId = Guid.NewGuid()
         Settings.Instance.ALinkAnalytics = prefix.TrimEnd("/"c)

@@ -52,8 +52,10 @@ namespace Microsoft.Office.Interop.Word
 		public void InsertFile(string FileName, object Range = null, object ConfirmConversions = null, object Link = null, object Attachment = null)
 		{
 			string raw = _doc.InsertableContent(Path.GetFullPath(FileName));
+			int at = _start;
 			_doc.Replace(_start, _end, raw);
-			_end = _start + raw.Length;
+			_start = at;
+			_end = at + raw.Length;
 			if (this is Selection) _start = _end;
 		}
 
@@ -93,8 +95,9 @@ namespace Microsoft.Office.Interop.Word
 		public void InsertBreak(object Type = null)
 		{
 			string raw = _doc.Format == Document.Kind.Html ? "<br clear=all style='page-break-before:always'>" : _doc.Format == Document.Kind.Rtf ? @"\page " : "\f";
+			int at = _start;
 			_doc.Replace(_start, _end, raw);
-			_start = _end = _start + raw.Length;
+			_start = _end = at + raw.Length;
 		}
 	}
 

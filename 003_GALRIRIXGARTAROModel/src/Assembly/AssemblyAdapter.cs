@@ -407,7 +407,7 @@ namespace GALRIRIX.GARTARO.Model.Assembly
             {
                 var dict = (Dictionary<string, object>)_dictionary["участники"];
                 var representativeDS = new AssemblyRepresentativeDS();
-                foreach (var creditor in ((ArrayList)dict["кредиторы"]))
+                foreach (var creditor in ((IList)dict["кредиторы"]))
                 {
                     var crData = (Dictionary<string, object>)creditor;
                     // Unregistered creditors are skipped before any of their fields are read, so
@@ -416,7 +416,7 @@ namespace GALRIRIX.GARTARO.Model.Assembly
 
                     AddRepresentative(ManProcId, crData, representativeDS);
                 }
-                foreach (var representative in ((ArrayList)dict["представители"]))
+                foreach (var representative in ((IList)dict["представители"]))
                 {
                     var rep = (Dictionary<string, object>)representative;
                     if ((bool)rep["зарегистрирован"])
@@ -430,7 +430,7 @@ namespace GALRIRIX.GARTARO.Model.Assembly
                     if ((bool)SRO["зарегистрирован"])
                         AddRepresentative(ManProcId, (Dictionary<string, object>)dict["СРО"], representativeDS);
                 }
-                foreach (Dictionary<string, object> representative in ((ArrayList)dict["иные"]))
+                foreach (Dictionary<string, object> representative in ((IList)dict["иные"]))
                 {
                     if ((bool)representative["зарегистрирован"])
                         AddRepresentative(ManProcId, representative, representativeDS);
@@ -461,7 +461,7 @@ namespace GALRIRIX.GARTARO.Model.Assembly
                     var dict = (Dictionary<string, object>)_dictionary["участники"];
                     var listAssemblyParticipants = new List<AssemblyParticipant>();
 
-                    foreach (var creditor in ((ArrayList)dict["кредиторы"]))
+                    foreach (var creditor in ((IList)dict["кредиторы"]))
                     {
                         var crData = (Dictionary<string, object>)creditor;
 
@@ -508,7 +508,7 @@ namespace GALRIRIX.GARTARO.Model.Assembly
 
                     // Second pass over the creditors. It can only run after the totals above are
                     // complete, because the per-creditor shares depend on them.
-                    foreach (var creditor in ((ArrayList)dict["кредиторы"]))
+                    foreach (var creditor in ((IList)dict["кредиторы"]))
                     {
                         var crData = (Dictionary<string, object>)creditor;
 
@@ -516,7 +516,7 @@ namespace GALRIRIX.GARTARO.Model.Assembly
                         if ((bool)crData["зарегистрирован"])
                             AddAssemblyParticipant(ManProcId, crData, listAssemblyParticipants);
                     }
-                    foreach (var representative in ((ArrayList)dict["представители"]))
+                    foreach (var representative in ((IList)dict["представители"]))
                     {
                         var rep = (Dictionary<string, object>)representative;
                         if ((bool)rep["зарегистрирован"])
@@ -530,7 +530,7 @@ namespace GALRIRIX.GARTARO.Model.Assembly
                         if ((bool)SRO["зарегистрирован"])
                             AddAssemblyParticipant(ManProcId, SRO, listAssemblyParticipants);
                     }
-                    foreach (Dictionary<string, object> representative in ((ArrayList)dict["иные"]))
+                    foreach (Dictionary<string, object> representative in ((IList)dict["иные"]))
                     {
                         if ((bool)representative["зарегистрирован"])
                             AddAssemblyParticipant(ManProcId, representative, listAssemblyParticipants);
@@ -574,10 +574,10 @@ namespace GALRIRIX.GARTARO.Model.Assembly
             {
                 var registered = AssemblyParticipantList;
                 var dict = (Dictionary<string, object>)_dictionary["участники"];
-                var participants = ((ArrayList)dict["кредиторы"]).Cast<Dictionary<string, object>>().Concat(((ArrayList)dict["представители"]).Cast<Dictionary<string, object>>()).ToList();
+                var participants = ((IList)dict["кредиторы"]).Cast<Dictionary<string, object>>().Concat(((IList)dict["представители"]).Cast<Dictionary<string, object>>()).ToList();
                 var SRO = (Dictionary<string, object>)dict["СРО"];
                 if (SRO.Count > 0) participants.Add(SRO);
-                participants.AddRange(((ArrayList)dict["иные"]).Cast<Dictionary<string, object>>());
+                participants.AddRange(((IList)dict["иные"]).Cast<Dictionary<string, object>>());
                 var list = new List<AssemblyParticipant>();
                 foreach (var participant in participants.Where(p => !(bool)p["зарегистрирован"]))
                     AddAssemblyParticipant(ManProcId, participant, list);

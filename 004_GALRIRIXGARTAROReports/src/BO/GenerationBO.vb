@@ -94,6 +94,9 @@ Namespace BO
             Dim doc_name As String = If(String.IsNullOrEmpty(title), NormalizeFileName(document_row.name, file_prefix), title)
             Dim doc_type As Integer = document_row.type
 
+            ' A caller may hand in the generator's own table (ProcedureDocumentHandler): it is copied
+            ' before the generator's table is cleared.
+            If param Is gen.Params Then param = CType(param.Copy(), InternalDS.PropsDataTable)
             gen.Params.Clear()
 
             If param.DataSet IsNot Nothing Then

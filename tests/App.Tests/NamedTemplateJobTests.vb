@@ -1,3 +1,4 @@
+Imports System.IO
 Imports CreditorClaims
 Imports GALRIRIX.GARTARO.Common
 Imports GALRIRIX.GARTARO.Data
@@ -32,6 +33,17 @@ Public Class NamedTemplateJobTests
         Return manProcId
     End Function
 
+    ''' <summary>A meeting as the meetings page sends it, with the given agenda questions (JSON objects).</summary>
+    Private Shared Function NewMeeting(ByVal manProcId As Guid, ByVal assemblyId As Guid, ByVal questions As String) As AssemblyAdapter
+        Return New AssemblyAdapter With {.ManProcId = manProcId, .Type = AssemblyType.CreditorAssembly, .Json =
+            "{""idСобрания"":""" & assemblyId.ToString() & """,""видСобрания"":""очное"",""датаСобрания"":""2026-03-10T10:00:00""," &
+            """началоОзнакомленияСМатериалами"":""2026-03-01T09:00:00"",""окончаниеОзнакомленияСМатериалами"":""2026-03-09T18:00:00""," &
+            """началоРегистрации"":""2026-03-10T09:00:00"",""окончаниеРегистрации"":""2026-03-10T09:55:00""," &
+            """статусСобрания"":{""собраниеПроведено"":false,""собраниеНеСостоялось"":false},""адресСобрания"":{""полныйАдрес"":""г. Тверь, ул. Мира, 1""}," &
+            """участники"":{""кредиторы"":[],""представители"":[],""СРО"":{},""иные"":[]}," &
+            """вопросы"":{""дополнительныеВопросы"":[],""заявки"":[],""основныеВопросы"":[" & questions & "]}}"}
+    End Function
+
     Private Shared Function Archived(ByVal archiveId As Guid) As String
         Dim row = DataAccess.Fill(New DataTable(), "SELECT document, zipped_data FROM DocumentArchive WHERE row_id = @p0", Nothing, archiveId).Rows.Cast(Of DataRow)().Single()
         Dim content = CType(row("document"), Byte())
@@ -51,16 +63,10 @@ Public Class NamedTemplateJobTests
         Dim creditorId = Guid.NewGuid()
         DataAccess.Execute("INSERT INTO Contact (contact_id, lastname) VALUES (@p0, @p1)", Nothing, creditorId, "ПАО Кредитор " & creditorId.ToString("N"))
         Dim assemblyId = Guid.NewGuid()
-        Dim meeting As New AssemblyAdapter With {.ManProcId = manProcId, .Type = AssemblyType.CreditorAssembly, .Json =
-            "{""idСобрания"":""" & assemblyId.ToString() & """,""видСобрания"":""очное"",""датаСобрания"":""2026-03-10T10:00:00""," &
-            """началоОзнакомленияСМатериалами"":""2026-03-01T09:00:00"",""окончаниеОзнакомленияСМатериалами"":""2026-03-09T18:00:00""," &
-            """началоРегистрации"":""2026-03-10T09:00:00"",""окончаниеРегистрации"":""2026-03-10T09:55:00""," &
-            """статусСобрания"":{""собраниеПроведено"":false,""собраниеНеСостоялось"":false},""адресСобрания"":{""полныйАдрес"":""г. Тверь, ул. Мира, 1""}," &
-            """участники"":{""кредиторы"":[],""представители"":[],""СРО"":{},""иные"":[]}," &
-            """вопросы"":{""дополнительныеВопросы"":[],""заявки"":[],""основныеВопросы"":[" &
+        Dim meeting = NewMeeting(manProcId, assemblyId,
             "{""номерВсписке"":""1"",""названиеВопроса"":""Отчет конкурсного управляющего"",""типБюллетеня"":""бюллетень1Простой"",""статусВопроса"":"""",""типРасчетаГолосов"":"""",""учетГолосовЗалогКредиторов"":false,""формулировкаРешения"":"""",""формулировкаОтвета"":[],""принятоеРешение"":"""",""включенВповестку"":true}," &
             "{""номерВсписке"":""2"",""названиеВопроса"":""Выбор реестродержателя"",""типБюллетеня"":""бюллетень2СВариантамиРешений"",""статусВопроса"":"""",""типРасчетаГолосов"":"""",""учетГолосовЗалогКредиторов"":false,""формулировкаРешения"":"""",""формулировкаОтвета"":[],""принятоеРешение"":"""",""включенВповестку"":true}," &
-            "{""номерВсписке"":""3"",""названиеВопроса"":""Снятый вопрос"",""типБюллетеня"":""бюллетень1Простой"",""статусВопроса"":"""",""типРасчетаГолосов"":"""",""учетГолосовЗалогКредиторов"":false,""формулировкаРешения"":"""",""формулировкаОтвета"":[],""принятоеРешение"":"""",""включенВповестку"":false}]}}"}
+            "{""номерВсписке"":""3"",""названиеВопроса"":""Снятый вопрос"",""типБюллетеня"":""бюллетень1Простой"",""статусВопроса"":"""",""типРасчетаГолосов"":"""",""учетГолосовЗалогКредиторов"":false,""формулировкаРешения"":"""",""формулировкаОтвета"":[],""принятоеРешение"":"""",""включенВповестку"":false}")
         meeting.CreateToDB()
         ManagerProcedureBO.SetCurrentAssemblyIdByType(_managerId, procedureId, deptorId, assemblyId, AssemblyType.CreditorAssembly)
 
@@ -133,6 +139,40 @@ Public Class NamedTemplateJobTests
             Assert.Contains("Сообщение о проведении собрания кредиторов", content)
             Assert.Contains("ООО Должник " & deptorId.ToString("N"), content)
         Next
+    End Sub
+
+    ''' <summary>The page a report of ReportBO leaves in the temp folder (reports\NAME.xslt over its XML).</summary>
+    Private Shared Function Printed(ByVal report As String, ByVal extension As String) As String
+        Dim page = Directory.GetFiles(Settings.Instance.TempFolder, report & "_*." & extension).OrderBy(Function(f) File.GetLastWriteTimeUtc(f)).LastOrDefault()
+        Assert.NotNull(page)
+        Return Net.WebUtility.HtmlDecode(File.ReadAllText(page))
+    End Function
+
+    ' The cards' and lists' "Печать" (ReportBO over Templates/reports): the debtor's, the creditor's
+    ' and the contact's cards, the debtors' and procedures' lists and the meetings' calendar each
+    ' print the record they were given.
+    <Fact>
+    Public Sub CardsAndListsPrintTheirRecords()
+        Dim deptorId As Guid
+        Dim manProcId = NewProcedure(DBCommon.ManagerProcedureType.ПроцедураБанкротства, deptorId)
+        Dim debtor = "ООО Должник " & deptorId.ToString("N")
+        Dim contactId = Guid.NewGuid()
+        Dim creditor = "ПАО Кредитор " & contactId.ToString("N")
+        DataAccess.Execute("INSERT INTO Contact (contact_id, lastname, inn) VALUES (@p0, @p1, '7701000001')", Nothing, contactId, creditor)
+        NewMeeting(manProcId, Guid.NewGuid(), "").CreateToDB()
+        Dim reports As New Dictionary(Of String, Action) From {
+            {"Deptor", Sub() ReportBO.PrintDeptor(deptorId)},
+            {"Creditor", Sub() ReportBO.PrintCreditor(contactId)},
+            {"Contact", Sub() ReportBO.PrintContact(contactId)},
+            {"AssemblyList", Sub() ReportBO.ManagerAssemblyPrint(_managerId, True)}}
+        For Each report In reports
+            ProcedureJobTests.ClosingWindows(report.Value)
+            Assert.Contains(If(report.Key = "Deptor" OrElse report.Key = "AssemblyList", debtor, creditor), Printed(report.Key, "html"))
+        Next
+        ProcedureJobTests.ClosingWindows(Sub() ReportBO.PrintDeptorList(DeptorBO.GetById(deptorId, Nothing)))
+        Assert.Contains(debtor, Printed("DeptorList", "xls"))
+        ProcedureJobTests.ClosingWindows(Sub() ReportBO.PrintManagerProcedureList(ManagerProcedureBO.GetByManProcId(manProcId).ManagerProcedure.ToList()))
+        Assert.Contains(debtor, Printed("ManagerProcedureList", "xls"))
     End Sub
 
 End Class

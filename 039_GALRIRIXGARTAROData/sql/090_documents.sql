@@ -2,7 +2,8 @@
 -- generates through 004's DocumentGenerator: the meeting's bulletin package (209, AssemblyController.PrintBallotPackage)
 -- and the bulletins of its agenda items, the manager's report on the debtor's funds (186, 444: ManagerFinReportForm
 -- through ProcedureDocumentHandler) with the footer of numbered documents (341, GenerationBO.GenerateFooter), the
--- meeting notices (10515-10524, AssemblyController.PublishAssemblyNotice). Templates in 004's Templates.
+-- meeting notices (10515-10524, AssemblyController.PublishAssemblyNotice), the manager's reports of each procedure kind
+-- whose names the report preview's letters take (50, 461, 435, 436: ManagerReportPreviewForm.AddMailOut). Templates in 004's Templates.
 INSERT INTO Document (document_id, type, name, template, copy_file, add_reports, mail_type, custom, extend, onblank, excluded) VALUES
     ('000000d1-0000-0000-0000-000000000000', 0, 'Пакет бюллетеней', 'bulletin.xslt', FALSE, FALSE, 0, FALSE, 'html', FALSE, FALSE),
     ('000023f1-0000-0000-0000-000000000000', 0, 'Бюллетень для голосования', 'bulletin.xslt', FALSE, FALSE, 0, FALSE, 'html', FALSE, FALSE),
@@ -27,7 +28,11 @@ INSERT INTO Document (document_id, type, name, template, copy_file, add_reports,
     ('00002919-0000-0000-0000-000000000000', 0, 'Сообщение о проведении собрания кредиторов', 'assemblynotice.xslt', FALSE, FALSE, 0, FALSE, 'html', FALSE, FALSE),
     ('0000291a-0000-0000-0000-000000000000', 0, 'Сообщение о проведении собрания кредиторов', 'assemblynotice.xslt', FALSE, FALSE, 0, FALSE, 'html', FALSE, FALSE),
     ('0000291b-0000-0000-0000-000000000000', 0, 'Сообщение о проведении собрания кредиторов', 'assemblynotice.xslt', FALSE, FALSE, 0, FALSE, 'html', FALSE, FALSE),
-    ('0000291c-0000-0000-0000-000000000000', 0, 'Сообщение о проведении собрания кредиторов', 'assemblynotice.xslt', FALSE, FALSE, 0, FALSE, 'html', FALSE, FALSE)
+    ('0000291c-0000-0000-0000-000000000000', 0, 'Сообщение о проведении собрания кредиторов', 'assemblynotice.xslt', FALSE, FALSE, 0, FALSE, 'html', FALSE, FALSE),
+    ('00000032-0000-0000-0000-000000000000', 0, 'Отчет временного управляющего', 'activityreport.xslt', FALSE, FALSE, 0, FALSE, 'html', FALSE, FALSE),
+    ('000001cd-0000-0000-0000-000000000000', 0, 'Отчет конкурсного управляющего', 'activityreport.xslt', FALSE, FALSE, 0, FALSE, 'html', FALSE, FALSE),
+    ('000001b3-0000-0000-0000-000000000000', 0, 'Отчет финансового управляющего о результатах реструктуризации долгов', 'activityreport.xslt', FALSE, FALSE, 0, FALSE, 'html', FALSE, FALSE),
+    ('000001b4-0000-0000-0000-000000000000', 0, 'Отчет финансового управляющего о результатах реализации имущества', 'activityreport.xslt', FALSE, FALSE, 0, FALSE, 'html', FALSE, FALSE)
 ON CONFLICT (document_id) DO NOTHING;
 
 INSERT INTO Params (param_id, name, datasource, dataname, type, visible) VALUES
@@ -113,6 +118,14 @@ SELECT d, p FROM (VALUES
     ('0000291b-0000-0000-0000-000000000000'::uuid, '0000001c-0000-0000-0000-000000000000'::uuid),
     ('0000291b-0000-0000-0000-000000000000'::uuid, '00002400-0000-0000-0000-000000000000'::uuid),
     ('0000291c-0000-0000-0000-000000000000'::uuid, '0000001c-0000-0000-0000-000000000000'::uuid),
-    ('0000291c-0000-0000-0000-000000000000'::uuid, '00002400-0000-0000-0000-000000000000'::uuid)
+    ('0000291c-0000-0000-0000-000000000000'::uuid, '00002400-0000-0000-0000-000000000000'::uuid),
+    ('00000032-0000-0000-0000-000000000000'::uuid, '0000001c-0000-0000-0000-000000000000'::uuid),
+    ('00000032-0000-0000-0000-000000000000'::uuid, '000023fd-0000-0000-0000-000000000000'::uuid),
+    ('000001cd-0000-0000-0000-000000000000'::uuid, '0000001c-0000-0000-0000-000000000000'::uuid),
+    ('000001cd-0000-0000-0000-000000000000'::uuid, '000023fd-0000-0000-0000-000000000000'::uuid),
+    ('000001b3-0000-0000-0000-000000000000'::uuid, '0000001c-0000-0000-0000-000000000000'::uuid),
+    ('000001b3-0000-0000-0000-000000000000'::uuid, '000023fd-0000-0000-0000-000000000000'::uuid),
+    ('000001b4-0000-0000-0000-000000000000'::uuid, '0000001c-0000-0000-0000-000000000000'::uuid),
+    ('000001b4-0000-0000-0000-000000000000'::uuid, '000023fd-0000-0000-0000-000000000000'::uuid)
 ) AS v(d, p)
 WHERE NOT EXISTS (SELECT 1 FROM DocumentParams dp WHERE dp.document_id = v.d AND dp.param_id = v.p);

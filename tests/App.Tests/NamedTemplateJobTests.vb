@@ -120,15 +120,17 @@ Public Class NamedTemplateJobTests
     End Sub
 
     ' "Опубликовать сообщение о собрании" (AssemblyController.PublishAssemblyNotice opens the
-    ' generation form on the notice of the procedure's kind and meeting form): each notice is made
-    ' through its DocumentGenerator and archived with the debtor's name.
+    ' generation form on the notice of the procedure's kind and meeting form) and the manager's
+    ' reports of each procedure kind (the report preview's letters take their names): each is made
+    ' through its DocumentGenerator, as the generation form makes an action's document, and
+    ' archived with the debtor's name (report 50 is numbered and gets its footer).
     <Fact>
-    Public Sub MeetingNoticeIsGeneratedForEachProcedureKind()
+    Public Sub MeetingNoticesAndManagersReportsAreGenerated()
         Dim deptorId As Guid
         Dim manProcId = NewProcedure(DBCommon.ManagerProcedureType.ПроцедураБанкротства, deptorId)
         Dim procedureId = DBCommon.GetGuid(DBCommon.ManagerProcedureType.ПроцедураБанкротства)
         Dim actionId = Guid.NewGuid()
-        For id As Long = 10515 To 10524
+        For Each id In Enumerable.Range(10515, 10).Select(Function(n) CLng(n)).Concat({50L, 461L, 435L, 436L})
             Dim documentId = Util.ConvertLongToGuid(id)
             Dim generator As New DocumentGenerator(documentId, manProcId, _managerId, procedureId, deptorId, actionId, Util.ConvertLongToGuid(1), False, False)
             generator.PrepareParameters(documentId)
@@ -136,7 +138,7 @@ Public Class NamedTemplateJobTests
             cache.Merge(generator.Params)
             Dim archiveId = GenerationBO.GenerateDocument(actionId, documentId, generator, Date.Today, cache.Props, False, Util.ConvertLongToGuid(1), "", False, "")
             Dim content = Archived(archiveId)
-            Assert.Contains("Сообщение о проведении собрания кредиторов", content)
+            Assert.Contains(If(id > 10000, "Сообщение о проведении собрания кредиторов", "Отчет арбитражного управляющего"), content)
             Assert.Contains("ООО Должник " & deptorId.ToString("N"), content)
         Next
     End Sub

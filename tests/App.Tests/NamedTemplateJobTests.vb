@@ -104,19 +104,23 @@ Public Class NamedTemplateJobTests
         ' The test begins behind the login's licence check, with a trial (no key is made): the
         ' handler reads the trial flag the login leaves.
         StartupModule.PendingConfig = New LicenseInfo("Журавлёв", "Ильич", "Пётр", "Журавлёв Пётр Ильич", Date.Today, False, 0, Date.Today, "", "")
-        For Each kind In {(DBCommon.ManagerProcedureType.ПроцедураБанкротства, 444L), (DBCommon.ManagerProcedureType.Наблюдение, 186L)}
-            Dim deptorId As Guid
-            Dim manProcId = NewProcedure(kind.Item1, deptorId)
-            Dim handler As New ProcedureDocumentHandler(manProcId, _userId, Nothing)
-            Dim generator = handler.CreateGenerator(New Date(2026, 5, 20))
-            Assert.Equal(Util.ConvertLongToGuid(kind.Item2), generator.DocumentID)
-            handler.GenerateAndOpenDocument(generator, False, False, False)
+        Try
+            For Each kind In {(DBCommon.ManagerProcedureType.ПроцедураБанкротства, 444L), (DBCommon.ManagerProcedureType.Наблюдение, 186L)}
+                Dim deptorId As Guid
+                Dim manProcId = NewProcedure(kind.Item1, deptorId)
+                Dim handler As New ProcedureDocumentHandler(manProcId, _userId, Nothing)
+                Dim generator = handler.CreateGenerator(New Date(2026, 5, 20))
+                Assert.Equal(Util.ConvertLongToGuid(kind.Item2), generator.DocumentID)
+                handler.GenerateAndOpenDocument(generator, False, False, False)
 
-            Dim archiveId = CType(DataAccess.ExecuteScalar("SELECT row_id FROM DocumentArchive WHERE manproc_id = @p0 AND document_id = @p1", Nothing, manProcId, generator.DocumentID), Guid)
-            Dim content = Archived(archiveId)
-            Assert.Contains("ООО Должник " & deptorId.ToString("N"), content)
-            Assert.Contains(Util.GetDate(New Date(2026, 5, 20), Util.DateFormat.LongDate), content)
-        Next
+                Dim archiveId = CType(DataAccess.ExecuteScalar("SELECT row_id FROM DocumentArchive WHERE manproc_id = @p0 AND document_id = @p1", Nothing, manProcId, generator.DocumentID), Guid)
+                Dim content = Archived(archiveId)
+                Assert.Contains("ООО Должник " & deptorId.ToString("N"), content)
+                Assert.Contains(Util.GetDate(New Date(2026, 5, 20), Util.DateFormat.LongDate), content)
+            Next
+        Finally
+            StartupModule.PendingConfig = Nothing
+        End Try
     End Sub
 
     ' "Опубликовать сообщение о собрании" (AssemblyController.PublishAssemblyNotice opens the

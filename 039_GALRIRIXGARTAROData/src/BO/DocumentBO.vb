@@ -68,13 +68,24 @@ Namespace GALRIRIX.GARTARO.Data.BO
         Public Shared Function InsertCustom(ByVal name As String, ByVal template As String) As Guid
             Dim documentId As Guid = Guid.NewGuid()
             Try
-                DataAccess.Execute("INSERT INTO Document (document_id, type, name, template, copy_file, add_reports, custom, extend, onblank, excluded) " &
-                                   "VALUES (@p0, 0, @p1, @p2, false, false, true, 'word', false, false)", Nothing, documentId, name, template)
+                DataAccess.Execute("INSERT INTO Document (document_id, type, name, template, copy_file, add_reports, mail_type, custom, extend, onblank, excluded) " &
+                                   "VALUES (@p0, 0, @p1, @p2, false, false, 0, true, 'word', false, false)", Nothing, documentId, name, template)
                 Return documentId
             Catch ex As Exception
                 Throw New BOException("Ошибка при сохранении шаблона документа", ex)
             End Try
         End Function
+
+        ''' <summary>Deletes a template of the user's own (only such) with its groups and its links to actions.</summary>
+        Public Shared Sub DeleteCustom(ByVal documentId As Guid)
+            Try
+                DataAccess.Execute("WITH D AS (DELETE FROM Document WHERE document_id = @p0 AND custom RETURNING document_id), " &
+                                   "G AS (DELETE FROM DocumentGroupValues WHERE document_id IN (SELECT document_id FROM D)) " &
+                                   "DELETE FROM ActionDocument WHERE document_id IN (SELECT document_id FROM D)", Nothing, documentId)
+            Catch ex As Exception
+                Throw New BOException("Ошибка при удалении шаблона документа", ex)
+            End Try
+        End Sub
 
     End Class
 

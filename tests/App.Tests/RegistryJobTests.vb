@@ -194,7 +194,8 @@ Public Class RegistryJobTests
             controller.DoCommand("HideArch")
             Assert.Equal({current}, shown())
             Assert.Equal({"Петрова А. А."}, creditors.DataSource.Rows.Cast(Of CreditorRegistryDS.CreditorRegistryRow)().Select(Function(r) r._name))
-            controller.DoCommand("ShowArch")
+            ' Its refresh of the main window's grid section shows an error here (that section holds WPF).
+            ProcedureJobTests.ClosingWindows(Sub() controller.DoCommand("ShowArch"))
             Assert.Equal({current, archived}, shown())
             Assert.Equal(2, creditors.DataSource.Rows.Count)
         Finally

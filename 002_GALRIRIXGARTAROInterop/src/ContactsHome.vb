@@ -1,4 +1,4 @@
-Imports GALRIRIX.BLL
+﻿Imports GALRIRIX.BLL
 Imports GALRIRIX.Economic.Objects
 Imports GALRIRIX.Economic.Subjects
 Imports GALRIRIX.GARTARO.Data
@@ -255,7 +255,8 @@ Namespace AccountTransactionCommit
       Try
         CheckTransaction()
         DoCommit()
-        ' Cleared only after DoCommit returns. On an exception the error box is shown and
+        _transaction.Commit()
+        ' Cleared only after the commit. On an exception the error box is shown and
         ' _transaction is kept.
         _transaction = Nothing
       Catch ex As Exception

@@ -29,6 +29,7 @@ Namespace GALRIRIX.GARTARO.Interop
             With mDeptor.Deptor(0)
                 deptor.longname = .fullname
             End With
+            Report.deptor = deptor
 
             Report.SaveZipped(FileName)
         End Sub

@@ -113,12 +113,13 @@ namespace GALRIRIX.Economic.Import
 		}
 
 		/// <summary>
-		/// Relies on the private EventClick key and the Events list inside WinForms Control, found
-		/// by reflection.
+		/// Relies on the private Click key (EventClick in .NET, ClickEvent in Mono) and the Events
+		/// list inside WinForms Control, found by reflection.
 		/// </summary>
 		protected void RemoveAllEventClick(Control control)
 		{
-			FieldInfo fi1 = typeof(Control).GetField("EventClick", BindingFlags.NonPublic | BindingFlags.Static);
+			FieldInfo fi1 = typeof(Control).GetField("EventClick", BindingFlags.NonPublic | BindingFlags.Static)
+				?? typeof(Control).GetField("ClickEvent", BindingFlags.NonPublic | BindingFlags.Static);
 			Object objVal = fi1.GetValue(control);
 			PropertyInfo pi1 = control.GetType().GetProperty("Events", BindingFlags.NonPublic | BindingFlags.Instance);
 			EventHandlerList handlerList = (EventHandlerList)pi1.GetValue(control, null);

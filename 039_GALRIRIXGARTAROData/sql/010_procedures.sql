@@ -399,3 +399,10 @@ ON CONFLICT DO NOTHING;
 
 -- The person's sex (ContactDS.sex: true a man), set by the import of creditors.
 ALTER TABLE Contact ADD COLUMN IF NOT EXISTS sex boolean;
+-- What the contacts' export reads unguarded (ContactExport: the type and the address); ContactDS gives
+-- new rows the same values. A contact of no type is "Иное".
+ALTER TABLE Contact ALTER COLUMN type_id SET DEFAULT '0000001a-0000-0000-0000-000000000000';
+ALTER TABLE Contact ALTER COLUMN post_index SET DEFAULT '';
+ALTER TABLE Contact ALTER COLUMN region1 SET DEFAULT '';
+ALTER TABLE Contact ALTER COLUMN city SET DEFAULT '';
+ALTER TABLE Contact ALTER COLUMN a_address SET DEFAULT '';

@@ -362,3 +362,17 @@ CREATE TABLE IF NOT EXISTS BudgetSettings (
 
 INSERT INTO AccountCategory (category_id, category_name, category_type)
 VALUES ('d1b7c9a0-3f4e-4c1a-9a57-000000000001', 'Паспорт гражданина Российской Федерации', 'P') ON CONFLICT DO NOTHING;
+
+-- The system groups of the estate that the imports file their objects under (DBCommon.SystemItemGroups,
+-- id = GetGuid(n)): the 1C import's accounts (FormMassaImport1C) and the Excel import's objects,
+-- VAT and cash (MassaObject, MassaNDS, MassaCash).
+INSERT INTO ItemGroup (group_id, name, showall, iscustom, group_type, kind, report_order_by, is_personal_property_group) VALUES
+    ('00000038-0000-0000-0000-000000000000', 'Основные средства', true, false, 0, 0, 1, false),
+    ('0000003d-0000-0000-0000-000000000000', 'Материалы', true, false, 0, 0, 2, false),
+    ('0000003c-0000-0000-0000-000000000000', 'Незавершенное производство', true, false, 0, 0, 3, false),
+    ('00000039-0000-0000-0000-000000000000', 'Денежные средства', true, false, 0, 0, 4, false),
+    ('0000003a-0000-0000-0000-000000000000', 'НДС по приобретенным ценностям', true, false, 0, 0, 5, false),
+    ('0000001a-0000-0000-0000-000000000000', 'Объекты имущества', true, false, 0, 0, 6, false),
+    ('00000019-0000-0000-0000-000000000000', 'Налог на добавленную стоимость', true, false, 0, 0, 7, false),
+    ('00000018-0000-0000-0000-000000000000', 'Денежные средства в кассе и на счетах', true, false, 0, 0, 8, false)
+ON CONFLICT DO NOTHING;

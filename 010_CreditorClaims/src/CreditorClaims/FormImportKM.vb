@@ -14,9 +14,9 @@ Public Class FormImportKM
     Private ReadOnly _kind As New ComboBox With {.Width = 320, .DropDownStyle = ComboBoxStyle.DropDownList}
     Private ReadOnly _group As New ComboBox With {.Width = 320, .DropDownStyle = ComboBoxStyle.DropDownList, .DisplayMember = "name"}
 
+    ''' <summary>The kinds ImportController imports (the debts go to the debtors' list, not to a group).</summary>
     Private Shared ReadOnly Kinds As New Dictionary(Of typeKM, String) From {
-        {typeKM.OS, "Основные средства"}, {typeKM.Material, "Материалы"}, {typeKM.Money, "Денежные средства"},
-        {typeKM.DebtorDepts, "Дебиторская задолженность"}, {typeKM.WorkInProcess, "Незавершенное производство"}, {typeKM.NDS, "НДС"}}
+        {typeKM.OS, "Основные средства"}, {typeKM.Material, "Материалы"}, {typeKM.DebtorDepts, "Дебиторская задолженность"}}
 
     Public Sub New(ByVal manProcId As Guid)
         Text = "Импорт данных инвентаризации"
@@ -66,7 +66,7 @@ Public Class FormImportKM
     End Sub
 
     Private Sub OnOk(ByVal sender As Object, ByVal e As EventArgs)
-        If Not IO.File.Exists(_file.Text) OrElse _group.SelectedItem Is Nothing Then
+        If Not IO.File.Exists(_file.Text) OrElse (_group.SelectedItem Is Nothing AndAlso TypeKmForImport <> typeKM.DebtorDepts) Then
             GALRIRIX.GARTARO.Common.Alert.Warning(Me, "Выберите файл Excel и группу объектов.")
             Return
         End If

@@ -975,6 +975,11 @@ Partial Public Class MainForm2
 
 #End Region
 
+    Private Sub mnuServiceExportToAuction_Click(sender As Object, e As EventArgs) Handles _
+        mnuServiceExportToAuction.Click
+        Controller.DoCommand("ServiceExportToAuction")
+    End Sub
+
     Private Sub mnuServiceImportFromAuction_Click(sender As Object, e As EventArgs) Handles _
         mnuServiceImportFromAuction.Click
         Controller.DoCommand("ServiceImportFromAuction")

@@ -215,6 +215,10 @@ Partial Public Class MainMenuController
                     ExportContacts()
                 Case "ServiceExportProcedure"
                     ExportProcedure()
+                Case "ServiceExportToAuction"
+                    ExportToAuction()
+                Case "ServiceImportFromAuction"
+                    ImportFromAuction()
                 ' The same handler is also reached from
                 ' AppMenuCommands.Import.StandartForms.MassaObject. Changing it affects both menu
                 ' entries.

@@ -457,6 +457,20 @@ Partial Public Class MainMenuController
         End If
     End Sub
 
+    ''' <summary>The estate and the debts of the chosen procedure written to the auction file.</summary>
+    Public Sub ExportToAuction()
+        Using form As New FormExportToAuction(GartaroState.Manager_ID, GARTAROState.DebtorID, GARTAROState.ProcedureID)
+            form.ShowDialog(GARTAROState.MainForm)
+        End Using
+    End Sub
+
+    ''' <summary>The sales of the auction file read back into the estate and the debts.</summary>
+    Public Sub ImportFromAuction()
+        Using form As New FormImportFromAuction()
+            form.ShowDialog(GARTAROState.MainForm)
+        End Using
+    End Sub
+
     Public Sub ExportProcedure()
         If Common.g_IsEnterprise AndAlso
             Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2,

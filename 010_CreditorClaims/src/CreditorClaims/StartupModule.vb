@@ -72,6 +72,7 @@ Module StartupModule
             Common.g_IsPro = True
 
             InitReportLib()
+            LookupFiltersSetup.Init()
 
             ConfigureEnvelopePaths()
 

@@ -20,7 +20,7 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub New()
                 MyBase.New("Contact", "Contact")
                 AddColumn("contact_id", GetType(Guid), True)
-                AddColumn("type_id", GetType(Guid))
+                AddColumn("type_id", GetType(Guid)).DefaultValue = DBCommon.GetGuid(DBCommon.ContactType.Иное)
                 AddColumn("lastname", GetType(String))
                 AddColumn("firstname", GetType(String))
                 AddColumn("middlename", GetType(String))
@@ -35,10 +35,10 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("celphone", GetType(String))
                 AddColumn("email", GetType(String))
                 AddColumn("description", GetType(String))
-                AddColumn("post_index", GetType(String))
-                AddColumn("region1", GetType(String))
-                AddColumn("city", GetType(String))
-                AddColumn("a_address", GetType(String))
+                AddColumn("post_index", GetType(String)).DefaultValue = String.Empty
+                AddColumn("region1", GetType(String)).DefaultValue = String.Empty
+                AddColumn("city", GetType(String)).DefaultValue = String.Empty
+                AddColumn("a_address", GetType(String)).DefaultValue = String.Empty
                 AddColumn("country", GetType(String))
                 AddColumn("post_index2", GetType(String))
                 AddColumn("region2", GetType(String))

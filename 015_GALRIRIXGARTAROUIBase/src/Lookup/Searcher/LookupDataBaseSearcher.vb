@@ -30,11 +30,14 @@ Namespace Lookup.Searcher
 
             Dim txt As String = CType(otxt, String)
 
-            ' The first search after LoadDataSearch builds the table and hands it on whole.
+            ' The first search after LoadDataSearch builds the table and hands it on whole; with no
+            ' text that is the whole result, and an empty table has nothing to search.
             If _tableOutSearch Is Nothing Then
                 _tableOutSearch = CommonLoadData(_filterLookup)
-                Yield New KeyValuePair(Of DataTable, ArrayList)(_tableOutSearch, _arrRows)
+                Yield New KeyValuePair(Of DataTable, ArrayList)(_tableOutSearch, If(_arrRows, New ArrayList()))
+                If String.IsNullOrEmpty(txt) Then Return
             End If
+            If _tableOutSearch.Rows.Count = 0 Then Return
 
             Const maxNumberIterationsInMemory As Integer = 100000000
 

@@ -54,8 +54,8 @@ End Class
 Public NotInheritable Class AppMenuCommands
 
     Public NotInheritable Class Export
-        Public Const Contacts As String = "Menu.Export.Contacts"
-        Public Const Procedure As String = "Menu.Export.Procedure"
+        Public Const Contacts As String = "ServiceExportContact"
+        Public Const Procedure As String = "ServiceExportProcedure"
     End Class
 
     Public NotInheritable Class Import

@@ -406,3 +406,8 @@ ALTER TABLE Contact ALTER COLUMN post_index SET DEFAULT '';
 ALTER TABLE Contact ALTER COLUMN region1 SET DEFAULT '';
 ALTER TABLE Contact ALTER COLUMN city SET DEFAULT '';
 ALTER TABLE Contact ALTER COLUMN a_address SET DEFAULT '';
+UPDATE Contact SET type_id = '0000001a-0000-0000-0000-000000000000' WHERE type_id IS NULL;
+UPDATE Contact SET post_index = '' WHERE post_index IS NULL;
+UPDATE Contact SET region1 = '' WHERE region1 IS NULL;
+UPDATE Contact SET city = '' WHERE city IS NULL;
+UPDATE Contact SET a_address = '' WHERE a_address IS NULL;

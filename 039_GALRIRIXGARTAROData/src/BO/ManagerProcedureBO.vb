@@ -5,7 +5,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
 
         ' The procedure with the names the screens show beside it: debtor, procedure type, manager.
         Private Const SelectSql As String =
-            "SELECT MP.*, D.name AS d_name, P.name AS p_name, P.shortname AS p_shortname, P.parent_id AS p_parent_id, " &
+            "SELECT MP.*, COALESCE(D.name, '') AS d_name, P.name AS p_name, COALESCE(P.shortname, '') AS p_shortname, P.parent_id AS p_parent_id, " &
             "P.readablename AS p_readablename, M.firstname AS m_firstname, M.lastname AS m_lastname, M.middlename AS m_middlename, " &
             "TRIM(COALESCE(M.lastname, '') || ' ' || COALESCE(LEFT(M.firstname, 1) || '.', '') || COALESCE(LEFT(M.middlename, 1) || '.', '')) AS m_shortname " &
             "FROM ManagerProcedure MP LEFT JOIN Deptor D ON D.deptor_id = MP.deptor_id " &
@@ -88,12 +88,11 @@ Namespace GALRIRIX.GARTARO.Data.BO
             Return If(ds.ManagerProcedure.Count > 0, ds.ManagerProcedure(0).manproc_id, Guid.Empty)
         End Function
 
-        ''' <summary>A new procedure row with its own id, added to the table.</summary>
+        ''' <summary>A new procedure row with its own id, not yet added to the table.</summary>
         Public Shared Function NewManagerProcedureRow(ByVal ds As ManagerProcedureDS) As ManagerProcedureDS.ManagerProcedureRow
             Dim row = ds.ManagerProcedure.NewManagerProcedureRow()
             row.manproc_id = Guid.NewGuid()
             row.closed = False
-            ds.ManagerProcedure.AddManagerProcedureRow(row)
             Return row
         End Function
 
@@ -186,8 +185,8 @@ Namespace GALRIRIX.GARTARO.Data.BO
             DataAccess.Execute("UPDATE ManagerProcedure SET subsidiary = @p0 WHERE manproc_id = @p1", trans, subsidiary, manprocId)
         End Sub
 
-        Public Shared Sub UpdateGARTAROProcedureCloseDate(ByVal manprocId As Guid, ByVal closeDate As Date)
-            DataAccess.Execute("UPDATE ManagerProcedure SET close_date = @p1 WHERE manproc_id = @p0", Nothing, manprocId, closeDate)
+        Public Shared Sub UpdateGARTAROProcedureCloseDate(ByVal manprocId As Guid, ByVal closeDate As Date?)
+            DataAccess.Execute("UPDATE ManagerProcedure SET close_date = @p1 WHERE manproc_id = @p0", Nothing, manprocId, If(closeDate.HasValue, CObj(closeDate.Value), DBNull.Value))
         End Sub
 
         Public Shared Sub UpdateGARTAROProcedureSwitchDate(ByVal manprocId As Guid, ByVal switchDate As Date)
@@ -206,7 +205,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
             Select Case type
                 Case AssemblyType.CommitteeCreditor : column = "comm_assembly_id"
                 Case AssemblyType.WorkerAssembly : column = "worker_assembly_id"
-                Case AssemblyType.BuilderAssembly, AssemblyType.DevelopersAssembly : column = "builder_assembly_id"
+                Case AssemblyType.DevelopersAssembly : column = "builder_assembly_id"
                 Case Else : column = "assembly_id"
             End Select
             DataAccess.Execute("UPDATE ManagerProcedure SET " & column & " = @p3 WHERE manager_id = @p0 AND procedure_id = @p1 AND deptor_id = @p2",

@@ -670,6 +670,7 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("claim_no", GetType(Long))
                 AddColumn("number_line", GetType(Long))
                 AddColumn("commitment", GetType(String))
+                AddColumn("commitment_id", GetType(Guid))
                 AddColumn("claim", GetType(String))
                 AddColumn("reason", GetType(String))
                 AddColumn("note", GetType(String))
@@ -843,6 +844,20 @@ Namespace GALRIRIX.GARTARO.Data
             End Function
             Public Sub SetcommitmentNull()
                 SetNull("commitment")
+            End Sub
+            Public Property commitment_id As Guid
+                Get
+                    Return GetValue(Of Guid)("commitment_id")
+                End Get
+                Set(ByVal value As Guid)
+                    SetValue("commitment_id", value)
+                End Set
+            End Property
+            Public Function Iscommitment_idNull() As Boolean
+                Return IsNull("commitment_id")
+            End Function
+            Public Sub Setcommitment_idNull()
+                SetNull("commitment_id")
             End Sub
             Public Property claim As String
                 Get

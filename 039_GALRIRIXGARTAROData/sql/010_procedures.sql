@@ -399,7 +399,7 @@ ON CONFLICT DO NOTHING;
 
 -- The person's sex (ContactDS.sex: true a man), set by the import of creditors.
 ALTER TABLE Contact ADD COLUMN IF NOT EXISTS sex boolean;
--- What the contacts' export reads unguarded (ContactExport: the type and the address); ContactDS gives
+-- What the contacts' export and import read unguarded (ContactExport: the type and the address); ContactDS gives
 -- new rows the same values. A contact of no type is "Иное".
 ALTER TABLE Contact ALTER COLUMN type_id SET DEFAULT '0000001a-0000-0000-0000-000000000000';
 ALTER TABLE Contact ALTER COLUMN post_index SET DEFAULT '';
@@ -411,6 +411,8 @@ UPDATE Contact SET post_index = '' WHERE post_index IS NULL;
 UPDATE Contact SET region1 = '' WHERE region1 IS NULL;
 UPDATE Contact SET city = '' WHERE city IS NULL;
 UPDATE Contact SET a_address = '' WHERE a_address IS NULL;
+-- The import of persons adds the passport's issuer to what passport_given holds.
+ALTER TABLE Contact ALTER COLUMN passport_given SET DEFAULT '';
 
 -- Columns the screens read unguarded get a value in every row (ManagerProcedureDS and DeptorDS
 -- give new rows the same defaults, and an emptied field takes it). A procedure without a project group is in the default one.

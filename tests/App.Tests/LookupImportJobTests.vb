@@ -22,6 +22,7 @@ Public Class LookupImportJobTests
         Dim row = ContactBO.NewContactRow(ds)
         row.type_id = DBCommon.GetGuid(type)
         row.lastname = name
+        ds.Contact.AddContactRow(row)
         Return ContactBO.Create(ds)
     End Function
 
@@ -38,17 +39,37 @@ Public Class LookupImportJobTests
         WaitUntil(Function() False, milliseconds)
     End Sub
 
+    ''' <summary>What went wrong while acting on a dialog (the dialog is closed then, so the job returns).</summary>
+    Private Shared _dialogFault As Exception
+
     ''' <summary>Once a form of the type shows (a modal dialog the job opens), acts on it.</summary>
     Private Shared Sub WhenShown(Of T As Form)(ByVal act As Action(Of T))
+        _dialogFault = Nothing
         Dim timer As New System.Windows.Forms.Timer With {.Interval = 50}
         AddHandler timer.Tick, Sub()
                                    Dim form = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible)
                                    If form Is Nothing Then Return
                                    timer.Stop()
-                                   act(form)
+                                   Try
+                                       act(form)
+                                   Catch ex As Exception
+                                       _dialogFault = ex
+                                       form.Close()
+                                   End Try
                                End Sub
         timer.Start()
     End Sub
+
+    Private Shared Sub CheckDialogFault()
+        If _dialogFault IsNot Nothing Then Throw New Exception("The dialog failed", _dialogFault)
+    End Sub
+
+    ''' <summary>A log the job's worker is still writing, read without keeping it from writing.</summary>
+    Private Shared Function ReadShared(ByVal path As String) As String
+        Using reader As New StreamReader(New FileStream(path, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
+            Return reader.ReadToEnd()
+        End Using
+    End Function
 
     Private Shared Function Find(Of T As Control)(ByVal parent As Control, ByVal name As String) As T
         Return CType(parent.Controls.Find(name, True).Single(), T)
@@ -112,6 +133,7 @@ Public Class LookupImportJobTests
             End Sub)
         Dim import As New Km_Import_1c(Nothing, manProcId)
         import.Import()
+        CheckDialogFault()
 
         Assert.Equal({"Основные средства"}, offered)
         Dim row = Assert.Single(ItemListBO.GetByGroup(manProcId, DBCommon.GetGuid(DBCommon.SystemItemGroups.matAssets)).ItemList)
@@ -182,8 +204,8 @@ Public Class LookupImportJobTests
             export.Show()
             export.TextBoxPathExcel.Text = file
             Find(Of Button)(export, "btnNext").PerformClick()
-            WaitUntil(Function() export.LogFileName <> "" AndAlso IO.File.ReadAllText(export.LogFileName).Contains("Экспорт закончен."))
-            Dim exportLog = IO.File.ReadAllText(export.LogFileName)
+            WaitUntil(Function() export.LogFileName <> "" AndAlso ReadShared(export.LogFileName).Contains("Экспорт закончен."))
+            Dim exportLog = ReadShared(export.LogFileName)
             Assert.True(exportLog.Contains("Экспортирован объект: Станок " & _mark), exportLog)
         End Using
         Assert.True(IO.File.Exists(file))
@@ -192,9 +214,105 @@ Public Class LookupImportJobTests
             import.Show()
             import.TextBoxPathExcel.Text = file
             Find(Of Button)(import, "btnNext").PerformClick()
-            WaitUntil(Function() import.LogFileName <> "" AndAlso IO.File.ReadAllText(import.LogFileName).Contains("Импорт закончен."))
-            Assert.Contains("'Станок " & _mark & "'", IO.File.ReadAllText(import.LogFileName))
+            WaitUntil(Function() import.LogFileName <> "" AndAlso ReadShared(import.LogFileName).Contains("Импорт закончен."))
+            Assert.Contains("'Станок " & _mark & "'", ReadShared(import.LogFileName))
         End Using
+    End Sub
+
+    ''' <summary>The rows as the first sheet of an .xls file, and the columns' formats an earlier run of the wizard kept beside it.</summary>
+    Private Shared Function XlsWithSettings(ByVal folder As String, ByVal name As String, ByVal rows As String()(), ByVal settings As GALRIRIX.Economic.Import.SettingsBase) As String
+        Dim file = Path.Combine(folder, name & ".xls")
+        Dim book As New NPOI.HSSF.UserModel.HSSFWorkbook()
+        Dim sheet = book.CreateSheet("Лист1")
+        For r = 0 To rows.Length - 1
+            Dim row = sheet.CreateRow(r)
+            For col = 0 To rows(r).Length - 1
+                row.CreateCell(col).SetCellValue(rows(r)(col))
+            Next
+        Next
+        Using stream = IO.File.Create(file)
+            book.Write(stream)
+        End Using
+        settings.file_name = file
+        settings.type = GALRIRIX.Economic.Import.SourceType.XLS
+        settings.Save(Path.Combine(folder, name & ".import.settings.xml"))
+        Return file
+    End Function
+
+    ''' <summary>
+    ''' Runs the import wizard the job opens as the user does: the file kept among the recent
+    ''' settings, the columns' formats, all the rows, the end.
+    ''' </summary>
+    Private Shared Sub DriveWizardWhenShown()
+        WhenShown(Of GALRIRIX.Economic.Import.WizardFormBase)(
+            Sub(form)
+                Dim steps = form.Controls.Find("ucImportWizard", True).OfType(Of GALRIRIX.Common.UI.Dialogs.WizardBase)().Single()
+                Dim nextStep = Sub()
+                                   steps.m_ButtonNext.PerformClick()
+                                   Pump(100)
+                               End Sub
+                Find(Of ListBox)(form, "lboxStoredSettings").SelectedIndex = 0
+                For i = 1 To 5
+                    If steps.CurrentStep = GALRIRIX.Economic.Import.StepAssemblyBase.Step.ParseRows Then Exit For
+                    nextStep()
+                Next
+                Find(Of Button)(form, "btnOkAll").PerformClick()
+                WaitUntil(Function() steps.m_ButtonNext.Text = "Завершить", 60000)
+                nextStep()
+            End Sub)
+    End Sub
+
+    Private Shared Function CountElsewhere(ByVal sql As String, ByVal ParamArray values() As Object) As Long
+        Using other As New Npgsql.NpgsqlConnection("Host=localhost;Port=5432;Database=gartaro;Username=gartaro;Password=gartaro")
+            other.Open()
+            Using command As New Npgsql.NpgsqlCommand(sql, other)
+                For i = 0 To values.Length - 1
+                    command.Parameters.AddWithValue("p" & i, values(i))
+                Next
+                Return CLng(command.ExecuteScalar())
+            End Using
+        End Using
+    End Function
+
+    ' The contacts' import from Excel (the import menu's item): each row is committed, so the
+    ' contacts are there for another connection.
+    <Fact>
+    Public Sub ContactsImportedFromExcelAreCommitted()
+        Dim folder = Path.Combine(Path.GetTempPath(), "import-" & _mark)
+        Directory.CreateDirectory(folder)
+        Dim saved As New GALRIRIX.Economic.Subjects.Import.Settings()
+        saved.columns.Add(New GALRIRIX.Economic.Subjects.Import.ColumnFormat With {.Name = "A", .ParsersAsString = "T"})
+        XlsWithSettings(folder, "контрагенты", {({"Иванов" & _mark & " Иван Иванович"}), ({"Петрова" & _mark & " Анна Сергеевна"})}, saved)
+        GALRIRIX.GARTARO.Common.Settings.Instance.AImportSettingsPath = folder
+
+        DriveWizardWhenShown()
+        Call New ImportContacts(Nothing).Import(Guid.NewGuid())
+        CheckDialogFault()
+
+        Assert.Equal(2L, CountElsewhere("SELECT COUNT(*) FROM Contact WHERE lastname LIKE @p0", "%" & _mark))
+        DataAccess.Execute("DELETE FROM Contact WHERE lastname LIKE @p0", Nothing, "%" & _mark)
+    End Sub
+
+    ' The estate objects' import from Excel: the objects are committed under the system group of
+    ' the estate's objects.
+    <Fact>
+    Public Sub EstateObjectsImportedFromExcelAreCommitted()
+        Dim folder = Path.Combine(Path.GetTempPath(), "import-" & _mark)
+        Directory.CreateDirectory(folder)
+        Dim saved As New GALRIRIX.Economic.Objects.Import.Massa.Settings()
+        saved.first_line = 1
+        saved.columns.Add(New GALRIRIX.Economic.Objects.Import.Massa.ColumnFormat With {.Name = "A", .ParsersAsString = "x"})
+        saved.columns.Add(New GALRIRIX.Economic.Objects.Import.Massa.ColumnFormat With {.Name = "B", .ParsersAsString = "c"})
+        saved.columns.Add(New GALRIRIX.Economic.Objects.Import.Massa.ColumnFormat With {.Name = "C", .ParsersAsString = "s"})
+        XlsWithSettings(folder, "имущество", {({"Наименование", "Количество", "Стоимость"}), ({"Автомобиль " & _mark, "1", "150000"}), ({"Станок " & _mark, "3", "42000"})}, saved)
+        GALRIRIX.GARTARO.Common.Settings.Instance.AImportSettingsPath = folder
+        Dim manProcId = Guid.NewGuid()
+
+        DriveWizardWhenShown()
+        Call New ImportObjectsKM(Nothing).Import(manProcId)
+        CheckDialogFault()
+
+        Assert.Equal(2L, CountElsewhere("SELECT COUNT(*) FROM ItemList WHERE manproc_id = @p0 AND group_id = @p1", manProcId, DBCommon.GetGuid(DBCommon.SystemItemGroups.ItemObject)))
     End Sub
 
 End Class

@@ -60,7 +60,7 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("passport_id", GetType(Guid))
                 AddColumn("passport_series", GetType(String))
                 AddColumn("passport_number", GetType(String))
-                AddColumn("passport_given", GetType(String))
+                AddColumn("passport_given", GetType(String)).DefaultValue = String.Empty
                 AddColumn("author", GetType(Guid))
                 AddColumn("sex", GetType(Boolean))
                 Columns.Add("ContactFullName", GetType(String))

@@ -315,4 +315,62 @@ Public Class LookupImportJobTests
         Assert.Equal(2L, CountElsewhere("SELECT COUNT(*) FROM ItemList WHERE manproc_id = @p0 AND group_id = @p1", manProcId, DBCommon.GetGuid(DBCommon.SystemItemGroups.ItemObject)))
     End Sub
 
+    ''' <summary>The claims' list as a grid of the program holds it: the registry's presets.</summary>
+    Private Class ClaimsGridState
+        Inherits CreditorClaims.GridViewState
+
+        Public Sub New()
+            MyBase.New(New GALRIRIX.Common.UI.Base.BaseView())
+        End Sub
+
+        Public Overrides ReadOnly Property PredefinedFilters As IList
+            Get
+                Return GALRIRIX.GARTARO.Data.FO.RegistryClaimFO.Instance.PredefinedFilters
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property GARTAROFilterType As GARTAROFilterTypes
+            Get
+                Return GARTAROFilterTypes.CreditorClaimFilter
+            End Get
+        End Property
+    End Class
+
+    ' A queue preset picked in the navigation panel (ControllerBase2's "Filter.<name>") is applied
+    ' at once: its conditions are all filled, so no dialog asks for them.
+    <Fact>
+    Public Sub QueuePresetIsAppliedWithoutADialog()
+        Dim state As New ClaimsGridState()
+        Assert.True(state.SelectFilter("Третья очередь. Требования, обеспеченные залогом", False))
+        Assert.Equal(" WHERE (Registry.filter_queue = @filter_queue01) AND (Registry.filter_part = @filter_part11)",
+                     New CreditorClaims.CustomFilterParams(state.CurrentFilter.First).FilterWhere)
+    End Sub
+
+    ' The inventory import's dialog offers the kinds the importer handles, and the debtors' debts
+    ' need no group.
+    <Fact>
+    Public Sub InventoryImportOffersWhatItImports()
+        Dim file = Path.Combine(Path.GetTempPath(), "inventory-" & _mark & ".xls")
+        IO.File.WriteAllText(file, "")
+        Using dialog As New CreditorClaims.FormImportKM(Guid.NewGuid())
+            dialog.Show()
+            Dim all As New List(Of Control)
+            Dim walk As Action(Of Control) = Sub(c)
+                                                 all.Add(c)
+                                                 For Each child As Control In c.Controls
+                                                     walk(child)
+                                                 Next
+                                             End Sub
+            walk(dialog)
+            Dim kind = all.OfType(Of ComboBox)().First()
+            Assert.Equal({"Основные средства", "Материалы", "Дебиторская задолженность"}, kind.Items.Cast(Of String)().ToArray())
+            all.OfType(Of TextBox)().First().Text = file
+            kind.SelectedIndex = 2
+            all.OfType(Of ComboBox)().Last().SelectedIndex = -1
+            all.OfType(Of Button)().Single(Function(b) b.Text = "Импортировать").PerformClick()
+            Assert.Equal(DialogResult.OK, dialog.DialogResult)
+            Assert.Equal(GALRIRIX.KmImport.typeKM.DebtorDepts, dialog.TypeKmForImport)
+        End Using
+    End Sub
+
 End Class

@@ -186,7 +186,8 @@ Public Class GridViewState
         Dim found = FilterLookup.FindFilterByName(name, candidates)
         If found Is Nothing Then Return False
         Dim filter As New NamedCustomDBFilter(found)
-        If Not CustomFilterParams.ConfirmFilterDialog(filter, GARTAROState) Then Return False
+        ' A preset has all its conditions filled: only a filter that leaves some open asks for them.
+        If filter.CustomItemCount > 0 AndAlso Not CustomFilterParams.ConfirmFilterDialog(filter, GARTAROState) Then Return False
         If second Then CurrentFilter.Second = filter Else CurrentFilter.First = filter
         ClearDataSource()
         Return True

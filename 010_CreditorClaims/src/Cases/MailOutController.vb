@@ -8,7 +8,8 @@ Namespace Cases
 ''' The outgoing mail section: a letter opens in DictionaryMeasureDialog, deletion removes the selected letters,
 ''' "Клонировать" opens a new letter filled from the selected one (the dialog's isRegistry mode), "Реестр писем" makes
 ''' a postal registry of the selected letters and opens its card, "Зарегистрировать ответ" opens a new incoming letter
-''' answering the selected one, "Пометить как возврат" marks the selected letters returned, "Печать" prints the journal.
+''' answering the selected one, "Пометить как возврат" marks the selected letters returned, "Печать" prints the journal,
+''' "Печать описи вложений ф.107" prints the inventory of the selected letters, "Экспорт в MS Excel" exports the list.
 ''' </summary>
 Public Class MailOutController
     Inherits CreditorClaims.MailDocumentController
@@ -26,13 +27,13 @@ Public Class MailOutController
 
     Public Overrides ReadOnly Property ToolbarActions As GALRIRIX.Common.UI.Base.Action()
         Get
-            Return New GALRIRIX.Common.UI.Base.Action() {FirstAction, MailActions.DeleteAction, MailActions.CopyAction, MailActions.MailRegistryAction, MailActions.ResponseAction}
+            Return New GALRIRIX.Common.UI.Base.Action() {FirstAction, MailActions.DeleteAction, MailActions.CopyAction, MailActions.MailRegistryAction, MailActions.ResponseAction, MailActions.ExportExcelAction}
         End Get
     End Property
 
     Public Overrides ReadOnly Property PopupActions As GALRIRIX.Common.UI.Base.Action()
         Get
-            Return New GALRIRIX.Common.UI.Base.Action() {MailActions.ShowProps, MailActions.DeleteAction, MailActions.CopyAction, MailActions.ReturnAction}
+            Return New GALRIRIX.Common.UI.Base.Action() {MailActions.ShowProps, MailActions.DeleteAction, MailActions.CopyAction, MailActions.ReturnAction, MailActions.PrintInventoryAction}
         End Get
     End Property
 
@@ -40,15 +41,17 @@ Public Class MailOutController
         Select Case command
             Case "CopyMail", "ResponseToMailOut"
                 Return GARTAROState.IsProcedureSelected AndAlso GARTAROState.IsSingle
-            Case "CreateMailRegistry", "IsReturn"
+            Case "CreateMailRegistry", "IsReturn", "PrintInventory"
                 Return GARTAROState.IsProcedureSelected AndAlso GARTAROState.IsHasSelection
+            Case "ExportExcel"
+                Return GARTAROState.IsProcedureSelected
         End Select
         Return MyBase.EnabledCommand(command)
     End Function
 
     Public Overrides Sub DoCommand(ByVal command As String)
         Select Case command
-            Case "CopyMail", "CreateMailRegistry", "ResponseToMailOut", "IsReturn"
+            Case "CopyMail", "CreateMailRegistry", "ResponseToMailOut", "IsReturn", "PrintInventory", "ExportExcel"
                 If Not EnabledCommand(command) Then Return
                 Try
                     Select Case command
@@ -68,6 +71,10 @@ Public Class MailOutController
                             Next
                             MailOutBO.Update(mail, Nothing)
                             DoCommand("Refresh")
+                        Case "PrintInventory"
+                            PrintInventory(GARTAROState.ManProcId, GARTAROState.SelectedRows.OfType(Of MailOutDS.MailOutRow)())
+                        Case "ExportExcel"
+                            CreditorClaims.WinFormsHelpers.ExportGridReport(GARTAROState.GridContentView.ContentViewGrid.Grid)
                     End Select
                 Catch ex As Exception
                     Alert.ShowErrorBox(ex)
@@ -94,6 +101,34 @@ Public Class MailOutController
 
     Protected Overrides Sub DoPrint()
         GALRIRIX.GARTARO.Reports.BO.ReportBO.PrintMailOutList(GARTAROState.SelectedRows)
+    End Sub
+
+    ''' <summary>
+    ''' The inventory of enclosures (form 107) of each letter, printed through the postal forms' manager (its templates
+    ''' among the program's, else its own form): the letter's document with its declared value, sent by the procedure's
+    ''' manager to the letter's addressee.
+    ''' </summary>
+    Public Shared Sub PrintInventory(ByVal manProcId As Guid, ByVal letters As IEnumerable(Of MailOutDS.MailOutRow))
+        Dim managerTitle = String.Empty
+        Dim managers = ManagerBO.GetById(ManagerProcedureBO.GetByManProcId(manProcId, Nothing).ManagerProcedure(0).manager_id, Nothing)
+        If managers.Manager.Count > 0 Then managerTitle = Trim(managers.Manager(0).lastname & " " & managers.Manager(0).firstname & " " & managers.Manager(0).middlename)
+        Dim inventories As New List(Of GALRIRIX.PostRegisters.IInventory)
+        For Each letter In letters
+            Dim inventory As New GALRIRIX.PostRegisters.Mock.Inventory() With {
+                .NameContainer = "Ценное письмо",
+                .ToName = If(letter.IssenderNull(), String.Empty, letter.sender),
+                .ToAddress = If(letter.Issender_addressNull(), String.Empty, letter.sender_address)}
+            inventory.SenderList.Add(managerTitle)
+            inventory.Items.Add(New GALRIRIX.PostRegisters.Mock.InventoryItem(inventory) With {
+                .Number = "1",
+                .Subject = If(letter.Isdocument_nameNull(), String.Empty, letter.document_name),
+                .Count = 1,
+                .DeclaredValue = If(letter.Isdeclared_amountNull(), 0, CSng(letter.declared_amount))})
+            inventories.Add(inventory)
+        Next
+        Dim forms As New GALRIRIX.PostRegisters.FormsManager()
+        forms.LoadData(Settings.Instance.AXsltTemplateRoot)
+        forms.PrintInventory(inventories.ToArray(), New ArrayList(), False)
     End Sub
 
     ''' <summary>

@@ -244,6 +244,7 @@ Module StartupModule
             ReportLib.Config.TheInstance.TmpDir = Settings.Instance.TempFolder
             ReportLib.DocumentFactory.TheInstance.LoadDocumentMetainfo()
             Documents.TheInstance.Init()
+            GALRIRIX.PostRegisters.Documents.TheInstance.Init()
             ReportInitializer.CheckReportTemplates()
         Catch err As Exception
             Alert.Warning(Nothing, "Ошибка при инициализации генератора документов:" & vbCrLf & err.Message)

@@ -97,3 +97,10 @@ CREATE TABLE IF NOT EXISTS News (
     text text,
     news_date timestamp
 );
+
+-- The Russian Post account's fields are read unguarded (RussianPostService): never NULL.
+ALTER TABLE Manager ALTER COLUMN russian_post_login SET DEFAULT '', ALTER COLUMN russian_post_password SET DEFAULT '',
+    ALTER COLUMN russian_post_token SET DEFAULT '';
+UPDATE Manager SET russian_post_login = COALESCE(russian_post_login, ''), russian_post_password = COALESCE(russian_post_password, ''),
+    russian_post_token = COALESCE(russian_post_token, '')
+    WHERE russian_post_login IS NULL OR russian_post_password IS NULL OR russian_post_token IS NULL;

@@ -84,9 +84,9 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("arbitr_pass", GetType(String))
                 AddColumn("rsit_login", GetType(String))
                 AddColumn("rsit_password", GetType(String))
-                AddColumn("russian_post_login", GetType(String))
-                AddColumn("russian_post_password", GetType(String))
-                AddColumn("russian_post_token", GetType(String))
+                AddColumn("russian_post_login", GetType(String)).DefaultValue = ""
+                AddColumn("russian_post_password", GetType(String)).DefaultValue = ""
+                AddColumn("russian_post_token", GetType(String)).DefaultValue = ""
                 AddColumn("bankrotech_domain", GetType(String))
                 AddColumn("bankrotech_email", GetType(String))
                 AddColumn("bankrotech_password", GetType(String))

@@ -47,11 +47,12 @@ Public Class CardJobTests
     End Sub
 
     ' The typed-in procedure (ProcedureRegistrar's ProcedureCreateForm, then its SaveProcedure).
-    Private Function RegisterTyped(ByVal debtorName As String, ByVal address As String, ByVal court As String) As CourtProcedureInfo
+    Private Function RegisterTyped(ByVal debtorName As String, ByVal address As String, ByVal court As String, Optional ByVal procedureId As Guid = Nothing) As CourtProcedureInfo
         Dim info As New CourtProcedureInfo()
+        If procedureId = Guid.Empty Then procedureId = _procedureId
         Using form As New ProcedureCreateForm(info, _managerId, True, True)
             form.Show()
-            form.cmbProcedureType.SelectedItem = form.cmbProcedureType.Items.Cast(Of ProcedureDS.ProcedureRow)().Single(Function(p) p.procedure_id = _procedureId)
+            form.cmbProcedureType.SelectedItem = form.cmbProcedureType.Items.Cast(Of ProcedureDS.ProcedureRow)().Single(Function(p) p.procedure_id = procedureId)
             form.txtShortName.Text = debtorName
             form.txtAddress.Text = address
             form.txtCaseNumber.Text = "А66-" & debtorName.Length & "/2024"
@@ -81,6 +82,23 @@ Public Class CardJobTests
 
         Dim second = RegisterTyped("ООО Тверь-2", "", court)
         Assert.Equal(Row("SELECT contact_id FROM ManagerProcedure WHERE manproc_id = @p0", info.ManProcId)(0), Row("SELECT contact_id FROM ManagerProcedure WHERE manproc_id = @p0", second.ManProcId)(0))
+    End Sub
+
+    ' A registered property realization (RI) moved to the debt restructuring (RD) as the procedure
+    ' card saves the move (ManagerProcedureForm after ProcedureMoveToRdForm): the procedure keeps its
+    ' id and takes the new type with that type's actions.
+    <Fact>
+    Public Sub RealizationIsMovedToRestructuringInPlace()
+        Dim ri As New Guid("0000000a-0000-0000-0000-000000000000"), rd As New Guid("00000009-0000-0000-0000-000000000000")
+        Dim actionId = Guid.NewGuid()
+        DataAccess.Execute("INSERT INTO ActionList (action_id, procedure_id, name, priority) VALUES (@p0, @p1, 'План реструктуризации', 1)", Nothing, actionId, rd)
+        Dim info = RegisterTyped("Гражданин Переводов", "", "", ri)
+        Dim moved = ManagerProcedureBO.GetByManProcId(info.ManProcId)
+        moved.ManagerProcedure(0).procedure_id = rd
+        ManagerProcedureBO.MoveRIToRD(moved, GartaroState.CurrentUser2, Sub(newPath, oldPath) Assert.Fail(oldPath))
+
+        Assert.Equal(CObj(rd), Row("SELECT procedure_id FROM ManagerProcedure WHERE manproc_id = @p0", info.ManProcId)(0))
+        Assert.Equal(1L, CLng(DataAccess.ExecuteScalar("SELECT COUNT(*) FROM ActionStatus WHERE manproc_id = @p0 AND action_id = @p1", Nothing, info.ManProcId, actionId)))
     End Sub
 
     ' The licence's limit of debtors holds on the typed-in path: with the manager's debtors at the

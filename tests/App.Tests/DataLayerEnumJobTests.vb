@@ -19,4 +19,15 @@ Public Class DataLayerEnumJobTests
         End Using
     End Sub
 
+    ' The fee formula of the manager's reports (MasterDialogs, BaseGenerator) for an observation, the
+    ' type a registered procedure carries: the temporary manager's tiers on the debtor's balance price
+    ' (2 000 000 gives 25 000 + 1% of 1 000 000), from the base fee of 30 000.
+    <Fact>
+    Public Sub TheObservationsFeeFormulaTakesTheTemporaryManagersTiers()
+        Dim observation = DBCommon.GetGuid(DBCommon.ManagerProcedureType.Observation)
+        Dim formula As New Xml.XmlDocument()
+        formula.LoadXml(GALRIRIX.GARTARO.Reports.ManagerFeeN.Instance.GetManagerFeeFormulaXml(New GALRIRIX.GARTARO.Reports.ManagerFeeN.Input(2000000, observation)))
+        Assert.Equal({"30000", "35000"}, {formula.SelectSingleNode("//BaseFee").InnerText, formula.SelectSingleNode("//Result").InnerText})
+    End Sub
+
 End Class

@@ -30,4 +30,16 @@ Public Class DataLayerEnumJobTests
         Assert.Equal({"30000", "35000"}, {formula.SelectSingleNode("//BaseFee").InnerText, formula.SelectSingleNode("//Result").InnerText})
     End Sub
 
+    ' The text a letter's measures dialog (DictionaryMeasureDialog) writes for a request, built for the
+    ' letter's procedure: the head of a debtor in bankruptcy (КП) is asked for the papers under art. 126,
+    ' a citizen in the realization of his property (РИ) for his bank cards.
+    <Fact>
+    Public Sub TheRequestsTextNamesWhatTheProcedureAsksFor()
+        Dim text = Function(procedureType As DBCommon.ManagerProcedureType, request As DBCommon.RequestTypeEnum)
+                       Return New Hashing.RequestDescriptionBuilder(DBCommon.GetGuid(procedureType), Guid.Empty).BuildRequestDescription(request, "Иванову И.И.", "Запрос")
+                   End Function
+        Assert.Contains("конкурсному управляющему на основании абз. 2 п. 2 ст. 126", text(DBCommon.ManagerProcedureType.Bankruptcy, DBCommon.RequestTypeEnum.RequestToHead))
+        Assert.Contains("финансовому управляющему всех имеющихся банковских карт", text(DBCommon.ManagerProcedureType.RI, DBCommon.RequestTypeEnum.RequestToDebitor))
+    End Sub
+
 End Class

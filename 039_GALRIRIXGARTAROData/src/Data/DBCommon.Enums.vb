@@ -93,7 +93,7 @@ Namespace GALRIRIX.GARTARO.Data
         ''' <summary>Procedure types; GetGuid gives the id in ProcedureList. 5 observation, 6 bankruptcy (КП), 7 external management, 8 absent debtor, 9 debt restructuring, 10 property realization, 11 simplified bankruptcy of a citizen (013, 007, 010); the names stand for these in several spellings.</summary>
         Public Enum ManagerProcedureType
             [FinancialRecovery] = 4
-            [Fsfu] = 4
+            [Fsfu] = 6
             [RecoveryProcedure] = 9
             [Финансовое_оздоровление] = 4
             [AVActivityMonitoring] = 5
@@ -124,8 +124,8 @@ Namespace GALRIRIX.GARTARO.Data
             [ExtControl] = 7
             [External] = 7
             [ExternalAdministration] = 7
-            [ExternalManagement] = 7
-            [ManageOfExternal] = 7
+            [ExternalManagement] = 5
+            [ManageOfExternal] = 6
             [RealizationOfLegal] = 7
             [VU] = 7
             [VU_upr] = 7
@@ -176,7 +176,7 @@ Namespace GALRIRIX.GARTARO.Data
             [AutomaticSimplifiedBankruptcy] = 6
             [BankrotBankPredzayavitel] = 107
             [BankruptcyExpertise] = 5
-            [BankruptcyNotFound] = 110
+            [BankruptcyNotFound] = 8
             [BaseProcedure] = 6
             [BuildingSimplifiedBankruptcy] = 7
             [BuseCase] = 113
@@ -186,12 +186,12 @@ Namespace GALRIRIX.GARTARO.Data
             [Commercial] = 117
             [Completion] = 118
             [ConcourseComplete] = 6
-            [ConductSurvey] = 120
+            [ConductSurvey] = 9
             [ConsideringMeasuresFaculityIndivid] = 121
             [ConsultBankrupt] = 122
             [ConsultFin] = 123
             [ConsultАbsent] = 124
-            [Consumer_Bankruptcy] = 125
+            [Consumer_Bankruptcy] = 10
             [Control] = 8
             [Creditor_Bankrot] = 127
             [DAndGBankruptcy] = 10
@@ -240,7 +240,7 @@ Namespace GALRIRIX.GARTARO.Data
             [PorjectGroup] = 171
             [PravoOsp_suda] = 172
             [ProcedureFinAct] = 4
-            [ProcedureOfTheSelection] = 175
+            [ProcedureOfTheSelection] = 10
             [ProcedureStop] = 7
             [ProcedureWindup] = 6
             [ProceedingsOnMortgage] = 178
@@ -283,8 +283,8 @@ Namespace GALRIRIX.GARTARO.Data
             [Граждане] = 216
             [ЗакрытиеРеестраТребованийКредиторов] = 7
             [ИнвентаризацияИОценкаИмущества] = 5
-            [НХП_НачисленаЖалоба] = 219
-            [НХП_Реструктуризация] = 220
+            [НХП_НачисленаЖалоба] = 9
+            [НХП_Реструктуризация] = 10
             [ОбязательстваПередОАО] = 221
             [ПРИВЛЕЧЕНИЕ_ЗАМКР_УПРАВЛЯЮЩЕГО_КО] = 222
             [ПодитогВознаграждения] = 6

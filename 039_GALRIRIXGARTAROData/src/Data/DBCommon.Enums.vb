@@ -187,7 +187,7 @@ Namespace GALRIRIX.GARTARO.Data
             [Completion] = 118
             [ConcourseComplete] = 6
             [ConductSurvey] = 9
-            [ConsideringMeasuresFaculityIndivid] = 121
+            [ConsideringMeasuresFaculityIndivid] = 9
             [ConsultBankrupt] = 122
             [ConsultFin] = 123
             [ConsultАbsent] = 124
@@ -208,8 +208,8 @@ Namespace GALRIRIX.GARTARO.Data
             [ElectronicMeeting] = 139
             [Fin] = 140
             [FinalMeeting] = 141
-            [FinalReparations] = 142
-            [FinalResultNotityIndivid] = 143
+            [FinalReparations] = 10
+            [FinalResultNotityIndivid] = 10
             [FoundedProcedureBR] = 144
             [FoundedProcedureSNO] = 145
             [Full] = 7
@@ -235,8 +235,8 @@ Namespace GALRIRIX.GARTARO.Data
             [OpenProcedureExemption] = 166
             [OpenProcedureSubsidiary] = 167
             [PREP_UPRAV] = 168
-            [Personal] = 9
-            [Physical] = 10
+            [Personal] = 10
+            [Physical] = 9
             [PorjectGroup] = 171
             [PravoOsp_suda] = 172
             [ProcedureFinAct] = 4
@@ -265,11 +265,11 @@ Namespace GALRIRIX.GARTARO.Data
             [Temp] = 198
             [ZDSA] = 199
             [Zayavitel] = 200
-            [_e] = 201
-            [_mr] = 202
+            [_e] = 10
+            [_mr] = 9
             [assembly_pre_registration] = 203
             [assembly_registration] = 204
-            [bankruptcy_determination] = 205
+            [bankruptcy_determination] = 5
             [bankruptcy_first_meeting] = 206
             [creditors_committee] = 207
             [extraordinary_meeting] = 208

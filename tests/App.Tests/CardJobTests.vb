@@ -92,7 +92,7 @@ Public Class CardJobTests
         Dim ri As New Guid("0000000a-0000-0000-0000-000000000000"), rd As New Guid("00000009-0000-0000-0000-000000000000")
         Dim actionId = Guid.NewGuid()
         DataAccess.Execute("INSERT INTO ActionList (action_id, procedure_id, name, priority) VALUES (@p0, @p1, 'План реструктуризации', 1)", Nothing, actionId, rd)
-        Dim info = RegisterTyped("Гражданин Переводов", "", "", ri)
+        Dim info = RegisterTyped("Гражданин " & actionId.ToString("N"), "", "", ri)
         Dim moved = ManagerProcedureBO.GetByManProcId(info.ManProcId)
         moved.ManagerProcedure(0).procedure_id = rd
         ManagerProcedureBO.MoveRIToRD(moved, GartaroState.CurrentUser2, Sub(newPath, oldPath) Assert.Fail(oldPath))

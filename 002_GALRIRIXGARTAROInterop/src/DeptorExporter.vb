@@ -62,7 +62,7 @@ Namespace GALRIRIX.GARTARO.Interop
             attachments.Add(copiedPath)
             ' GetDirectoryName returns the folder without a trailing separator, so one is appended
             ' here.
-            Report.SaveZippedAttach(FileName, attachments, System.IO.Path.GetDirectoryName(copiedPath) + "\")
+            Report.SaveZippedAttach(FileName, attachments, System.IO.Path.GetDirectoryName(copiedPath) + System.IO.Path.DirectorySeparatorChar)
 
             ' The temporary copy is deleted only after a successful save; if SaveZippedAttach
             ' throws, it stays behind and is removed by the check above on the next export.

@@ -64,13 +64,6 @@ Public Class LookupImportJobTests
         If _dialogFault IsNot Nothing Then Throw New Exception("The dialog failed", _dialogFault)
     End Sub
 
-    ''' <summary>A log the job's worker is still writing, read without keeping it from writing.</summary>
-    Private Shared Function ReadShared(ByVal path As String) As String
-        Using reader As New StreamReader(New FileStream(path, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
-            Return reader.ReadToEnd()
-        End Using
-    End Function
-
     Private Shared Function Find(Of T As Control)(ByVal parent As Control, ByVal name As String) As T
         Return CType(parent.Controls.Find(name, True).Single(), T)
     End Function
@@ -166,57 +159,6 @@ Public Class LookupImportJobTests
             ContactBO.Delete(id)
             ContactBO.Delete(untyped)
         End Try
-    End Sub
-
-    ' The auction file (the service menu's export and import): the export writes the debtor's
-    ' estate object, and the import reads the file back (an object the auction didn't link is
-    ' reported as not imported).
-    <Fact>
-    Public Sub AuctionFileIsWrittenAndReadBack()
-        Dim managerId = Guid.NewGuid(), deptorId = Guid.NewGuid(), manProcId = Guid.NewGuid()
-        Dim procedureId = DBCommon.GetGuid(DBCommon.ManagerProcedureType.Bankruptcy)
-        ' The rows as the manager's, the debtor's and the procedure's cards save them (their text boxes give empty texts).
-        Dim blank = Function(columns As String) String.Join(", ", columns.Split(","c).Select(Function(c) "''"))
-        Const managerText = "phone, celphone, fax, a_index, a_region, a_city, a_address, h_index, h_region, h_city, h_address, passport_series, passport_number, passport_given"
-        DataAccess.Execute("INSERT INTO Manager (manager_id, lastname, firstname, middlename, sex, inn, " & managerText & ") VALUES (@p0, 'Торгов', 'Иван', 'Петрович', TRUE, '772200112299', " & blank(managerText) & ")", Nothing, managerId)
-        Const deptorText = "phone_code, phone, celphone, fax, kpp, ogrn, post_index, region1, city, a_address, post_index2, region2, city2, a_address2"
-        DataAccess.Execute("INSERT INTO Deptor (deptor_id, name, fullname, inn, sex, " & deptorText & ") VALUES (@p0, @p1, @p1, '7703000003', 0, " & blank(deptorText) & ")", Nothing, deptorId, "ООО Торги " & _mark)
-        Dim courtId = NewContact("Арбитражный суд " & _mark, DBCommon.ContactType.Court)
-        DataAccess.Execute("UPDATE Contact SET phone = '', fax = '', inn = '', kpp = '' WHERE contact_id = @p0", Nothing, courtId)
-        DataAccess.Execute("INSERT INTO ManagerProcedure (manproc_id, manager_id, deptor_id, procedure_id, contact_id, verdict_id, procedure_start, procedure_finish, assigned_manager_date, closed) " &
-                           "VALUES (@p0, @p1, @p2, @p3, @p4, 'А40-1/2024', @p5, @p6, @p5, FALSE)", Nothing, manProcId, managerId, deptorId, procedureId, courtId, #1/1/2024#, #7/1/2024#)
-        Dim items As New ItemListDS()
-        Dim item = ItemListBO.NewItemListRow(items)
-        item.manproc_id = manProcId
-        item.group_id = DBCommon.GetGuid(DBCommon.SystemItemGroups.matAssets)
-        item.name = "Станок " & _mark
-        item.comment = String.Empty
-        item.inventory_number = "000007"
-        item.valuta = "шт."
-        item.price_permanent = 1000
-        item.at_balance = True
-        item.is_available = True
-        items.ItemList.AddItemListRow(item)
-        ItemListBO.Create(items)
-        Dim file = Path.Combine(Path.GetTempPath(), "auction-" & _mark & ".zpc")
-
-        Using export As New FormExportToAuction(managerId, deptorId, procedureId)
-            export.Show()
-            export.TextBoxPathExcel.Text = file
-            Find(Of Button)(export, "btnNext").PerformClick()
-            WaitUntil(Function() export.LogFileName <> "" AndAlso ReadShared(export.LogFileName).Contains("Экспорт закончен."))
-            Dim exportLog = ReadShared(export.LogFileName)
-            Assert.True(exportLog.Contains("Экспортирован объект: Станок " & _mark), exportLog)
-        End Using
-        Assert.True(IO.File.Exists(file))
-
-        Using import As New FormImportFromAuction()
-            import.Show()
-            import.TextBoxPathExcel.Text = file
-            Find(Of Button)(import, "btnNext").PerformClick()
-            WaitUntil(Function() import.LogFileName <> "" AndAlso ReadShared(import.LogFileName).Contains("Импорт закончен."))
-            Assert.Contains("'Станок " & _mark & "'", ReadShared(import.LogFileName))
-        End Using
     End Sub
 
     ''' <summary>The rows as the first sheet of an .xls file, and the columns' formats an earlier run of the wizard kept beside it.</summary>

@@ -220,6 +220,8 @@ Partial Public Class MainMenuController
                     ExportContacts()
                 Case "ServiceExportProcedure"
                     ExportProcedure()
+                Case "ServicePrepareReport"
+                    PrepareReport()
                 Case "ServiceExportToAuction"
                     ExportToAuction()
                 Case "ServiceImportFromAuction"

@@ -464,6 +464,21 @@ Partial Public Class MainMenuController
         End Using
     End Sub
 
+    ''' <summary>The manager's report of the chosen procedure: his document packed with the procedure's data into the report file.</summary>
+    Public Sub PrepareReport()
+        Using open As New OpenFileDialog With {.Title = "Отчёт арбитражного управляющего", .Filter = "Документ Word (*.doc;*.rtf)|*.doc;*.rtf|Все файлы (*.*)|*.*"}
+            If open.ShowDialog(GARTAROState.MainForm) <> DialogResult.OK Then Return
+            Using save As New SaveFileDialog With {.Title = "Сохранение отчёта", .Filter = "Zpc files (*.zpc)|*.zpc", .DefaultExt = "zpc", .RestoreDirectory = True}
+                If save.ShowDialog(GARTAROState.MainForm) <> DialogResult.OK Then Return
+                PrepareReport(GARTAROState.ManProcId, open.FileName, save.FileName)
+            End Using
+        End Using
+    End Sub
+
+    Public Shared Sub PrepareReport(ByVal manProcId As Guid, ByVal reportFile As String, ByVal fileName As String)
+        Call New DeptorExporter(manProcId).ExportReport(fileName, reportFile)
+    End Sub
+
     ''' <summary>The sales of the auction file read back into the estate and the debts.</summary>
     Public Sub ImportFromAuction()
         Using form As New FormImportFromAuction()

@@ -21,18 +21,18 @@ Namespace GALRIRIX.GARTARO.Data
                 MyBase.New("Contact", "Contact")
                 AddColumn("contact_id", GetType(Guid), True)
                 AddColumn("type_id", GetType(Guid)).DefaultValue = DBCommon.GetGuid(DBCommon.ContactType.Иное)
-                AddColumn("lastname", GetType(String))
-                AddColumn("firstname", GetType(String))
-                AddColumn("middlename", GetType(String))
+                AddColumn("lastname", GetType(String)).DefaultValue = String.Empty
+                AddColumn("firstname", GetType(String)).DefaultValue = String.Empty
+                AddColumn("middlename", GetType(String)).DefaultValue = String.Empty
                 AddColumn("shortname", GetType(String))
-                AddColumn("inn", GetType(String))
-                AddColumn("kpp", GetType(String))
-                AddColumn("ogrn", GetType(String))
+                AddColumn("inn", GetType(String)).DefaultValue = String.Empty
+                AddColumn("kpp", GetType(String)).DefaultValue = String.Empty
+                AddColumn("ogrn", GetType(String)).DefaultValue = String.Empty
                 AddColumn("director", GetType(String))
-                AddColumn("phone_code", GetType(String))
-                AddColumn("phone", GetType(String))
-                AddColumn("fax", GetType(String))
-                AddColumn("celphone", GetType(String))
+                AddColumn("phone_code", GetType(String)).DefaultValue = String.Empty
+                AddColumn("phone", GetType(String)).DefaultValue = String.Empty
+                AddColumn("fax", GetType(String)).DefaultValue = String.Empty
+                AddColumn("celphone", GetType(String)).DefaultValue = String.Empty
                 AddColumn("email", GetType(String))
                 AddColumn("description", GetType(String))
                 AddColumn("post_index", GetType(String)).DefaultValue = String.Empty

@@ -39,24 +39,24 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub New()
                 MyBase.New("Manager", "Manager")
                 AddColumn("manager_id", GetType(Guid), True)
-                AddColumn("lastname", GetType(String))
-                AddColumn("firstname", GetType(String))
-                AddColumn("middlename", GetType(String))
+                AddColumn("lastname", GetType(String)).DefaultValue = String.Empty
+                AddColumn("firstname", GetType(String)).DefaultValue = String.Empty
+                AddColumn("middlename", GetType(String)).DefaultValue = String.Empty
                 AddColumn("sex", GetType(Boolean))
-                AddColumn("inn", GetType(String))
+                AddColumn("inn", GetType(String)).DefaultValue = String.Empty
                 AddColumn("snils", GetType(String))
                 AddColumn("email", GetType(String))
-                AddColumn("phone", GetType(String))
-                AddColumn("celphone", GetType(String))
-                AddColumn("fax", GetType(String))
-                AddColumn("a_index", GetType(String))
-                AddColumn("a_region", GetType(String))
-                AddColumn("a_city", GetType(String))
-                AddColumn("a_address", GetType(String))
-                AddColumn("h_index", GetType(String))
-                AddColumn("h_region", GetType(String))
-                AddColumn("h_city", GetType(String))
-                AddColumn("h_address", GetType(String))
+                AddColumn("phone", GetType(String)).DefaultValue = String.Empty
+                AddColumn("celphone", GetType(String)).DefaultValue = String.Empty
+                AddColumn("fax", GetType(String)).DefaultValue = String.Empty
+                AddColumn("a_index", GetType(String)).DefaultValue = String.Empty
+                AddColumn("a_region", GetType(String)).DefaultValue = String.Empty
+                AddColumn("a_city", GetType(String)).DefaultValue = String.Empty
+                AddColumn("a_address", GetType(String)).DefaultValue = String.Empty
+                AddColumn("h_index", GetType(String)).DefaultValue = String.Empty
+                AddColumn("h_region", GetType(String)).DefaultValue = String.Empty
+                AddColumn("h_city", GetType(String)).DefaultValue = String.Empty
+                AddColumn("h_address", GetType(String)).DefaultValue = String.Empty
                 AddColumn("h_address_json", GetType(String))
                 AddColumn("c_address", GetType(String))
                 AddColumn("corresp_address_json", GetType(String))
@@ -72,9 +72,9 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("ensurence_name", GetType(String))
                 AddColumn("ensurence_number", GetType(String))
                 AddColumn("insurance_json", GetType(String))
-                AddColumn("passport_series", GetType(String))
-                AddColumn("passport_number", GetType(String))
-                AddColumn("passport_given", GetType(String))
+                AddColumn("passport_series", GetType(String)).DefaultValue = String.Empty
+                AddColumn("passport_number", GetType(String)).DefaultValue = String.Empty
+                AddColumn("passport_given", GetType(String)).DefaultValue = String.Empty
                 AddColumn("efir_login", GetType(String))
                 AddColumn("efir_pswd", GetType(String))
                 AddColumn("efir_regnum", GetType(String))

@@ -35,7 +35,7 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("owner_contact_id", GetType(Guid))
                 AddColumn("rosreestr_id", GetType(Guid))
                 AddColumn("open_proc_court_doc_id", GetType(Guid))
-                AddColumn("verdict_id", GetType(String))
+                AddColumn("verdict_id", GetType(String)).DefaultValue = String.Empty
                 AddColumn("verdict_def_id", GetType(String))
                 AddColumn("procedure_start", GetType(DateTime))
                 AddColumn("procedure_finish", GetType(DateTime))

@@ -156,7 +156,11 @@ Public Class ProcedureRegisterBO
         If info.CourtID = Guid.Empty AndAlso Not String.IsNullOrWhiteSpace(info.CourtName) Then info.CourtID = FindOrCreateCourt(info.CourtName.Trim())
         If info.CourtID <> Guid.Empty Then procedure.contact_id = info.CourtID
         Dim value As Date
-        If TryParseDate(info.OrderDate, value) Then procedure.procedure_start = value
+        ' The court's order that opens the procedure appoints the manager.
+        If TryParseDate(info.OrderDate, value) Then
+            procedure.procedure_start = value
+            If procedure.Isassigned_manager_dateNull() Then procedure.assigned_manager_date = value
+        End If
         If TryParseDate(info.NextSessionDate, value) Then
             procedure.next_session_date = value.AddHours(If(info.NextSessionTimeHours, 0)).AddMinutes(If(info.NextSessionTimeMinutes, 0))
         End If

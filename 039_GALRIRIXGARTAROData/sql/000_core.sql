@@ -106,5 +106,18 @@ UPDATE Manager SET russian_post_login = COALESCE(russian_post_login, ''), russia
     WHERE russian_post_login IS NULL OR russian_post_password IS NULL OR russian_post_token IS NULL;
 
 -- The auction and report exports (DeptorExporter) read these texts unguarded: never NULL.
-ALTER TABLE Manager ALTER COLUMN firstname SET DEFAULT '', ALTER COLUMN middlename SET DEFAULT '', ALTER COLUMN lastname SET DEFAULT '', ALTER COLUMN inn SET DEFAULT '', ALTER COLUMN phone SET DEFAULT '', ALTER COLUMN celphone SET DEFAULT '', ALTER COLUMN fax SET DEFAULT '', ALTER COLUMN a_index SET DEFAULT '', ALTER COLUMN a_region SET DEFAULT '', ALTER COLUMN a_city SET DEFAULT '', ALTER COLUMN a_address SET DEFAULT '', ALTER COLUMN h_index SET DEFAULT '', ALTER COLUMN h_region SET DEFAULT '', ALTER COLUMN h_city SET DEFAULT '', ALTER COLUMN h_address SET DEFAULT '', ALTER COLUMN passport_series SET DEFAULT '', ALTER COLUMN passport_number SET DEFAULT '', ALTER COLUMN passport_given SET DEFAULT '';
-UPDATE Manager SET firstname = COALESCE(firstname, ''), middlename = COALESCE(middlename, ''), lastname = COALESCE(lastname, ''), inn = COALESCE(inn, ''), phone = COALESCE(phone, ''), celphone = COALESCE(celphone, ''), fax = COALESCE(fax, ''), a_index = COALESCE(a_index, ''), a_region = COALESCE(a_region, ''), a_city = COALESCE(a_city, ''), a_address = COALESCE(a_address, ''), h_index = COALESCE(h_index, ''), h_region = COALESCE(h_region, ''), h_city = COALESCE(h_city, ''), h_address = COALESCE(h_address, ''), passport_series = COALESCE(passport_series, ''), passport_number = COALESCE(passport_number, ''), passport_given = COALESCE(passport_given, '') WHERE firstname IS NULL OR middlename IS NULL OR lastname IS NULL OR inn IS NULL OR phone IS NULL OR celphone IS NULL OR fax IS NULL OR a_index IS NULL OR a_region IS NULL OR a_city IS NULL OR a_address IS NULL OR h_index IS NULL OR h_region IS NULL OR h_city IS NULL OR h_address IS NULL OR passport_series IS NULL OR passport_number IS NULL OR passport_given IS NULL;
+ALTER TABLE Manager ALTER COLUMN inn SET DEFAULT '', ALTER COLUMN phone SET DEFAULT '',
+    ALTER COLUMN celphone SET DEFAULT '', ALTER COLUMN fax SET DEFAULT '', ALTER COLUMN a_index SET DEFAULT '',
+    ALTER COLUMN a_region SET DEFAULT '', ALTER COLUMN a_city SET DEFAULT '', ALTER COLUMN a_address SET DEFAULT '',
+    ALTER COLUMN h_index SET DEFAULT '', ALTER COLUMN h_region SET DEFAULT '', ALTER COLUMN h_city SET DEFAULT '',
+    ALTER COLUMN h_address SET DEFAULT '', ALTER COLUMN passport_series SET DEFAULT '',
+    ALTER COLUMN passport_number SET DEFAULT '', ALTER COLUMN passport_given SET DEFAULT '';
+UPDATE Manager SET inn = COALESCE(inn, ''), phone = COALESCE(phone, ''), celphone = COALESCE(celphone, ''),
+    fax = COALESCE(fax, ''), a_index = COALESCE(a_index, ''), a_region = COALESCE(a_region, ''),
+    a_city = COALESCE(a_city, ''), a_address = COALESCE(a_address, ''), h_index = COALESCE(h_index, ''),
+    h_region = COALESCE(h_region, ''), h_city = COALESCE(h_city, ''), h_address = COALESCE(h_address, ''),
+    passport_series = COALESCE(passport_series, ''), passport_number = COALESCE(passport_number, ''),
+    passport_given = COALESCE(passport_given, '')
+    WHERE inn IS NULL OR phone IS NULL OR celphone IS NULL OR fax IS NULL OR a_index IS NULL OR a_region IS NULL OR
+    a_city IS NULL OR a_address IS NULL OR h_index IS NULL OR h_region IS NULL OR h_city IS NULL OR
+    h_address IS NULL OR passport_series IS NULL OR passport_number IS NULL OR passport_given IS NULL;

@@ -435,9 +435,28 @@ UPDATE Deptor SET sex = COALESCE(sex, 0), is_employable = COALESCE(is_employable
 ALTER TABLE Deptor ADD COLUMN IF NOT EXISTS fss_reg text, ADD COLUMN IF NOT EXISTS pfr_reg text;
 
 -- The auction and report exports (DeptorExporter) read these texts unguarded: never NULL.
-ALTER TABLE Contact ALTER COLUMN phone_code SET DEFAULT '', ALTER COLUMN phone SET DEFAULT '', ALTER COLUMN celphone SET DEFAULT '', ALTER COLUMN fax SET DEFAULT '', ALTER COLUMN inn SET DEFAULT '', ALTER COLUMN kpp SET DEFAULT '', ALTER COLUMN ogrn SET DEFAULT '', ALTER COLUMN firstname SET DEFAULT '', ALTER COLUMN middlename SET DEFAULT '', ALTER COLUMN lastname SET DEFAULT '';
-UPDATE Contact SET phone_code = COALESCE(phone_code, ''), phone = COALESCE(phone, ''), celphone = COALESCE(celphone, ''), fax = COALESCE(fax, ''), inn = COALESCE(inn, ''), kpp = COALESCE(kpp, ''), ogrn = COALESCE(ogrn, ''), firstname = COALESCE(firstname, ''), middlename = COALESCE(middlename, ''), lastname = COALESCE(lastname, '') WHERE phone_code IS NULL OR phone IS NULL OR celphone IS NULL OR fax IS NULL OR inn IS NULL OR kpp IS NULL OR ogrn IS NULL OR firstname IS NULL OR middlename IS NULL OR lastname IS NULL;
-ALTER TABLE Deptor ALTER COLUMN name SET DEFAULT '', ALTER COLUMN fullname SET DEFAULT '', ALTER COLUMN phone_code SET DEFAULT '', ALTER COLUMN phone SET DEFAULT '', ALTER COLUMN celphone SET DEFAULT '', ALTER COLUMN fax SET DEFAULT '', ALTER COLUMN inn SET DEFAULT '', ALTER COLUMN kpp SET DEFAULT '', ALTER COLUMN ogrn SET DEFAULT '', ALTER COLUMN post_index SET DEFAULT '', ALTER COLUMN region1 SET DEFAULT '', ALTER COLUMN city SET DEFAULT '', ALTER COLUMN a_address SET DEFAULT '', ALTER COLUMN post_index2 SET DEFAULT '', ALTER COLUMN region2 SET DEFAULT '', ALTER COLUMN city2 SET DEFAULT '', ALTER COLUMN a_address2 SET DEFAULT '', ALTER COLUMN account SET DEFAULT '';
-UPDATE Deptor SET name = COALESCE(name, ''), fullname = COALESCE(fullname, ''), phone_code = COALESCE(phone_code, ''), phone = COALESCE(phone, ''), celphone = COALESCE(celphone, ''), fax = COALESCE(fax, ''), inn = COALESCE(inn, ''), kpp = COALESCE(kpp, ''), ogrn = COALESCE(ogrn, ''), post_index = COALESCE(post_index, ''), region1 = COALESCE(region1, ''), city = COALESCE(city, ''), a_address = COALESCE(a_address, ''), post_index2 = COALESCE(post_index2, ''), region2 = COALESCE(region2, ''), city2 = COALESCE(city2, ''), a_address2 = COALESCE(a_address2, ''), account = COALESCE(account, '') WHERE name IS NULL OR fullname IS NULL OR phone_code IS NULL OR phone IS NULL OR celphone IS NULL OR fax IS NULL OR inn IS NULL OR kpp IS NULL OR ogrn IS NULL OR post_index IS NULL OR region1 IS NULL OR city IS NULL OR a_address IS NULL OR post_index2 IS NULL OR region2 IS NULL OR city2 IS NULL OR a_address2 IS NULL OR account IS NULL;
+ALTER TABLE Contact ALTER COLUMN phone_code SET DEFAULT '', ALTER COLUMN phone SET DEFAULT '',
+    ALTER COLUMN celphone SET DEFAULT '', ALTER COLUMN fax SET DEFAULT '', ALTER COLUMN inn SET DEFAULT '',
+    ALTER COLUMN kpp SET DEFAULT '', ALTER COLUMN ogrn SET DEFAULT '';
+UPDATE Contact SET phone_code = COALESCE(phone_code, ''), phone = COALESCE(phone, ''),
+    celphone = COALESCE(celphone, ''), fax = COALESCE(fax, ''), inn = COALESCE(inn, ''), kpp = COALESCE(kpp, ''),
+    ogrn = COALESCE(ogrn, '')
+    WHERE phone_code IS NULL OR phone IS NULL OR celphone IS NULL OR fax IS NULL OR inn IS NULL OR kpp IS NULL OR
+    ogrn IS NULL;
+ALTER TABLE Deptor ALTER COLUMN phone_code SET DEFAULT '', ALTER COLUMN phone SET DEFAULT '',
+    ALTER COLUMN celphone SET DEFAULT '', ALTER COLUMN fax SET DEFAULT '', ALTER COLUMN inn SET DEFAULT '',
+    ALTER COLUMN kpp SET DEFAULT '', ALTER COLUMN ogrn SET DEFAULT '', ALTER COLUMN post_index SET DEFAULT '',
+    ALTER COLUMN region1 SET DEFAULT '', ALTER COLUMN city SET DEFAULT '', ALTER COLUMN a_address SET DEFAULT '',
+    ALTER COLUMN post_index2 SET DEFAULT '', ALTER COLUMN region2 SET DEFAULT '', ALTER COLUMN city2 SET DEFAULT '',
+    ALTER COLUMN a_address2 SET DEFAULT '', ALTER COLUMN account SET DEFAULT '';
+UPDATE Deptor SET phone_code = COALESCE(phone_code, ''), phone = COALESCE(phone, ''),
+    celphone = COALESCE(celphone, ''), fax = COALESCE(fax, ''), inn = COALESCE(inn, ''), kpp = COALESCE(kpp, ''),
+    ogrn = COALESCE(ogrn, ''), post_index = COALESCE(post_index, ''), region1 = COALESCE(region1, ''),
+    city = COALESCE(city, ''), a_address = COALESCE(a_address, ''), post_index2 = COALESCE(post_index2, ''),
+    region2 = COALESCE(region2, ''), city2 = COALESCE(city2, ''), a_address2 = COALESCE(a_address2, ''),
+    account = COALESCE(account, '')
+    WHERE phone_code IS NULL OR phone IS NULL OR celphone IS NULL OR fax IS NULL OR inn IS NULL OR kpp IS NULL OR
+    ogrn IS NULL OR post_index IS NULL OR region1 IS NULL OR city IS NULL OR a_address IS NULL OR
+    post_index2 IS NULL OR region2 IS NULL OR city2 IS NULL OR a_address2 IS NULL OR account IS NULL;
 ALTER TABLE ManagerProcedure ALTER COLUMN verdict_id SET DEFAULT '';
 UPDATE ManagerProcedure SET verdict_id = COALESCE(verdict_id, '') WHERE verdict_id IS NULL;

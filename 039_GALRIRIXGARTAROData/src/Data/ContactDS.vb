@@ -21,9 +21,9 @@ Namespace GALRIRIX.GARTARO.Data
                 MyBase.New("Contact", "Contact")
                 AddColumn("contact_id", GetType(Guid), True)
                 AddColumn("type_id", GetType(Guid)).DefaultValue = DBCommon.GetGuid(DBCommon.ContactType.Иное)
-                AddColumn("lastname", GetType(String)).DefaultValue = String.Empty
-                AddColumn("firstname", GetType(String)).DefaultValue = String.Empty
-                AddColumn("middlename", GetType(String)).DefaultValue = String.Empty
+                AddColumn("lastname", GetType(String))
+                AddColumn("firstname", GetType(String))
+                AddColumn("middlename", GetType(String))
                 AddColumn("shortname", GetType(String))
                 AddColumn("inn", GetType(String)).DefaultValue = String.Empty
                 AddColumn("kpp", GetType(String)).DefaultValue = String.Empty

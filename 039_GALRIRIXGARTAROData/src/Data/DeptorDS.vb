@@ -21,8 +21,8 @@ Namespace GALRIRIX.GARTARO.Data
                 MyBase.New("Deptor", "Deptor")
                 AddColumn("deptor_id", GetType(Guid), True)
                 AddColumn("manager_id", GetType(Guid))
-                AddColumn("name", GetType(String)).DefaultValue = String.Empty
-                AddColumn("fullname", GetType(String)).DefaultValue = String.Empty
+                AddColumn("name", GetType(String))
+                AddColumn("fullname", GetType(String))
                 AddColumn("last_name", GetType(String))
                 AddColumn("first_name", GetType(String))
                 AddColumn("middle_name", GetType(String))

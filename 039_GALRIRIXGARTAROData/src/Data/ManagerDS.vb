@@ -39,9 +39,9 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub New()
                 MyBase.New("Manager", "Manager")
                 AddColumn("manager_id", GetType(Guid), True)
-                AddColumn("lastname", GetType(String)).DefaultValue = String.Empty
-                AddColumn("firstname", GetType(String)).DefaultValue = String.Empty
-                AddColumn("middlename", GetType(String)).DefaultValue = String.Empty
+                AddColumn("lastname", GetType(String))
+                AddColumn("firstname", GetType(String))
+                AddColumn("middlename", GetType(String))
                 AddColumn("sex", GetType(Boolean))
                 AddColumn("inn", GetType(String)).DefaultValue = String.Empty
                 AddColumn("snils", GetType(String))

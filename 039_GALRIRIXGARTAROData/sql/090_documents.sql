@@ -35,6 +35,12 @@ INSERT INTO Document (document_id, type, name, template, copy_file, add_reports,
     ('000001b4-0000-0000-0000-000000000000', 0, 'Отчет финансового управляющего о результатах реализации имущества', 'activityreport.xslt', FALSE, FALSE, 0, FALSE, 'html', FALSE, FALSE)
 ON CONFLICT (document_id) DO NOTHING;
 
+-- The letterheads a manager chooses on the card (DocumentBO.HeaderType; HeaderBO.GetTableByDocumentId lays them out).
+INSERT INTO Document (document_id, type, name, template, copy_file, add_reports, mail_type, custom, extend, onblank, excluded) VALUES
+    ('00003001-0000-0000-0000-000000000000', 2, 'Управляющий и должник', 'header.xslt', FALSE, FALSE, 0, FALSE, 'txt', FALSE, FALSE),
+    ('00003002-0000-0000-0000-000000000000', 2, 'Управляющий', 'header_manager.xslt', FALSE, FALSE, 0, FALSE, 'txt', FALSE, FALSE)
+ON CONFLICT (document_id) DO NOTHING;
+
 INSERT INTO Params (param_id, name, datasource, dataname, type, visible) VALUES
     ('0000001c-0000-0000-0000-000000000000', 'Наименование должника', 'Deptor', 'name', '1', TRUE),
     ('000001fd-0000-0000-0000-000000000000', 'Кредитор', 'custom', 'creditor.name', '1', TRUE),

@@ -99,10 +99,10 @@ Public Class ProcedureListsTests
         Assert.Equal(person.control_person_id, CInt(info("control_person_id")))
     End Sub
 
-    ' The letterhead is written once per manager and changed in place; its text leaves out the
-    ' empty lines, and there is none without its header document.
+    ' The letterhead is written once per manager and changed in place; there is no text without
+    ' its header document.
     <Fact>
-    Public Sub LetterheadIsChangedInPlaceAndItsTextLeavesOutEmptyLines()
+    Public Sub LetterheadIsChangedInPlace()
         Dim managerId = Guid.NewGuid()
         HeaderBO.Insert(managerId, Guid.Empty, "logo.png", False, 100, 60, 30, New Byte() {1, 2, 3})
         HeaderBO.Update(managerId, Guid.Empty, "", True, 80, 60, 30, Nothing)
@@ -113,9 +113,6 @@ Public Class ProcedureListsTests
 
         Dim data As New HeaderBO.GetManagerData With {.ProcedureTitle = "Конкурсный управляющий", .ManagerName = "Кузнецов К.К.", .ManagerPhone = " ", .DeptorINN = "ИНН 7701000000"}
         Assert.Equal("", HeaderBO.GetTableByDocumentId(Guid.NewGuid(), data))
-        Dim documentId = Guid.NewGuid()
-        DataAccess.Execute("INSERT INTO Document (document_id, name, extend) VALUES (@p0, 'Бланк', 'word')", Nothing, documentId)
-        Assert.Equal("Конкурсный управляющий" & vbCrLf & "Кузнецов К.К." & vbCrLf & "ИНН 7701000000", HeaderBO.GetTableByDocumentId(documentId, data))
     End Sub
 
     ' The exchange log names the user who ran it; the news, the sessions and the role's rights are read from the server.

@@ -74,15 +74,19 @@ Namespace GALRIRIX.GARTARO.Data.BO
         End Sub
 
         ''' <summary>
-        ''' The text of the letterhead that the header document documentId lays out: the lines of
-        ''' the procedure's manager, then those of the debtor (empty ones left out), one per line;
-        ''' empty when there is no such document.
+        ''' The text of the letterhead that the header document documentId lays out: its template (an XSLT of
+        ''' the shipped templates) over the fields of data; empty when there is no such document.
         ''' </summary>
         Public Shared Function GetTableByDocumentId(ByVal documentId As Guid, ByVal data As GetManagerData) As String
-            If CInt(DataAccess.ExecuteScalar("SELECT COUNT(*) FROM Document WHERE document_id = @p0", Nothing, documentId)) = 0 Then Return String.Empty
-            Dim lines = {data.ProcedureTitle, data.ManagerName, data.ManagerAdress, data.ManagerPhone, data.ManagerEmail, data.ManagerMemberOf,
-                         data.DeptorFullName, data.DeptorINN, data.DeptorKPP, data.DeptorAdress}
-            Return String.Join(vbCrLf, lines.Where(Function(l) Not String.IsNullOrWhiteSpace(l)))
+            Dim document = DocumentBO.GetRowById(documentId)
+            If document Is Nothing OrElse document.IstemplateNull() Then Return String.Empty
+            Dim parameters As New XElement("parameters", GetType(GetManagerData).GetFields().Select(Function(f) New XElement(f.Name, If(f.GetValue(data), ""))))
+            Dim transform As New Xml.Xsl.XslCompiledTransform()
+            transform.Load(IO.Path.Combine(Common.Settings.Instance.AXsltTemplateRoot, document.template))
+            Using writer As New IO.StringWriter()
+                transform.Transform(parameters.CreateReader(), Nothing, writer)
+                Return writer.ToString().TrimEnd()
+            End Using
         End Function
 
     End Class

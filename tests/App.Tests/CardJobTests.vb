@@ -206,24 +206,8 @@ Public Class CardJobTests
         Dim bankruptcy = DBCommon.GetGuid(DBCommon.ManagerProcedureType.Bankruptcy)
         Dim info = RegisterTyped("ООО Шапка " & _procedureId.ToString("N"), "170100, г. Тверь, ул. Мира, д. 2", "Арбитражный суд " & _procedureId.ToString("N"), bankruptcy)
         DataAccess.Execute("UPDATE Deptor SET fullname = @p1, inn = '6901000001' WHERE deptor_id = @p0", Nothing, info.Debtor.Id, "Общество Шапка")
-        Dim documentId = Guid.NewGuid(), folder = Settings.Instance.UserTemplateExampleFolder, template = documentId.ToString("N") & ".doc"
-        IO.Directory.CreateDirectory(folder)
-        IO.File.WriteAllText(IO.Path.Combine(folder, template), "<html><body><p>" &
-            "<!--[if supportFields]><span style='mso-element:field-begin'></span> MERGEFIELD ПАУ.ДОКУМЕНТ.Шапка \* MERGEFORMAT <span style='mso-element:field-separator'></span><![endif]-->" &
-            "«Шапка»<!--[if supportFields]><span style='mso-element:field-end'></span><![endif]--></p></body></html>")
-        DataAccess.Execute("INSERT INTO Document (document_id, type, name, template, copy_file, add_reports, mail_type, custom, extend, onblank, excluded) " &
-                           "VALUES (@p0, 0, 'Письмо на бланке', @p1, FALSE, FALSE, 0, FALSE, 'word', FALSE, FALSE)", Nothing, documentId, template)
-        GALRIRIX.ReportLib.Config.TheInstance.AppPrefix = "ПАУ" ' as StartupModule.InitReportLib sets them
-        GALRIRIX.ReportLib.Config.TheInstance.TmpDir = Settings.Instance.TempFolder
-        GALRIRIX.GARTARO.Reports.Documents.TheInstance.Init()
-        Dim actionId = Guid.NewGuid()
-        Dim generator As New GALRIRIX.GARTARO.Reports.DocumentGenerator(documentId, info.ManProcId, _managerId, bankruptcy, info.Debtor.Id, actionId, Guid.Empty, False, False)
-        generator.PrepareParameters(documentId)
-        Dim cache As New InternalDS()
-        cache.Merge(generator.Params)
-        Dim archiveId = GALRIRIX.GARTARO.Reports.BO.GenerationBO.GenerateDocument(actionId, documentId, generator, Date.Today, cache.Props, False, Guid.Empty, "", False, "")
-        IO.File.Delete(IO.Path.Combine(folder, template))
-        Dim content = Text.Encoding.UTF8.GetString(ZippedData.Extract(CType(Row("SELECT document FROM DocumentArchive WHERE row_id = @p0", archiveId)(0), Byte())))
+        Dim archived = ImportJobTests.GenerateFromTemplate("", "ДОКУМЕНТ.Шапка", info.ManProcId, _managerId, bankruptcy, info.Debtor.Id)
+        Dim content = Text.Encoding.UTF8.GetString(ZippedData.Extract(CType(archived("document"), Byte())))
         Assert.Contains("Общество Шапка", Net.WebUtility.HtmlDecode(content))
         Assert.Contains("ИНН 6901000001", Net.WebUtility.HtmlDecode(content))
     End Sub

@@ -138,33 +138,40 @@ Public Class ImportJobTests
         Assert.StartsWith("Импортировано операций из 1С: 2 (должник ООО Луч)", IO.File.ReadAllText(importer.LogFileName))
     End Sub
 
-    ' A document of an action (DocumentGenerationForm): the generator of the template gathers its
-    ' parameters, GenerationBO fills the template's merge field with the debtor's name and keeps
-    ' the document in the procedure's archive.
-    <Fact>
-    Public Sub DocumentIsGeneratedFromItsTemplate()
-        Dim deptorId = Guid.NewGuid(), documentId = Guid.NewGuid(), actionId = Guid.NewGuid()
-        DataAccess.Execute("INSERT INTO Deptor (deptor_id, name, sex) VALUES (@p0, 'ООО Заря', 0)", Nothing, deptorId)
-        Dim manProcId = NewProcedure(deptorId, "")
+    ' A template of the user's own whose text ends with the merge field ПАУ.field, generated for the
+    ' procedure as the action's generation form does; the row the procedure's archive keeps.
+    Friend Shared Function GenerateFromTemplate(ByVal text As String, ByVal field As String, ByVal manProcId As Guid, ByVal managerId As Guid, ByVal procedureId As Guid, ByVal deptorId As Guid) As DataRow
+        Dim documentId = Guid.NewGuid(), actionId = Guid.NewGuid()
         Dim folder = Settings.Instance.UserTemplateExampleFolder, template = documentId.ToString("N") & ".doc"
         Directory.CreateDirectory(folder)
-        IO.File.WriteAllText(Path.Combine(folder, template), "<html><body><p>Должник: " &
-            "<!--[if supportFields]><span style='mso-element:field-begin'></span> MERGEFIELD ПАУ.ПРЕДПРИЯТИЕ.Наименование \* MERGEFORMAT <span style='mso-element:field-separator'></span><![endif]-->" &
-            "«Должник»<!--[if supportFields]><span style='mso-element:field-end'></span><![endif]--></p></body></html>")
+        IO.File.WriteAllText(Path.Combine(folder, template), "<html><body><p>" & text &
+            "<!--[if supportFields]><span style='mso-element:field-begin'></span> MERGEFIELD ПАУ." & field & " \* MERGEFORMAT <span style='mso-element:field-separator'></span><![endif]-->" &
+            "«" & field & "»<!--[if supportFields]><span style='mso-element:field-end'></span><![endif]--></p></body></html>")
         DataAccess.Execute("INSERT INTO Document (document_id, type, name, template, copy_file, add_reports, mail_type, custom, extend, onblank, excluded) " &
                            "VALUES (@p0, 0, 'Уведомление', @p1, FALSE, FALSE, 0, FALSE, 'word', FALSE, FALSE)", Nothing, documentId, template)
-        DataAccess.Execute("INSERT INTO Params (param_id, name, datasource, dataname, type, visible) SELECT @p0, 'Наименование должника', 'Deptor', 'name', 1, TRUE " &
-                           "WHERE NOT EXISTS (SELECT 1 FROM Params WHERE param_id = @p0)", Nothing, Util.ConvertLongToGuid(28))
         GALRIRIX.ReportLib.Config.TheInstance.AppPrefix = "ПАУ" ' as StartupModule.InitReportLib sets them
         GALRIRIX.ReportLib.Config.TheInstance.TmpDir = Settings.Instance.TempFolder
         GALRIRIX.GARTARO.Reports.Documents.TheInstance.Init()
-        Dim generator As New GALRIRIX.GARTARO.Reports.DocumentGenerator(documentId, manProcId, _managerId, _procedureId, deptorId, actionId, Guid.Empty, False, False)
+        Dim generator As New GALRIRIX.GARTARO.Reports.DocumentGenerator(documentId, manProcId, managerId, procedureId, deptorId, actionId, Guid.Empty, False, False)
         generator.PrepareParameters(documentId)
         Dim cache As New InternalDS()
         cache.Merge(generator.Params)
         Dim archiveId = GALRIRIX.GARTARO.Reports.BO.GenerationBO.GenerateDocument(actionId, documentId, generator, Date.Today, cache.Props, False, Guid.Empty, "", False, "")
         IO.File.Delete(Path.Combine(folder, template))
-        Dim archived = Row("SELECT * FROM DocumentArchive WHERE row_id = @p0", archiveId)
+        Return Row("SELECT * FROM DocumentArchive WHERE row_id = @p0", archiveId)
+    End Function
+
+    ' A document of an action (DocumentGenerationForm): the generator of the template gathers its
+    ' parameters, GenerationBO fills the template's merge field with the debtor's name and keeps
+    ' the document in the procedure's archive.
+    <Fact>
+    Public Sub DocumentIsGeneratedFromItsTemplate()
+        Dim deptorId = Guid.NewGuid()
+        DataAccess.Execute("INSERT INTO Deptor (deptor_id, name, sex) VALUES (@p0, 'ООО Заря', 0)", Nothing, deptorId)
+        Dim manProcId = NewProcedure(deptorId, "")
+        DataAccess.Execute("INSERT INTO Params (param_id, name, datasource, dataname, type, visible) SELECT @p0, 'Наименование должника', 'Deptor', 'name', 1, TRUE " &
+                           "WHERE NOT EXISTS (SELECT 1 FROM Params WHERE param_id = @p0)", Nothing, Util.ConvertLongToGuid(28))
+        Dim archived = GenerateFromTemplate("Должник: ", "ПРЕДПРИЯТИЕ.Наименование", manProcId, _managerId, _procedureId, deptorId)
         Assert.Equal(manProcId, archived("manproc_id"))
         Dim content = Text.Encoding.UTF8.GetString(ZippedData.Extract(CType(archived("document"), Byte())))
         Assert.Contains("Должник: ООО Заря", Net.WebUtility.HtmlDecode(content))

@@ -9,4 +9,12 @@ bash scripts/printer.sh
 dotnet restore GARTARO.sln -v q
 dotnet build GARTARO.sln --no-restore -nologo -v q
 # One test assembly at a time: they share the display, the database and the settings file.
-xvfb-run -a dotnet test GARTARO.sln --no-build -nologo -v q -m:1
+# Now and then Mono's libgdiplus corrupts its own heap while windows are drawn, and the test
+# host dies ("Test host process crashed"); such a run is made once more, a failed test is not.
+log="$(mktemp)"
+for try in 1 2; do
+  crashed() { grep -q "Test host process crashed" "$log"; }
+  xvfb-run -a dotnet test GARTARO.sln --no-build -nologo -v q -m:1 2>&1 | tee "$log" && ! crashed && exit 0
+  crashed || exit 1
+done
+exit 1

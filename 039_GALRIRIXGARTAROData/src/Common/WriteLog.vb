@@ -14,8 +14,12 @@ Namespace GALRIRIX.GARTARO.Common
         End Sub
 
         Public Sub WriteLogText(ByVal text As String)
+            ' Shared for reading and writing, so a viewer reading the log meanwhile (Mono keeps the
+            ' first opener's sharing for the file) doesn't keep the worker from writing the next line.
             SyncLock Me
-                File.AppendAllText(LogFileName, text & Environment.NewLine, Encoding.UTF8)
+                Using writer As New StreamWriter(New FileStream(LogFileName, FileMode.Append, FileAccess.Write, FileShare.ReadWrite), Encoding.UTF8)
+                    writer.WriteLine(text)
+                End Using
             End SyncLock
         End Sub
 

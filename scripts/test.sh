@@ -10,11 +10,14 @@ dotnet restore GARTARO.sln -v q
 dotnet build GARTARO.sln --no-restore -nologo -v q
 # One test assembly at a time: they share the display, the database and the settings file.
 # Now and then Mono's libgdiplus corrupts its own heap while windows are drawn, and the test
-# host dies ("Test host process crashed"); such a run is made once more, a failed test is not.
+# host dies ("Test host process crashed") or hangs in Mono's crash reporter (stopped after 7
+# minutes; a whole run takes under two); such a run is made once more, a failed test is not.
 log="$(mktemp)"
+crashed() { grep -q "Test host process crashed" "$log"; }
 for try in 1 2; do
-  crashed() { grep -q "Test host process crashed" "$log"; }
-  xvfb-run -a dotnet test GARTARO.sln --no-build -nologo -v q -m:1 2>&1 | tee "$log" && ! crashed && exit 0
-  crashed || exit 1
+  status=0
+  timeout -k 10 420 xvfb-run -a dotnet test GARTARO.sln --no-build -nologo -v q -m:1 2>&1 | tee "$log" || status=$?
+  [ "$status" = 0 ] && ! crashed && exit 0
+  [ "$status" = 124 ] || crashed || exit 1
 done
 exit 1

@@ -20,8 +20,10 @@ namespace GALRIRIX.ReportLib {
 			// Required for Windows Form Designer support
 			InitializeComponent();
 
-			// The controller raises these events on its worker thread, so the handlers below touch
-			// the controls from that thread.
+			// The controller raises these events on its worker thread; once the dialog has its
+			// window, the handlers below hand themselves on to the dialog's own thread
+			// (_OnWindowThread), since under Mono a control touched from the worker repaints there,
+			// alongside the dialog's own painting.
 			controller.GenerationInit += new GenerationEventHandler(_OnGenerationInit);
 			controller.GenerationUpdate += new GenerationEventHandler(_OnGenerationUpdate);
 			controller.GenerationStep += new EventHandler(_OnGenerationStep);
@@ -84,18 +86,27 @@ namespace GALRIRIX.ReportLib {
 		#endregion
 		
 	//------ EventHandlers
+		private bool _OnWindowThread(Delegate handler, object sender, EventArgs e) {
+			if (!InvokeRequired) return false;
+			BeginInvoke(handler, sender, e);
+			return true;
+		}
+
 		private void _OnGenerationInit(object sender, GenerationEventArgs e) {
+			if (_OnWindowThread(new GenerationEventHandler(_OnGenerationInit), sender, e)) return;
 			progressBar.Maximum = e.Count;
 			progressBar.Step = 1;
 			progressBar.Value = 0;
 		}
 
 		private void _OnGenerationUpdate(object sender, GenerationEventArgs e) {
+			if (_OnWindowThread(new GenerationEventHandler(_OnGenerationUpdate), sender, e)) return;
 			// Steps added during generation grow the bar's maximum instead of resetting its value.
 			progressBar.Maximum += e.Count;
 		}
 		
 		private void _OnGenerationStep(object sender, EventArgs e) {
+			if (_OnWindowThread(new EventHandler(_OnGenerationStep), sender, e)) return;
 			// Guarded so extra steps beyond the registered total cannot set Value above Maximum,
 			// which would throw.
 			if (progressBar.Value < progressBar.Maximum) 
@@ -109,7 +120,7 @@ namespace GALRIRIX.ReportLib {
 			// A generation that ends before the dialog is up leaves the closing to OnShown
 			// (closing a form with no window yet disposes it, and ShowDialog then throws).
 			_finished = true;
-			if (!IsHandleCreated) return;
+			if (!IsHandleCreated || _OnWindowThread(new EventHandler(_OnGenerationFinish), sender, e)) return;
 			DialogResult = DialogResult.OK;
 			Close();
 		}

@@ -202,11 +202,7 @@ Public Class AdminJobTests
                 Answering(Sub()
                               Try
                                   form.Show()
-                                  Dim until = Date.Now.AddSeconds(10)
-                                  While Not form.IsDisposed AndAlso Date.Now < until
-                                      Application.DoEvents()
-                                      Threading.Thread.Sleep(20)
-                                  End While
+                                  LookupImportJobTests.WaitUntil(Function() form.IsDisposed, 10000)
                               Catch ex As ObjectDisposedException
                               End Try
                           End Sub,

@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Threading
 Imports System.Windows.Forms
 Imports CreditorClaims
 Imports GALRIRIX.GARTARO.Data
@@ -43,23 +42,11 @@ Public Class AuctionJobTests
         Return info
     End Function
 
-    Private Shared Sub WaitUntil(ByVal condition As Func(Of Boolean))
-        Dim until = DateTime.Now.AddSeconds(20)
-        While Not condition() AndAlso DateTime.Now < until
-            Application.DoEvents()
-            Thread.Sleep(20)
-        End While
-    End Sub
-
     ''' <summary>A log the job's worker is still writing, read without keeping it from writing.</summary>
     Private Shared Function ReadShared(ByVal path As String) As String
         Using reader As New StreamReader(New FileStream(path, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
             Return reader.ReadToEnd()
         End Using
-    End Function
-
-    Private Shared Function Find(Of T As Control)(ByVal parent As Control, ByVal name As String) As T
-        Return CType(parent.Controls.Find(name, True).Single(), T)
     End Function
 
     ' The service menu's export to the auction (FormExportToAuction) writes the debtor's estate
@@ -86,8 +73,8 @@ Public Class AuctionJobTests
         Using export As New FormExportToAuction(_managerId, info.Debtor.Id, _procedureId)
             export.Show()
             export.TextBoxPathExcel.Text = file
-            Find(Of Button)(export, "btnNext").PerformClick()
-            WaitUntil(Function() export.LogFileName <> "" AndAlso ReadShared(export.LogFileName).Contains("Экспорт закончен."))
+            LookupImportJobTests.Find(Of Button)(export, "btnNext").PerformClick()
+            LookupImportJobTests.WaitUntil(Function() export.LogFileName <> "" AndAlso ReadShared(export.LogFileName).Contains("Экспорт закончен."))
             Dim exportLog = ReadShared(export.LogFileName)
             Assert.True(exportLog.Contains("Экспортирован объект: Станок " & _mark), exportLog)
         End Using
@@ -96,8 +83,8 @@ Public Class AuctionJobTests
         Using import As New FormImportFromAuction()
             import.Show()
             import.TextBoxPathExcel.Text = file
-            Find(Of Button)(import, "btnNext").PerformClick()
-            WaitUntil(Function() import.LogFileName <> "" AndAlso ReadShared(import.LogFileName).Contains("Импорт закончен."))
+            LookupImportJobTests.Find(Of Button)(import, "btnNext").PerformClick()
+            LookupImportJobTests.WaitUntil(Function() import.LogFileName <> "" AndAlso ReadShared(import.LogFileName).Contains("Импорт закончен."))
             Assert.Contains("'Станок " & _mark & "'", ReadShared(import.LogFileName))
         End Using
     End Sub

@@ -43,7 +43,7 @@ Public Class ClaimJobTests
         Return claim.claim_id
     End Function
 
-    Private Shared Sub Click(ByVal link As LinkLabel)
+    Friend Shared Sub Click(ByVal link As LinkLabel)
         GetType(LinkLabel).GetMethod("OnLinkClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(link, {New LinkLabelLinkClickedEventArgs(Nothing)})
     End Sub
 

@@ -38,10 +38,6 @@ Public Class EstateAccountingJobTests
         End Sub
     End Class
 
-    Private Shared Function Find(Of T As Control)(ByVal parent As Control, ByVal name As String) As T
-        Return parent.Controls.Find(name, True).OfType(Of T)().Single()
-    End Function
-
     ' An item entered in its card (the estate's "Добавить объект") is stored with its fields, and
     ' the rows of the estate's list (PledgedItemsView's state) give it with its group.
     <Fact>
@@ -50,13 +46,13 @@ Public Class EstateAccountingJobTests
         DataAccess.Execute("INSERT INTO ItemGroup (group_id, name, group_type, manproc_id, kind, iscustom) VALUES (@p0, @p1, 3, @p2, 0, FALSE)", Nothing, groupId, groupName, _manProcId)
         Using card As New ItemEditForm(Guid.Empty, Guid.Empty, _manProcId)
             ProcedureJobTests.ClosingWindows(Sub() card.Show())
-            Dim groups = Find(Of ComboBox)(card, "comboGroups")
+            Dim groups = LookupImportJobTests.Find(Of ComboBox)(card, "comboGroups")
             groups.SelectedIndex = groups.Items.IndexOf(groupName)
-            Find(Of TextBox)(card, "txtName").Text = "Токарный станок"
-            Find(Of TextBox)(card, "txtMadeYear").Text = "2019"
-            Find(Of TextBox)(card, "txtQuantity").Text = "2"
-            Find(Of TextBox)(card, "txtPriceBalance").Text = "1500"
-            Dim ok = Find(Of Button)(card, "btnOk")
+            LookupImportJobTests.Find(Of TextBox)(card, "txtName").Text = "Токарный станок"
+            LookupImportJobTests.Find(Of TextBox)(card, "txtMadeYear").Text = "2019"
+            LookupImportJobTests.Find(Of TextBox)(card, "txtQuantity").Text = "2"
+            LookupImportJobTests.Find(Of TextBox)(card, "txtPriceBalance").Text = "1500"
+            Dim ok = LookupImportJobTests.Find(Of Button)(card, "btnOk")
             Assert.True(ok.Enabled)
             ok.PerformClick()
             Assert.Equal(DialogResult.OK, card.DialogResult)
@@ -75,11 +71,11 @@ Public Class EstateAccountingJobTests
     Public Sub CompanyAnalysisIsGeneratedWithItsChart()
         Using dialog As New MailIn.FinanalizDialog(Guid.Empty, _manProcId, Guid.Empty)
             dialog.Show()
-            Find(Of TextBox)(dialog, "txtName").Text = "Анализ 2021–2023"
-            Find(Of DateTimePicker)(dialog, "dtpStart").Value = New Date(2021, 1, 1)
-            Find(Of DateTimePicker)(dialog, "dtpFinish").Value = New Date(2023, 1, 1)
-            Find(Of NumericUpDown)(dialog, "numStep").Value = 12
-            Find(Of Button)(dialog, "btnOk").PerformClick()
+            LookupImportJobTests.Find(Of TextBox)(dialog, "txtName").Text = "Анализ 2021–2023"
+            LookupImportJobTests.Find(Of DateTimePicker)(dialog, "dtpStart").Value = New Date(2021, 1, 1)
+            LookupImportJobTests.Find(Of DateTimePicker)(dialog, "dtpFinish").Value = New Date(2023, 1, 1)
+            LookupImportJobTests.Find(Of NumericUpDown)(dialog, "numStep").Value = 12
+            LookupImportJobTests.Find(Of Button)(dialog, "btnOk").PerformClick()
         End Using
         Dim analysis = FinanalizBO.GetList(_manProcId).Finanaliz.Single()
         Dim figures = FinanalizDataBO.GetList(analysis.finanaliz_id).FinanalizData
@@ -137,7 +133,7 @@ Public Class EstateAccountingJobTests
             DataAccess.Execute("INSERT INTO Finanaliz_data (data_id, finanaliz_id, date_pick, b300) VALUES (@p0, @p1, @p2, @p3)", Nothing, Guid.NewGuid(), analysisId, pair.Item1, pair.Item2)
         Next
         ProcedureJobTests.ClosingWindows(Sub() FinancialAnalysisHost.Interpolate(Nothing, analysisId),
-                                         Sub(dialog) Find(Of Button)(dialog, "btnInterpolate").PerformClick())
+                                         Sub(dialog) LookupImportJobTests.Find(Of Button)(dialog, "btnInterpolate").PerformClick())
         Assert.Equal({100.0, 200.0, 300.0}, FinanalizDataBO.GetList(analysisId).FinanalizData.Select(Function(f) f.b300))
     End Sub
 

@@ -27,7 +27,7 @@ Public Class LookupImportJobTests
     End Function
 
     ''' <summary>Pumps the messages until the condition holds (or 20 seconds pass).</summary>
-    Private Shared Sub WaitUntil(ByVal condition As Func(Of Boolean), Optional ByVal milliseconds As Integer = 20000)
+    Friend Shared Sub WaitUntil(ByVal condition As Func(Of Boolean), Optional ByVal milliseconds As Integer = 20000)
         Dim until = DateTime.Now.AddMilliseconds(milliseconds)
         While Not condition() AndAlso DateTime.Now < until
             Application.DoEvents()
@@ -64,7 +64,7 @@ Public Class LookupImportJobTests
         If _dialogFault IsNot Nothing Then Throw New Exception("The dialog failed", _dialogFault)
     End Sub
 
-    Private Shared Function Find(Of T As Control)(ByVal parent As Control, ByVal name As String) As T
+    Friend Shared Function Find(Of T As Control)(ByVal parent As Control, ByVal name As String) As T
         Return CType(parent.Controls.Find(name, True).Single(), T)
     End Function
 

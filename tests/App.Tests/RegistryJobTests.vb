@@ -95,10 +95,6 @@ Public Class RegistryJobTests
         Return claim.claim_id
     End Function
 
-    Private Shared Sub Click(ByVal link As LinkLabel)
-        GetType(LinkLabel).GetMethod("OnLinkClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(link, {New LinkLabelLinkClickedEventArgs(Nothing)})
-    End Sub
-
     ' "Зарегистрировать требование" opens the queue choice of the debtor: a builder's has the fourth
     ' queue, and its third queue is 10; an ordinary debtor's has none.
     <Fact>
@@ -163,7 +159,7 @@ Public Class RegistryJobTests
         Dim controller = Joined(Of RegistryClaimBuildingsController)(view)
         Dim registryId = CreditorClaimBO.GetById(claimId).CreditorClaim(0).registry_id
 
-        ProcedureJobTests.ClosingWindows(Sub() controller.MoveClaim(claimId), Sub(f) If TypeOf f Is ClaimRegistrationForm Then Click(CType(f, ClaimRegistrationForm).linkQ3P2))
+        ProcedureJobTests.ClosingWindows(Sub() controller.MoveClaim(claimId), Sub(f) If TypeOf f Is ClaimRegistrationForm Then ClaimJobTests.Click(CType(f, ClaimRegistrationForm).linkQ3P2))
 
         Dim moved = CreditorClaimBO.GetList(_state.ManProcId, 10, 2).CreditorClaim.Single()
         Assert.Equal(1500D, moved.claim_sum)

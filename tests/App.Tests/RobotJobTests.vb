@@ -114,11 +114,7 @@ Public Class RobotJobTests
             Using New AnalyticsService.AnalyticsServer(prefix, data)
                 Dim task As New QueryCheckTask()
                 task.RunNow()
-                Dim until = Date.Now.AddSeconds(20)
-                While task.IsBusy AndAlso Date.Now < until
-                    Application.DoEvents()
-                    Threading.Thread.Sleep(20)
-                End While
+                LookupImportJobTests.WaitUntil(Function() Not task.IsBusy)
 
                 Dim main = GALRIRIX.GARTARO.UIBase.GARTAROBaseController.Instance.View
                 Dim state = main.State
@@ -179,11 +175,7 @@ Public Class RobotJobTests
             Using New AnalyticsService.AnalyticsServer(prefix, data)
                 Dim task As New QueryCheckTask()
                 task.RunNow()
-                Dim until = Date.Now.AddSeconds(20)
-                While task.IsBusy AndAlso Date.Now < until
-                    Application.DoEvents()
-                    Threading.Thread.Sleep(20)
-                End While
+                LookupImportJobTests.WaitUntil(Function() Not task.IsBusy)
             End Using
         Finally
             IO.File.Delete(data)

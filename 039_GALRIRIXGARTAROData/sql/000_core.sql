@@ -121,3 +121,7 @@ UPDATE Manager SET inn = COALESCE(inn, ''), phone = COALESCE(phone, ''), celphon
     WHERE inn IS NULL OR phone IS NULL OR celphone IS NULL OR fax IS NULL OR a_index IS NULL OR a_region IS NULL OR
     a_city IS NULL OR a_address IS NULL OR h_index IS NULL OR h_region IS NULL OR h_city IS NULL OR
     h_address IS NULL OR passport_series IS NULL OR passport_number IS NULL OR passport_given IS NULL;
+-- The EFRSB messages (002's Efir) send the manager's login, password and address for letters as stored: never NULL.
+ALTER TABLE Manager ALTER COLUMN c_address SET DEFAULT '', ALTER COLUMN efir_login SET DEFAULT '', ALTER COLUMN efir_pswd SET DEFAULT '';
+UPDATE Manager SET c_address = COALESCE(c_address, ''), efir_login = COALESCE(efir_login, ''), efir_pswd = COALESCE(efir_pswd, '')
+    WHERE c_address IS NULL OR efir_login IS NULL OR efir_pswd IS NULL;

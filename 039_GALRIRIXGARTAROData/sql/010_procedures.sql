@@ -458,5 +458,36 @@ UPDATE Deptor SET phone_code = COALESCE(phone_code, ''), phone = COALESCE(phone,
     WHERE phone_code IS NULL OR phone IS NULL OR celphone IS NULL OR fax IS NULL OR inn IS NULL OR kpp IS NULL OR
     ogrn IS NULL OR post_index IS NULL OR region1 IS NULL OR city IS NULL OR a_address IS NULL OR
     post_index2 IS NULL OR region2 IS NULL OR city2 IS NULL OR a_address2 IS NULL OR account IS NULL;
+-- The EFRSB messages (002's Efir) send the debtor's full name, OKPO and category as stored, and a citizen's card
+-- joins the name's parts and reads the page's data (spouses, dependents, incomes) from json: never NULL, json the empty model.
+ALTER TABLE Deptor ALTER COLUMN fullname SET DEFAULT '', ALTER COLUMN okpo SET DEFAULT '', ALTER COLUMN category SET DEFAULT '',
+    ALTER COLUMN last_name SET DEFAULT '', ALTER COLUMN first_name SET DEFAULT '', ALTER COLUMN middle_name SET DEFAULT '',
+    ALTER COLUMN json SET DEFAULT '{"spouses":[],"dependents":[],"incomes":[]}';
+UPDATE Deptor SET fullname = COALESCE(fullname, name, ''), okpo = COALESCE(okpo, ''), category = COALESCE(category, ''),
+    last_name = COALESCE(last_name, ''), first_name = COALESCE(first_name, ''), middle_name = COALESCE(middle_name, ''),
+    json = COALESCE(json, '{"spouses":[],"dependents":[],"incomes":[]}')
+    WHERE fullname IS NULL OR okpo IS NULL OR category IS NULL OR last_name IS NULL OR first_name IS NULL OR
+    middle_name IS NULL OR json IS NULL;
+-- What the claim card's mapper (010's CreditorContactMapper), the meetings' lists (003's JsonDBFactory) and the
+-- contacts' export read of a contact unguarded: the name parts, the director, the postal address, the passport and
+-- the bank's details. ContactDS gives new rows the same values.
+ALTER TABLE Contact ALTER COLUMN lastname SET DEFAULT '', ALTER COLUMN firstname SET DEFAULT '',
+    ALTER COLUMN middlename SET DEFAULT '', ALTER COLUMN director SET DEFAULT '', ALTER COLUMN post_index2 SET DEFAULT '',
+    ALTER COLUMN region2 SET DEFAULT '', ALTER COLUMN city2 SET DEFAULT '', ALTER COLUMN a_address2 SET DEFAULT '',
+    ALTER COLUMN bank_name SET DEFAULT '', ALTER COLUMN bank_bik SET DEFAULT '', ALTER COLUMN bank_korrschet SET DEFAULT '',
+    ALTER COLUMN bank_schet SET DEFAULT '', ALTER COLUMN bank_branch_name SET DEFAULT '', ALTER COLUMN bank_requisites SET DEFAULT '',
+    ALTER COLUMN bank_is_structured SET DEFAULT false, ALTER COLUMN passport_series SET DEFAULT '',
+    ALTER COLUMN passport_number SET DEFAULT '';
+UPDATE Contact SET lastname = COALESCE(lastname, ''), firstname = COALESCE(firstname, ''), middlename = COALESCE(middlename, ''),
+    director = COALESCE(director, ''), post_index2 = COALESCE(post_index2, ''), region2 = COALESCE(region2, ''),
+    city2 = COALESCE(city2, ''), a_address2 = COALESCE(a_address2, ''), bank_name = COALESCE(bank_name, ''),
+    bank_bik = COALESCE(bank_bik, ''), bank_korrschet = COALESCE(bank_korrschet, ''), bank_schet = COALESCE(bank_schet, ''),
+    bank_branch_name = COALESCE(bank_branch_name, ''), bank_requisites = COALESCE(bank_requisites, ''),
+    bank_is_structured = COALESCE(bank_is_structured, false), passport_series = COALESCE(passport_series, ''),
+    passport_number = COALESCE(passport_number, '')
+    WHERE lastname IS NULL OR firstname IS NULL OR middlename IS NULL OR director IS NULL OR post_index2 IS NULL OR
+    region2 IS NULL OR city2 IS NULL OR a_address2 IS NULL OR bank_name IS NULL OR bank_bik IS NULL OR
+    bank_korrschet IS NULL OR bank_schet IS NULL OR bank_branch_name IS NULL OR bank_requisites IS NULL OR
+    bank_is_structured IS NULL OR passport_series IS NULL OR passport_number IS NULL;
 ALTER TABLE ManagerProcedure ALTER COLUMN verdict_id SET DEFAULT '';
 UPDATE ManagerProcedure SET verdict_id = COALESCE(verdict_id, '') WHERE verdict_id IS NULL;

@@ -221,6 +221,11 @@ CREATE TABLE IF NOT EXISTS AccountTransaction (
     has_pinned_file boolean,
     PRIMARY KEY (transaction_id)
 );
+-- "Итоги" reads both flags unguarded; a movement not confirmed in its card counts as confirmed (as 013's 3.200 step
+-- sets them), also the imported ones and the start balance. AccountDS gives new rows the same value.
+ALTER TABLE AccountTransaction ALTER COLUMN income_is_confirmed SET DEFAULT true, ALTER COLUMN outcome_is_confirmed SET DEFAULT true;
+UPDATE AccountTransaction SET income_is_confirmed = COALESCE(income_is_confirmed, true), outcome_is_confirmed = COALESCE(outcome_is_confirmed, true)
+    WHERE income_is_confirmed IS NULL OR outcome_is_confirmed IS NULL;
 
 -- FinanalizDS
 CREATE TABLE IF NOT EXISTS Finanaliz (

@@ -85,7 +85,18 @@ Namespace GALRIRIX.GARTARO.Data.BO
 
         ''' <summary>The meeting with the id, or the meetings of the procedure with the id (the callers pass either).</summary>
         Public Shared Function GetByID(ByVal id As Guid) As AssemblyDS
-            Return Load("WHERE a.assembly_id = @p0 OR a.manproc_id = @p0 ORDER BY a.assembly_date", id)
+            Dim ds = Load("WHERE a.assembly_id = @p0 OR a.manproc_id = @p0 ORDER BY a.assembly_date", id)
+            ' No meeting chosen yet (a section with none): one blank meeting, as AssemblyAdapter's own constructor makes it,
+            ' taken as read, so that saving it stores no second row beside the meeting that CreateNewAssembly stores.
+            If id = Guid.Empty AndAlso ds.Assembly.Count = 0 Then
+                Dim row = NewAssemblyDatesRow(ds)
+                row.done = False
+                row.incomplete = True
+                row.inspection_address = False
+                ds.Assembly.AddAssemblyRow(row)
+                ds.AcceptChanges()
+            End If
+            Return ds
         End Function
 
         Public Shared Function GetByID(ByVal manProcId As Guid, ByVal type As AssemblyType) As AssemblyDS

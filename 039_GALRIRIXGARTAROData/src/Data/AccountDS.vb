@@ -308,8 +308,8 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("author", GetType(Guid))
                 AddColumn("cur_claim_id", GetType(Guid))
                 AddColumn("is_outcome_on_procedure", GetType(Boolean))
-                AddColumn("outcome_is_confirmed", GetType(Boolean))
-                AddColumn("income_is_confirmed", GetType(Boolean))
+                AddColumn("outcome_is_confirmed", GetType(Boolean)).DefaultValue = True
+                AddColumn("income_is_confirmed", GetType(Boolean)).DefaultValue = True
                 AddColumn("debtor_debt_id", GetType(Guid))
                 AddColumn("sale_debtor_debt_id", GetType(Guid))
                 AddColumn("sale_item_id", GetType(Guid))

@@ -22,21 +22,21 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("deptor_id", GetType(Guid), True)
                 AddColumn("manager_id", GetType(Guid))
                 AddColumn("name", GetType(String))
-                AddColumn("fullname", GetType(String))
-                AddColumn("last_name", GetType(String))
-                AddColumn("first_name", GetType(String))
-                AddColumn("middle_name", GetType(String))
+                AddColumn("fullname", GetType(String)).DefaultValue = String.Empty
+                AddColumn("last_name", GetType(String)).DefaultValue = String.Empty
+                AddColumn("first_name", GetType(String)).DefaultValue = String.Empty
+                AddColumn("middle_name", GetType(String)).DefaultValue = String.Empty
                 AddColumn("sex", GetType(Integer)).DefaultValue = 0
                 AddColumn("manager_lastname", GetType(String))
                 AddColumn("manager_firstname", GetType(String))
                 AddColumn("manager_middlename", GetType(String))
-                AddColumn("category", GetType(String))
+                AddColumn("category", GetType(String)).DefaultValue = String.Empty
                 AddColumn("activity", GetType(String))
                 AddColumn("employer", GetType(String))
                 AddColumn("inn", GetType(String)).DefaultValue = String.Empty
                 AddColumn("kpp", GetType(String)).DefaultValue = String.Empty
                 AddColumn("ogrn", GetType(String)).DefaultValue = String.Empty
-                AddColumn("okpo", GetType(String))
+                AddColumn("okpo", GetType(String)).DefaultValue = String.Empty
                 AddColumn("okved", GetType(String))
                 AddColumn("fss_reg", GetType(String))
                 AddColumn("pfr_reg", GetType(String))
@@ -65,7 +65,8 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("passport_date", GetType(DateTime))
                 AddColumn("previous_fio_list", GetType(String)).DefaultValue = ""
                 AddColumn("previous_passport_info", GetType(String))
-                AddColumn("json", GetType(String))
+                ' A citizen's card reads the page's data (spouses, dependents, incomes) from json: the empty model.
+                AddColumn("json", GetType(String)).DefaultValue = "{""spouses"":[],""dependents"":[],""incomes"":[]}"
                 AddColumn("is_employable", GetType(Boolean)).DefaultValue = False
                 AddColumn("is_pensioner", GetType(Boolean)).DefaultValue = False
                 AddColumn("use_fact_region_for_living_wage", GetType(Boolean))

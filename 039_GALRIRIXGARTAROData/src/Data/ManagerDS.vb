@@ -58,7 +58,7 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("h_city", GetType(String)).DefaultValue = String.Empty
                 AddColumn("h_address", GetType(String)).DefaultValue = String.Empty
                 AddColumn("h_address_json", GetType(String))
-                AddColumn("c_address", GetType(String))
+                AddColumn("c_address", GetType(String)).DefaultValue = String.Empty
                 AddColumn("corresp_address_json", GetType(String))
                 AddColumn("default_post_address", GetType(Integer))
                 AddColumn("memberof", GetType(String))
@@ -75,8 +75,8 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("passport_series", GetType(String)).DefaultValue = String.Empty
                 AddColumn("passport_number", GetType(String)).DefaultValue = String.Empty
                 AddColumn("passport_given", GetType(String)).DefaultValue = String.Empty
-                AddColumn("efir_login", GetType(String))
-                AddColumn("efir_pswd", GetType(String))
+                AddColumn("efir_login", GetType(String)).DefaultValue = String.Empty
+                AddColumn("efir_pswd", GetType(String)).DefaultValue = String.Empty
                 AddColumn("efir_regnum", GetType(String))
                 AddColumn("analitics_login", GetType(String))
                 AddColumn("analitics_pswd", GetType(String))

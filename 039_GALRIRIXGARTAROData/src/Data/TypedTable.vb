@@ -96,8 +96,9 @@ Namespace GALRIRIX.GARTARO.Data
             Return CType(value, T)
         End Function
 
+        ''' <summary>Sets the column; Nothing gives the column's default (NULL where it has none), as DBCommon.SetDbValue does.</summary>
         Protected Sub SetValue(ByVal columnName As String, ByVal value As Object)
-            Me(columnName) = If(value, DBNull.Value)
+            Me(columnName) = If(value, Table.Columns(columnName).DefaultValue)
         End Sub
 
         Protected Overloads Sub SetNull(ByVal columnName As String)

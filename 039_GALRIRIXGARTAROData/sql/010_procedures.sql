@@ -459,8 +459,9 @@ UPDATE Deptor SET phone_code = COALESCE(phone_code, ''), phone = COALESCE(phone,
     ogrn IS NULL OR post_index IS NULL OR region1 IS NULL OR city IS NULL OR a_address IS NULL OR
     post_index2 IS NULL OR region2 IS NULL OR city2 IS NULL OR a_address2 IS NULL OR account IS NULL;
 -- The EFRSB messages (002's Efir) send the debtor's full name, OKPO and category as stored, and a citizen's card
--- joins the name's parts and reads the page's data (spouses, dependents, incomes) from json: never NULL, json the empty model.
-ALTER TABLE Deptor ALTER COLUMN fullname SET DEFAULT '', ALTER COLUMN okpo SET DEFAULT '', ALTER COLUMN category SET DEFAULT '',
+-- joins the name's parts and reads the page's data (spouses, dependents, incomes) from json: never NULL, json the empty
+-- model. A full name not stored is the name (as the report reads it); DeptorDS gives new rows ''.
+ALTER TABLE Deptor ALTER COLUMN okpo SET DEFAULT '', ALTER COLUMN category SET DEFAULT '',
     ALTER COLUMN last_name SET DEFAULT '', ALTER COLUMN first_name SET DEFAULT '', ALTER COLUMN middle_name SET DEFAULT '',
     ALTER COLUMN json SET DEFAULT '{"spouses":[],"dependents":[],"incomes":[]}';
 UPDATE Deptor SET fullname = COALESCE(fullname, name, ''), okpo = COALESCE(okpo, ''), category = COALESCE(category, ''),

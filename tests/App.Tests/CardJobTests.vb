@@ -377,4 +377,93 @@ Public Class CardJobTests
         Assert.Equal(1, DeptorBO.GetByManagerId(_managerId, True).Deptor.Count)
     End Sub
 
+    ' "Manager.Create" (the managers' list opened to enter a manager): the manager typed into his
+    ' card is stored with his names and his folder, and the list shows him. The association's
+    ' address is put on the card's row as its SRO list puts it (the list's service is out of reach,
+    ' and Mono's JavaScriptSerializer maps no Cyrillic key of the address dialog's answer).
+    <Fact>
+    Public Sub NewManagerIsSavedWithNamesAndListed()
+        Dim lastName = "Новиков" & _procedureId.ToString("N").Substring(0, 6)
+        Dim messages As New List(Of String), listed As Boolean
+        AddHandler Alert.SendError, Sub(o, e) messages.Add(CType(e, Alert.ErrorEventArgs).Exception.ToString())
+        AsLoggedIn(Sub()
+                       Using list As New ManagerListForm(True)
+                           Answering(Sub(f)
+                                         Dim card = TryCast(f, ManagerEditForm)
+                                         If f IsNot list AndAlso card Is Nothing Then
+                                             messages.Add(f.Text)
+                                             f.Close()
+                                         End If
+                                         If card Is Nothing Then Return
+                                         If card.tbLastName.Text <> "" Then card.Close() : Return ' kept open by a failed save
+                                         DBCommon.SetDbValue(card.ManagerPropsRow, "sro_address", "123456, г. Москва, ул. Садовая, д. 1")
+                                         card.tbLastName.Text = lastName
+                                         card.tbFirstName.Text = "Олег"
+                                         card.tbMiddleName.Text = "Юрьевич"
+                                         card.tbInn.Text = "772200112206"
+                                         card.tbLegalIndex.Text = "170100"
+                                         card.tbLegalCity.Text = "г. Тверь"
+                                         card.tbMemberOf.Text = "СРО АУ"
+                                         card.tbMemberNo.Text = "78"
+                                         card.tbManagerEfirRegNum.Text = "23456"
+                                         card.BeginInvoke(New MethodInvoker(AddressOf card.btnOk.PerformClick))
+                                     End Sub, Sub() list.Show())
+                           listed = CType(list.ManagerList.Grid.DataSource, ManagerDS.ManagerDataTable).Any(Function(m) Not m.IslastnameNull() AndAlso m.lastname = lastName)
+                       End Using
+                   End Sub)
+        Assert.Equal("", String.Join(vbLf, messages))
+        Dim manager = Row("SELECT firstname, middlename, filestorage FROM Manager WHERE lastname = @p0", lastName)
+        Assert.Equal({"Олег", "Юрьевич", "Документы " & lastName & " ОЮ"}, manager.ItemArray)
+        Assert.True(listed)
+    End Sub
+
+    ' A citizen typed in (the realization of a citizen's property): his debtor card opens with the
+    ' surname, name and patronymic of the name typed, and OK enabled.
+    <Fact>
+    Public Sub TypedCitizenOpensWithHisNames()
+        Dim info = RegisterTyped("Гражданов Иван Петрович", "", "", New Guid("0000000a-0000-0000-0000-000000000000"))
+        Dim shown As String() = Nothing, enabled As Boolean
+        AsLoggedIn(Sub()
+                       Using card As New DebtorPropertiesForm(info.ManProcId)
+                           ProcedureJobTests.ClosingWindows(Sub()
+                                                                card.Show()
+                                                                shown = {card.tbPhysicalLastName.Text, card.tbPhysicalFirstName.Text, card.tbPhysicalMiddlename.Text}
+                                                                enabled = card.btnOk.Enabled
+                                                            End Sub)
+                       End Using
+                   End Sub)
+        Assert.Equal({"Гражданов", "Иван", "Петрович"}, shown)
+        Assert.True(enabled)
+    End Sub
+
+    ' The workers window sorted by name: "Уволить" dismisses the worker on the row selected, not
+    ' the one that stood on that row before the sort.
+    <Fact>
+    Public Sub SortedWorkersDismissTheSelectedOne()
+        Dim info = RegisterTyped("ООО Сортировка", "", "")
+        Dim chosen As String, first As String
+        Using window As New C.ArbitrMainForm(info.Debtor.Id, info.ManProcId)
+            window.Show()
+            For Each name In {"Яковлев", "Абрамов"}
+                Answering(Sub(f)
+                              Dim card = TryCast(f, C.WorkerCard)
+                              If card Is Nothing OrElse card.txtLastName.Text <> "" Then Return
+                              card.txtLastName.Text = name
+                              card.btnOk.PerformClick()
+                          End Sub, Sub() window.toolBarWorker.Items(WorkerNames.NewWorkerKey).PerformClick())
+            Next
+            Dim grid = window.Controls.OfType(Of DataGridView)().Single()
+            first = CStr(grid.Rows(0).Cells(0).Value)
+            ' Sorted so that the worker listed first comes last.
+            grid.Sort(grid.Columns(0), If(String.CompareOrdinal(first, CStr(grid.Rows(1).Cells(0).Value)) < 0, System.ComponentModel.ListSortDirection.Descending, System.ComponentModel.ListSortDirection.Ascending))
+            grid.ClearSelection()
+            grid.Rows(0).Selected = True
+            chosen = CStr(grid.Rows(0).Cells(0).Value)
+            Answering(AddressOf SayYes, Sub() window.toolBarWorker.Items(WorkerNames.FiredWorkersKey).PerformClick())
+        End Using
+        Assert.NotEqual(first, chosen)
+        Dim fired = DataAccess.Fill(New DataTable(), "SELECT c.lastname FROM Worker w JOIN Contact c ON c.contact_id = w.contact_id WHERE w.deptor_id = @p0 AND w.fired", Nothing, info.Debtor.Id).Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0)))
+        Assert.Equal({chosen.Trim()}, fired)
+    End Sub
+
 End Class

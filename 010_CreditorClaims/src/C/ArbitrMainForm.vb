@@ -45,13 +45,15 @@ Public Class ArbitrMainForm
         _workers = WorkerBO.GetByDeptorId(_state.DeptorID)
         _grid.Rows.Clear()
         For Each worker As GALRIRIX.GARTARO.Data.WorkerDS.WorkerRow In _workers.Worker.Rows
-            _grid.Rows.Add(WorkerBO.GetWorkerName(worker.worker_id), worker("position").ToString(), worker("snils").ToString(), Not worker.IsfiredNull() AndAlso worker.fired)
+            Dim row As New DataGridViewRow With {.Tag = worker}
+            row.CreateCells(_grid, WorkerBO.GetWorkerName(worker.worker_id), worker("position").ToString(), worker("snils").ToString(), Not worker.IsfiredNull() AndAlso worker.fired)
+            _grid.Rows.Add(row)
         Next
         OnSelectionChanged(Me, EventArgs.Empty)
     End Sub
 
     Private Sub OnSelectionChanged(ByVal sender As Object, ByVal e As EventArgs)
-        Dim rows = _grid.SelectedRows.Cast(Of DataGridViewRow)().Select(Function(r) _workers.Worker(r.Index)).ToList()
+        Dim rows = _grid.SelectedRows.Cast(Of DataGridViewRow)().Select(Function(r) CType(r.Tag, GALRIRIX.GARTARO.Data.WorkerDS.WorkerRow)).ToList()
         _state.CurrentWorkerID = If(rows.Count > 0, rows(0).worker_id, Guid.Empty)
         _state.CurrentWorker = rows.FirstOrDefault()
         _state.SelectedRows = rows

@@ -34,6 +34,9 @@ Namespace CreditorClaims
 				If cmbManagerGender.SelectedIndex = 0 Then DBCommon.SetDbValue(manager, "sex", "True", DBCommon.DBTypeEnum.Boolean)
 				If cmbManagerGender.SelectedIndex = 1 Then DBCommon.SetDbValue(manager, "sex", "False", DBCommon.DBTypeEnum.Boolean)
 
+				DBCommon.SetDbValue(manager, "lastname", tbLastName.Text, DBCommon.DBTypeEnum.String)
+				DBCommon.SetDbValue(manager, "firstname", tbFirstName.Text, DBCommon.DBTypeEnum.String)
+				DBCommon.SetDbValue(manager, "middlename", tbMiddleName.Text, DBCommon.DBTypeEnum.String)
 				DBCommon.SetDbValue(manager, "phone", tbPhone.Text, DBCommon.DBTypeEnum.String)
 				DBCommon.SetDbValue(manager, "celphone", tbCell.Text, DBCommon.DBTypeEnum.String)
 				DBCommon.SetDbValue(manager, "fax", tbFax.Text, DBCommon.DBTypeEnum.String)

@@ -93,6 +93,13 @@ Public Class ProcedureCreateForm
             .Debtor.Inn = txtInn.Text.Trim()
             .Debtor.Ogrn = txtOgrn.Text.Trim()
             .Debtor.Snils = txtSnils.Text.Trim()
+            ' A citizen's surname, name and patronymic are the words of the name typed in.
+            If DBCommon.ProcedureForPhysical(procedureType.procedure_id) Then
+                Dim fio = GALRIRIX.GARTARO.Common.StringUtils.GetFioAndType(.Debtor.ShortName)
+                .Debtor.LastName = fio.ElementAtOrDefault(1)
+                .Debtor.FirstName = fio.ElementAtOrDefault(2)
+                .Debtor.MiddleName = String.Join(" ", fio.Skip(3))
+            End If
             If .Debtor.Address Is Nothing OrElse .Debtor.Address.AddressString <> txtAddress.Text.Trim() Then
                 .Debtor.Address = ProcedureSelectionForm.ParseProcedureAddress(txtAddress.Text.Trim())
             End If

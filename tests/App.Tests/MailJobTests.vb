@@ -51,7 +51,7 @@ Public Class MailJobTests
     End Function
 
     ' The newest page of a print in the temporary folder (report_<ticks>.html).
-    Private Shared Function Printed(ByVal report As String) As String
+    Friend Shared Function Printed(ByVal report As String) As String
         Dim page = Directory.GetFiles(Settings.Instance.TempFolder, report & "_*.html").OrderBy(Function(f) File.GetLastWriteTimeUtc(f)).LastOrDefault()
         Assert.NotNull(page)
         Return File.ReadAllText(page)

@@ -30,7 +30,7 @@ Public Class RegistryJobTests
     End Sub
 
     ' The main window as the section controllers see it: its state holds the procedure chosen.
-    Private Class MainView
+    Friend Class MainView
         Implements GALRIRIX.Common.UI.Base.IView
         Public Property Controller As GALRIRIX.Common.UI.Base.IController Implements GALRIRIX.Common.UI.Base.IView.Controller
         Public Property State As GALRIRIX.Common.UI.Base.IState Implements GALRIRIX.Common.UI.Base.IView.State
@@ -39,7 +39,7 @@ Public Class RegistryJobTests
     ' The section's controller joined to the main window as MainMenuController's constructor joins
     ' it (its view, and the shared instance the sections' states read). The constructor itself can't
     ' run here: SectionNavigator tests the view for MainForm2, whose WPF fields Mono can't load.
-    Private Shared Function Joined(Of T As GALRIRIX.GARTARO.UIBase.GARTAROBaseController)(ByVal view As MainView) As T
+    Friend Shared Function Joined(Of T As GALRIRIX.GARTARO.UIBase.GARTAROBaseController)(ByVal view As MainView) As T
         Dim controller = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(T)), T)
         Dim baseType = GetType(GALRIRIX.GARTARO.UIBase.GARTAROBaseController)
         baseType.GetConstructor({GetType(GALRIRIX.Common.UI.Base.IView)}).Invoke(controller, {view})

@@ -128,8 +128,8 @@ Public Class ReportBO
                 If Not row.Ismail_numberNull Then appendTextNode(xmldoc, mailNode, "mail_number", row.mail_number)
                 If Not row.Issend_dateNull Then appendTextNode(xmldoc, mailNode, "send_date", row.send_date.ToShortDateString)
                 If Not row.Isreceipt_dateNull Then appendTextNode(xmldoc, mailNode, "receipt_date", row.receipt_date.ToShortDateString)
-                ' Rows with a parent_id are marked "Включено", and all others "Не включено".
-                appendTextNode(xmldoc, mailNode, "registry", IIf(Not row.Isparent_idNull, "Включено", "Не включено"))
+                ' Letters in a postal registry (their mail_registry_id names it) are marked "Включено", all others "Не включено".
+                appendTextNode(xmldoc, mailNode, "registry", IIf(Not row.Ismail_registry_idNull, "Включено", "Не включено"))
             Next
             OpenWordXmlDocument(xmldoc, "MailOutList", "")
         Catch ex As Exception

@@ -24,6 +24,13 @@ Public Class ProfileController
         End Get
     End Property
 
+    ''' <summary>A browser page prints no list.</summary>
+    Public Overrides ReadOnly Property PrintActions As GALRIRIX.Common.UI.Base.Action()
+        Get
+            Return New GALRIRIX.Common.UI.Base.Action() {}
+        End Get
+    End Property
+
 #End Region
 
 

@@ -95,8 +95,15 @@ Public Class MailOutController
         Return New MailIn.DictionaryMeasureDialog(GARTAROState.ManProcId, mailId, CreditorClaims.GartaroState.CurrentUser2.Id, Nothing, False, False)
     End Function
 
+    ''' <summary>Deletes the letter; the postal registry it was in keeps the count of the letters left in it.</summary>
     Protected Overrides Sub DeleteRecord(ByVal mailId As Guid)
+        Dim letters = MailOutBO.GetById(mailId).MailOut
         MailOutBO.Delete(mailId)
+        If letters.Count = 0 OrElse letters(0).Ismail_registry_idNull() Then Return
+        Dim registries = MailRegistryBO.GetById(letters(0).manproc_id, letters(0).mail_registry_id)
+        If registries.MailRegistry.Count = 0 Then Return
+        registries.MailRegistry(0)("mail_count") = MailOutBO.GetMailByMailRegistryID(letters(0).manproc_id, letters(0).mail_registry_id).MailOut.Count
+        MailRegistryBO.Update(registries)
     End Sub
 
     Protected Overrides Sub DoPrint()
@@ -159,7 +166,7 @@ Public Class MailOutController
 
     ''' <summary>
     ''' Stores a new postal registry of the letters that are in none yet (their mail_registry_id names it), numbered
-    ''' on from the procedure's registries, sent today, with the envelope, payment and post office last chosen.
+    ''' on from the procedure's registries with a number none of them has, sent today, with the envelope, payment and post office last chosen.
     ''' Nothing when every letter is in a registry already.
     ''' </summary>
     Public Shared Function MakeMailRegistry(ByVal manProcId As Guid, ByVal letters As IEnumerable(Of MailOutDS.MailOutRow)) As MailRegistryDS.MailRegistryRow
@@ -169,7 +176,13 @@ Public Class MailOutController
         Dim registry = registries.MailRegistry.NewMailRegistryRow()
         registry.registry_id = Guid.NewGuid()
         registry.manproc_id = manProcId
-        registry.registry_number = (MailRegistryBO.GetByFilter(manProcId, String.Empty, Nothing).MailRegistry.Count + 1).ToString()
+        ' The count plus one, or the next number that no registry has (a registry deleted leaves its number's gap).
+        Dim numbers = MailRegistryBO.GetByFilter(manProcId, String.Empty, Nothing).MailRegistry.Select(Function(r) r("registry_number").ToString()).ToList()
+        Dim number = numbers.Count + 1
+        While numbers.Contains(number.ToString())
+            number += 1
+        End While
+        registry.registry_number = number.ToString()
         registry.registry_name = "Реестр писем"
         registry.send_date = Date.Today
         registry.notes = String.Empty

@@ -18,6 +18,13 @@ Public Class RequestHistoryWebController
         End Get
     End Property
 
+    ''' <summary>A browser page prints no list.</summary>
+    Public Overrides ReadOnly Property PrintActions As GALRIRIX.Common.UI.Base.Action()
+        Get
+            Return New GALRIRIX.Common.UI.Base.Action() {}
+        End Get
+    End Property
+
     Public Overrides Sub DoCommand(ByVal command As String)
         ' Disabled commands are ignored. The wait cursor is always restored, and exceptions are
         ' shown in an error box.

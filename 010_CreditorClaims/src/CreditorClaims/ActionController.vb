@@ -225,6 +225,13 @@ Public Class ActionController
         End Get
     End Property
 
+    ''' <summary>"Печать": the list of the selected actions (EnabledCommand enables it for a selection).</summary>
+    Public Overrides ReadOnly Property PrintActions() As Action()
+        Get
+            Return {ControllerBase2.PrintActionSet.Print}
+        End Get
+    End Property
+
     Public Readonly Property IsCanEditDelCurrAction() As Boolean
         Get
             ' Only a row that exists, is custom and is not done may be deleted.

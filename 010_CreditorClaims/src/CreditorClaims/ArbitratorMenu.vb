@@ -89,12 +89,17 @@ Public Class ArbitratorMenu
     Protected Overridable Sub InitView()
     End Sub
 
-    ''' <summary>Builds the toolbar from the toolbar actions of the section's controller.</summary>
+    ''' <summary>
+    ''' Builds the toolbar from the toolbar actions of the section's controller, then its print actions
+    ''' that the toolbar doesn't hold yet.
+    ''' </summary>
     Public Overridable Sub InitToolbar()
         Dim sectionController = TryCast(Controller, ControllerBase2)
         If sectionController Is Nothing Then Return
         ContentViewToolbar.Items.Clear()
-        ToolBarHelperGARTARO.SetUpToolBar(ContentViewToolbar, sectionController.ToolbarActions, Me, GetType(ArbitratorMenu))
+        Dim actions = sectionController.ToolbarActions
+        Dim prints = sectionController.PrintActions.Where(Function(p) Not actions.Any(Function(a) a.Command = p.Command))
+        ToolBarHelperGARTARO.SetUpToolBar(ContentViewToolbar, actions.Concat(prints).ToArray(), Me, GetType(ArbitratorMenu))
     End Sub
 
     Public Overridable Sub LoadData()

@@ -15,7 +15,7 @@ Public Class ControllerBase2
     Public NotInheritable Class PrintActionSet
         Public Shared ReadOnly Print As New GALRIRIX.Common.UI.Base.Action("Print", "Печать", "print.png")
         Public Shared ReadOnly PrintList As New GALRIRIX.Common.UI.Base.Action("PrintList", "Печать списка", "print.png")
-        Public Shared ReadOnly PrintRegistryCurrentAction As New GALRIRIX.Common.UI.Base.Action("PrintRegistryCurrentAction", "Печать реестра текущих платежей", "print.png")
+        Public Shared ReadOnly PrintRegistryCurrentAction As New GALRIRIX.Common.UI.Base.Action("PrintRegistryCurrent", "Печать реестра текущих платежей", "print.png")
         Public Shared ReadOnly ReportParams As New GALRIRIX.Common.UI.Base.Action("ReportParams", "Параметры отчёта", "print.png")
     End Class
 
@@ -95,7 +95,7 @@ Public Class ControllerBase2
                 ' A grid's state keeps its rows until cleared, so they are read again after a save.
                 If GARTAROState.GridContentView IsNot Nothing Then GARTAROState.GridContentView.ContentViewState.ClearDataSource()
                 If GARTAROState.ContentView IsNot Nothing Then GARTAROState.ContentView.RefreshView()
-            Case "Print", "PrintList", "PrintRegistryCurrentAction", "ReportParams"
+            Case "Print", "PrintList", "ReportParams"
                 DoPrint(command)
             Case Else
                 ' The navigation panel's filter items: "Filter.<name>", "SecondFilter.<name>".

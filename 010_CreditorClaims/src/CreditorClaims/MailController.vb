@@ -129,6 +129,13 @@ Public Class MailController
         End Get
     End Property
 
+    ''' <summary>"Печать": the journal of the selected records (EnabledCommand enables it for a selection).</summary>
+    Public Overrides ReadOnly Property PrintActions As Action()
+        Get
+            Return New Action() {ControllerBase2.PrintActionSet.Print}
+        End Get
+    End Property
+
     ''' <summary>
     ''' Empty here. Derived controllers supply the properties dialog, with isNew telling creation
     ''' from editing.

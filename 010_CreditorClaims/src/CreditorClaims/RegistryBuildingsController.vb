@@ -149,6 +149,11 @@ Namespace CreditorClaims
             End Get
         End Property
 
+        ''' <summary>The section's "Печать": the registry of the premises (as PrintRegistryBuildings).</summary>
+        Protected Overrides Sub DoPrint()
+            Me.PrintRegistryBuildings()
+        End Sub
+
         Private Sub PrintRegistryBuildings()
             ' In enterprise mode, printing requires the Create operation for the user's project
             ' group.

@@ -88,6 +88,12 @@ Public Class RegistryClaimController
         End Get
     End Property
 
+    Public Overrides ReadOnly Property PrintActions() As GALRIRIX.Common.UI.Base.Action()
+        Get
+            Return New GALRIRIX.Common.UI.Base.Action() {PrintActionSet.Print}
+        End Get
+    End Property
+
     ''' <summary>The section's print: the registry's document (ActionRegistry.PrintRegistry).</summary>
     Protected Overrides Sub DoPrint()
         ActionRegistry.PrintRegistry(GARTAROState.ManProcId)

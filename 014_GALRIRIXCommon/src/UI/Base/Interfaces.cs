@@ -45,18 +45,19 @@ namespace GALRIRIX.Common.UI.Base
 		ComboBox,
 		Separator,
 		Search,
-		ToolButton,
-		MenuButton,
-		MixButton,
-		CheckButton,
-		CombBox,
-		Text,
 		Radio,
 		Section,
 		SectionChange,
 		Login,
 		Undo,
 		None,
-		_MENU_
+		_MENU_,
+		// The sections' toolbar (ToolBarHelperGARTARO) reads under these names the kinds the actions are made with.
+		ToolButton = Default,
+		MenuButton = Menu,
+		MixButton = MixedTool,
+		CheckButton = Checked,
+		CombBox = ComboBox,
+		Text = TextBox
 	}
 }

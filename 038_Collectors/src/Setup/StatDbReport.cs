@@ -37,6 +37,9 @@ namespace Setup
 			var cmd = DBCommon.g_Connection.CreateCommand();
 			cmd.CommandText = sql;
 			// The reader is closed before the next query: a provider allows one open reader per connection.
+			// A table the schema doesn't hold (Creditor, FilterStorage) gives an empty line, and the
+			// counts after it go on.
+			try {
 			using (var rec = cmd.ExecuteReader()) {
 			// Only the first row is read; a query with no rows gives an empty string, which
 			// Execute writes as a blank line.
@@ -49,6 +52,7 @@ namespace Setup
 				ss.Add(rec[i].ToString());
 			return string.Join(" ", ss.ToArray());
 			}
+			} catch (System.Data.Common.DbException) { return string.Empty; }
 		}
 
 		/// <summary>
@@ -56,8 +60,9 @@ namespace Setup
 		/// </summary>
 		public override void Execute()
 		{
-			// Any failure, such as a table missing from this database, jumps to the catch and
-			// stops the remaining counts; lines written before it stay in the file.
+			// A failure other than a missing table (QueryRowText skips those), such as a closed
+			// connection, jumps to the catch and stops the remaining counts; lines written before
+			// it stay in the file.
 			try
 			{
 				// Overwrites StatDB.txt each run (append is false) and writes UTF-8 so the

@@ -89,7 +89,9 @@ Public Class AdminJobTests
     End Sub
 
     ' The database's creation (RunWizardDB): a database named that isn't on the server is made
-    ' there, empty, and the program connects to it.
+    ' there, filled with the schema shipped beside the program (sql/), and the program connects to
+    ' it; the manager the licence manager enters logs in. The same database of an older VERSION is
+    ' offered its update.
     <Fact>
     Public Sub DatabaseWizardCreatesTheDatabase()
         Dim scratch = "gartaro_wizard_" & Guid.NewGuid().ToString("N")
@@ -104,7 +106,16 @@ Public Class AdminJobTests
                       End Function)
             Assert.Equal(scratch, Settings.Instance.PGDBName)
             Assert.Equal(scratch, DB.g_Connection.Database)
-            Assert.Equal(DB.StatusDB.Old, GartaroState.GetStatusDB(True))
+            Assert.Equal(DB.StatusDB.Full, GartaroState.GetStatusDB(True))
+            Assert.Equal(DB.SchemaVersion.ToString(), SystemBO.GetSystemTableValue("VERSION", Nothing))
+            Dim managers As New ManagerDS()
+            managers.Manager.AddManagerRow(ManagerBO.NewManagerRow(managers))
+            managers.Manager(0).lastname = "Мастеров"
+            ManagerBO.Create(managers, Nothing)
+            Assert.Equal(DB.StatusDB.LackAuthentifications, GartaroState.StatusDB(True))
+            Assert.True(UserBO.IsValidLoginPassword("Мастеров", Util.ComputeHashValue(Settings.Instance.DefaultUserPassword)))
+            DataAccess.Execute("UPDATE SystemTable SET value = '6.300.3' WHERE name = 'VERSION'", Nothing)
+            Assert.True(_controller.EnabledCommand(AdminCommands.UpdatedDB))
         Finally
             _controller.ApplyDBSettings(New GALRIRIX.GARTARO.DBUpdate.Models.PostgreSQLSetting("localhost", 5432, "gartaro", "gartaro", "gartaro"))
             DataAccess.Execute("DROP DATABASE IF EXISTS " & scratch & " WITH (FORCE)", Nothing)

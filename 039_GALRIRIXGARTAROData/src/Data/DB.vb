@@ -96,7 +96,10 @@ Namespace GALRIRIX.GARTARO.Data
             LackAuthentifications
         End Enum
 
-        ''' <summary>Whether the database Settings names can be reached, and whether it holds the schema and a manager.</summary>
+        ''' <summary>The VERSION of the schema the program ships (sql/*.sql beside it): a database of an older one is offered its update.</summary>
+        Public ReadOnly SchemaVersion As New Version(6, 400, 3)
+
+        ''' <summary>Whether the database Settings names can be reached, whether it holds the schema of this VERSION, and a manager.</summary>
         Public Function GetStatusDB() As StatusDB
             Using conn As New NpgsqlConnection(DBCommon.GetConnectionString())
                 Try
@@ -110,8 +113,12 @@ Namespace GALRIRIX.GARTARO.Data
                 Catch ex As Exception
                     Return StatusDB.ErrorOpen
                 End Try
-                Using cmd As New NpgsqlCommand("SELECT to_regclass('manager') IS NOT NULL", conn)
+                Using cmd As New NpgsqlCommand("SELECT to_regclass('manager') IS NOT NULL AND to_regclass('systemtable') IS NOT NULL", conn)
                     If Not CBool(cmd.ExecuteScalar()) Then Return StatusDB.Old
+                End Using
+                Using cmd As New NpgsqlCommand("SELECT value FROM SystemTable WHERE name = 'VERSION'", conn)
+                    Dim found As Version = Nothing
+                    If Not Version.TryParse(TryCast(cmd.ExecuteScalar(), String), found) OrElse found < SchemaVersion Then Return StatusDB.Old
                 End Using
                 Using cmd As New NpgsqlCommand("SELECT count(*) FROM Manager", conn)
                     If CLng(cmd.ExecuteScalar()) = 0 Then Return StatusDB.EmptyMaganer

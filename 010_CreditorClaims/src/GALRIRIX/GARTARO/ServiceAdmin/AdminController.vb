@@ -224,7 +224,8 @@ Public Class AdminController
         DoOpenFormDbSettings(True)
     End Sub
 
-    ''' <summary>Makes the (empty) database on the server, through the server's own "postgres" database.</summary>
+    ''' <summary>Makes the database on the server, through the server's own "postgres" database, and
+    ''' fills it with the schema shipped beside the program (sql/*.sql, in name order).</summary>
     Private Shared Sub CreateDatabase(ByVal setting As PostgreSQLSetting)
         Using conn = DB.GetPostgresqlConnection(setting.Server, setting.Port, "postgres", setting.Username, setting.Password, setting.SSL)
             conn.Open()
@@ -232,6 +233,15 @@ Public Class AdminController
                 cmd.CommandText = "CREATE DATABASE " & New Npgsql.NpgsqlCommandBuilder().QuoteIdentifier(setting.Database)
                 cmd.ExecuteNonQuery()
             End Using
+        End Using
+        Using conn = DB.GetPostgresqlConnection(setting.Server, setting.Port, setting.Database, setting.Username, setting.Password, setting.SSL)
+            conn.Open()
+            For Each script In IO.Directory.GetFiles(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "sql"), "*.sql").OrderBy(Function(f) IO.Path.GetFileName(f), StringComparer.Ordinal)
+                Using cmd = conn.CreateCommand()
+                    cmd.CommandText = IO.File.ReadAllText(script)
+                    cmd.ExecuteNonQuery()
+                End Using
+            Next
         End Using
     End Sub
 

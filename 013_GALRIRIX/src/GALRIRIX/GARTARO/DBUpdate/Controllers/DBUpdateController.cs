@@ -470,7 +470,7 @@ namespace GALRIRIX.GARTARO.DBUpdate.Controllers
         /// Получить последнюю версию базы
         /// </summary>
         /// <returns>Версия базы, до которой нужно обновиться</returns>
-        public static GARTAROVersion GetLastDBVersion() => new GARTAROVersion("6.400.3");
+        public static GARTAROVersion GetLastDBVersion() => new GARTAROVersion(DB.SchemaVersion.ToString());
 
         #endregion
 

@@ -1,6 +1,6 @@
 <?xml version="1.0" encoding="utf-8"?>
 <!-- The manager's report of a procedure kind (documents 50, 461, 435, 436; the report preview's letters
-     take their names): the debtor, the date and the outgoing number. -->
+     take their names; 76, the external manager's report the meeting page offers): the debtor, the date and the outgoing number. -->
 <xsl:stylesheet version="1.0" xmlns:xsl="http://www.w3.org/1999/XSL/Transform">
   <xsl:output method="html" encoding="utf-8"/>
   <xsl:template match="/parameters">

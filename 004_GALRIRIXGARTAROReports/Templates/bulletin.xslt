@@ -1,6 +1,6 @@
 <?xml version="1.0" encoding="utf-8"?>
-<!-- A bulletin of one agenda item for one creditor (the bulletins of the meeting's package 209 and
-     the bulletin kinds DBCommon.BulletinName names): GenerationBO.GenerateParamsForBulletins fills
+<!-- A bulletin of one agenda item for one creditor (the bulletins of the meeting's package 209,
+     the bulletin kinds DBCommon.BulletinName names and 421, the one the meeting page offers): GenerationBO.GenerateParamsForBulletins fills
      the creditor and the agenda item. -->
 <xsl:stylesheet version="1.0" xmlns:xsl="http://www.w3.org/1999/XSL/Transform">
   <xsl:output method="html" encoding="utf-8"/>

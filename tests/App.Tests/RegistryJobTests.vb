@@ -228,4 +228,58 @@ Public Class RegistryJobTests
         Assert.Equal(0, CInt(DataAccess.ExecuteScalar("SELECT type FROM Assembly WHERE assembly_id = @p0", Nothing, id)))
     End Sub
 
+    ' "Печать реестра" of the premises' registry (its handler reaches the main window's WPF type under
+    ' Mono: the test goes on from its parameters' dialog accepted with today's date): the registry of
+    ' claims for the transfer of premises (its form shipped among ReportLib's documents) is written
+    ' with the building, its creditor and claim, less its footer.
+    <Fact>
+    Public Sub BuildingRegistryIsPrinted()
+        ChooseProcedure(True)
+        Using card As New ConstructionObjectForm(_state.ManProcId, Guid.Empty)
+            card.Show()
+            card.Controls.OfType(Of TextBox)().First().Text = "Дом 3"
+            CType(card.AcceptButton, Button).PerformClick()
+        End Using
+        RegisterClaim("Дольщиков Д. Д.", 100, 0, 2500D, BuildingBO.GetByManProc(_state.ManProcId).Building.Single().building_id)
+        GALRIRIX.ReportLib.Config.TheInstance.TplDir = Path.Combine(Settings.Instance.AXsltTemplateRoot, "ngeneration")
+        GALRIRIX.ReportLib.Config.TheInstance.TmpDir = Settings.Instance.TempFolder
+        GALRIRIX.ReportLib.DocumentFactory.TheInstance.Reset()
+        GALRIRIX.ReportLib.DocumentFactory.TheInstance.LoadDocumentMetainfo()
+        Dim file = Path.Combine(Settings.Instance.TempFolder, GALRIRIX.GARTARO.Reports.Documents.RegistryBuildingsFileNameNoExt & "_" & Path.GetRandomFileName() & ".doc")
+        Try
+            GALRIRIX.GARTARO.Reports.Documents.TheInstance.GenerateRegistryBuilding(New GALRIRIX.GARTARO.Reports.RegistryBuildingsContext(_state.ManProcId, Date.Today, False, String.Empty), file)
+        Finally
+            GALRIRIX.ReportLib.DocumentFactory.TheInstance.Reset()
+        End Try
+        Dim content = Net.WebUtility.HtmlDecode(IO.File.ReadAllText(file))
+        For Each expected In {"Реестр требований о передаче жилых помещений", "Дом 3", "Дольщиков Д. Д.", "Квартира 12", "Реестродержатель: Петров Иван Ильич"}
+            Assert.Contains(expected, content)
+        Next
+        Assert.DoesNotContain("<table><tr><td>Реестр требований", content)
+    End Sub
+
+    ' "Шаблон импорта" of the premises' registry opens the template shipped in the program's Docs
+    ' folder (no "missing file" warning); its header and column-number rows are the ones the import
+    ' skips, and a row typed under its columns is read into the fields they name.
+    <Fact>
+    Public Sub BuildingImportTemplateOpens()
+        Dim controller = Joined(Of RegistryCreditorBuildingsController)(ChooseProcedure(True))
+        Dim warnings As New List(Of String)
+        ProcedureJobTests.ClosingWindows(Sub() controller.DoCommand(CommandNames2.OpenTemplateCommand), Sub(f) warnings.Add(AdminJobTests.Shown(f)))
+        Assert.DoesNotContain(warnings, Function(w) w.Contains("Отсутствует файл"))
+        Dim book = New Global.Excel.ApplicationClass().Workbooks.Open(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Docs", "BuildingImportFromClipboard.xls"))
+        Dim cells = book.Worksheets(1).UsedRange.Cast(Of Global.Excel.Range)().Select(Function(cell) CStr(cell.Text)).ToList()
+        Assert.Equal(78, cells.Count)
+        Assert.Null(App.ClipboardParsing.ClipboardImportInfo.Parse(String.Join(vbTab, cells.Take(39)), True))
+        Assert.Null(App.ClipboardParsing.ClipboardImportInfo.Parse(String.Join(vbTab, cells.Skip(39)), True))
+        Dim typed = cells.Take(39).Select(Function(column) "").ToArray()
+        typed(Array.IndexOf(cells.ToArray(), "Кредитор (ФИО)")) = "Дольщиков Д. Д."
+        typed(Array.IndexOf(cells.ToArray(), "Наименование объекта строительства")) = "ЖК Заря"
+        typed(Array.IndexOf(cells.ToArray(), "Номер дома")) = "5"
+        typed(Array.IndexOf(cells.ToArray(), "Сумма требования")) = "1500"
+        typed(0) = "1"
+        Dim row = App.ClipboardParsing.ClipboardImportInfo.Parse(String.Join(vbTab, typed), True)
+        Assert.Equal({"Дольщиков Д. Д.", "ЖК Заря № 5", "1500"}, {row.CreditorName, row.BuildingName, row.ClaimSum.ToString()})
+    End Sub
+
 End Class

@@ -246,6 +246,7 @@ Module StartupModule
             ReportLib.DocumentFactory.TheInstance.LoadDocumentMetainfo()
             Documents.TheInstance.Init()
             GALRIRIX.PostRegisters.Documents.TheInstance.Init()
+            GALRIRIX.PostRegisters.ReportRtfTemplates.CustomPath(Settings.Instance.AXsltTemplateRoot, Settings.Instance.TempFolder)
             ReportInitializer.CheckReportTemplates()
         Catch err As Exception
             Alert.Warning(Nothing, "Ошибка при инициализации генератора документов:" & vbCrLf & err.Message)

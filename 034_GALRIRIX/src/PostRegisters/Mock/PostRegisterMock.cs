@@ -37,6 +37,9 @@ namespace GALRIRIX.PostRegisters.Mock
 
 		#region IPostRegister Members
 
+		// The register's own names for its templates (ReportRtfTemplates.DataFile's keys): RegisterNumber,
+		// DatePrinted, From, Mail (its letters) and NamePostOffice.
+		[Property("RegisterNumber", "", "")]
 		public string Number {get { return m_Number; } set { m_Number = value; } }
 		
 		public bool CanChangeNumber {get { return m_CanChangeNumber; }}
@@ -53,6 +56,7 @@ namespace GALRIRIX.PostRegisters.Mock
 		
 		public bool IsPrinted {get { return m_IsPrinted; } set { m_IsPrinted = value; }}
 		
+		[Property("DatePrinted", "", "")]
 		public DateTime DatePrinted {get { return m_DatePrinted; } set { m_DatePrinted = value; }}
 		
 		public bool CanBeSent {get { return m_CanBeSent; }}
@@ -114,10 +118,13 @@ namespace GALRIRIX.PostRegisters.Mock
         public ArrayList m_Items = new ArrayList();
         public ArrayList m_DeletedItems = new ArrayList();
 
+        [Property("From", "", "")]
         public IObjectOfPostalCommunication From { get { return this; } }
 
+        [Property("Mail", "", "")]
         public IList Items { get { return m_Items; } }
 
+        [Property("NamePostOffice", "", "")]
         public string NamePostOffice { get { return m_NamePostOffice; } set { m_NamePostOffice = value; } }
 
 		#endregion

@@ -258,4 +258,34 @@ Public Class AdminJobTests
         Assert.Contains("Сервер лицензий отклонил запрос", seen(0))
     End Sub
 
+    ' The data move ("Перенос данных", MoveData) into a folder inside the old one: every file is at
+    ' the new place, the copied ones are gone from the old place, and a file it didn't copy (one
+    ' already in the new folder) stays.
+    <Fact>
+    Public Sub DataMoveIntoInnerFolderKeepsEveryFile()
+        Dim root = Settings.Instance.AFMRoot
+        Dim old = IO.Path.Combine(IO.Path.GetTempPath(), "gartaro-move-" & Guid.NewGuid().ToString("N"))
+        Dim moved = IO.Path.Combine(old, "Новая папка")
+        IO.Directory.CreateDirectory(IO.Path.Combine(old, "Документы"))
+        IO.Directory.CreateDirectory(moved)
+        IO.File.WriteAllText(IO.Path.Combine(old, "a.txt"), "a")
+        IO.File.WriteAllText(IO.Path.Combine(old, "Документы", "b.txt"), "b")
+        IO.File.WriteAllText(IO.Path.Combine(moved, "c.txt"), "c")
+        Try
+            Settings.Instance.SetFMRoot(old)
+            _controller.MoveData(moved)
+            Assert.Equal(moved, Settings.Instance.AFMRoot)
+            Assert.Equal("a", IO.File.ReadAllText(IO.Path.Combine(moved, "a.txt")))
+            Assert.Equal("b", IO.File.ReadAllText(IO.Path.Combine(moved, "Документы", "b.txt")))
+            Assert.Equal("c", IO.File.ReadAllText(IO.Path.Combine(moved, "c.txt")))
+            Assert.False(IO.File.Exists(IO.Path.Combine(old, "a.txt")))
+            Assert.False(IO.File.Exists(IO.Path.Combine(old, "Документы", "b.txt")))
+        Finally
+            Settings.Instance.SetFMRoot(root)
+            Settings.Instance.Save()
+            AdminState.IsMoveData = False
+            IO.Directory.Delete(old, True)
+        End Try
+    End Sub
+
 End Class

@@ -253,12 +253,18 @@ Public Class AdminController
         Dim source = Settings.Instance.AFMRoot
         Try
             If IO.Directory.Exists(source) Then
+                ' Only the files copied leave the old place; where the new folder is inside the old one, the files already in it stay.
+                Dim oldRoot = IO.Path.GetFullPath(source).TrimEnd(IO.Path.DirectorySeparatorChar) & IO.Path.DirectorySeparatorChar
+                Dim newRoot = IO.Path.GetFullPath(folder).TrimEnd(IO.Path.DirectorySeparatorChar) & IO.Path.DirectorySeparatorChar
+                Dim copied As New List(Of String)
                 For Each path In IO.Directory.GetFiles(source, "*", IO.SearchOption.AllDirectories)
+                    If newRoot.StartsWith(oldRoot, StringComparison.Ordinal) AndAlso IO.Path.GetFullPath(path).StartsWith(newRoot, StringComparison.Ordinal) Then Continue For
                     Dim target = IO.Path.Combine(folder, path.Substring(source.Length).TrimStart(IO.Path.DirectorySeparatorChar, IO.Path.AltDirectorySeparatorChar))
                     IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(target))
                     IO.File.Copy(path, target, True)
+                    copied.Add(path)
                 Next
-                IO.Directory.Delete(source, True)
+                copied.ForEach(AddressOf IO.File.Delete)
             End If
             Settings.Instance.SetFMRoot(folder)
             Settings.Instance.Save()

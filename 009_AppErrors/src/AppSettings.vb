@@ -52,7 +52,7 @@ Public Class AppSettings
 
     Public Shared ReadOnly Property SettingsFileName() As String
         Get
-            Return System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "EvvoTo\GARTARO\settings.config")
+            Return System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "EvvoTo", "GARTARO", "settings.config")
         End Get
     End Property
 
@@ -138,8 +138,8 @@ Public Class AppSettings
         End If
         Dim appver As String = Application.ProductVersion
         Version = Left(appver, appver.LastIndexOf("."c))
+        Dim x As New Xml.XmlDocument
         Try
-            Dim x As New Xml.XmlDocument
             x.Load(SettingsFileName)
             Dim dbpath As Xml.XmlNode = x.DocumentElement.SelectSingleNode("DBPATH")
             If dbpath IsNot Nothing AndAlso Not String.IsNullOrEmpty(dbpath.InnerText.Trim()) Then
@@ -153,12 +153,19 @@ Public Class AppSettings
         Log.InfoFormat("Database Path: {0}", SDataBasePath)
         stringBuilder = New Text.StringBuilder
         With stringBuilder
-            ' The settlements tables live in the local PostgreSQL database (sql/settlements.sql).
-            .Append("Host=localhost;Port=5432;")
-            .Append("Database=gartaro;")
-            .Append("Username=gartaro;Password=gartaro;")
+            ' The settlements tables live in the program's PostgreSQL database (sql/settlements.sql), as its settings name it.
+            .Append("Host=").Append(SettingValue(x, "PGDBServer", "localhost")).Append(";Port=").Append(SettingValue(x, "PGDBPort", "5432")).Append(";")
+            .Append("Database=").Append(SettingValue(x, "PGDBName", "gartaro")).Append(";")
+            .Append("Username=").Append(SettingValue(x, "PGDBUser", "gartaro")).Append(";Password=").Append(SettingValue(x, "PGDBPassword", "gartaro")).Append(";")
         End With
         ConnectionString = stringBuilder.ToString
     End Sub
+
+    ' A value of the program's settings file (an element under its root), else the default.
+    Private Shared Function SettingValue(ByVal x As Xml.XmlDocument, ByVal name As String, ByVal defaultValue As String) As String
+        Dim node As Xml.XmlNode = If(x.DocumentElement Is Nothing, Nothing, x.DocumentElement.SelectSingleNode(name))
+        If node Is Nothing OrElse String.IsNullOrEmpty(node.InnerText.Trim()) Then Return defaultValue
+        Return node.InnerText.Trim()
+    End Function
 
 End Class

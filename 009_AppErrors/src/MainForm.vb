@@ -182,7 +182,7 @@ Public Class MainForm
 
                 ' Если мы ничего не выделили, но у нас есть активная строка,
                 ' то значит у нас была выделена только 1 запись.
-                If SelectedRows = 0 AndAlso ctlGrid.CurrentRowIndex >= 0 Then
+                If SelectedRows = 0 AndAlso ctlGrid.CurrentRowIndex >= 0 AndAlso LastItem >= 0 Then
                     SelectedRows = 1
                 End If
 
@@ -190,7 +190,8 @@ Public Class MainForm
                 m_SelectedRowsCount = SelectedRows
 
                 ' Если у нас есть выделенная строка, то сохраняем её ID.
-                If ctlGrid.CurrentRowIndex >= 0 Then
+                ' Mono's DataGrid keeps CurrentRowIndex 0 for an empty list (.NET's is -1).
+                If ctlGrid.CurrentRowIndex >= 0 AndAlso LastItem >= 0 Then
                     ' Assumes the bound items are DataRowView rows with an "ID" column that
                     ' converts to Long.
                     Dim CurrentRow As DataRowView = CType(.Current, DataRowView)

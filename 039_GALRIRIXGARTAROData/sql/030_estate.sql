@@ -365,14 +365,23 @@ VALUES ('d1b7c9a0-3f4e-4c1a-9a57-000000000001', 'Паспорт граждани
 
 -- The system groups of the estate that the imports file their objects under (DBCommon.SystemItemGroups,
 -- id = GetGuid(n)): the 1C import's accounts (FormMassaImport1C) and the Excel import's objects,
--- VAT and cash (MassaObject, MassaNDS, MassaCash).
+-- VAT and cash (MassaObject, MassaNDS, MassaCash). kind is the asset type (DBCommon.AssetsType: 2
+-- non-current, 1 current) that the group properties dialog offers parents by; group_type is what
+-- ItemEditForm enters an item by (0 an object with prices, 5 a sum, 6 cash desk or bank account).
 INSERT INTO ItemGroup (group_id, name, showall, iscustom, group_type, kind, report_order_by, is_personal_property_group) VALUES
-    ('00000038-0000-0000-0000-000000000000', 'Основные средства', true, false, 0, 0, 1, false),
-    ('0000003d-0000-0000-0000-000000000000', 'Материалы', true, false, 0, 0, 2, false),
-    ('0000003c-0000-0000-0000-000000000000', 'Незавершенное производство', true, false, 0, 0, 3, false),
-    ('00000039-0000-0000-0000-000000000000', 'Денежные средства', true, false, 0, 0, 4, false),
-    ('0000003a-0000-0000-0000-000000000000', 'НДС по приобретенным ценностям', true, false, 0, 0, 5, false),
-    ('0000001a-0000-0000-0000-000000000000', 'Объекты имущества', true, false, 0, 0, 6, false),
-    ('00000019-0000-0000-0000-000000000000', 'Налог на добавленную стоимость', true, false, 0, 0, 7, false),
-    ('00000018-0000-0000-0000-000000000000', 'Денежные средства в кассе и на счетах', true, false, 0, 0, 8, false)
+    ('00000038-0000-0000-0000-000000000000', 'Основные средства', true, false, 0, 2, 1, false),
+    ('0000003d-0000-0000-0000-000000000000', 'Материалы', true, false, 0, 1, 2, false),
+    ('0000003c-0000-0000-0000-000000000000', 'Незавершенное производство', true, false, 0, 1, 3, false),
+    ('00000039-0000-0000-0000-000000000000', 'Денежные средства', true, false, 5, 1, 4, false),
+    ('0000003a-0000-0000-0000-000000000000', 'НДС по приобретенным ценностям', true, false, 5, 1, 5, false),
+    ('0000001a-0000-0000-0000-000000000000', 'Объекты имущества', true, false, 0, 2, 6, false),
+    ('00000019-0000-0000-0000-000000000000', 'Налог на добавленную стоимость', true, false, 5, 1, 7, false),
+    ('00000018-0000-0000-0000-000000000000', 'Денежные средства в кассе и на счетах', true, false, 6, 1, 8, false)
 ON CONFLICT DO NOTHING;
+-- The same for the system groups an earlier seed stored with kind and group_type 0.
+UPDATE ItemGroup SET kind = v.kind, group_type = v.group_type
+FROM (VALUES ('00000038-0000-0000-0000-000000000000'::uuid, 2, 0), ('0000003d-0000-0000-0000-000000000000'::uuid, 1, 0),
+             ('0000003c-0000-0000-0000-000000000000'::uuid, 1, 0), ('00000039-0000-0000-0000-000000000000'::uuid, 1, 5),
+             ('0000003a-0000-0000-0000-000000000000'::uuid, 1, 5), ('0000001a-0000-0000-0000-000000000000'::uuid, 2, 0),
+             ('00000019-0000-0000-0000-000000000000'::uuid, 1, 5), ('00000018-0000-0000-0000-000000000000'::uuid, 1, 6)) AS v (group_id, kind, group_type)
+WHERE ItemGroup.group_id = v.group_id AND ItemGroup.kind = 0 AND ItemGroup.group_type = 0;

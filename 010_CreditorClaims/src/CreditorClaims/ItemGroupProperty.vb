@@ -88,8 +88,9 @@ Partial Public Class ItemGroupPropertiesForm
                 Exit For
             End If
         Next
-        ' Must follow the type selection, because FilterAssetGroups clears the parent selection.
-        Me.ComboBoxAssetGroup.SelectedValue = newItemGroup.parent_group_id
+        ' Must follow the type selection, because FilterAssetGroups clears the parent selection. A
+        ' group with no parent yet (each one the lookups make) leaves it empty.
+        If Not newItemGroup.Isparent_group_idNull() Then Me.ComboBoxAssetGroup.SelectedValue = newItemGroup.parent_group_id
 
     End Sub
 

@@ -38,7 +38,8 @@ Public Class FinanalizDialog
         _rate.Name = "txtRate"
         Dim row = _data.Finanaliz(0)
         _name.Text = If(row.IsnameNull(), "", row.name)
-        _rate.Text = If(row.Isrefinancing_rateNull(), "", row.refinancing_rate.ToString())
+        ' The rate is typed in percent and stored as a fraction (0.075 for 7.5), as VUGenerator reads it.
+        _rate.Text = If(row.Isrefinancing_rateNull(), "", Math.Round(100 * row.refinancing_rate, 4).ToString())
         Dim period As String = If(row.Isdate_startNull(), "", row.date_start.ToShortDateString()) & " – " & If(row.Isdate_finishNull(), "", row.date_finish.ToShortDateString())
         Text = "Финансовый анализ"
         Dim layout As New TableLayoutPanel With {.ColumnCount = 2, .AutoSize = True, .Dock = DockStyle.Fill, .Padding = New Padding(8)}
@@ -64,7 +65,7 @@ Public Class FinanalizDialog
         Try
             Dim row = _data.Finanaliz(0)
             row.name = _name.Text.Trim()
-            If _rate.Text.Trim() <> "" Then row.refinancing_rate = rate
+            If _rate.Text.Trim() <> "" Then row.refinancing_rate = rate / 100
             If row.IsauthorNull() AndAlso _authorId <> Guid.Empty Then row.author = _authorId
             If _isNew Then
                 If _finish.Value.Date < _start.Value.Date Then Return

@@ -108,7 +108,7 @@ Public Class AssetsTotals
         For Each grp As ItemGroupDS.ItemGroupRow In groups.ItemGroup
             Dim grpParent As Guid? = If(grp.Isparent_group_idNull, Nothing, CType(grp.parent_group_id, Guid?))
             If Not Nullable.Equals(grpParent, parentId) Then Continue For
-            Dim total As New AssetsTotals(grp.group_id, grp.name, CType(DBCommon.IntDBValue(grp, "group_type", DBCommon.AssetsType.Null), DBCommon.AssetsType), DBCommon.AssetsTag.Все)
+            Dim total As New AssetsTotals(grp.group_id, grp.name, CType(DBCommon.IntDBValue(grp, "kind", DBCommon.AssetsType.Null), DBCommon.AssetsType), DBCommon.AssetsTag.Все)
             Dim items As New ItemListDS()
             For Each row As ItemListDS.ItemListRow In ds.ItemList
                 If DBCommon.GuidDBValue(row, "group_id") = grp.group_id Then items.ItemList.ImportRow(row)

@@ -31,7 +31,7 @@ Public Class CardJobTests
 
     ' What the login leaves for the cards: the licence (its id is the services' token), its debtor
     ' limit (none here) and the Russian system's culture the masks and pickers read.
-    Private Shared Sub AsLoggedIn(ByVal work As System.Action, Optional ByVal maxDebtors As Integer = 0)
+    Friend Shared Sub AsLoggedIn(ByVal work As System.Action, Optional ByVal maxDebtors As Integer = 0)
         Dim saved = StartupModule.PendingConfig
         Dim culture = Threading.Thread.CurrentThread.CurrentCulture
         LicenseService.License = New GARTARO.ServerLicense.Models.license_unpacked()
@@ -48,9 +48,13 @@ Public Class CardJobTests
 
     ' The typed-in procedure (ProcedureRegistrar's ProcedureCreateForm, then its SaveProcedure).
     Private Function RegisterTyped(ByVal debtorName As String, ByVal address As String, ByVal court As String, Optional ByVal procedureId As Guid = Nothing) As CourtProcedureInfo
+        Return RegisterTyped(_managerId, _userId, If(procedureId = Guid.Empty, _procedureId, procedureId), debtorName, address, court)
+    End Function
+
+    ' The same for the manager, user and procedure type of any test.
+    Friend Shared Function RegisterTyped(ByVal managerId As Guid, ByVal userId As Guid, ByVal procedureId As Guid, ByVal debtorName As String, ByVal address As String, ByVal court As String) As CourtProcedureInfo
         Dim info As New CourtProcedureInfo()
-        If procedureId = Guid.Empty Then procedureId = _procedureId
-        Using form As New ProcedureCreateForm(info, _managerId, True, True)
+        Using form As New ProcedureCreateForm(info, managerId, True, True)
             form.Show()
             form.cmbProcedureType.SelectedItem = form.cmbProcedureType.Items.Cast(Of ProcedureDS.ProcedureRow)().Single(Function(p) p.procedure_id = procedureId)
             form.txtShortName.Text = debtorName
@@ -62,7 +66,7 @@ Public Class CardJobTests
             Assert.Equal(GARTARO.Domain.FormStep.RegisterProcedure, form.NextAction)
             info = form.CourtProcInfo
         End Using
-        Call New ProcedureRegistrar(_managerId, _userId).SaveProcedure(info)
+        Call New ProcedureRegistrar(managerId, userId).SaveProcedure(info)
         Return info
     End Function
 

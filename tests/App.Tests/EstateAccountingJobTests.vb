@@ -29,7 +29,7 @@ Public Class EstateAccountingJobTests
     End Sub
 
     ' The program's controller as the sections' states reach it (GARTAROBaseController.Instance).
-    Private Class ProgramView
+    Friend Class ProgramView
         Inherits GALRIRIX.GARTARO.UIBase.GARTAROBaseController
 
         Public Sub New(ByVal view As GALRIRIX.Common.UI.Base.IView)

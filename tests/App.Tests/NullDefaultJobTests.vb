@@ -38,44 +38,15 @@ Public Class NullDefaultJobTests
 
     ' A procedure typed in (ProcedureRegistrar's ProcedureCreateForm, then its SaveProcedure).
     Private Function Register(ByVal debtorName As String, Optional ByVal procedureId As Guid = Nothing) As CourtProcedureInfo
-        Dim info As New CourtProcedureInfo()
-        If procedureId = Guid.Empty Then procedureId = _procedureId
-        Using form As New ProcedureCreateForm(info, _managerId, True, True)
-            form.Show()
-            form.cmbProcedureType.SelectedItem = form.cmbProcedureType.Items.Cast(Of ProcedureDS.ProcedureRow)().Single(Function(p) p.procedure_id = procedureId)
-            form.txtShortName.Text = debtorName
-            form.txtCaseNumber.Text = "А66-" & _mark & "/2024"
-            form.txtOrderDate.Text = "01.03.2024"
-            form.txtCourt.Text = "Арбитражный суд " & _mark
-            form.btnRegister.PerformClick()
-            info = form.CourtProcInfo
-        End Using
-        Call New ProcedureRegistrar(_managerId, _userId).SaveProcedure(info)
-        Return info
+        Return CardJobTests.RegisterTyped(_managerId, _userId, If(procedureId = Guid.Empty, _procedureId, procedureId), debtorName, "", "Арбитражный суд " & _mark)
     End Function
-
-    ' What the login leaves for the cards: the licence and the Russian culture.
-    Private Shared Sub AsLoggedIn(ByVal work As System.Action)
-        Dim saved = StartupModule.PendingConfig
-        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
-        LicenseService.License = New GARTARO.ServerLicense.Models.license_unpacked()
-        StartupModule.PendingConfig = New LicenseInfo("Пустов", "Ильич", "Павел", "", Date.Today.AddYears(1), True, 0, Date.Today.AddYears(1), "", "")
-        Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.GetCultureInfo("ru-RU")
-        Try
-            work()
-        Finally
-            LicenseService.License = Nothing
-            StartupModule.PendingConfig = saved
-            Threading.Thread.CurrentThread.CurrentCulture = culture
-        End Try
-    End Sub
 
     ' The debtor's card opened for the procedure and saved with OK; what else it showed (an error) is returned.
     Private Shared Function SaveDebtorCard(ByVal manProcId As Guid, ByVal fill As Action(Of DebtorPropertiesForm)) As List(Of String)
         Dim messages As New List(Of String)
         Dim errors As EventHandler = Sub(o, e) messages.Add(CType(e, Alert.ErrorEventArgs).Exception.ToString())
         AddHandler Alert.SendError, errors
-        AsLoggedIn(Sub()
+        CardJobTests.AsLoggedIn(Sub()
                        Using card As New DebtorPropertiesForm(manProcId)
                            ProcedureJobTests.ClosingWindows(Sub()
                                                                 card.Show()
@@ -122,27 +93,10 @@ Public Class NullDefaultJobTests
         Return contactId
     End Function
 
-    ' The main window as the section controllers see it, its state on the procedure.
-    Private Class MainView
-        Implements GALRIRIX.Common.UI.Base.IView
-        Public Property Controller As GALRIRIX.Common.UI.Base.IController Implements GALRIRIX.Common.UI.Base.IView.Controller
-        Public Property State As GALRIRIX.Common.UI.Base.IState Implements GALRIRIX.Common.UI.Base.IView.State
-    End Class
-
-    ' The program's controller as the sections' states reach it (GARTAROBaseController.Instance).
-    Private Class ProgramView
-        Inherits GALRIRIX.GARTARO.UIBase.GARTAROBaseController
-
-        Public Sub New(ByVal view As GALRIRIX.Common.UI.Base.IView)
-            MyBase.New(view)
-            m_Inst = Me
-        End Sub
-    End Class
-
     ' The meetings' section of the procedure as the main window opens it (RegistryJobTests.Joined:
     ' MainMenuController's constructor can't run under Mono).
     Private Function MeetingsSection(ByVal info As CourtProcedureInfo) As AssemblyController
-        Dim view As New MainView()
+        Dim view As New RegistryJobTests.MainView()
         Dim state As New GartaroState(view) With {.ProcedureID = _procedureId, .DebtorID = info.Debtor.Id}
         GartaroState.Manager_ID = _managerId
         Dim controller = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(AssemblyController)), AssemblyController)
@@ -164,7 +118,7 @@ Public Class NullDefaultJobTests
     Public Sub EfrsbMessageOpensForFieldsLeftEmpty()
         Dim info = Register("ООО Эфир " & _mark, DBCommon.GetGuid(DBCommon.ManagerProcedureType.Bankruptcy))
         Assert.Empty(SaveDebtorCard(info.ManProcId, Sub(card) card.txtINN.Text = "6901000007"))
-        AsLoggedIn(Sub()
+        CardJobTests.AsLoggedIn(Sub()
                        Using card As New ManagerEditForm(_managerId, False)
                            AddHandler card.Shown, Sub() card.btnOk.PerformClick()
                            ProcedureJobTests.ClosingWindows(Sub() card.ShowDialog(), Sub(f) If f IsNot card Then f.Close())
@@ -293,7 +247,7 @@ Public Class NullDefaultJobTests
         Dim view As New GALRIRIX.Common.UI.Base.BaseView()
         view.State = New GartaroState(view) With {.ProcedureID = _procedureId, .DebtorID = info.Debtor.Id}
         GartaroState.Manager_ID = _managerId
-        Dim program As New ProgramView(view)
+        Dim program As New EstateAccountingJobTests.ProgramView(view)
         Dim balance = New AccountSummaryView(New GALRIRIX.Common.UI.Base.BaseView()).BalanceDataSource
         Assert.Equal({700D, 700D}, balance.Select(Function(b) b.DebtorBalanceValue))
     End Sub

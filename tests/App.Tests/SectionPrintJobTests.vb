@@ -32,18 +32,7 @@ Public Class SectionPrintJobTests
         DataAccess.Execute("INSERT INTO ActionList (action_id, procedure_id, name, priority) VALUES (@p0, @p1, @p2, 1)", Nothing, Guid.NewGuid(), _procedureId, "Опубликовать сообщение " & _mark)
         GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = _userId}
         If GAppContext.Instance.MainForm Is Nothing Then GAppContext.Instance.MainForm = New Form()
-        Dim info As New CourtProcedureInfo()
-        Using form As New ProcedureCreateForm(info, _managerId, True, True)
-            form.Show()
-            form.cmbProcedureType.SelectedItem = form.cmbProcedureType.Items.Cast(Of ProcedureDS.ProcedureRow)().Single(Function(p) p.procedure_id = _procedureId)
-            form.txtShortName.Text = "ООО Печать " & _mark
-            form.txtCaseNumber.Text = "А66-7/2024"
-            form.txtOrderDate.Text = "01.03.2024"
-            form.txtCourt.Text = "Арбитражный суд " & _mark
-            form.btnRegister.PerformClick()
-            info = form.CourtProcInfo
-        End Using
-        Call New ProcedureRegistrar(_managerId, _userId).SaveProcedure(info)
+        Dim info = CardJobTests.RegisterTyped(_managerId, _userId, _procedureId, "ООО Печать " & _mark, "", "Арбитражный суд " & _mark)
         _manProcId = info.ManProcId
         _state = New GartaroState(_view) With {.ProcedureID = _procedureId, .DebtorID = info.Debtor.Id}
         GartaroState.Manager_ID = _managerId

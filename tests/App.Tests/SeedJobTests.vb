@@ -49,17 +49,7 @@ Public Class SeedJobTests
     <Fact>
     Public Sub RegisteredProcedureGetsTheStandardActions()
         Dim receivership = DBCommon.GetGuid(DBCommon.ManagerProcedureType.Receivership)
-        Dim info As New CourtProcedureInfo()
-        Using form As New ProcedureCreateForm(info, _managerId, True, True)
-            form.Show()
-            form.cmbProcedureType.SelectedItem = form.cmbProcedureType.Items.Cast(Of ProcedureDS.ProcedureRow)().Single(Function(p) p.procedure_id = receivership)
-            form.txtShortName.Text = "ООО Посев " & _userId.ToString("N")
-            form.txtCaseNumber.Text = "А40-37/2024"
-            form.txtOrderDate.Text = "01.03.2024"
-            form.btnRegister.PerformClick()
-            info = form.CourtProcInfo
-        End Using
-        Call New ProcedureRegistrar(_managerId, _userId).SaveProcedure(info)
+        Dim info = CardJobTests.RegisterTyped(_managerId, _userId, receivership, "ООО Посев " & _userId.ToString("N"), "", "")
 
         Dim standard = {1114L, 1117L, 1140L, 1334L}.Select(Function(n) Util.ConvertLongToGuid(n)).ToList()
         Dim planned = ActionStatusBO.GetByProcedure(info.ManProcId).ActionStatus.Select(Function(s) s.action_id).ToList()

@@ -12,4 +12,4 @@ if [ ! -f "bin/$exe.exe" ]; then echo "bin/$exe.exe is not built yet (see README
 bash scripts/db.sh
 export MONO_IOMAP=all
 cd bin
-if [ -z "${DISPLAY:-}" ]; then exec xvfb-run -a mono "$exe.exe" "$@"; else exec mono "$exe.exe" "$@"; fi
+if [ -z "${DISPLAY:-}" ]; then exec xvfb-run -a -s "-screen 0 1280x1024x24 -noreset" mono "$exe.exe" "$@"; else exec mono "$exe.exe" "$@"; fi

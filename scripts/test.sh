@@ -12,12 +12,13 @@ dotnet build GARTARO.sln --no-restore -nologo -v q
 # Now and then Mono's libgdiplus corrupts its own heap while windows are drawn, and the test
 # host dies ("Test host process crashed") or hangs in Mono's crash reporter (stopped after 7
 # minutes; a whole run takes under two); such a run is made once more, a failed test is not.
-# So is a run in which a test host could not open the display (seen under load).
+# Xvfb runs with -noreset: reset when a test host leaves, it refused the next one's first
+# connection now and then under load ("Could not open display").
 log="$(mktemp)"
-crashed() { grep -q -e "Test host process crashed" -e "Could not open display" "$log"; }
+crashed() { grep -q "Test host process crashed" "$log"; }
 for try in 1 2; do
   status=0
-  timeout -k 10 420 xvfb-run -a dotnet test GARTARO.sln --no-build -nologo -v q -m:1 2>&1 | tee "$log" || status=$?
+  timeout -k 10 420 xvfb-run -a -s "-screen 0 1280x1024x24 -noreset" dotnet test GARTARO.sln --no-build -nologo -v q -m:1 2>&1 | tee "$log" || status=$?
   [ "$status" = 0 ] && ! crashed && exit 0
   [ "$status" = 124 ] || crashed || exit 1
 done

@@ -52,12 +52,22 @@ Public Class AdminJobTests
                            Where(Function(fi) fi.FieldType Is GetType(String)).Select(Function(fi) fi.GetValue(f)))
     End Function
 
-    ' Application.Exit leaves its quit for the next message loop: a window that closes itself takes it.
+    ' Application.Exit leaves its quit for a later message loop, and more than one may be left:
+    ' windows that close themselves take the quits left on this thread, until one closes by its own
+    ' hand, none being left.
     Private Shared Sub AbsorbExit()
-        Using absorb As New Form With {.ShowInTaskbar = False}
-            AddHandler absorb.Shown, Sub() absorb.BeginInvoke(New System.Action(AddressOf absorb.Close))
-            absorb.ShowDialog()
-        End Using
+        Dim closedItself As Boolean
+        Do
+            closedItself = False
+            Using absorb As New Form With {.ShowInTaskbar = False}
+                AddHandler absorb.Shown, Sub() absorb.BeginInvoke(New System.Action(Sub()
+                                                                                       If absorb.IsDisposed Then Return
+                                                                                       closedItself = True
+                                                                                       absorb.Close()
+                                                                                   End Sub))
+                absorb.ShowDialog()
+            End Using
+        Loop Until closedItself
     End Sub
 
     Private Shared Function Connection(ByVal database As String) As String
@@ -208,6 +218,7 @@ Public Class AdminJobTests
         Try
             For Each startMode In {StartUpMode.ANone, StartUpMode.Checked, StartUpMode.Login}
                 Settings.Instance.AStartUpMode = startMode
+                AbsorbExit()
                 Dim keys As List(Of String) = Nothing
                 Dim form As New LicenceManagerForm()
                 Answering(Sub()

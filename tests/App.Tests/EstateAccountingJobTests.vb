@@ -103,18 +103,7 @@ Public Class EstateAccountingJobTests
         Dim own = "40702810" & Guid.NewGuid().ToString("N").Substring(0, 12)
         DataAccess.Execute("INSERT INTO DeptorAccount (deptor_account_id, deptor_id, account) VALUES (@p0, @p1, @p2)", Nothing, deptorAccountId, _deptorId, own)
         DataAccess.Execute("INSERT INTO Account (account_id, manproc_id, account_name, account_group) VALUES (@p0, @p1, 'Основной', 1)", Nothing, accountId, _manProcId)
-        Dim file = IO.Path.GetTempFileName()
-        IO.File.WriteAllLines(file, {"1CClientBankExchange", "ВерсияФормата=1.02",
-            "СекцияДокумент=Платежное поручение", "Номер=3", "Дата=05.03.2024", "Сумма=900.00", "ПлательщикСчет=40702810999999999999", "Плательщик1=ООО Покупатель",
-            "ПолучательСчет=" & own, "НазначениеПлатежа=Оплата", "КонецДокумента",
-            "СекцияДокумент=Платежное поручение", "Номер=4", "Дата=07.03.2024", "Сумма=300.00", "ПлательщикСчет=" & own,
-            "ПолучательСчет=40702810888888888888", "Получатель1=ООО Поставщик", "НазначениеПлатежа=Услуги", "КонецДокумента", "КонецФайла"}, Text.Encoding.GetEncoding(1251))
-        Using form As New Global.GARTARO.Data.CS.ImportBankStatement.Forms.FormLoadingBankStatement(Guid.NewGuid(), _manProcId, DBCommon.g_Connection, New BankStatementBridge())
-            form.Show()
-            form.LoadStatement(file)
-            form.Controls.OfType(Of FlowLayoutPanel)().Single().Controls.OfType(Of Button)().Single(Function(b) b.Text = "Загрузить").PerformClick()
-        End Using
-        IO.File.Delete(file)
+        ImportStatement(_manProcId, own)
 
         GartaroState.CurrentUser2 = New Global.GARTARO.Domain.User With {.Id = Guid.NewGuid()}
         Dim totals = New AccountSummaryView(New GALRIRIX.Common.UI.Base.BaseView()).DataSource.Rows.Cast(Of DataRow)()
@@ -122,6 +111,23 @@ Public Class EstateAccountingJobTests
                      totals.Select(Function(r) String.Join(" ", r("transaction_type"), r("op"), CDec(r("amount")).ToString(Globalization.CultureInfo.InvariantCulture))))
     End Sub
 
+
+    ' A bank statement of two documents (900 paid to the debtor's account own, 300 paid from it)
+    ' loaded and imported through FormLoadingBankStatement's "Загрузить".
+    Friend Shared Sub ImportStatement(ByVal manProcId As Guid, ByVal own As String)
+        Dim file = IO.Path.GetTempFileName()
+        IO.File.WriteAllLines(file, {"1CClientBankExchange", "ВерсияФормата=1.02",
+            "СекцияДокумент=Платежное поручение", "Номер=3", "Дата=05.03.2024", "Сумма=900.00", "ПлательщикСчет=40702810999999999999", "Плательщик1=ООО Покупатель",
+            "ПолучательСчет=" & own, "НазначениеПлатежа=Оплата", "КонецДокумента",
+            "СекцияДокумент=Платежное поручение", "Номер=4", "Дата=07.03.2024", "Сумма=300.00", "ПлательщикСчет=" & own,
+            "ПолучательСчет=40702810888888888888", "Получатель1=ООО Поставщик", "НазначениеПлатежа=Услуги", "КонецДокумента", "КонецФайла"}, Text.Encoding.GetEncoding(1251))
+        Using form As New Global.GARTARO.Data.CS.ImportBankStatement.Forms.FormLoadingBankStatement(Guid.NewGuid(), manProcId, DBCommon.g_Connection, New BankStatementBridge())
+            form.Show()
+            form.LoadStatement(file)
+            form.Controls.OfType(Of FlowLayoutPanel)().Single().Controls.OfType(Of Button)().Single(Function(b) b.Text = "Загрузить").PerformClick()
+        End Using
+        IO.File.Delete(file)
+    End Sub
 
     ' The section's interpolation (InterpolateDatesForm over the analysis' figures): the date chosen
     ' gets the average of the dates beside it, stored.

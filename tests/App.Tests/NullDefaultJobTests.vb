@@ -231,18 +231,7 @@ Public Class NullDefaultJobTests
         account.account_group = CInt(GARTARO.Domain.AccountingGroupsEnum.DeptorAccount)
         accounts.Account.AddAccountRow(account)
         AccountBO.Create(accounts, 100D)
-        Dim file = IO.Path.GetTempFileName()
-        IO.File.WriteAllLines(file, {"1CClientBankExchange", "ВерсияФормата=1.02",
-            "СекцияДокумент=Платежное поручение", "Номер=3", "Дата=05.03.2024", "Сумма=900.00", "ПлательщикСчет=40702810999999999999", "Плательщик1=ООО Покупатель",
-            "ПолучательСчет=" & own, "НазначениеПлатежа=Оплата", "КонецДокумента",
-            "СекцияДокумент=Платежное поручение", "Номер=4", "Дата=07.03.2024", "Сумма=300.00", "ПлательщикСчет=" & own,
-            "ПолучательСчет=40702810888888888888", "Получатель1=ООО Поставщик", "НазначениеПлатежа=Услуги", "КонецДокумента", "КонецФайла"}, Text.Encoding.GetEncoding(1251))
-        Using form As New Global.GARTARO.Data.CS.ImportBankStatement.Forms.FormLoadingBankStatement(Guid.NewGuid(), info.ManProcId, DBCommon.g_Connection, New BankStatementBridge())
-            form.Show()
-            form.LoadStatement(file)
-            form.Controls.OfType(Of FlowLayoutPanel)().Single().Controls.OfType(Of Button)().Single(Function(b) b.Text = "Загрузить").PerformClick()
-        End Using
-        IO.File.Delete(file)
+        EstateAccountingJobTests.ImportStatement(info.ManProcId, own)
 
         Dim view As New GALRIRIX.Common.UI.Base.BaseView()
         view.State = New GartaroState(view) With {.ProcedureID = _procedureId, .DebtorID = info.Debtor.Id}

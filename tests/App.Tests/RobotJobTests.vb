@@ -101,45 +101,31 @@ Public Class RobotJobTests
         Const prefix = "http://127.0.0.1:18791/"
         Dim email = "h27-" & Guid.NewGuid().ToString("N") & "@localhost"
         Dim code = "R-" & Guid.NewGuid().ToString("N")
-        Dim data = IO.Path.GetTempFileName()
-        IO.File.WriteAllText(data, "{""user"": {""id"": ""7"", ""email"": """ & email & """}, ""companies"": [], ""sro"": [], ""requests"": [" &
-                             "{""code"": """ & code & """, ""type"": ""company"", ""inn"": ""7707083893"", ""ogrn"": ""1027700132195"", ""status"": ""1"", ""date_start"": ""2024-01-10"", ""access"": ""1"", ""name"": ""ПАО Банк"", ""email"": """ & email & """, ""message"": ""<p>Сведения о ПАО Банк</p>""}]}")
-        Dim analytics = Settings.Instance.ALinkAnalytics, lastEmail = Settings.Instance.ALastUserEmail
         Dim userId = Guid.NewGuid()
-        Settings.Instance.ALinkAnalytics = prefix.TrimEnd("/"c)
-        GALRIRIX.GARTARO.Analytics.API.APIStorageLinks.LinkUrl = Settings.Instance.ALinkAnalytics
-        Settings.Instance.ALastUserEmail = email
         GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = userId}
-        Try
-            Using New AnalyticsService.AnalyticsServer(prefix, data)
-                Dim task As New QueryCheckTask()
-                task.RunNow()
-                LookupImportJobTests.WaitUntil(Function() Not task.IsBusy)
+        AtAnalyticsService(prefix, email,
+            Sub() Serving(prefix, email, "{""code"": """ & code & """, ""type"": ""company"", ""inn"": ""7707083893"", ""ogrn"": ""1027700132195"", ""status"": ""1"", ""date_start"": ""2024-01-10"", ""access"": ""1"", ""name"": ""ПАО Банк"", ""email"": """ & email & """, ""message"": ""<p>Сведения о ПАО Банк</p>""}",
+                Sub()
+                    RunCheck()
 
-                Dim main = GALRIRIX.GARTARO.UIBase.GARTAROBaseController.Instance.View
-                Dim state = main.State
-                main.State = New GartaroState(main) With {.CurrentSection = "AnalyticsRequestHistory"}
-                Dim shown As DataTable
-                Try
-                    shown = New AnalyticsRequestHistoryGrid(New GALRIRIX.Common.UI.Base.BaseView()).DataSource
-                Finally
-                    main.State = state
-                End Try
-                Dim row = CType(shown.Rows.Cast(Of DataRow)().Single(), AnalyticsQueryDS.AnalyticsQueryRow)
-                Assert.Equal({code, "company", "ПАО Банк", "1"}, {row.code, row.type, row.name, row.status.ToString()})
-                Assert.False(row.Isdate_completeNull())
-                Assert.Equal(1L, CLng(DataAccess.ExecuteScalar("SELECT count(*) FROM Messages WHERE user_id = @p0 AND object_id = @p1", Nothing, userId, row.analytics_query_id)))
+                    Dim main = GALRIRIX.GARTARO.UIBase.GARTAROBaseController.Instance.View
+                    Dim state = main.State
+                    main.State = New GartaroState(main) With {.CurrentSection = "AnalyticsRequestHistory"}
+                    Dim shown As DataTable
+                    Try
+                        shown = New AnalyticsRequestHistoryGrid(New GALRIRIX.Common.UI.Base.BaseView()).DataSource
+                    Finally
+                        main.State = state
+                    End Try
+                    Dim row = CType(shown.Rows.Cast(Of DataRow)().Single(), AnalyticsQueryDS.AnalyticsQueryRow)
+                    Assert.Equal({code, "company", "ПАО Банк", "1"}, {row.code, row.type, row.name, row.status.ToString()})
+                    Assert.False(row.Isdate_completeNull())
+                    Assert.Equal(1L, CLng(DataAccess.ExecuteScalar("SELECT count(*) FROM Messages WHERE user_id = @p0 AND object_id = @p1", Nothing, userId, row.analytics_query_id)))
 
-                Dim cached = AnalyticsController.CacheResult(row)
-                Assert.Contains("Сведения о ПАО Банк", IO.File.ReadAllText(cached))
-                Assert.Equal(IO.Path.GetFileName(cached), AnalyticsQueryBO.GetById(row.analytics_query_id).AnalyticsQuery(0).cache_file)
-            End Using
-        Finally
-            Settings.Instance.ALinkAnalytics = analytics
-            GALRIRIX.GARTARO.Analytics.API.APIStorageLinks.LinkUrl = analytics
-            Settings.Instance.ALastUserEmail = lastEmail
-            IO.File.Delete(data)
-        End Try
+                    Dim cached = AnalyticsController.CacheResult(row)
+                    Assert.Contains("Сведения о ПАО Банк", IO.File.ReadAllText(cached))
+                    Assert.Equal(IO.Path.GetFileName(cached), AnalyticsQueryBO.GetById(row.analytics_query_id).AnalyticsQuery(0).cache_file)
+                End Sub))
     End Sub
 
     ' A request still being prepared comes in without its completion; once the service reports it
@@ -149,37 +135,56 @@ Public Class RobotJobTests
         Const prefix = "http://127.0.0.1:18792/"
         Dim email = "h27-" & Guid.NewGuid().ToString("N") & "@localhost"
         Dim userId = Guid.NewGuid()
-        Dim analytics = Settings.Instance.ALinkAnalytics
-        Settings.Instance.ALinkAnalytics = prefix.TrimEnd("/"c)
-        GALRIRIX.GARTARO.Analytics.API.APIStorageLinks.LinkUrl = Settings.Instance.ALinkAnalytics
         GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = userId}
         Dim rows = Function() DataAccess.Fill(New DataTable(), "SELECT status, date_complete, (SELECT count(*) FROM Messages M WHERE M.object_id = Q.analytics_query_id AND M.user_id = @p1) AS posted FROM AnalyticsQuery Q WHERE user_email = @p0", Nothing, email, userId).Rows.Cast(Of DataRow)().
                               Select(Function(r) r("status").ToString() & " " & (Not IsDBNull(r("date_complete"))).ToString() & " " & r("posted").ToString()).ToList()
-        Try
-            CheckAgainst(prefix, email, "2")
-            Assert.Equal({"2 False 0"}, rows())
-            CheckAgainst(prefix, email, "1")
-            Assert.Equal({"1 True 1"}, rows())
-        Finally
-            Settings.Instance.ALinkAnalytics = analytics
-            GALRIRIX.GARTARO.Analytics.API.APIStorageLinks.LinkUrl = analytics
-        End Try
+        AtAnalyticsService(prefix, email,
+            Sub()
+                CheckAgainst(prefix, email, "2")
+                Assert.Equal({"2 False 0"}, rows())
+                CheckAgainst(prefix, email, "1")
+                Assert.Equal({"1 True 1"}, rows())
+            End Sub)
     End Sub
 
     ' QueryCheckTask run once against the service holding one request of the user in the state given.
     Private Shared Sub CheckAgainst(ByVal prefix As String, ByVal email As String, ByVal status As String)
+        Serving(prefix, email, "{""code"": ""R-" & email & """, ""type"": ""person"", ""inn"": ""500100732259"", ""status"": """ & status & """, ""date_start"": ""2024-02-01"", ""access"": ""3"", ""name"": ""Иванов И. И."", ""email"": """ & email & """}", AddressOf RunCheck)
+    End Sub
+
+    ' The program's analytics link and its last user's email pointed at the service on prefix while work runs.
+    Friend Shared Sub AtAnalyticsService(ByVal prefix As String, ByVal email As String, ByVal work As System.Action)
+        Dim analytics = Settings.Instance.ALinkAnalytics, lastEmail = Settings.Instance.ALastUserEmail
+        Settings.Instance.ALinkAnalytics = prefix.TrimEnd("/"c)
+        GALRIRIX.GARTARO.Analytics.API.APIStorageLinks.LinkUrl = Settings.Instance.ALinkAnalytics
+        Settings.Instance.ALastUserEmail = email
+        Try
+            work()
+        Finally
+            Settings.Instance.ALinkAnalytics = analytics
+            GALRIRIX.GARTARO.Analytics.API.APIStorageLinks.LinkUrl = analytics
+            Settings.Instance.ALastUserEmail = lastEmail
+        End Try
+    End Sub
+
+    ' The service on prefix holding one request (its JSON) of the user with the email while work runs.
+    Friend Shared Sub Serving(ByVal prefix As String, ByVal email As String, ByVal request As String, ByVal work As System.Action)
         Dim data = IO.Path.GetTempFileName()
-        IO.File.WriteAllText(data, "{""user"": {""id"": ""7"", ""email"": """ & email & """}, ""companies"": [], ""sro"": [], ""requests"": [" &
-                             "{""code"": ""R-" & email & """, ""type"": ""person"", ""inn"": ""500100732259"", ""status"": """ & status & """, ""date_start"": ""2024-02-01"", ""access"": ""3"", ""name"": ""Иванов И. И."", ""email"": """ & email & """}]}")
+        IO.File.WriteAllText(data, "{""user"": {""id"": ""7"", ""email"": """ & email & """}, ""companies"": [], ""sro"": [], ""requests"": [" & request & "]}")
         Try
             Using New AnalyticsService.AnalyticsServer(prefix, data)
-                Dim task As New QueryCheckTask()
-                task.RunNow()
-                LookupImportJobTests.WaitUntil(Function() Not task.IsBusy)
+                work()
             End Using
         Finally
             IO.File.Delete(data)
         End Try
+    End Sub
+
+    ' The analytics requests' check (QueryCheckTask) run once, to its end.
+    Friend Shared Sub RunCheck()
+        Dim task As New QueryCheckTask()
+        task.RunNow()
+        LookupImportJobTests.WaitUntil(Function() Not task.IsBusy)
     End Sub
 
     ' The address dialog (FormAddress): an address kept only as text keeps it on OK; changed parts

@@ -131,30 +131,16 @@ Public Class SectionPrintJobTests
     Public Sub AnalyticsListPrintsTheSelectedRequests()
         Const prefix = "http://127.0.0.1:18793/"
         Dim email = "print-" & _mark & "@localhost"
-        Dim data = IO.Path.GetTempFileName()
-        IO.File.WriteAllText(data, "{""user"": {""id"": ""7"", ""email"": """ & email & """}, ""companies"": [], ""sro"": [], ""requests"": [" &
-                             "{""code"": ""P-" & _mark & """, ""type"": ""company"", ""inn"": ""7707083893"", ""ogrn"": ""1027700132195"", ""status"": ""1"", ""date_start"": ""2024-01-10"", ""access"": ""1"", ""name"": ""ООО Проверка " & _mark & """, ""email"": """ & email & """, ""message"": ""<p>Сведения</p>""}]}")
-        Dim analytics = Settings.Instance.ALinkAnalytics, lastEmail = Settings.Instance.ALastUserEmail
-        Settings.Instance.ALinkAnalytics = prefix.TrimEnd("/"c)
-        GALRIRIX.GARTARO.Analytics.API.APIStorageLinks.LinkUrl = Settings.Instance.ALinkAnalytics
-        Settings.Instance.ALastUserEmail = email
-        Try
-            Using New AnalyticsService.AnalyticsServer(prefix, data)
-                Dim task As New QueryCheckTask()
-                task.RunNow()
-                LookupImportJobTests.WaitUntil(Function() Not task.IsBusy)
-            End Using
-            Dim toolbar = Open(Of Global.App.ClipboardParsing.LegalPersonControllerType)("AnalyticsRequestHistory", Function(host) New CourtRecords.RequestHistoryState(host))
-            Assert.Contains("PrintList", toolbar.Commands)
-            ProcedureJobTests.ClosingWindows(Sub() GALRIRIX.GARTARO.Reports.BO.ReportBO.PrintAnalyticsList(toolbar.Shown.DataSource.Rows.Cast(Of DataRow)().ToList()))
-            Assert.Contains("ООО Проверка " & _mark, MailJobTests.Printed("AnalyticsList"))
-            Assert.DoesNotContain("PrintList", Open(Of CardIndex.CardIndexController)("AnalyticsCardIndex").Commands)
-        Finally
-            Settings.Instance.ALinkAnalytics = analytics
-            GALRIRIX.GARTARO.Analytics.API.APIStorageLinks.LinkUrl = analytics
-            Settings.Instance.ALastUserEmail = lastEmail
-            IO.File.Delete(data)
-        End Try
+        RobotJobTests.AtAnalyticsService(prefix, email,
+            Sub()
+                RobotJobTests.Serving(prefix, email, "{""code"": ""P-" & _mark & """, ""type"": ""company"", ""inn"": ""7707083893"", ""ogrn"": ""1027700132195"", ""status"": ""1"", ""date_start"": ""2024-01-10"", ""access"": ""1"", ""name"": ""ООО Проверка " & _mark & """, ""email"": """ & email & """, ""message"": ""<p>Сведения</p>""}",
+                                      AddressOf RobotJobTests.RunCheck)
+                Dim toolbar = Open(Of Global.App.ClipboardParsing.LegalPersonControllerType)("AnalyticsRequestHistory", Function(host) New CourtRecords.RequestHistoryState(host))
+                Assert.Contains("PrintList", toolbar.Commands)
+                ProcedureJobTests.ClosingWindows(Sub() GALRIRIX.GARTARO.Reports.BO.ReportBO.PrintAnalyticsList(toolbar.Shown.DataSource.Rows.Cast(Of DataRow)().ToList()))
+                Assert.Contains("ООО Проверка " & _mark, MailJobTests.Printed("AnalyticsList"))
+                Assert.DoesNotContain("PrintList", Open(Of CardIndex.CardIndexController)("AnalyticsCardIndex").Commands)
+            End Sub)
     End Sub
 
     ' A letter of a postal registry of two deleted by the outgoing letters' section (its "Удалить"

@@ -221,11 +221,20 @@ Public Class AdminJobTests
                 AbsorbExit()
                 Dim keys As List(Of String) = Nothing
                 Dim form As New LicenceManagerForm()
+                ' Under load, Mono's WebBrowser.Navigate (the wizard's Load) now and then meets its
+                ' engine not ready (NullReferenceException). A user dismisses the error box Mono shows
+                ' and goes on; a test host isn't interactive, so Mono would end the program instead:
+                ' here the error is answered as the user does, and only that one may come.
+                Dim errors As New List(Of Exception)
+                Dim answerError As Threading.ThreadExceptionEventHandler = Sub(o, e) errors.Add(e.Exception)
+                AddHandler Application.ThreadException, answerError
                 Answering(Sub()
                               Try
                                   form.Show()
                                   LookupImportJobTests.WaitUntil(Function() form.IsDisposed, 10000)
                               Catch ex As ObjectDisposedException
+                              Finally
+                                  RemoveHandler Application.ThreadException, answerError
                               End Try
                           End Sub,
                           Function(f)
@@ -237,6 +246,7 @@ Public Class AdminJobTests
                 ' The activation refused (its question answered "Отмена"), the program ends.
                 Assert.True(form.IsDisposed)
                 AbsorbExit()
+                Assert.All(errors, Sub(ex) Assert.Contains("WebBrowser.Navigate", ex.StackTrace))
                 Assert.True(keys IsNot Nothing, startMode.ToString())
                 Assert.Contains("Ключев Пётр Петрович: 1", keys)
                 Assert.All(keys, Sub(k) Assert.EndsWith(": 1", k))

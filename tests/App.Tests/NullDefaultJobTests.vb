@@ -192,7 +192,7 @@ Public Class NullDefaultJobTests
         Environment.SetEnvironmentVariable("V1CENTERPRISE_INFOBASE", folder)
         Dim import As New ContactImportFrom1C()
         Using owner As New Form()
-            ProcedureJobTests.ClosingWindows(Sub() Assert.True(import.Import(owner)))
+            ProcedureJobTests.ClosingWindows(Sub() Assert.True(import.Import(owner)), running:=Function() import.ProcArgs.State = GALRIRIX.Common.Sys.State.Started)
         End Using
         Dim imported = ContactBO.GetAll("lastname = '" & name & "'").Contact.Single()
 

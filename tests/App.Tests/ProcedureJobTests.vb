@@ -49,10 +49,11 @@ Public Class ProcedureJobTests
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
     End Sub
 
-    ' Runs the work while a timer closes the windows it opens (a message, a preview), each seen first.
-    Friend Shared Sub ClosingWindows(ByVal work As System.Action, Optional ByVal seen As Action(Of Form) = Nothing)
+    ' Runs the work while a timer closes the windows it opens (a message, a preview), each seen first;
+    ' none while running says a process still runs (its progress window closes itself at the end).
+    Friend Shared Sub ClosingWindows(ByVal work As System.Action, Optional ByVal seen As Action(Of Form) = Nothing, Optional ByVal running As Func(Of Boolean) = Nothing)
         Using closer As New System.Windows.Forms.Timer With {.Interval = 300}
-            AddHandler closer.Tick, Sub() Application.OpenForms.Cast(Of Form)().ToList().ForEach(Sub(f)
+            AddHandler closer.Tick, Sub() If running Is Nothing OrElse Not running() Then Application.OpenForms.Cast(Of Form)().ToList().ForEach(Sub(f)
                                                                                             If seen IsNot Nothing Then seen(f)
                                                                                             f.Close()
                                                                                         End Sub)

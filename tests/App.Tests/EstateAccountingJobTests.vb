@@ -111,7 +111,6 @@ Public Class EstateAccountingJobTests
                      totals.Select(Function(r) String.Join(" ", r("transaction_type"), r("op"), CDec(r("amount")).ToString(Globalization.CultureInfo.InvariantCulture))))
     End Sub
 
-
     ' A bank statement of two documents (900 paid to the debtor's account own, 300 paid from it)
     ' loaded and imported through FormLoadingBankStatement's "Загрузить".
     Friend Shared Sub ImportStatement(ByVal manProcId As Guid, ByVal own As String)

@@ -100,8 +100,8 @@ Public Class AdminJobTests
 
     ' The database's creation (RunWizardDB): a database named that isn't on the server is made
     ' there, filled with the schema shipped beside the program (sql/), and the program connects to
-    ' it; the manager the licence manager enters logs in. The same database of an older VERSION is
-    ' offered its update.
+    ' it, and 009's settlements editor finds its settlements there; the manager the licence manager
+    ' enters logs in. The same database of an older VERSION is offered its update.
     <Fact>
     Public Sub DatabaseWizardCreatesTheDatabase()
         Dim scratch = "gartaro_wizard_" & Guid.NewGuid().ToString("N")
@@ -118,6 +118,14 @@ Public Class AdminJobTests
             Assert.Equal(scratch, DB.g_Connection.Database)
             Assert.Equal(DB.StatusDB.Full, GartaroState.GetStatusDB(True))
             Assert.Equal(DB.SchemaVersion.ToString(), SystemBO.GetSystemTableValue("VERSION", Nothing))
+            App.Errors.AppSettings.Instance.LoadWindowState()
+            Assert.True(App.Errors.Program.OpenDatabaseConnection())
+            Try
+                Assert.True(App.Errors.RegionCatalog.LoadRegions().Regions.Rows.Count > 1)
+                Assert.Single(App.Errors.SettlementRepository.SearchSettlements(FilterName:="Ижевск").Settlements.Rows)
+            Finally
+                App.Errors.Program.CloseDatabaseConnection()
+            End Try
             Dim managers As New ManagerDS()
             managers.Manager.AddManagerRow(ManagerBO.NewManagerRow(managers))
             managers.Manager(0).lastname = "Мастеров"

@@ -469,8 +469,9 @@ Namespace GALRIRIX.GARTARO.Common
             For Each p In StoredProperties()
                 root.AppendChild(doc.CreateElement(p.Name)).InnerText = Convert.ToString(p.GetValue(Me), CultureInfo.InvariantCulture)
             Next
-            ' 009's settlements editor finds the database here.
+            ' 009's settlements editor finds the database here, 038's collector the case files.
             root.AppendChild(doc.CreateElement("DBPATH")).InnerText = ADBPath
+            root.AppendChild(doc.CreateElement("FMPATH")).InnerText = AFMRoot
             Directory.CreateDirectory(Path.GetDirectoryName(SettingsFileName))
             doc.Save(SettingsFileName)
         End Sub

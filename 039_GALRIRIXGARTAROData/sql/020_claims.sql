@@ -201,3 +201,8 @@ UPDATE Building SET building_sum = COALESCE(building_sum, 0), building_rest = CO
 
 -- The kind of obligation (Commitment) the claim card chose.
 ALTER TABLE CreditorClaim ADD COLUMN IF NOT EXISTS commitment_id uuid;
+
+-- A claim belongs to the procedure and building of its registry line (CreditorClaimBO.Create takes them from it); claims stored without them get them here.
+UPDATE CreditorClaim cc SET manproc_id = COALESCE(cc.manproc_id, cr.manproc_id), building_id = COALESCE(cc.building_id, cr.building_id)
+    FROM CreditorRegistry cr WHERE cr.registry_id = cc.registry_id
+    AND ((cc.manproc_id IS NULL AND cr.manproc_id IS NOT NULL) OR (cc.building_id IS NULL AND cr.building_id IS NOT NULL));

@@ -32,7 +32,6 @@ Public Class ClaimJobTests
         ds.CreditorRegistry.AddCreditorRegistryRow(line)
         Dim claim = CreditorClaimBO.NewCreditorClaimRow(ds)
         claim.registry_id = line.registry_id
-        claim.manproc_id = _manProcId
         claim.claim_no = CreditorClaimBO.GetNextNumber(_manProcId, Guid.Empty, queue, Nothing)
         claim.number_line = CreditorClaimBO.GetNextNumberLine(_manProcId, queue, 1, Guid.Empty, Nothing)
         claim.claim_sum = sum

@@ -59,9 +59,9 @@ Public Class RegistryJobTests
         Return view
     End Function
 
-    ' A claim as the claim card saves it: the creditor's line in the queue and part, then the claim.
-    Private Function RegisterClaim(ByVal creditor As String, ByVal queue As Byte, ByVal part As Byte, ByVal sum As Decimal, Optional ByVal buildingId As Guid = Nothing) As Guid
-        Dim manProcId = _state.ManProcId
+    ' A claim as the claim card saves it: the creditor's line in the queue and part (and building), then
+    ' the claim, which the card gives no procedure or building of its own.
+    Friend Shared Function RegisterClaim(ByVal manProcId As Guid, ByVal creditor As String, ByVal queue As Byte, ByVal part As Byte, ByVal sum As Decimal, Optional ByVal buildingId As Guid = Nothing) As Guid
         Dim contacts As New ContactDS()
         Dim contact = ContactBO.NewContactRow(contacts)
         contact.shortname = creditor
@@ -79,17 +79,13 @@ Public Class RegistryJobTests
         ds.CreditorRegistry.AddCreditorRegistryRow(line)
         Dim claim = CreditorClaimBO.NewCreditorClaimRow(ds)
         claim.registry_id = line.registry_id
-        claim.manproc_id = manProcId
         claim.claim_no = CreditorClaimBO.GetNextNumber(manProcId, Guid.Empty, queue)
         claim.number_line = CreditorClaimBO.GetNextNumberLine(manProcId, queue, part, Guid.Empty)
         claim.claim_sum = sum
         claim.claim = "Договор поставки"
         claim.include = True
         claim.date_in = New Date(2024, 1, 10)
-        If buildingId <> Guid.Empty Then
-            claim.building_id = buildingId
-            claim.building_info = "Квартира 12"
-        End If
+        If buildingId <> Guid.Empty Then claim.building_info = "Квартира 12"
         ds.CreditorClaim.AddCreditorClaimRow(claim)
         CreditorClaimBO.Create(ds, "", Nothing)
         Return claim.claim_id
@@ -117,8 +113,8 @@ Public Class RegistryJobTests
     <Fact>
     Public Sub RegistryIsPrintedWithItsClaims()
         Dim view = ChooseProcedure(False)
-        RegisterClaim("ООО Первый", 1, 0, 600D)
-        RegisterClaim("ООО Третий", 3, 2, 800D)
+        RegisterClaim(_state.ManProcId, "ООО Первый", 1, 0, 600D)
+        RegisterClaim(_state.ManProcId, "ООО Третий", 3, 2, 800D)
         Dim content = Print(view)
         Assert.Contains("<h2>Первая очередь</h2>", content)
         Assert.Contains("<h2>Третья очередь. Требования, не обеспеченные залогом</h2>", content)
@@ -127,8 +123,8 @@ Public Class RegistryJobTests
         Assert.Contains("Договор поставки", content)
 
         view = ChooseProcedure(True)
-        RegisterClaim("ООО Дольщик", 10, 2, 1200D)
-        RegisterClaim("ООО Подрядчик", 3, 2, 300D)
+        RegisterClaim(_state.ManProcId, "ООО Дольщик", 10, 2, 1200D)
+        RegisterClaim(_state.ManProcId, "ООО Подрядчик", 3, 2, 300D)
         content = Print(view)
         Assert.Contains("<h2>Третья очередь. Требования, не обеспеченные залогом</h2>", content)
         Assert.Contains("<h2>Четвёртая очередь. Требования, не обеспеченные залогом</h2>", content)
@@ -155,7 +151,7 @@ Public Class RegistryJobTests
         Dim view = ChooseProcedure(True)
         Dim buildingId = Guid.NewGuid()
         DataAccess.Execute("INSERT INTO Building (building_id, manproc_id, name) VALUES (@p0, @p1, 'Дом 1')", Nothing, buildingId, _state.ManProcId)
-        Dim claimId = RegisterClaim("Иванов И. И.", 100, 0, 1500D, buildingId)
+        Dim claimId = RegisterClaim(_state.ManProcId, "Иванов И. И.", 100, 0, 1500D, buildingId)
         Dim controller = Joined(Of RegistryClaimBuildingsController)(view)
         Dim registryId = CreditorClaimBO.GetById(claimId).CreditorClaim(0).registry_id
 
@@ -178,8 +174,8 @@ Public Class RegistryJobTests
         Dim view = ChooseProcedure(True)
         Dim buildingId = Guid.NewGuid()
         DataAccess.Execute("INSERT INTO Building (building_id, manproc_id, name) VALUES (@p0, @p1, 'Дом 2')", Nothing, buildingId, _state.ManProcId)
-        Dim current = RegisterClaim("Петрова А. А.", 100, 0, 900D, buildingId)
-        Dim archived = RegisterClaim("Сидоров В. В.", 100, 0, 700D, buildingId)
+        Dim current = RegisterClaim(_state.ManProcId, "Петрова А. А.", 100, 0, 900D, buildingId)
+        Dim archived = RegisterClaim(_state.ManProcId, "Сидоров В. В.", 100, 0, 700D, buildingId)
         DataAccess.Execute("UPDATE CreditorClaim SET is_archive = TRUE WHERE claim_id = @p0", Nothing, archived)
         DataAccess.Execute("UPDATE CreditorRegistry SET is_archive = TRUE WHERE registry_id = (SELECT registry_id FROM CreditorClaim WHERE claim_id = @p0)", Nothing, archived)
         Dim controller = Joined(Of RegistryClaimBuildingsController)(view)
@@ -240,7 +236,7 @@ Public Class RegistryJobTests
             card.Controls.OfType(Of TextBox)().First().Text = "Дом 3"
             CType(card.AcceptButton, Button).PerformClick()
         End Using
-        RegisterClaim("Дольщиков Д. Д.", 100, 0, 2500D, BuildingBO.GetByManProc(_state.ManProcId).Building.Single().building_id)
+        RegisterClaim(_state.ManProcId, "Дольщиков Д. Д.", 100, 0, 2500D, BuildingBO.GetByManProc(_state.ManProcId).Building.Single().building_id)
         GALRIRIX.ReportLib.Config.TheInstance.TplDir = Path.Combine(Settings.Instance.AXsltTemplateRoot, "ngeneration")
         GALRIRIX.ReportLib.Config.TheInstance.TmpDir = Settings.Instance.TempFolder
         GALRIRIX.ReportLib.DocumentFactory.TheInstance.Reset()

@@ -186,6 +186,14 @@ Namespace GALRIRIX.GARTARO.Data.BO
 
         Public Shared Sub Update(ByVal ds As AssemblyDS)
             Try
+                ' The page's JSON moves the cached meeting's key to the meeting it holds (AssemblyAdapter.Json): what it changed is written to that meeting.
+                For Each row In ds.Assembly.Where(Function(r) r.RowState = DataRowState.Modified AndAlso Not r("assembly_id", DataRowVersion.Original).Equals(r.assembly_id)).ToList()
+                    Dim changed = ds.Assembly.Columns.Cast(Of DataColumn)().Where(Function(c) c.ExtendedProperties.ContainsKey(DataAccess.DbColumnProperty) AndAlso
+                                                                                    Not Equals(row(c, DataRowVersion.Original), row(c))).ToList()
+                    DataAccess.Execute("UPDATE Assembly SET " & String.Join(", ", changed.Select(Function(c, i) c.ColumnName & " = @p" & i)) & " WHERE assembly_id = @p" & changed.Count,
+                                       Nothing, changed.Select(Function(c) row(c)).Concat({row.assembly_id}).ToArray())
+                    row.AcceptChanges()
+                Next
                 DataAccess.Update(ds.Assembly)
             Catch ex As Exception
                 Throw New BOException("Ошибка при сохранении собрания", ex)

@@ -176,6 +176,13 @@ Namespace GALRIRIX.GARTARO.Data.BO
         Public Shared Sub Create(ByVal ds As CreditorRegistryDS, ByVal note As String, Optional ByVal trans As IDbTransaction = Nothing)
             Try
                 DataAccess.Update(ds.CreditorRegistry, trans)
+                ' An added claim belongs to the procedure and building of its registry line (the claim card and the imports set them there only).
+                For Each claim In ds.CreditorClaim.Where(Function(c) c.RowState = DataRowState.Added AndAlso (c.Ismanproc_idNull() OrElse c.Isbuilding_idNull())).ToList()
+                    Dim line = If(ds.CreditorRegistry.FindByregistry_id(claim.registry_id), CreditorRegistryBO.GetById(claim.registry_id, Nothing, trans).CreditorRegistry.FirstOrDefault())
+                    If line Is Nothing Then Continue For
+                    If claim.Ismanproc_idNull() Then claim("manproc_id") = line("manproc_id")
+                    If claim.Isbuilding_idNull() Then claim("building_id") = line("building_id")
+                Next
                 DataAccess.Update(ds.CreditorClaim, trans)
                 DataAccess.Update(ds.CreditorClaimHistory, trans)
                 DataAccess.Update(ds.CreditorClaimPawn, trans)

@@ -1,0 +1,92 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports CreditorClaims
+Imports GALRIRIX.GARTARO.Common
+Imports GALRIRIX.GARTARO.Data
+Imports GALRIRIX.GARTARO.Data.BO
+Imports GALRIRIX.GARTARO.Domain.Procedures
+Imports Newtonsoft.Json.Linq
+
+' On a typed-in registration: the claims the claim card saves (no procedure of their own) in the
+' claims list, numbered, in the registry's print and the meeting's members; two meetings created
+' and saved on the meetings page.
+Public Class ClaimMeetingJobTests
+    Implements IClassFixture(Of DatabaseFixture)
+    Implements IDisposable
+
+    Private ReadOnly _managerId As Guid = Guid.NewGuid()
+    Private ReadOnly _userId As Guid = Guid.NewGuid()
+    Private ReadOnly _procedureId As Guid = Guid.NewGuid()
+    Private ReadOnly _mark As String = Guid.NewGuid().ToString("N").Substring(0, 10)
+
+    Public Sub New(ByVal fixture As DatabaseFixture)
+        DataAccess.Execute("INSERT INTO Manager (manager_id, lastname, firstname, middlename, sex) VALUES (@p0, 'Собранов', 'Павел', 'Ильич', TRUE)", Nothing, _managerId)
+        DataAccess.Execute("INSERT INTO UserList (user_id, login, accesslevel, manager_id) VALUES (@p0, @p1, 1, @p2)", Nothing, _userId, "claims-" & _userId.ToString("N"), _managerId)
+        DataAccess.Execute("INSERT INTO ProcedureList (procedure_id, name) VALUES (@p0, @p1)", Nothing, _procedureId, "Конкурсное производство " & _mark)
+        GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = _userId}
+        If GAppContext.Instance.MainForm Is Nothing Then GAppContext.Instance.MainForm = New Form()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        GetType(GALRIRIX.GARTARO.UIBase.GARTAROBaseController).GetField("m_Inst", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
+        GartaroState.Manager_ID = Guid.Empty
+    End Sub
+
+    ' A procedure typed in (ProcedureCreateForm, then ProcedureRegistrar's SaveProcedure), chosen in
+    ' the main window with the meetings' section open (its controller joined as RegistryJobTests.Joined does).
+    Private Function MeetingsSection(ByVal debtorName As String, ByRef info As CourtProcedureInfo) As AssemblyController
+        info = CardJobTests.RegisterTyped(_managerId, _userId, _procedureId, debtorName & " " & _mark, "", "Арбитражный суд " & _mark)
+        Dim view As New RegistryJobTests.MainView()
+        Dim state As New GartaroState(view) With {.ProcedureID = _procedureId, .DebtorID = info.Debtor.Id}
+        GartaroState.Manager_ID = _managerId
+        Dim controller = RegistryJobTests.Joined(Of AssemblyController)(view)
+        controller.AssemblyType = AssemblyType.CreditorAssembly
+        Dim section As New ArbitratorMenu()
+        section.State = New AssemblySource(section)
+        state.ContentView = section
+        state.CurrentSection = "AssemblyCreditorSection"
+        Return controller
+    End Function
+
+    ' Three claims of the third queue saved with the claim card's steps: the claims list shows them,
+    ' numbered 1 to 3, and the meeting's members and notice list hold their creditors.
+    <Fact>
+    Public Sub ClaimsOfTheCardAreListedNumberedAndMet()
+        Dim info As CourtProcedureInfo = Nothing
+        Dim controller = MeetingsSection("ООО Реестр", info)
+        Dim names = {"ООО Первый", "ООО Второй", "ООО Третий"}.Select(Function(n) n & " " & _mark).ToList()
+        names.ForEach(Sub(n) RegistryJobTests.RegisterClaim(info.ManProcId, n, 3, 2, 500D))
+
+        Dim listed = New CreditorClaimsPage(New RegistryJobTests.MainView()).DataSource.Rows.Cast(Of CreditorRegistryDS.CreditorClaimRow)()
+        Assert.Equal(names, listed.OrderBy(Function(c) c.claim_no).Select(Function(c) c._name))
+        Assert.Equal({1L, 2L, 3L}, listed.Select(Function(c) c.claim_no).OrderBy(Function(n) n))
+        Dim creditors = listed.Select(Function(c) c._contact_id.ToString()).OrderBy(Function(id) id)
+        For Each list In {controller.GetCreditorsForNotification("""2025-03-10T00:00:00"""), controller.GetCreditorsForMembers("""2025-03-10T00:00:00""")}
+            Assert.Equal(creditors, JArray.Parse(list).Select(Function(m) m("id").ToString()).OrderBy(Function(id) id))
+        Next
+    End Sub
+
+    ' Two meetings created one after the other on the meetings page, the page saved after each:
+    ' each is stored under its own id with what its page last held.
+    <Fact>
+    Public Sub TwoMeetingsAreCreatedAndSaved()
+        Dim info As CourtProcedureInfo = Nothing
+        Dim controller = MeetingsSection("ООО Два собрания", info)
+        controller.GetCurrentAssemblyJson()
+        Dim ids = {Guid.NewGuid(), Guid.NewGuid()}
+        For i = 0 To 1
+            Dim id = ids(i)
+            Dim page = Function(address As String) "{""idСобрания"":""" & id.ToString() & """,""видСобрания"":""очное"",""датаСобрания"":""2025-0" & (3 + i) & "-10T10:00:00""," &
+                       """началоОзнакомленияСМатериалами"":""2025-03-01T09:00:00"",""окончаниеОзнакомленияСМатериалами"":""2025-03-09T18:00:00""," &
+                       """началоРегистрации"":""2025-03-10T09:00:00"",""окончаниеРегистрации"":""2025-03-10T09:55:00""," &
+                       """статусСобрания"":{""собраниеПроведено"":false,""собраниеНеСостоялось"":false},""адресСобрания"":{""полныйАдрес"":""" & address & """}}"
+            controller.CreateNewAssembly(page("г. Тверь"))
+            controller.SaveAssemblyJson(page("г. Тверь, ул. Мира, " & i))
+        Next
+        Dim stored = DataAccess.Fill(New DataTable(), "SELECT assembly_id, json FROM Assembly WHERE manproc_id = @p0", Nothing, info.ManProcId).Rows.Cast(Of DataRow)() _
+            .ToDictionary(Function(r) CType(r(0), Guid), Function(r) JObject.Parse(CStr(r(1)))("адресСобрания")("полныйАдрес").ToString())
+        Assert.Equal(2, stored.Count)
+        Assert.Equal({"г. Тверь, ул. Мира, 0", "г. Тверь, ул. Мира, 1"}, ids.Select(Function(id) stored(id)))
+    End Sub
+
+End Class

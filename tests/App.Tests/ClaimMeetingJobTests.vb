@@ -33,13 +33,17 @@ Public Class ClaimMeetingJobTests
     End Sub
 
     ' A procedure typed in (ProcedureCreateForm, then ProcedureRegistrar's SaveProcedure), chosen in
-    ' the main window with the meetings' section open (its controller joined as RegistryJobTests.Joined does).
-    Private Function MeetingsSection(ByVal debtorName As String, ByRef info As CourtProcedureInfo) As AssemblyController
+    ' the main window.
+    Private Function Chosen(ByVal debtorName As String, ByRef info As CourtProcedureInfo) As GartaroState
         info = CardJobTests.RegisterTyped(_managerId, _userId, _procedureId, debtorName & " " & _mark, "", "Арбитражный суд " & _mark)
-        Dim view As New RegistryJobTests.MainView()
-        Dim state As New GartaroState(view) With {.ProcedureID = _procedureId, .DebtorID = info.Debtor.Id}
         GartaroState.Manager_ID = _managerId
-        Dim controller = RegistryJobTests.Joined(Of AssemblyController)(view)
+        Return New GartaroState(New RegistryJobTests.MainView()) With {.ProcedureID = _procedureId, .DebtorID = info.Debtor.Id}
+    End Function
+
+    ' The same with the meetings' section open (its controller joined as RegistryJobTests.Joined does).
+    Private Function MeetingsSection(ByVal debtorName As String, ByRef info As CourtProcedureInfo) As AssemblyController
+        Dim state = Chosen(debtorName, info)
+        Dim controller = RegistryJobTests.Joined(Of AssemblyController)(CType(state.View, RegistryJobTests.MainView))
         controller.AssemblyType = AssemblyType.CreditorAssembly
         Dim section As New ArbitratorMenu()
         section.State = New AssemblySource(section)
@@ -63,6 +67,40 @@ Public Class ClaimMeetingJobTests
         Dim creditors = listed.Select(Function(c) c._contact_id.ToString()).OrderBy(Function(id) id)
         For Each list In {controller.GetCreditorsForNotification("""2025-03-10T00:00:00"""), controller.GetCreditorsForMembers("""2025-03-10T00:00:00""")}
             Assert.Equal(creditors, JArray.Parse(list).Select(Function(m) m("id").ToString()).OrderBy(Function(id) id))
+        Next
+    End Sub
+
+    ' Two claims for flats of one house typed under the columns of the premises' import template
+    ' (RegistryJobTests.BuildingImportTemplateOpens reads them) on a builder's typed-in registration,
+    ' imported as the clipboard import goes on after its dialog (it reads the main window, MainForm2,
+    ' which holds WPF): the premises' list shows them numbered 1 and 2, and the premises' registry prints them.
+    <Fact>
+    Public Sub BuildingClaimsImportedFromTheTemplateAreListedAndPrinted()
+        Dim info As CourtProcedureInfo = Nothing
+        Dim state = Chosen("ООО Застройщик", info)
+        RegistryJobTests.Joined(Of RegistryClaimBuildingsController)(CType(state.View, RegistryJobTests.MainView))
+        ' A builder, as the debtor's card saves one.
+        DataAccess.Execute("UPDATE Deptor SET category = @p1 WHERE deptor_id = @p0", Nothing, info.Debtor.Id, DeptorBO.BuilderCategory)
+        Dim names = {"Дольщиков Д. Д.", "Квартиров К. К."}.Select(Function(n) n & " " & _mark).ToList()
+        Dim rows = names.Select(Function(name, i)
+                                    Dim cells = Enumerable.Repeat("", 39).ToArray()
+                                    cells(0) = CStr(i + 1) : cells(1) = "10.01.2024" : cells(3) = name : cells(14) = "1500" : cells(16) = CStr(12 + i)
+                                    cells(24) = "Требование о передаче жилого помещения" : cells(30) = "ЖК Заря" : cells(31) = "5"
+                                    Return CType(App.ClipboardParsing.ClipboardImportInfo.Parse(String.Join(vbTab, cells), True), GALRIRIX.GARTARO.Domain.RegistryBuilding.RegistryBuildingImportInfo)
+                                End Function).ToList()
+        CardJobTests.AsLoggedIn(Sub() Cases.RegistryImporter.ImportRegistryItems(rows, info.ManProcId, "Решение суда", True))
+
+        Dim listed = New RegistryClaimBuildingsState(New RegistryJobTests.MainView()).DataSource.Rows.Cast(Of CreditorRegistryDS.CreditorClaimRow)()
+        Assert.Equal(names, listed.OrderBy(Function(c) c.claim_no).Select(Function(c) c._name))
+        Assert.Equal({1L, 2L}, listed.Select(Function(c) c.claim_no).OrderBy(Function(n) n))
+        ' The imported house's card saved as it opens: the import leaves its address NULL, which the print reads unguarded.
+        Using card As New ConstructionObjectForm(info.ManProcId, BuildingBO.GetByManProc(info.ManProcId).Building.Single().building_id)
+            card.Show()
+            CType(card.AcceptButton, Button).PerformClick()
+        End Using
+        Dim content = RegistryJobTests.PrintBuildings(info.ManProcId)
+        For Each expected In names.Concat({"ЖК Заря № 5"})
+            Assert.Contains(expected, content)
         Next
     End Sub
 

@@ -8,8 +8,8 @@ Imports GALRIRIX.GARTARO.Domain.Procedures
 Imports Newtonsoft.Json.Linq
 
 ' On a typed-in registration: the claims the claim card saves (no procedure of their own) in the
-' claims list, numbered, in the registry's print and the meeting's members; two meetings created
-' and saved on the meetings page.
+' claims list, numbered, and in the meeting's lists; building claims imported from the template in
+' the premises' list, numbered and printed; two meetings created and saved on the meetings page.
 Public Class ClaimMeetingJobTests
     Implements IClassFixture(Of DatabaseFixture)
     Implements IDisposable

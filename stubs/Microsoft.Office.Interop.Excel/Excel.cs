@@ -209,7 +209,7 @@ namespace Microsoft.Office.Interop.Excel
 			get
 			{
 				AreaReference area = new AreaReference(_name.RefersToFormula, _book.Book.SpreadsheetVersion);
-				Worksheet sheet = new Worksheet(_book, _book.Book.GetSheet(area.FirstCell.SheetName));
+				Worksheet sheet = Worksheet.Of(_book, _book.Book.GetSheet(area.FirstCell.SheetName));
 				return new RangeClass(sheet, area.FirstCell.Row + 1, area.FirstCell.Col + 1, area.LastCell.Row + 1, area.LastCell.Col + 1);
 			}
 		}
@@ -228,7 +228,7 @@ namespace Microsoft.Office.Interop.Excel
 			{
 				ISheet sheet = Index is string ? _book.Book.GetSheet((string)Index) : _book.Book.GetSheetAt(Convert.ToInt32(Index) - 1);
 				if (sheet == null) throw new ArgumentException("No sheet " + Index);
-				return new Worksheet(_book, sheet);
+				return Worksheet.Of(_book, sheet);
 			}
 		}
 		public IEnumerator GetEnumerator()
@@ -250,6 +250,15 @@ namespace Microsoft.Office.Interop.Excel
 		internal readonly Workbook Book;
 		internal readonly ISheet Sheet;
 		internal Worksheet(Workbook book, ISheet sheet) { Book = book; Sheet = sheet; }
+		/// <summary>Under Office a sheet casts to both interops' _Worksheet: this interop's sheets take the older one's too.</summary>
+		internal static Worksheet Of(Workbook book, ISheet sheet)
+		{
+#if OLD_NAMESPACE
+			return new Worksheet(book, sheet);
+#else
+			return new SheetOfBothInterops(book, sheet);
+#endif
+		}
 		public string Name { get { return Sheet.SheetName; } }
 		public int Index { get { return Book.Book.GetSheetIndex(Sheet) + 1; } }
 		public Range Cells { get { return new RangeClass(this, 1, 1, Book.Book.SpreadsheetVersion.MaxRows, Book.Book.SpreadsheetVersion.MaxColumns); } }
@@ -272,6 +281,14 @@ namespace Microsoft.Office.Interop.Excel
 		}
 		public Range Range(object Cell1, object Cell2 = null) { return Cells.Range(Cell1, Cell2); }
 	}
+
+#if !OLD_NAMESPACE
+	/// <summary>A class of its own, so that the users of this interop need no reference to the older one.</summary>
+	internal class SheetOfBothInterops : Worksheet, global::Excel._Worksheet
+	{
+		internal SheetOfBothInterops(Workbook book, ISheet sheet) : base(book, sheet) { }
+	}
+#endif
 
 	/// <summary>An interface, as in Excel, so that it can carry a member of its own name.</summary>
 	public interface Range : IEnumerable

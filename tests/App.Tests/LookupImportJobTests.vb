@@ -43,7 +43,7 @@ Public Class LookupImportJobTests
     Private Shared _dialogFault As Exception
 
     ''' <summary>Once a form of the type shows (a modal dialog the job opens), acts on it.</summary>
-    Private Shared Sub WhenShown(Of T As Form)(ByVal act As Action(Of T))
+    Friend Shared Sub WhenShown(Of T As Form)(ByVal act As Action(Of T))
         _dialogFault = Nothing
         Dim timer As New System.Windows.Forms.Timer With {.Interval = 50}
         AddHandler timer.Tick, Sub()
@@ -60,7 +60,7 @@ Public Class LookupImportJobTests
         timer.Start()
     End Sub
 
-    Private Shared Sub CheckDialogFault()
+    Friend Shared Sub CheckDialogFault()
         If _dialogFault IsNot Nothing Then Throw New Exception("The dialog failed", _dialogFault)
     End Sub
 

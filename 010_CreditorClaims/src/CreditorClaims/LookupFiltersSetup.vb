@@ -49,12 +49,13 @@ Namespace CreditorClaims
 
     End Module
 
-    ''' <summary>Every contact of the card index; a company found in the analytics service becomes a contact of its own.</summary>
+    ''' <summary>Every contact of the card index; a contact made here, or a company found in the analytics service, is a company.</summary>
     Public Class AllContactsGrid
         Inherits ContactGrid
 
         Public Sub New()
-            MyBase.New("Все контрагенты", ContactType.SEARCH)
+            MyBase.New("Все контрагенты", ContactType.Legal)
+            Analytics.SearchInAnalytics = True
         End Sub
 
         Public Overrides Function LoadData() As DataTable

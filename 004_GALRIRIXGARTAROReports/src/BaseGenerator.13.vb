@@ -261,7 +261,7 @@ Partial Public MustInherit Class BaseGenerator
 
             ' Only the first procedure record's measure JSON is read. A JSON "null" deserializes
             ' to Nothing, which the next check skips.
-            measuresList = serializer.Deserialize(Of List(Of Model.Procedures.MeasureInfo))(mpds.ManagerProcedure(0).measure)
+            measuresList = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of Model.Procedures.MeasureInfo))(mpds.ManagerProcedure(0).measure)
             If measuresList IsNot Nothing Then
 
                 For Each mi As Model.Procedures.MeasureInfo In measuresList

@@ -35,7 +35,7 @@ Partial Public MustInherit Class BaseGenerator
             Dim serializer As New System.Web.Script.Serialization.JavaScriptSerializer()
             ' The measure field holds a JSON array of MeasureInfo. All measures of the procedure
             ' come from this one string.
-            measures = serializer.Deserialize(Of List(Of GALRIRIX.GARTARO.Model.Procedures.MeasureInfo))(mangProc.ManagerProcedure(0).measure)
+            measures = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of GALRIRIX.GARTARO.Model.Procedures.MeasureInfo))(mangProc.ManagerProcedure(0).measure)
 
             ' A stored value that deserializes to Nothing is treated as no measures, the same as
             ' having no rows.
@@ -161,7 +161,7 @@ Partial Public MustInherit Class BaseGenerator
 
         If (mangProc.ManagerProcedure.Count > 0) Then
             Dim serializer As New System.Web.Script.Serialization.JavaScriptSerializer()
-            measures = serializer.Deserialize(Of List(Of GALRIRIX.GARTARO.Model.Procedures.MeasureInfo))(mangProc.ManagerProcedure(0).measure)
+            measures = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of GALRIRIX.GARTARO.Model.Procedures.MeasureInfo))(mangProc.ManagerProcedure(0).measure)
 
             If Not measures Is Nothing Then
                 For Each measure As GALRIRIX.GARTARO.Model.Procedures.MeasureInfo In measures
@@ -249,7 +249,7 @@ Partial Public MustInherit Class BaseGenerator
 
         If (mangProc.ManagerProcedure.Count > 0) Then
             Dim serializer As New System.Web.Script.Serialization.JavaScriptSerializer()
-            measures = serializer.Deserialize(Of List(Of GALRIRIX.GARTARO.Model.Procedures.MeasureInfo))(mangProc.ManagerProcedure(0).measure)
+            measures = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of GALRIRIX.GARTARO.Model.Procedures.MeasureInfo))(mangProc.ManagerProcedure(0).measure)
 
             If Not measures Is Nothing Then
                 For Each measure As GALRIRIX.GARTARO.Model.Procedures.MeasureInfo In measures
@@ -364,7 +364,7 @@ Partial Public MustInherit Class BaseGenerator
 
         If (mangProc.ManagerProcedure.Count > 0) Then
             Dim serializer As New System.Web.Script.Serialization.JavaScriptSerializer()
-            measures = serializer.Deserialize(Of List(Of GALRIRIX.GARTARO.Model.Procedures.MeasureInfo))(mangProc.ManagerProcedure(0).measure)
+            measures = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of GALRIRIX.GARTARO.Model.Procedures.MeasureInfo))(mangProc.ManagerProcedure(0).measure)
 
             If Not measures Is Nothing Then
                 For Each measure As GALRIRIX.GARTARO.Model.Procedures.MeasureInfo In measures

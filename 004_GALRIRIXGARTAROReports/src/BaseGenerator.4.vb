@@ -1963,7 +1963,7 @@ Partial Public MustInherit Class BaseGenerator
                     Else
                         Try
                             Dim serializer As JavaScriptSerializer = New JavaScriptSerializer()
-                            Dim appealesList = serializer.Deserialize(Of List(Of AppealItem))(manProcDS.ManagerProcedure.Item(0).appeals)
+                            Dim appealesList = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of AppealItem))(manProcDS.ManagerProcedure.Item(0).appeals)
                             If appealesList.Count = 0 Then
                                 AddEmptyAppealTableRow(strBuilder)
                             Else

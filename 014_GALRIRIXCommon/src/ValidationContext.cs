@@ -2,6 +2,7 @@ using System;
 using System.Collections;
 using System.Drawing;
 using System.Globalization;
+using System.Runtime.CompilerServices;
 using System.Text.RegularExpressions;
 using System.Windows.Forms;
 
@@ -15,7 +16,11 @@ namespace GALRIRIX.Common
 	public class ValidationContext
 	{
 		private Hashtable m_Marked = new Hashtable();
-		private ErrorProvider m_ErrorProvider;
+		// A control's mark outlives the context that made it (a card makes a new context for each
+		// check): the control keeps its colour before the mark and one error provider, and its next
+		// check, by any context, clears the mark first.
+		private static readonly ConditionalWeakTable<Control, object> s_Colors = new ConditionalWeakTable<Control, object>();
+		private static readonly ConditionalWeakTable<Control, ErrorProvider> s_ErrorProviders = new ConditionalWeakTable<Control, ErrorProvider>();
 		private bool m_Validated = true;
 
 		public static Color GetBadValueColor()
@@ -48,12 +53,13 @@ namespace GALRIRIX.Common
 
 		public void MarkValid(Control control)
 		{
-			if (!m_Marked.ContainsKey(control))
-				return;
-			control.BackColor = (Color)m_Marked[control];
+			object color;
 			m_Marked.Remove(control);
-			if (m_ErrorProvider != null)
-				m_ErrorProvider.SetError(control, "");
+			if (!s_Colors.TryGetValue(control, out color))
+				return;
+			s_Colors.Remove(control);
+			control.BackColor = (Color)color;
+			s_ErrorProviders.GetValue(control, NewErrorProvider).SetError(control, "");
 		}
 
 		public void MarkError(Control control, string message)
@@ -61,19 +67,23 @@ namespace GALRIRIX.Common
 			m_Validated = false;
 			if (m_Marked.ContainsKey(control))
 				return;
-			m_Marked[control] = control.BackColor;
+			MarkValid(control);
+			m_Marked[control] = true;
+			s_Colors.Add(control, control.BackColor);
 			control.BackColor = GetBadValueColor();
-			if (m_ErrorProvider == null)
-			{
-				m_ErrorProvider = new ErrorProvider();
-				m_ErrorProvider.BlinkStyle = ErrorBlinkStyle.NeverBlink;
-			}
-			m_ErrorProvider.SetError(control, message);
+			s_ErrorProviders.GetValue(control, NewErrorProvider).SetError(control, message);
+		}
+
+		private static ErrorProvider NewErrorProvider(Control control)
+		{
+			ErrorProvider errorProvider = new ErrorProvider();
+			errorProvider.BlinkStyle = ErrorBlinkStyle.NeverBlink;
+			return errorProvider;
 		}
 
 		public void ValidateIf(Control control, bool isError, string message)
 		{
-			if (isError && control.Enabled)
+			if (!Skip(control) && isError)
 				MarkError(control, message);
 		}
 
@@ -242,6 +252,8 @@ namespace GALRIRIX.Common
 
 		private bool Skip(Control control)
 		{
+			if (!m_Marked.ContainsKey(control))
+				MarkValid(control);
 			return !control.Enabled || m_Marked.ContainsKey(control);
 		}
 

@@ -362,7 +362,7 @@ namespace GALRIRIX.GARTARO.Model.Assembly
             get
             {
                 string dict = _ser.Serialize(_dictionary["адресСобрания"]);
-                return _ser.Deserialize<AddressModel>(dict);
+                return Newtonsoft.Json.JsonConvert.DeserializeObject<AddressModel>(dict);
             }
         }
 
@@ -371,7 +371,7 @@ namespace GALRIRIX.GARTARO.Model.Assembly
             get
             {
                 string dict = _ser.Serialize(_dictionary["адресОзнакомленияСМатериалами"]);
-                return _ser.Deserialize<AddressModel>(dict);
+                return Newtonsoft.Json.JsonConvert.DeserializeObject<AddressModel>(dict);
             }
         }
 

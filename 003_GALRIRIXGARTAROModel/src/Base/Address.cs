@@ -51,7 +51,7 @@ namespace GALRIRIX.GARTARO.Model.Base
                 var address = new AddressModel();
                 try
                 {
-                    address = serializer.Deserialize<AddressModel>(addressJSONString);
+                    address = Newtonsoft.Json.JsonConvert.DeserializeObject<AddressModel>(addressJSONString);
                     this.индекс = address.индекс;
                     this.субъект = address.субъект;
                     this.район = address.район;

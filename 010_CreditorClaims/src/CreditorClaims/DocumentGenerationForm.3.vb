@@ -781,7 +781,7 @@ Partial Public Class DocumentGenerationForm
             ' Without deal data every field is filled with underscore blanks so the form can be
             ' completed by hand.
             If (Not String.IsNullOrEmpty(DealJson)) Then
-                Dim deal As Deals.Сделки = New System.Web.Script.Serialization.JavaScriptSerializer().Deserialize(Of Deals.Сделки)(DealJson)
+                Dim deal As Deals.Сделки = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Deals.Сделки)(DealJson)
                 tmpPropertiesStr.AppendFormat("<name>" & deal.Контрагент.Наименование & "</name>" & "\r\n")
                 tmpPropertiesStr.AppendFormat("<inn>" & deal.Контрагент.Инн & "</inn>" & "\r\n")
                 tmpPropertiesStr.AppendFormat("<address>" & deal.Контрагент.Адрес & "</address>" & "\r\n")

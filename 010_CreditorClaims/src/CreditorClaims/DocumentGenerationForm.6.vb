@@ -106,7 +106,7 @@ Partial Public Class DocumentGenerationForm
                             Dim dealSumProp = GALRIRIX.GARTARO.Reports.BO.PropsBO.FindPropsRow(_generationContext.paramCache.Props, "deal_sum")
                             If dealSumProp IsNot Nothing Then
                                 Dim depo As New System.Web.Script.Serialization.JavaScriptSerializer
-                                Dim deal = depo.Deserialize(Of Сделки)(DealJson)
+                                Dim deal = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Сделки)(DealJson)
                                 ' The point is swapped for a comma before parsing, and TryParse
                                 ' uses the current culture. "1500.50" becomes "1500,50", which
                                 ' parses as 1500.5 only where the comma is the decimal separator.

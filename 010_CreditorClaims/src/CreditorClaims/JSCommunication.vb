@@ -226,7 +226,7 @@ Public Class DealsReport
         ' Reads the cached row, which holds the last loaded or saved value, not a fresh database
         ' read. The stored JSON is parsed as BankrupsyModel and only its deal list is used.
         If (Not procedureRow.Isdeal_jsonNull) AndAlso (Not String.IsNullOrEmpty(procedureRow.deal_json)) Then _
-            jsonModel = (New System.Web.Script.Serialization.JavaScriptSerializer()).Deserialize(Of BankrupsyModel)(procedureRow.deal_json).Сделки _
+            jsonModel = JsonConvert.DeserializeObject(Of BankrupsyModel)(procedureRow.deal_json).Сделки _
         Else _
             jsonModel = New List(Of Сделки)()
         If jsonModel.Count = 0 Then

@@ -945,7 +945,7 @@ Partial Class ManagerEditForm
         Me.tlpManagerLegalAddress.Controls.Add(Me.lblLegalCity, 0, 1)
         Me.tlpManagerLegalAddress.Controls.Add(Me.tbLegalIndex, 1, 0)
         Me.tlpManagerLegalAddress.Controls.Add(Me.lblLegalRegion, 2, 0)
-        Me.tlpManagerLegalAddress.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.tlpManagerLegalAddress.Dock = System.Windows.Forms.DockStyle.Top
         Me.tlpManagerLegalAddress.Location = New System.Drawing.Point(3, 17)
         Me.tlpManagerLegalAddress.Margin = New System.Windows.Forms.Padding(0)
         Me.tlpManagerLegalAddress.Name = "tlpManagerLegalAddress"
@@ -1094,7 +1094,7 @@ Partial Class ManagerEditForm
         Me.tlpSROInfo.Controls.Add(Me.pvSROAddress, 1, 3)
         Me.tlpSROInfo.Controls.Add(Me.tbSROInn, 1, 2)
         Me.tlpSROInfo.Controls.Add(Me.btnPrintEnvelope, 7, 3)
-        Me.tlpSROInfo.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.tlpSROInfo.Dock = System.Windows.Forms.DockStyle.Top
         Me.tlpSROInfo.Location = New System.Drawing.Point(3, 17)
         Me.tlpSROInfo.Margin = New System.Windows.Forms.Padding(0)
         Me.tlpSROInfo.Name = "tlpSROInfo"

@@ -107,10 +107,9 @@ Namespace CreditorClaims
 
             If (DialogResult.OK = frmAddress.ShowDialog) Then
                 Try
-                    Dim jss = New Web.Script.Serialization.JavaScriptSerializer
                     ' The columns are written only after deserialization succeeds, so a string
                     ' that will not parse leaves the row unchanged.
-                    Dim addresModel = jss.Deserialize(Of AddressModel)(frmAddress.AddressModelString)
+                    Dim addresModel = Newtonsoft.Json.JsonConvert.DeserializeObject(Of AddressModel)(frmAddress.AddressModelString)
 
                     Dim fullAddress As String = addresModel.полныйАдрес
 
@@ -119,10 +118,10 @@ Namespace CreditorClaims
                         fullAddress = "Введите адрес СРО"
                     End If
 
-                    linkSROAddress.Text = fullAddress
-
                     SetDbValue(ManagerData.Manager(0), "sro_address_json", frmAddress.AddressModelString)
                     SetDbValue(ManagerData.Manager(0), "sro_address", addresModel.полныйАдрес)
+
+                    linkSROAddress.Text = fullAddress
 
                 Catch ex As Exception
                     Throw New Exception("Ошибка при ковертации адреса СРО")

@@ -217,7 +217,7 @@ Namespace CreditorClaims
                 Return
             End If
             Try
-                _appeals = New System.Web.Script.Serialization.JavaScriptSerializer().Deserialize(Of List(Of AppealItem))(appeals)
+                _appeals = JsonConvert.DeserializeObject(Of List(Of AppealItem))(appeals)
                 RefreshAppealsList()
             Catch e As Exception
                 ' Deserialization errors are rethrown as BOException with the original inner
@@ -576,7 +576,7 @@ Namespace CreditorClaims
                 If measuresAddStr Is Nothing Or [String].IsNullOrEmpty(measuresAddStr) Then
                     _measures = New List(Of MeasureInfo)()
                 Else
-                    _measures = New System.Web.Script.Serialization.JavaScriptSerializer().Deserialize(Of List(Of MeasureInfo))(measuresAddStr)
+                    _measures = JsonConvert.DeserializeObject(Of List(Of MeasureInfo))(measuresAddStr)
                 End If
 
                 Me.FillMeasureInfos(_measures.Count)

@@ -120,9 +120,8 @@ Namespace GALRIRIX.GARTARO.Common.Validation
         End Sub
 
         Public Overloads Sub ValidateSNILS(ByVal control As Control)
-            If IsEmptyText(control.Text) Then Return
             Dim digits As String = Nothing
-            Check(control, Not ValidateSNILS(control.Text, digits), "Неверный СНИЛС")
+            Check(control, Not IsEmptyText(control.Text) AndAlso Not ValidateSNILS(control.Text, digits), "Неверный СНИЛС")
         End Sub
 
         ''' <summary>

@@ -270,7 +270,7 @@ Public Class CardJobTests
     End Sub
 
     ' Runs the work while a timer hands each window it opens to answer (a card to fill, a question).
-    Private Shared Sub Answering(ByVal answer As Action(Of Form), ByVal work As System.Action)
+    Friend Shared Sub Answering(ByVal answer As Action(Of Form), ByVal work As System.Action)
         Using timer As New Timer With {.Interval = 200}
             AddHandler timer.Tick, Sub() Application.OpenForms.Cast(Of Form)().ToList().ForEach(answer)
             timer.Start()
@@ -379,46 +379,6 @@ Public Class CardJobTests
                    End Sub, 1)
         Assert.Equal({ProcedureSelectionForm.LicenceLimitWarning}, messages)
         Assert.Equal(1, DeptorBO.GetByManagerId(_managerId, True).Deptor.Count)
-    End Sub
-
-    ' "Manager.Create" (the managers' list opened to enter a manager): the manager typed into his
-    ' card is stored with his names and his folder, and the list shows him. The association's
-    ' address is put on the card's row as its SRO list puts it (the list's service is out of reach,
-    ' and Mono's JavaScriptSerializer maps no Cyrillic key of the address dialog's answer).
-    <Fact>
-    Public Sub NewManagerIsSavedWithNamesAndListed()
-        Dim lastName = "Новиков" & _procedureId.ToString("N").Substring(0, 6)
-        Dim messages As New List(Of String), listed As Boolean
-        AddHandler Alert.SendError, Sub(o, e) messages.Add(CType(e, Alert.ErrorEventArgs).Exception.ToString())
-        AsLoggedIn(Sub()
-                       Using list As New ManagerListForm(True)
-                           Answering(Sub(f)
-                                         Dim card = TryCast(f, ManagerEditForm)
-                                         If f IsNot list AndAlso card Is Nothing Then
-                                             messages.Add(f.Text)
-                                             f.Close()
-                                         End If
-                                         If card Is Nothing Then Return
-                                         If card.tbLastName.Text <> "" Then card.Close() : Return ' kept open by a failed save
-                                         DBCommon.SetDbValue(card.ManagerPropsRow, "sro_address", "123456, г. Москва, ул. Садовая, д. 1")
-                                         card.tbLastName.Text = lastName
-                                         card.tbFirstName.Text = "Олег"
-                                         card.tbMiddleName.Text = "Юрьевич"
-                                         card.tbInn.Text = "772200112206"
-                                         card.tbLegalIndex.Text = "170100"
-                                         card.tbLegalCity.Text = "г. Тверь"
-                                         card.tbMemberOf.Text = "СРО АУ"
-                                         card.tbMemberNo.Text = "78"
-                                         card.tbManagerEfirRegNum.Text = "23456"
-                                         card.BeginInvoke(New MethodInvoker(AddressOf card.btnOk.PerformClick))
-                                     End Sub, Sub() list.Show())
-                           listed = CType(list.ManagerList.Grid.DataSource, ManagerDS.ManagerDataTable).Any(Function(m) Not m.IslastnameNull() AndAlso m.lastname = lastName)
-                       End Using
-                   End Sub)
-        Assert.Equal("", String.Join(vbLf, messages))
-        Dim manager = Row("SELECT firstname, middlename, filestorage FROM Manager WHERE lastname = @p0", lastName)
-        Assert.Equal({"Олег", "Юрьевич", "Документы " & lastName & " ОЮ"}, manager.ItemArray)
-        Assert.True(listed)
     End Sub
 
     ' A citizen typed in (the realization of a citizen's property): his debtor card opens with the

@@ -105,23 +105,25 @@ UPDATE Manager SET russian_post_login = COALESCE(russian_post_login, ''), russia
     russian_post_token = COALESCE(russian_post_token, '')
     WHERE russian_post_login IS NULL OR russian_post_password IS NULL OR russian_post_token IS NULL;
 
--- The auction and report exports (DeptorExporter) read these texts unguarded: never NULL.
-ALTER TABLE Manager ALTER COLUMN inn SET DEFAULT '', ALTER COLUMN phone SET DEFAULT '',
-    ALTER COLUMN celphone SET DEFAULT '', ALTER COLUMN fax SET DEFAULT '', ALTER COLUMN a_index SET DEFAULT '',
-    ALTER COLUMN a_region SET DEFAULT '', ALTER COLUMN a_city SET DEFAULT '', ALTER COLUMN a_address SET DEFAULT '',
-    ALTER COLUMN h_index SET DEFAULT '', ALTER COLUMN h_region SET DEFAULT '', ALTER COLUMN h_city SET DEFAULT '',
-    ALTER COLUMN h_address SET DEFAULT '', ALTER COLUMN passport_series SET DEFAULT '',
-    ALTER COLUMN passport_number SET DEFAULT '', ALTER COLUMN passport_given SET DEFAULT '';
-UPDATE Manager SET inn = COALESCE(inn, ''), phone = COALESCE(phone, ''), celphone = COALESCE(celphone, ''),
-    fax = COALESCE(fax, ''), a_index = COALESCE(a_index, ''), a_region = COALESCE(a_region, ''),
-    a_city = COALESCE(a_city, ''), a_address = COALESCE(a_address, ''), h_index = COALESCE(h_index, ''),
-    h_region = COALESCE(h_region, ''), h_city = COALESCE(h_city, ''), h_address = COALESCE(h_address, ''),
-    passport_series = COALESCE(passport_series, ''), passport_number = COALESCE(passport_number, ''),
-    passport_given = COALESCE(passport_given, '')
-    WHERE inn IS NULL OR phone IS NULL OR celphone IS NULL OR fax IS NULL OR a_index IS NULL OR a_region IS NULL OR
-    a_city IS NULL OR a_address IS NULL OR h_index IS NULL OR h_region IS NULL OR h_city IS NULL OR
-    h_address IS NULL OR passport_series IS NULL OR passport_number IS NULL OR passport_given IS NULL;
--- The EFRSB messages (002's Efir) send the manager's login, password and address for letters as stored: never NULL.
-ALTER TABLE Manager ALTER COLUMN c_address SET DEFAULT '', ALTER COLUMN efir_login SET DEFAULT '', ALTER COLUMN efir_pswd SET DEFAULT '';
-UPDATE Manager SET c_address = COALESCE(c_address, ''), efir_login = COALESCE(efir_login, ''), efir_pswd = COALESCE(efir_pswd, '')
-    WHERE c_address IS NULL OR efir_login IS NULL OR efir_pswd IS NULL;
+-- The auction and report exports (DeptorExporter) read these texts unguarded, which a typed row reads as '' when NULL;
+-- the screens tell a field left empty by NULL (IscelphoneNull and the like), so an empty one is NULL, not ''.
+ALTER TABLE Manager ALTER COLUMN inn DROP DEFAULT, ALTER COLUMN phone DROP DEFAULT,
+    ALTER COLUMN celphone DROP DEFAULT, ALTER COLUMN fax DROP DEFAULT, ALTER COLUMN a_index DROP DEFAULT,
+    ALTER COLUMN a_region DROP DEFAULT, ALTER COLUMN a_city DROP DEFAULT, ALTER COLUMN a_address DROP DEFAULT,
+    ALTER COLUMN h_index DROP DEFAULT, ALTER COLUMN h_region DROP DEFAULT, ALTER COLUMN h_city DROP DEFAULT,
+    ALTER COLUMN h_address DROP DEFAULT, ALTER COLUMN passport_series DROP DEFAULT,
+    ALTER COLUMN passport_number DROP DEFAULT, ALTER COLUMN passport_given DROP DEFAULT;
+UPDATE Manager SET inn = NULLIF(inn, ''), phone = NULLIF(phone, ''), celphone = NULLIF(celphone, ''),
+    fax = NULLIF(fax, ''), a_index = NULLIF(a_index, ''), a_region = NULLIF(a_region, ''),
+    a_city = NULLIF(a_city, ''), a_address = NULLIF(a_address, ''), h_index = NULLIF(h_index, ''),
+    h_region = NULLIF(h_region, ''), h_city = NULLIF(h_city, ''), h_address = NULLIF(h_address, ''),
+    passport_series = NULLIF(passport_series, ''), passport_number = NULLIF(passport_number, ''),
+    passport_given = NULLIF(passport_given, '')
+    WHERE inn = '' OR phone = '' OR celphone = '' OR fax = '' OR a_index = '' OR a_region = '' OR
+    a_city = '' OR a_address = '' OR h_index = '' OR h_region = '' OR h_city = '' OR
+    h_address = '' OR passport_series = '' OR passport_number = '' OR passport_given = '';
+-- The EFRSB messages (002's Efir) send the manager's login, password and address for letters as stored: the login never
+-- NULL; the password and the address, which the screens test for NULL, NULL when empty.
+ALTER TABLE Manager ALTER COLUMN c_address DROP DEFAULT, ALTER COLUMN efir_login SET DEFAULT '', ALTER COLUMN efir_pswd DROP DEFAULT;
+UPDATE Manager SET c_address = NULLIF(c_address, ''), efir_login = COALESCE(efir_login, ''), efir_pswd = NULLIF(efir_pswd, '')
+    WHERE c_address = '' OR efir_login IS NULL OR efir_pswd = '';

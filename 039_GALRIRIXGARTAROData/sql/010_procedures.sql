@@ -402,93 +402,94 @@ ON CONFLICT DO NOTHING;
 -- The person's sex (ContactDS.sex: true a man), set by the import of creditors.
 ALTER TABLE Contact ADD COLUMN IF NOT EXISTS sex boolean;
 -- What the contacts' export and import read unguarded (ContactExport: the type and the address); ContactDS gives
--- new rows the same values. A contact of no type is "Иное".
+-- new rows the same type. A contact of no type is "Иное". An empty address is NULL (a typed row reads it as '').
 ALTER TABLE Contact ALTER COLUMN type_id SET DEFAULT '0000001a-0000-0000-0000-000000000000';
-ALTER TABLE Contact ALTER COLUMN post_index SET DEFAULT '';
-ALTER TABLE Contact ALTER COLUMN region1 SET DEFAULT '';
-ALTER TABLE Contact ALTER COLUMN city SET DEFAULT '';
-ALTER TABLE Contact ALTER COLUMN a_address SET DEFAULT '';
+ALTER TABLE Contact ALTER COLUMN post_index DROP DEFAULT;
+ALTER TABLE Contact ALTER COLUMN region1 DROP DEFAULT;
+ALTER TABLE Contact ALTER COLUMN city DROP DEFAULT;
+ALTER TABLE Contact ALTER COLUMN a_address DROP DEFAULT;
 UPDATE Contact SET type_id = '0000001a-0000-0000-0000-000000000000' WHERE type_id IS NULL;
-UPDATE Contact SET post_index = '' WHERE post_index IS NULL;
-UPDATE Contact SET region1 = '' WHERE region1 IS NULL;
-UPDATE Contact SET city = '' WHERE city IS NULL;
-UPDATE Contact SET a_address = '' WHERE a_address IS NULL;
+UPDATE Contact SET post_index = NULL WHERE post_index = '';
+UPDATE Contact SET region1 = NULL WHERE region1 = '';
+UPDATE Contact SET city = NULL WHERE city = '';
+UPDATE Contact SET a_address = NULL WHERE a_address = '';
 -- The import of persons adds the passport's issuer to what passport_given holds.
-ALTER TABLE Contact ALTER COLUMN passport_given SET DEFAULT '';
+ALTER TABLE Contact ALTER COLUMN passport_given DROP DEFAULT;
 
 -- Columns the screens read unguarded get a value in every row (ManagerProcedureDS and DeptorDS
--- give new rows the same defaults, and an emptied field takes it). A procedure without a project group is in the default one.
-ALTER TABLE ManagerProcedure ALTER COLUMN appeals SET DEFAULT '', ALTER COLUMN measure SET DEFAULT '', ALTER COLUMN closed SET DEFAULT false,
-    ALTER COLUMN mask_mail_in SET DEFAULT '', ALTER COLUMN mask_mail_out SET DEFAULT '',
+-- give new rows the same defaults, and an emptied field takes it); the texts they test for NULL stay NULL when empty. A procedure without a project group is in the default one.
+ALTER TABLE ManagerProcedure ALTER COLUMN appeals SET DEFAULT '', ALTER COLUMN measure DROP DEFAULT, ALTER COLUMN closed SET DEFAULT false,
+    ALTER COLUMN mask_mail_in DROP DEFAULT, ALTER COLUMN mask_mail_out DROP DEFAULT,
     ALTER COLUMN project_group_id SET DEFAULT '5d3c1f0e-8a51-4c36-9b1e-0f6a2c7d4e01';
-UPDATE ManagerProcedure SET appeals = COALESCE(appeals, ''), measure = COALESCE(measure, ''), closed = COALESCE(closed, false),
-    mask_mail_in = COALESCE(mask_mail_in, ''), mask_mail_out = COALESCE(mask_mail_out, ''),
+UPDATE ManagerProcedure SET appeals = COALESCE(appeals, ''), measure = NULLIF(measure, ''), closed = COALESCE(closed, false),
+    mask_mail_in = NULLIF(mask_mail_in, ''), mask_mail_out = NULLIF(mask_mail_out, ''),
     project_group_id = COALESCE(project_group_id, '5d3c1f0e-8a51-4c36-9b1e-0f6a2c7d4e01')
-    WHERE appeals IS NULL OR measure IS NULL OR closed IS NULL OR mask_mail_in IS NULL OR mask_mail_out IS NULL OR project_group_id IS NULL;
+    WHERE appeals IS NULL OR measure = '' OR closed IS NULL OR mask_mail_in = '' OR mask_mail_out = '' OR project_group_id IS NULL;
 ALTER TABLE Deptor ALTER COLUMN sex SET DEFAULT 0, ALTER COLUMN is_employable SET DEFAULT false,
-    ALTER COLUMN is_pensioner SET DEFAULT false, ALTER COLUMN previous_fio_list SET DEFAULT '';
+    ALTER COLUMN is_pensioner SET DEFAULT false, ALTER COLUMN previous_fio_list DROP DEFAULT;
 UPDATE Deptor SET sex = COALESCE(sex, 0), is_employable = COALESCE(is_employable, false), is_pensioner = COALESCE(is_pensioner, false),
-    previous_fio_list = COALESCE(previous_fio_list, '')
-    WHERE sex IS NULL OR is_employable IS NULL OR is_pensioner IS NULL OR previous_fio_list IS NULL;
+    previous_fio_list = NULLIF(previous_fio_list, '')
+    WHERE sex IS NULL OR is_employable IS NULL OR is_pensioner IS NULL OR previous_fio_list = '';
 
 -- The debtor's registration numbers in the social insurance and pension funds (the debtor card).
 ALTER TABLE Deptor ADD COLUMN IF NOT EXISTS fss_reg text, ADD COLUMN IF NOT EXISTS pfr_reg text;
 
--- The auction and report exports (DeptorExporter) read these texts unguarded: never NULL.
-ALTER TABLE Contact ALTER COLUMN phone_code SET DEFAULT '', ALTER COLUMN phone SET DEFAULT '',
-    ALTER COLUMN celphone SET DEFAULT '', ALTER COLUMN fax SET DEFAULT '', ALTER COLUMN inn SET DEFAULT '',
-    ALTER COLUMN kpp SET DEFAULT '', ALTER COLUMN ogrn SET DEFAULT '';
-UPDATE Contact SET phone_code = COALESCE(phone_code, ''), phone = COALESCE(phone, ''),
-    celphone = COALESCE(celphone, ''), fax = COALESCE(fax, ''), inn = COALESCE(inn, ''), kpp = COALESCE(kpp, ''),
-    ogrn = COALESCE(ogrn, '')
-    WHERE phone_code IS NULL OR phone IS NULL OR celphone IS NULL OR fax IS NULL OR inn IS NULL OR kpp IS NULL OR
-    ogrn IS NULL;
-ALTER TABLE Deptor ALTER COLUMN phone_code SET DEFAULT '', ALTER COLUMN phone SET DEFAULT '',
-    ALTER COLUMN celphone SET DEFAULT '', ALTER COLUMN fax SET DEFAULT '', ALTER COLUMN inn SET DEFAULT '',
-    ALTER COLUMN kpp SET DEFAULT '', ALTER COLUMN ogrn SET DEFAULT '', ALTER COLUMN post_index SET DEFAULT '',
-    ALTER COLUMN region1 SET DEFAULT '', ALTER COLUMN city SET DEFAULT '', ALTER COLUMN a_address SET DEFAULT '',
-    ALTER COLUMN post_index2 SET DEFAULT '', ALTER COLUMN region2 SET DEFAULT '', ALTER COLUMN city2 SET DEFAULT '',
-    ALTER COLUMN a_address2 SET DEFAULT '', ALTER COLUMN account SET DEFAULT '';
-UPDATE Deptor SET phone_code = COALESCE(phone_code, ''), phone = COALESCE(phone, ''),
-    celphone = COALESCE(celphone, ''), fax = COALESCE(fax, ''), inn = COALESCE(inn, ''), kpp = COALESCE(kpp, ''),
-    ogrn = COALESCE(ogrn, ''), post_index = COALESCE(post_index, ''), region1 = COALESCE(region1, ''),
-    city = COALESCE(city, ''), a_address = COALESCE(a_address, ''), post_index2 = COALESCE(post_index2, ''),
-    region2 = COALESCE(region2, ''), city2 = COALESCE(city2, ''), a_address2 = COALESCE(a_address2, ''),
-    account = COALESCE(account, '')
-    WHERE phone_code IS NULL OR phone IS NULL OR celphone IS NULL OR fax IS NULL OR inn IS NULL OR kpp IS NULL OR
-    ogrn IS NULL OR post_index IS NULL OR region1 IS NULL OR city IS NULL OR a_address IS NULL OR
-    post_index2 IS NULL OR region2 IS NULL OR city2 IS NULL OR a_address2 IS NULL OR account IS NULL;
+-- The auction and report exports (DeptorExporter) read these texts unguarded (a typed row reads NULL as ''); the screens
+-- test them for NULL, so an empty one is NULL.
+ALTER TABLE Contact ALTER COLUMN phone_code DROP DEFAULT, ALTER COLUMN phone DROP DEFAULT,
+    ALTER COLUMN celphone DROP DEFAULT, ALTER COLUMN fax DROP DEFAULT, ALTER COLUMN inn DROP DEFAULT,
+    ALTER COLUMN kpp DROP DEFAULT, ALTER COLUMN ogrn DROP DEFAULT;
+UPDATE Contact SET phone_code = NULLIF(phone_code, ''), phone = NULLIF(phone, ''),
+    celphone = NULLIF(celphone, ''), fax = NULLIF(fax, ''), inn = NULLIF(inn, ''), kpp = NULLIF(kpp, ''),
+    ogrn = NULLIF(ogrn, '')
+    WHERE phone_code = '' OR phone = '' OR celphone = '' OR fax = '' OR inn = '' OR kpp = '' OR
+    ogrn = '';
+ALTER TABLE Deptor ALTER COLUMN phone_code DROP DEFAULT, ALTER COLUMN phone DROP DEFAULT,
+    ALTER COLUMN celphone DROP DEFAULT, ALTER COLUMN fax DROP DEFAULT, ALTER COLUMN inn DROP DEFAULT,
+    ALTER COLUMN kpp DROP DEFAULT, ALTER COLUMN ogrn DROP DEFAULT, ALTER COLUMN post_index DROP DEFAULT,
+    ALTER COLUMN region1 DROP DEFAULT, ALTER COLUMN city DROP DEFAULT, ALTER COLUMN a_address DROP DEFAULT,
+    ALTER COLUMN post_index2 DROP DEFAULT, ALTER COLUMN region2 DROP DEFAULT, ALTER COLUMN city2 DROP DEFAULT,
+    ALTER COLUMN a_address2 DROP DEFAULT, ALTER COLUMN account DROP DEFAULT;
+UPDATE Deptor SET phone_code = NULLIF(phone_code, ''), phone = NULLIF(phone, ''),
+    celphone = NULLIF(celphone, ''), fax = NULLIF(fax, ''), inn = NULLIF(inn, ''), kpp = NULLIF(kpp, ''),
+    ogrn = NULLIF(ogrn, ''), post_index = NULLIF(post_index, ''), region1 = NULLIF(region1, ''),
+    city = NULLIF(city, ''), a_address = NULLIF(a_address, ''), post_index2 = NULLIF(post_index2, ''),
+    region2 = NULLIF(region2, ''), city2 = NULLIF(city2, ''), a_address2 = NULLIF(a_address2, ''),
+    account = NULLIF(account, '')
+    WHERE phone_code = '' OR phone = '' OR celphone = '' OR fax = '' OR inn = '' OR kpp = '' OR
+    ogrn = '' OR post_index = '' OR region1 = '' OR city = '' OR a_address = '' OR
+    post_index2 = '' OR region2 = '' OR city2 = '' OR a_address2 = '' OR account = '';
 -- The EFRSB messages (002's Efir) send the debtor's full name, OKPO and category as stored, and a citizen's card
--- joins the name's parts and reads the page's data (spouses, dependents, incomes) from json: never NULL, json the empty
--- model. A full name not stored is the name (as the report reads it); DeptorDS gives new rows ''.
-ALTER TABLE Deptor ALTER COLUMN okpo SET DEFAULT '', ALTER COLUMN category SET DEFAULT '',
-    ALTER COLUMN last_name SET DEFAULT '', ALTER COLUMN first_name SET DEFAULT '', ALTER COLUMN middle_name SET DEFAULT '',
+-- joins the name's parts and reads the page's data (spouses, dependents, incomes) from json: json the empty model, the
+-- texts (tested for NULL elsewhere) NULL when empty. A full name not stored is the name (as the report reads it).
+ALTER TABLE Deptor ALTER COLUMN okpo DROP DEFAULT, ALTER COLUMN category DROP DEFAULT,
+    ALTER COLUMN last_name DROP DEFAULT, ALTER COLUMN first_name DROP DEFAULT, ALTER COLUMN middle_name DROP DEFAULT,
     ALTER COLUMN json SET DEFAULT '{"spouses":[],"dependents":[],"incomes":[]}';
-UPDATE Deptor SET fullname = COALESCE(fullname, name, ''), okpo = COALESCE(okpo, ''), category = COALESCE(category, ''),
-    last_name = COALESCE(last_name, ''), first_name = COALESCE(first_name, ''), middle_name = COALESCE(middle_name, ''),
+UPDATE Deptor SET fullname = COALESCE(NULLIF(fullname, ''), name), okpo = NULLIF(okpo, ''), category = NULLIF(category, ''),
+    last_name = NULLIF(last_name, ''), first_name = NULLIF(first_name, ''), middle_name = NULLIF(middle_name, ''),
     json = COALESCE(json, '{"spouses":[],"dependents":[],"incomes":[]}')
-    WHERE fullname IS NULL OR okpo IS NULL OR category IS NULL OR last_name IS NULL OR first_name IS NULL OR
-    middle_name IS NULL OR json IS NULL;
+    WHERE fullname IS NULL OR fullname = '' OR okpo = '' OR category = '' OR last_name = '' OR first_name = '' OR
+    middle_name = '' OR json IS NULL;
 -- What the claim card's mapper (010's CreditorContactMapper), the meetings' lists (003's JsonDBFactory) and the
 -- contacts' export read of a contact unguarded: the name parts, the director, the postal address, the passport and
--- the bank's details. ContactDS gives new rows the same values.
-ALTER TABLE Contact ALTER COLUMN lastname SET DEFAULT '', ALTER COLUMN firstname SET DEFAULT '',
-    ALTER COLUMN middlename SET DEFAULT '', ALTER COLUMN director SET DEFAULT '', ALTER COLUMN post_index2 SET DEFAULT '',
-    ALTER COLUMN region2 SET DEFAULT '', ALTER COLUMN city2 SET DEFAULT '', ALTER COLUMN a_address2 SET DEFAULT '',
-    ALTER COLUMN bank_name SET DEFAULT '', ALTER COLUMN bank_bik SET DEFAULT '', ALTER COLUMN bank_korrschet SET DEFAULT '',
-    ALTER COLUMN bank_schet SET DEFAULT '', ALTER COLUMN bank_branch_name SET DEFAULT '', ALTER COLUMN bank_requisites SET DEFAULT '',
-    ALTER COLUMN bank_is_structured SET DEFAULT false, ALTER COLUMN passport_series SET DEFAULT '',
-    ALTER COLUMN passport_number SET DEFAULT '';
-UPDATE Contact SET lastname = COALESCE(lastname, ''), firstname = COALESCE(firstname, ''), middlename = COALESCE(middlename, ''),
-    director = COALESCE(director, ''), post_index2 = COALESCE(post_index2, ''), region2 = COALESCE(region2, ''),
-    city2 = COALESCE(city2, ''), a_address2 = COALESCE(a_address2, ''), bank_name = COALESCE(bank_name, ''),
-    bank_bik = COALESCE(bank_bik, ''), bank_korrschet = COALESCE(bank_korrschet, ''), bank_schet = COALESCE(bank_schet, ''),
-    bank_branch_name = COALESCE(bank_branch_name, ''), bank_requisites = COALESCE(bank_requisites, ''),
-    bank_is_structured = COALESCE(bank_is_structured, false), passport_series = COALESCE(passport_series, ''),
-    passport_number = COALESCE(passport_number, '')
-    WHERE lastname IS NULL OR firstname IS NULL OR middlename IS NULL OR director IS NULL OR post_index2 IS NULL OR
-    region2 IS NULL OR city2 IS NULL OR a_address2 IS NULL OR bank_name IS NULL OR bank_bik IS NULL OR
-    bank_korrschet IS NULL OR bank_schet IS NULL OR bank_branch_name IS NULL OR bank_requisites IS NULL OR
-    bank_is_structured IS NULL OR passport_series IS NULL OR passport_number IS NULL;
-ALTER TABLE ManagerProcedure ALTER COLUMN verdict_id SET DEFAULT '';
-UPDATE ManagerProcedure SET verdict_id = COALESCE(verdict_id, '') WHERE verdict_id IS NULL;
+-- the bank's details: a typed row reads them as '' when NULL, and as the screens test them for NULL, an empty one is NULL.
+ALTER TABLE Contact ALTER COLUMN lastname DROP DEFAULT, ALTER COLUMN firstname DROP DEFAULT,
+    ALTER COLUMN middlename DROP DEFAULT, ALTER COLUMN director DROP DEFAULT, ALTER COLUMN post_index2 DROP DEFAULT,
+    ALTER COLUMN region2 DROP DEFAULT, ALTER COLUMN city2 DROP DEFAULT, ALTER COLUMN a_address2 DROP DEFAULT,
+    ALTER COLUMN bank_name DROP DEFAULT, ALTER COLUMN bank_bik DROP DEFAULT, ALTER COLUMN bank_korrschet DROP DEFAULT,
+    ALTER COLUMN bank_schet DROP DEFAULT, ALTER COLUMN bank_branch_name DROP DEFAULT, ALTER COLUMN bank_requisites DROP DEFAULT,
+    ALTER COLUMN bank_is_structured SET DEFAULT false, ALTER COLUMN passport_series DROP DEFAULT,
+    ALTER COLUMN passport_number DROP DEFAULT;
+UPDATE Contact SET lastname = NULLIF(lastname, ''), firstname = NULLIF(firstname, ''), middlename = NULLIF(middlename, ''),
+    director = NULLIF(director, ''), post_index2 = NULLIF(post_index2, ''), region2 = NULLIF(region2, ''),
+    city2 = NULLIF(city2, ''), a_address2 = NULLIF(a_address2, ''), bank_name = NULLIF(bank_name, ''),
+    bank_bik = NULLIF(bank_bik, ''), bank_korrschet = NULLIF(bank_korrschet, ''), bank_schet = NULLIF(bank_schet, ''),
+    bank_branch_name = NULLIF(bank_branch_name, ''), bank_requisites = NULLIF(bank_requisites, ''),
+    bank_is_structured = COALESCE(bank_is_structured, false), passport_series = NULLIF(passport_series, ''),
+    passport_number = NULLIF(passport_number, '')
+    WHERE lastname = '' OR firstname = '' OR middlename = '' OR director = '' OR post_index2 = '' OR
+    region2 = '' OR city2 = '' OR a_address2 = '' OR bank_name = '' OR bank_bik = '' OR
+    bank_korrschet = '' OR bank_schet = '' OR bank_branch_name = '' OR bank_requisites = '' OR
+    bank_is_structured IS NULL OR passport_series = '' OR passport_number = '';
+ALTER TABLE ManagerProcedure ALTER COLUMN verdict_id DROP DEFAULT;
+UPDATE ManagerProcedure SET verdict_id = NULLIF(verdict_id, '') WHERE verdict_id = '';

@@ -291,12 +291,12 @@ ALTER TABLE MailIn ALTER COLUMN include_report SET DEFAULT false, ALTER COLUMN i
 UPDATE MailIn SET include_report = COALESCE(include_report, false), include_report_other_data = COALESCE(include_report_other_data, false)
     WHERE include_report IS NULL OR include_report_other_data IS NULL;
 ALTER TABLE MailOut ALTER COLUMN is_return SET DEFAULT false, ALTER COLUMN weight SET DEFAULT 0,
-    ALTER COLUMN type_envelope SET DEFAULT '', ALTER COLUMN russian_post_id SET DEFAULT '',
+    ALTER COLUMN type_envelope DROP DEFAULT, ALTER COLUMN russian_post_id DROP DEFAULT,
     ALTER COLUMN declared_amount SET DEFAULT 0, ALTER COLUMN russian_post_shipment_amount SET DEFAULT 0;
-UPDATE MailOut SET is_return = COALESCE(is_return, false), weight = COALESCE(weight, 0), type_envelope = COALESCE(type_envelope, ''),
-    russian_post_id = COALESCE(russian_post_id, ''), declared_amount = COALESCE(declared_amount, 0),
+UPDATE MailOut SET is_return = COALESCE(is_return, false), weight = COALESCE(weight, 0), type_envelope = NULLIF(type_envelope, ''),
+    russian_post_id = NULLIF(russian_post_id, ''), declared_amount = COALESCE(declared_amount, 0),
     russian_post_shipment_amount = COALESCE(russian_post_shipment_amount, 0)
-    WHERE is_return IS NULL OR weight IS NULL OR type_envelope IS NULL OR russian_post_id IS NULL OR declared_amount IS NULL
+    WHERE is_return IS NULL OR weight IS NULL OR type_envelope = '' OR russian_post_id = '' OR declared_amount IS NULL
     OR russian_post_shipment_amount IS NULL;
 
 -- The sum of an agreement (MailAgreementDS, the agreements' list).

@@ -51,5 +51,6 @@ SELECT '00000064-0000-0000-0000-000000000000', p.param_id FROM Params p WHERE p.
     '00004e33-0000-0000-0000-000000000000')
 AND NOT EXISTS (SELECT 1 FROM DocumentParams dp WHERE dp.document_id = '00000064-0000-0000-0000-000000000000' AND dp.param_id = p.param_id);
 
--- The registry's creditors' lists read the procedure's case number unguarded.
-ALTER TABLE ManagerProcedure ALTER COLUMN verdict_def_id SET DEFAULT '';
+-- The registry's creditors' lists read the procedure's case number unguarded (a typed row reads NULL as ''); the
+-- screens test it for NULL, so it has no default.
+ALTER TABLE ManagerProcedure ALTER COLUMN verdict_def_id DROP DEFAULT;

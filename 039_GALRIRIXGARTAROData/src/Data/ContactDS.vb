@@ -21,46 +21,46 @@ Namespace GALRIRIX.GARTARO.Data
                 MyBase.New("Contact", "Contact")
                 AddColumn("contact_id", GetType(Guid), True)
                 AddColumn("type_id", GetType(Guid)).DefaultValue = DBCommon.GetGuid(DBCommon.ContactType.Иное)
-                AddColumn("lastname", GetType(String)).DefaultValue = String.Empty
-                AddColumn("firstname", GetType(String)).DefaultValue = String.Empty
-                AddColumn("middlename", GetType(String)).DefaultValue = String.Empty
+                AddColumn("lastname", GetType(String))
+                AddColumn("firstname", GetType(String))
+                AddColumn("middlename", GetType(String))
                 AddColumn("shortname", GetType(String))
-                AddColumn("inn", GetType(String)).DefaultValue = String.Empty
-                AddColumn("kpp", GetType(String)).DefaultValue = String.Empty
-                AddColumn("ogrn", GetType(String)).DefaultValue = String.Empty
-                AddColumn("director", GetType(String)).DefaultValue = String.Empty
-                AddColumn("phone_code", GetType(String)).DefaultValue = String.Empty
-                AddColumn("phone", GetType(String)).DefaultValue = String.Empty
-                AddColumn("fax", GetType(String)).DefaultValue = String.Empty
-                AddColumn("celphone", GetType(String)).DefaultValue = String.Empty
+                AddColumn("inn", GetType(String))
+                AddColumn("kpp", GetType(String))
+                AddColumn("ogrn", GetType(String))
+                AddColumn("director", GetType(String))
+                AddColumn("phone_code", GetType(String))
+                AddColumn("phone", GetType(String))
+                AddColumn("fax", GetType(String))
+                AddColumn("celphone", GetType(String))
                 AddColumn("email", GetType(String))
                 AddColumn("description", GetType(String))
-                AddColumn("post_index", GetType(String)).DefaultValue = String.Empty
-                AddColumn("region1", GetType(String)).DefaultValue = String.Empty
-                AddColumn("city", GetType(String)).DefaultValue = String.Empty
-                AddColumn("a_address", GetType(String)).DefaultValue = String.Empty
+                AddColumn("post_index", GetType(String))
+                AddColumn("region1", GetType(String))
+                AddColumn("city", GetType(String))
+                AddColumn("a_address", GetType(String))
                 AddColumn("country", GetType(String))
-                AddColumn("post_index2", GetType(String)).DefaultValue = String.Empty
-                AddColumn("region2", GetType(String)).DefaultValue = String.Empty
-                AddColumn("city2", GetType(String)).DefaultValue = String.Empty
-                AddColumn("a_address2", GetType(String)).DefaultValue = String.Empty
+                AddColumn("post_index2", GetType(String))
+                AddColumn("region2", GetType(String))
+                AddColumn("city2", GetType(String))
+                AddColumn("a_address2", GetType(String))
                 AddColumn("country2", GetType(String))
                 AddColumn("id_region", GetType(Integer))
                 AddColumn("id_region_postal", GetType(Integer))
                 AddColumn("fulladdress", GetType(String))
-                AddColumn("bank_name", GetType(String)).DefaultValue = String.Empty
-                AddColumn("bank_bik", GetType(String)).DefaultValue = String.Empty
-                AddColumn("bank_korrschet", GetType(String)).DefaultValue = String.Empty
-                AddColumn("bank_schet", GetType(String)).DefaultValue = String.Empty
+                AddColumn("bank_name", GetType(String))
+                AddColumn("bank_bik", GetType(String))
+                AddColumn("bank_korrschet", GetType(String))
+                AddColumn("bank_schet", GetType(String))
                 AddColumn("bank_licschet", GetType(String))
-                AddColumn("bank_branch_name", GetType(String)).DefaultValue = String.Empty
-                AddColumn("bank_requisites", GetType(String)).DefaultValue = String.Empty
+                AddColumn("bank_branch_name", GetType(String))
+                AddColumn("bank_requisites", GetType(String))
                 AddColumn("bank_is_structured", GetType(Boolean)).DefaultValue = False
                 AddColumn("account_contact_id", GetType(Guid))
                 AddColumn("passport_id", GetType(Guid))
-                AddColumn("passport_series", GetType(String)).DefaultValue = String.Empty
-                AddColumn("passport_number", GetType(String)).DefaultValue = String.Empty
-                AddColumn("passport_given", GetType(String)).DefaultValue = String.Empty
+                AddColumn("passport_series", GetType(String))
+                AddColumn("passport_number", GetType(String))
+                AddColumn("passport_given", GetType(String))
                 AddColumn("author", GetType(Guid))
                 AddColumn("sex", GetType(Boolean))
                 Columns.Add("ContactFullName", GetType(String))

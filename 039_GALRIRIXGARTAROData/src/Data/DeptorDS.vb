@@ -22,38 +22,38 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("deptor_id", GetType(Guid), True)
                 AddColumn("manager_id", GetType(Guid))
                 AddColumn("name", GetType(String))
-                AddColumn("fullname", GetType(String)).DefaultValue = String.Empty
-                AddColumn("last_name", GetType(String)).DefaultValue = String.Empty
-                AddColumn("first_name", GetType(String)).DefaultValue = String.Empty
-                AddColumn("middle_name", GetType(String)).DefaultValue = String.Empty
+                AddColumn("fullname", GetType(String))
+                AddColumn("last_name", GetType(String))
+                AddColumn("first_name", GetType(String))
+                AddColumn("middle_name", GetType(String))
                 AddColumn("sex", GetType(Integer)).DefaultValue = 0
                 AddColumn("manager_lastname", GetType(String))
                 AddColumn("manager_firstname", GetType(String))
                 AddColumn("manager_middlename", GetType(String))
-                AddColumn("category", GetType(String)).DefaultValue = String.Empty
+                AddColumn("category", GetType(String))
                 AddColumn("activity", GetType(String))
                 AddColumn("employer", GetType(String))
-                AddColumn("inn", GetType(String)).DefaultValue = String.Empty
-                AddColumn("kpp", GetType(String)).DefaultValue = String.Empty
-                AddColumn("ogrn", GetType(String)).DefaultValue = String.Empty
-                AddColumn("okpo", GetType(String)).DefaultValue = String.Empty
+                AddColumn("inn", GetType(String))
+                AddColumn("kpp", GetType(String))
+                AddColumn("ogrn", GetType(String))
+                AddColumn("okpo", GetType(String))
                 AddColumn("okved", GetType(String))
                 AddColumn("fss_reg", GetType(String))
                 AddColumn("pfr_reg", GetType(String))
                 AddColumn("snils", GetType(String))
-                AddColumn("phone_code", GetType(String)).DefaultValue = String.Empty
-                AddColumn("phone", GetType(String)).DefaultValue = String.Empty
-                AddColumn("fax", GetType(String)).DefaultValue = String.Empty
+                AddColumn("phone_code", GetType(String))
+                AddColumn("phone", GetType(String))
+                AddColumn("fax", GetType(String))
                 AddColumn("email", GetType(String))
-                AddColumn("celphone", GetType(String)).DefaultValue = String.Empty
-                AddColumn("post_index", GetType(String)).DefaultValue = String.Empty
-                AddColumn("region1", GetType(String)).DefaultValue = String.Empty
-                AddColumn("city", GetType(String)).DefaultValue = String.Empty
-                AddColumn("a_address", GetType(String)).DefaultValue = String.Empty
-                AddColumn("post_index2", GetType(String)).DefaultValue = String.Empty
-                AddColumn("region2", GetType(String)).DefaultValue = String.Empty
-                AddColumn("city2", GetType(String)).DefaultValue = String.Empty
-                AddColumn("a_address2", GetType(String)).DefaultValue = String.Empty
+                AddColumn("celphone", GetType(String))
+                AddColumn("post_index", GetType(String))
+                AddColumn("region1", GetType(String))
+                AddColumn("city", GetType(String))
+                AddColumn("a_address", GetType(String))
+                AddColumn("post_index2", GetType(String))
+                AddColumn("region2", GetType(String))
+                AddColumn("city2", GetType(String))
+                AddColumn("a_address2", GetType(String))
                 AddColumn("id_region", GetType(Integer))
                 AddColumn("id_region_fact", GetType(Integer))
                 AddColumn("date_birth", GetType(DateTime))
@@ -63,7 +63,7 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("passport_given", GetType(String))
                 AddColumn("passport_code", GetType(String))
                 AddColumn("passport_date", GetType(DateTime))
-                AddColumn("previous_fio_list", GetType(String)).DefaultValue = ""
+                AddColumn("previous_fio_list", GetType(String))
                 AddColumn("previous_passport_info", GetType(String))
                 ' A citizen's card reads the page's data (spouses, dependents, incomes) from json: the empty model.
                 AddColumn("json", GetType(String)).DefaultValue = "{""spouses"":[],""dependents"":[],""incomes"":[]}"
@@ -77,7 +77,7 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("closed", GetType(Boolean))
                 AddColumn("egrulexclusionnumber", GetType(String))
                 AddColumn("egrulexclusiondate", GetType(DateTime))
-                AddColumn("account", GetType(String)).DefaultValue = String.Empty
+                AddColumn("account", GetType(String))
                 AddColumn("manager_type", GetType(Integer))
                 AddColumn("securitylevel", GetType(Integer))
             End Sub

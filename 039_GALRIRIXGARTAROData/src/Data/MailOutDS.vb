@@ -51,11 +51,11 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("has_pinned_file", GetType(Boolean))
                 AddColumn("personList_json", GetType(String))
                 AddColumn("measure_report_type", GetType(Integer))
-                AddColumn("russian_post_id", GetType(String)).DefaultValue = ""
+                AddColumn("russian_post_id", GetType(String))
                 AddColumn("russian_post_shipment_amount", GetType(Decimal)).DefaultValue = 0D
                 AddColumn("weight", GetType(Integer)).DefaultValue = 0
                 AddColumn("declared_amount", GetType(Decimal)).DefaultValue = 0D
-                AddColumn("type_envelope", GetType(String)).DefaultValue = ""
+                AddColumn("type_envelope", GetType(String))
                 AddColumn("russian_post_comment", GetType(String))
                 AddColumn("comment", GetType(String))
                 Columns.Add("_mail_no", GetType(Long))

@@ -43,22 +43,22 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("firstname", GetType(String))
                 AddColumn("middlename", GetType(String))
                 AddColumn("sex", GetType(Boolean))
-                AddColumn("inn", GetType(String)).DefaultValue = String.Empty
+                AddColumn("inn", GetType(String))
                 AddColumn("snils", GetType(String))
                 AddColumn("email", GetType(String))
-                AddColumn("phone", GetType(String)).DefaultValue = String.Empty
-                AddColumn("celphone", GetType(String)).DefaultValue = String.Empty
-                AddColumn("fax", GetType(String)).DefaultValue = String.Empty
-                AddColumn("a_index", GetType(String)).DefaultValue = String.Empty
-                AddColumn("a_region", GetType(String)).DefaultValue = String.Empty
-                AddColumn("a_city", GetType(String)).DefaultValue = String.Empty
-                AddColumn("a_address", GetType(String)).DefaultValue = String.Empty
-                AddColumn("h_index", GetType(String)).DefaultValue = String.Empty
-                AddColumn("h_region", GetType(String)).DefaultValue = String.Empty
-                AddColumn("h_city", GetType(String)).DefaultValue = String.Empty
-                AddColumn("h_address", GetType(String)).DefaultValue = String.Empty
+                AddColumn("phone", GetType(String))
+                AddColumn("celphone", GetType(String))
+                AddColumn("fax", GetType(String))
+                AddColumn("a_index", GetType(String))
+                AddColumn("a_region", GetType(String))
+                AddColumn("a_city", GetType(String))
+                AddColumn("a_address", GetType(String))
+                AddColumn("h_index", GetType(String))
+                AddColumn("h_region", GetType(String))
+                AddColumn("h_city", GetType(String))
+                AddColumn("h_address", GetType(String))
                 AddColumn("h_address_json", GetType(String))
-                AddColumn("c_address", GetType(String)).DefaultValue = String.Empty
+                AddColumn("c_address", GetType(String))
                 AddColumn("corresp_address_json", GetType(String))
                 AddColumn("default_post_address", GetType(Integer))
                 AddColumn("memberof", GetType(String))
@@ -72,11 +72,11 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("ensurence_name", GetType(String))
                 AddColumn("ensurence_number", GetType(String))
                 AddColumn("insurance_json", GetType(String))
-                AddColumn("passport_series", GetType(String)).DefaultValue = String.Empty
-                AddColumn("passport_number", GetType(String)).DefaultValue = String.Empty
-                AddColumn("passport_given", GetType(String)).DefaultValue = String.Empty
+                AddColumn("passport_series", GetType(String))
+                AddColumn("passport_number", GetType(String))
+                AddColumn("passport_given", GetType(String))
                 AddColumn("efir_login", GetType(String)).DefaultValue = String.Empty
-                AddColumn("efir_pswd", GetType(String)).DefaultValue = String.Empty
+                AddColumn("efir_pswd", GetType(String))
                 AddColumn("efir_regnum", GetType(String))
                 AddColumn("analitics_login", GetType(String))
                 AddColumn("analitics_pswd", GetType(String))

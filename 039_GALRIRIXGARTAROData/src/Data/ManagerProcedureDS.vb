@@ -35,7 +35,7 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("owner_contact_id", GetType(Guid))
                 AddColumn("rosreestr_id", GetType(Guid))
                 AddColumn("open_proc_court_doc_id", GetType(Guid))
-                AddColumn("verdict_id", GetType(String)).DefaultValue = String.Empty
+                AddColumn("verdict_id", GetType(String))
                 AddColumn("verdict_def_id", GetType(String))
                 AddColumn("procedure_start", GetType(DateTime))
                 AddColumn("procedure_finish", GetType(DateTime))
@@ -52,7 +52,7 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("assigned_manager_resolute", GetType(DateTime))
                 AddColumn("proc_start_resolute", GetType(DateTime))
                 AddColumn("appointFoundation", GetType(Boolean))
-                AddColumn("beginFoundation", GetType(Boolean))
+                AddColumn("beginFoundation", GetType(Boolean)).DefaultValue = False
                 AddColumn("fedresurs_date", GetType(DateTime))
                 AddColumn("fedresurs_number", GetType(String))
                 AddColumn("fedresurs_message_json", GetType(String))
@@ -61,10 +61,10 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("registryclose_date", GetType(DateTime))
                 AddColumn("managerfee", GetType(Decimal))
                 AddColumn("managerfee_date", GetType(DateTime))
-                AddColumn("measure", GetType(String)).DefaultValue = ""
+                AddColumn("measure", GetType(String))
                 AddColumn("subsidiary", GetType(String))
-                AddColumn("mask_mail_in", GetType(String)).DefaultValue = ""
-                AddColumn("mask_mail_out", GetType(String)).DefaultValue = ""
+                AddColumn("mask_mail_in", GetType(String))
+                AddColumn("mask_mail_out", GetType(String))
                 AddColumn("json_biddings", GetType(String))
                 AddColumn("deal_json", GetType(String))
                 AddColumn("registry_report_data", GetType(String))

@@ -1,0 +1,123 @@
+Imports System.Windows.Forms
+Imports CreditorClaims
+Imports GALRIRIX.GARTARO.Common
+Imports GALRIRIX.GARTARO.Data
+Imports GALRIRIX.GARTARO.Data.BO
+Imports GALRIRIX.GARTARO.Data.BO.Mail
+Imports GALRIRIX.GARTARO.Interop
+Imports GALRIRIX.GARTARO.Model.Assembly
+Imports GALRIRIX.GARTARO.Domain.Procedures
+
+' Jobs that read columns a row the program makes leaves empty (a company's short name, a
+' procedure's biddings and court act, a postal registry's notes, a building's address), and the
+' manager's mobile left empty, which the EFRSB meeting message tells from a landline by NULL.
+Public Class NullColumnJobTests
+    Implements IClassFixture(Of DatabaseFixture)
+    Implements IDisposable
+
+    Private ReadOnly _managerId As Guid = Guid.NewGuid()
+    Private ReadOnly _userId As Guid = Guid.NewGuid()
+    Private ReadOnly _procedureId As Guid = Guid.NewGuid()
+    Private ReadOnly _mark As String = Guid.NewGuid().ToString("N").Substring(0, 10)
+
+    Public Sub New(ByVal fixture As DatabaseFixture)
+        ' What the manager's card requires before it saves; his phones are left empty.
+        DataAccess.Execute("INSERT INTO Manager (manager_id, lastname, firstname, middlename, sex, inn, a_index, a_city, h_index, memberof, member_no, efir_regnum, sro_address) " &
+                           "VALUES (@p0, 'Нулев', 'Пётр', 'Ильич', TRUE, '690100000047', '170100', 'г. Тверь', '170100', 'СРО АУ', '12', '345', 'г. Москва')", Nothing, _managerId)
+        DataAccess.Execute("INSERT INTO UserList (user_id, login, accesslevel, manager_id) VALUES (@p0, @p1, 1, @p2)", Nothing, _userId, "nullcol-" & _userId.ToString("N"), _managerId)
+        DataAccess.Execute("INSERT INTO ProcedureList (procedure_id, name) VALUES (@p0, @p1)", Nothing, _procedureId, "Конкурсное производство " & _mark)
+        GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = _userId}
+        If GAppContext.Instance.MainForm Is Nothing Then GAppContext.Instance.MainForm = New Form()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        GetType(GALRIRIX.GARTARO.UIBase.GARTAROBaseController).GetField("m_Inst", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, Nothing)
+        GartaroState.Manager_ID = Guid.Empty
+    End Sub
+
+    Private Function Register(ByVal debtorName As String) As CourtProcedureInfo
+        Return CardJobTests.RegisterTyped(_managerId, _userId, _procedureId, debtorName, "", "Арбитражный суд " & _mark)
+    End Function
+
+    ' The parameters of the EFRSB message the robot's window opens with (then closed).
+    Private Shared Function Posted(ByVal post As System.Action) As GALRIRIX.EfirLib.ActionParams
+        post()
+        Dim form = Application.OpenForms.OfType(Of GALRIRIX.EfirLib.BrowserForm)().Single()
+        form.Close()
+        Return form.Controller.ParamsVault
+    End Function
+
+    ' The EFRSB messages of a registered procedure: the trade message (the service menu's "Сообщение
+    ' о торгах") of a procedure without biddings opens; the meeting's message (the meetings' page)
+    ' of a manager whose card holds a landline and no mobile gives the landline to call.
+    <Fact>
+    Public Sub EfrsbMessagesOfARegisteredProcedure()
+        Dim info = Register("ООО Торги " & _mark)
+        Assert.Empty(NullDefaultJobTests.SaveDebtorCard(info.ManProcId, Sub(card) card.txtINN.Text = "6901000007"))
+        Dim trade = Posted(Sub() Efir.PostTradeMessage(_managerId, _procedureId, info.Debtor.Id, GAppContext.Instance.MainForm, ""))
+        Assert.Equal("Сообщение о проведении торгов", CStr(trade.GetDataByParamName("MessageType")))
+
+        CardJobTests.AsLoggedIn(Sub()
+                                    Using card As New ManagerEditForm(_managerId, False)
+                                        card.Show()
+                                        card.tbPhone.Text = "8 (4822) 11-22-33"
+                                        ProcedureJobTests.ClosingWindows(Sub() card.btnOk.PerformClick())
+                                        Assert.Equal(DialogResult.OK, card.DialogResult)
+                                    End Using
+                                End Sub)
+        Dim controller = NullDefaultJobTests.MeetingsSection(info, _procedureId, _managerId)
+        controller.GetCurrentAssemblyJson()
+        Dim id = Guid.NewGuid()
+        controller.CreateNewAssembly("{""idСобрания"":""" & id.ToString() & """,""видСобрания"":""очное"",""датаСобрания"":""2025-03-10T10:00:00""," &
+                   """началоОзнакомленияСМатериалами"":""2025-03-01T09:00:00"",""окончаниеОзнакомленияСМатериалами"":""2025-03-09T18:00:00""," &
+                   """началоРегистрации"":""2025-03-10T09:00:00"",""окончаниеРегистрации"":""2025-03-10T09:55:00""," &
+                   """статусСобрания"":{""собраниеПроведено"":false,""собраниеНеСостоялось"":false},""адресСобрания"":{""полныйАдрес"":""г. Тверь, ул. Мира, 1""}," &
+                   """адресОзнакомленияСМатериалами"":{""полныйАдрес"":""г. Тверь, ул. Мира, 1""},""вопросы"":{""основныеВопросы"":[]}}")
+        Dim meeting = Posted(Sub() Efir.AssemblyMessage(New AssemblyAdapter(id), _managerId, _procedureId, info.Debtor.Id, GAppContext.Instance.MainForm, Nothing))
+        Assert.EndsWith("по телефону: 8 (4822) 11-22-33. ", CStr(meeting.GetDataByParamName("Annotation")))
+    End Sub
+
+    ' The notice of the meeting (the meetings' page's members chosen for notices) names a company
+    ' creditor typed into the claim card without a short name by its name.
+    <Fact>
+    Public Sub MeetingNoticeNamesACompanyWithoutShortName()
+        Dim info = Register("ООО Уведомление " & _mark)
+        Dim contactId = NullDefaultJobTests.TypedCompanyCreditor(info.ManProcId, "ООО Кредитор " & _mark)
+        Dim controller = NullDefaultJobTests.MeetingsSection(info, _procedureId, _managerId)
+        Dim participants = controller.BuildMeetingParticipants("[{""Id"":""" & contactId.ToString() & """,""TypeName"":""кредитор""}]")
+        Assert.Equal({"ООО Кредитор " & _mark}, participants.Select(Function(p) p.наименованиеКредитора))
+    End Sub
+
+    ' A postal registry made of an outgoing letter ("Реестр писем") and saved in its card with its
+    ' notes left empty opens again in its card.
+    <Fact>
+    Public Sub PostalRegistrySavedWithEmptyNotesOpensAgain()
+        Dim info = Register("ООО Почта " & _mark)
+        Dim letters As New MailOutDS()
+        Dim letter = MailOutBO.NewMailOutRow(letters)
+        letter.manproc_id = info.ManProcId
+        letter.mail_number = "1"
+        letter.sender = "ФНС России"
+        letter.send_date = Date.Today
+        letters.MailOut.AddMailOutRow(letter)
+        MailOutBO.Create(letters)
+        Dim registry = Cases.MailOutController.MakeMailRegistry(info.ManProcId, MailOutBO.GetByManProcId(info.ManProcId).MailOut)
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("ru-RU") ' the card's dates, as a Russian Windows writes them
+        Try
+            Using card As New MailIn.MailRegistryPropsForm(info.ManProcId, Guid.Empty, registry, True)
+                ProcedureJobTests.ClosingWindows(Sub() card.Show())
+                ProcedureJobTests.ClosingWindows(Sub() CType(card.Controls.Find("btnOk", True).Single(), Button).PerformClick())
+            End Using
+            Using card As New MailIn.MailRegistryPropsForm(info.ManProcId, registry.registry_id, Guid.Empty, False, False)
+                Dim shown As New List(Of String)
+                ProcedureJobTests.ClosingWindows(Sub() card.Show(), Sub(f) shown.Add(AdminJobTests.Shown(f)))
+                Assert.Equal({"1"}, shown.Concat({card.Controls.Find("txtRegistryNumber", True).Single().Text}))
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+        Assert.True(MailRegistryBO.GetById(info.ManProcId, registry.registry_id).MailRegistry.Single().IsnotesNull())
+    End Sub
+
+End Class

@@ -120,4 +120,27 @@ Public Class NullColumnJobTests
         Assert.True(MailRegistryBO.GetById(info.ManProcId, registry.registry_id).MailRegistry.Single().IsnotesNull())
     End Sub
 
+    ' The registries of a typed-in registration (its court act's kind and its court's definition
+    ' left empty): the premises' claims copied from the import template ("Импорт из буфера обмена";
+    ' the importer's own prompt and dialog hold the WPF main window: from the claim reason it
+    ' offers) make their building without an address; the premises' registry is printed with it,
+    ' and the registry of the claims (a company creditor's claim of the claim card) is printed.
+    <Fact>
+    Public Sub RegistriesOfATypedInRegistrationArePrinted()
+        Dim info = Register("ООО Застройщик " & _mark)
+        Dim view As New RegistryJobTests.MainView()
+        Dim state As New GartaroState(view) With {.ProcedureID = _procedureId, .DebtorID = info.Debtor.Id}
+        GartaroState.Manager_ID = _managerId
+        RegistryJobTests.Joined(Of MainMenuController)(view)
+        Dim reason = CStr(GetType(RegistryClipboardImporter).GetMethod("GetPodsudLiveBuildingCaption", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(New RegistryClipboardImporter(), Nothing))
+        Assert.Equal("Решение Арбитражным судом " & _mark & " по делу № А66-" & ("ООО Застройщик " & _mark).Length & "/2024", reason)
+        Dim cells = Enumerable.Repeat("", 39).ToArray()
+        cells(0) = "1" : cells(3) = "Дольщиков Д. Д." : cells(23) = "1500" : cells(30) = "ЖК Заря" : cells(31) = "5"
+        Dim buildings = Cases.RegistryImporter.ImportRegistryItems(New List(Of GALRIRIX.GARTARO.Domain.RegistryBuilding.RegistryBuildingImportInfo) From {App.ClipboardParsing.ClipboardImportInfo.Parse(String.Join(vbTab, cells), True)}, info.ManProcId, reason, True)
+        Assert.True(BuildingBO.GetByManProc(info.ManProcId).Building.Single().IsaddressNull())
+        Assert.Contains("ЖК Заря № 5", RegistryJobTests.PrintedBuildings(info.ManProcId))
+        NullDefaultJobTests.TypedCompanyCreditor(info.ManProcId, "ООО Кредитор " & _mark)
+        Assert.Contains("ООО Кредитор " & _mark, RegistryJobTests.Print(view))
+    End Sub
+
 End Class

@@ -136,12 +136,12 @@ Public Class RegistryJobTests
         Assert.True(content.IndexOf("ООО Подрядчик") > content.IndexOf("Четвёртая очередь"))
     End Sub
 
-    Private Function Print(ByVal view As MainView) As String
+    Friend Shared Function Print(ByVal view As MainView) As String
         Dim controller = Joined(Of RegistryCreditorController)(view)
         Dim windows As New List(Of String)
         ProcedureJobTests.ClosingWindows(Sub() controller.DoCommand("Print"), Sub(f) windows.Add(f.Text))
         Dim archived = DataAccess.Fill(New DataTable(), "SELECT document FROM DocumentArchive WHERE manproc_id = @p0 AND document_id = @p1", Nothing,
-                                       _state.ManProcId, GALRIRIX.GARTARO.Reports.RegistryGenerator.RegistryDocumentID).Rows.Cast(Of DataRow)().ToList()
+                                       CType(view.State, GartaroState).ManProcId, GALRIRIX.GARTARO.Reports.RegistryGenerator.RegistryDocumentID).Rows.Cast(Of DataRow)().ToList()
         Assert.True(archived.Count = 1, String.Join("; ", windows))
         Return Net.WebUtility.HtmlDecode(Text.Encoding.UTF8.GetString(ZippedData.Extract(CType(archived(0)("document"), Byte()))))
     End Function
@@ -241,22 +241,27 @@ Public Class RegistryJobTests
             CType(card.AcceptButton, Button).PerformClick()
         End Using
         RegisterClaim("Дольщиков Д. Д.", 100, 0, 2500D, BuildingBO.GetByManProc(_state.ManProcId).Building.Single().building_id)
+        Dim content = PrintedBuildings(_state.ManProcId)
+        For Each expected In {"Реестр требований о передаче жилых помещений", "Дом 3", "Дольщиков Д. Д.", "Квартира 12", "Реестродержатель: Петров Иван Ильич"}
+            Assert.Contains(expected, content)
+        Next
+        Assert.DoesNotContain("<table><tr><td>Реестр требований", content)
+    End Sub
+
+    ' The premises' registry written as its parameters' dialog accepted with today's date writes it.
+    Friend Shared Function PrintedBuildings(ByVal manProcId As Guid) As String
         GALRIRIX.ReportLib.Config.TheInstance.TplDir = Path.Combine(Settings.Instance.AXsltTemplateRoot, "ngeneration")
         GALRIRIX.ReportLib.Config.TheInstance.TmpDir = Settings.Instance.TempFolder
         GALRIRIX.ReportLib.DocumentFactory.TheInstance.Reset()
         GALRIRIX.ReportLib.DocumentFactory.TheInstance.LoadDocumentMetainfo()
         Dim file = Path.Combine(Settings.Instance.TempFolder, GALRIRIX.GARTARO.Reports.Documents.RegistryBuildingsFileNameNoExt & "_" & Path.GetRandomFileName() & ".doc")
         Try
-            GALRIRIX.GARTARO.Reports.Documents.TheInstance.GenerateRegistryBuilding(New GALRIRIX.GARTARO.Reports.RegistryBuildingsContext(_state.ManProcId, Date.Today, False, String.Empty), file)
+            GALRIRIX.GARTARO.Reports.Documents.TheInstance.GenerateRegistryBuilding(New GALRIRIX.GARTARO.Reports.RegistryBuildingsContext(manProcId, Date.Today, False, String.Empty), file)
         Finally
             GALRIRIX.ReportLib.DocumentFactory.TheInstance.Reset()
         End Try
-        Dim content = Net.WebUtility.HtmlDecode(IO.File.ReadAllText(file))
-        For Each expected In {"Реестр требований о передаче жилых помещений", "Дом 3", "Дольщиков Д. Д.", "Квартира 12", "Реестродержатель: Петров Иван Ильич"}
-            Assert.Contains(expected, content)
-        Next
-        Assert.DoesNotContain("<table><tr><td>Реестр требований", content)
-    End Sub
+        Return Net.WebUtility.HtmlDecode(IO.File.ReadAllText(file))
+    End Function
 
     ' "Шаблон импорта" of the premises' registry opens the template shipped in the program's Docs
     ' folder (no "missing file" warning); its header and column-number rows are the ones the import

@@ -48,7 +48,8 @@ Public Class DataLayerTests
         Assert.Equal(0, UserBO.GetByManagerId(user.manager_id).User.Count)
     End Sub
 
-    ' A changed row is written by its original key, and a NULL read through a typed column refuses.
+    ' A changed row is written by its original key; a NULL text reads through its typed column as '' and
+    ' still tells NULL, a NULL date (no default) refuses.
     <Fact>
     Public Sub ChangedManagerIsUpdatedAndNullColumnRefuses()
         Dim managers As New ManagerDS()
@@ -64,7 +65,8 @@ Public Class DataLayerTests
             Dim stored = ManagerBO.GetById(manager.manager_id).Manager(0)
             Assert.Equal("Сидоров", stored.lastname)
             Assert.Equal(New DateTime(2021, 2, 1), stored.reception_time_begin)
-            Assert.Throws(Of StrongTypingException)(Function() stored.email)
+            Assert.Equal({"", "True"}, {stored.email, stored.IsemailNull().ToString()})
+            Assert.Throws(Of StrongTypingException)(Function() stored.reception_time_end)
         Finally
             manager.Delete()
             ManagerBO.Update(managers)

@@ -87,12 +87,12 @@ Namespace GALRIRIX.GARTARO.Data
             MyBase.New(builder)
         End Sub
 
-        ''' <summary>The column's value; NULL reads as "" in a text column (NullValue "(Empty)") and as the column's
-        ''' default in the others, and throws StrongTypingException where there is none (IsXxxNull still tells NULL).</summary>
+        ''' <summary>The column's value; NULL reads as the column's default, else as "" in a text column (NullValue
+        ''' "(Empty)"), and throws StrongTypingException where neither is (IsXxxNull still tells NULL).</summary>
         Protected Function GetValue(Of T)(ByVal columnName As String) As T
             Dim value = Me(columnName)
-            If IsDBNull(value) AndAlso GetType(T) Is GetType(String) Then Return CType(CObj(String.Empty), T)
             If IsDBNull(value) Then value = Table.Columns(columnName).DefaultValue
+            If IsDBNull(value) AndAlso GetType(T) Is GetType(String) Then value = String.Empty
             If IsDBNull(value) Then
                 Throw New StrongTypingException(String.Format("The value for column '{0}' in table '{1}' is DBNull.", columnName, Table.TableName))
             End If

@@ -6,7 +6,7 @@
 '    names the table as the callers do and the database table, then declares the columns with
 '    AddColumn (the key first, with isKey True); it adds NewXxxRow, AddXxxRow, FindByxxx_id;
 '  - each row (XxxRow) inherits TypedRow: per column a typed property over GetValue/SetValue
-'    (NULL throws StrongTypingException) with IsxxxNull/SetxxxNull;
+'    (NULL reads as the column's default or '', see TypedTable.vb) with IsxxxNull/SetxxxNull;
 '  - the database table is declared in 039's sql/ with the same column names;
 '  - the business object (Data/BO/XxxBO.vb, see ManagerBO.vb) reads and writes through DataAccess.
 ' The columns come from the callers and from the update steps of the database (013).

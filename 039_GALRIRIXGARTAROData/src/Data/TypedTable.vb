@@ -79,7 +79,7 @@ Namespace GALRIRIX.GARTARO.Data
 
     End Class
 
-    ''' <summary>Base of the rows of the typed DataSets: typed reads that refuse NULL as generated rows do.</summary>
+    ''' <summary>Base of the rows of the typed DataSets: typed reads that take NULL as generated rows take it by their NullValue.</summary>
     Public MustInherit Class TypedRow
         Inherits DataRow
 

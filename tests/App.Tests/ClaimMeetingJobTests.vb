@@ -73,7 +73,8 @@ Public Class ClaimMeetingJobTests
     ' Two claims for flats of one house typed under the columns of the premises' import template
     ' (RegistryJobTests.BuildingImportTemplateOpens reads them) on a builder's typed-in registration,
     ' imported as the clipboard import goes on after its dialog (it reads the main window, MainForm2,
-    ' which holds WPF): the premises' list shows them numbered 1 and 2, and the premises' registry prints them.
+    ' which holds WPF): the premises' list shows them numbered 1 and 2, and the premises' registry prints them
+    ' with the house the import made (its address left empty).
     <Fact>
     Public Sub BuildingClaimsImportedFromTheTemplateAreListedAndPrinted()
         Dim info As CourtProcedureInfo = Nothing
@@ -93,11 +94,6 @@ Public Class ClaimMeetingJobTests
         Dim listed = New RegistryClaimBuildingsState(New RegistryJobTests.MainView()).DataSource.Rows.Cast(Of CreditorRegistryDS.CreditorClaimRow)()
         Assert.Equal(names, listed.OrderBy(Function(c) c.claim_no).Select(Function(c) c._name))
         Assert.Equal({1L, 2L}, listed.Select(Function(c) c.claim_no).OrderBy(Function(n) n))
-        ' The imported house's card saved as it opens: the import leaves its address NULL, which the print reads unguarded.
-        Using card As New ConstructionObjectForm(info.ManProcId, BuildingBO.GetByManProc(info.ManProcId).Building.Single().building_id)
-            card.Show()
-            CType(card.AcceptButton, Button).PerformClick()
-        End Using
         Dim content = RegistryJobTests.PrintBuildings(info.ManProcId)
         For Each expected In names.Concat({"ЖК Заря № 5"})
             Assert.Contains(expected, content)

@@ -132,12 +132,12 @@ Public Class RegistryJobTests
         Assert.True(content.IndexOf("ООО Подрядчик") > content.IndexOf("Четвёртая очередь"))
     End Sub
 
-    Private Function Print(ByVal view As MainView) As String
+    Friend Shared Function Print(ByVal view As MainView) As String
         Dim controller = Joined(Of RegistryCreditorController)(view)
         Dim windows As New List(Of String)
         ProcedureJobTests.ClosingWindows(Sub() controller.DoCommand("Print"), Sub(f) windows.Add(f.Text))
         Dim archived = DataAccess.Fill(New DataTable(), "SELECT document FROM DocumentArchive WHERE manproc_id = @p0 AND document_id = @p1", Nothing,
-                                       _state.ManProcId, GALRIRIX.GARTARO.Reports.RegistryGenerator.RegistryDocumentID).Rows.Cast(Of DataRow)().ToList()
+                                       CType(view.State, GartaroState).ManProcId, GALRIRIX.GARTARO.Reports.RegistryGenerator.RegistryDocumentID).Rows.Cast(Of DataRow)().ToList()
         Assert.True(archived.Count = 1, String.Join("; ", windows))
         Return Net.WebUtility.HtmlDecode(Text.Encoding.UTF8.GetString(ZippedData.Extract(CType(archived(0)("document"), Byte()))))
     End Function

@@ -146,7 +146,7 @@ namespace Xceed.SmartUI.Controls.ToolBar
         protected override void PaintForeground(SmartItemPaintEventArgs e)
         {
             Rectangle host = HostedBounds;
-            var caption = new Rectangle(e.Bounds.X, e.Bounds.Y, Math.Max(0, host.X - e.Bounds.X), e.Bounds.Height);
+            var caption = new Rectangle(e.Bounds.X, e.Bounds.Y, Math.Max(0, host.X - m_bounds.X), e.Bounds.Height);
             if (Image != null) { e.Graphics.DrawImage(Image, caption.X + 3, caption.Y + (caption.Height - Image.Height) / 2, Image.Width, Image.Height); caption.X += Image.Width + 4; caption.Width -= Image.Width + 4; }
             using (var b = new SolidBrush(ForeColor))
             using (var sf = new StringFormat { LineAlignment = StringAlignment.Center, FormatFlags = StringFormatFlags.NoWrap })
@@ -160,6 +160,14 @@ namespace Xceed.SmartUI.Controls.ToolBar
     {
         public ComboBoxItem() { }
         public ComboBoxItem(string text) : base(text) { }
+
+        /// <summary>A clicked item becomes its tool's selected item, then raises Click.</summary>
+        protected override void OnClick(SmartItemClickEventArgs e)
+        {
+            var tool = ParentItem as ComboBoxTool;
+            if (tool != null) tool.SelectedItem = this;
+            base.OnClick(e);
+        }
 
         public override string ToString() { return Text; }
     }

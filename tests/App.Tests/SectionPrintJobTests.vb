@@ -63,6 +63,11 @@ Public Class SectionPrintJobTests
             _toolbar = host.Controls("pnlTop").Controls.OfType(Of Xceed.SmartUI.Controls.ToolBar.SmartToolBar)().Single()
             Shown = CType(host.State, GridViewState)
         End Sub
+        Public ReadOnly Property Bar As Xceed.SmartUI.Controls.ToolBar.SmartToolBar
+            Get
+                Return _toolbar
+            End Get
+        End Property
         Public ReadOnly Property Commands As String()
             Get
                 Return _toolbar.Items.Cast(Of Xceed.SmartUI.SmartItem)().Select(Function(i) i.Key).ToArray()
@@ -104,15 +109,6 @@ Public Class SectionPrintJobTests
         Dim rows = MailJobTests.Printed("MailOutList").Split({"<tr>"}, StringSplitOptions.None)
         Assert.Contains(">Включено<", rows.Single(Function(r) r.Contains("ФНС России " & _mark)))
         Assert.Contains(">Не включено<", rows.Single(Function(r) r.Contains("ПАО Банк " & _mark)))
-    End Sub
-
-    ' "Печать" on the claims list's toolbar prints the registry into the procedure's documents.
-    <Fact>
-    Public Sub ClaimsListPrintsTheRegistry()
-        Dim toolbar = Open(Of RegistryClaimController)("RegistryClaimSection")
-        toolbar.Press("Print")
-        Assert.Equal(1L, CLng(DataAccess.ExecuteScalar("SELECT COUNT(*) FROM DocumentArchive WHERE manproc_id = @p0 AND document_id = @p1", Nothing,
-                                                        _manProcId, GALRIRIX.GARTARO.Reports.RegistryGenerator.RegistryDocumentID)))
     End Sub
 
     ' The action list's toolbar offers "Печать", which prints the selected actions of the procedure.

@@ -99,7 +99,7 @@ Public Class ArbitratorMenu
         ContentViewToolbar.Items.Clear()
         Dim actions = sectionController.ToolbarActions
         Dim prints = sectionController.PrintActions.Where(Function(p) Not actions.Any(Function(a) a.Command = p.Command))
-        ToolBarHelperGARTARO.SetUpToolBar(ContentViewToolbar, actions.Concat(prints).ToArray(), Me, GetType(ArbitratorMenu))
+        ToolBarHelperGARTARO.SetUpToolBar(ContentViewToolbar, actions.Concat(prints).ToArray(), Me, GetType(IconList))
     End Sub
 
     Public Overridable Sub LoadData()

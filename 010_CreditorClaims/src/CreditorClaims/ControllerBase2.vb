@@ -13,10 +13,10 @@ Public Class ControllerBase2
 
     ''' <summary>The print actions every section may offer.</summary>
     Public NotInheritable Class PrintActionSet
-        Public Shared ReadOnly Print As New GALRIRIX.Common.UI.Base.Action("Print", "Печать", "print.png")
-        Public Shared ReadOnly PrintList As New GALRIRIX.Common.UI.Base.Action("PrintList", "Печать списка", "print.png")
-        Public Shared ReadOnly PrintRegistryCurrentAction As New GALRIRIX.Common.UI.Base.Action("PrintRegistryCurrent", "Печать реестра текущих платежей", "print.png")
-        Public Shared ReadOnly ReportParams As New GALRIRIX.Common.UI.Base.Action("ReportParams", "Параметры отчёта", "print.png")
+        Public Shared ReadOnly Print As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("Print", "Печать", "print.png") With {.IsVisibleText = True}
+        Public Shared ReadOnly PrintList As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("PrintList", "Печать списка", "print.png") With {.IsVisibleText = True}
+        Public Shared ReadOnly PrintRegistryCurrentAction As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("PrintRegistryCurrent", "Печать реестра текущих платежей", "print.png") With {.IsVisibleText = True}
+        Public Shared ReadOnly ReportParams As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("ReportParams", "Параметры отчёта", "print.png") With {.IsVisibleText = True}
     End Class
 
     Public Sub New(ByVal view As IView)

@@ -16,10 +16,10 @@ Public Class FinancialAnalysisHost
     Private Const PropsCommand As String = "FinanalizProps"
     Private Const InterpolateCommand As String = "FinanalizInterpolate"
     Private Const ReportCommand As String = "FinanalizReport"
-    Private Shared ReadOnly NewAction As New GALRIRIX.Common.UI.Base.Action(NewCommand, "Новый анализ", "TAddButton.png")
-    Private Shared ReadOnly PropsAction As New GALRIRIX.Common.UI.Base.Action(PropsCommand, "Свойства", "TOpenInfo.png")
-    Private Shared ReadOnly InterpolateAction As New GALRIRIX.Common.UI.Base.Action(InterpolateCommand, "Интерполяция данных", "")
-    Private Shared ReadOnly ReportAction As New GALRIRIX.Common.UI.Base.Action(ReportCommand, "Отчет о финансовом анализе", "")
+    Private Shared ReadOnly NewAction As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar(NewCommand, "Новый анализ", "TAddButton.png") With {.IsVisibleText = True}
+    Private Shared ReadOnly PropsAction As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar(PropsCommand, "Свойства", "TOpenInfo.png") With {.IsVisibleText = True}
+    Private Shared ReadOnly InterpolateAction As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar(InterpolateCommand, "Интерполяция данных", "") With {.IsVisibleText = True}
+    Private Shared ReadOnly ReportAction As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar(ReportCommand, "Отчет о финансовом анализе", "") With {.IsVisibleText = True}
 
     Public Sub New(ByVal view As IView)
         MyBase.New(view)

@@ -11,10 +11,10 @@ Public Class ItemController
 
     Private Const NewItemCommand As String = "NewItem"
     Private Const ItemPropsCommand As String = "ItemProps"
-    Private Shared ReadOnly NewAction As New GALRIRIX.Common.UI.Base.Action(NewItemCommand, "Добавить объект", "TAddButton.png")
-    Private Shared ReadOnly PropsAction As New GALRIRIX.Common.UI.Base.Action(ItemPropsCommand, "Свойства", "TOpenInfo.png")
+    Private Shared ReadOnly NewAction As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar(NewItemCommand, "Добавить объект", "TAddButton.png") With {.IsVisibleText = True}
+    Private Shared ReadOnly PropsAction As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar(ItemPropsCommand, "Свойства", "TOpenInfo.png") With {.IsVisibleText = True}
     Private Const BiddingCommand As String = "PrepareForBidding"
-    Private Shared ReadOnly BiddingAction As New GALRIRIX.Common.UI.Base.Action(BiddingCommand, "Подготовка к торгам", "TExport.png")
+    Private Shared ReadOnly BiddingAction As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar(BiddingCommand, "Подготовка к торгам", "TExport.png") With {.IsVisibleText = True}
 
     Public Sub New(ByVal view As IView)
         MyBase.New(view)

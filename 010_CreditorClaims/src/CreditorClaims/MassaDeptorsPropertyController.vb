@@ -11,9 +11,9 @@ Namespace CreditorClaims
 Public Class MassaDeptorsPropertyController
     Inherits ControllerBase2
 
-    Private Shared ReadOnly NewAction As New GALRIRIX.Common.UI.Base.Action(DebtorsPropertyCommands.NewDebtorsProperty, "Добавить имущество", "TAddButton.png")
-    Private Shared ReadOnly PropsAction As New GALRIRIX.Common.UI.Base.Action(DebtorsPropertyCommands.ShowDebtorsPropertyProps, "Свойства", "TOpenInfo.png")
-    Private Shared ReadOnly DeleteAction As New GALRIRIX.Common.UI.Base.Action(DebtorsPropertyCommands.DeleteDebtorsProperty, "Удалить", "")
+    Private Shared ReadOnly NewAction As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar(DebtorsPropertyCommands.NewDebtorsProperty, "Добавить имущество", "TAddButton.png") With {.IsVisibleText = True}
+    Private Shared ReadOnly PropsAction As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar(DebtorsPropertyCommands.ShowDebtorsPropertyProps, "Свойства", "TOpenInfo.png") With {.IsVisibleText = True}
+    Private Shared ReadOnly DeleteAction As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar(DebtorsPropertyCommands.DeleteDebtorsProperty, "Удалить", "") With {.IsVisibleText = True}
 
     Public Sub New(ByVal view As IView)
         MyBase.New(view)

@@ -103,8 +103,10 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub Setprocedure_idNull()
                 SetNull("procedure_id")
             End Sub
+            ''' <summary>Guid.Empty for a template bound to no action (the template list hands on its selection's action as it is).</summary>
             Public Property action_id As Guid
                 Get
+                    If Isaction_idNull() Then Return Guid.Empty
                     Return GetValue(Of Guid)("action_id")
                 End Get
                 Set(ByVal value As Guid)

@@ -51,10 +51,10 @@ namespace GALRIRIX.Common.UI.Base
 		Login,
 		Undo,
 		None,
-		_MENU_,
 		// The sections' toolbar (ToolBarHelperGARTARO) reads under these names the kinds the actions are made with.
 		ToolButton = Default,
 		MenuButton = Menu,
+		_MENU_ = Menu,
 		MixButton = MixedTool,
 		CheckButton = Checked,
 		CombBox = ComboBox,

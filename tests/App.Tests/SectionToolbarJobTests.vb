@@ -1,0 +1,94 @@
+Imports System.Drawing
+Imports System.Windows.Forms
+Imports CreditorClaims
+Imports GALRIRIX.GARTARO.Common
+Imports GALRIRIX.GARTARO.Data
+Imports GALRIRIX.GARTARO.Data.BO
+
+' The sections' toolbars as a user sees them (issue 48): built by ArbitratorMenu.InitToolbar for the
+' section joined to the main window, shown in a window and drawn to /tmp/toolbar-<section>.png.
+Partial Public Class SectionPrintJobTests
+
+    ' The toolbar shown in a window as wide as the screen: each button has its icon or caption, lies
+    ' after the one before it, and something is drawn in its own place. Gives the button of the command
+    ' (with its icon, from UIBase's icons), found at its middle.
+    Private Shared Function OnScreen(ByVal toolbar As SectionToolbar, ByVal section As String, ByVal command As String) As Xceed.SmartUI.SmartItem
+        Dim bar = toolbar.Bar
+        Dim host = bar.Parent.Parent
+        host.Dock = DockStyle.Fill
+        Dim window As New Form With {.Width = 1280, .Height = 160}
+        window.Controls.Add(host)
+        window.Show()
+        Application.DoEvents()
+        Using shot As New Bitmap(bar.Width, bar.Height)
+            bar.DrawToBitmap(shot, New Rectangle(Point.Empty, bar.Size))
+            shot.Save("/tmp/toolbar-" & section & ".png")
+            Dim items = bar.Items.Cast(Of Xceed.SmartUI.SmartItem)().Where(Function(i) i.Visible).ToList()
+            For k = 0 To items.Count - 1
+                Dim b = Rectangle.Intersect(items(k).Bounds, New Rectangle(Point.Empty, bar.Size))
+                Assert.True(items(k).Image IsNot Nothing OrElse items(k).Text <> "", section & ": " & items(k).Key)
+                If k > 0 Then Assert.True(items(k).Bounds.Left >= items(k - 1).Bounds.Right, section & ": " & items(k).Key)
+                Assert.True(Enumerable.Range(b.Left, b.Width).Any(Function(x) Enumerable.Range(b.Top, b.Height).Any(Function(y) shot.GetPixel(x, y).ToArgb() <> bar.BackColor.ToArgb())), section & ": " & items(k).Key)
+            Next
+        End Using
+        Dim button = bar.Items.Cast(Of Xceed.SmartUI.SmartItem)().Single(Function(i) i.Key = command)
+        Assert.NotNull(button.Image)
+        Assert.Same(button, bar.GetItemAtPoint(New Point(button.Bounds.Left + button.Bounds.Width \ 2, button.Bounds.Top + button.Bounds.Height \ 2)))
+        Return button
+    End Function
+
+    ' Each section's print button shows in its place on its toolbar; pressed, the claims list's prints
+    ' the registry into the procedure's documents and the current payments' asks for its options (the
+    ' other sections print the rows selected in their grid, which Mono can't load: the tests above
+    ' follow them); the current payments' "Ещё" holds the distribution of a sum and the move to
+    ' another queue, each with its queues.
+    <Fact>
+    Public Sub SectionsShowTheirPrintButtons()
+        OnScreen(Open(Of Cases.MailOutController)("MailOutSection", Function(host) New Global.App.ClipboardParsing.MailOutPage(host)), "mail", "Print")
+        OnScreen(Open(Of ActionController)("ActionSection", Function(host) New DocDocumentsDefState(host)), "actions", "Print")
+        OnScreen(Open(Of Global.App.ClipboardParsing.LegalPersonControllerType)("AnalyticsRequestHistory"), "analytics", "PrintList")
+        OnScreen(Open(Of AccountingListController)("AccountingAllSection"), "accounting", "ReportParams")
+
+        ProcedureJobTests.ClosingWindows(AddressOf OnScreen(Open(Of RegistryClaimController)("RegistryClaimSection"), "claims", "Print").DoClick)
+        Assert.Equal(1L, CLng(DataAccess.ExecuteScalar("SELECT COUNT(*) FROM DocumentArchive WHERE manproc_id = @p0 AND document_id = @p1", Nothing,
+                                                        _manProcId, GALRIRIX.GARTARO.Reports.RegistryGenerator.RegistryDocumentID)))
+
+        RegistryCurController.RegistryCurControllerInstance = RegistryJobTests.Joined(Of CreditorClaimController)(_view)
+        Dim payments = Open(Of CreditorClaimController)("RegistryClaimCurSection")
+        Dim more = payments.Bar.Items("OtherMenu")
+        Assert.Equal({"Распределить сумму", "Перенести в другую очередь"}, more.Items.Cast(Of Xceed.SmartUI.SmartItem)().Select(Function(i) i.Text))
+        Assert.All(more.Items.Cast(Of Xceed.SmartUI.SmartItem)(), Sub(menu) Assert.Equal("1-я очередь", menu.Items(0).Text))
+        Dim asked = False
+        ProcedureJobTests.ClosingWindows(AddressOf OnScreen(payments, "payments", "PrintRegistryCurrent").DoClick, Sub(f) asked = asked OrElse TypeOf f Is CurrentRegistryForm)
+        Assert.True(asked)
+    End Sub
+
+    ' "Привязать шаблон документа" of an action (its row "Добавить шаблон документа" in the action
+    ' section) opens the template list, and the template chosen there (a double click) is bound to
+    ' the action: the dialog and the binding ActionController.ViewAction runs (it reads the main
+    ' window, WPF, to own the dialog; the section's refresh after it reads the grid view, WPF too).
+    <Fact>
+    Public Sub ActionBindsTheChosenTemplate()
+        Dim toolbar = Open(Of ActionController)("ActionSection", Function(host) New DocDocumentsDefState(host))
+        Dim action = toolbar.Shown.DataSource.Rows.Cast(Of ViewDocumentsDS.ViewDocumentsRow)().Single()
+        Assert.Equal(ActionGridViewState.AddTemplateRowName, action.dd_document_name)
+        Using dialog As New CustomDocument(action.procedure_id, Nothing, TemplateListView.DocumentListMode.DocumentAdd)
+            Dim chosen = Guid.Empty
+            ProcedureJobTests.ClosingWindows(Sub() dialog.ShowDialog(),
+                                             Sub(f)
+                                                 Dim list = f.Controls.OfType(Of TemplateListView)().SingleOrDefault()
+                                                 If list Is Nothing OrElse chosen <> Guid.Empty Then Return
+                                                 Dim grid = list.Controls.OfType(Of GALRIRIX.GARTARO.UIBase.BaseXceedListControl)().Single().Grid
+                                                 grid.CurrentRow = grid.DataRows(0)
+                                                 chosen = list.GetSelectedDocumentId()
+                                                 list.Controller.DoCommand("DClick")
+                                             End Sub)
+            Assert.Equal(DialogResult.OK, dialog.DialogResult)
+            Assert.NotEqual(Guid.Empty, chosen)
+            ProcedureJobTests.ClosingWindows(Sub() GetType(ActionController).GetMethod("AddDocumentToAction", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                                                 Invoke(GALRIRIX.GARTARO.UIBase.GARTAROBaseController.Instance, {action.procedure_id, action.action_id, dialog.DocumentID}))
+            Assert.Equal(1L, CLng(DataAccess.ExecuteScalar("SELECT COUNT(*) FROM ActionDocument WHERE action_id = @p0 AND document_id = @p1", Nothing, action.action_id, chosen)))
+        End Using
+    End Sub
+
+End Class

@@ -38,7 +38,8 @@ Partial Public Class SectionPrintJobTests
     End Function
 
     ' Each section's print button shows in its place on its toolbar; pressed, the claims list's prints
-    ' the registry into the procedure's documents and the current payments' asks for its options (the
+    ' the registry into the procedure's documents and the current payments' prints its registry with
+    ' the options confirmed, without an error, for a procedure registered without an end date (the
     ' other sections print the rows selected in their grid, which Mono can't load: the tests above
     ' follow them); the current payments' "Ещё" holds the distribution of a sum and the move to
     ' another queue, each with its queues.
@@ -58,9 +59,16 @@ Partial Public Class SectionPrintJobTests
         Dim more = payments.Bar.Items("OtherMenu")
         Assert.Equal({"Распределить сумму", "Перенести в другую очередь"}, more.Items.Cast(Of Xceed.SmartUI.SmartItem)().Select(Function(i) i.Text))
         Assert.All(more.Items.Cast(Of Xceed.SmartUI.SmartItem)(), Sub(menu) Assert.Equal("1-я очередь", menu.Items(0).Text))
-        Dim asked = False
-        ProcedureJobTests.ClosingWindows(AddressOf OnScreen(payments, "payments", "PrintRegistryCurrent").DoClick, Sub(f) asked = asked OrElse TypeOf f Is CurrentRegistryForm)
-        Assert.True(asked)
+        ' The report library as the program's start sets it up.
+        GetType(StartupModule).GetMethod("InitReportLib", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, Nothing)
+        Dim seen As New List(Of Form)
+        ProcedureJobTests.ClosingWindows(AddressOf OnScreen(payments, "payments", "PrintRegistryCurrent").DoClick,
+                                         Sub(f)
+                                             seen.Add(f)
+                                             If TypeOf f Is CurrentRegistryForm Then CType(f, CurrentRegistryForm).btnOk.PerformClick()
+                                         End Sub)
+        Assert.Contains(seen, Function(f) TypeOf f Is CurrentRegistryForm)
+        Assert.DoesNotContain(seen, Function(f) f.GetType().Name = "MessageBoxForm")
     End Sub
 
     ' "Привязать шаблон документа" of an action (its row "Добавить шаблон документа" in the action

@@ -232,7 +232,7 @@ Public Class RegistryCurController
         End If
 
         If proc.Isprocedure_continueNull() Then
-            regContext.DateProcedureEnd = proc.procedure_finish
+            If Not proc.Isprocedure_finishNull() Then regContext.DateProcedureEnd = proc.procedure_finish
         Else
             regContext.DateProcedureEnd = proc.procedure_continue
         End If

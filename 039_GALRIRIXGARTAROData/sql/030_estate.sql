@@ -383,6 +383,10 @@ INSERT INTO ItemGroup (group_id, name, showall, iscustom, group_type, kind, repo
     ('00000019-0000-0000-0000-000000000000', 'Налог на добавленную стоимость', true, false, 5, 1, 7, false),
     ('00000018-0000-0000-0000-000000000000', 'Денежные средства в кассе и на счетах', true, false, 6, 1, 8, false)
 ON CONFLICT DO NOTHING;
+-- The 1C import's money (daValuta, 52): the cash desk and the bank accounts it files as sums, under the money group its dialog offers.
+INSERT INTO ItemGroup (group_id, name, showall, iscustom, group_type, kind, parent_group_id, report_order_by, is_personal_property_group)
+VALUES ('00000034-0000-0000-0000-000000000000', 'Касса и расчетные счета', true, false, 6, 1, '00000039-0000-0000-0000-000000000000', 4, false)
+ON CONFLICT DO NOTHING;
 -- The same for the system groups an earlier seed stored with kind and group_type 0.
 UPDATE ItemGroup SET kind = v.kind, group_type = v.group_type
 FROM (VALUES ('00000038-0000-0000-0000-000000000000'::uuid, 2, 0), ('0000003d-0000-0000-0000-000000000000'::uuid, 1, 0),

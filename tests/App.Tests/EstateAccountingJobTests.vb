@@ -15,18 +15,24 @@ Public Class EstateAccountingJobTests
     Private ReadOnly _deptorId As Guid = Guid.NewGuid()
 
     Public Sub New(ByVal fixture As DatabaseFixture)
+        _state = ChosenProcedure(_view, _manProcId, _deptorId)
+    End Sub
+
+    ' A company's procedure chosen in the program's view (the state the sections read), its state.
+    Friend Shared Function ChosenProcedure(ByVal view As GALRIRIX.Common.UI.Base.BaseView, ByVal manProcId As Guid, ByVal deptorId As Guid) As GartaroState
         Dim managerId = Guid.NewGuid(), procedureId = Guid.NewGuid()
         DataAccess.Execute("INSERT INTO ProcedureList (procedure_id, name) VALUES (@p0, @p1)", Nothing, procedureId, "Процедура " & procedureId.ToString("N"))
         DataAccess.Execute("INSERT INTO Manager (manager_id, lastname, firstname, middlename, sex) VALUES (@p0, 'Петров', 'Иван', 'Ильич', TRUE)", Nothing, managerId)
-        DataAccess.Execute("INSERT INTO Deptor (deptor_id, name, sex) VALUES (@p0, 'ООО Механика', 0)", Nothing, _deptorId)
-        DataAccess.Execute("INSERT INTO ManagerProcedure (manproc_id, manager_id, deptor_id, procedure_id, closed) VALUES (@p0, @p1, @p2, @p3, FALSE)", Nothing, _manProcId, managerId, _deptorId, procedureId)
-        _state = New GartaroState(_view)
-        _view.State = _state
+        DataAccess.Execute("INSERT INTO Deptor (deptor_id, name, sex) VALUES (@p0, 'ООО Механика', 0)", Nothing, deptorId)
+        DataAccess.Execute("INSERT INTO ManagerProcedure (manproc_id, manager_id, deptor_id, procedure_id, procedure_start, closed) VALUES (@p0, @p1, @p2, @p3, @p4, FALSE)", Nothing, manProcId, managerId, deptorId, procedureId, #1/1/2024#)
+        Dim state As New GartaroState(view)
+        view.State = state
         GartaroState.Manager_ID = managerId
-        _state.ProcedureID = procedureId
-        _state.DebtorID = _deptorId
-        Dim program As New ProgramView(_view)
-    End Sub
+        state.ProcedureID = procedureId
+        state.DebtorID = deptorId
+        Dim program As New ProgramView(view)
+        Return state
+    End Function
 
     ' The program's controller as the sections' states reach it (GARTAROBaseController.Instance).
     Friend Class ProgramView
@@ -72,6 +78,7 @@ Public Class EstateAccountingJobTests
         Using dialog As New MailIn.FinanalizDialog(Guid.Empty, _manProcId, Guid.Empty)
             dialog.Show()
             LookupImportJobTests.Find(Of TextBox)(dialog, "txtName").Text = "Анализ 2021–2023"
+            LookupImportJobTests.Find(Of TextBox)(dialog, "txtRate").Text = "7.5"
             LookupImportJobTests.Find(Of DateTimePicker)(dialog, "dtpStart").Value = New Date(2021, 1, 1)
             LookupImportJobTests.Find(Of DateTimePicker)(dialog, "dtpFinish").Value = New Date(2023, 1, 1)
             LookupImportJobTests.Find(Of NumericUpDown)(dialog, "numStep").Value = 12

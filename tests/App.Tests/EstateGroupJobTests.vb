@@ -29,7 +29,7 @@ Public Class EstateGroupJobTests
 
     ' Runs the work while a timer acts once on each window it opens (a modal dialog, and the one
     ' that dialog opens); what went wrong in a window is thrown after the work.
-    Private Shared Sub Acting(ByVal work As System.Action, ByVal act As Action(Of Form))
+    Friend Shared Sub Acting(ByVal work As System.Action, ByVal act As Action(Of Form))
         Dim handled As New HashSet(Of Form), fault As Exception = Nothing
         Using timer As New Timer With {.Interval = 200}
             AddHandler timer.Tick, Sub()

@@ -11,7 +11,7 @@ Public Class FinancialAnalysisControl
         New ColumnInfo("name", "Наименование", 250, True, True),
         New ColumnInfo("date_start", "Начало периода", 100, True, True, GridColumnTypes.Date),
         New ColumnInfo("date_finish", "Конец периода", 100, True, True, GridColumnTypes.Date),
-        New ColumnInfo("refinancing_rate", "Ставка рефинансирования", 100, True, True, GridColumnTypes.Decimal),
+        New ColumnInfo("rate_percent", "Ставка рефинансирования", 100, True, True, GridColumnTypes.Decimal),
         New ColumnInfo("date_created", "Создан", 100, True, True, GridColumnTypes.Date, Xceed.Grid.SortDirection.Descending, 0)}
 
     Public Overrides Property Controller As IController

@@ -60,8 +60,14 @@ Public Class CreditorContactDialog
         Me.New(contactId, manProcId, isReadOnly, isBuildingParticipant)
     End Sub
 
+    ''' <summary>An empty contactId asks for a new bank (the bank "..." of the debtor's account card).</summary>
     Public Sub New(ByVal contactId As Guid, ByVal manProcId As Guid, ByVal isReadOnly As Boolean, ByVal isBuildingParticipant As Boolean)
-        ContactCache = ContactBO.GetById(contactId)
+        ContactCache = If(contactId = Guid.Empty, New ContactDS(), ContactBO.GetById(contactId))
+        If contactId = Guid.Empty Then
+            ContactCache.Contact.AddContactRow(ContactBO.NewContactRow(ContactCache))
+            ContactCache.Contact(0).type_id = DBCommon.GetGuid(DBCommon.ContactType.Bank)
+            _isNew = True
+        End If
         If ContactCache.Contact.Count = 0 Then Throw New ArgumentException("Контрагент не найден: " & contactId.ToString())
         Me.ManProcId = manProcId
         Me.IsBuildingParticipant = isBuildingParticipant

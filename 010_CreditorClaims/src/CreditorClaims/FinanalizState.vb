@@ -11,7 +11,14 @@ Public Class FinanalizState
 
     Public Overrides ReadOnly Property DataSource As DataTable
         Get
-            Return FinanalizBO.GetList(GARTAROState.ManProcId).Finanaliz
+            ' The rate is stored as a fraction (0.075) and typed in percent (7,5): rate_percent is it as typed.
+            Dim table = FinanalizBO.GetList(GARTAROState.ManProcId).Finanaliz
+            table.Columns.Add("rate_percent", GetType(Double))
+            For Each row In table.Where(Function(r) Not r.Isrefinancing_rateNull())
+                row("rate_percent") = Math.Round(100 * row.refinancing_rate, 4)
+            Next
+            table.AcceptChanges()
+            Return table
         End Get
     End Property
 

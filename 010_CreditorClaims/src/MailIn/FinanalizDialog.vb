@@ -58,14 +58,14 @@ Public Class FinanalizDialog
         CreditorClaims.DialogLayout.Arrange(Me, layout, ok)
     End Sub
 
-    ''' <summary>Stores the name and the rate (a new analysis its period too, with the rows of its figures); a rate that is no number keeps the dialog open.</summary>
+    ''' <summary>Stores the name and the rate (a new analysis its period too, with the rows of its figures); a rate that is empty or no number keeps the dialog open.</summary>
     Private Sub OnOkClick(sender As Object, e As EventArgs)
         Dim rate As Double
-        If _rate.Text.Trim() <> "" AndAlso Not Double.TryParse(_rate.Text.Replace(".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator), rate) Then Return
+        If Not Double.TryParse(_rate.Text.Replace(".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator), rate) Then Return
         Try
             Dim row = _data.Finanaliz(0)
             row.name = _name.Text.Trim()
-            If _rate.Text.Trim() <> "" Then row.refinancing_rate = rate / 100
+            row.refinancing_rate = rate / 100
             If row.IsauthorNull() AndAlso _authorId <> Guid.Empty Then row.author = _authorId
             If _isNew Then
                 If _finish.Value.Date < _start.Value.Date Then Return

@@ -190,8 +190,12 @@ Namespace GALRIRIX.GARTARO.Data.BO
             Return Load("WHERE C.type_id = @p1 AND TRIM(C.inn) = TRIM(@p0)", Nothing, If(inn, ""), DBCommon.GetGuid(DBCommon.ContactType.SRO)).Contact
         End Function
 
-        ''' <summary>The contacts linked to the debtor (DeptorContacts), narrowed by the SQL condition when one is given.</summary>
+        ''' <summary>
+        ''' The contacts linked to the debtor (DeptorContacts), narrowed by the SQL condition when one is given;
+        ''' "C.type_id = 6" (the 1C money import's number of the banks, here ContactType.Bank) gives the debtor's banks.
+        ''' </summary>
         Public Shared Function GetByDeptorId(ByVal deptorId As Guid, Optional ByVal condition As String = Nothing) As ContactDS
+            If condition?.Trim() = "C.type_id = 6" Then Return GetBankWithoutAccount(deptorId)
             Return Load("WHERE C.contact_id IN (SELECT DC.contact_id FROM DeptorContacts DC WHERE DC.deptor_id = @p0)" &
                         If(String.IsNullOrWhiteSpace(condition), "", " AND (" & condition & ")"), Nothing, deptorId)
         End Function

@@ -35,10 +35,10 @@ Public Class EstateBankJobTests
         Dim bankName = "Банк " & _mark
         CardJobTests.AsLoggedIn(
             Sub()
-                Dim banks As New BankGrid()
+                Dim banks As New BankGrid(), failure As Exception = Nothing
                 banks.LoadData()
                 Using card = banks.CreateDialogNewObject()
-                    EstateGroupJobTests.Acting(Sub() Assert.Equal(DialogResult.OK, card.ShowDialog()),
+                    EstateGroupJobTests.Acting(Sub() card.ShowDialog(),
                                                Sub(f)
                                                    Dim fields = f.Controls(0).Controls
                                                    If TypeOf f Is CreditorContactDialog Then
@@ -48,11 +48,18 @@ Public Class EstateBankJobTests
                                                        ' The bank's card is modal over the account's: pressed after the timer's turn.
                                                        fields.OfType(Of TextBox)().First().Text = "40702810900000000001"
                                                        f.BeginInvoke(Sub()
-                                                                         fields.OfType(Of FlowLayoutPanel)().First().Controls.OfType(Of Button)().Single().PerformClick()
-                                                                         f.AcceptButton.PerformClick()
+                                                                         Try
+                                                                             fields.OfType(Of FlowLayoutPanel)().First().Controls.OfType(Of Button)().Single().PerformClick()
+                                                                             f.AcceptButton.PerformClick()
+                                                                         Catch ex As Exception
+                                                                             failure = ex
+                                                                             f.Close()
+                                                                         End Try
                                                                      End Sub)
                                                    End If
                                                End Sub)
+                    If failure IsNot Nothing Then Throw New Exception("The account's card failed", failure)
+                    Assert.Equal(DialogResult.OK, card.DialogResult)
                 End Using
                 Dim account = DeptorAccountBO.GetByDeptorId(_deptorId).DeptorAccount.Single()
                 Assert.Equal({"40702810900000000001", bankName}, {account.account, account.bank_fullname})

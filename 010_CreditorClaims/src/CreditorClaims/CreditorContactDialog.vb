@@ -62,7 +62,7 @@ Public Class CreditorContactDialog
 
     ''' <summary>An empty contactId asks for a new bank (the bank "..." of the debtor's account card).</summary>
     Public Sub New(ByVal contactId As Guid, ByVal manProcId As Guid, ByVal isReadOnly As Boolean, ByVal isBuildingParticipant As Boolean)
-        ContactCache = If(contactId = Guid.Empty, New ContactDS(), ContactBO.GetById(contactId))
+        ContactCache = ContactBO.GetById(contactId)
         If contactId = Guid.Empty Then
             ContactCache.Contact.AddContactRow(ContactBO.NewContactRow(ContactCache))
             ContactCache.Contact(0).type_id = DBCommon.GetGuid(DBCommon.ContactType.Bank)

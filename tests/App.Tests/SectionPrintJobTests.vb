@@ -39,6 +39,8 @@ Public Class SectionPrintJobTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        _screens.ForEach(Sub(w) w.Dispose())
+        _screens.Clear()
         GetType(GALRIRIX.GARTARO.UIBase.GARTAROBaseController).GetField("m_Inst", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, Nothing)
         GartaroState.Manager_ID = Guid.Empty
     End Sub

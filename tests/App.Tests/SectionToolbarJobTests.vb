@@ -9,6 +9,9 @@ Imports GALRIRIX.GARTARO.Data.BO
 ' section joined to the main window, shown in a window and drawn to /tmp/toolbar-<section>.png.
 Partial Public Class SectionPrintJobTests
 
+    ' The windows OnScreen shows, closed when the test ends.
+    Private Shared ReadOnly _screens As New List(Of Form)
+
     ' The toolbar shown in a window as wide as the screen: each button has its icon or caption, lies
     ' after the one before it, and something is drawn in its own place. Gives the button of the command
     ' (with its icon, from UIBase's icons), found at its middle.
@@ -17,6 +20,7 @@ Partial Public Class SectionPrintJobTests
         Dim host = bar.Parent.Parent
         host.Dock = DockStyle.Fill
         Dim window As New Form With {.Width = 1280, .Height = 160}
+        _screens.Add(window)
         window.Controls.Add(host)
         window.Show()
         Application.DoEvents()
@@ -59,14 +63,20 @@ Partial Public Class SectionPrintJobTests
         Dim more = payments.Bar.Items("OtherMenu")
         Assert.Equal({"Распределить сумму", "Перенести в другую очередь"}, more.Items.Cast(Of Xceed.SmartUI.SmartItem)().Select(Function(i) i.Text))
         Assert.All(more.Items.Cast(Of Xceed.SmartUI.SmartItem)(), Sub(menu) Assert.Equal("1-я очередь", menu.Items(0).Text))
-        ' The report library as the program's start sets it up.
+        ' The report library as the program's start sets it up, its progress window left out.
         GetType(StartupModule).GetMethod("InitReportLib", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, Nothing)
+        GALRIRIX.ReportLib.Config.TheInstance.SilenceMode = True
         Dim seen As New List(Of Form)
-        ProcedureJobTests.ClosingWindows(AddressOf OnScreen(payments, "payments", "PrintRegistryCurrent").DoClick,
-                                         Sub(f)
-                                             seen.Add(f)
-                                             If TypeOf f Is CurrentRegistryForm Then CType(f, CurrentRegistryForm).btnOk.PerformClick()
-                                         End Sub)
+        Try
+            ProcedureJobTests.ClosingWindows(AddressOf OnScreen(payments, "payments", "PrintRegistryCurrent").DoClick,
+                                             Sub(f)
+                                                 seen.Add(f)
+                                                 If TypeOf f Is CurrentRegistryForm Then CType(f, CurrentRegistryForm).btnOk.PerformClick()
+                                             End Sub)
+        Finally
+            GALRIRIX.ReportLib.Config.TheInstance.SilenceMode = False
+            GALRIRIX.ReportLib.DocumentFactory.TheInstance.Reset()
+        End Try
         Assert.Contains(seen, Function(f) TypeOf f Is CurrentRegistryForm)
         Assert.DoesNotContain(seen, Function(f) f.GetType().Name = "MessageBoxForm")
     End Sub

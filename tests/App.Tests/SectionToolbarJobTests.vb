@@ -63,12 +63,16 @@ Partial Public Class SectionPrintJobTests
         Dim more = payments.Bar.Items("OtherMenu")
         Assert.Equal({"Распределить сумму", "Перенести в другую очередь"}, more.Items.Cast(Of Xceed.SmartUI.SmartItem)().Select(Function(i) i.Text))
         Assert.All(more.Items.Cast(Of Xceed.SmartUI.SmartItem)(), Sub(menu) Assert.Equal("1-я очередь", menu.Items(0).Text))
-        ' The report library as the program's start sets it up, its progress window left out.
-        GetType(StartupModule).GetMethod("InitReportLib", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, Nothing)
+        ' The report library set up as the program's start sets it up, its progress window left out.
+        Dim print = OnScreen(payments, "payments", "PrintRegistryCurrent")
+        GALRIRIX.ReportLib.DocumentFactory.TheInstance.Reset()
         GALRIRIX.ReportLib.Config.TheInstance.SilenceMode = True
         Dim seen As New List(Of Form)
         Try
-            ProcedureJobTests.ClosingWindows(AddressOf OnScreen(payments, "payments", "PrintRegistryCurrent").DoClick,
+            ProcedureJobTests.ClosingWindows(Sub()
+                                                 GetType(StartupModule).GetMethod("InitReportLib", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, Nothing)
+                                                 print.DoClick()
+                                             End Sub,
                                              Sub(f)
                                                  seen.Add(f)
                                                  If TypeOf f Is CurrentRegistryForm Then CType(f, CurrentRegistryForm).btnOk.PerformClick()

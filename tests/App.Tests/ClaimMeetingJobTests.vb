@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports CreditorClaims
 Imports GALRIRIX.GARTARO.Common
@@ -9,55 +8,24 @@ Imports Newtonsoft.Json.Linq
 
 ' On a typed-in registration: the claims the claim card saves (no procedure of their own) in the
 ' claims list, numbered, and in the meeting's lists; building claims imported from the template in
-' the premises' list, numbered and printed; two meetings created and saved on the meetings page.
-Public Class ClaimMeetingJobTests
-    Implements IClassFixture(Of DatabaseFixture)
-    Implements IDisposable
-
-    Private ReadOnly _managerId As Guid = Guid.NewGuid()
-    Private ReadOnly _userId As Guid = Guid.NewGuid()
-    Private ReadOnly _procedureId As Guid = Guid.NewGuid()
-    Private ReadOnly _mark As String = Guid.NewGuid().ToString("N").Substring(0, 10)
-
-    Public Sub New(ByVal fixture As DatabaseFixture)
-        DataAccess.Execute("INSERT INTO Manager (manager_id, lastname, firstname, middlename, sex) VALUES (@p0, 'Собранов', 'Павел', 'Ильич', TRUE)", Nothing, _managerId)
-        DataAccess.Execute("INSERT INTO UserList (user_id, login, accesslevel, manager_id) VALUES (@p0, @p1, 1, @p2)", Nothing, _userId, "claims-" & _userId.ToString("N"), _managerId)
-        DataAccess.Execute("INSERT INTO ProcedureList (procedure_id, name) VALUES (@p0, @p1)", Nothing, _procedureId, "Конкурсное производство " & _mark)
-        GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = _userId}
-        If GAppContext.Instance.MainForm Is Nothing Then GAppContext.Instance.MainForm = New Form()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        GetType(GALRIRIX.GARTARO.UIBase.GARTAROBaseController).GetField("m_Inst", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
-        GartaroState.Manager_ID = Guid.Empty
-    End Sub
+' the premises' list, numbered and printed; two meetings created and saved on the meetings page
+' (on the manager, user and procedure type that NullDefaultJobTests makes).
+Partial Public Class NullDefaultJobTests
 
     ' A procedure typed in (ProcedureCreateForm, then ProcedureRegistrar's SaveProcedure), chosen in
     ' the main window.
     Private Function Chosen(ByVal debtorName As String, ByRef info As CourtProcedureInfo) As GartaroState
-        info = CardJobTests.RegisterTyped(_managerId, _userId, _procedureId, debtorName & " " & _mark, "", "Арбитражный суд " & _mark)
+        info = Register(debtorName & " " & _mark)
         GartaroState.Manager_ID = _managerId
         Return New GartaroState(New RegistryJobTests.MainView()) With {.ProcedureID = _procedureId, .DebtorID = info.Debtor.Id}
-    End Function
-
-    ' The same with the meetings' section open (its controller joined as RegistryJobTests.Joined does).
-    Private Function MeetingsSection(ByVal debtorName As String, ByRef info As CourtProcedureInfo) As AssemblyController
-        Dim state = Chosen(debtorName, info)
-        Dim controller = RegistryJobTests.Joined(Of AssemblyController)(CType(state.View, RegistryJobTests.MainView))
-        controller.AssemblyType = AssemblyType.CreditorAssembly
-        Dim section As New ArbitratorMenu()
-        section.State = New AssemblySource(section)
-        state.ContentView = section
-        state.CurrentSection = "AssemblyCreditorSection"
-        Return controller
     End Function
 
     ' Three claims of the third queue saved with the claim card's steps: the claims list shows them,
     ' numbered 1 to 3, and the meeting's members and notice list hold their creditors.
     <Fact>
     Public Sub ClaimsOfTheCardAreListedNumberedAndMet()
-        Dim info As CourtProcedureInfo = Nothing
-        Dim controller = MeetingsSection("ООО Реестр", info)
+        Dim info = Register("ООО Реестр " & _mark)
+        Dim controller = MeetingsSection(info)
         Dim names = {"ООО Первый", "ООО Второй", "ООО Третий"}.Select(Function(n) n & " " & _mark).ToList()
         names.ForEach(Sub(n) RegistryJobTests.RegisterClaim(info.ManProcId, n, 3, 2, 500D))
 
@@ -104,8 +72,8 @@ Public Class ClaimMeetingJobTests
     ' each is stored under its own id with what its page last held.
     <Fact>
     Public Sub TwoMeetingsAreCreatedAndSaved()
-        Dim info As CourtProcedureInfo = Nothing
-        Dim controller = MeetingsSection("ООО Два собрания", info)
+        Dim info = Register("ООО Два собрания " & _mark)
+        Dim controller = MeetingsSection(info)
         controller.GetCurrentAssemblyJson()
         Dim ids = {Guid.NewGuid(), Guid.NewGuid()}
         For i = 0 To 1

@@ -10,34 +10,9 @@ Imports GALRIRIX.GARTARO.Domain.Procedures
 
 ' Jobs that read columns a row the program makes leaves empty (a company's short name, a
 ' procedure's biddings and court act, a postal registry's notes, a building's address), and the
-' manager's mobile left empty, which the EFRSB meeting message tells from a landline by NULL.
-Public Class NullColumnJobTests
-    Implements IClassFixture(Of DatabaseFixture)
-    Implements IDisposable
-
-    Private ReadOnly _managerId As Guid = Guid.NewGuid()
-    Private ReadOnly _userId As Guid = Guid.NewGuid()
-    Private ReadOnly _procedureId As Guid = Guid.NewGuid()
-    Private ReadOnly _mark As String = Guid.NewGuid().ToString("N").Substring(0, 10)
-
-    Public Sub New(ByVal fixture As DatabaseFixture)
-        ' What the manager's card requires before it saves; his phones are left empty.
-        DataAccess.Execute("INSERT INTO Manager (manager_id, lastname, firstname, middlename, sex, inn, a_index, a_city, h_index, memberof, member_no, efir_regnum, sro_address) " &
-                           "VALUES (@p0, 'Нулев', 'Пётр', 'Ильич', TRUE, '690100000047', '170100', 'г. Тверь', '170100', 'СРО АУ', '12', '345', 'г. Москва')", Nothing, _managerId)
-        DataAccess.Execute("INSERT INTO UserList (user_id, login, accesslevel, manager_id) VALUES (@p0, @p1, 1, @p2)", Nothing, _userId, "nullcol-" & _userId.ToString("N"), _managerId)
-        DataAccess.Execute("INSERT INTO ProcedureList (procedure_id, name) VALUES (@p0, @p1)", Nothing, _procedureId, "Конкурсное производство " & _mark)
-        GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = _userId}
-        If GAppContext.Instance.MainForm Is Nothing Then GAppContext.Instance.MainForm = New Form()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        GetType(GALRIRIX.GARTARO.UIBase.GARTAROBaseController).GetField("m_Inst", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, Nothing)
-        GartaroState.Manager_ID = Guid.Empty
-    End Sub
-
-    Private Function Register(ByVal debtorName As String) As CourtProcedureInfo
-        Return CardJobTests.RegisterTyped(_managerId, _userId, _procedureId, debtorName, "", "Арбитражный суд " & _mark)
-    End Function
+' manager's mobile left empty, which the EFRSB meeting message tells from a landline by NULL
+' (on the manager, user and procedure type that NullDefaultJobTests makes).
+Partial Public Class NullDefaultJobTests
 
     ' The parameters of the EFRSB message the robot's window opens with (then closed).
     Private Shared Function Posted(ByVal post As System.Action) As GALRIRIX.EfirLib.ActionParams
@@ -52,8 +27,11 @@ Public Class NullColumnJobTests
     ' of a manager whose card holds a landline and no mobile gives the landline to call.
     <Fact>
     Public Sub EfrsbMessagesOfARegisteredProcedure()
+        ' What the manager's card requires before it saves; his phones are left empty.
+        DataAccess.Execute("UPDATE Manager SET inn = '690100000047', a_index = '170100', a_city = 'г. Тверь', h_index = '170100', memberof = 'СРО АУ', " &
+                           "member_no = '12', efir_regnum = '345', sro_address = 'г. Москва' WHERE manager_id = @p0", Nothing, _managerId)
         Dim info = Register("ООО Торги " & _mark)
-        Assert.Empty(NullDefaultJobTests.SaveDebtorCard(info.ManProcId, Sub(card) card.txtINN.Text = "6901000007"))
+        Assert.Empty(SaveDebtorCard(info.ManProcId, Sub(card) card.txtINN.Text = "6901000007"))
         Dim trade = Posted(Sub() Efir.PostTradeMessage(_managerId, _procedureId, info.Debtor.Id, GAppContext.Instance.MainForm, ""))
         Assert.Equal("Сообщение о проведении торгов", CStr(trade.GetDataByParamName("MessageType")))
 
@@ -65,7 +43,7 @@ Public Class NullColumnJobTests
                                         Assert.Equal(DialogResult.OK, card.DialogResult)
                                     End Using
                                 End Sub)
-        Dim controller = NullDefaultJobTests.MeetingsSection(info, _procedureId, _managerId)
+        Dim controller = MeetingsSection(info)
         controller.GetCurrentAssemblyJson()
         Dim id = Guid.NewGuid()
         controller.CreateNewAssembly("{""idСобрания"":""" & id.ToString() & """,""видСобрания"":""очное"",""датаСобрания"":""2025-03-10T10:00:00""," &
@@ -82,8 +60,8 @@ Public Class NullColumnJobTests
     <Fact>
     Public Sub MeetingNoticeNamesACompanyWithoutShortName()
         Dim info = Register("ООО Уведомление " & _mark)
-        Dim contactId = NullDefaultJobTests.TypedCompanyCreditor(info.ManProcId, "ООО Кредитор " & _mark)
-        Dim controller = NullDefaultJobTests.MeetingsSection(info, _procedureId, _managerId)
+        Dim contactId = TypedCompanyCreditor(info.ManProcId, "ООО Кредитор " & _mark)
+        Dim controller = MeetingsSection(info)
         Dim participants = controller.BuildMeetingParticipants("[{""Id"":""" & contactId.ToString() & """,""TypeName"":""кредитор""}]")
         Assert.Equal({"ООО Кредитор " & _mark}, participants.Select(Function(p) p.наименованиеКредитора))
     End Sub
@@ -133,7 +111,7 @@ Public Class NullColumnJobTests
         RegistryJobTests.Joined(Of MainMenuController)(view)
         Dim reason = CStr(GetType(RegistryClipboardImporter).GetMethod("GetPodsudLiveBuildingCaption", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(New RegistryClipboardImporter(), Nothing))
         Assert.Equal("Решение Арбитражным судом " & _mark & " по делу № А66-" & ("ООО Застройщик " & _mark).Length & "/2024", reason)
-        NullDefaultJobTests.TypedCompanyCreditor(info.ManProcId, "ООО Кредитор " & _mark)
+        TypedCompanyCreditor(info.ManProcId, "ООО Кредитор " & _mark)
         Assert.Contains("ООО Кредитор " & _mark, RegistryJobTests.Print(view))
     End Sub
 

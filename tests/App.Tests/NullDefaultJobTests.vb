@@ -42,7 +42,7 @@ Public Class NullDefaultJobTests
     End Function
 
     ' The debtor's card opened for the procedure and saved with OK; what else it showed (an error) is returned.
-    Friend Shared Function SaveDebtorCard(ByVal manProcId As Guid, ByVal fill As Action(Of DebtorPropertiesForm)) As List(Of String)
+    Private Shared Function SaveDebtorCard(ByVal manProcId As Guid, ByVal fill As Action(Of DebtorPropertiesForm)) As List(Of String)
         Dim messages As New List(Of String)
         Dim errors As EventHandler = Sub(o, e) messages.Add(CType(e, Alert.ErrorEventArgs).Exception.ToString())
         AddHandler Alert.SendError, errors
@@ -63,7 +63,7 @@ Public Class NullDefaultJobTests
 
     ' The company creditor typed into the claim card, as its SaveContact stores it through the
     ' mapper (a name and INN, no postal address), and a claim of the third queue (part 2) for it.
-    Friend Shared Function TypedCompanyCreditor(ByVal manProcId As Guid, ByVal name As String) As Guid
+    Private Function TypedCompanyCreditor(ByVal manProcId As Guid, ByVal name As String) As Guid
         Dim page = "{""Тип"":""company"",""Наименование"":""" & name & """,""ИНН"":""6901000010""," &
                    """Адрес"":{""Фактический"":{""City"":""г. Тверь"",""Street"":""ул. Мира, 3""},""Почтовый"":{}}}"
         Dim contacts As New ContactDS()
@@ -95,14 +95,11 @@ Public Class NullDefaultJobTests
 
     ' The meetings' section of the procedure as the main window opens it (RegistryJobTests.Joined:
     ' MainMenuController's constructor can't run under Mono).
-    Friend Shared Function MeetingsSection(ByVal info As CourtProcedureInfo, ByVal procedureId As Guid, ByVal managerId As Guid) As AssemblyController
+    Private Function MeetingsSection(ByVal info As CourtProcedureInfo) As AssemblyController
         Dim view As New RegistryJobTests.MainView()
-        Dim state As New GartaroState(view) With {.ProcedureID = procedureId, .DebtorID = info.Debtor.Id}
-        GartaroState.Manager_ID = managerId
-        Dim controller = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(AssemblyController)), AssemblyController)
-        Dim baseType = GetType(GALRIRIX.GARTARO.UIBase.GARTAROBaseController)
-        baseType.GetConstructor({GetType(GALRIRIX.Common.UI.Base.IView)}).Invoke(controller, {view})
-        baseType.GetField("m_Inst", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, controller)
+        Dim state As New GartaroState(view) With {.ProcedureID = _procedureId, .DebtorID = info.Debtor.Id}
+        GartaroState.Manager_ID = _managerId
+        Dim controller = RegistryJobTests.Joined(Of AssemblyController)(view)
         controller.AssemblyType = AssemblyType.CreditorAssembly
         Dim section As New ArbitratorMenu()
         section.State = New AssemblySource(section)
@@ -154,7 +151,7 @@ Public Class NullDefaultJobTests
     Public Sub FirstMeetingIsCreatedWithTheCompanyCreditor()
         Dim info = Register("ООО Собрание " & _mark)
         Dim contactId = TypedCompanyCreditor(info.ManProcId, "ООО Участник " & _mark)
-        Dim controller = MeetingsSection(info, _procedureId, _managerId)
+        Dim controller = MeetingsSection(info)
         Assert.Equal("{}", controller.GetCurrentAssemblyJson())
 
         Dim id = Guid.NewGuid()

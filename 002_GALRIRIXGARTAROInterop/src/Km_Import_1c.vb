@@ -243,7 +243,6 @@ Public Class Km_Import_1c
 
             ' импорт денежных средств из 1С
             importerKM = New CashMoneyImport1C
-            ImporterBO = New KmImport.MoneyImportBO(_ManProcID, newDate)
 
             If ImportingKM("денежных средст") Then
                 ' отправляем импортированные данные в базу

@@ -8,8 +8,9 @@ Namespace GARTARO.Data.CS.Debtor.Forms
 ''' <summary>
 ''' A debtor's bank account: its bank (the bank's contact card, through the bridge), number,
 ''' purpose, state with its date, opening date, main flag and note. OK writes it into the given
-''' account set (a new row when DebtorBankAccount has no id) and, with saveToDatabase, stores the
-''' set; DebtorBankAccount then holds the row's id.
+''' account set (a new row when DebtorBankAccount has no id) and stores the set, unless
+''' saveToDatabase is False and the debtor is not stored yet (a new debtor's card, whose accounts
+''' get the debtor's id when the card stores the debtor); DebtorBankAccount then holds the row's id.
 ''' </summary>
 Public Class FormDebtorAccount
     Inherits Form
@@ -116,7 +117,7 @@ Public Class FormDebtorAccount
             _accounts.DeptorAccount.AddDeptorAccountRow(row)
         End If
         DebtorAccountHelper.FillDebtorAccountRow(account, row)
-        If _saveToDatabase Then DeptorAccountBO.Update(_accounts)
+        If _saveToDatabase OrElse _debtorId <> Guid.Empty Then DeptorAccountBO.Update(_accounts)
         account.DebtorBankAccountId = row.deptor_account_id.ToString()
         DialogResult = DialogResult.OK
     End Sub

@@ -225,9 +225,9 @@ Public Class RegistryJobTests
     End Sub
 
     ' "Печать реестра" of the premises' registry (its handler reaches the main window's WPF type under
-    ' Mono: the test goes on from its parameters' dialog accepted with today's date): the registry of
+    ' Mono before its dialog shows: the test goes on from its parameters' dialog): the registry of
     ' claims for the transfer of premises (its form shipped among ReportLib's documents) is written
-    ' with the building, its creditor and claim, less its footer.
+    ' on the date typed in, with the building, its creditor and claim, less its footer.
     <Fact>
     Public Sub BuildingRegistryIsPrinted()
         ChooseProcedure(True)
@@ -238,13 +238,15 @@ Public Class RegistryJobTests
         End Using
         RegisterClaim(_state.ManProcId, "Дольщиков Д. Д.", 100, 0, 2500D, BuildingBO.GetByManProc(_state.ManProcId).Building.Single().building_id)
         Dim content = PrintBuildings(_state.ManProcId)
-        For Each expected In {"Реестр требований о передаче жилых помещений", "Дом 3", "Дольщиков Д. Д.", "Квартира 12", "Реестродержатель: Петров Иван Ильич"}
+        For Each expected In {"Реестр требований о передаче жилых помещений", "15 марта 2025 г.", "Дом 3", "Дольщиков Д. Д.", "Квартира 12", "Реестродержатель: Петров Иван Ильич"}
             Assert.Contains(expected, content)
         Next
         Assert.DoesNotContain("<table><tr><td>Реестр требований", content)
     End Sub
 
-    ' The premises' registry printed as its parameters' dialog accepted with today's date prints it.
+    ' The premises' registry printed as "Печать реестра" prints it: its parameters' dialog, the date
+    ' 15.03.2025 typed in, its file storage box cleared and OK pressed (its notice on the creditors'
+    ' country closed), the registry written to the temp folder on what the dialog gives.
     Friend Shared Function PrintBuildings(ByVal manProcId As Guid) As String
         GALRIRIX.ReportLib.Config.TheInstance.TplDir = Path.Combine(Settings.Instance.AXsltTemplateRoot, "ngeneration")
         GALRIRIX.ReportLib.Config.TheInstance.TmpDir = Settings.Instance.TempFolder
@@ -252,7 +254,18 @@ Public Class RegistryJobTests
         GALRIRIX.ReportLib.DocumentFactory.TheInstance.LoadDocumentMetainfo()
         Dim file = Path.Combine(Settings.Instance.TempFolder, GALRIRIX.GARTARO.Reports.Documents.RegistryBuildingsFileNameNoExt & "_" & Path.GetRandomFileName() & ".doc")
         Try
-            GALRIRIX.GARTARO.Reports.Documents.TheInstance.GenerateRegistryBuilding(New GALRIRIX.GARTARO.Reports.RegistryBuildingsContext(manProcId, Date.Today, False, String.Empty), file)
+            CardJobTests.AsLoggedIn(Sub()
+                                        Using dialog As New RegistryBuildingParamsForm(manProcId)
+                                            ProcedureJobTests.ClosingWindows(Sub()
+                                                                                 dialog.Show()
+                                                                                 dialog.txtDate.Text = "15.03.2025"
+                                                                                 dialog.cbCopyToStorage.Checked = False
+                                                                                 dialog.btnOk.PerformClick()
+                                                                             End Sub)
+                                            Assert.Equal(DialogResult.OK, dialog.DialogResult)
+                                            GALRIRIX.GARTARO.Reports.Documents.TheInstance.GenerateRegistryBuilding(New GALRIRIX.GARTARO.Reports.RegistryBuildingsContext(manProcId, dialog.RegistryDate, dialog.IsOldHolder, dialog.OldHolderName, dialog.CreditorID), file)
+                                        End Using
+                                    End Sub)
         Finally
             GALRIRIX.ReportLib.DocumentFactory.TheInstance.Reset()
         End Try

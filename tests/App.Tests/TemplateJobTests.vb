@@ -177,8 +177,9 @@ Public Class TemplateJobTests
         Assert.Equal(deadline, CDate(task("appointment_date")))
     End Sub
 
-    ' A task of the procedure deleted in the scheduler: the action log finds its entry by the
-    ' event "Удалена запись", with the task's description.
+    ' A task of the procedure deleted in the scheduler: the action log's "Фильтр", by the event
+    ' "Удалена запись" and the procedure, lists its entry, with the task's description, with the begin
+    ' date left empty or typed as the day before, and not with the next day typed.
     <Fact>
     Public Sub DeletedTaskIsFoundInTheLogByItsEvent()
         Dim appointmentId = Guid.NewGuid()
@@ -186,16 +187,27 @@ Public Class TemplateJobTests
         Using page As New Hashing.SchedulingPage()
             page.DeleteTask("{""id"":""" & appointmentId.ToString() & """}")
         End Using
-        ' The log window's filter as its button sets it from the event and procedure chosen (the
-        ' button's handler can't run under Mono: MaskedTextBox.ValidateText isn't implemented there).
-        Dim filter As New GARTARO.Domain.UserActionLogFilter With {.ActEvent = "Удалена запись", .ProcedureName = "ООО Должник " & _deptorId.ToString("N") & " КП"}
-        Using log As New ActionLogForm()
-            Assert.Contains(filter.ProcedureName, CType(log.Controls.Find("cmbProcedure", True).Single(), ComboBox).Items.Cast(Of String)())
-            Assert.Contains(filter.ActEvent, CType(log.Controls.Find("cmbTypeAction", True).Single(), ComboBox).Items.Cast(Of String)())
-        End Using
-        Dim entries = LogsBO.GetLogsByPage(1, 10, filter).Logs
-        Assert.Equal("Задача ""Собрание кредиторов"" удалена", entries.Single().description)
-        Assert.Equal("Планирование", entries.Single().name_section)
+        Dim view As New RegistryJobTests.MainView()
+        view.State = New GartaroState(view)
+        RegistryJobTests.Joined(Of MainMenuController)(view)
+        Dim listed As New List(Of ActionLogInfo())
+        CardJobTests.AsLoggedIn(Sub()
+                                    Using log As New ActionLogForm()
+                                        log.Show()
+                                        log.cmbTypeAction.SelectedItem = "Удалена запись"
+                                        log.cmbProcedure.SelectedItem = "ООО Должник " & _deptorId.ToString("N") & " КП"
+                                        For Each typed In {"", Date.Today.AddDays(-1).ToString("dd.MM.yyyy"), Date.Today.AddDays(1).ToString("dd.MM.yyyy")}
+                                            log.mtbDateBegin.Text = typed
+                                            log.btnFilter.PerformClick()
+                                            listed.Add(CType(log.DataGridView1.DataSource, BindingSource).Cast(Of ActionLogInfo)().ToArray())
+                                        Next
+                                    End Using
+                                End Sub)
+        For Each entries In listed.Take(2)
+            Assert.Equal("Задача ""Собрание кредиторов"" удалена", entries.Single().Описание)
+            Assert.Equal("Планирование", entries.Single().НазваниеРаздела)
+        Next
+        Assert.Empty(listed(2))
     End Sub
 
     ' A document printed through Word (ComBO.PrintHtmlWordDocument, without the printer dialog)

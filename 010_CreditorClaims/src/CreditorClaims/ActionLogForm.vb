@@ -221,9 +221,10 @@ Public Class ActionLogForm
 
     Private Sub btnFilter_Click(sender As Object, e As EventArgs) Handles btnFilter.Click
         Dim date_begin As Date
-        ' ValidateText yields Nothing unless the begin box holds a valid date. When it does not,
-        ' both bounds are cleared, and the end date is ignored even if it is filled.
-        If Not String.IsNullOrEmpty(CStr(mtbDateBegin.ValidateText())) Then
+        ' Unless the begin box holds a valid date (read as the validation reads it: Mono's
+        ' MaskedTextBox has no ValidateText), both bounds are cleared, and the end date is ignored
+        ' even if it is filled.
+        If Validation.ValidationContext.DateIsValid(mtbDateBegin, False) Then
             date_begin = Date.MinValue
             ' The mask's "/" shows as the culture's date separator; the exact format here expects
             ' dots, as does the empty-mask check in OnGotFocus.

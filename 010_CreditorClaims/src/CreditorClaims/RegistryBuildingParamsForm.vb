@@ -52,9 +52,9 @@ Public Class RegistryBuildingParamsForm
 
         ' Left empty when the old-holder box is unchecked.
         If Me.cbOldRegistryHolder.Checked Then OldHolderName = Me.txtOldRegistryHolder.Text
-        ' ValidateText returns Nothing when the text does not parse as a Date, and RegistryDate
-        ' then keeps its previous value.
-        If txtDate.ValidateText IsNot Nothing Then RegistryDate = Util.ParseDate(txtDate.Text, Util.DateFormat.Default)
+        ' RegistryDate keeps its previous value when the text does not parse as a date (read as the
+        ' validation reads it: Mono's MaskedTextBox has no ValidateText).
+        If ValidationContext.DateIsValid(txtDate, False) Then RegistryDate = Util.ParseDate(txtDate.Text, Util.DateFormat.Default)
 
         IsOldHolder = cbOldRegistryHolder.Checked
 

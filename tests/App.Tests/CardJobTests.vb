@@ -381,6 +381,31 @@ Public Class CardJobTests
         Assert.Equal(1, DeptorBO.GetByManagerId(_managerId, True).Deptor.Count)
     End Sub
 
+    ' A new debtor's card: an account added in it ("Добавить", FormDebtorAccount) is stored with
+    ' the debtor when the card is saved.
+    <Fact>
+    Public Sub NewDebtorIsStoredWithTheAccountAdded()
+        Dim view As New GALRIRIX.Common.UI.Base.BaseView()
+        view.State = New GartaroState(view)
+        GartaroState.Manager_ID = _managerId
+        RegistryJobTests.Joined(Of MainMenuController)(New RegistryJobTests.MainView() With {.State = view.State})
+        AsLoggedIn(Sub()
+                       Using card As New DebtorPropertiesForm(_managerId, Guid.Empty, _procedureId)
+                           ProcedureJobTests.ClosingWindows(Sub()
+                                                                card.Show()
+                                                                card.txtName.Text = "ООО Со счётом"
+                                                                card.txtFullName.Text = "ООО Со счётом"
+                                                                card.txtINN.Text = "6901000007"
+                                                                CType(card.tabAccount.Parent, TabControl).SelectedTab = card.tabAccount
+                                                            End Sub)
+                           EstateBankJobTests.TypingAccount(Sub() card.AccountAddButton.PerformClick(), "40702810900000000003", "Банк Нового")
+                           ProcedureJobTests.ClosingWindows(Sub() card.btnOk.PerformClick())
+                       End Using
+                   End Sub)
+        Dim debtor = DeptorBO.GetByManagerId(_managerId, True).Deptor.Single(Function(d) d.name = "ООО Со счётом")
+        Assert.Equal("40702810900000000003", DeptorAccountBO.GetByDeptorId(debtor.deptor_id).DeptorAccount.Single().account)
+    End Sub
+
     ' A citizen typed in (the realization of a citizen's property): his debtor card opens with the
     ' surname, name and patronymic of the name typed, and OK enabled.
     <Fact>

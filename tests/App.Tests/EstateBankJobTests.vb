@@ -34,7 +34,7 @@ Public Class EstateBankJobTests
     ' Runs the work while the debtor's account card it opens (FormDebtorAccount) gets the number
     ' typed and a new bank chosen, typed in the bank's card its "..." opens (name, then the BIC and
     ' correspondent account in the fields the 1C import reads), and is confirmed.
-    Private Shared Sub TypingAccount(ByVal work As System.Action, ByVal number As String, ByVal ParamArray bank As String())
+    Friend Shared Sub TypingAccount(ByVal work As System.Action, ByVal number As String, ByVal ParamArray bank As String())
         Dim failure As Exception = Nothing
         EstateGroupJobTests.Acting(work,
                                    Sub(f)

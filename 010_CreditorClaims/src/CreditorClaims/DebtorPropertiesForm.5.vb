@@ -215,7 +215,7 @@ Partial Public Class DebtorPropertiesForm
 			End If
 
 			' Create returns the new id. Live account rows are re-pointed to it so they belong to
-			' the new debtor; deleted rows are left alone.
+			' the new debtor, and stored with it; deleted rows are left alone.
 			If IsLoaded Then
 				deptorRow.manager_id = GartaroState.Manager_ID
 				Dim newDeptorId As Guid = DeptorBO.Create(_deptorDataSet)
@@ -224,6 +224,7 @@ Partial Public Class DebtorPropertiesForm
 						accountRow.deptor_id = newDeptorId
 					End If
 				Next
+				DeptorAccountBO.UpdateAll(DebtorAccountData)
 			Else
 				DeptorBO.Update(_deptorDataSet)
 			End If

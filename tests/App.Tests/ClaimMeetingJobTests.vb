@@ -38,28 +38,34 @@ Partial Public Class NullDefaultJobTests
         Next
     End Sub
 
-    ' Two claims for flats of one house typed under the columns of the premises' import template
-    ' (RegistryJobTests.BuildingImportTemplateOpens reads them) on a builder's typed-in registration,
-    ' imported as the clipboard import goes on after its dialog (it reads the main window, MainForm2,
-    ' which holds WPF): the premises' list shows them numbered 1 and 2, and the premises' registry prints them
-    ' with the house the import made (its address left empty).
+    ' Two claims for flats of one house and a money claim with its claim date typed under the columns
+    ' of the premises' import template (RegistryJobTests.BuildingImportTemplateOpens reads them) on a
+    ' builder's typed-in registration, imported as the clipboard import goes on after its dialog (it
+    ' reads the main window, MainForm2, which holds WPF), the house's sums included: the premises'
+    ' list shows the flats numbered 1 and 2, the house's paid sum is theirs, and the premises'
+    ' registry prints them with the house the import made (its address left empty).
     <Fact>
     Public Sub BuildingClaimsImportedFromTheTemplateAreListedAndPrinted()
         Dim info As CourtProcedureInfo = Nothing
         Dim state = Chosen("ООО Застройщик", info)
-        RegistryJobTests.Joined(Of RegistryClaimBuildingsController)(CType(state.View, RegistryJobTests.MainView))
+        RegistryJobTests.Joined(Of MainMenuController)(CType(state.View, RegistryJobTests.MainView))
         ' A builder, as the debtor's card saves one.
         DataAccess.Execute("UPDATE Deptor SET category = @p1 WHERE deptor_id = @p0", Nothing, info.Debtor.Id, DeptorBO.BuilderCategory)
         Dim names = {"Дольщиков Д. Д.", "Квартиров К. К."}.Select(Function(n) n & " " & _mark).ToList()
-        Dim rows = names.Select(Function(name, i)
+        Dim rows = names.Concat({"Денежкин Д. Д. " & _mark}).Select(Function(name, i)
                                     Dim cells = Enumerable.Repeat("", 39).ToArray()
                                     cells(0) = CStr(i + 1) : cells(1) = "10.01.2024" : cells(3) = name : cells(14) = "1500" : cells(16) = CStr(12 + i)
-                                    cells(24) = "Требование о передаче жилого помещения" : cells(30) = "ЖК Заря" : cells(31) = "5"
+                                    cells(24) = If(i < 2, "Требование о передаче жилого помещения", "Денежное требование") : cells(30) = "ЖК Заря" : cells(31) = "5"
+                                    If i = 2 Then cells(22) = "15.01.2024" : cells(23) = "700"
                                     Return CType(App.ClipboardParsing.ClipboardImportInfo.Parse(String.Join(vbTab, cells), True), GALRIRIX.GARTARO.Domain.RegistryBuilding.RegistryBuildingImportInfo)
                                 End Function).ToList()
-        CardJobTests.AsLoggedIn(Sub() Cases.RegistryImporter.ImportRegistryItems(rows, info.ManProcId, "Решение суда", True))
+        CardJobTests.AsLoggedIn(Sub()
+                                    Dim buildings = Cases.RegistryImporter.ImportRegistryItems(rows, info.ManProcId, "Решение суда", True)
+                                    GetType(RegistryClipboardImporter).GetMethod("UpdateBuildingSums", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(New RegistryClipboardImporter(), {buildings})
+                                End Sub)
 
-        Dim listed = New RegistryClaimBuildingsState(New RegistryJobTests.MainView()).DataSource.Rows.Cast(Of CreditorRegistryDS.CreditorClaimRow)()
+        Assert.Equal(3000D, BuildingBO.GetByManProc(info.ManProcId).Building.Single().building_sum)
+        Dim listed = New RegistryClaimBuildingsState(New RegistryJobTests.MainView()).DataSource.Rows.Cast(Of CreditorRegistryDS.CreditorClaimRow)().Where(Function(c) c._queue = 100)
         Assert.Equal(names, listed.OrderBy(Function(c) c.claim_no).Select(Function(c) c._name))
         Assert.Equal({1L, 2L}, listed.Select(Function(c) c.claim_no).OrderBy(Function(n) n))
         Dim content = RegistryJobTests.PrintBuildings(info.ManProcId)

@@ -433,9 +433,9 @@ Partial Public Class CreditorClaimForm
         Dim currentBuildingId As Guid = GetBuildingId()
         ' The chosen reason has "АС " replaced by _creditorName when one is set. The trailing
         ' space is consumed along with it, and only this branch is trimmed. " от " plus the date
-        ' is appended only when the inclusion-reason date converts to the box's ValidatingType.
+        ' is appended only when the inclusion-reason box holds a valid date.
         Dim reasonText As String = IIf(Not String.IsNullOrEmpty(_creditorName), cbReason.Text.Trim().Replace("АС ", _creditorName), cbReason.Text).ToString() &
-            IIf(txtDateIncludeReason.ValidateText() IsNot Nothing, " от " & txtDateIncludeReason.Text, String.Empty).ToString()
+            IIf(Validation.ValidationContext.DateIsValid(txtDateIncludeReason, False), " от " & txtDateIncludeReason.Text, String.Empty).ToString()
 
         Dim ds As CreditorRegistryDS 'записи группового требования, для проверки значений
         Dim dsAdd As CreditorRegistryDS
@@ -523,7 +523,7 @@ Partial Public Class CreditorClaimForm
 
         ' The inclusion date should fall between the previous archive record and the next record.
         ' Either violation is listed, and the user may still continue.
-        If (Me.txtDateIn.ValidateText() IsNot Nothing) Then
+        If Validation.ValidationContext.DateIsValid(Me.txtDateIn, False) Then
             Dim tmpError As String = String.Empty
             Dim prevDate As Date = CreditorClaimBO.GetPrevDate(creditorClaim, chkCreateArch.Checked)
             Dim nextDate As Date = CreditorClaimBO.GetNextDate(creditorClaim)

@@ -65,7 +65,7 @@ Partial Public Class CreditorClaimForm
         End If
 
         If claim.Isdate_inNull Then
-            If txtDateIn.ValidateText IsNot Nothing Then
+            If Validation.ValidationContext.DateIsValid(txtDateIn, False) Then
                 s += ", изменили дату включения на " & txtDateIn.Text
                 _isInitialized = True
             End If
@@ -86,7 +86,7 @@ Partial Public Class CreditorClaimForm
         End If
 
         If claim.Isexclude_dateNull Then
-            If txtExcludeDate.ValidateText IsNot Nothing Then
+            If Validation.ValidationContext.DateIsValid(txtExcludeDate, False) Then
                 s += ", изменили дату исключения на " & txtExcludeDate.Text
                 _isInitialized = True
             End If
@@ -363,7 +363,7 @@ Partial Public Class CreditorClaimForm
             claim.registry_id = dr_reg.registry_id
         Else
             Dim dr_reg As CreditorRegistryDS.CreditorRegistryRow = registryDS.CreditorRegistry(0)
-            _originalDataSet.CreditorRegistry.ImportRow(dr_reg)
+            _originalDataSet.CreditorRegistry.LoadDataRow(dr_reg.ItemArray, True)
 
             claim.registry_id = dr_reg.registry_id
 

@@ -67,8 +67,8 @@ Partial Public Class CreditorClaimForm
             ' The reason text is the reverse of the parsing in PopulateClaimFields. When a
             ' creditor name is set, "АС " (with its trailing space) is replaced by that name.
             ' Because the text is trimmed first, an "АС" at the very end is not replaced. " от
-            ' <date>" is appended only when txtDateIncludeReason validates to a non-Nothing value.
-            Dim sType_reason = IIf(Not String.IsNullOrEmpty(_creditorName), Me.cbReason.Text.Trim.Replace("АС ", _creditorName), Me.cbReason.Text).ToString & IIf(Not txtDateIncludeReason.ValidateText() Is Nothing, " от " & Me.txtDateIncludeReason.Text, String.Empty).ToString
+            ' <date>" is appended only when txtDateIncludeReason holds a valid date.
+            Dim sType_reason = IIf(Not String.IsNullOrEmpty(_creditorName), Me.cbReason.Text.Trim.Replace("АС ", _creditorName), Me.cbReason.Text).ToString & IIf(ValidationContext.DateIsValid(txtDateIncludeReason, False), " от " & Me.txtDateIncludeReason.Text, String.Empty).ToString
             SaveClaimFields(ccl, False, sType_reason, True)
 
             ' Group values set here override the group copied from the form's claim on the line

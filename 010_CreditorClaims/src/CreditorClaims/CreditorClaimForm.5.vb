@@ -630,7 +630,7 @@ Partial Public Class CreditorClaimForm
     Private Sub OnDateIncludeReasonValidated(sender As Object, e As EventArgs) Handles cbReason.SelectedIndexChanged
         'обновление даты при выборе основания
 
-        If txtDateIncludeReason.ValidateText() Is Nothing Then
+        If Not Validation.ValidationContext.DateIsValid(txtDateIncludeReason, False) Then
             txtDateIncludeReason.Text = Date.Now.ToShortDateString()
         End If
         If cbReason.SelectedIndex = 0 OrElse cbReason.SelectedIndex = 1 Then

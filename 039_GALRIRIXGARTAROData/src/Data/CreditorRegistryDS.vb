@@ -692,8 +692,8 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("casebook_doc_id", GetType(Guid))
                 AddColumn("building_id", GetType(Guid))
                 AddColumn("building_info", GetType(String))
-                AddColumn("building_sum", GetType(Decimal))
-                AddColumn("building_rest", GetType(Decimal))
+                AddColumn("building_sum", GetType(Decimal)).DefaultValue = 0D
+                AddColumn("building_rest", GetType(Decimal)).DefaultValue = 0D
                 AddColumn("canvote", GetType(Boolean))
                 AddColumn("claim_is_note_vote", GetType(Boolean))
                 AddColumn("perc_rate", GetType(Decimal))

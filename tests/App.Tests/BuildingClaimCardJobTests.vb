@@ -10,7 +10,8 @@ Imports GALRIRIX.GARTARO.Domain.Procedures
 ' the card is shown on its own), on the manager, user and procedure type that NullDefaultJobTests makes.
 Partial Public Class NullDefaultJobTests
 
-    ' The card shown, filled and saved with OK; what it showed besides (errors, messages) is returned.
+    ' The card shown, filled and saved with OK; what it showed besides (errors, messages, a card
+    ' shrunk below its designed size) is returned.
     Private Shared Function SaveBuildingClaimCard(ByVal open As Func(Of CreditorClaimForm), ByVal fill As Action(Of CreditorClaimForm)) As List(Of String)
         Dim messages As New List(Of String)
         Dim errors As EventHandler = Sub(o, e) messages.Add(CType(e, Alert.ErrorEventArgs).Exception.ToString())
@@ -21,6 +22,7 @@ Partial Public Class NullDefaultJobTests
                                                                            card.Show()
                                                                            fill(card)
                                                                            If Not card.btnOK.Enabled Then messages.Add("OK is disabled")
+                                                                           If card.Width < 600 Then messages.Add("The card is shrunk to " & card.Size.ToString())
                                                                            card.btnOK.PerformClick()
                                                                        End Sub, Sub(f) If f IsNot card Then messages.Add(f.Text & ": " & AdminJobTests.Shown(f)))
                                     End Using

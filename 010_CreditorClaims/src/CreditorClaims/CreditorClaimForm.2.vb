@@ -46,7 +46,7 @@ Partial Public Class CreditorClaimForm
             _claimNumber = "Создана запись "
         End If
         ' This has to be set before ApplyDpiScaling, which reads these dimensions.
-        Me.AutoScaleDimensions = New SizeF(336, 336)
+        Me.AutoScaleDimensions = Me.CurrentAutoScaleDimensions
         Me.AutoScaleMode = AutoScaleMode.Dpi
         ApplyDpiScaling()
         EfrsbMsgLink.Visible = False

@@ -149,6 +149,18 @@ namespace Xceed.Grid
                 return (int)Math.Ceiling(g.MeasureString(GetTextToPaint(), Font).Width) + 8;
         }
 
+        /// <summary>Paints the cell in its own coordinates: the graphics moved to its place, its bounds from 0, 0.</summary>
+        internal override void PaintElement(Graphics g, Rectangle bounds, bool printing)
+        {
+            m_bounds = bounds;
+            System.Drawing.Drawing2D.GraphicsState saved = g.Save();
+            g.TranslateTransform(bounds.X, bounds.Y);
+            var e = new GridPaintEventArgs(g, new Rectangle(Point.Empty, bounds.Size), new Rectangle(Point.Empty, bounds.Size), printing);
+            PaintBackground(e);
+            PaintForeground(e);
+            g.Restore(saved);
+        }
+
         protected override void PaintBackground(GridPaintEventArgs e)
         {
             if (!HasOwnBackColor) return;

@@ -71,6 +71,7 @@ namespace Xceed.Grid
             m_selectedRows = new SelectedRowList(this);
             m_rowSelectorPane = new RowSelectorPane(this);
             BackColor = SystemColors.Window;
+            ForeColor = SystemColors.WindowText;
             m_vScroll.Dock = DockStyle.Right;
             m_hScroll.Dock = DockStyle.Bottom;
             m_vScroll.Visible = m_hScroll.Visible = false;

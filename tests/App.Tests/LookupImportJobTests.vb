@@ -1,3 +1,4 @@
+Imports System.Drawing
 Imports System.Threading
 Imports System.Windows.Forms
 Imports GALRIRIX.GARTARO.Data
@@ -91,6 +92,38 @@ Public Class LookupImportJobTests
         Finally
             ContactBO.Delete(id)
         End Try
+    End Sub
+
+    ' The companies' page of the contacts lookup as it is drawn: the analytics mark and one wide
+    ' column of names, each name in dark text, on the first load and after a search narrows it.
+    <Fact>
+    Public Sub CompanyLookupDrawsTheNames()
+        Dim names = {"ООО Ромашка " & _mark, "АО Василёк " & _mark}
+        names.ToList().ForEach(Sub(n) NewContact(n, DBCommon.ContactType.Legal))
+        Using form As New FormLookup(New LookupSettings("Выбор контрагента", New LookupFilter() {LFilters.ContactsCompany}, TypeLookup.SingleSelect))
+            form.Show()
+            WaitUntil(Function() form.GetTextInGrid().Contains(names(0)))
+            Dim grid = Find(Of GALRIRIX.GARTARO.UIBase.BaseXceedListControl)(form, "ContentViewGrid").Grid
+            Assert.Equal({"analytics_image", "ContactFullName"}, grid.Columns.Cast(Of Xceed.Grid.Column)().Where(Function(c) c.Visible).OrderBy(Function(c) c.VisibleIndex).Select(Function(c) c.FieldName))
+            AssertNameDrawn(grid, names(0))
+            form.SetSearchText("Василёк " & _mark)
+            WaitUntil(Function() form.GetTextInGrid().Count() = 1)
+            AssertNameDrawn(grid, names(1))
+        End Using
+    End Sub
+
+    ''' <summary>The grid scrolled to the name's row and drawn: the name's cell is wider than half the grid and holds dark text.</summary>
+    Private Shared Sub AssertNameDrawn(ByVal grid As Xceed.Grid.GridControl, ByVal name As String)
+        Pump(300)
+        Dim row = grid.DataRows.Cast(Of Xceed.Grid.DataRow)().Single(Function(r) CStr(r.Cells("ContactFullName").Value) = name)
+        grid.FirstVisibleRow = row
+        Using shot As New Bitmap(grid.Width, grid.Height)
+            grid.DrawToBitmap(shot, New Rectangle(Point.Empty, grid.Size))
+            Dim cell = row.Cells("ContactFullName")
+            Dim b = Rectangle.Intersect(cell.Bounds, New Rectangle(Point.Empty, grid.Size))
+            Assert.True(b.Width > grid.Width \ 2, name)
+            Assert.True(Enumerable.Range(b.Left, b.Width).Sum(Function(x) Enumerable.Range(b.Top, b.Height).Count(Function(y) shot.GetPixel(x, y).GetBrightness() < 0.3)) > 20, name)
+        End Using
     End Sub
 
     ' The 1C estate import (Km_Import_1c): for fixed assets the dialog offers the system group of

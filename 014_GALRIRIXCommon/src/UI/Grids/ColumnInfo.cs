@@ -40,7 +40,7 @@ namespace GALRIRIX.Common.UI.Grids
 		public string Title;
 		public int Width;
 		public bool ReadOnly;
-		public bool Visible = true;
+		public bool Visible;
 		/// <summary>
 		/// Место колонки среди видимых; -1 — по порядку описаний.
 		/// </summary>
@@ -58,6 +58,7 @@ namespace GALRIRIX.Common.UI.Grids
 			Title = title;
 			Width = width;
 			ReadOnly = readOnly;
+			Visible = !string.IsNullOrEmpty(title);
 		}
 
 		public ColumnInfo(string fieldName, string title, int width, bool readOnly, bool visible)
@@ -90,10 +91,10 @@ namespace GALRIRIX.Common.UI.Grids
 		}
 
 		/// <summary>
-		/// A read-only, visible column of a lookup page (GridPageBase.Columns); isSortBy makes it the first sort column.
+		/// A read-only column of a lookup page (GridPageBase.Columns), shown when it has a title; isSortBy makes it the first sort column.
 		/// </summary>
 		public ColumnInfo(string fieldName, string title = "", int width = 100, SortDirection isSortBy = SortDirection.None)
-			: this(fieldName, title, width, true, true, GridColumnTypes.Default, isSortBy, isSortBy == SortDirection.None ? -1 : 0)
+			: this(fieldName, title, width, true, !string.IsNullOrEmpty(title), GridColumnTypes.Default, isSortBy, isSortBy == SortDirection.None ? -1 : 0)
 		{
 		}
 

@@ -81,7 +81,7 @@ namespace GALRIRIX.Common.UI.Helpers
 
 		/// <summary>
 		/// Переносит в колонки грида, что есть в настройках, заголовок, ширину (не меньше
-		/// минимальной), доступ, формат и выравнивание.
+		/// минимальной), доступ, формат, выравнивание, видимость и место.
 		/// </summary>
 		public static void SetUpColumns(Xceed.Grid.GridControl grid, GridSettings settings)
 		{
@@ -94,6 +94,8 @@ namespace GALRIRIX.Common.UI.Helpers
 				column.ReadOnly = setting.ReadOnly;
 				if (setting.FormatSpecifer != "") column.FormatSpecifier = setting.FormatSpecifer;
 				column.HorizontalAlignment = setting.Aligment;
+				column.Visible = setting.Visible;
+				column.VisibleIndex = setting.VisibleIndex;
 			}
 		}
 

@@ -10,7 +10,7 @@ Imports GARTARO.Data.CS.ProcedureRegister
 ' its registration form, the debtor's card and bank cards, the workers, the manager's card and list,
 ' the password and the users' roles.
 Public Class CardJobTests
-    Implements IClassFixture(Of DatabaseFixture)
+    Implements IClassFixture(Of DatabaseFixture), IDisposable
 
     Private ReadOnly _managerId As Guid = Guid.NewGuid()
     Private ReadOnly _userId As Guid = Guid.NewGuid()
@@ -23,6 +23,11 @@ Public Class CardJobTests
         DataAccess.Execute("INSERT INTO ProcedureList (procedure_id, name) VALUES (@p0, @p1)", Nothing, _procedureId, "Наблюдение " & _procedureId.ToString("N"))
         DataAccess.Execute("INSERT INTO ActionList (action_id, procedure_id, name, priority) VALUES (@p0, @p1, 'Опубликовать сообщение', 1)", Nothing, Guid.NewGuid(), _procedureId)
         GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = _userId}
+    End Sub
+
+    ' The controller a test joined leaves the program's shared state as it found it.
+    Public Sub Dispose() Implements IDisposable.Dispose
+        GetType(GALRIRIX.GARTARO.UIBase.GARTAROBaseController).GetField("m_Inst", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, Nothing)
     End Sub
 
     Private Shared Function Row(ByVal sql As String, ByVal ParamArray args() As Object) As DataRow

@@ -10,7 +10,7 @@ Imports GARTARO.Data.CS.Debtor.Model
 ' The debtor's bank accounts and money in the estate (the account card, the cash item's card, the
 ' 1C money import) and the financial analyses' refinancing rate, through the program's own forms.
 Public Class EstateBankJobTests
-    Implements IClassFixture(Of DatabaseFixture)
+    Implements IClassFixture(Of DatabaseFixture), IDisposable
 
     Private ReadOnly _view As New GALRIRIX.Common.UI.Base.BaseView()
     Private ReadOnly _manProcId As Guid = Guid.NewGuid()
@@ -20,6 +20,11 @@ Public Class EstateBankJobTests
     Public Sub New(ByVal fixture As DatabaseFixture)
         EstateAccountingJobTests.ChosenProcedure(_view, _manProcId, _deptorId)
         RegistryJobTests.Joined(Of MainMenuController)(New RegistryJobTests.MainView() With {.State = _view.State})
+    End Sub
+
+    ' The controller a test joined leaves the program's shared state as it found it.
+    Public Sub Dispose() Implements IDisposable.Dispose
+        GetType(GALRIRIX.GARTARO.UIBase.GARTAROBaseController).GetField("m_Inst", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, Nothing)
     End Sub
 
     ' The item's card reopened (the estate's "Открыть", ItemController.EditItem): its sum, and

@@ -12,7 +12,7 @@ Imports GALRIRIX.GARTARO.Data.BO
 ' and the action log: a template of the user's own made, listed, cloned and deleted,
 ' a document generated from it, the work plan, a deleted task found in the log.
 Public Class TemplateJobTests
-    Implements IClassFixture(Of DatabaseFixture)
+    Implements IClassFixture(Of DatabaseFixture), IDisposable
 
     Private ReadOnly _managerId As Guid = Guid.NewGuid()
     Private ReadOnly _procedureId As Guid = Guid.NewGuid()
@@ -29,6 +29,11 @@ Public Class TemplateJobTests
         Dim userId = Guid.NewGuid()
         DataAccess.Execute("INSERT INTO UserList (user_id, login, accesslevel) VALUES (@p0, @p1, 1)", Nothing, userId, "tpl-" & userId.ToString("N"))
         GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = userId}
+    End Sub
+
+    ' The controller a test joined leaves the program's shared state as it found it.
+    Public Sub Dispose() Implements IDisposable.Dispose
+        GetType(GALRIRIX.GARTARO.UIBase.GARTAROBaseController).GetField("m_Inst", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, Nothing)
     End Sub
 
     Private Function NewProcedure(ByVal deptorId As Guid) As Guid

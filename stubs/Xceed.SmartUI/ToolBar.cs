@@ -177,14 +177,16 @@ namespace Xceed.SmartUI.Controls.ToolBar
     {
         private readonly ComboBox m_box = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList };
         private int m_width = 150;
+        private bool m_byCode;
 
+        /// <summary>An item the user chooses in the box raises its own Click (its command); a selection set by code raises none.</summary>
         public ComboBoxTool()
         {
             m_box.DropDown += (s, e) => Fill();
             m_box.SelectedIndexChanged += (s, e) =>
             {
                 SelectedItemChanged?.Invoke(this, EventArgs.Empty);
-                if (SelectedItem != null) DoClick(ClickSource.User);
+                if (!m_byCode) SelectedItem?.DoClick(ClickSource.User);
             };
         }
 
@@ -198,22 +200,32 @@ namespace Xceed.SmartUI.Controls.ToolBar
         public SmartItem SelectedItem
         {
             get { return m_box.SelectedItem as SmartItem; }
-            set { Fill(); m_box.SelectedItem = value; }
+            set { ByCode(() => { Fill(); m_box.SelectedItem = value; }); }
         }
 
         public int SelectedIndex
         {
             get { return m_box.SelectedIndex; }
-            set { Fill(); m_box.SelectedIndex = value; }
+            set { ByCode(() => { Fill(); m_box.SelectedIndex = value; }); }
         }
 
         private void Fill()
         {
             if (m_box.Items.Count == Items.Count) return;
             object selected = m_box.SelectedItem;
-            m_box.Items.Clear();
-            foreach (SmartItem i in Items) m_box.Items.Add(i);
-            if (selected != null && m_box.Items.Contains(selected)) m_box.SelectedItem = selected;
+            ByCode(() =>
+            {
+                m_box.Items.Clear();
+                foreach (SmartItem i in Items) m_box.Items.Add(i);
+                if (selected != null && m_box.Items.Contains(selected)) m_box.SelectedItem = selected;
+            });
+        }
+
+        private void ByCode(Action change)
+        {
+            bool was = m_byCode;
+            m_byCode = true;
+            try { change(); } finally { m_byCode = was; }
         }
 
         internal override Control HostedControl { get { Fill(); return m_box; } }

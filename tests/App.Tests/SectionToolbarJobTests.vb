@@ -33,6 +33,8 @@ Partial Public Class SectionPrintJobTests
                 Assert.True(items(k).Image IsNot Nothing OrElse items(k).Text <> "", section & ": " & items(k).Key)
                 If k > 0 Then Assert.True(items(k).Bounds.Left >= items(k - 1).Bounds.Right, section & ": " & items(k).Key)
                 Assert.True(Enumerable.Range(b.Left, b.Width).Any(Function(x) Enumerable.Range(b.Top, b.Height).Any(Function(y) shot.GetPixel(x, y).ToArgb() <> bar.BackColor.ToArgb())), section & ": " & items(k).Key)
+                ' An add button's white caption stands on its dark background.
+                If TypeOf items(k) Is GALRIRIX.GARTARO.UIBase.CustomToolAdd Then Assert.True(shot.GetPixel(b.Left + 12, b.Top + b.Height \ 2).GetBrightness() < 0.4F, section & ": " & items(k).Key)
             Next
         End Using
         Dim button = bar.Items.Cast(Of Xceed.SmartUI.SmartItem)().Single(Function(i) i.Key = command)
@@ -111,6 +113,27 @@ Partial Public Class SectionPrintJobTests
                                                  Invoke(GALRIRIX.GARTARO.UIBase.GARTAROBaseController.Instance, {action.procedure_id, action.action_id, dialog.DocumentID}))
             Assert.Equal(1L, CLng(DataAccess.ExecuteScalar("SELECT COUNT(*) FROM ActionDocument WHERE action_id = @p0 AND document_id = @p1", Nothing, action.action_id, chosen)))
         End Using
+    End Sub
+
+    ' The template picker opens without a warning, and «мероприятиям» chosen in its grouping box
+    ' groups its templates by action (they open grouped by category).
+    <Fact>
+    Public Sub TemplatePickerRegroupsByItsBox()
+        Dim seen As New List(Of Form)
+        Dim groups As New List(Of String)
+        Using dialog As New CustomDocument(_procedureId, Nothing, TemplateListView.DocumentListMode.DocumentAdd)
+            ProcedureJobTests.ClosingWindows(Sub()
+                                                 dialog.Show()
+                                                 Dim list = dialog.Controls.OfType(Of TemplateListView)().Single()
+                                                 Dim grid = list.Controls.OfType(Of GALRIRIX.GARTARO.UIBase.BaseXceedListControl)().Single().Grid
+                                                 groups.Add(CType(grid.DataRows(0).ParentGroup, Xceed.Grid.Group).GroupBy)
+                                                 Dim box = list.Controls.OfType(Of Xceed.SmartUI.Controls.ToolBar.SmartToolBar)().Single().Controls.OfType(Of ComboBox)().Single()
+                                                 box.SelectedItem = box.Items.Cast(Of Object)().Single(Function(i) i.ToString() = "мероприятиям")
+                                                 groups.Add(CType(grid.DataRows(0).ParentGroup, Xceed.Grid.Group).GroupBy)
+                                             End Sub, AddressOf seen.Add)
+        End Using
+        Assert.DoesNotContain(seen, Function(f) f.GetType().Name = "MessageBoxForm")
+        Assert.Equal({"groupname", "actionname"}, groups)
     End Sub
 
 End Class

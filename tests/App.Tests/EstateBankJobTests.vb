@@ -164,10 +164,10 @@ Public Class EstateBankJobTests
     End Sub
 
     ' The 1C money import (Km_Import_1c, "Денежные средства" in its dialog) of an infobase with the
-    ' cash desk's balance and the balances of two settlement accounts the debtor registered, each at
-    ' his bank (its BIC and correspondent account in the bank's card): all three are stored in the
-    ' import's money group, which the dialog offers, each account with its bank, and listed with
-    ' their sums; the cash reopens with its sum. A second import stores nothing new.
+    ' cash desk's balance and the balances of two settlement accounts the debtor registered at his
+    ' bank (its BIC and correspondent account typed in the bank's card for each): all three are
+    ' stored in the import's money group, which the dialog offers, the accounts with that bank, and
+    ' listed with their sums; the cash reopens with its sum. A second import stores nothing new.
     <Fact>
     Public Sub MoneyFrom1CIsStoredInItsGroup()
         Dim folder = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N"))
@@ -177,10 +177,9 @@ Public Class EstateBankJobTests
         infobase.Tables(0).Rows.Add("Здания")
         infobase.Tables.Add("Справочник.Банки").Columns.AddRange({New DataColumn("Код"), New DataColumn("Наименование"), New DataColumn("Адрес"), New DataColumn("Телефоны"), New DataColumn("КоррСчет")})
         infobase.Tables(1).Rows.Add("044525225", "Банк А " & _mark, "г. Москва", "", "30101810400000000225")
-        infobase.Tables(1).Rows.Add("044525593", "Банк Б " & _mark, "г. Москва", "", "30101810200000000593")
         infobase.Tables.Add("Справочник.БанковскиеСчета").Columns.AddRange({New DataColumn("Код"), New DataColumn("Наименование"), New DataColumn("Банк"), New DataColumn("НомерСчета")})
         infobase.Tables(2).Rows.Add("000001", "Расчетный счет", "Справочник.Банки:044525225", "40702810900000000001")
-        infobase.Tables(2).Rows.Add("000002", "Счет для задатков", "Справочник.Банки:044525593", "40702810500000000002")
+        infobase.Tables(2).Rows.Add("000002", "Счет для задатков", "Справочник.Банки:044525225", "40702810500000000002")
         infobase.Tables.Add("БухИтоги").Columns.AddRange({New DataColumn("Счет"), New DataColumn("Субконто"), New DataColumn("Дата"), New DataColumn("Сумма")})
         infobase.Tables(3).Rows.Add("50", "", "2024-01-10", "25000")
         infobase.Tables(3).Rows.Add("51", "Справочник.БанковскиеСчета:000001", "2024-01-10", "900000")
@@ -201,13 +200,13 @@ Public Class EstateBankJobTests
         CardJobTests.AsLoggedIn(
             Sub()
                 RegisterAccount("40702810900000000001", "Банк А " & _mark, "044525225", "30101810400000000225")
-                RegisterAccount("40702810500000000002", "Банк Б " & _mark, "044525593", "30101810200000000593")
+                RegisterAccount("40702810500000000002", "Банк А " & _mark, "044525225", "30101810400000000225")
                 import()
 
-                Dim accounts = DeptorAccountBO.GetByDeptorId(_deptorId).DeptorAccount
+                Dim bank = DeptorAccountBO.GetByDeptorId(_deptorId).DeptorAccount.Select(Function(a) a.account_contact_id).Distinct().Single()
                 Dim items = ItemListBO.GetByGroup(_manProcId, DBCommon.GetGuid(DBCommon.SystemItemGroups.daValuta)).ItemList.OrderBy(Function(i) i.name).ToList()
-                Assert.Equal({"Касса 25000 0 ", "Расчетный счет 900000 1 40702810900000000001", "Счет для задатков 150000 1 40702810500000000002"},
-                             items.Select(Function(i) String.Join(" ", i.name, i.item_sum, i.type6, If(i.IsbankNull, "", accounts.Single(Function(a) a.account_contact_id = i.bank).account))))
+                Assert.Equal({"Касса 25000 0 False", "Расчетный счет 900000 1 True", "Счет для задатков 150000 1 True"},
+                             items.Select(Function(i) String.Join(" ", i.name, i.item_sum, i.type6, Not i.IsbankNull AndAlso i.bank = bank)))
                 Dim rows = New ItemListState(New GALRIRIX.Common.UI.Base.BaseView()).DataSource.Rows.Cast(Of DataRow)()
                 Assert.Equal({"Касса 25000 ", "Расчетный счет 900000 ", "Счет для задатков 150000 "}.Select(Function(r) r & groupName),
                              rows.Select(Function(r) String.Join(" ", r("name"), r("item_sum"), r("g_name"))).OrderBy(Function(r) r))

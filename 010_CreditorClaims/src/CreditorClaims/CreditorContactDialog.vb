@@ -104,7 +104,11 @@ Public Class CreditorContactDialog
             If old <> pair.Value.Text Then row(pair.Key) = pair.Value.Text
         Next
         Try
-            If _isNew Then
+            Dim stored = If(_isNew, StoredBank(row), Nothing)
+            If stored IsNot Nothing Then
+                ContactCache.Clear()
+                ContactCache.Merge(stored)
+            ElseIf _isNew Then
                 ContactBO.Create(ContactCache)
             Else
                 ContactBO.Update(ContactCache, row, Guid.Empty)
@@ -115,5 +119,18 @@ Public Class CreditorContactDialog
             MessageBox.Show(Me, ex.Message, Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' The stored bank that a new bank is typed as again: the one with its BIK and correspondent
+    ''' account (firstname and middlename, where the 1C imports keep and find them), so a second
+    ''' account at the debtor's bank is registered at that bank; Nothing for any other contact.
+    ''' </summary>
+    Private Shared Function StoredBank(ByVal row As ContactDS.ContactRow) As ContactDS
+        Dim bik = DBCommon.StringDBValue(row, "firstname").Trim()
+        If bik = "" OrElse DBCommon.StringDBValue(row, "type_id") <> DBCommon.GetGuid(DBCommon.ContactType.Bank).ToString() Then Return Nothing
+        Dim same = ContactBO.GetByTypeId(row.type_id, Guid.Empty).Contact.FirstOrDefault(
+            Function(b) DBCommon.StringDBValue(b, "firstname").Trim() = bik AndAlso DBCommon.StringDBValue(b, "middlename").Trim() = DBCommon.StringDBValue(row, "middlename").Trim())
+        Return If(same Is Nothing, Nothing, ContactBO.GetById(same.contact_id))
+    End Function
 End Class
 End Namespace

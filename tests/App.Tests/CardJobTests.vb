@@ -186,6 +186,7 @@ Public Class CardJobTests
                            ProcedureJobTests.ClosingWindows(Sub() list.Show())
                            Assert.Empty(errs)
                            Dim grid = list.ManagerList.Grid
+                           Assert.Equal("memberof", grid.GroupTemplates.Cast(Of Xceed.Grid.Group)().Single().GroupBy)
                            grid.CurrentRow = grid.DataRows.Cast(Of Xceed.Grid.DataRow)().Single(Function(r) CType(grid.DataSource, ManagerDS.ManagerDataTable)(r.Index).manager_id = _managerId)
                            ProcedureJobTests.ClosingWindows(Sub() list.Controller.DoCommand("EditManager"),
                                                             Sub(f) If TypeOf f Is ManagerEditForm Then opened = CType(f, ManagerEditForm).ManagerGuid)

@@ -56,6 +56,7 @@ Public Class ManagerController
                 Case Commands.GroupByNone.Command, Commands.GroupBySRO.Command
                     GALRIRIX.Common.UI.Helpers.GridHelper.SetGroupsGridInfo(ParentControl._managerGridSettings, If(command = Commands.GroupBySRO.Command, New String() {"memberof"}, New String() {}))
                     ParentControl.RefreshManagers()
+                    ParentControl.ManagerList.RefreshView()
                 Case "RClick", "BDelete", "BInsert", "ResizeCtrl", Commands.GroupByMenu.Command
                 Case Else
                     MyBase.DoCommand(command)

@@ -257,7 +257,6 @@ Partial Public MustInherit Class BaseGenerator
         Dim inoeMII As New List(Of Model.Procedures.MeasureInfo)()
 
         If mpds.ManagerProcedure.Count > 0 Then
-            Dim serializer As New System.Web.Script.Serialization.JavaScriptSerializer()
 
             ' Only the first procedure record's measure JSON is read. A JSON "null" deserializes
             ' to Nothing, which the next check skips.

@@ -32,7 +32,6 @@ Partial Public MustInherit Class BaseGenerator
         ' Only the first ManagerProcedure row is read. With no rows every list stays empty, so
         ' each group gets its dash row and "Иные меры" gets no measure rows.
         If (mangProc.ManagerProcedure.Count > 0) Then
-            Dim serializer As New System.Web.Script.Serialization.JavaScriptSerializer()
             ' The measure field holds a JSON array of MeasureInfo. All measures of the procedure
             ' come from this one string.
             measures = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of GALRIRIX.GARTARO.Model.Procedures.MeasureInfo))(mangProc.ManagerProcedure(0).measure)
@@ -160,7 +159,6 @@ Partial Public MustInherit Class BaseGenerator
         Dim other As New List(Of GALRIRIX.GARTARO.Model.Procedures.MeasureInfo)
 
         If (mangProc.ManagerProcedure.Count > 0) Then
-            Dim serializer As New System.Web.Script.Serialization.JavaScriptSerializer()
             measures = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of GALRIRIX.GARTARO.Model.Procedures.MeasureInfo))(mangProc.ManagerProcedure(0).measure)
 
             If Not measures Is Nothing Then
@@ -248,7 +246,6 @@ Partial Public MustInherit Class BaseGenerator
         Dim other As New List(Of GALRIRIX.GARTARO.Model.Procedures.MeasureInfo)
 
         If (mangProc.ManagerProcedure.Count > 0) Then
-            Dim serializer As New System.Web.Script.Serialization.JavaScriptSerializer()
             measures = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of GALRIRIX.GARTARO.Model.Procedures.MeasureInfo))(mangProc.ManagerProcedure(0).measure)
 
             If Not measures Is Nothing Then
@@ -363,7 +360,6 @@ Partial Public MustInherit Class BaseGenerator
         Dim other As New List(Of GALRIRIX.GARTARO.Model.Procedures.MeasureInfo)
 
         If (mangProc.ManagerProcedure.Count > 0) Then
-            Dim serializer As New System.Web.Script.Serialization.JavaScriptSerializer()
             measures = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of GALRIRIX.GARTARO.Model.Procedures.MeasureInfo))(mangProc.ManagerProcedure(0).measure)
 
             If Not measures Is Nothing Then

@@ -1962,7 +1962,6 @@ Partial Public MustInherit Class BaseGenerator
                         AddEmptyAppealTableRow(strBuilder)
                     Else
                         Try
-                            Dim serializer As JavaScriptSerializer = New JavaScriptSerializer()
                             Dim appealesList = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of AppealItem))(manProcDS.ManagerProcedure.Item(0).appeals)
                             If appealesList.Count = 0 Then
                                 AddEmptyAppealTableRow(strBuilder)

@@ -47,7 +47,6 @@ namespace GALRIRIX.GARTARO.Model.Base
         {
             if (!string.IsNullOrEmpty(addressJSONString))
             {
-                var serializer = new JavaScriptSerializer();
                 var address = new AddressModel();
                 try
                 {

@@ -105,7 +105,6 @@ Partial Public Class DocumentGenerationForm
                         If Not String.IsNullOrWhiteSpace(DealJson) Then
                             Dim dealSumProp = GALRIRIX.GARTARO.Reports.BO.PropsBO.FindPropsRow(_generationContext.paramCache.Props, "deal_sum")
                             If dealSumProp IsNot Nothing Then
-                                Dim depo As New System.Web.Script.Serialization.JavaScriptSerializer
                                 Dim deal = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Сделки)(DealJson)
                                 ' The point is swapped for a comma before parsing, and TryParse
                                 ' uses the current culture. "1500.50" becomes "1500,50", which

@@ -27,7 +27,7 @@ Public Class CardJobTests
 
     ' The controller a test joined leaves the program's shared state as it found it.
     Public Sub Dispose() Implements IDisposable.Dispose
-        GetType(GALRIRIX.GARTARO.UIBase.GARTAROBaseController).GetField("m_Inst", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, Nothing)
+        RegistryJobTests.Unjoined()
     End Sub
 
     Private Shared Function Row(ByVal sql As String, ByVal ParamArray args() As Object) As DataRow

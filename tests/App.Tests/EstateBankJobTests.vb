@@ -24,7 +24,7 @@ Public Class EstateBankJobTests
 
     ' The controller a test joined leaves the program's shared state as it found it.
     Public Sub Dispose() Implements IDisposable.Dispose
-        GetType(GALRIRIX.GARTARO.UIBase.GARTAROBaseController).GetField("m_Inst", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, Nothing)
+        RegistryJobTests.Unjoined()
     End Sub
 
     ' The item's card reopened (the estate's "Открыть", ItemController.EditItem): its sum, and

@@ -21,8 +21,7 @@ Public Class ImportContactDealsJobTests
 
     ' The controller a test joined leaves the program's shared state as it found it.
     Public Sub Dispose() Implements IDisposable.Dispose
-        GetType(GALRIRIX.GARTARO.UIBase.GARTAROBaseController).GetField("m_Inst", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, Nothing)
-        GartaroState.Manager_ID = Guid.Empty
+        RegistryJobTests.Unjoined()
     End Sub
 
     ' The inventory import (MainMenuController.ImportInventoryData: FormImportKM, then ImportController)

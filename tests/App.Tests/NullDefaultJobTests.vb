@@ -32,8 +32,7 @@ Public Class NullDefaultJobTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        GetType(GALRIRIX.GARTARO.UIBase.GARTAROBaseController).GetField("m_Inst", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
-        GartaroState.Manager_ID = Guid.Empty
+        RegistryJobTests.Unjoined()
     End Sub
 
     ' A procedure typed in (ProcedureRegistrar's ProcedureCreateForm, then its SaveProcedure).

@@ -25,8 +25,7 @@ Public Class RegistryJobTests
 
     ' The controller joined last leaves the program's shared state as it found it.
     Public Sub Dispose() Implements IDisposable.Dispose
-        GetType(GALRIRIX.GARTARO.UIBase.GARTAROBaseController).GetField("m_Inst", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
-        GartaroState.Manager_ID = Guid.Empty
+        Unjoined()
     End Sub
 
     ' The main window as the section controllers see it: its state holds the procedure chosen.
@@ -46,6 +45,13 @@ Public Class RegistryJobTests
         baseType.GetField("m_Inst", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, controller)
         Return controller
     End Function
+
+    ' The main window's controller and manager left as the program found them, when a test that
+    ' joined a controller ends.
+    Friend Shared Sub Unjoined()
+        GetType(GALRIRIX.GARTARO.UIBase.GARTAROBaseController).GetField("m_Inst", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
+        GartaroState.Manager_ID = Guid.Empty
+    End Sub
 
     ' A procedure of a new debtor (a builder or not) chosen in the main window.
     Private Function ChooseProcedure(ByVal builder As Boolean) As MainView

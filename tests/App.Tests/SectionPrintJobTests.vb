@@ -41,8 +41,7 @@ Public Class SectionPrintJobTests
     Public Sub Dispose() Implements IDisposable.Dispose
         _screens.ForEach(Sub(w) w.Dispose())
         _screens.Clear()
-        GetType(GALRIRIX.GARTARO.UIBase.GARTAROBaseController).GetField("m_Inst", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, Nothing)
-        GartaroState.Manager_ID = Guid.Empty
+        RegistryJobTests.Unjoined()
     End Sub
 
     ' The section opened: its controller joined to the main window, and the toolbar ArbitratorMenu

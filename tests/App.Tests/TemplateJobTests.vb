@@ -33,7 +33,7 @@ Public Class TemplateJobTests
 
     ' The controller a test joined leaves the program's shared state as it found it.
     Public Sub Dispose() Implements IDisposable.Dispose
-        GetType(GALRIRIX.GARTARO.UIBase.GARTAROBaseController).GetField("m_Inst", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, Nothing)
+        RegistryJobTests.Unjoined()
     End Sub
 
     Private Function NewProcedure(ByVal deptorId As Guid) As Guid

@@ -681,6 +681,9 @@ namespace Xceed.Grid
             if (!v && vAllowed && h) v = m_bodyHeight + fixedH > ClientSize.Height - m_hScroll.Height;
             m_vScroll.Visible = v;
             m_hScroll.Visible = h;
+            // Laid out here as their Dock would lay them, which Mono leaves undone.
+            if (v) m_vScroll.Bounds = new Rectangle(ClientSize.Width - m_vScroll.Width, 0, m_vScroll.Width, ClientSize.Height - (h ? m_hScroll.Height : 0));
+            if (h) m_hScroll.Bounds = new Rectangle(0, ClientSize.Height - m_hScroll.Height, ClientSize.Width, m_hScroll.Height);
             if (v)
             {
                 int page = Math.Max(1, BodyArea.Height);

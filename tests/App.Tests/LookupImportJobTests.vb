@@ -112,6 +112,30 @@ Public Class LookupImportJobTests
         End Using
     End Sub
 
+    ' The contacts lookup with more contacts than it shows: its scroll bar stands along the grid's
+    ' right edge over the whole body, and scrolled to its end it shows the last row whole.
+    <Fact>
+    Public Sub LongLookupScrollsToTheLastRow()
+        Dim ids = Enumerable.Range(1, 17).Select(Function(i) NewContact("Контрагент " & i & " " & _mark, DBCommon.ContactType.Legal)).ToList()
+        Try
+            Using form As New FormLookup(New LookupSettings("Все контрагенты", New LookupFilter() {LFilters.Contacts}, TypeLookup.SingleSelect))
+                form.Show()
+                WaitUntil(Function() form.MyController.IsFoundInDb)
+                Pump(500)
+                Dim grid = Find(Of GALRIRIX.GARTARO.UIBase.BaseXceedListControl)(form, "ContentViewGrid").Grid
+                Dim bar = grid.Controls.OfType(Of VScrollBar)().Single()
+                Assert.True(bar.Visible)
+                Assert.Equal(New Rectangle(grid.ClientSize.Width - bar.Width, 0, bar.Width, grid.ClientSize.Height), bar.Bounds)
+                bar.Value = bar.Maximum - bar.LargeChange + 1
+                grid.Refresh()
+                Dim last = grid.GetSortedDataRows(True).Cast(Of Xceed.Grid.DataRow)().Last()
+                Assert.True(New Rectangle(Point.Empty, grid.ClientSize).Contains(last.ClientRectangle), last.ClientRectangle.ToString() & " " & grid.ClientSize.ToString())
+            End Using
+        Finally
+            ids.ForEach(Sub(id) ContactBO.Delete(id))
+        End Try
+    End Sub
+
     ''' <summary>The grid scrolled to the name's row and drawn: the name's cell is wider than half the grid and holds dark text.</summary>
     Private Shared Sub AssertNameDrawn(ByVal grid As Xceed.Grid.GridControl, ByVal name As String)
         Pump(300)

@@ -27,12 +27,15 @@ Public Class EstateBankJobTests
         RegistryJobTests.Unjoined()
     End Sub
 
-    ' The item's card reopened (the estate's "Открыть", ItemController.EditItem): its sum, and
-    ' whether OK can be pressed.
-    Private Function Reopened(ByVal item As ItemListDS.ItemListRow) As Tuple(Of Double, Boolean)
+    ' The item's card reopened (the estate's "Открыть", ItemController.EditItem) with no window (an
+    ' error) over it, then saved unchanged (OK): its sum, the account chosen, whether OK can be pressed.
+    Private Function Reopened(ByVal item As ItemListDS.ItemListRow) As String
+        Dim seen As New List(Of String)
         Using card As New ItemEditForm(item.item_id, item.group_id, _manProcId)
-            ProcedureJobTests.ClosingWindows(Sub() card.Show())
-            Return Tuple.Create(Double.Parse(LookupImportJobTests.Find(Of TextBox)(card, "txtSum").Text), LookupImportJobTests.Find(Of Button)(card, "btnOk").Enabled)
+            ProcedureJobTests.ClosingWindows(Sub() card.Show(), Sub(f) seen.Add(f.Text))
+            Assert.Empty(seen)
+            Reopened = String.Join(" ", Double.Parse(LookupImportJobTests.Find(Of TextBox)(card, "txtSum").Text), LookupImportJobTests.Find(Of ListBox)(card, "lstAccount").Text, LookupImportJobTests.Find(Of Button)(card, "btnOk").Enabled)
+            LookupImportJobTests.Find(Of Button)(card, "btnOk").PerformClick()
         End Using
     End Function
 
@@ -98,7 +101,7 @@ Public Class EstateBankJobTests
                     LookupImportJobTests.Find(Of TextBox)(card, "txtSum").Text = "25000"
                     LookupImportJobTests.Find(Of Button)(card, "btnOk").PerformClick()
                 End Using
-                Assert.Equal(Tuple.Create(25000.0, True), Reopened(ItemListBO.GetList(_manProcId).ItemList.Single()))
+                Assert.Equal("25000  True", Reopened(ItemListBO.GetList(_manProcId).ItemList.Single()))
             End Sub)
     End Sub
 
@@ -166,8 +169,9 @@ Public Class EstateBankJobTests
     ' The 1C money import (Km_Import_1c, "Денежные средства" in its dialog) of an infobase with the
     ' cash desk's balance and the balances of two settlement accounts the debtor registered at his
     ' bank (its BIC and correspondent account typed in the bank's card for each): all three are
-    ' stored in the import's money group, which the dialog offers, the accounts with that bank, and
-    ' listed with their sums; the cash reopens with its sum. A second import stores nothing new.
+    ' stored in the import's money group, which the dialog offers, each account item with its account,
+    ' and listed with their sums; each reopens in its card with its sum (and account) and OK enabled,
+    ' and saved unchanged keeps its account. A second import stores nothing new.
     <Fact>
     Public Sub MoneyFrom1CIsStoredInItsGroup()
         Dim folder = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N"))
@@ -203,14 +207,17 @@ Public Class EstateBankJobTests
                 RegisterAccount("40702810500000000002", "Банк А " & _mark, "044525225", "30101810400000000225")
                 import()
 
-                Dim bank = DeptorAccountBO.GetByDeptorId(_deptorId).DeptorAccount.Select(Function(a) a.account_contact_id).Distinct().Single()
-                Dim items = ItemListBO.GetByGroup(_manProcId, DBCommon.GetGuid(DBCommon.SystemItemGroups.daValuta)).ItemList.OrderBy(Function(i) i.name).ToList()
-                Assert.Equal({"Касса 25000 0 False", "Расчетный счет 900000 1 True", "Счет для задатков 150000 1 True"},
-                             items.Select(Function(i) String.Join(" ", i.name, i.item_sum, i.type6, Not i.IsbankNull AndAlso i.bank = bank)))
+                Dim accounts = DeptorAccountBO.GetByDeptorId(_deptorId).DeptorAccount
+                Dim stored = Function() ItemListBO.GetByGroup(_manProcId, DBCommon.GetGuid(DBCommon.SystemItemGroups.daValuta)).ItemList.OrderBy(Function(i) i.name).ToList()
+                Dim expected = {"Касса 25000 0 ", "Расчетный счет 900000 1 40702810900000000001", "Счет для задатков 150000 1 40702810500000000002"}
+                Dim held = Function() stored().Select(Function(i) String.Join(" ", i.name, i.item_sum, i.type6, accounts.FirstOrDefault(Function(a) Not i.IsbankNull AndAlso a.deptor_account_id = i.bank)?.account))
+                Assert.Equal(expected, held())
                 Dim rows = New ItemListState(New GALRIRIX.Common.UI.Base.BaseView()).DataSource.Rows.Cast(Of DataRow)()
                 Assert.Equal({"Касса 25000 ", "Расчетный счет 900000 ", "Счет для задатков 150000 "}.Select(Function(r) r & groupName),
                              rows.Select(Function(r) String.Join(" ", r("name"), r("item_sum"), r("g_name"))).OrderBy(Function(r) r))
-                Assert.Equal(Tuple.Create(25000.0, True), Reopened(items(0)))
+                Dim bank = " - " & accounts(0).bank_fullname & " True"
+                Assert.Equal({"25000  True", "900000 40702810900000000001" & bank, "150000 40702810500000000002" & bank}, stored().Select(AddressOf Reopened))
+                Assert.Equal(expected, held())
 
                 import()
                 Assert.Equal(3, ItemListBO.GetList(_manProcId).ItemList.Count)

@@ -454,7 +454,7 @@ Public Class MoneyImportBO
                     ' Keeps the comment from the export, and any bank note, in front of the
                     ' account description.
                     ilRow.comment = String.Format(" {0}Расчетный счет '{1}', валюта '{2}'", ilRow.comment, .MoneyType, .Valuta)
-                    ilRow.bank = conRow.contact_id
+                    ilRow.bank = CType(conAcc.DeptorAccount.Select(String.Format("account='{0}' and account_contact_id='{1}'", FilterText(.BankAccount.Account), conRow.contact_id)).GetValue(0), DeptorAccountDS.DeptorAccountRow).deptor_account_id
                     ilRow.type6 = 1
             End Select
 

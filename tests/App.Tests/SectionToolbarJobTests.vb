@@ -87,6 +87,32 @@ Partial Public Class SectionPrintJobTests
         Assert.DoesNotContain(seen, Function(f) f.GetType().Name = "MessageBoxForm")
     End Sub
 
+    ' The actions' list loaded as its section loads it (GridSectionControl.SetGridData: the grid's
+    ' DataLoad with the section's default settings and controller, then RefreshView) and resized with
+    ' its window sends "ResizeCtrl" to the section's controller, which shows no warning. (The grid view
+    ' itself can't load under Mono, so the fit of its grid that the command makes isn't seen here.)
+    <Fact>
+    Public Sub ActionListLoadsAndResizesWithoutAWarning()
+        Dim toolbar = Open(Of ActionController)("ActionSection", Function(host) New DocDocumentsDefState(host))
+        Dim settings As New GALRIRIX.Common.USettings.GridSettings("Documents grid", GartaroState.UserName, "По умолчанию", True)
+        GALRIRIX.Common.UI.Helpers.GridHelper.FillGridSettings(settings, {New GALRIRIX.Common.UI.Grids.ColumnInfo("dd_document_name", "Название документа", 400, True, True, Xceed.Grid.SortDirection.Ascending, 0),
+                                                                          New GALRIRIX.Common.UI.Grids.ColumnInfo("a_name", "Мероприятие", 300, True, False, Xceed.Grid.SortDirection.Ascending, 1)})
+        GALRIRIX.Common.UI.Helpers.GridHelper.SetGroupGridInfo(settings, "a_name")
+        Dim window As New Form With {.Width = 900, .Height = 300}
+        _screens.Add(window)
+        Dim list As New GALRIRIX.GARTARO.UIBase.BaseXceedListControl With {.Dock = DockStyle.Fill}
+        window.Controls.Add(list)
+        Dim seen As New List(Of Form)
+        ProcedureJobTests.ClosingWindows(Sub()
+                                             window.Show()
+                                             list.DataLoad(settings, GALRIRIX.GARTARO.UIBase.GARTAROBaseController.Instance, toolbar.Shown.DataSource, True)
+                                             list.RefreshView()
+                                             window.Width = 1200
+                                             Application.DoEvents()
+                                         End Sub, AddressOf seen.Add)
+        Assert.DoesNotContain(seen, Function(f) f.GetType().Name = "MessageBoxForm")
+    End Sub
+
     ' "Привязать шаблон документа" of an action (its row "Добавить шаблон документа" in the action
     ' section) opens the template list, and the template chosen there (a double click) is bound to
     ' the action: the dialog and the binding ActionController.ViewAction runs (it reads the main

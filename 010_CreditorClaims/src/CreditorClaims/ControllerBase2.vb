@@ -97,6 +97,8 @@ Public Class ControllerBase2
                 If GARTAROState.ContentView IsNot Nothing Then GARTAROState.ContentView.RefreshView()
             Case "Print", "PrintList", "ReportParams"
                 DoPrint(command)
+            Case "ResizeCtrl"
+                GARTAROState.ContentView?.ContentViewState?.GridControl?.DoResize()
             Case Else
                 ' The navigation panel's filter items: "Filter.<name>", "SecondFilter.<name>".
                 Dim filterGroup = command.Split("."c)(0)

@@ -4,6 +4,8 @@ Imports GALRIRIX.GARTARO.Common
 Imports GALRIRIX.GARTARO.Data
 Imports GALRIRIX.GARTARO.Data.BO
 Imports GALRIRIX.GARTARO.Domain.Procedures
+Imports GALRIRIX.GARTARO.UIBase
+Imports GALRIRIX.GARTARO.UIBase.Lookup
 Imports GARTARO.Data.CS.ProcedureRegister
 
 ' The procedure, debtor and manager cards as the program opens them: a procedure registered through
@@ -147,6 +149,37 @@ Public Class CardJobTests
         Assert.Empty(messages)
         Dim debtor = Row("SELECT city, inn FROM Deptor WHERE deptor_id = @p0", info.Debtor.Id)
         Assert.Equal({"г. Ржев", "6901000007"}, {debtor("city"), debtor("inn")})
+    End Sub
+
+    ' The debtor card's tax office «Выбрать…» (UCObjectPicker's link) opens the contacts lookup on
+    ' the card; the tax office clicked there and chosen with «Выбрать» is shown and kept on OK.
+    <Fact>
+    Public Sub TaxOfficeIsChosenThroughTheLookup()
+        LookupFiltersSetup.Init()
+        Dim name = "ИФНС № 1 " & _procedureId.ToString("N")
+        Dim taxId = LookupImportJobTests.NewContact(name, DBCommon.ContactType.Налоговая_инспекция)
+        Dim info = RegisterTyped("ООО Налоговая", "", "")
+        LookupImportJobTests.WhenShown(Of StandartLookup.FormLookup)(
+            Sub(lookup)
+                LookupImportJobTests.WaitUntil(Function() lookup.MyController IsNot Nothing AndAlso lookup.MyController.IsFoundInDb)
+                lookup.SetSearchText(_procedureId.ToString("N"))
+                Dim grid = LookupImportJobTests.Find(Of BaseXceedListControl)(lookup, "ContentViewGrid").Grid
+                LookupImportJobTests.WaitUntil(Function() lookup.GetTextInGrid().SequenceEqual({name}) AndAlso grid.DataRows(0).ClientRectangle.Height > 0)
+                Dim row = grid.DataRows(0).ClientRectangle
+                GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New MouseEventArgs(MouseButtons.Left, 1, row.Right - 20, row.Top + 5, 0)})
+                LookupImportJobTests.Find(Of Button)(lookup, "btnOk").PerformClick()
+            End Sub)
+        AsLoggedIn(Sub()
+                       Using card As New DebtorPropertiesForm(info.ManProcId)
+                           card.Show()
+                           GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(card.linkIFNS.lnkOpen, {EventArgs.Empty})
+                           LookupImportJobTests.CheckDialogFault()
+                           Assert.Equal(name, card.linkIFNS.txtText.Text)
+                           card.txtINN.Text = "6901000007"
+                           ProcedureJobTests.ClosingWindows(Sub() card.btnOk.PerformClick())
+                       End Using
+                   End Sub)
+        Assert.Equal(CObj(taxId), Row("SELECT ifns_id FROM Deptor WHERE deptor_id = @p0", info.Debtor.Id)(0))
     End Sub
 
     ' The manager's card loads the data showcase's login and password into the boxes the designer

@@ -18,7 +18,7 @@ Public Class LookupImportJobTests
         CreditorClaims.LookupFiltersSetup.Init()
     End Sub
 
-    Private Shared Function NewContact(ByVal name As String, ByVal type As DBCommon.ContactType) As Guid
+    Friend Shared Function NewContact(ByVal name As String, ByVal type As DBCommon.ContactType) As Guid
         Dim ds As New ContactDS()
         Dim row = ContactBO.NewContactRow(ds)
         row.type_id = DBCommon.GetGuid(type)

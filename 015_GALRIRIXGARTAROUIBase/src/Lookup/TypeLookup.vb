@@ -6,18 +6,19 @@ Namespace Lookup
         Lookup
         LightLookup
         NewCounterparty
-        ' The names the program's other versions give to a plain lookup (MultiSelect lets several rows be chosen).
-        [Default]
-        Classic
-        Combo
-        Contact
-        ContactLookup
-        Creditor
+        ' MultiSelect keeps a value of its own: LookupSettings tells a multi-select lookup by it.
         MultiSelect
-        Normal
-        [Single]
-        SingleSelect
-        SoftukLookup
-        Standart
+        ' The names the program's other versions give to a plain lookup: each is another name of Lookup.
+        [Default] = Lookup
+        Classic = Lookup
+        Combo = Lookup
+        Contact = Lookup
+        ContactLookup = Lookup
+        Creditor = Lookup
+        Normal = Lookup
+        [Single] = Lookup
+        SingleSelect = Lookup
+        SoftukLookup = Lookup
+        Standart = Lookup
     End Enum
 End Namespace

@@ -302,8 +302,11 @@ namespace Xceed.Grid
                 if (columns && m_props != null)
                     foreach (PropertyDescriptor p in m_props)
                     {
-                        if (typeof(IList).IsAssignableFrom(p.PropertyType) || m_columns[p.Name] != null) continue;
-                        m_columns.Add(new Column(p.Name, Nullable.GetUnderlyingType(p.PropertyType) ?? p.PropertyType));
+                        if (typeof(IList).IsAssignableFrom(p.PropertyType)) continue;
+                        Type type = Nullable.GetUnderlyingType(p.PropertyType) ?? p.PropertyType;
+                        // A column made before the binding, with no type of its own, takes its field's.
+                        if (m_columns[p.Name] != null) { if (m_columns[p.Name].DataType == typeof(object)) m_columns[p.Name].DataType = type; continue; }
+                        m_columns.Add(new Column(p.Name, type));
                     }
                 m_rowsPending = m_initializing > 0;
                 if (m_rowsPending) return;

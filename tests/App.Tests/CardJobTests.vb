@@ -152,7 +152,7 @@ Public Class CardJobTests
     End Sub
 
     ' The debtor card's tax office «Выбрать…» (UCObjectPicker's link) opens the contacts lookup on
-    ' the card; the tax office clicked there and chosen with «Выбрать» is shown and kept on OK.
+    ' the card; the tax office double-clicked there is shown and kept on OK.
     <Fact>
     Public Sub TaxOfficeIsChosenThroughTheLookup()
         LookupFiltersSetup.Init()
@@ -166,8 +166,9 @@ Public Class CardJobTests
                 Dim grid = LookupImportJobTests.Find(Of BaseXceedListControl)(lookup, "ContentViewGrid").Grid
                 LookupImportJobTests.WaitUntil(Function() lookup.GetTextInGrid().SequenceEqual({name}) AndAlso grid.DataRows(0).ClientRectangle.Height > 0)
                 Dim row = grid.DataRows(0).ClientRectangle
-                GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New MouseEventArgs(MouseButtons.Left, 1, row.Right - 20, row.Top + 5, 0)})
-                LookupImportJobTests.Find(Of Button)(lookup, "btnOk").PerformClick()
+                For Each handler In {"OnMouseDown", "OnMouseDoubleClick"}
+                    GetType(Control).GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New MouseEventArgs(MouseButtons.Left, 2, row.Right - 20, row.Top + 5, 0)})
+                Next
             End Sub)
         AsLoggedIn(Sub()
                        Using card As New DebtorPropertiesForm(info.ManProcId)

@@ -81,10 +81,13 @@ namespace GALRIRIX.Common.UI.Helpers
 
 		/// <summary>
 		/// Переносит в колонки грида, что есть в настройках, заголовок, ширину (не меньше
-		/// минимальной), доступ, формат, выравнивание, видимость и место.
+		/// минимальной), доступ, формат, выравнивание, видимость и место; колонку, которой в гриде
+		/// нет, сначала добавляет (так у шаблона строк есть ячейки до привязки данных).
 		/// </summary>
 		public static void SetUpColumns(Xceed.Grid.GridControl grid, GridSettings settings)
 		{
+			foreach (ColumnSettings setting in settings.Columns)
+				if (grid.Columns[setting.Name] == null) grid.Columns.Add(new Xceed.Grid.Column(setting.Name));
 			foreach (Xceed.Grid.Column column in grid.Columns)
 			{
 				ColumnSettings setting = settings.GetColumnSettings(column.FieldName);

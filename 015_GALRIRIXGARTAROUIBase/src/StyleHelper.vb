@@ -38,7 +38,6 @@ Public Class StyleHelper : Inherits GALRIRIX.Common.UI.Helpers.StyleHelper
                 grid.Columns.Remove(column)
             End If
         Next
-        SetGridSettings(grid, gridSettings)
     End Sub
 
     ''' <summary>

@@ -229,6 +229,33 @@ Public Class CardJobTests
         Assert.Equal(_managerId, opened)
     End Sub
 
+    ' The managers' list, opened and regrouped twice («Группировать по» → «нет» → «СРО»), each a
+    ' reload of its grid: one double-click on the manager's row opens the manager's card once.
+    <Fact>
+    Public Sub ManagerListOpensOneCardPerDoubleClick()
+        Dim cards As New HashSet(Of Form)
+        AsLoggedIn(Sub()
+                       Using list As New ManagerListForm(False)
+                           list.Show()
+                           LookupImportJobTests.WaitUntil(Function() list.toolbarMain.Controls.OfType(Of ComboBox)().Any())
+                           Dim box = list.toolbarMain.Controls.OfType(Of ComboBox)().Single()
+                           For Each item In {"нет", "СРО"}
+                               box.SelectedItem = box.Items.Cast(Of Object)().Single(Function(i) i.ToString() = item)
+                           Next
+                           Dim grid = list.ManagerList.Grid
+                           Dim row = grid.DataRows.Cast(Of Xceed.Grid.DataRow)().Single(Function(r) CType(grid.DataSource, ManagerDS.ManagerDataTable)(r.Index).manager_id = _managerId)
+                           row.BringIntoView()
+                           LookupImportJobTests.WaitUntil(Function() row.ClientRectangle.Height > 0)
+                           ProcedureJobTests.ClosingWindows(Sub()
+                                                                For Each handler In {"OnMouseDown", "OnMouseDoubleClick"}
+                                                                    GetType(Control).GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New MouseEventArgs(MouseButtons.Left, 2, row.ClientRectangle.Left + 20, row.ClientRectangle.Top + 5, 0)})
+                                                                Next
+                                                            End Sub, Sub(f) If TypeOf f Is ManagerEditForm Then cards.Add(f))
+                       End Using
+                   End Sub)
+        Assert.Equal({_managerId}, cards.Cast(Of ManagerEditForm)().Select(Function(c) c.ManagerGuid))
+    End Sub
+
     ' The letterhead chosen on the manager's card: the preview lays out the chosen header document,
     ' and a document's field ПАУ.ДОКУМЕНТ.Шапка of a registered procedure gets it with the debtor.
     <Fact>

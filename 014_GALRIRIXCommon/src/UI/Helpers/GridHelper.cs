@@ -82,10 +82,13 @@ namespace GALRIRIX.Common.UI.Helpers
 		/// <summary>
 		/// Переносит в колонки грида, что есть в настройках, заголовок, ширину (не меньше
 		/// минимальной), доступ, формат, выравнивание, видимость и место; колонку, которой в гриде
-		/// нет, сначала добавляет (так у шаблона строк есть ячейки до привязки данных).
+		/// нет, сначала добавляет (так у шаблона строк есть ячейки до привязки данных). До привязки
+		/// (bound = false) прежние колонки убираются: ячейки шаблона строк делаются заново, без
+		/// обработчиков, что повесила прежняя загрузка.
 		/// </summary>
-		public static void SetUpColumns(Xceed.Grid.GridControl grid, GridSettings settings)
+		public static void SetUpColumns(Xceed.Grid.GridControl grid, GridSettings settings, bool bound = false)
 		{
+			if (!bound) grid.Columns.Clear();
 			foreach (ColumnSettings setting in settings.Columns)
 				if (grid.Columns[setting.Name] == null) grid.Columns.Add(new Xceed.Grid.Column(setting.Name));
 			foreach (Xceed.Grid.Column column in grid.Columns)
@@ -118,7 +121,7 @@ namespace GALRIRIX.Common.UI.Helpers
 		/// </summary>
 		public static void SetVisibleGrid(Xceed.Grid.GridControl grid, GridSettings settings)
 		{
-			SetUpColumns(grid, settings);
+			SetUpColumns(grid, settings, true);
 			foreach (Xceed.Grid.Column column in grid.Columns)
 			{
 				ColumnSettings setting = settings.GetColumnSettings(column.FieldName);

@@ -159,10 +159,24 @@ Public Class CardJobTests
         Dim name = "ИФНС № 1 " & _procedureId.ToString("N")
         Dim taxId = LookupImportJobTests.NewContact(name, DBCommon.ContactType.Налоговая_инспекция)
         Dim info = RegisterTyped("ООО Налоговая", "", "")
+        AsLoggedIn(Sub()
+                       Using card As New DebtorPropertiesForm(info.ManProcId)
+                           card.Show()
+                           Choose(card.linkIFNS, _procedureId.ToString("N"), name)
+                           Assert.Equal(name, card.linkIFNS.txtText.Text)
+                           card.txtINN.Text = "6901000007"
+                           ProcedureJobTests.ClosingWindows(Sub() card.btnOk.PerformClick())
+                       End Using
+                   End Sub)
+        Assert.Equal(CObj(taxId), Row("SELECT ifns_id FROM Deptor WHERE deptor_id = @p0", info.Debtor.Id)(0))
+    End Sub
+
+    ' «Выбрать…» of the picker: in the lookup it opens, the row of the name found by the search text is double-clicked.
+    Friend Shared Sub Choose(ByVal picker As UCObjectPicker, ByVal search As String, ByVal name As String)
         LookupImportJobTests.WhenShown(Of StandartLookup.FormLookup)(
             Sub(lookup)
                 LookupImportJobTests.WaitUntil(Function() lookup.MyController IsNot Nothing AndAlso lookup.MyController.IsFoundInDb)
-                lookup.SetSearchText(_procedureId.ToString("N"))
+                lookup.SetSearchText(search)
                 Dim grid = LookupImportJobTests.Find(Of BaseXceedListControl)(lookup, "ContentViewGrid").Grid
                 LookupImportJobTests.WaitUntil(Function() lookup.GetTextInGrid().SequenceEqual({name}) AndAlso grid.DataRows(0).ClientRectangle.Height > 0)
                 Dim row = grid.DataRows(0).ClientRectangle
@@ -170,17 +184,8 @@ Public Class CardJobTests
                     GetType(Control).GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New MouseEventArgs(MouseButtons.Left, 2, row.Right - 20, row.Top + 5, 0)})
                 Next
             End Sub)
-        AsLoggedIn(Sub()
-                       Using card As New DebtorPropertiesForm(info.ManProcId)
-                           card.Show()
-                           GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(card.linkIFNS.lnkOpen, {EventArgs.Empty})
-                           LookupImportJobTests.CheckDialogFault()
-                           Assert.Equal(name, card.linkIFNS.txtText.Text)
-                           card.txtINN.Text = "6901000007"
-                           ProcedureJobTests.ClosingWindows(Sub() card.btnOk.PerformClick())
-                       End Using
-                   End Sub)
-        Assert.Equal(CObj(taxId), Row("SELECT ifns_id FROM Deptor WHERE deptor_id = @p0", info.Debtor.Id)(0))
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(picker.lnkOpen, {EventArgs.Empty})
+        LookupImportJobTests.CheckDialogFault()
     End Sub
 
     ' The manager's card loads the data showcase's login and password into the boxes the designer

@@ -65,12 +65,14 @@ Public Class RegistryJobTests
         Return view
     End Function
 
-    ' A claim as the claim card saves it: the creditor's line in the queue and part (and building), then
+    ' A claim as the claim card saves it: the creditor (his name as the card keeps it, short and as
+    ' the last name that the lookups show), his line in the queue and part (and building), then
     ' the claim, which the card gives no procedure or building of its own.
     Friend Shared Function RegisterClaim(ByVal manProcId As Guid, ByVal creditor As String, ByVal queue As Byte, ByVal part As Byte, ByVal sum As Decimal, Optional ByVal buildingId As Guid = Nothing) As Guid
         Dim contacts As New ContactDS()
         Dim contact = ContactBO.NewContactRow(contacts)
         contact.shortname = creditor
+        contact.lastname = creditor
         contacts.Contact.AddContactRow(contact)
         Dim contactId = ContactBO.Create(contacts)
         Dim ds As New CreditorRegistryDS()
@@ -233,27 +235,47 @@ Public Class RegistryJobTests
     ' "Печать реестра" of the premises' registry (its handler reaches the main window's WPF type under
     ' Mono before its dialog shows: the test goes on from its parameters' dialog): the registry of
     ' claims for the transfer of premises (its form shipped among ReportLib's documents) is written
-    ' on the date typed in, with the building, its creditor and claim, less its footer.
+    ' on the date typed in, with the building, its creditors, claims and payments (each made in the
+    ' claim card's repayment dialog), less its footer; the extract for the creditor chosen lists
+    ' only his line, claim and payment.
     <Fact>
     Public Sub BuildingRegistryIsPrinted()
-        ChooseProcedure(True)
+        Joined(Of RegistryClaimBuildingsController)(ChooseProcedure(True))
         Using card As New ConstructionObjectForm(_state.ManProcId, Guid.Empty)
             card.Show()
             card.Controls.OfType(Of TextBox)().First().Text = "Дом 3"
             CType(card.AcceptButton, Button).PerformClick()
         End Using
-        RegisterClaim(_state.ManProcId, "Дольщиков Д. Д.", 100, 0, 2500D, BuildingBO.GetByManProc(_state.ManProcId).Building.Single().building_id)
+        Dim creditors = {"Дольщиков Д. Д.", "Пайщикова П. П."}
+        For Each creditor In creditors
+            Dim claimId = RegisterClaim(_state.ManProcId, creditor, 100, 0, 2500D, BuildingBO.GetByManProc(_state.ManProcId).Building.Single().building_id)
+            CardJobTests.AsLoggedIn(Sub()
+                                        Using payment As New ClaimHistoryDialog(Guid.Empty, claimId, Nothing, New AccountDS(), _state.ManProcId, Guid.Empty)
+                                            payment.Show()
+                                            Dim boxes = payment.Controls.OfType(Of TableLayoutPanel)().Single().Controls.OfType(Of TextBoxBase)().ToArray()
+                                            boxes(0).Text = "01.03.2025" : boxes(1).Text = "1000" : boxes(2).Text = "Платёж " & creditor
+                                            CType(payment.AcceptButton, Button).PerformClick()
+                                        End Using
+                                    End Sub)
+        Next
         Dim content = PrintBuildings(_state.ManProcId)
-        For Each expected In {"Реестр требований о передаче жилых помещений", "15 марта 2025 г.", "Дом 3", "Дольщиков Д. Д.", "Квартира 12", "Реестродержатель: Петров Иван Ильич"}
+        For Each expected In {"Реестр требований о передаче жилых помещений", "15 марта 2025 г.", "Дом 3", "Платёж Дольщиков Д. Д.", "Платёж Пайщикова П. П.", "Реестродержатель: Петров Иван Ильич"}.Concat(creditors)
             Assert.Contains(expected, content)
         Next
         Assert.DoesNotContain("<table><tr><td>Реестр требований", content)
+        Dim extract = PrintBuildings(_state.ManProcId, creditors(1))
+        For Each expected In {"Выписка из реестра требований о передаче жилых помещений для кредитора Пайщикова П. П.", "Платёж Пайщикова П. П."}
+            Assert.Contains(expected, extract)
+        Next
+        Assert.DoesNotContain(creditors(0), extract)
+        Assert.Equal({2, 1}, {content, extract}.Select(Function(c) Text.RegularExpressions.Regex.Matches(c, "Квартира 12").Count))
     End Sub
 
     ' The premises' registry printed as "Печать реестра" prints it: its parameters' dialog, the date
     ' 15.03.2025 typed in, its file storage box cleared and OK pressed (its notice on the creditors'
-    ' country closed), the registry written to the temp folder on what the dialog gives.
-    Friend Shared Function PrintBuildings(ByVal manProcId As Guid) As String
+    ' country closed), the registry written to the temp folder on what the dialog gives; with a
+    ' creditor, the extract for him, ticked and chosen with «Выбрать…».
+    Friend Shared Function PrintBuildings(ByVal manProcId As Guid, Optional ByVal creditor As String = Nothing) As String
         GALRIRIX.ReportLib.Config.TheInstance.TplDir = Path.Combine(Settings.Instance.AXsltTemplateRoot, "ngeneration")
         GALRIRIX.ReportLib.Config.TheInstance.TmpDir = Settings.Instance.TempFolder
         GALRIRIX.ReportLib.DocumentFactory.TheInstance.Reset()
@@ -262,12 +284,12 @@ Public Class RegistryJobTests
         Try
             CardJobTests.AsLoggedIn(Sub()
                                         Using dialog As New RegistryBuildingParamsForm(manProcId)
-                                            ProcedureJobTests.ClosingWindows(Sub()
-                                                                                 dialog.Show()
-                                                                                 dialog.txtDate.Text = "15.03.2025"
-                                                                                 dialog.cbCopyToStorage.Checked = False
-                                                                                 dialog.btnOk.PerformClick()
-                                                                             End Sub)
+                                            dialog.Show()
+                                            dialog.txtDate.Text = "15.03.2025"
+                                            dialog.cbCopyToStorage.Checked = False
+                                            dialog.cbIsSingleCreditor.Checked = creditor IsNot Nothing
+                                            If creditor IsNot Nothing Then CardJobTests.Choose(dialog.linkCreditors, creditor, creditor)
+                                            ProcedureJobTests.ClosingWindows(Sub() dialog.btnOk.PerformClick())
                                             Assert.Equal(DialogResult.OK, dialog.DialogResult)
                                             GALRIRIX.GARTARO.Reports.Documents.TheInstance.GenerateRegistryBuilding(New GALRIRIX.GARTARO.Reports.RegistryBuildingsContext(manProcId, dialog.RegistryDate, dialog.IsOldHolder, dialog.OldHolderName, dialog.CreditorID), file)
                                         End Using

@@ -21,7 +21,7 @@
             <p>Раздел 1. Сведения о кредиторах</p>
             <table border="1" cellspacing="0" cellpadding="3">
               <tr><th>№</th><th>Дата</th><th>Номер кредитора</th><th>Кредитор</th><th>Реквизиты</th><th>Адрес</th><th>Почтовый адрес</th><th>Банковские реквизиты</th><th>Основания изменений</th></tr>
-              <xsl:for-each select="buildingcreditor">
+              <xsl:for-each select="buildingcreditor[show='True']">
                 <tr><td><xsl:value-of select="num_line"/></td><td><xsl:value-of select="date"/></td><td><xsl:value-of select="number"/></td><td><xsl:value-of select="name"/></td>
                   <td><xsl:value-of select="requisites"/></td><td><xsl:value-of select="reg_address"/></td><td><xsl:value-of select="post_address"/></td>
                   <td><xsl:value-of select="bankaccount"/></td><td><xsl:value-of select="change_grounds"/></td></tr>
@@ -30,7 +30,7 @@
             <p>Раздел 2. Сведения о требованиях</p>
             <table border="1" cellspacing="0" cellpadding="3">
               <tr><th>№</th><th>Дата</th><th>Номер кредитора</th><th>Номер требования</th><th>Основание</th><th>Помещение</th><th>Уплачено</th><th>Не уплачено</th><th>Основание включения</th><th>Основания изменений</th></tr>
-              <xsl:for-each select="buildingclaim">
+              <xsl:for-each select="buildingclaim[show='True']">
                 <tr><td><xsl:value-of select="num_line"/></td><td><xsl:value-of select="date"/></td><td><xsl:value-of select="creditor_number"/></td><td><xsl:value-of select="number"/></td>
                   <td><xsl:value-of select="grounds"/></td><td><xsl:value-of select="building_info"/></td><td><xsl:value-of select="building_sum_paid"/></td>
                   <td><xsl:value-of select="building_sum_rest"/></td><td><xsl:value-of select="reason"/></td><td><xsl:value-of select="change_grounds"/></td></tr>
@@ -39,7 +39,7 @@
             <p>Раздел 3. Сведения о погашении и исключении требований</p>
             <table border="1" cellspacing="0" cellpadding="3">
               <tr><th>№</th><th>Номер кредитора</th><th>Номер требования</th><th>Дата включения</th><th>Дата погашения</th><th>Основание погашения</th><th>Дата исключения</th><th>Основание исключения</th><th>Основания изменений</th></tr>
-              <xsl:for-each select="buildingclaimhistory">
+              <xsl:for-each select="buildingclaimhistory[show='True']">
                 <tr><td><xsl:value-of select="num_line"/></td><td><xsl:value-of select="creditor_number"/></td><td><xsl:value-of select="claim_number"/></td><td><xsl:value-of select="date_in"/></td>
                   <td><xsl:value-of select="ret_date"/></td><td><xsl:value-of select="ret_grounds"/></td><td><xsl:value-of select="exclude_date"/></td>
                   <td><xsl:value-of select="exclude_grounds"/></td><td><xsl:value-of select="change_grounds"/></td></tr>

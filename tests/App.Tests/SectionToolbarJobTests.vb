@@ -87,6 +87,81 @@ Partial Public Class SectionPrintJobTests
         Assert.DoesNotContain(seen, Function(f) f.GetType().Name = "MessageBoxForm")
     End Sub
 
+    ' A current claim as its card (CreditorClaimForm3) saves it through ClaimLinkDialogs.SaveChanges:
+    ' the claim of the queue on a new line of its creditor, with sum, date and reason.
+    Private Function CurrentClaim(ByVal creditor As String, ByVal queue As Byte, ByVal sum As Decimal) As Guid
+        Dim contacts As New ContactDS()
+        contacts.Contact.AddContactRow(ContactBO.NewContactRow(contacts))
+        contacts.Contact(0).shortname = creditor
+        Dim ds As New CreditorRegistryDS()
+        Dim line = CreditorRegistryBO.NewCreditorRegistryRow(ds)
+        line.number_line = CreditorRegistryBO.GetNextNumberLine(_manProcId, queue, 0, Guid.Empty, Nothing)
+        line.contact_id = ContactBO.Create(contacts)
+        line.queue = queue
+        line.manproc_id = _manProcId
+        ds.CreditorRegistry.AddCreditorRegistryRow(line)
+        Dim claim = CreditorClaimBO.NewCreditorClaimRow(ds)
+        claim.registry_id = line.registry_id
+        claim.date_in = Date.Today
+        claim.include = True
+        claim.claim_date = Date.Today
+        claim.claim_sum = sum
+        claim.claim = "Договор " & creditor
+        claim._queue = queue
+        claim.canvote = False
+        ds.CreditorClaim.AddCreditorClaimRow(claim)
+        Assert.True(ClaimLinkDialogs.SaveChanges(ds, Nothing))
+        Return claim.claim_id
+    End Function
+
+    ' The current payments' "Печать реестра", its options confirmed, writes the registry of current
+    ' claims to a file, which holds two claims of different queues and the payment of part of one
+    ' (made, as the claim's card makes it, in its history): the paid sum and the rest of its queue.
+    <Fact>
+    Public Sub CurrentRegistryPrintHoldsTheClaimsAndThePayment()
+        Dim light = CurrentClaim("ООО Свет " & _mark, 11, 1000D)
+        CurrentClaim("ИП Охрана " & _mark, 13, 300D)
+        Dim ds = CreditorClaimBO.GetById(light)
+        Dim payment = ds.CreditorClaimHistory.NewCreditorClaimHistoryRow()
+        payment.hist_id = Guid.NewGuid()
+        payment.root_id = payment.hist_id
+        payment.claim_id = light
+        payment.manproc_id = _manProcId
+        payment.date_paid = Date.Today
+        payment.sum_paid = 400D
+        payment.sum_rest = 600D
+        ds.CreditorClaimHistory.AddCreditorClaimHistoryRow(payment)
+        Assert.True(ClaimLinkDialogs.SaveChanges(ds, Nothing))
+
+        RegistryCurController.RegistryCurControllerInstance = RegistryJobTests.Joined(Of CreditorClaimController)(_view)
+        Dim print = Open(Of CreditorClaimController)("RegistryClaimCurSection").Bar.Items("PrintRegistryCurrent")
+        Dim before = IO.Directory.GetFiles(Settings.Instance.TempFolder, "*.doc")
+        Dim seen As New List(Of Form)
+        GALRIRIX.ReportLib.DocumentFactory.TheInstance.Reset()
+        Try
+            ' The progress window closes itself: no window is closed while it is open.
+            ProcedureJobTests.ClosingWindows(Sub()
+                                                 GetType(StartupModule).GetMethod("InitReportLib", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, Nothing)
+                                                 print.DoClick()
+                                             End Sub,
+                                             Sub(f)
+                                                 seen.Add(f)
+                                                 If TypeOf f Is CurrentRegistryForm Then CType(f, CurrentRegistryForm).btnOk.PerformClick()
+                                             End Sub,
+                                             Function() Application.OpenForms.OfType(Of GALRIRIX.ReportLib.GenerationView)().Any())
+        Finally
+            GALRIRIX.ReportLib.DocumentFactory.TheInstance.Reset()
+        End Try
+        Assert.DoesNotContain(seen, Function(f) f.GetType().Name = "MessageBoxForm")
+        ' Each element's values, as the registry's rows write them: "name=value;".
+        Dim registry = String.Concat(System.Text.RegularExpressions.Regex.Matches(IO.File.ReadAllText(IO.Directory.GetFiles(Settings.Instance.TempFolder, "Реестр текущих требований_*.doc").Except(before).Single()),
+                                                                           "<td>([^<]*)</td>\s*<td>([^<]*)</td>").Cast(Of System.Text.RegularExpressions.Match)().Select(Function(m) m.Groups(1).Value & "=" & m.Groups(2).Value & ";"))
+        Assert.Contains("queue=11;curr_debt_total=1000;payment_total=400;payment_rest=600;", registry)
+        Assert.Contains("queue=13;curr_debt_total=300;payment_total=0;payment_rest=300;", registry)
+        Assert.Matches("name_address=ООО Свет " & _mark & ";.*curr_debt=1000;index=0;payment=400;", registry)
+        Assert.Matches("name_address=ИП Охрана " & _mark & ";.*curr_debt=300;", registry)
+    End Sub
+
     ' The actions' list loaded as its section loads it (GridSectionControl.SetGridData: the grid's
     ' DataLoad with the section's default settings and controller, then RefreshView) and resized with
     ' its window sends "ResizeCtrl" to the section's controller, which shows no warning. (The grid view

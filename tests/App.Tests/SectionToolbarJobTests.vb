@@ -114,8 +114,8 @@ Partial Public Class SectionPrintJobTests
         Return claim.claim_id
     End Function
 
-    ' The current payments' "Печать реестра", its options confirmed, writes the registry of current
-    ' claims to a file, which holds two claims of different queues and the payment of part of one
+    ' The current payments' "Печать реестра", its options confirmed, makes the registry of current
+    ' claims, which holds two claims of different queues and the payment of part of one
     ' (made, as the claim's card makes it, in its history): the paid sum and the rest of its queue.
     <Fact>
     Public Sub CurrentRegistryPrintHoldsTheClaimsAndThePayment()
@@ -135,9 +135,11 @@ Partial Public Class SectionPrintJobTests
 
         RegistryCurController.RegistryCurControllerInstance = RegistryJobTests.Joined(Of CreditorClaimController)(_view)
         Dim print = Open(Of CreditorClaimController)("RegistryClaimCurSection").Bar.Items("PrintRegistryCurrent")
-        Dim before = IO.Directory.GetFiles(Settings.Instance.TempFolder, "*.doc")
+        Dim before = IO.Directory.GetFiles(Settings.Instance.TempFolder, "*.html")
         Dim seen As New List(Of Form)
         GALRIRIX.ReportLib.DocumentFactory.TheInstance.Reset()
+        ' Word (here its stand-in, which shows no window) opens the registry; the HTML it is made from is kept.
+        GALRIRIX.ReportLib.Config.TheInstance.SkeletonMode = True
         Try
             ' The progress window closes itself: no window is closed while it is open.
             ProcedureJobTests.ClosingWindows(Sub()
@@ -150,11 +152,12 @@ Partial Public Class SectionPrintJobTests
                                              End Sub,
                                              Function() Application.OpenForms.OfType(Of GALRIRIX.ReportLib.GenerationView)().Any())
         Finally
+            GALRIRIX.ReportLib.Config.TheInstance.SkeletonMode = False
             GALRIRIX.ReportLib.DocumentFactory.TheInstance.Reset()
         End Try
         Assert.DoesNotContain(seen, Function(f) f.GetType().Name = "MessageBoxForm")
         ' Each element's values, as the registry's rows write them: "name=value;".
-        Dim registry = String.Concat(System.Text.RegularExpressions.Regex.Matches(IO.File.ReadAllText(IO.Directory.GetFiles(Settings.Instance.TempFolder, "Реестр текущих требований_*.doc").Except(before).Single()),
+        Dim registry = String.Concat(System.Text.RegularExpressions.Regex.Matches(IO.File.ReadAllText(IO.Directory.GetFiles(Settings.Instance.TempFolder, "*.html").Except(before).Single(), GALRIRIX.ReportLib.Document.Encoding),
                                                                            "<td>([^<]*)</td>\s*<td>([^<]*)</td>").Cast(Of System.Text.RegularExpressions.Match)().Select(Function(m) m.Groups(1).Value & "=" & m.Groups(2).Value & ";"))
         Assert.Contains("queue=11;curr_debt_total=1000;payment_total=400;payment_rest=600;", registry)
         Assert.Contains("queue=13;curr_debt_total=300;payment_total=0;payment_rest=300;", registry)

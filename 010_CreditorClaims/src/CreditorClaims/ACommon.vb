@@ -273,8 +273,7 @@ Public Class RegistryCurController
         Dim doc = ReportLib.DocumentFactory.TheInstance.Produce("common::registry_current", regContext)
         doc.AddElement(New ERegistryCurrent())
 
-        ' Written to a file of the temporary folder (as the buildings' registry), which Word opens: Word here shows no window.
-        Call New ReportLib.GenerationController(doc, False, IO.Path.Combine(Settings.Instance.TempFolder, doc.Name & "_" & IO.Path.GetRandomFileName() & ".doc")).Generate()
+        Call New ReportLib.GenerationController(doc, False).Generate()
     End Sub
 
     ''' <summary>

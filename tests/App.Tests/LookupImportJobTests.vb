@@ -43,12 +43,12 @@ Public Class LookupImportJobTests
     ''' <summary>What went wrong while acting on a dialog (the dialog is closed then, so the job returns).</summary>
     Private Shared _dialogFault As Exception
 
-    ''' <summary>Once a form of the type shows (a modal dialog the job opens), acts on it.</summary>
-    Friend Shared Sub WhenShown(Of T As Form)(ByVal act As Action(Of T))
+    ''' <summary>Once a form of the type (and title, when given) shows (a modal dialog the job opens), acts on it.</summary>
+    Friend Shared Sub WhenShown(Of T As Form)(ByVal act As Action(Of T), Optional ByVal title As String = Nothing)
         _dialogFault = Nothing
         Dim timer As New System.Windows.Forms.Timer With {.Interval = 50}
         AddHandler timer.Tick, Sub()
-                                   Dim form = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible)
+                                   Dim form = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible AndAlso (title Is Nothing OrElse f.Text = title))
                                    If form Is Nothing Then Return
                                    timer.Stop()
                                    Try

@@ -1210,7 +1210,7 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
                 Case "DelRecord"
                     DeleteHistory()
                 Case "Sort"
-                    SortByColumn(dgvHist.Columns.GetFirstColumn(DataGridViewElementStates.Visible).Name)
+                    SortByColumn(dgvHist.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).First().Name)
                 Case "Refresh"
                     RecalculateHistory()
                 Case Else
@@ -1327,16 +1327,15 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
 
         Dim outcome_col As New DataGridViewLinkColumn With {.DataPropertyName = "acc_transaction_link", _
                                                             .HeaderText = "Ссылка на расход", _
-                                                            .ActiveLinkColor = Color.Blue, _
                                                             .AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill, _
-                                                            .LinkColor = Color.Blue, _
                                                             .Name = "accTransactionLinkCol", _
                                                             .ReadOnly = True, _
                                                             .Resizable = DataGridViewTriState.True, _
                                                             .SortMode = DataGridViewColumnSortMode.NotSortable, _
-                                                            .VisitedLinkColor = Color.Blue, _
                                                             .Visible = True}
         dgvHist.Columns.Add(outcome_col)
+        ' Mono's setters of the link colours need the column in its grid.
+        outcome_col.ActiveLinkColor = Color.Blue : outcome_col.LinkColor = Color.Blue : outcome_col.VisitedLinkColor = Color.Blue
 
         ExecuteCommand("Sort")
 
@@ -1673,7 +1672,7 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
             e.PaintBackground(e.CellBounds, False)
             e.Paint(e.CellBounds, DataGridViewPaintParts.ContentForeground)
 
-            If sender.SortedColumn.Index = e.ColumnIndex Then
+            If sender.SortedColumn IsNot Nothing AndAlso sender.SortedColumn.Index = e.ColumnIndex AndAlso Windows.Forms.VisualStyles.VisualStyleRenderer.IsSupported Then
                 Dim sortRenderer As _
                     New Windows.Forms.VisualStyles.VisualStyleRenderer(If(sender.SortOrder = SortOrder.Ascending, _
                                                                           Windows.Forms.VisualStyles.VisualStyleElement.Header.SortArrow.SortedUp, _

@@ -1563,7 +1563,7 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("date_in", GetType(DateTime))
                 AddColumn("date_paid", GetType(DateTime))
                 AddColumn("sum_paid", GetType(Decimal))
-                AddColumn("sum_rest", GetType(Decimal))
+                AddColumn("sum_rest", GetType(Decimal)).DefaultValue = 0D
                 AddColumn("percent", GetType(Decimal))
                 AddColumn("comment", GetType(String))
                 AddColumn("note", GetType(String))

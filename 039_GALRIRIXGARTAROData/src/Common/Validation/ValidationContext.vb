@@ -11,6 +11,8 @@ Namespace GALRIRIX.GARTARO.Common.Validation
         Inherits Global.GALRIRIX.Common.ValidationContext
 
         Private ReadOnly _toolTip As ToolTip
+        ' The controls whose tooltip holds an error of this context; the others' tooltips are cleared.
+        Private ReadOnly _tipped As New HashSet(Of Control)
 
         Public Sub New()
         End Sub
@@ -21,7 +23,9 @@ Namespace GALRIRIX.GARTARO.Common.Validation
 
         Private Sub Check(ByVal control As Control, ByVal isError As Boolean, ByVal message As String)
             ValidateIf(control, isError, message)
-            If isError AndAlso control.Enabled AndAlso _toolTip IsNot Nothing Then _toolTip.SetToolTip(control, message)
+            If _toolTip Is Nothing OrElse _tipped.Contains(control) Then Return
+            If isError AndAlso control.Enabled Then _tipped.Add(control)
+            _toolTip.SetToolTip(control, If(_tipped.Contains(control), message, ""))
         End Sub
 
         Private Shared Function IsEmptyText(ByVal text As String) As Boolean

@@ -1,4 +1,3 @@
-Imports System.Drawing
 Imports System.Windows.Forms
 Imports CreditorClaims
 Imports GALRIRIX.GARTARO.Common
@@ -78,7 +77,6 @@ Public Class CurrentClaimCardJobTests
                         LookupImportJobTests.CheckDialogFault()
                         Assert.Equal(creditor, card.linkCreditor.txtText.Text)
                         Assert.Equal({"", "", ""}, {card.mtbClaimDate, card.txtClaimSum, card.linkCreditor.txtText}.Select(Function(c) card.tipValidation.GetToolTip(c)))
-                        Shot("/tmp/current-card-" & claim(0) & ".png")
                         card.btnOK.PerformClick()
                     End Sub, messages)
         Next
@@ -110,7 +108,6 @@ Public Class CurrentClaimCardJobTests
         reopen(Sub(card)
                    Assert.Equal({500D, 1500D}, {"paidSumCol", "restSumCol"}.Select(Function(c) CDec(card.dgvHist.Rows.Cast(Of DataGridViewRow)().Single().Cells(c).Value)))
                    Assert.Equal({"500,00", "1 500,00"}, {card.lblPaidSum.Text, card.lblRestSum.Text}.Select(Function(t) t.Replace(ChrW(160), " ")))
-                   Shot("/tmp/current-card-paid.png")
                    card.btnOK.PerformClick()
                End Sub)
         Assert.Equal("1-я очередь текущих платежей|ООО Поставщик " & _mark & "|2000|500|1500", shown()(0))
@@ -125,18 +122,6 @@ Public Class CurrentClaimCardJobTests
         CardJobTests.AsLoggedIn(Sub() ProcedureJobTests.ClosingWindows(open, Sub(f) messages.Add(f.Text & ":" & CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f))),
                                                                         Function() Not Application.OpenForms.Cast(Of Form)().Any(Function(f) f.GetType().Name = "MessageBoxForm")))
         LookupImportJobTests.CheckDialogFault()
-    End Sub
-
-    ' The screen as the user sees it.
-    Private Shared Sub Shot(ByVal file As String)
-        Application.DoEvents()
-        Dim screen = Windows.Forms.Screen.PrimaryScreen.Bounds
-        Using shot As New Bitmap(screen.Width, screen.Height)
-            Using g = Graphics.FromImage(shot)
-                g.CopyFromScreen(Point.Empty, Point.Empty, screen.Size)
-            End Using
-            shot.Save(file)
-        End Using
     End Sub
 
 End Class

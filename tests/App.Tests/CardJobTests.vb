@@ -171,21 +171,31 @@ Public Class CardJobTests
         Assert.Equal(CObj(taxId), Row("SELECT ifns_id FROM Deptor WHERE deptor_id = @p0", info.Debtor.Id)(0))
     End Sub
 
-    ' «Выбрать…» of the picker: in the lookup it opens, the row of the name found by the search text is double-clicked.
-    Friend Shared Sub Choose(ByVal picker As UCObjectPicker, ByVal search As String, ByVal name As String)
+    ' «Выбрать…» of the picker: in the lookup it opens (on the page given, if one is), the row of the
+    ' name found by the search text is double-clicked.
+    Friend Shared Sub Choose(ByVal picker As UCObjectPicker, ByVal search As String, ByVal name As String, Optional ByVal page As String = Nothing)
         LookupImportJobTests.WhenShown(Of StandartLookup.FormLookup)(
             Sub(lookup)
                 LookupImportJobTests.WaitUntil(Function() lookup.MyController IsNot Nothing AndAlso lookup.MyController.IsFoundInDb)
+                If page IsNot Nothing Then
+                    Dim pages = LookupImportJobTests.Find(Of ListBox)(lookup, "listBoxFilters")
+                    pages.SelectedItem = pages.Items.Cast(Of LookupFilter)().First(Function(f) f.ToString() = page)
+                End If
                 lookup.SetSearchText(search)
                 Dim grid = LookupImportJobTests.Find(Of BaseXceedListControl)(lookup, "ContentViewGrid").Grid
                 LookupImportJobTests.WaitUntil(Function() lookup.GetTextInGrid().SequenceEqual({name}) AndAlso grid.DataRows(0).ClientRectangle.Height > 0)
                 Dim row = grid.DataRows(0).ClientRectangle
-                For Each handler In {"OnMouseDown", "OnMouseDoubleClick"}
-                    GetType(Control).GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New MouseEventArgs(MouseButtons.Left, 2, row.Right - 20, row.Top + 5, 0)})
-                Next
+                DoubleClick(grid, row.Right - 20, row.Top + 5)
             End Sub)
         GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(picker.lnkOpen, {EventArgs.Empty})
         LookupImportJobTests.CheckDialogFault()
+    End Sub
+
+    ' A double-click at the point of the grid, as the mouse gives it: the button pressed, then the double-click.
+    Friend Shared Sub DoubleClick(ByVal grid As Control, ByVal x As Integer, ByVal y As Integer)
+        For Each handler In {"OnMouseDown", "OnMouseDoubleClick"}
+            GetType(Control).GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New MouseEventArgs(MouseButtons.Left, 2, x, y, 0)})
+        Next
     End Sub
 
     ' The manager's card loads the data showcase's login and password into the boxes the designer
@@ -251,11 +261,7 @@ Public Class CardJobTests
                            Dim row = grid.DataRows.Cast(Of Xceed.Grid.DataRow)().Single(Function(r) CType(grid.DataSource, ManagerDS.ManagerDataTable)(r.Index).manager_id = _managerId)
                            row.BringIntoView()
                            LookupImportJobTests.WaitUntil(Function() row.ClientRectangle.Height > 0)
-                           ProcedureJobTests.ClosingWindows(Sub()
-                                                                For Each handler In {"OnMouseDown", "OnMouseDoubleClick"}
-                                                                    GetType(Control).GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New MouseEventArgs(MouseButtons.Left, 2, row.ClientRectangle.Left + 20, row.ClientRectangle.Top + 5, 0)})
-                                                                Next
-                                                            End Sub, Sub(f) If TypeOf f Is ManagerEditForm Then cards.Add(f))
+                           ProcedureJobTests.ClosingWindows(Sub() DoubleClick(grid, row.ClientRectangle.Left + 20, row.ClientRectangle.Top + 5), Sub(f) If TypeOf f Is ManagerEditForm Then cards.Add(f))
                        End Using
                    End Sub)
         Assert.Equal({_managerId}, cards.Cast(Of ManagerEditForm)().Select(Function(c) c.ManagerGuid))

@@ -2,39 +2,10 @@ Imports System.Windows.Forms
 Imports CreditorClaims
 Imports GALRIRIX.GARTARO.Common
 Imports GALRIRIX.GARTARO.Data
-Imports GALRIRIX.GARTARO.UIBase
-Imports GALRIRIX.GARTARO.UIBase.Lookup
 
 ' The register of current claims (queues 11 to 15) through the card CreditorClaimController opens
-' for each of its claims (CreditorClaimForm3).
-Public Class CurrentClaimCardJobTests
-    Implements IClassFixture(Of DatabaseFixture)
-    Implements IDisposable
-
-    Private ReadOnly _mark As String = Guid.NewGuid().ToString("N").Substring(0, 10)
-    Private ReadOnly _managerId As Guid = Guid.NewGuid()
-    Private ReadOnly _userId As Guid = Guid.NewGuid()
-    Private ReadOnly _procedureId As Guid = Guid.NewGuid()
-    Private ReadOnly _view As New RegistryJobTests.MainView()
-    Private ReadOnly _manProcId As Guid
-
-    ' A procedure registered through its registration form, chosen in the main window.
-    Public Sub New(ByVal fixture As DatabaseFixture)
-        DataAccess.Execute("INSERT INTO Manager (manager_id, lastname, firstname, middlename, sex) VALUES (@p0, 'Текущев', 'Иван', 'Петрович', TRUE)", Nothing, _managerId)
-        DataAccess.Execute("INSERT INTO UserList (user_id, login, accesslevel, manager_id) VALUES (@p0, @p1, 1, @p2)", Nothing, _userId, "current-" & _mark, _managerId)
-        DataAccess.Execute("INSERT INTO ProcedureList (procedure_id, name) VALUES (@p0, @p1)", Nothing, _procedureId, "Конкурсное производство " & _mark)
-        GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = _userId}
-        If GAppContext.Instance.MainForm Is Nothing Then GAppContext.Instance.MainForm = New Form()
-        Dim info = CardJobTests.RegisterTyped(_managerId, _userId, _procedureId, "ООО Текущее " & _mark, "", "Арбитражный суд " & _mark)
-        _manProcId = info.ManProcId
-        Dim chosen As New GartaroState(_view) With {.ProcedureID = _procedureId, .DebtorID = info.Debtor.Id}
-        GartaroState.Manager_ID = _managerId
-        LookupFiltersSetup.Init()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        RegistryJobTests.Unjoined()
-    End Sub
+' for each of its claims (CreditorClaimForm3), on the procedure of the sections' tests.
+Partial Public Class SectionPrintJobTests
 
     ' Two current claims of different queues added through the card CreditorClaimController opens
     ' for them ("NewClaim1", "NewClaim2"): OK is refused while no creditor is chosen; the creditor is
@@ -45,6 +16,7 @@ Public Class CurrentClaimCardJobTests
     ' требования»); reopened once more, its history and the list show the paid sum and the rest.
     <Fact>
     Public Sub CurrentClaimsAreAddedReopenedAndPaidThroughTheCard()
+        LookupFiltersSetup.Init()
         Dim controller = RegistryJobTests.Joined(Of CreditorClaimController)(_view)
         ' The list's state, joined to the controller as the list's view joins it (InitView).
         Dim list As New RegistryClaimCurViewState(New RegistryJobTests.MainView())
@@ -61,20 +33,7 @@ Public Class CurrentClaimCardJobTests
                         card.txtClaim.Text = "Договор подряда"
                         card.btnOK.PerformClick()
                         Assert.True(card.Visible AndAlso Not card.btnOK.Enabled)
-                        LookupImportJobTests.WhenShown(Of StandartLookup.FormLookup)(
-                            Sub(lookup)
-                                Dim pages = LookupImportJobTests.Find(Of ListBox)(lookup, "listBoxFilters")
-                                pages.SelectedItem = pages.Items.Cast(Of LookupFilter)().First(Function(f) f.ToString() = "Все контрагенты")
-                                lookup.SetSearchText(creditor)
-                                Dim grid = LookupImportJobTests.Find(Of BaseXceedListControl)(lookup, "ContentViewGrid").Grid
-                                LookupImportJobTests.WaitUntil(Function() lookup.GetTextInGrid().SequenceEqual({creditor}) AndAlso grid.DataRows(0).ClientRectangle.Height > 0)
-                                Dim row = grid.DataRows(0).ClientRectangle
-                                For Each handler In {"OnMouseDown", "OnMouseDoubleClick"}
-                                    GetType(Control).GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New MouseEventArgs(MouseButtons.Left, 2, row.Right - 20, row.Top + 5, 0)})
-                                Next
-                            End Sub)
-                        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(card.linkCreditor.lnkOpen, {EventArgs.Empty})
-                        LookupImportJobTests.CheckDialogFault()
+                        CardJobTests.Choose(card.linkCreditor, creditor, creditor, "Все контрагенты")
                         Assert.Equal(creditor, card.linkCreditor.txtText.Text)
                         Assert.Equal({"", "", ""}, {card.mtbClaimDate, card.txtClaimSum, card.linkCreditor.txtText}.Select(Function(c) card.tipValidation.GetToolTip(c)))
                         card.btnOK.PerformClick()

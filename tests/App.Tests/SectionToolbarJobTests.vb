@@ -44,11 +44,10 @@ Partial Public Class SectionPrintJobTests
     End Function
 
     ' Each section's print button shows in its place on its toolbar; pressed, the claims list's prints
-    ' the registry into the procedure's documents and the current payments' prints its registry with
-    ' the options confirmed, without an error, for a procedure registered without an end date (the
-    ' other sections print the rows selected in their grid, which Mono can't load: the tests above
-    ' follow them); the current payments' "Ещё" holds the distribution of a sum and the move to
-    ' another queue, each with its queues.
+    ' the registry into the procedure's documents, without an error, for a procedure registered
+    ' without an end date (the other sections print the rows selected in their grid, which Mono can't
+    ' load: the tests above follow them, and the current payments' print the test below); the current
+    ' payments' "Ещё" holds the distribution of a sum and the move to another queue, each with its queues.
     <Fact>
     Public Sub SectionsShowTheirPrintButtons()
         OnScreen(Open(Of Cases.MailOutController)("MailOutSection", Function(host) New Global.App.ClipboardParsing.MailOutPage(host)), "mail", "Print")
@@ -65,26 +64,7 @@ Partial Public Class SectionPrintJobTests
         Dim more = payments.Bar.Items("OtherMenu")
         Assert.Equal({"Распределить сумму", "Перенести в другую очередь"}, more.Items.Cast(Of Xceed.SmartUI.SmartItem)().Select(Function(i) i.Text))
         Assert.All(more.Items.Cast(Of Xceed.SmartUI.SmartItem)(), Sub(menu) Assert.Equal("1-я очередь", menu.Items(0).Text))
-        ' The report library set up as the program's start sets it up, its progress window left out.
-        Dim print = OnScreen(payments, "payments", "PrintRegistryCurrent")
-        GALRIRIX.ReportLib.DocumentFactory.TheInstance.Reset()
-        GALRIRIX.ReportLib.Config.TheInstance.SilenceMode = True
-        Dim seen As New List(Of Form)
-        Try
-            ProcedureJobTests.ClosingWindows(Sub()
-                                                 GetType(StartupModule).GetMethod("InitReportLib", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, Nothing)
-                                                 print.DoClick()
-                                             End Sub,
-                                             Sub(f)
-                                                 seen.Add(f)
-                                                 If TypeOf f Is CurrentRegistryForm Then CType(f, CurrentRegistryForm).btnOk.PerformClick()
-                                             End Sub)
-        Finally
-            GALRIRIX.ReportLib.Config.TheInstance.SilenceMode = False
-            GALRIRIX.ReportLib.DocumentFactory.TheInstance.Reset()
-        End Try
-        Assert.Contains(seen, Function(f) TypeOf f Is CurrentRegistryForm)
-        Assert.DoesNotContain(seen, Function(f) f.GetType().Name = "MessageBoxForm")
+        OnScreen(payments, "payments", "PrintRegistryCurrent")
     End Sub
 
     ' A current claim as its card (CreditorClaimForm3) saves it through ClaimLinkDialogs.SaveChanges:
@@ -155,6 +135,7 @@ Partial Public Class SectionPrintJobTests
             GALRIRIX.ReportLib.Config.TheInstance.SkeletonMode = False
             GALRIRIX.ReportLib.DocumentFactory.TheInstance.Reset()
         End Try
+        Assert.Contains(seen, Function(f) TypeOf f Is CurrentRegistryForm)
         Assert.DoesNotContain(seen, Function(f) f.GetType().Name = "MessageBoxForm")
         ' Each element's values, as the registry's rows write them: "name=value;".
         Dim registry = String.Concat(System.Text.RegularExpressions.Regex.Matches(IO.File.ReadAllText(IO.Directory.GetFiles(Settings.Instance.TempFolder, "*.html").Except(before).Single(), GALRIRIX.ReportLib.Document.Encoding),

@@ -53,12 +53,12 @@ Public Class RegistryJobTests
         GartaroState.Manager_ID = Guid.Empty
     End Sub
 
-    ' A procedure of a new debtor (a builder or not) chosen in the main window.
+    ' A procedure of a new debtor (a builder or not), in its court, chosen in the main window.
     Private Function ChooseProcedure(ByVal builder As Boolean) As MainView
         Dim deptorId = Guid.NewGuid()
         DataAccess.Execute("INSERT INTO Deptor (deptor_id, name, sex, category) VALUES (@p0, @p1, 0, @p2)", Nothing, deptorId, "ООО Должник", If(builder, DeptorBO.BuilderCategory, ""))
-        DataAccess.Execute("INSERT INTO ManagerProcedure (manproc_id, manager_id, deptor_id, procedure_id, closed) VALUES (@p0, @p1, @p2, @p3, FALSE)", Nothing,
-                           Guid.NewGuid(), _managerId, deptorId, _procedureId)
+        DataAccess.Execute("INSERT INTO ManagerProcedure (manproc_id, manager_id, deptor_id, procedure_id, contact_id, closed) VALUES (@p0, @p1, @p2, @p3, @p4, FALSE)", Nothing,
+                           Guid.NewGuid(), _managerId, deptorId, _procedureId, LookupImportJobTests.NewContact("Арбитражный суд Тверской области", DBCommon.ContactType.Legal))
         Dim view As New MainView()
         _state = New GartaroState(view) With {.ProcedureID = _procedureId, .DebtorID = deptorId}
         GartaroState.Manager_ID = _managerId
@@ -249,14 +249,7 @@ Public Class RegistryJobTests
         Dim creditors = {"Дольщиков Д. Д.", "Пайщикова П. П."}
         For Each creditor In creditors
             Dim claimId = RegisterClaim(_state.ManProcId, creditor, 100, 0, 2500D, BuildingBO.GetByManProc(_state.ManProcId).Building.Single().building_id)
-            CardJobTests.AsLoggedIn(Sub()
-                                        Using payment As New ClaimHistoryDialog(Guid.Empty, claimId, Nothing, New AccountDS(), _state.ManProcId, Guid.Empty)
-                                            payment.Show()
-                                            Dim boxes = payment.Controls.OfType(Of TableLayoutPanel)().Single().Controls.OfType(Of TextBoxBase)().ToArray()
-                                            boxes(0).Text = "01.03.2025" : boxes(1).Text = "1000" : boxes(2).Text = "Платёж " & creditor
-                                            CType(payment.AcceptButton, Button).PerformClick()
-                                        End Using
-                                    End Sub)
+            PayInTheCard(claimId, "Платёж " & creditor)
         Next
         Dim content = PrintBuildings(_state.ManProcId)
         For Each expected In {"Реестр требований о передаче жилых помещений", "15 марта 2025 г.", "Дом 3", "Платёж Дольщиков Д. Д.", "Платёж Пайщикова П. П.", "Реестродержатель: Петров Иван Ильич"}.Concat(creditors)
@@ -269,6 +262,45 @@ Public Class RegistryJobTests
         Next
         Assert.DoesNotContain(creditors(0), extract)
         Assert.Equal({2, 1}, {content, extract}.Select(Function(c) Text.RegularExpressions.Regex.Matches(c, "Квартира 12").Count))
+    End Sub
+
+    ' The claim's card opened as the premises' list opens it; on its «Погашение» tab «Добавить запись о
+    ' погашении» pressed, the repayment typed into its dialog and stored with OK: the tab lists it, and
+    ' so does a new card on the claim, where a double-click on its row opens it for editing.
+    Private Sub PayInTheCard(ByVal claimId As Guid, ByVal note As String)
+        GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = Guid.NewGuid()}
+        LookupFiltersSetup.Init()
+        CardJobTests.AsLoggedIn(Sub()
+                                    For Each edit In {False, True}
+                                        Using card As New CreditorClaimForm(claimId, _state.ManProcId, False, False)
+                                            card.Show()
+                                            card.tabMain.SelectedTab = card.tbpHistory
+                                            Dim grid = card.ctlHistoryGrid, edited As String = Nothing
+                                            Dim rows = Function() Enumerable.Range(0, grid.VisibleRowCount).Select(Function(row) CStr(grid(row, 5))).ToArray()
+                                            LookupImportJobTests.WhenShown(Of ClaimHistoryDialog)(
+                                                Sub(payment)
+                                                    Dim boxes = payment.Controls.OfType(Of TableLayoutPanel)().Single().Controls.OfType(Of TextBoxBase)().ToArray()
+                                                    If edit Then edited = boxes(2).Text : payment.Close() : Return
+                                                    boxes(0).Text = "01.03.2025" : boxes(1).Text = "1000" : boxes(2).Text = note
+                                                    CType(payment.AcceptButton, Button).PerformClick()
+                                                End Sub)
+                                            If edit Then
+                                                Assert.Equal({note}, rows())
+                                                Dim cell = grid.GetCellBounds(0, 0)
+                                                ' The window's messages of a double-click on the row: press, release, press again, release.
+                                                For Each msg In {&H201, &H202, &H203, &H202}
+                                                    Dim m = Message.Create(grid.Handle, msg, New IntPtr(1), New IntPtr((cell.Y + 5) << 16 Or (cell.X + 5)))
+                                                    GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grid, {m})
+                                                Next
+                                                Assert.Equal(note, edited)
+                                            Else
+                                                GetType(ToolBar).GetMethod("OnButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(card.ctlToolBar, {New ToolBarButtonClickEventArgs(card.btnAdd)})
+                                                Assert.Equal({note}, rows())
+                                            End If
+                                            LookupImportJobTests.CheckDialogFault()
+                                        End Using
+                                    Next
+                                End Sub)
     End Sub
 
     ' The premises' registry printed as "Печать реестра" prints it: its parameters' dialog, the date

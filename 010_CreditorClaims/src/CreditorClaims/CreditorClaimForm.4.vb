@@ -453,6 +453,8 @@ Partial Public Class CreditorClaimForm
             Exit Sub
         End If
 
+        ' The grid lets go of the table first, so that it is bound anew below and shows the rows refilled.
+        Me.ctlHistoryGrid.DataSource = Nothing
         ' Cleared first so that snapshots from an earlier load are not mixed with the new ones.
         _claimDataSet.CreditorClaimHistory.Clear()
 

@@ -1564,6 +1564,8 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("date_paid", GetType(DateTime))
                 AddColumn("sum_paid", GetType(Decimal))
                 AddColumn("sum_rest", GetType(Decimal)).DefaultValue = 0D
+                ' The claim cards read root_id by position (8 here, 7 in the pledges' table).
+                AddColumn("root_id", GetType(Guid))
                 AddColumn("percent", GetType(Decimal))
                 AddColumn("comment", GetType(String))
                 AddColumn("note", GetType(String))
@@ -1571,7 +1573,6 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("outcome_id", GetType(Guid))
                 AddColumn("transaction_id", GetType(Guid))
                 AddColumn("merge_id", GetType(Guid))
-                AddColumn("root_id", GetType(Guid))
                 AddColumn("prev_id", GetType(Guid))
                 AddColumn("next_id", GetType(Guid))
                 AddColumn("is_archive", GetType(Boolean))
@@ -1706,12 +1707,6 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub Setsum_paidNull()
                 SetNull("sum_paid")
             End Sub
-            ''' <summary>What the repayment paid (sum_paid; 0 when empty).</summary>
-            Public ReadOnly Property transaction_sum As Decimal
-                Get
-                    Return If(Issum_paidNull(), 0D, sum_paid)
-                End Get
-            End Property
             Public Property sum_rest As Decimal
                 Get
                     Return GetValue(Of Decimal)("sum_rest")
@@ -1725,6 +1720,20 @@ Namespace GALRIRIX.GARTARO.Data
             End Function
             Public Sub Setsum_restNull()
                 SetNull("sum_rest")
+            End Sub
+            Public Property root_id As Guid
+                Get
+                    Return GetValue(Of Guid)("root_id")
+                End Get
+                Set(ByVal value As Guid)
+                    SetValue("root_id", value)
+                End Set
+            End Property
+            Public Function Isroot_idNull() As Boolean
+                Return IsNull("root_id")
+            End Function
+            Public Sub Setroot_idNull()
+                SetNull("root_id")
             End Sub
             Public Property percent As Decimal
                 Get
@@ -1823,20 +1832,6 @@ Namespace GALRIRIX.GARTARO.Data
             End Function
             Public Sub Setmerge_idNull()
                 SetNull("merge_id")
-            End Sub
-            Public Property root_id As Guid
-                Get
-                    Return GetValue(Of Guid)("root_id")
-                End Get
-                Set(ByVal value As Guid)
-                    SetValue("root_id", value)
-                End Set
-            End Property
-            Public Function Isroot_idNull() As Boolean
-                Return IsNull("root_id")
-            End Function
-            Public Sub Setroot_idNull()
-                SetNull("root_id")
             End Sub
             Public Property prev_id As Guid
                 Get
@@ -1964,6 +1959,12 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub Set_exclude_reasonNull()
                 SetNull("_exclude_reason")
             End Sub
+            ''' <summary>What the repayment paid (sum_paid; 0 when empty).</summary>
+            Public ReadOnly Property transaction_sum As Decimal
+                Get
+                    Return If(Issum_paidNull(), 0D, sum_paid)
+                End Get
+            End Property
         End Class
 
         Public Class CreditorClaimPawnDataTable
@@ -1978,8 +1979,8 @@ Namespace GALRIRIX.GARTARO.Data
                 AddColumn("date_in", GetType(DateTime))
                 AddColumn("contract", GetType(String))
                 AddColumn("pawn_sum", GetType(Decimal))
-                AddColumn("note", GetType(String))
                 AddColumn("root_id", GetType(Guid))
+                AddColumn("note", GetType(String))
                 AddColumn("prev_id", GetType(Guid))
                 AddColumn("next_id", GetType(Guid))
                 AddColumn("is_archive", GetType(Boolean))
@@ -2112,20 +2113,6 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub Setpawn_sumNull()
                 SetNull("pawn_sum")
             End Sub
-            Public Property note As String
-                Get
-                    Return GetValue(Of String)("note")
-                End Get
-                Set(ByVal value As String)
-                    SetValue("note", value)
-                End Set
-            End Property
-            Public Function IsnoteNull() As Boolean
-                Return IsNull("note")
-            End Function
-            Public Sub SetnoteNull()
-                SetNull("note")
-            End Sub
             Public Property root_id As Guid
                 Get
                     Return GetValue(Of Guid)("root_id")
@@ -2139,6 +2126,20 @@ Namespace GALRIRIX.GARTARO.Data
             End Function
             Public Sub Setroot_idNull()
                 SetNull("root_id")
+            End Sub
+            Public Property note As String
+                Get
+                    Return GetValue(Of String)("note")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("note", value)
+                End Set
+            End Property
+            Public Function IsnoteNull() As Boolean
+                Return IsNull("note")
+            End Function
+            Public Sub SetnoteNull()
+                SetNull("note")
             End Sub
             Public Property prev_id As Guid
                 Get

@@ -191,10 +191,12 @@ Public Class CardJobTests
         LookupImportJobTests.CheckDialogFault()
     End Sub
 
-    ' A double-click at the point of the grid, as the mouse gives it: the button pressed, then the double-click.
+    ' A double-click at the point of the grid, as the mouse gives it: the window's messages of a press,
+    ' a release, a press again and a release.
     Friend Shared Sub DoubleClick(ByVal grid As Control, ByVal x As Integer, ByVal y As Integer)
-        For Each handler In {"OnMouseDown", "OnMouseDoubleClick"}
-            GetType(Control).GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New MouseEventArgs(MouseButtons.Left, 2, x, y, 0)})
+        For Each msg In {&H201, &H202, &H203, &H202}
+            Dim m = Message.Create(grid.Handle, msg, New IntPtr(1), New IntPtr(y << 16 Or x))
+            GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {m})
         Next
     End Sub
 

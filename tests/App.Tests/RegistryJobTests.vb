@@ -236,7 +236,7 @@ Public Class RegistryJobTests
     ' Mono before its dialog shows: the test goes on from its parameters' dialog): the registry of
     ' claims for the transfer of premises (its form shipped among ReportLib's documents) is written
     ' on the date typed in, with the building, its creditors, claims and payments (each made in the
-    ' claim card's repayment dialog), less its footer; the extract for the creditor chosen lists
+    ' claim's card), less its footer; the extract for the creditor chosen lists
     ' only his line, claim and payment.
     <Fact>
     Public Sub BuildingRegistryIsPrinted()
@@ -287,11 +287,7 @@ Public Class RegistryJobTests
                                             If edit Then
                                                 Assert.Equal({note}, rows())
                                                 Dim cell = grid.GetCellBounds(0, 0)
-                                                ' The window's messages of a double-click on the row: press, release, press again, release.
-                                                For Each msg In {&H201, &H202, &H203, &H202}
-                                                    Dim m = Message.Create(grid.Handle, msg, New IntPtr(1), New IntPtr((cell.Y + 5) << 16 Or (cell.X + 5)))
-                                                    GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grid, {m})
-                                                Next
+                                                CardJobTests.DoubleClick(grid, cell.X + 5, cell.Y + 5)
                                                 Assert.Equal(note, edited)
                                             Else
                                                 GetType(ToolBar).GetMethod("OnButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(card.ctlToolBar, {New ToolBarButtonClickEventArgs(card.btnAdd)})

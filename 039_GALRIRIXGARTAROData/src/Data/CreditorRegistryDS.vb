@@ -1959,6 +1959,7 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub Set_exclude_reasonNull()
                 SetNull("_exclude_reason")
             End Sub
+            ' Last, having no column: ProcedureExport pairs the properties before it with the columns by position.
             ''' <summary>What the repayment paid (sum_paid; 0 when empty).</summary>
             Public ReadOnly Property transaction_sum As Decimal
                 Get

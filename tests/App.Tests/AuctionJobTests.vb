@@ -50,7 +50,7 @@ Public Class AuctionJobTests
     End Function
 
     ' The service menu's export to the auction (FormExportToAuction) writes the debtor's estate
-    ' object, and its import (FormImportFromAuction) reads the file back (an object the auction
+    ' object and, finished, closes itself; its import (FormImportFromAuction) reads the file back (an object the auction
     ' didn't link is reported as not imported).
     <Fact>
     Public Sub AuctionFileIsWrittenAndReadBack()
@@ -77,6 +77,9 @@ Public Class AuctionJobTests
             LookupImportJobTests.WaitUntil(Function() export.LogFileName <> "" AndAlso ReadShared(export.LogFileName).Contains("Экспорт закончен."))
             Dim exportLog = ReadShared(export.LogFileName)
             Assert.True(exportLog.Contains("Экспортирован объект: Станок " & _mark), exportLog)
+            ' Finished, the form closes itself: closing it asks no question of cancelling.
+            LookupImportJobTests.WaitUntil(Function() Not export.Visible)
+            Assert.False(export.Visible)
         End Using
         Assert.True(IO.File.Exists(file))
 

@@ -70,12 +70,9 @@ Public Class EstateAccountingJobTests
     End Sub
 
 
-    ' A company's analysis made in the section's new-analysis dialog (FinanalizDialog) has a row of
-    ' figures a date of its period; with its total assets the section's report (FAGeneratorNG over
-    ' the seed's document FINANALIZ_CODE_2 and its template) shows their table and chart.
-    <Fact>
-    Public Sub CompanyAnalysisIsGeneratedWithItsChart()
-        Using dialog As New MailIn.FinanalizDialog(Guid.Empty, _manProcId, Guid.Empty)
+    ' «Анализ 2021–2023» entered in its dialog (FinanalizDialog): a figures' date each year.
+    Friend Shared Sub EnterAnalysis(ByVal manProcId As Guid)
+        Using dialog As New MailIn.FinanalizDialog(Guid.Empty, manProcId, Guid.Empty)
             dialog.Show()
             LookupImportJobTests.Find(Of TextBox)(dialog, "txtName").Text = "Анализ 2021–2023"
             LookupImportJobTests.Find(Of TextBox)(dialog, "txtRate").Text = "7.5"
@@ -84,6 +81,14 @@ Public Class EstateAccountingJobTests
             LookupImportJobTests.Find(Of NumericUpDown)(dialog, "numStep").Value = 12
             LookupImportJobTests.Find(Of Button)(dialog, "btnOk").PerformClick()
         End Using
+    End Sub
+
+    ' A company's analysis made in the section's new-analysis dialog (FinanalizDialog) has a row of
+    ' figures a date of its period; with its total assets the section's report (FAGeneratorNG over
+    ' the seed's document FINANALIZ_CODE_2 and its template) shows their table and chart.
+    <Fact>
+    Public Sub CompanyAnalysisIsGeneratedWithItsChart()
+        EnterAnalysis(_manProcId)
         Dim analysis = FinanalizBO.GetList(_manProcId).Finanaliz.Single()
         Dim figures = FinanalizDataBO.GetList(analysis.finanaliz_id).FinanalizData
         Assert.Equal({New Date(2021, 1, 1), New Date(2022, 1, 1), New Date(2023, 1, 1)}, figures.Select(Function(f) f.date_pick))

@@ -249,7 +249,7 @@ Public Class RegistryJobTests
         Dim creditors = {"Дольщиков Д. Д.", "Пайщикова П. П."}
         For Each creditor In creditors
             Dim claimId = RegisterClaim(_state.ManProcId, creditor, 100, 0, 2500D, BuildingBO.GetByManProc(_state.ManProcId).Building.Single().building_id)
-            PayInTheCard(claimId, "Платёж " & creditor)
+            PayInTheCard(claimId, _state.ManProcId, "Платёж " & creditor)
         Next
         Dim content = PrintBuildings(_state.ManProcId)
         For Each expected In {"Реестр требований о передаче жилых помещений", "15 марта 2025 г.", "Дом 3", "Платёж Дольщиков Д. Д.", "Платёж Пайщикова П. П.", "Реестродержатель: Петров Иван Ильич"}.Concat(creditors)
@@ -267,12 +267,12 @@ Public Class RegistryJobTests
     ' The claim's card opened as the premises' list opens it; on its «Погашение» tab «Добавить запись о
     ' погашении» pressed, the repayment typed into its dialog and stored with OK: the tab lists it, and
     ' so does a new card on the claim, where a double-click on its row opens it for editing.
-    Private Sub PayInTheCard(ByVal claimId As Guid, ByVal note As String)
+    Friend Shared Sub PayInTheCard(ByVal claimId As Guid, ByVal manProcId As Guid, ByVal note As String)
         GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = Guid.NewGuid()}
         LookupFiltersSetup.Init()
         CardJobTests.AsLoggedIn(Sub()
                                     For Each edit In {False, True}
-                                        Using card As New CreditorClaimForm(claimId, _state.ManProcId, False, False)
+                                        Using card As New CreditorClaimForm(claimId, manProcId, False, False)
                                             card.Show()
                                             card.tabMain.SelectedTab = card.tbpHistory
                                             Dim grid = card.ctlHistoryGrid, edited As String = Nothing

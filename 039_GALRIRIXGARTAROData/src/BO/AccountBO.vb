@@ -74,10 +74,11 @@ Namespace GALRIRIX.GARTARO.Data.BO
             End Try
         End Sub
 
-        ''' <summary>Saves the imported accounts as they are (their transactions come with the import).</summary>
+        ''' <summary>Saves the imported accounts as they are, with the transactions that came with them.</summary>
         Public Shared Sub CreateToImport(ByVal ds As AccountDS, ByVal startBalance As Decimal, Optional ByVal trans As IDbTransaction = Nothing)
             Try
                 DataAccess.Update(ds.Account, trans)
+                DataAccess.Update(ds.AccountTransaction, trans)
             Catch ex As Exception
                 Throw New BOException("Произошла ошибка при создании учётной группы", ex)
             End Try

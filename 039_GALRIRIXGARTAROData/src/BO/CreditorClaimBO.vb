@@ -160,10 +160,22 @@ Namespace GALRIRIX.GARTARO.Data.BO
                             "WHERE cc.manproc_id = @p0" & Current & IncludedAt & " AND cr.queue = @p2", Nothing, manProcId, [date], CShort(queue)))
         End Function
 
-        ''' <summary>Writes the new registry lines of the data set.</summary>
+        ''' <summary>
+        ''' Writes the new registry lines of the data set, its claims, and the history and pledges of
+        ''' those claims. The procedure's import hands every history and pledge row to each of its two
+        ''' sets (the registry's and the current claims'), so the others are left for the set of their claim.
+        ''' </summary>
         Public Shared Sub CreateCreditorRegistry(ByVal ds As CreditorRegistryDS, Optional ByVal trans As IDbTransaction = Nothing)
             Try
                 DataAccess.Update(ds.CreditorRegistry, trans)
+                DataAccess.Update(ds.CreditorClaim, trans)
+                Dim claimIds = ds.CreditorClaim.Select(Function(c) c.claim_id).ToList()
+                For Each row As DataRow In ds.CreditorClaimHistory.Where(Function(h) Not claimIds.Contains(h.claim_id)).Cast(Of DataRow)() _
+                        .Concat(ds.CreditorClaimPawn.Where(Function(p) Not claimIds.Contains(p.claim_id))).ToList()
+                    row.AcceptChanges()
+                Next
+                DataAccess.Update(ds.CreditorClaimHistory, trans)
+                DataAccess.Update(ds.CreditorClaimPawn, trans)
             Catch ex As Exception
                 Throw New BOException("Ошибка при добавлении кредитора в реестр", ex)
             End Try

@@ -283,29 +283,6 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub SetrequisitesNull()
                 SetNull("requisites")
             End Sub
-            ''' <summary>The creditor's name and address as a registry of housing imported them.</summary>
-            Public Property name As String
-                Get
-                    Return GetValue(Of String)("name")
-                End Get
-                Set(ByVal value As String)
-                    SetValue("name", value)
-                End Set
-            End Property
-            Public Function IsnameNull() As Boolean
-                Return IsNull("name")
-            End Function
-            Public Property address As String
-                Get
-                    Return GetValue(Of String)("address")
-                End Get
-                Set(ByVal value As String)
-                    SetValue("address", value)
-                End Set
-            End Property
-            Public Function IsaddressNull() As Boolean
-                Return IsNull("address")
-            End Function
             Public Property is_moved As Boolean
                 Get
                     Return GetValue(Of Boolean)("is_moved")
@@ -390,6 +367,29 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub Setis_archiveNull()
                 SetNull("is_archive")
             End Sub
+            ''' <summary>The creditor's name and address as a registry of housing imported them.</summary>
+            Public Property name As String
+                Get
+                    Return GetValue(Of String)("name")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("name", value)
+                End Set
+            End Property
+            Public Function IsnameNull() As Boolean
+                Return IsNull("name")
+            End Function
+            Public Property address As String
+                Get
+                    Return GetValue(Of String)("address")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("address", value)
+                End Set
+            End Property
+            Public Function IsaddressNull() As Boolean
+                Return IsNull("address")
+            End Function
             Public Property _name As String
                 Get
                     Return GetValue(Of String)("_name")
@@ -1377,13 +1377,6 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub Set_queueNull()
                 SetNull("_queue")
             End Sub
-            ''' <summary>The queue of a current claim (11-15) as a bit (1, 2, 4, 8, 16; 0 for registry claims), as 004's QueueRegistryCur tests it.</summary>
-            Public ReadOnly Property state As Integer
-                Get
-                    If Is_queueNull() OrElse _queue < 11 OrElse _queue > 15 Then Return 0
-                    Return 1 << (_queue - 11)
-                End Get
-            End Property
             Public Property _part As Byte
                 Get
                     Return GetValue(Of Byte)("_part")
@@ -1549,6 +1542,13 @@ Namespace GALRIRIX.GARTARO.Data
             Public Function Is_exclude_reasonNull() As Boolean
                 Return IsNull("_exclude_reason")
             End Function
+            ''' <summary>The queue of a current claim (11-15) as a bit (1, 2, 4, 8, 16; 0 for registry claims), as 004's QueueRegistryCur tests it. Not a column, it comes after them: the procedure's export pairs the properties with the row's values by position.</summary>
+            Public ReadOnly Property state As Integer
+                Get
+                    If Is_queueNull() OrElse _queue < 11 OrElse _queue > 15 Then Return 0
+                    Return 1 << (_queue - 11)
+                End Get
+            End Property
         End Class
 
         Public Class CreditorClaimHistoryDataTable

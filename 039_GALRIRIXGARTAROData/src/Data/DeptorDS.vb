@@ -662,28 +662,6 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub Setpassport_seriesNull()
                 SetNull("passport_series")
             End Sub
-            Public Property passport_code As String
-                Get
-                    Return GetValue(Of String)("passport_code")
-                End Get
-                Set(ByVal value As String)
-                    SetValue("passport_code", value)
-                End Set
-            End Property
-            Public Function Ispassport_codeNull() As Boolean
-                Return IsNull("passport_code")
-            End Function
-            Public Property passport_date As DateTime
-                Get
-                    Return GetValue(Of DateTime)("passport_date")
-                End Get
-                Set(ByVal value As DateTime)
-                    SetValue("passport_date", value)
-                End Set
-            End Property
-            Public Function Ispassport_dateNull() As Boolean
-                Return IsNull("passport_date")
-            End Function
             Public Property passport_number As String
                 Get
                     Return GetValue(Of String)("passport_number")
@@ -712,6 +690,28 @@ Namespace GALRIRIX.GARTARO.Data
             Public Sub Setpassport_givenNull()
                 SetNull("passport_given")
             End Sub
+            Public Property passport_code As String
+                Get
+                    Return GetValue(Of String)("passport_code")
+                End Get
+                Set(ByVal value As String)
+                    SetValue("passport_code", value)
+                End Set
+            End Property
+            Public Function Ispassport_codeNull() As Boolean
+                Return IsNull("passport_code")
+            End Function
+            Public Property passport_date As DateTime
+                Get
+                    Return GetValue(Of DateTime)("passport_date")
+                End Get
+                Set(ByVal value As DateTime)
+                    SetValue("passport_date", value)
+                End Set
+            End Property
+            Public Function Ispassport_dateNull() As Boolean
+                Return IsNull("passport_date")
+            End Function
             Public Property previous_fio_list As String
                 Get
                     Return GetValue(Of String)("previous_fio_list")

@@ -14,9 +14,9 @@ Namespace GALRIRIX.Common.Sys
         ' Started and waiting for its end behind a progress form.
         Sheduled = Started
         Stopped = 3
-        Finished = 4
+        Finished = Stopped
         Finish = Finished
-        Completed = 5
+        Completed = Stopped
         Complete = Completed
         Complite = Completed
         Complited = Completed
@@ -48,7 +48,7 @@ Namespace GALRIRIX.Common.Sys
 
         Private _state As State = State.None
         Private _position As Integer
-        Private _count As Integer = 100
+        Private _count As Integer
         Private _message As String = String.Empty
         Private _procStep As Integer
         Private _canCanceled As Boolean = True

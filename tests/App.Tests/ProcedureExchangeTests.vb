@@ -210,6 +210,15 @@ Public Class ProcedureExchangeTests
             Assert.True(left.Any(), query)
             Assert.Equal(left, Rows(query, target))
         Next
+        ' The received premises claim opens in its card, with its repayment on the «Погашение» tab.
+        Dim premises = CreditorClaimBO.GetAllByManProcId(target).CreditorClaim.Single(Function(c) c._queue = 100 AndAlso c.claim_sum = 2500D)
+        CardJobTests.AsLoggedIn(Sub()
+                                    Using card As New CreditorClaimForm(premises.claim_id, target, False, False)
+                                        card.Show()
+                                        card.tabMain.SelectedTab = card.tbpHistory
+                                        Assert.Equal({"Платёж дольщика"}, Enumerable.Range(0, card.ctlHistoryGrid.VisibleRowCount).Select(Function(row) CStr(card.ctlHistoryGrid(row, 5))))
+                                    End Using
+                                End Sub)
     End Sub
 
     ' A file that is no export: the import form says so, the program goes on, and no procedure is

@@ -18,7 +18,6 @@ Public Class ProcedureExchangeTests
     Private ReadOnly _managerId As Guid = Guid.NewGuid()
     Private ReadOnly _userId As Guid = Guid.NewGuid()
     Private ReadOnly _receiverId As Guid = Guid.NewGuid()
-    Private ReadOnly _view As New RegistryJobTests.MainView()
     Private ReadOnly _messages As New List(Of String)
 
     Public Sub New(ByVal fixture As DatabaseFixture)
@@ -32,13 +31,9 @@ Public Class ProcedureExchangeTests
         RegistryJobTests.Unjoined()
     End Sub
 
-    ' The main menu's command run on the procedure chosen in the main window; each message box it
-    ' shows is noted and closes the windows then open.
-    Private Sub Run(ByVal command As Action(Of MainMenuController), ByVal procedureId As Guid, ByVal deptorId As Guid, ByVal managerId As Guid)
-        Dim state = New GartaroState(_view) With {.ProcedureID = procedureId, .DebtorID = deptorId}
-        GartaroState.Manager_ID = managerId
-        Dim controller = RegistryJobTests.Joined(Of MainMenuController)(_view)
-        ProcedureJobTests.ClosingWindows(Sub() command(controller),
+    ' The work run while each message box it shows is noted and closes the windows then open.
+    Private Sub NotingMessages(ByVal work As System.Action)
+        ProcedureJobTests.ClosingWindows(work,
                                          Sub(f) If f.GetType().Name = "MessageBoxForm" Then _messages.Add(CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))),
                                          Function() Not Application.OpenForms.Cast(Of Form)().Any(Function(f) f.GetType().Name = "MessageBoxForm"))
         LookupImportJobTests.CheckDialogFault()
@@ -55,9 +50,8 @@ Public Class ProcedureExchangeTests
     End Sub
 
     ' «Выбрать всё», «Далее >» and, the job done, the bar full and «Закрыть» pressed; what the form said.
-    Private Shared Function Finish(ByVal form As Form, Optional ByVal chooseFile As String = Nothing) As String
+    Private Shared Function Finish(ByVal form As Form) As String
         ClaimJobTests.Click(LookupImportJobTests.Find(Of LinkLabel)(form, "linkSelectAll"))
-        If chooseFile IsNot Nothing Then InFileDialog("Экспорт данных по процедуре", chooseFile)
         LookupImportJobTests.Find(Of Button)(form, "btnNext").PerformClick()
         Dim close = LookupImportJobTests.Find(Of Button)(form, "btnCancel")
         LookupImportJobTests.WaitUntil(Function() close.Text = "Закрыть" OrElse Not form.Visible, 60000)
@@ -68,11 +62,20 @@ Public Class ProcedureExchangeTests
         Return said
     End Function
 
+    ' «Экспорт процедуры» of the main menu on the procedure chosen in the main window; the file named
+    ' in the dialog that «Далее >» opens.
     Private Function Export(ByVal info As CourtProcedureInfo, ByVal procedureId As Guid) As String
         Dim file = Path.Combine(Path.GetTempPath(), "exchange-" & _mark & "-" & Path.GetRandomFileName() & ".xml")
         Dim said As String = Nothing
-        LookupImportJobTests.WhenShown(Of FormExportProcedure)(Sub(form) said = Finish(form, file))
-        Run(Sub(menu) menu.ExportProcedure(), procedureId, info.Debtor.Id, _managerId)
+        Dim view As New RegistryJobTests.MainView()
+        Dim chosen = New GartaroState(view) With {.ProcedureID = procedureId, .DebtorID = info.Debtor.Id}
+        GartaroState.Manager_ID = _managerId
+        Dim menu = RegistryJobTests.Joined(Of MainMenuController)(view)
+        LookupImportJobTests.WhenShown(Of FormExportProcedure)(Sub(form)
+                                                                  InFileDialog("Экспорт данных по процедуре", file)
+                                                                  said = Finish(form)
+                                                              End Sub)
+        NotingMessages(Sub() menu.ExportProcedure())
         Assert.Equal("Экспорт успешно завершен True", said)
         Assert.True(IO.File.Exists(file))
         Return file
@@ -85,7 +88,7 @@ Public Class ProcedureExchangeTests
         Dim said As String = Nothing
         Using form As New FormImportProcedure("Про", Guid.Empty, _receiverId, GartaroState.DBMasterVersion.Version.ToString(), "Принятов Пётр Ильич")
             InFileDialog("Выберите файл для импорта", file, Sub() LookupImportJobTests.WhenShown(Of FormImportProcedure)(Sub(shown) said = Finish(shown)))
-            Run(Sub(menu) form.ShowDialog(), Guid.Empty, Guid.Empty, _receiverId)
+            NotingMessages(Sub() form.ShowDialog())
             kept = form.ImportProcedure
         End Using
         Return said

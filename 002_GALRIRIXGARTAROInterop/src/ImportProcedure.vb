@@ -56,7 +56,8 @@ Namespace GALRIRIX.GARTARO.Interop
         Private importDataFinAnalizDS As New FinanalizDataDS()
         Private m_importKM As New ItemListDS()
         ''' <summary>
-        ''' Registry rows with queue below 11 go into addRegistry, and the rest into curRegistry.
+        ''' Registry rows with queue below 11 or equal to 100 go into addRegistry, as the export puts
+        ''' them in the main registry, and the rest into curRegistry.
         ''' </summary>
         Private addRegistry As New CreditorRegistryDS()
         Private curRegistry As New CreditorRegistryDS()
@@ -673,10 +674,10 @@ Namespace GALRIRIX.GARTARO.Interop
                     End If
                 End If
 
-                ' Rows are split by queue, not by the element they came from. Example: queue 3
-                ' goes to addRegistry and queue 11 goes to curRegistry. addRegistry is saved only
+                ' Rows are split by queue, not by the element they came from. Example: queues 3
+                ' and 100 go to addRegistry and queue 11 goes to curRegistry. addRegistry is saved only
                 ' when isRegistry is set, and curRegistry only when isCurRegistry is set.
-                If row.queue < 11 Then
+                If row.queue < 11 OrElse row.queue = 100 Then
                     Dim rowRegistry As CreditorRegistryDS.CreditorRegistryRow = addRegistry.CreditorRegistry.NewCreditorRegistryRow()
                     rowRegistry.ItemArray = row.ItemArray
                     addRegistry.CreditorRegistry.AddCreditorRegistryRow(rowRegistry)
@@ -731,7 +732,7 @@ Namespace GALRIRIX.GARTARO.Interop
                     End If
 
                 End If
-                If row._queue < 11 Then
+                If row._queue < 11 OrElse row._queue = 100 Then
                     Dim rowClaim As CreditorRegistryDS.CreditorClaimRow = addRegistry.CreditorClaim.NewCreditorClaimRow()
                     rowClaim.ItemArray = row.ItemArray
                     addRegistry.CreditorClaim.AddCreditorClaimRow(rowClaim)

@@ -49,9 +49,11 @@ Public Class ProcedureExchangeTests
                                                End Sub, title)
     End Sub
 
-    ' «Выбрать всё», «Далее >» and, the job done, the bar full and «Закрыть» pressed; what the form said.
-    Private Shared Function Finish(ByVal form As Form) As String
-        ClaimJobTests.Click(LookupImportJobTests.Find(Of LinkLabel)(form, "linkSelectAll"))
+    ' «Выбрать всё» (or «Снять всё» and the one box named), «Далее >» and, the job done, the bar full
+    ' and «Закрыть» pressed; what the form said.
+    Private Shared Function Finish(ByVal form As Form, Optional ByVal only As String = Nothing) As String
+        ClaimJobTests.Click(LookupImportJobTests.Find(Of LinkLabel)(form, If(only Is Nothing, "linkSelectAll", "linkUnselectAll")))
+        If only IsNot Nothing Then LookupImportJobTests.Find(Of CheckBox)(form, only).Checked = True
         LookupImportJobTests.Find(Of Button)(form, "btnNext").PerformClick()
         Dim close = LookupImportJobTests.Find(Of Button)(form, "btnCancel")
         LookupImportJobTests.WaitUntil(Function() close.Text = "Закрыть" OrElse Not form.Visible, 60000)
@@ -64,7 +66,7 @@ Public Class ProcedureExchangeTests
 
     ' «Экспорт процедуры» of the main menu on the procedure chosen in the main window; the file named
     ' in the dialog that «Далее >» opens.
-    Private Function Export(ByVal info As CourtProcedureInfo, ByVal procedureId As Guid) As String
+    Private Function Export(ByVal info As CourtProcedureInfo, ByVal procedureId As Guid, Optional ByVal only As String = Nothing) As String
         Dim file = Path.Combine(Path.GetTempPath(), "exchange-" & _mark & "-" & Path.GetRandomFileName() & ".xml")
         Dim said As String = Nothing
         Dim view As New RegistryJobTests.MainView()
@@ -73,7 +75,7 @@ Public Class ProcedureExchangeTests
         Dim menu = RegistryJobTests.Joined(Of MainMenuController)(view)
         LookupImportJobTests.WhenShown(Of FormExportProcedure)(Sub(form)
                                                                   InFileDialog("Экспорт данных по процедуре", file)
-                                                                  said = Finish(form)
+                                                                  said = Finish(form, only)
                                                               End Sub)
         NotingMessages(Sub() menu.ExportProcedure())
         Assert.Equal("Экспорт успешно завершен True", said)
@@ -100,25 +102,38 @@ Public Class ProcedureExchangeTests
         Return table.Rows.Cast(Of DataRow)().Select(Function(r) String.Join("|", r.ItemArray)).ToArray()
     End Function
 
+    ' The claims with their registry lines and buildings, and the buildings, of a procedure.
+    Private Const ClaimRows As String = "SELECT cr.queue, cr.part, cr.contact_id, cc.claim_sum, cc.claim_no, cc.include, b.name FROM CreditorClaim cc JOIN CreditorRegistry cr ON cr.registry_id = cc.registry_id " &
+                                        "LEFT JOIN Building b ON b.building_id = cc.building_id WHERE cc.manproc_id = @p0 AND cr.manproc_id = @p0 ORDER BY 1, 2, 4"
+    Private Const BuildingRows As String = "SELECT name FROM Building WHERE manproc_id = @p0"
+    Private Shared ReadOnly Konkurs As New Guid("00000006-0000-0000-0000-000000000000")
+
+    ' A builder's КП, and its building entered in its card.
+    Private Function Builder(ByRef buildingId As Guid) As CourtProcedureInfo
+        Dim info = CardJobTests.RegisterTyped(_managerId, _userId, Konkurs, "ООО Стройка " & _mark, "г. Тверь", "Арбитражный суд Тверской области")
+        Dim deptors = DeptorBO.GetById(info.Debtor.Id, Nothing)
+        deptors.Deptor(0).category = DeptorBO.BuilderCategory
+        deptors.Deptor(0).inn = "6901000001"
+        DeptorBO.Update(deptors)
+        Using card As New ConstructionObjectForm(info.ManProcId, Guid.Empty)
+            card.Show()
+            card.Controls.OfType(Of TextBox)().First().Text = "Дом " & _mark
+            CType(card.AcceptButton, Button).PerformClick()
+        End Using
+        buildingId = BuildingBO.GetByManProc(info.ManProcId).Building.Single().building_id
+        Return info
+    End Function
+
     ' A builder's КП with its building, premises claims (one repaid in its card), money claims of
     ' queues 3.1 (repaid, with a pledge), 3.2 and 10.2, current claims, workers, accounts, an
     ' accounting group with an income and an outcome, an estate item and a financial analysis; and a
     ' citizen's РИ with his passport. The receiver holds each row once, as the source held it.
     <Fact>
     Public Sub ProcedureIsPassedToAnotherManager()
-        Dim konkurs As New Guid("00000006-0000-0000-0000-000000000000"), realization As New Guid("0000000a-0000-0000-0000-000000000000")
-        Dim builder = CardJobTests.RegisterTyped(_managerId, _userId, konkurs, "ООО Стройка " & _mark, "г. Тверь", "Арбитражный суд Тверской области")
-        Dim deptors = DeptorBO.GetById(builder.Debtor.Id, Nothing)
-        deptors.Deptor(0).category = DeptorBO.BuilderCategory
-        deptors.Deptor(0).inn = "6901000001"
-        DeptorBO.Update(deptors)
+        Dim realization As New Guid("0000000a-0000-0000-0000-000000000000")
+        Dim buildingId As Guid
+        Dim builder = Me.Builder(buildingId)
         Dim manProcId = builder.ManProcId
-        Using card As New ConstructionObjectForm(manProcId, Guid.Empty)
-            card.Show()
-            card.Controls.OfType(Of TextBox)().First().Text = "Дом " & _mark
-            CType(card.AcceptButton, Button).PerformClick()
-        End Using
-        Dim buildingId = BuildingBO.GetByManProc(manProcId).Building.Single().building_id
         Dim claims As New List(Of Guid)
         For Each claim In {Tuple.Create(100, 0, 2500D), Tuple.Create(100, 0, 3500D), Tuple.Create(3, 1, 10000D), Tuple.Create(3, 2, 20000D), Tuple.Create(10, 2, 30000D), Tuple.Create(11, 0, 400D), Tuple.Create(12, 0, 500D)}
             claims.Add(RegistryJobTests.RegisterClaim(manProcId, "Кредитор " & claims.Count & " " & _mark, CByte(claim.Item1), CByte(claim.Item2), claim.Item3, If(claim.Item1 = 100, buildingId, Guid.Empty)))
@@ -186,14 +201,14 @@ Public Class ProcedureExchangeTests
 
         For Each sent In {builder, citizen}
             Dim kept As ImportProcedure = Nothing
-            Assert.Equal("Импорт успешно завершен True", Import(Export(sent, If(sent Is builder, konkurs, realization)), kept))
+            Assert.Equal("Импорт успешно завершен True", Import(Export(sent, If(sent Is builder, Konkurs, realization)), kept))
             Assert.NotNull(kept)
         Next
         Assert.Empty(_messages)
 
         Dim received = ManagerProcedureBO.GetByManagerId(_receiverId).ManagerProcedure
         Assert.Equal(2, received.Count)
-        Dim pairs = {builder, citizen}.Select(Function(s) Tuple.Create(s, received.Single(Function(r) r.procedure_id = If(s Is builder, konkurs, realization)))).ToArray()
+        Dim pairs = {builder, citizen}.Select(Function(s) Tuple.Create(s, received.Single(Function(r) r.procedure_id = If(s Is builder, Konkurs, realization)))).ToArray()
         For Each pair In pairs
             Dim debtor = "SELECT name, inn, category, passport_series, passport_number, passport_given, passport_code, passport_date FROM Deptor WHERE deptor_id = @p0"
             Assert.Equal(Rows(debtor, pair.Item1.Debtor.Id), Rows(debtor, pair.Item2.deptor_id))
@@ -201,9 +216,8 @@ Public Class ProcedureExchangeTests
         Dim source = manProcId, target = pairs(0).Item2.manproc_id
         For Each query In {"SELECT c.lastname, w.position FROM Worker w JOIN Contact c ON c.contact_id = w.contact_id WHERE w.deptor_id = (SELECT deptor_id FROM ManagerProcedure WHERE manproc_id = @p0) ORDER BY 1",
                          "SELECT account FROM DeptorAccount WHERE deptor_id = (SELECT deptor_id FROM ManagerProcedure WHERE manproc_id = @p0) ORDER BY 1",
-                         "SELECT name FROM Building WHERE manproc_id = @p0",
-                         "SELECT cr.queue, cr.part, cr.contact_id, cc.claim_sum, cc.claim_no, cc.include, b.name FROM CreditorClaim cc JOIN CreditorRegistry cr ON cr.registry_id = cc.registry_id " &
-                         "LEFT JOIN Building b ON b.building_id = cc.building_id WHERE cc.manproc_id = @p0 AND cr.manproc_id = @p0 ORDER BY 1, 2, 4",
+                         BuildingRows,
+                         ClaimRows,
                          "SELECT h.sum_paid, h.date_paid, h.note, cc.claim_sum FROM CreditorClaimHistory h JOIN CreditorClaim cc ON cc.claim_id = h.claim_id WHERE cc.manproc_id = @p0 ORDER BY 3",
                          "SELECT p.contract, p.pawn_sum, cc.claim_sum FROM CreditorClaimPawn p JOIN CreditorClaim cc ON cc.claim_id = p.claim_id WHERE cc.manproc_id = @p0",
                          "SELECT name, price_balance FROM ItemList WHERE manproc_id = @p0",
@@ -222,6 +236,22 @@ Public Class ProcedureExchangeTests
                                         Assert.Equal({"Платёж дольщика"}, Enumerable.Range(0, card.ctlHistoryGrid.VisibleRowCount).Select(Function(row) CStr(card.ctlHistoryGrid(row, 5))))
                                     End Using
                                 End Sub)
+    End Sub
+
+    ' Exported with «Реестр кредиторов» alone, a builder's premises claim comes with the main
+    ' registry: its building, the claim and its registry line, each once.
+    <Fact>
+    Public Sub PremisesClaimComesWithTheRegistryAlone()
+        Dim buildingId As Guid
+        Dim builder = Me.Builder(buildingId)
+        RegistryJobTests.RegisterClaim(builder.ManProcId, "Дольщик " & _mark, 100, 0, 2500D, buildingId)
+        Dim kept As ImportProcedure = Nothing
+        Assert.Equal("Импорт успешно завершен True", Import(Export(builder, Konkurs, "checkBoxRegistryCreditor"), kept))
+        Assert.Empty(_messages)
+        Dim target = ManagerProcedureBO.GetByManagerId(_receiverId).ManagerProcedure.Single().manproc_id
+        For Each query In {BuildingRows, ClaimRows}
+            Assert.Equal(Rows(query, builder.ManProcId), Rows(query, target))
+        Next
     End Sub
 
     ' A file that is no export: the import form says so, the program goes on, and no procedure is

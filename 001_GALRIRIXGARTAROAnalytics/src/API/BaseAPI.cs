@@ -110,7 +110,7 @@ namespace GALRIRIX.GARTARO.Analytics.API
                 // client. The finally block clears the flag on both success and failure.
                 requestClient.IsWorking = true;
 
-                requestClient.Headers.Add("user-agent", "Mozilla/4.0 (compatible; MSIE 8.0; Windows NT 6.1; Trident/4.0; PAUAnalytics)");
+                requestClient.Headers["user-agent"] = "Mozilla/4.0 (compatible; MSIE 8.0; Windows NT 6.1; Trident/4.0; PAUAnalytics)";
                 string result = requestClient.DownloadString(url);
 
                 return result;

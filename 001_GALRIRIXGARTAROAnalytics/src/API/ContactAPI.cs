@@ -74,13 +74,13 @@ namespace GALRIRIX.GARTARO.Analytics.API
 			while(true) 
 			{	
 				SimpleRequest<QueryContacts> queryContacts = null;
-				// The search text and the options are put into the query string as they are,
-				// without encoding.
-				string url = string.Format("{0}/rest/company?auth_token={1}&query={2}&limit={3}&offset={4}", _URL_API, c_KEY_API, value, 20, startIndex);
+				// The search text and the options are URL-encoded before being put into the
+				// query string.
+				string url = string.Format("{0}/rest/company?auth_token={1}&query={2}&limit={3}&offset={4}", _URL_API, c_KEY_API, EncodeParam(value), 20, startIndex);
 				string optionsStr = "&options[category]={0}&options[region]={1}&options[city]={2}&options[street]={3}&options[ogrn]={4}&options[inn]={5}&options[okpo]={6}&options[bik]={7}&options[kpp]={8}&options[court]={9}";
 				try
 				{
-					string JSONResponse = GetResponse(url + string.Format(optionsStr, options.Category, options.Region, options.City, options.Street, options.OGRN, options.INN, options.OKPO, options.BIK, options.KPP, options.Court));
+					string JSONResponse = GetResponse(url + string.Format(optionsStr, EncodeParam(options.Category), EncodeParam(options.Region), EncodeParam(options.City), EncodeParam(options.Street), EncodeParam(options.OGRN), EncodeParam(options.INN), EncodeParam(options.OKPO), EncodeParam(options.BIK), EncodeParam(options.KPP), EncodeParam(options.Court)));
 					queryContacts = jss.Deserialize<SimpleRequest<QueryContacts>>(JSONResponse);
 				}
 				catch (Exception ex)
@@ -90,6 +90,9 @@ namespace GALRIRIX.GARTARO.Analytics.API
 					// caller.
 					break;
 				}
+				
+				if (queryContacts == null || queryContacts.data == null || queryContacts.data.items == null)
+					break;
 				
 				// Advanced before yielding, so the stop check below compares against the next
 				// offset. For example, with total 45 the offsets 0, 20 and 40 are fetched, then 60
@@ -105,6 +108,11 @@ namespace GALRIRIX.GARTARO.Analytics.API
 				if (startIndex > queryContacts.data.total || queryContacts.data.total == 0) 
 					break;
 			}
+		}
+		
+		private static string EncodeParam(string s)
+		{
+			return s == null ? null : Uri.EscapeDataString(s);
 		}
 		
 		/// <summary>

@@ -115,8 +115,7 @@ namespace GALRIRIX.GARTARO.Analytics.Forms
         /// <param name="url">адрес страницы</param>
         public new void Navigate(string url)
         {
-            // The catch retries with no limit and no delay, so a URL that always throws keeps
-            // recursing until the stack overflows.
+            // The catch retries once after pumping messages; a second failure is only logged.
             try
             {
                 base.Navigate(url);
@@ -127,7 +126,14 @@ namespace GALRIRIX.GARTARO.Analytics.Forms
                 // Pumps pending window messages before the retry, so UI events can run
                 // re-entrantly in the middle of this call.
                 Application.DoEvents();
-                Navigate(url);
+                try
+                {
+                    base.Navigate(url);
+                }
+                catch (Exception retryError)
+                {
+                    log.Error(retryError.ToString());
+                }
             }
         }
 
@@ -255,21 +261,22 @@ namespace GALRIRIX.GARTARO.Analytics.Forms
         /// <returns>обработано ли сообщение</returns>
         public override Boolean PreProcessMessage(ref Message msg)
         {
-            // 0x100 is WM_KEYDOWN and 8 is VK_BACK. Backspace is swallowed outside INPUT elements
-            // so it does not act as history-back; a TEXTAREA is not an INPUT, so Backspace is also
-            // blocked there.
+            // 0x100 is WM_KEYDOWN and 8 is VK_BACK. Backspace is swallowed outside INPUT, TEXTAREA
+            // and editable elements so it does not act as history-back.
             if (msg.Msg == 0x100 && msg.WParam == (IntPtr)8)
             {
                 // When the document or its active element is missing, the key goes on to the
-                // default processing. A null Document here would throw.
-                if (this.Document.ActiveElement != null && this.Document.ActiveElement.TagName != "INPUT")
+                // default processing.
+                if (this.Document != null && this.Document.ActiveElement != null && this.Document.ActiveElement.TagName != "INPUT"
+                    && this.Document.ActiveElement.TagName != "TEXTAREA"
+                    && !String.Equals(this.Document.ActiveElement.GetAttribute("contentEditable"), "true", StringComparison.OrdinalIgnoreCase))
                 {
                     // Returning true marks the message as handled, so the control never sees the
                     // key.
                     return true;
                 }
             }
-            // Every other key, and Backspace inside an INPUT, keeps the default processing.
+            // Every other key, and Backspace inside an editable field, keeps the default processing.
             return base.PreProcessMessage(ref msg);
         }
 
@@ -578,13 +585,16 @@ namespace GALRIRIX.GARTARO.Analytics.Forms
 
         public void SaveCookie()
         {
-            // Fixed 1024-character buffer. If the cookie string is longer, InternetGetCookie
-            // fails, the result is ignored, and the saved cookie is empty.
+            // Starts with a 1024-character buffer. If the cookie string is longer, InternetGetCookie
+            // reports the required size and the call is repeated with a buffer of that size.
             int capacity = 1024;
             StringBuilder cookieData = new StringBuilder(capacity);
-            // The return value is ignored; on failure the builder stays empty and the stored
-            // cookie becomes empty.
-            InternetGetCookie(this.Url.ToString(), null, cookieData, ref capacity);
+            // On any other failure the builder stays empty and the stored cookie becomes empty.
+            if (!InternetGetCookie(this.Url.ToString(), null, cookieData, ref capacity) && capacity > cookieData.Capacity)
+            {
+                cookieData = new StringBuilder(capacity);
+                InternetGetCookie(this.Url.ToString(), null, cookieData, ref capacity);
+            }
             _cookieString = cookieData.ToString();
         }
 

@@ -1021,14 +1021,12 @@ namespace GALRIRIX.GARTARO.Model.Assembly
 
                 if (!ds.Contact[0].IslastnameNull())
                 {
-                    foundation.Append(" ").Append(ds.Contact[0].lastname);
+                    var morpher = new Склонятель();
+                    // The court name is first put into genitive by StringUtils and then declined again
+                    // by Morpher. The Replace corrects the form "Арбитражнога" that this produces.
+                    IСклоняемое declinable = morpher.Проанализировать(StringUtils.GetTextToPadezh(ds.Contact[0].lastname, Padezh.rp));
+                    foundation.Append(declinable.Родительный.Replace("Арбитражнога", "Арбитражного")).Append(" ");
                 }
-
-                var morpher = new Склонятель();
-                // The court name is first put into genitive by StringUtils and then declined again
-                // by Morpher. The Replace corrects the form "Арбитражнога" that this produces.
-                IСклоняемое declinable = morpher.Проанализировать(StringUtils.GetTextToPadezh(ds.Contact[0].lastname, Padezh.rp));
-                foundation.Append(declinable.Родительный.Replace("Арбитражнога", "Арбитражного")).Append(" ");
 
 
                 foundation.Append("от ");

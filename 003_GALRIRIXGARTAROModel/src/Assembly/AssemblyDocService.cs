@@ -1251,7 +1251,7 @@ namespace GALRIRIX.GARTARO.Model.Assembly
                                                            Number = вопрос.номерВсписке,
                                                            IdBulletinUser = Guid.Empty,
                                                            BulletinType = вопрос.типБюллетеня,
-                                                           IsPresentCalcPercent = вопрос.учетГолосовЗалогКредиторов
+                                                           IsPresentCalcPercent = вопрос.типРасчетаГолосов == "От числа присутствующих на собрании"
                                                        };
 
                 // With isOnlyInAgenda set, excluded questions are dropped. Otherwise every

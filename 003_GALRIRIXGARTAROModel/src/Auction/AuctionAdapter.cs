@@ -4,6 +4,7 @@ using System.Data.OleDb;
 using System.Net;
 using System.IO;
 using System.Text;
+using System.Globalization;
 using log4net;
 using System.Web.Script.Serialization;
 using GALRIRIX.GARTARO.Common;
@@ -58,12 +59,13 @@ namespace GALRIRIX.GARTARO.Model.Auction
         {
             _managerProcedureId = managerProcedureId;
             _managerProcedureRowSet = ManagerProcedureBO.GetByManProcId(managerProcedureId, null);
-            // Json yields an empty string when the column is null. The cast to IEnumerable below
-            // needs a JSON array.
-            Json = _managerProcedureRow.json_biddings;
+            // A null column leaves Json empty, which deserializes to null, and the lot search
+            // below is then skipped.
+            if (!_managerProcedureRow.Isjson_biddingsNull())
+                Json = _managerProcedureRow.json_biddings;
             var listLots =  _serializer.DeserializeObject(Json);
             // When several lots share the name, the last match wins and becomes CurrentJson.
-            if (nameAuction != "")
+            if (nameAuction != "" && listLots != null)
             {
                 foreach (var obj in (IEnumerable<object>)listLots)
                 {
@@ -96,7 +98,8 @@ namespace GALRIRIX.GARTARO.Model.Auction
         public AuctionAdapter()
         {
             _managerProcedureRowSet = new ManagerProcedureDS();
-            LoadFromJSON(_managerProcedureRowSet.ManagerProcedure[0].json_biddings);
+            if (_managerProcedureRowSet.ManagerProcedure.Count > 0)
+                LoadFromJSON(_managerProcedureRowSet.ManagerProcedure[0].json_biddings);
         }
 
         /// <summary>
@@ -271,16 +274,16 @@ namespace GALRIRIX.GARTARO.Model.Auction
                 {
                     if (!string.IsNullOrEmpty((string)personalItem["total_cost_appraiser"]))
                     {
-                        // The dot is replaced by a comma before converting, so "1500.50" parses as
-                        // 1500.5 only under a culture that uses a comma decimal separator.
-                        priceEstimation = Convert.ToDouble(personalItem["total_cost_appraiser"].ToString().Replace(".", ","));
+                        // A comma is replaced by a dot and the value is parsed with the invariant
+                        // culture, so "1500.50" and "1500,50" both parse as 1500.5.
+                        priceEstimation = Convert.ToDouble(personalItem["total_cost_appraiser"].ToString().Replace(",", "."), CultureInfo.InvariantCulture);
                     };
                 }
                 else
                 {
                     if (!string.IsNullOrEmpty((string)personalItem["cost_appraiser"]))
                     {
-                        priceEstimation = Convert.ToDouble(personalItem["cost_appraiser"].ToString().Replace(".", ","));
+                        priceEstimation = Convert.ToDouble(personalItem["cost_appraiser"].ToString().Replace(",", "."), CultureInfo.InvariantCulture);
                     };
                 }
                 

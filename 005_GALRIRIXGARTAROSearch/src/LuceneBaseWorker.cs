@@ -358,7 +358,7 @@ namespace GALRIRIX.GARTARO.Search
         private string getManagerProcedureName(Guid id)
         {
             var manproc = getManagerProcedureById(id);
-            return string.Format("{0}: {1}", manproc.p_shortname, manproc.d_name);
+            return manproc == null ? string.Empty : string.Format("{0}: {1}", manproc.p_shortname, manproc.d_name);
         }
 
         /// <summary>
@@ -587,6 +587,7 @@ namespace GALRIRIX.GARTARO.Search
                 return true;
             // The create flag is true only when the index directory does not exist yet. Otherwise
             // the writer appends to the existing index.
+            directory.Refresh();
             _writer = new IndexWriter(_fsDir, LuceneBaseWorker.Analyzer, !directory.Exists, IndexWriter.MaxFieldLength.LIMITED);
             return false;
         }
@@ -737,7 +738,7 @@ namespace GALRIRIX.GARTARO.Search
                 return true;
             // Actions that lack a manager, procedure or deptor are not indexed, because their key
             // needs all three ids.
-            if (a.Ismanager_idNull() || a.Isprocedure_idNull() || a.Isdeptor_idNull())
+            if (a == null || a.Ismanager_idNull() || a.Isprocedure_idNull() || a.Isdeptor_idNull())
                 return false;
 
             string a_document_body = a.Isa_document_bodyNull() ? string.Empty : a.a_document_body;
@@ -758,6 +759,8 @@ namespace GALRIRIX.GARTARO.Search
         protected bool AddDocumentForObject(GARTARO.Data.ActionStatusDS.ActionStatusRow a)
         {
             var manproc = getManagerProcedureById(a.manproc_id);
+            if (manproc == null)
+                return false;
             var managerProcedureActionId = ViewMngProcAction.FirstOrDefault(v => v.action_id == a.action_id && v.manager_id == manproc.manager_id && v.procedure_id == manproc.procedure_id && v.deptor_id == manproc.deptor_id);
             return AddDocumentForObject(managerProcedureActionId);
         }
@@ -765,6 +768,8 @@ namespace GALRIRIX.GARTARO.Search
         protected bool AddDocumentForObject(GARTARO.Data.ActionDS.ActionRow a)
         {
             var manproc = getManagerProcedureById(a.manproc_id);
+            if (manproc == null)
+                return false;
             var managerProcedureActionId = ViewMngProcAction.FirstOrDefault(v => v.action_id == a.action_id && v.manager_id == manproc.manager_id && v.procedure_id == manproc.procedure_id && v.deptor_id == manproc.deptor_id);
             return AddDocumentForObject(managerProcedureActionId);
         }
@@ -779,8 +784,8 @@ namespace GALRIRIX.GARTARO.Search
                 return true;
 
             string assembly_date = p.Isassembly_dateNull() ? string.Empty : p.assembly_date.ToShortDateString();
-            // The check is on assigned_manager_date, but the value taken is procedure_start.
-            string assigned_manager_date = p.Isassigned_manager_dateNull() ? string.Empty : p.procedure_start.ToShortDateString();
+            // The assigned manager date is indexed when it is present.
+            string assigned_manager_date = p.Isassigned_manager_dateNull() ? string.Empty : p.assigned_manager_date.ToShortDateString();
             string verdict_id = p.Isverdict_idNull() ? string.Empty : p.verdict_id;
             string verdict_def_id = p.Isverdict_def_idNull() ? string.Empty : p.verdict_def_id;
             string procedure_start = p.Isprocedure_startNull() ? string.Empty : p.procedure_start.ToShortDateString();

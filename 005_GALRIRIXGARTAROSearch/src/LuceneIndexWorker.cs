@@ -11,6 +11,8 @@ namespace GALRIRIX.GARTARO.Search {
     /// seen in this pass.
     /// </summary>
     public class LuceneIndexWorker : LuceneBaseWorker {
+        private bool passStoppedEarly;
+
         public LuceneIndexWorker(string dirIndex, Guid currentUser) : base(dirIndex) {
             CurrentUser = currentUser;
         }
@@ -49,9 +51,11 @@ namespace GALRIRIX.GARTARO.Search {
 
             RunFunctionsWithCatch(functions);
 
-            // Runs even when the pass stopped early, so entries for kinds that were never reached
-            // are still in deleteDocs and get deleted too.
-            RemovingNotExistDocs();
+            // Skipped when the pass stopped early, so entries for kinds that were never reached
+            // stay in the index.
+            if (!passStoppedEarly) {
+                RemovingNotExistDocs();
+            }
 
             var timeEnd = DateTime.Now - timeStart;
             _log.Debug(string.Format("create index for objects: {0}", timeEnd));
@@ -79,11 +83,13 @@ namespace GALRIRIX.GARTARO.Search {
         /// </summary>
         private void RunFunctionsWithCatch(IEnumerable<KeyValuePair<string, Func<bool>>> functions) {
 
+            passStoppedEarly = false;
             if (functions == null) {
                 return;
             }
             foreach (var functionItem in functions) {
                 if (RunWithCatch(functionItem.Value, functionItem.Key)) {
+                    passStoppedEarly = true;
                     return;
                 }
             }

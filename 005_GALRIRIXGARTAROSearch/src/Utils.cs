@@ -22,6 +22,9 @@ namespace GALRIRIX.GARTARO.Search
 		private static extern IntPtr ExtractAssociatedIcon(
 		  IntPtr hInst, StringBuilder lpIconPath, out ushort lpiIcon);
 
+		[DllImport("user32.dll", SetLastError = true)]
+		private static extern bool DestroyIcon(IntPtr hIcon);
+
 		public static string FormatEnum(Enum val)
 		{
 			// A value that is not a single named member (e.g. a combined flag) gives no field, and
@@ -42,7 +45,7 @@ namespace GALRIRIX.GARTARO.Search
                 StringBuilder strB = new StringBuilder(fileName);
                 IntPtr handle = ExtractAssociatedIcon(IntPtr.Zero, strB, out uiIcon);
                 // The handle from ExtractAssociatedIcon is wrapped without copying; disposing the
-                // wrapper is what releases it.
+                // wrapper does not release it, so it is destroyed explicitly.
                 Icon myIcon = Icon.FromHandle(handle);
 
                 try
@@ -57,6 +60,7 @@ namespace GALRIRIX.GARTARO.Search
                 {
                     if (myIcon != null)
                         myIcon.Dispose();
+                    DestroyIcon(handle);
                 }
             }
 

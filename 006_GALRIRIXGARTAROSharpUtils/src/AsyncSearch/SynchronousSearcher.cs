@@ -53,12 +53,16 @@ namespace GALRIRIX.GARTARO.SharpUtils.AsyncSearch
                 }
                 else
                 {
+                    bool found = false;
                     foreach (var column in m_Columns)
                     {
+                        int before = portion.Count;
                         foreach (var obj in Search(row, column, txt, portion))
                         {
+                            found = true;
                             yield return obj;
                         }
+                        if (found || portion.Count != before) break;
                     }
                 }
             }

@@ -86,8 +86,8 @@ namespace GALRIRIX.GARTARO.SharpUtils
                 // response is read like a normal one so the page still gets the status and body.
                 error_response = ex.Response as HttpWebResponse;
                 if (null == error_response) {
-                    // With no response (DNS failure, timeout) the exception escapes the worker
-                    // loop and ends it.
+                    // With no response (DNS failure, timeout) the exception goes back to the
+                    // worker loop, which reports status 500.
                     throw;
                 }
             }
@@ -144,15 +144,21 @@ namespace GALRIRIX.GARTARO.SharpUtils
                 string result = string.Empty;
                 // Any type other than "GET" is sent as POST; a POST without string data is not
                 // sent and reports status 500 with an empty result.
-                if ("GET" == type) {
-                    result = this.ajax(url, out status);
-                }
-                else {
-                    Object data = AuctionAjaxHelper.getMember(options, "data");
-                    string data_str = data as string;
-                    if (null != data_str) {
-                        result = this.ajax(url, data_str, out status);
+                try {
+                    if ("GET" == type) {
+                        result = this.ajax(url, out status);
                     }
+                    else {
+                        Object data = AuctionAjaxHelper.getMember(options, "data");
+                        string data_str = data as string;
+                        if (null != data_str) {
+                            result = this.ajax(url, data_str, out status);
+                        }
+                    }
+                }
+                catch (WebException) {
+                    status = HttpStatusCode.InternalServerError;
+                    result = string.Empty;
                 }
 
                 // Script must be called on the browser's UI thread, so the callback is marshalled

@@ -768,10 +768,10 @@ namespace GALRIRIX.GARTARO.WebForms.Forms.Menu.BankruptcyPetitionPhysical
 				ItemListDS.ItemListRow item = ItemListBO.NewItemListRow(itemDS);
 
 				StringBuilder fundLog = new StringBuilder();
+				fundError = false;
 				ImportCashFund(item, data, ref lastNumber, ref fundError);
-				// fundError is shared across all fund rows and is then handed to every valuables
-				// section, so one bad fund marks every later cash and valuables record as
-				// erroneous.
+				// fundError is reset for each fund row, so only the fund with bad data is marked
+				// as erroneous.
 				AddCashRow(
 					itemDS, fundLog, data, item, cashItems.Fund.Cast<CashBase>().ToList(), i, fundError);
 				if(fundLog.Length != 0)
@@ -858,6 +858,7 @@ namespace GALRIRIX.GARTARO.WebForms.Forms.Menu.BankruptcyPetitionPhysical
 
 				Guid groupId = GetGroupByName(groupDS, groupOtherCashName, AssetsType.CommonOwnershipAssets, SystemItemGroups.CommonOwnershipAssetsOwning);
 
+				error = false;
 				ImportCashRow(item, data, groupId, ref lastNumber, ref error);
 
 				AddCashRow(itemDS, log, data, item, cashItems, i, error);

@@ -39,8 +39,8 @@ namespace GALRIRIX.GARTARO.WebForms.Helpers {
 			}
 		}
 		public static bool IsValidKpp(this string kppString) {
-			// No anchors, so any longer string that contains a match also passes.
-			return new Regex(@"\d{4}[\dA-Z][\dA-Z]\d{3}").IsMatch(kppString);
+			// Anchored, so the whole string must match.
+			return new Regex(@"\A\d{4}[\dA-Z][\dA-Z]\d{3}\z").IsMatch(kppString);
 		}
 		/// <summary>
 		/// Main registration number (OGRN), with 13 digits, or 15 for the individual-entrepreneur

@@ -159,12 +159,23 @@ namespace GALRIRIX.GARTARO.WebForms.Model
         }
 
          /// <summary>
-         /// Uses the reference hash while Equals compares values, so two equal addresses can end up
-         /// in different hash buckets.
+         /// Combines the hashes of all eight parts, so equal addresses share a hash bucket.
          /// </summary>
          public override int GetHashCode()
     {
-      return base.GetHashCode();
+      unchecked
+      {
+        int hash = 17;
+        hash = hash * 31 + (PostIndex != null ? PostIndex.GetHashCode() : 0);
+        hash = hash * 31 + (Subject != null ? Subject.GetHashCode() : 0);
+        hash = hash * 31 + (Area != null ? Area.GetHashCode() : 0);
+        hash = hash * 31 + (City != null ? City.GetHashCode() : 0);
+        hash = hash * 31 + (Street != null ? Street.GetHashCode() : 0);
+        hash = hash * 31 + (House != null ? House.GetHashCode() : 0);
+        hash = hash * 31 + (Building != null ? Building.GetHashCode() : 0);
+        hash = hash * 31 + (Office != null ? Office.GetHashCode() : 0);
+        return hash;
+      }
     }
     }
 }

@@ -202,10 +202,10 @@ namespace GALRIRIX.GARTARO.WebForms.PdfParser {
 				, @"общест[а-яА-Я]+\sс\sограни[а-яА-Я]+\sответс[а-яА-Я]+"
 				, @"управл[а-яА-Я]+\sкомпа[а-яА-Я]+"
 				, @"закры[а-яА-Я]+\sакцион[а-яА-Я]+\sобщест[а-яА-Я]+"
-				, "ООО"
-				, "УК"
-				, "ЗАО"
-				, "ОАО"
+				, @"\bООО\b"
+				, @"\bУК\b"
+				, @"\bЗАО\b"
+				, @"\bОАО\b"
 				, @"индивид[а-яА-Я]+\sпредпр[а-яА-Я]+"
 				,"ИП\\s"
 			};
@@ -655,9 +655,9 @@ namespace GALRIRIX.GARTARO.WebForms.PdfParser {
 			// becomes "13:00" and "13 часов 30 минут" becomes "13:30:00".
 			sourceString = hours.Aggregate(sourceString , (current , pattern) => Regex.Replace(current , pattern , ":"));				// часы заменяем на двоеточие
 			sourceString += "00";																					// так для удобства
-			String[] years = new String[] { @"года" , @"г\.{0,}"};
-			// Both "года" and "г" become "г."; the "г" pattern needs no dot, so every letter г in
-			// the text is replaced too.
+			String[] years = new String[] { @"года" , @"\bг\b\.{0,}"};
+			// Both "года" and "г" become "г."; the "г" pattern needs no dot, but the letter г
+			// counts only as a separate word.
 			sourceString = years.Aggregate(sourceString , (current , yearPattern) => Regex.Replace(current , yearPattern , "г."));	// то же и с годами
 			sourceString = RemoveSpecificChar(sourceString , '"');
 			sourceString = RemoveSpecificChar(sourceString , '«');

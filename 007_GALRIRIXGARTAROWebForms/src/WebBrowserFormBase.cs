@@ -170,7 +170,7 @@ namespace GALRIRIX.GARTARO.WebForms
             }
             catch (WebException ex)
             {
-                var response = (HttpWebResponse) ex.Response;
+                using (var response = (HttpWebResponse) ex.Response)
                 if (response != null && response.StatusCode != HttpStatusCode.OK)
                 {
                     status = response.StatusCode;

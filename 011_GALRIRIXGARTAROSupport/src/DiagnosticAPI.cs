@@ -69,12 +69,12 @@ namespace GALRIRIX.GARTARO.Support
                 //
                 // Write the files
                 //
-                requestStream.Write(Separator, 0, Separator.Length);
                 // Reused for every file, so each attachment is copied in 16 KB chunks rather than
                 // read whole.
                 Byte[] buffer = new Byte[16384];
                 foreach (FileObject file in Files)
                 {
+                    requestStream.Write(Separator, 0, Separator.Length);
                     String header = String.Format("Content-Disposition: form-data; name=\"{0}\"; filename=\"{1}\"\r\nContent-Type: {2}\r\n\r\n",
                                                     file.Name,
                                                     Path.GetFileName(file.Path),
@@ -92,8 +92,10 @@ namespace GALRIRIX.GARTARO.Support
                             requestStream.Write(buffer, 0, bytesRead);
                         }
                     }
-                    requestStream.Write(Separator, 0, Separator.Length);
                 }
+                requestStream.Write(Separator, 0, Separator.Length - 2);
+                Byte[] closing = Encoding.ASCII.GetBytes("--\r\n");
+                requestStream.Write(closing, 0, closing.Length);
             }
         }
 

@@ -176,10 +176,9 @@ namespace GALRIRIX.GARTARO.DBUpdate.AccountUpdate
             try
             {
                 AddPropertiesForUpdateAccount(connection, transUpdate, accountDS);
-                // The row at index 0 is the first account of the case, which is not necessarily
-                // the one just added.
-                AccountDS accountDSWithNewAcc = GetAccountByAccID(accountDS.Account[0].account_id);
-                AddAccountTransaction(connection, transUpdate, accountDS);
+                // The last row is the account just added.
+                AccountDS accountDSWithNewAcc = GetAccountByAccID(accountDS.Account[accountDS.Account.Count - 1].account_id);
+                AddAccountTransaction(connection, transUpdate, accountDSWithNewAcc);
             }
             catch (Exception ex)
             {
@@ -300,7 +299,7 @@ namespace GALRIRIX.GARTARO.DBUpdate.AccountUpdate
             queryText.Append("payment_date, payment_basing, author, ");
             queryText.Append("cur_claim_id, is_outcome_on_procedure, outcome_is_confirmed) ");
             queryText.Append("VALUES (@transaction_id, @account_id, @transaction_type, ");
-            queryText.Append("@date_created, @amount, @category, ");
+            queryText.Append("@transaction_date, @date_created, @amount, @category, ");
             queryText.Append("@subcategory, @notes, @deptor_account_id, ");
             queryText.Append("@merge_id, @docnum, @docdate, ");
             queryText.Append("@doctype, @payer, @payment_date, ");

@@ -151,10 +151,8 @@ namespace GALRIRIX.GARTARO.DBUpdate.ContactUpdate
                     if (_connection is OleDbConnection)
                         command.CommandText = this.CreateSQLToAlterIdFieldToNotNUllForAccess();
                     else
-                    {
                         command.CommandText = this.CreateSQLToAlterIdFieldToNotNUllForPostgres();
-                        command.ExecuteNonQuery();
-                    }
+                    command.ExecuteNonQuery();
                 }
 
                 using (var command = _connection.CreateCommand())

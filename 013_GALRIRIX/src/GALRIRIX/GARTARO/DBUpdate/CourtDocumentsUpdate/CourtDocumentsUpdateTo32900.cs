@@ -110,8 +110,8 @@ namespace GALRIRIX.GARTARO.DBUpdate.CourtDocumentsUpdate
         {
             CourtDocumentRecord courtDoc = new CourtDocumentRecord();
 
-            // Fields are matched by column name, not by position. A null file_path would make
-            // GetString throw, and that failure aborts the step.
+            // Fields are matched by column name, not by position. A null file_path is read as a
+            // null FilePath.
             for (int fieldIndex = 0; fieldIndex < reader.FieldCount; fieldIndex++)
             {
                 switch (reader.GetName(fieldIndex))
@@ -123,7 +123,7 @@ namespace GALRIRIX.GARTARO.DBUpdate.CourtDocumentsUpdate
                         courtDoc.ManprocId = reader.GetGuid(fieldIndex);
                         break;
                     case "file_path":
-                        courtDoc.FilePath = reader.GetString(fieldIndex);
+                        courtDoc.FilePath = reader.IsDBNull(fieldIndex) ? null : reader.GetString(fieldIndex);
                         break;
                 }
             }

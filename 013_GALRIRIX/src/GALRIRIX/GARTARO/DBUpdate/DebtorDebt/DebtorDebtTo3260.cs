@@ -71,8 +71,8 @@ namespace GALRIRIX.GARTARO.DBUpdate.DebtorDebt
                     // Rows with nothing debited keep their deduct_json unchanged.
                     if (item.SumDebited > 0)
                     {
-                        // DeductJson is never read from the database, so FromJson always starts
-                        // from an empty list here.
+                        // DeductJson is read from the database, so FromJson starts from the stored
+                        // list, or from an empty list when nothing is stored.
                         item.DeductJson = DeductionSet.FromRecord(item).ToJson();
                         UpdateDeptorDebt(item);
                     }
@@ -119,7 +119,8 @@ namespace GALRIRIX.GARTARO.DBUpdate.DebtorDebt
                             DebtorRecord debtor = new DebtorRecord
                             {
                                 Id = ((Guid)reader["ID"]),
-                                SumDebited = reader["sum_debited"] is DBNull ? 0 : ((double)reader["sum_debited"])
+                                SumDebited = reader["sum_debited"] is DBNull ? 0 : ((double)reader["sum_debited"]),
+                                DeductJson = reader["deduct_json"] is DBNull ? null : ((string)reader["deduct_json"])
                             };
 
                             list.Add(debtor);

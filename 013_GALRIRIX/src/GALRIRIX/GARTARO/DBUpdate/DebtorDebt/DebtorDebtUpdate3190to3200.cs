@@ -206,9 +206,11 @@ namespace GALRIRIX.GARTARO.DBUpdate.DebtorDebt
 
             builder.Append("Документы ");
             builder.AppendFormat("{0} ", managerRow.lastname);
-            // An empty firstname throws IndexOutOfRangeException here; a null middlename is
-            // skipped by the check below.
-            builder.Append(managerRow.firstname[0]);
+            // A null or empty firstname or middlename is skipped by the checks below.
+            if (!managerRow.IsfirstnameNull() && !String.IsNullOrEmpty(managerRow.firstname))
+            {
+                builder.Append(managerRow.firstname[0]);
+            }
             if (!managerRow.IsmiddlenameNull() && !String.IsNullOrEmpty(managerRow.middlename))
             {
                 builder.Append(managerRow.middlename[0]);

@@ -40,9 +40,11 @@ namespace GALRIRIX.GARTARO.DBUpdate.DebtorDebtUpdate
               // debt_sale - Продажа задолженности
               if (!debt.Isdebt_saleNull())
               {
-                // Deserialize returns null for the JSON literal null, and the next line then
-                // throws. Any failure here aborts the whole batch through the outer catch.
+                // Deserialize returns null for the JSON literal null, and such a value is
+                // left as it is. Any failure here aborts the whole batch through the outer catch.
                 DebtSaleData ddpid = jsSerializer.Deserialize<DebtSaleData>(debt.debt_sale);
+                if (ddpid != null)
+                {
                 debt.item_sold = ddpid.IsSold;
                 if (ddpid.IsSold && ddpid.SoldSum != "")
                   debt.price_sold = Convert.ToDouble(ddpid.SoldSum);
@@ -50,6 +52,7 @@ namespace GALRIRIX.GARTARO.DBUpdate.DebtorDebtUpdate
                 // здесь тоже предусмотренно, на случай если сумма продажи ""
                 if (ddpid.SoldSum == "" || ddpid.SoldSum == "0")
                   debt.price_sold = 0;
+                }
               }
               // NULL amounts become 0, so later arithmetic on ExactSumm, sum_repaid_debtor and
               // sum_debited does not meet DBNull.
@@ -86,6 +89,7 @@ namespace GALRIRIX.GARTARO.DBUpdate.DebtorDebtUpdate
                   DeptorsDebtDS dDebt = new DeptorsDebtDS();
                   IDbDataAdapter adapter = connection.GetAdapter();
                   adapter.SelectCommand = oleDbCommand;
+                  adapter.TableMappings.Add("Table", "DeptorsDebt");
 
                   adapter.Fill(dDebt);
                   return dDebt;

@@ -434,6 +434,7 @@ VALUES (
                 dependentData.Passport.Number = dJson.Passport.Number;
                 dependentData.Passport.GivenBy = dJson.Passport.GivenBy;
                 dependentData.Passport.GivenCode = dJson.Passport.GivenCode;
+                dependentData.Passport.GivenDate = dJson.Passport.GivenDate;
                 dependentData.Passport.BirthDate = Date(dJson.BirthDate);
                 // The birth date is taken from the dependent itself first. The passport's birth
                 // date is used only when that is missing or cannot be parsed. Both are set only

@@ -170,7 +170,7 @@ namespace GALRIRIX.GARTARO.DBUpdate.DebtorUpdate
                 // Round-trips the dependents through JSON to get typed objects; properties that
                 // Dependent lacks are dropped when the data is written back.
                 var dependents = JsonConvert.DeserializeObject<IEnumerable<Dependent>>(dependentsJson);
-                if (dependents.Any())
+                if (dependents != null && dependents.Any())
                 {
                     foreach (var dependent in dependents)
                     {

@@ -235,10 +235,10 @@ namespace GALRIRIX.GARTARO.DBUpdate.DebtorUpdate
             AddParameterWithValue(cmd, "@last_name", DbType.String, AddDBNullIfNothing(debtorName.Lastname));
             AddParameterWithValue(cmd, "@first_name", DbType.String, AddDBNullIfNothing(debtorName.Firstname));
             AddParameterWithValue(cmd, "@middle_name", DbType.String, AddDBNullIfNothing(debtorName.Middlename));
-            // Name and fullname are passed as is without the empty-to-NULL conversion, unlike the
-            // three name parts above.
-            AddParameterWithValue(cmd, "@name", DbType.String, debtorName.Name);
-            AddParameterWithValue(cmd, "@fullname", DbType.String, debtorName.Fullname);
+            // Name and fullname keep empty strings without the empty-to-NULL conversion, unlike the
+            // three name parts above; only null is stored as NULL.
+            AddParameterWithValue(cmd, "@name", DbType.String, (object)debtorName.Name ?? DBNull.Value);
+            AddParameterWithValue(cmd, "@fullname", DbType.String, (object)debtorName.Fullname ?? DBNull.Value);
             AddParameterWithValue(cmd, "@deptor_id", DbType.Guid, debtorName.DebtorId);
             try
             {

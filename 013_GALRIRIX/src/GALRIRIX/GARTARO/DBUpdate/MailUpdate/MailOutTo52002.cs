@@ -6,6 +6,7 @@ namespace GALRIRIX.GARTARO.DBUpdate.MailUpdate;
 using System;
 using System.Collections.Generic;
 using System.Data;
+using System.Text.RegularExpressions;
 using log4net;
 using Npgsql;
 using GALRIRIX.GARTARO.Common;
@@ -113,9 +114,9 @@ public class MailOutTo52002
 
     private string GetJson(string oldJson)
     {
-        // Replaces every occurrence, e.g. "X.CertificateModel" becomes
+        // Replaces every occurrence of the exact type name after a dot, e.g. "X.CertificateModel" becomes
         // "X.MarriageCertificateModel".
-        string json = oldJson.Replace("CertificateModel", "MarriageCertificateModel");
+        string json = Regex.Replace(oldJson, @"\.CertificateModel\b", ".MarriageCertificateModel");
         return json;
     }
 

@@ -290,11 +290,11 @@ namespace GALRIRIX.GARTARO.DBUpdate.MailUpdate
 			{
 				case DBCommon.RequestTypeEnum.ZaprosOIsklPravah:
 					reportString =
-						$"Направлен запрос об имеющихся у должника исключительных правах на результаты интеллектуальной деятельности в {StringUtils.GetTextToPadezh(mailRow.sender, Padezh.Predlojney)}";
+						$"Направлен запрос об имеющихся у должника исключительных правах на результаты интеллектуальной деятельности в {(mailRow.IssenderNull() ? string.Empty : StringUtils.GetTextToPadezh(mailRow.sender, Padezh.Predlojney))}";
 					break;
 				case DBCommon.RequestTypeEnum.Bankovskaya:
 					reportString =
-						$"Направлен запрос в {StringUtils.GetTextToPadezh(mailRow.sender, Padezh.Predlojney)} о наличии денежных средств на счете";
+						$"Направлен запрос в {(mailRow.IssenderNull() ? string.Empty : StringUtils.GetTextToPadezh(mailRow.sender, Padezh.Predlojney))} о наличии денежных средств на счете";
 					break;
 				case DBCommon.RequestTypeEnum.ZaprosRukovoditel:
 					if (procedure_id == DBCommon.GetGuid(DBCommon.ManagerProcedureType.AVActivityMonitoring) || parent_id == DBCommon.GetGuid(DBCommon.ManagerProcedureType.AVActivityMonitoring))
@@ -310,7 +310,7 @@ namespace GALRIRIX.GARTARO.DBUpdate.MailUpdate
 					else
 					{
 						reportString =
-							$"Направлен запрос об имеющемся имуществе должника руководителю должника {StringUtils.GetTextToPadezh(mailRow.sender, Padezh.Imeniltelniy)}";
+							$"Направлен запрос об имеющемся имуществе должника руководителю должника {(mailRow.IssenderNull() ? string.Empty : StringUtils.GetTextToPadezh(mailRow.sender, Padezh.Imeniltelniy))}";
 					}
 					break;
 				case DBCommon.RequestTypeEnum.ZaprosFinAssistant:
@@ -339,9 +339,9 @@ namespace GALRIRIX.GARTARO.DBUpdate.MailUpdate
 
 					reportString += $" {mailRow.document_name}";
 
-					// Trim throws if sender is null, so this branch assumes the column holds a
-					// value for untyped requests.
-					if (!string.IsNullOrEmpty(mailRow.sender.Trim()))
+					// A null sender is checked before Trim, so untyped requests without a sender
+					// simply omit the place.
+					if (!mailRow.IssenderNull() && !string.IsNullOrEmpty(mailRow.sender.Trim()))
 					{
 						reportString += $" в {StringUtils.GetTextToPadezh(mailRow.sender, Padezh.Predlojney)}";
 					}
@@ -349,7 +349,7 @@ namespace GALRIRIX.GARTARO.DBUpdate.MailUpdate
 				default:
 					reportString = "Направлен запрос об имеющемся имуществе должника";
 
-					if (!string.IsNullOrEmpty(mailRow.sender.Trim()))
+					if (!mailRow.IssenderNull() && !string.IsNullOrEmpty(mailRow.sender.Trim()))
 					{
 						reportString += $" в {StringUtils.GetTextToPadezh(mailRow.sender, Padezh.Predlojney)}";
 					}

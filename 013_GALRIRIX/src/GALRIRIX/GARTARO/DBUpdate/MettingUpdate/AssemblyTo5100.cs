@@ -173,7 +173,7 @@ namespace GALRIRIX.GARTARO.DBUpdate.MettingUpdate
             sb.Append("FROM (Assembly TAS ");
             sb.Append("INNER JOIN ManagerProcedure MP ON MP.manproc_id = TAS.manproc_id) ");
             sb.Append("INNER JOIN ProcedureList P ON P.procedure_id = MP.procedure_id ");
-            sb.Append("WHERE TAS.type = @type AND P.procedure_id IN (@procedure_id_rd, @procedure_id_ri, @procedure_id_ud)");
+            sb.Append("WHERE TAS.type = @type AND " + (this.IsOleDB() ? "IIF(P.custom, P.parent_id, P.procedure_id)" : "CASE WHEN P.custom THEN P.parent_id ELSE P.procedure_id END") + " IN (@procedure_id_rd, @procedure_id_ri, @procedure_id_ud)");
 
             // These commands are not given updateTrans, so on a provider that requires a
             // transaction to be set they run outside the caller's transaction.

@@ -60,8 +60,7 @@ namespace GALRIRIX.GARTARO.DBUpdate
                     DocumentGroupValuesDS.DocumentGroupValuesRow row = ds.DocumentGroupValues.Cast<DocumentGroupValuesDS.DocumentGroupValuesRow>().FirstOrDefault(g =>
                         g.document_id == new Guid(ids[0])
                         && g.documentgroup_id == new Guid(ids[1]));
-                    // The delete runs only if the joined snapshot shows the link. Links with no
-                    // matching action rows are not seen here.
+                    // The delete runs only if the joined snapshot shows the link.
                     if (row != null)
                     {
                         using (IDbCommand cmd = conn.CreateCommand())
@@ -111,9 +110,9 @@ namespace GALRIRIX.GARTARO.DBUpdate
 
         private static DocumentGroupValuesDS GetDocumentGroupValues(System.Data.IDbConnection conn, System.Data.IDbTransaction trans)
         {
-            // Inner joins over five tables. A group link whose document is not tied to any action
-            // is not loaded.
-            string selectCommand = "SELECT DG.document_id, DG.documentgroup_id, AD.procedure_id AS procedure_id, AD.action_id AS action_id, D.name AS documentname, D.custom AS customdoc, A.name AS actionname, D.extend AS extend, D.template AS template, D.description AS docdescription, D.excluded as excluded, D.ref_document_id as ref_document_id, AD.custom AS customactiondoc, G.name AS groupname, A.priority AS actionpriority FROM DocumentGroupValues As DG, Document AS D, DocumentGroup AS G, ActionDocument AS AD, ActionList AS A WHERE DG.document_id=D.document_id AND DG.document_id=AD.document_id AND DG.documentgroup_id=G.documentgroup_id AND A.action_id = AD.action_id ";
+            // Joins over five tables. A group link whose document is not tied to any action
+            // is still loaded, with empty action columns.
+            string selectCommand = "SELECT DG.document_id, DG.documentgroup_id, AD.procedure_id AS procedure_id, AD.action_id AS action_id, D.name AS documentname, D.custom AS customdoc, A.name AS actionname, D.extend AS extend, D.template AS template, D.description AS docdescription, D.excluded as excluded, D.ref_document_id as ref_document_id, AD.custom AS customactiondoc, G.name AS groupname, A.priority AS actionpriority FROM (((DocumentGroupValues AS DG INNER JOIN Document AS D ON DG.document_id=D.document_id) INNER JOIN DocumentGroup AS G ON DG.documentgroup_id=G.documentgroup_id) LEFT JOIN ActionDocument AS AD ON DG.document_id=AD.document_id) LEFT JOIN ActionList AS A ON A.action_id = AD.action_id ";
             try
             {
                 using (IDbCommand cmd = conn.CreateCommand())

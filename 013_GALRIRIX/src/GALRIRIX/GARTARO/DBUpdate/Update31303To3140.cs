@@ -62,10 +62,10 @@ namespace GALRIRIX.GARTARO.DBUpdate
                     DocumentGroupValuesDS.DocumentGroupValuesRow row = ds.DocumentGroupValues.Cast<DocumentGroupValuesDS.DocumentGroupValuesRow>().FirstOrDefault(g =>
                         g.document_id == new Guid(ids[0])
                         && g.documentgroup_id == new Guid(ids[1]));
-                    // The delete is issued only when the snapshot contains the pair. The snapshot
+                    // The delete is issued when the snapshot or the table contains the pair. The snapshot
                     // holds a link only if it joins to a document, a group, an action link and an
                     // action.
-                    if (row != null)
+                    if (row != null || LinkExists(conn, trans, new Guid(ids[0]), new Guid(ids[1])))
                     {
                         using (IDbCommand cmd = conn.CreateCommand())
                         {
@@ -90,9 +90,9 @@ namespace GALRIRIX.GARTARO.DBUpdate
                     DocumentGroupValuesDS.DocumentGroupValuesRow row = ds.DocumentGroupValues.Cast<DocumentGroupValuesDS.DocumentGroupValuesRow>().FirstOrDefault(g =>
                         g.document_id == new Guid(ids[0])
                         && g.documentgroup_id == new Guid(ids[1]));
-                    // The insert is skipped when the pair already appears in the snapshot, so
+                    // The insert is skipped when the pair already appears in the snapshot or the table, so
                     // running the step twice adds nothing.
-                    if (row == null)
+                    if (row == null && !LinkExists(conn, trans, new Guid(ids[0]), new Guid(ids[1])))
                     {
                         using (IDbCommand cmd = conn.CreateCommand())
                         {
@@ -112,10 +112,22 @@ namespace GALRIRIX.GARTARO.DBUpdate
             }
         }
 
+        private static bool LinkExists(System.Data.IDbConnection conn, System.Data.IDbTransaction trans, Guid documentId, Guid groupId)
+        {
+            using (IDbCommand cmd = conn.CreateCommand())
+            {
+                cmd.CommandText = "SELECT COUNT(*) FROM DocumentGroupValues WHERE document_id=@document_id AND documentgroup_id=@documentgroup_id;";
+                cmd.Transaction = trans;
+                cmd.AddWithValue("@document_id", documentId);
+                cmd.AddWithValue("@documentgroup_id", groupId);
+                return Convert.ToInt32(cmd.ExecuteScalar()) > 0;
+            }
+        }
+
         private static DocumentGroupValuesDS GetDocumentGroupValues(System.Data.IDbConnection conn, System.Data.IDbTransaction trans)
         {
             // These are inner joins. A group link whose document has no ActionDocument row is
-            // absent from the snapshot, and can then be inserted again.
+            // absent from the snapshot, so the table itself is also checked before each change.
             string selectCommand = "SELECT DG.document_id, DG.documentgroup_id, AD.procedure_id AS procedure_id, AD.action_id AS action_id, D.name AS documentname, D.custom AS customdoc, A.name AS actionname, D.extend AS extend, D.template AS template, D.description AS docdescription, D.excluded as excluded, D.ref_document_id as ref_document_id, AD.custom AS customactiondoc, G.name AS groupname, A.priority AS actionpriority FROM DocumentGroupValues As DG, Document AS D, DocumentGroup AS G, ActionDocument AS AD, ActionList AS A WHERE DG.document_id=D.document_id AND DG.document_id=AD.document_id AND DG.documentgroup_id=G.documentgroup_id AND A.action_id = AD.action_id ";
             try
             {

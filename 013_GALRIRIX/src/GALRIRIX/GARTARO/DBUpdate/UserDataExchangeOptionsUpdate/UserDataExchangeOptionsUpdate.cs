@@ -82,12 +82,12 @@ namespace GALRIRIX.GARTARO.DBUpdate.UserDataExchangeOptionsUpdate
                         while (reader.Read())
                         {
                             UserDataExchangeSettings settings = new UserDataExchangeSettings();
-                            // A direct bool cast throws on a NULL column value (DBNull), which
-                            // aborts the whole migration.
-                            settings.DownloadEfrsbMessage = (bool)reader["download_efrsb_messages"];
-                            settings.SendCourtDatesToGoogleCalendar = (bool)reader["send_court_dates_to_google_calendar"];
-                            settings.ShouldSaveClaims = (bool)reader["should_save_claims"];
-                            settings.SkipClaimsWithoutContactData = (bool)reader["skip_claims_without_contact_data"];
+                            // A NULL column value (DBNull) leaves the default value of the
+                            // settings object in place.
+                            if (!(reader["download_efrsb_messages"] is DBNull)) settings.DownloadEfrsbMessage = (bool)reader["download_efrsb_messages"];
+                            if (!(reader["send_court_dates_to_google_calendar"] is DBNull)) settings.SendCourtDatesToGoogleCalendar = (bool)reader["send_court_dates_to_google_calendar"];
+                            if (!(reader["should_save_claims"] is DBNull)) settings.ShouldSaveClaims = (bool)reader["should_save_claims"];
+                            if (!(reader["skip_claims_without_contact_data"] is DBNull)) settings.SkipClaimsWithoutContactData = (bool)reader["skip_claims_without_contact_data"];
                             // GetCourtDates and SaveCourtDocs have no source column and are
                             // switched on for every user.
                             settings.GetCourtDates = true;

@@ -243,9 +243,8 @@ namespace GALRIRIX.Common.Controls
 				this.txtIndex.Text = address.ZipCode;
 				this.txtCity.Text = address.City;
 				this.txtAddr.Text = address.AddressLine;
-				// This reads the field, which still holds the mode from the previous load. The
-				// mode parameter is stored only further below.
-				switch (this.mode)
+				// This reads the mode parameter. The field is updated only further below.
+				switch (mode)
 				{
 					case AddressPickerMode.TextBoxMode:
 						textBoxRegion.Text = address.Province;

@@ -302,7 +302,7 @@ namespace GALRIRIX.Common.DataMap
 		}
 
 		/// <summary>
-		/// Only names and parent are restored; the field chain and the link to the next table are
+		/// Names, parent and the field chain are restored; the link to the next table is
 		/// not read back here.
 		/// </summary>
 		protected TableDList(SerializationInfo info, StreamingContext context)
@@ -311,6 +311,8 @@ namespace GALRIRIX.Common.DataMap
 			_LName = info.GetString("_LName");
 			_ObjectName = info.GetString("_ObjectName");
 			this._Parent = (TableDList)info.GetValue("_parent", typeof(TableDList));
+			this.first_field = (UFieldD)info.GetValue("_first", typeof(UFieldD));
+			this.last_field = (UFieldD)info.GetValue("_last", typeof(UFieldD));
 		}
         #endregion
     }

@@ -950,7 +950,10 @@ namespace GALRIRIX.Commons.Grid
 		private void LoadDataSort()
 		{
 			comboBoxS1.Items.Clear();
-			comboBoxS1.Items.AddRange( mColumnsP.ToArray() );
+			ArrayList sortColumns = new ArrayList( mColumnsP );
+			foreach (ColumnSettings grouped in mSetting.GetGroupedColumns())
+				sortColumns.Remove( grouped );
+			comboBoxS1.Items.AddRange( sortColumns.ToArray() );
 
 			// Columns that are already grouped are left out, so the sort levels show only the
 			// extra sort order.

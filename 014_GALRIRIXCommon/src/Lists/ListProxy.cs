@@ -34,26 +34,24 @@ namespace GALRIRIX.Common.Lists
 		}
 
 		/// <summary>
-		/// Unlike MoveNext semantics, Reset leaves the enumerator positioned on the first accepted
-		/// item, so a following MoveNext skips it.
+		/// Reset positions the enumerator before the first item, so a following MoveNext
+		/// yields the first accepted item.
 		/// </summary>
 		public void Reset()
 		{
 			_enumerator.Reset();
-			if ( _enumerator.MoveNext() )
-				skip_false_objects();
 		}
 
 		/// <summary>
-		/// A null item ends the walk and returns false, so any items after a null are never
+		/// A null item is skipped like a rejected item, so items after a null are still
 		/// reached.
 		/// </summary>
 		internal bool skip_false_objects()
 		{
 			object cur = this.Current;
-			while ( cur != null )
+			while ( true )
 			{
-				if ( _filter.IsOkFor( cur ) )
+				if ( cur != null && _filter.IsOkFor( cur ) )
 					return true;
 
 				if ( !_enumerator.MoveNext() )

@@ -99,7 +99,7 @@ namespace GALRIRIX.Common.Lists
 			// Gets a value indicating whether the IList is read-only. 
 			get
 			{
-				return _l.IsReadOnly;
+				return true;
 			}
 		}
 		// Methods:;
@@ -128,10 +128,9 @@ namespace GALRIRIX.Common.Lists
 		public int IndexOf(object v)
 		{
 			int i = 0;
-			foreach ( object o in this )
+			foreach ( object o in _l )
 			{
-				// Items from this enumerator are already wrapped and are wrapped again before the
-				// reference comparison.
+				// Items from the underlying list are wrapped once before the reference comparison.
 				if ( _w.Wrap(o) == v ) return i;
 				i ++;
 			}

@@ -287,11 +287,13 @@ namespace GALRIRIX.Common
 				{
 					System.Threading.Thread.Sleep(1000);
 					m_ProgressStopPauseEventArgs_.m_Pause = false ;
-					// This is read before the event is raised, so the stop set by the last poll is
-					// seen on the next pass, up to one more second later.
+					// This is read before and after the event is raised, so a stop set by a poll
+					// is seen at once, even when the pause is not set again.
 					if (m_ProgressStopPauseEventArgs_.m_Stop)
 						return true ;
 					OnProgress(m_ProgressStopPauseEventArgs_);
+					if (m_ProgressStopPauseEventArgs_.m_Stop)
+						return true ;
 				} while(m_ProgressStopPauseEventArgs_.m_Pause) ;
 			}
 			return false ;

@@ -210,10 +210,10 @@ namespace GALRIRIX.PrintEnvelope {
 								paperName = par_value;
 								break;
 							case "PaperSize.Width":
-								width = int.Parse(par_value);
+								if (par_value != "paper_size_null") width = int.Parse(par_value);
 								break;
 							case "PaperSize.Height":
-								height = int.Parse(par_value);
+								if (par_value != "paper_size_null") height = int.Parse(par_value);
 								break;
 							case "Font.Name":
 								// Hands the reader over so the font block's own lines are consumed
@@ -232,9 +232,9 @@ namespace GALRIRIX.PrintEnvelope {
 				}
 				this._PrintableArea = new RectangleF(left, top, right - left, bottom - top);
 
-				// A saved null paper size leaves _PaperSize unset only if the name is empty.
-				// "paper_size_null" would still reach int.Parse for Width.
-				if (paperName != "") {
+				// An empty name or a saved null paper size ("paper_size_null") leaves _PaperSize
+				// unset.
+				if (paperName != "" && paperName != "paper_size_null") {
 					this._PaperSize = new PaperSize(paperName, width, height);
 				}
 			}

@@ -598,9 +598,10 @@ namespace GALRIRIX.PrintEnvelope.CustomBlank
             {
                 try
                 {
-                    // The image is read while the stream is open. GDI+ may need that stream for
-                    // the life of the image, so closing it afterwards can break some formats.
-                    return Image.FromStream(fileStream);
+                    // GDI+ may need the source stream for the life of the image, so the image is
+                    // read from an in-memory copy that is left open, not from the file stream.
+                    MemoryStream memoryStream = new MemoryStream(File.ReadAllBytes(imageFileName));
+                    return Image.FromStream(memoryStream);
                 }
                 finally
                 {

@@ -144,12 +144,16 @@ namespace GALRIRIX.PrintEnvelope.CustomBlank
 							if ( lines.Count > 0 )
 							{
 								ArrayList locationsKeys = new ArrayList(lines.Keys);
-								ITextLineLocation t = locationsKeys[0] as ITextLineLocation;
-								// The index is looked up among the normal lines only, so a first
-								// key from the extra lines gives -1 and an empty first line starts
-								// filling at that index.
-								i = field.NormalLocation.Lines.IndexOf( t );
-								if ( (string)lines[t] != string.Empty )
+								ITextLineLocation t = null;
+								i = -1;
+								foreach ( ITextLineLocation k in locationsKeys )
+								{
+									int ki = field.NormalLocation.Lines.IndexOf( k );
+									if ( ki > i ) { i = ki; t = k; }
+								}
+								// Filling starts after the last normal line already placed, or on
+								// it while it is empty; with none placed, at the first normal line.
+								if ( t == null || (string)lines[t] != string.Empty )
 								{
 									// (если это не дополнительная строка)
 									i++;
@@ -187,9 +191,9 @@ namespace GALRIRIX.PrintEnvelope.CustomBlank
 								}
 
 								int i = 0;
-								// The loop condition is false on its first check, so i stays 0 and
-								// every leftover block is appended to the first normal line.
-								while ( field.NormalLocation.Lines.Count < i
+								// Finds the first normal line that is still empty, or the last
+								// normal line if none is.
+								while ( i < field.NormalLocation.Lines.Count - 1
 									&& (string)lines[field.NormalLocation.Lines[i]]
 									!= string.Empty )
 								{

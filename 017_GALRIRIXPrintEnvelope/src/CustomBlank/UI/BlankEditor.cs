@@ -660,7 +660,7 @@ namespace GALRIRIX.PrintEnvelope.CustomBlank.UI
 			{
 				// When the second view already holds a page it is added back as is; otherwise a
 				// template page for the blank type is created and the view is attached to it.
-				IPageSpecification cbp = customBlankView2.CurrentPage;
+				IPageSpecification cbp = customBlankView2.CurrentBlank == customBlank ? customBlankView2.CurrentPage : null;
 				if(cbp == null)
 				{
 					addPage = true;

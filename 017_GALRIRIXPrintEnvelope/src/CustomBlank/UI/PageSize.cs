@@ -35,8 +35,8 @@ namespace GALRIRIX.PrintEnvelope.CustomBlank.UI
         }
 
         /// <summary>
-        /// True while a ValueChanged handler writes to the blank. UpdateWidth and UpdateHeight
-        /// return early during that time.
+        /// True while a ValueChanged handler writes to the blank or the view is refreshed from it.
+        /// UpdateWidth, UpdateHeight and the ValueChanged handlers return early during that time.
         /// </summary>
         bool undoMode = false;
         #region Код, автоматически созданный конструктором компонентов
@@ -166,6 +166,7 @@ namespace GALRIRIX.PrintEnvelope.CustomBlank.UI
         /// </summary>
         private void numX_ValueChanged(object sender, EventArgs e)
         {
+            if (undoMode == true) return;
             undoMode = true;
             // Each change opens its own history revision, so one Ctrl+Z undoes one step.
             History.Instance.BeginRevision();
@@ -174,6 +175,7 @@ namespace GALRIRIX.PrintEnvelope.CustomBlank.UI
         }
         private void numY_ValueChanged(object sender, EventArgs e)
         {
+            if (undoMode == true) return;
             undoMode = true;
             History.Instance.BeginRevision();
             _View.CurrentBlank.Height=(int)numY.Value;
@@ -190,10 +192,19 @@ namespace GALRIRIX.PrintEnvelope.CustomBlank.UI
 
         private void UpdateView()
         {
-            // The blank's width and height must lie within 15..999, or assigning Value throws. A
-            // differing value raises the ValueChanged handlers, which open a revision.
-            numX.Value = _View.CurrentBlank.Width;
-            numY.Value = _View.CurrentBlank.Height;
+            // The blank's width and height must lie within 15..999, or assigning Value throws. The
+            // ValueChanged handlers are suppressed, so the refresh opens no revision.
+            bool prevUndoMode = undoMode;
+            undoMode = true;
+            try
+            {
+                numX.Value = _View.CurrentBlank.Width;
+                numY.Value = _View.CurrentBlank.Height;
+            }
+            finally
+            {
+                undoMode = prevUndoMode;
+            }
         }
         private void UpdateWidth()
         {

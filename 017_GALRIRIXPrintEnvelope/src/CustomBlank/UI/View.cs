@@ -440,6 +440,7 @@ namespace GALRIRIX.PrintEnvelope.CustomBlank.UI
                         CurrentSpecification = IsSingle ? (m_Shapes[0] as TextLineShape).Specification : null;
 
                         cont = true;
+                        break;
                     }
                 }
                 // A click on empty space without Ctrl clears the selection and starts a

@@ -126,17 +126,21 @@ namespace GALRIRIX.PrintEnvelope
 			width = int.Parse(reader.ReadElementString("Width"));
 			height= int.Parse(reader.ReadElementString("Height"));
 
+			bool noPages = reader.MoveToContent() == XmlNodeType.Element && reader.IsEmptyElement;
 			reader.ReadStartElement("Pages");
 			// Reads PageSpecification children until the closing Pages tag. Each page leaves the
 			// reader on its own end, and MoveToContent skips any whitespace between pages.
-			while ( reader.NodeType != XmlNodeType.EndElement )
+			while ( !noPages && reader.NodeType != XmlNodeType.EndElement )
 			{
 				PageSpecification page = new PageSpecification();
 				page.ReadXml( reader );
 				pages.Add( page );
 				reader.MoveToContent();
 			}
-			reader.ReadEndElement();
+			if ( !noPages )
+			{
+				reader.ReadEndElement();
+			}
 
             // Прочитать тип бланка, если он был записан
             try

@@ -459,9 +459,9 @@ namespace GALRIRIX.PrintEnvelope
 		{
 				Uri url = new Uri(
 					Assembly.GetExecutingAssembly().CodeBase);
-            string filePath = url.AbsolutePath;
+            string filePath = url.LocalPath;
 			// The file is written next to the executable, named after it plus ".ed.txt".
-			// AbsolutePath keeps URI escaping, so spaces stay as %20.
+			// LocalPath removes URI escaping, so spaces stay as spaces.
 			this.WriteToFile( filePath + ".ed.txt" );
 		}
 	}

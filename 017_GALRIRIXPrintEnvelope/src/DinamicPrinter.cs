@@ -131,6 +131,7 @@ namespace GALRIRIX.PrintEnvelope {
 			// Init returns without creating a Sniffer when logging is off, so Sniffer stays null
 			// then.
 			this.Init();
+			if (this.Sniffer == null) return;
 			writer.WriteLine("------------- Параметры принтера:");
 			this.Sniffer.SaveToText(writer);
 			writer.WriteLine("------------- Вывод на принтер:");
@@ -139,11 +140,12 @@ namespace GALRIRIX.PrintEnvelope {
 
 		public void SaveLog() {
 			this.Init();
+			if (this.Sniffer == null) return;
 
 			// The log files are written next to the executing assembly, named after its file with
 			// ".pp.txt" added.
 			Uri uri = new Uri(Assembly.GetExecutingAssembly().CodeBase);
-			String path = uri.AbsolutePath;
+			String path = uri.LocalPath;
 
 			this.Sniffer.SaveToFile(path + ".pp.txt");
 			this.PrinterLogger.SaveLog();

@@ -260,6 +260,7 @@ namespace GALRIRIX.PrintEnvelope
 			metrics.SizeFontGALRIRIXText = this.SizeFontGALRIRIXText;
 			metrics.PaperSize = this.PaperSize;
 			metrics.PaperSizeA = this.PaperSizeA;
+			metrics.envelope = this.envelope;
 			return metrics;
 		}
 

@@ -1205,18 +1205,18 @@ namespace GALRIRIX.PrintEnvelope
 		}
 
 		/// <summary>
-		/// The extra fields are loaded from the applied data, not from editData. Changes accepted
+		/// The extra fields are loaded from editData, so edits accepted earlier are shown. Changes accepted
 		/// in the sub-dialog only reach data when this dialog is applied.
 		/// </summary>
 		private void lnkAdditionalFields_LinkClicked(object sender, LinkLabelLinkClickedEventArgs e)
 		{
 			PostLetterFields postLetterFields = new PostLetterFields();
-			postLetterFields.AmountOfCOD = this.data.AmountOfCOD;
-			postLetterFields.FeeForShipping = this.data.FeeForShipping;
-			postLetterFields.PostalNumber = this.data.PostalNumber;
-			postLetterFields.Price = this.data.Price;
-			postLetterFields.SpecialNote = this.data.SpecialNote;
-			postLetterFields.Weight = this.data.Weight;
+			postLetterFields.AmountOfCOD = this.editData.AmountOfCOD;
+			postLetterFields.FeeForShipping = this.editData.FeeForShipping;
+			postLetterFields.PostalNumber = this.editData.PostalNumber;
+			postLetterFields.Price = this.editData.Price;
+			postLetterFields.SpecialNote = this.editData.SpecialNote;
+			postLetterFields.Weight = this.editData.Weight;
 			FormPostLetterFields formPostLetterFields = new FormPostLetterFields();
 			formPostLetterFields.DataLoad(postLetterFields);
 			if (formPostLetterFields.ShowDialog(this) == DialogResult.OK)

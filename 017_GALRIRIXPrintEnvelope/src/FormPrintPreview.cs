@@ -1034,6 +1034,7 @@ namespace GALRIRIX.PrintEnvelope
                 // The old snapshot is dropped before printing; SavePrintKeys uses Add, which would
                 // throw on duplicate keys if the dictionary were reused.
                 this.printKeys = new System.Collections.Generic.Dictionary<string, object>();
+                this.previousIndexEnvSpec = -1;
 
                 bool isError = false;
                 // GetKeyState returns a negative value while the key is held, so debug mode needs
@@ -1137,8 +1138,8 @@ namespace GALRIRIX.PrintEnvelope
             // the page index in the flat data array.
             int count = print_manager.m_CountEnvOnPage;
             int index = count * m_CurrentEnvelope;
-            Data[] dataArr = new Data[count];
-            Array.Copy(m_DataArr, index, dataArr, 0, count);
+            Data[] dataArr = new Data[Math.Min(count, m_DataArr.Length - index)];
+            Array.Copy(m_DataArr, index, dataArr, 0, dataArr.Length);
 
             Settings s=Settings.GetInstance();
             // With several envelopes on a page a popup menu lets the user choose which one to

@@ -146,7 +146,7 @@ namespace GALRIRIX.PrintEnvelope {
 		public void SaveLog() {
 			if (this.writer != null) {
 				Uri uri = new Uri(Assembly.GetExecutingAssembly().CodeBase);
-				String path = uri.AbsolutePath;
+				String path = uri.LocalPath;
 
 				// The file name is the assembly path with ".po.txt" added, and any existing file
 				// is overwritten.

@@ -105,7 +105,6 @@ namespace GALRIRIX.PrintEnvelope
 				catch(Exception exc)
 				{
 					log.Error(exc);
-					return;
 				}
 			}
 			this.graphics.DrawImage(image, x, y, width, height);

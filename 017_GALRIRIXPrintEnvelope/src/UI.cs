@@ -105,7 +105,8 @@ namespace GALRIRIX.PrintEnvelope
 			}
 			
 
-			UI.EnvelopeSpecPresent();
+			if(!UI.EnvelopeSpecPresent())
+				UI.SetStandardEnvelopeSpec();
 	
             // A null Blanks array is counted as zero blanks.
             settings.ACountBlank = (manager.Blanks == null) ? 0 : manager.Blanks.Length;

@@ -225,10 +225,10 @@ namespace GALRIRIX.PrintEnvelope
 		private string GetSecondSuccinctText(Graphics g, string line, Font font, int cellWidth)
 		{
 			string temp = "…";
-			if (g.MeasureString(line + temp, font).Width > cellWidth - 3)
+			if (line.Length > 0 && g.MeasureString(line + temp, font).Width > cellWidth - 3)
 			{
-				string temp1 = line.Substring(0, line.Length - 3);
-				// Drops three characters each round until the text plus the ellipsis fits; a
+				string temp1 = line.Substring(0, System.Math.Max(0, line.Length - 3));
+				// Drops three characters each round until the text plus the ellipsis fits or no text is left; a
 				// 12-character line tried at 9 then 6 ends as, say, the first 6 characters and
 				// "…".
 				return this.GetSecondSuccinctText(g, temp1, font, cellWidth);

@@ -24,6 +24,7 @@ namespace GARTARO.Web.Documents.Browser
 
             InitializeComponent();
             _webBrowser.ObjectForScripting = this;
+            _webBrowser.DocumentCompleted += (s, e) => SetContextMenuItemForInputElement();
         }
 
         protected void SetContextMenuItemForInputElement()

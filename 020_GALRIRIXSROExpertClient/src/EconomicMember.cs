@@ -232,8 +232,8 @@ namespace GALRIRIX.SROExpert.Client
 		/// </summary>
 		public bool IsBusinessman() 
 		{ 
-			// True only when registration info exists and its ogrn is empty.
-			return ( regInfo!=null && regInfo.ogrn == string.Empty ); 
+			// True only when registration info exists and its ogrn is not empty.
+			return ( regInfo!=null && regInfo.ogrn != string.Empty ); 
 		}
 
 		/// <summary>

@@ -32,8 +32,7 @@ namespace GALRIRIX.SROExpert.Client
 		[XmlElement( "property_claim", typeof( PropertyClaim ) )] 
 		public ArrayList propertyClaims;
 		/// <summary>
-		/// Null until LogAssetChange runs; NormalizeNullDates loops over it without a null check,
-		/// so it throws if no change was ever logged.
+		/// Null until LogAssetChange runs; NormalizeNullDates skips it while it is null.
 		/// </summary>
 		[XmlElement( "asset_delta", typeof( AssetDelta ) )] 
 		public ArrayList assetDeltas;
@@ -49,8 +48,9 @@ namespace GALRIRIX.SROExpert.Client
 			for( int i = 0; i < mainIndexesDates.Length; i++ )
 				DateTimeUtil.NormalizeNullDate( ref mainIndexesDates[i] );
 			// изменения в составе имущества
-			foreach ( AssetDelta delta in assetDeltas )
-				delta.NormalizeNullDates();
+			if ( assetDeltas != null )
+				foreach ( AssetDelta delta in assetDeltas )
+					delta.NormalizeNullDates();
 		}
 
 		/// <summary>
@@ -85,10 +85,14 @@ namespace GALRIRIX.SROExpert.Client
 		public void Reinit()
 		{
 			// Rebuilds the lookup from the serialized list, because dict is not serialized and is
-			// empty after loading. A duplicate date and code pair makes Hashtable.Add throw here.
+			// empty after loading. As in AddIndex, only the first index for each key is kept.
 			dict.Clear();
 			foreach( EconomicIndex index in indexes )
-				dict.Add( makeKey( index.date, index.info.code ), index );
+			{
+				string key = makeKey( index.date, index.info.code );
+				if( !dict.ContainsKey( key ) )
+					dict.Add( key, index );
+			}
 		}
 
 		/// <summary>

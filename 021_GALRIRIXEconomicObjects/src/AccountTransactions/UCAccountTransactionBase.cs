@@ -47,9 +47,10 @@ namespace GALRIRIX.Economic.Objects.AccountTransactions
         {
             if (ControlsInput != null)
             {
-                // A click in the basis box counts as a manual edit and stops auto-filling until
-                // the next DataLoad.
+                // A click or key press in the basis box counts as a manual edit and stops
+                // auto-filling until the next DataLoad.
                 ControlsInput.txtBasePayment.Click += base_click;
+                ControlsInput.txtBasePayment.KeyDown += base_click;
                 // Number, type and category drive the auto basis; edits to the basis box itself do
                 // not, so the handler never feeds back into itself.
                 ControlsInput.txtDoumentNumber.TextChanged += autopaymentbase_changes;
@@ -101,6 +102,7 @@ namespace GALRIRIX.Economic.Objects.AccountTransactions
             ControlsInput.txtSubcategory.Text = GetText((object)item.SubCategory);
             ControlsInput.txtBasePayment.Text = GetText((object)item.BasePayment);
             ControlsInput.txtDeptorAccount.Text = GetText(item.DeptorAccount);
+            ControlsInput.txtDeptorAccount.Tag = item.DeptorAccount;
 
             FillAccounts(item.Account);
             // The item is given the instance actually held in the combo box, so SelectedItem can

@@ -141,6 +141,10 @@ namespace GALRIRIX.Economic.Objects.Massa
             {
                 cmbSubGroup.SelectedItem = item.SubGroup;
             }
+            else
+            {
+                cmbSubGroup.SelectedIndex = -1;
+            }
             //залог
             if (item.Claim is UIParameter)
             {
@@ -150,6 +154,7 @@ namespace GALRIRIX.Economic.Objects.Massa
             else
             {
                 txtClaim.Clear();
+                txtClaim.Tag = null;
             }
 
             // Validation is rerun here so the highlighting matches the values just loaded, not the

@@ -27,7 +27,7 @@ namespace GALRIRIX.Economic.Objects.Import.Massa
 		/// </summary>
 		public static PredefinedMassa GetPredefined(Type type_massa)
 		{
-			Type[] interfaces = type_massa.GetInterfaces();
+			Type[] interfaces = type_massa.GetInterfaces().Concat(new[] { type_massa }).ToArray();
 
 			if (interfaces.Contains(typeof(IMassaObject))) return PredefinedObject.Instance;
 			if (interfaces.Contains(typeof(IMassaCash))) return PredefinedCash.Instance;

@@ -186,7 +186,7 @@ namespace GALRIRIX.EfirLib
         public bool CheckParams(ActionParams vault)
         {
             string[] emptyCheker = vault.GetParamsDataByNames(ScriptParamsNames);
-            return Array.Exists(emptyCheker, x => x != "");
+            return Array.TrueForAll(emptyCheker, x => x != "");
         }
         
     }

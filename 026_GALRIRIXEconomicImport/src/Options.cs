@@ -26,8 +26,8 @@ namespace GALRIRIX.Economic.Import
         public bool DoWriteAbsolutePathForFile { get { return OptWriteAbsolutePathForFile.Checked; } set { OptWriteAbsolutePathForFile.Checked=value; } }
         
         /// <summary>
-        /// _options holds the same instances as the fields; Load replaces the fields with copies,
-        /// so after Load or the copy constructor ListOptions still refers to the old objects.
+        /// _options holds the same instances as the fields; Load copies the source values into
+        /// those instances, so ListOptions keeps referring to the fields.
         /// </summary>
         public OptionsBase() { _options = new Option[] { OptDoNotCheckDuplicates, OptVerboseOutput, OptDoNotNoteImportSource, OptWriteAbsolutePathForFile }; }
         public OptionsBase(OptionsBase o) : this() { this.Load(o); }
@@ -41,10 +41,10 @@ namespace GALRIRIX.Economic.Import
 
         public void Load(OptionsBase o)
         {
-            OptDoNotCheckDuplicates = o.OptDoNotCheckDuplicates.Copy();
-            OptVerboseOutput = o.OptVerboseOutput.Copy();
-            OptDoNotNoteImportSource = o.OptDoNotNoteImportSource.Copy();
-            OptWriteAbsolutePathForFile = o.OptWriteAbsolutePathForFile.Copy();
+            OptDoNotCheckDuplicates.Checked = o.OptDoNotCheckDuplicates.Checked;
+            OptVerboseOutput.Checked = o.OptVerboseOutput.Checked;
+            OptDoNotNoteImportSource.Checked = o.OptDoNotNoteImportSource.Checked;
+            OptWriteAbsolutePathForFile.Checked = o.OptWriteAbsolutePathForFile.Checked;
         }
     }
 

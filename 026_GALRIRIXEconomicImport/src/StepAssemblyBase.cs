@@ -389,6 +389,7 @@ namespace GALRIRIX.Economic.Import
 				}
 			}
 			step_ChooseTable.DataLoad(m_SourceBatch, Settings);
+			step_ChooseTable.FirstLineDoubleClickEvent -= this.ClickNextStep;
 			step_ChooseTable.FirstLineDoubleClickEvent += this.ClickNextStep;
 
 			#region попытка загрузки прошлого импорта

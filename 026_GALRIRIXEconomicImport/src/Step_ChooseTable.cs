@@ -523,6 +523,10 @@ namespace GALRIRIX.Economic.Import
                     log.Error(dup_ex);
                     MessageBox.Show("Заголовки колонок в таблице дублируются!\n", "Не корректные данные", MessageBoxButtons.OK, MessageBoxIcon.Stop);
                 }
+                catch (Exception ex)
+                {
+                    log.Error(ex);
+                }
             }
             finally
             {
@@ -556,7 +560,15 @@ namespace GALRIRIX.Economic.Import
                 System.Data.DataTable Table = new DataTable(cboxTableNames.SelectedItem.ToString());
 
 
-                FillDataTableForPreview(source, Table);
+                cboxTableNames.Enabled = false;
+                try
+                {
+                    FillDataTableForPreview(source, Table);
+                }
+                finally
+                {
+                    cboxTableNames.Enabled = true;
+                }
 
 
                 // The "first N of M" text appears whenever the source has at least MaxRowInTable

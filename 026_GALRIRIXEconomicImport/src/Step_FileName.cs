@@ -322,9 +322,8 @@ namespace GALRIRIX.Economic.Import
 
         public void LoadSettings(SettingsBase settings)
         {
-            // The login is taken from recent_settings, not from the argument, so recent_settings
-            // must be set before every call.
-            m_login = recent_settings.login_name;
+            // The login is taken from the settings passed in.
+            m_login = settings.login_name;
             m_password = "";
             txtFilePath_TextChanged();
             txtFilePath.Text = settings.file_name;
@@ -439,7 +438,8 @@ namespace GALRIRIX.Economic.Import
 
         private void btnMarkColumns_Click(object sender, EventArgs args)
         {
-            BrowseFileName();
+            if (txtFilePath.Text == "" && SelectedTypeSpecification is FileTypeSpecification)
+                BrowseFileName();
         }
 
         /// <summary>
@@ -576,7 +576,8 @@ namespace GALRIRIX.Economic.Import
                 // without the dot.
                 if (fst != null && strFileType == fst.Extension)
                 {
-                    if (((FileTypeSpecification)cboxSourceType.SelectedItem).Extension != fst.Extension)
+                    FileTypeSpecification selected = cboxSourceType.SelectedItem as FileTypeSpecification;
+                    if (selected != null && selected.Extension != fst.Extension)
                     {
                         cboxSourceType.SelectedItem = fst;
                         break;

@@ -720,6 +720,9 @@ namespace GALRIRIX.Economic.Import {
         /// clicked.
         /// </summary>
         protected virtual void RunContextMenuForColumnNumber(Control ctrl, Int32 icol, Point pos) {
+            if (icol < 0 || icol >= m_Settings.columns.Count) {
+                return;
+            }
             ColumnFormatBase cf = (ColumnFormatBase)m_Settings.columns[icol];
 
             gridFormatSelectRow(icol);

@@ -146,10 +146,14 @@ namespace GALRIRIX.Economic.Import
 				}
 
 			}
+			catch (Exception e)
+			{
+				Console.WriteLine(e.ToString());
+			}
 			finally
 			{
 				// Cleared in finally so the wait loop always ends, even when the source throws;
-				// the exception itself is lost on the worker thread.
+				// the exception itself is only written to the console.
 				bloading = false;
 			}
 		}
@@ -961,7 +965,7 @@ namespace GALRIRIX.Economic.Import
             // Reloads everything from saved_line, not only one block.
             FillDataTableWithRest(m_Source, tOriginalData, m_Settings.saved_line);
 			// snap: convert rows to subjects
-			DataRows_ScanStrings(0);
+			DataRows_ScanStrings(m_Settings.saved_line);
 			grid.BeginInit();
             ReloadGrid();
             grid.DataSource = PreviewData;

@@ -75,11 +75,11 @@ namespace GALRIRIX.Economic.Import
 		}
 
 		/// <summary>
-		/// This hash is the object's base hash, so it does not follow the Equals above.
+		/// This hash combines Extension and DialogString, so it follows the Equals above.
 		/// </summary>
 		public override int GetHashCode()
 		{
-			return base.GetHashCode();
+			return (Extension ?? string.Empty).GetHashCode() ^ (DialogString ?? string.Empty).GetHashCode();
 		}
 	}
 

@@ -56,10 +56,14 @@ namespace GALRIRIX.Economic.Subjects.Merger
 		new public ISubject m_Merged
 		{
 			// Reading this property rewrites the merged subject's note, turning "Импортировано"
-			// into "Обновлено", so every read changes the object.
+			// into "Обновлено", so every read changes the object. The note is no merge field, so a
+			// merged subject without one first takes the imported subject's note.
 			get
 			{
-				((GALRIRIX.Economic.Import.INoteable)((ISubject)base.m_Merged)).Note = ((GALRIRIX.Economic.Import.INoteable)((ISubject)base.m_Merged)).Note.Replace("Импортировано", "Обновлено");
+				if (((GALRIRIX.Economic.Import.INoteable)((ISubject)base.m_Merged)).Note == null)
+					((GALRIRIX.Economic.Import.INoteable)((ISubject)base.m_Merged)).Note = ((GALRIRIX.Economic.Import.INoteable)m_New).Note;
+				if (((GALRIRIX.Economic.Import.INoteable)((ISubject)base.m_Merged)).Note != null)
+					((GALRIRIX.Economic.Import.INoteable)((ISubject)base.m_Merged)).Note = ((GALRIRIX.Economic.Import.INoteable)((ISubject)base.m_Merged)).Note.Replace("Импортировано", "Обновлено");
 				return (ISubject)base.m_Merged;
 			}
 			set
@@ -180,7 +184,7 @@ namespace GALRIRIX.Economic.Subjects.Merger
 						}
 						break;
 					case ConflictDecision.TakeThis:
-						added_subj = (ISubject)(cresolver ?? DefaultResover.Instance).ResolveMerge(t, (IEconomicItem)conflict.m_Old, (IEconomicItem)conflict.m_New);
+						added_subj = (ISubject)(cresolver ?? DefaultResover.Instance).ResolveMerge(t, (IEconomicItem)conflict.m_Old, (IEconomicItem)conflict.m_Merged);
 						break;
 				}
 				if (added_subj != null)

@@ -118,8 +118,16 @@ namespace GALRIRIX.Economic.Subjects.Merger
 
             if ( result == null )
             {
-                classType.GetProperty ( tree.Name ).SetValue ( o, tree.IsNull, null );
-                result = classType.GetProperty ( tree.Name ).GetValue ( o, null );
+                if ( tree.Index != null )
+                {
+                    ( oProperty as IList ) [tree.Index.Value] = tree.IsNull;
+                    result = ( oProperty as IList ) [tree.Index.Value];
+                }
+                else
+                {
+                    classType.GetProperty ( tree.Name ).SetValue ( o, tree.IsNull, null );
+                    result = classType.GetProperty ( tree.Name ).GetValue ( o, null );
+                }
             }
 
             return result;
@@ -194,7 +202,7 @@ namespace GALRIRIX.Economic.Subjects.Merger
                     if ( ( m_Tree [index] ).Nullable )
                         tmp.GetType ().GetProperty ( ( m_Tree [index] ).Name ).SetValue
                             ( tmp, TryParse (
-                                tmp.GetType ().GetProperty ( ( m_Tree [index] ).Name ).GetValue ( tmp, null ).GetType (),
+                                ( tmp.GetType ().GetProperty ( ( m_Tree [index] ).Name ).GetValue ( tmp, null ) ?? m_Tree [index].IsNull ).GetType (),
                                 txt ), null );
                     else
                         tmp.GetType ().GetProperty ( ( m_Tree [index] ).Name ).SetValue ( tmp, txt, null );

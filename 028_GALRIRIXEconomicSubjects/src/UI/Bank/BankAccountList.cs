@@ -432,6 +432,10 @@ namespace GALRIRIX.Economic.Subjects.UI.Bank
 		{
 			int gridWidth = gridBankAccount.Width;
 			Xceed.Grid.Collections.ColumnList lc = gridBankAccount.Columns;
+			if( lc.IndexOf( "MainAccount" ) == -1 || lc.IndexOf( "Bank" ) == -1 || lc.IndexOf( "RS" ) == -1 )
+			{
+				return;
+			}
 			Column mainAccountColumn = lc[lc.IndexOf( "MainAccount" )];
 			Column bankColumn = lc[lc.IndexOf( "Bank" )];
 			Column rsColumn = lc[lc.IndexOf( "RS" )];

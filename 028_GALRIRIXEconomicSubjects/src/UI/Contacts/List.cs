@@ -113,9 +113,10 @@ namespace GALRIRIX.Economic.Subjects.UI.Contacts
 				if (dataSource.Count == 0){
 					gridContact.Columns.Clear();
 				}
-				// Double-click handlers are attached to the template cells on every rebind, so
-				// each rebind adds another handler to those cells.
+				// Double-click handlers are attached to the template cells on every rebind; an
+				// earlier one is removed first so each cell keeps a single handler.
 				foreach(DataCell cell in gridContact.DataRowTemplate.Cells){
+					cell.DoubleClick-=new EventHandler(RowDoubleClick);
 					cell.DoubleClick+=new EventHandler(RowDoubleClick);
 				}
 				SetupColumns();

@@ -191,9 +191,10 @@ namespace GALRIRIX.Economic.Subjects.UI
 		{
 			ns.Template = ( txtTemplate.Text != null && txtTemplate.Text != string.Empty ) ? txtTemplate.Text : "%NN%";
 			string s = txtLastNumber.Text.Trim();
-			// Int32.Parse throws on text that is not a whole number within int range, so
-			// validation has to pass first.
-			ns.LastNumber = Int32.Parse( s );
+			// Read as ValidateControls reads it, a comma standing for the decimal point, so
+			// validation has to pass first; a fractional part is dropped when the value is stored
+			// as an int.
+			ns.LastNumber = Decimal.ToInt32( Decimal.Parse( s.Replace( ',', '.' ), System.Globalization.NumberStyles.Number, System.Globalization.CultureInfo.InvariantCulture ) );
 		}
 
 		public bool ReadOnly

@@ -69,14 +69,14 @@ namespace GALRIRIX.Economic.Subjects.Import
         public bool UpdateContragents { get { return OptUpdateContragents.Checked; } set { OptUpdateContragents.Checked = value; } }
 
         /// <summary>
-        /// Hides the base Load for this type. The two options get fresh copies, so the copy does
-        /// not share Option instances with the source.
+        /// Hides the base Load for this type. The two options take the source values into their
+        /// own Option instances, so the copy does not share Option instances with the source.
         /// </summary>
         public new void Load(Options o)
         {
             base.Load(o);
-            OptUseInitialForDuplicates = o.OptUseInitialForDuplicates.Copy();
-            OptUpdateContragents = o.OptUpdateContragents.Copy();
+            OptUseInitialForDuplicates.Checked = o.OptUseInitialForDuplicates.Checked;
+            OptUpdateContragents.Checked = o.OptUpdateContragents.Checked;
         }
     }
 }

@@ -5,12 +5,12 @@ namespace GALRIRIX.Economic.Subjects.Import
 	public class PasportParser
 	{
 		/// <summary>
-		/// Returns the first four digits anywhere, so without a separate series it takes the start
-		/// of the number.
+		/// Returns the first four digits anywhere, allowing a space between the two digit pairs,
+		/// so without a separate series it takes the start of the number.
 		/// </summary>
 		public static Match Series(string txt)
 		{
-			return Parse(txt, @"(\d{4})");
+			return Parse(txt, @"(\d{2}\s?\d{2})");
 		}
 
 		public static Match Number(string txt)

@@ -215,7 +215,12 @@ namespace GALRIRIX.Filters.Controls
 					{
 						object s=this._spec.LookupSpec.GetMemberToShowInList(o);
 
-						this.comboBoxName.Items.Add(new comboboxitemdescr(o, s.ToString()));
+						comboboxitemdescr item=new comboboxitemdescr(o, s.ToString());
+						this.comboBoxName.Items.Add(item);
+						if(this._field.CustomFieldId!=null && item.valuetext==this._field.Title)
+						{
+							this.comboBoxName.SelectedItem=item;
+						}
 					}
 				}
 			}

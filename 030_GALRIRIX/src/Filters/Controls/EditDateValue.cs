@@ -68,7 +68,7 @@ namespace GALRIRIX.Filters.Controls
 			this.comboBoxCompareVariants.Name = "comboBoxCompareVariants";
 			this.comboBoxCompareVariants.Size = new System.Drawing.Size(226, 21);
 			this.comboBoxCompareVariants.TabIndex = 1;
-			this.comboBoxCompareVariants.TabIndexChanged += new System.EventHandler(this.comboBoxCompareVariants_TabIndexChanged);
+			this.comboBoxCompareVariants.SelectedIndexChanged += new System.EventHandler(this.comboBoxCompareVariants_TabIndexChanged);
 			this.comboBoxCompareVariants.SelectedIndexChanged += new System.EventHandler(this.comboBoxCompareVariants_SelectedIndexChanged);
 			// 
 			// pkrDate1

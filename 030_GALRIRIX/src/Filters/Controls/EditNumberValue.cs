@@ -86,6 +86,7 @@ namespace GALRIRIX.Filters.Controls
 			this.txtValue.Name = "txtValue";
 			this.txtValue.Size = new System.Drawing.Size(90, 21);
 			this.txtValue.TabIndex = 2;
+			this.txtValue.TextChanged += new System.EventHandler(this.txtValue_TextChanged);
 			this.txtValue.Text = "";	
 			// 
 			// txtValue2
@@ -95,6 +96,7 @@ namespace GALRIRIX.Filters.Controls
 			this.txtValue2.Name = "txtValue2";
 			this.txtValue2.Size = new System.Drawing.Size(90, 21);
 			this.txtValue2.TabIndex = 3;
+			this.txtValue2.TextChanged += new System.EventHandler(this.txtValue2_TextChanged);
 			this.txtValue2.Text = "";
 			// 
 			// label1

@@ -91,6 +91,7 @@ namespace GALRIRIX.Filters.Controls
 			this.comboBoxCompareVariants.Name = "comboBoxCompareVariants";
 			this.comboBoxCompareVariants.Size = new System.Drawing.Size(150, 21);
 			this.comboBoxCompareVariants.TabIndex = 0;
+			this.comboBoxCompareVariants.SelectedIndexChanged += new EventHandler(this.comboBoxCompareVariants_SelectedIndexChanged);
 			// 
 			// EditStringValue
 			// 

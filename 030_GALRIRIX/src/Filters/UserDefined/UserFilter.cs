@@ -204,7 +204,9 @@ namespace GALRIRIX.Filters.UserDefined
             FileStream fs = null;
             try
             {
-                Serialize();
+                MemoryStream ms = new MemoryStream();
+                new SoapFormatter().Serialize(ms, newFilters);
+                memStream = ms;
                 fs = new FileStream(UserFilterFileName, FileMode.Create);
                 fs.Write(memStream.ToArray(), 0, (int)memStream.Length);
             }
@@ -237,6 +239,8 @@ namespace GALRIRIX.Filters.UserDefined
         }
         public virtual bool ChangeFilter(string userfiltertype, string oldname, GALRIRIX.Filters.Interface.NamedCustomDBFilter filter)
         {
+            if (oldname != filter.Name && !CheckFilterName(userfiltertype, filter.Name))
+                return false;
             RemoveFilter(userfiltertype, oldname);
             return internalAddFilter(userfiltertype, filter);
         }

@@ -611,7 +611,7 @@ namespace GALRIRIX.Filters.Controls
 					return UserFilter.AddFilter(UserFilterType, m_Filter);
 				case FilterAction.CloneFilter:
 					m_Filter.Name = textBoxFilterName.Text;
-					return UserFilter.ChangeFilter(UserFilterType, m_Filter);
+					return UserFilter.AddFilter(UserFilterType, m_Filter);
 				default:
 					return false;
 			}

@@ -363,10 +363,11 @@ namespace GALRIRIX.Filters.Controls
             
 			ArrayList filter_list = this.UserFilter.GetNamedCustomDBFilters(this.UserFilterType);
 			
-			// After DataLoad clientFilters is never null, so the code normally goes past this
-			// return.
-			if( filter_list == null && this.clientFilters == null )
+			// After DataLoad clientFilters is never null, so this return is taken only when
+			// neither list holds any filter.
+			if( (filter_list == null || filter_list.Count == 0) && (this.clientFilters == null || this.clientFilters.Count == 0) )
 			{
+				this.filtersArray = null;
 				this.btnEdit.Enabled = this.btnDelete.Enabled = false;
 				this.FilterListSelectEvent( this, new FilterListSelectEventArgs(null, false) );
 				return;
@@ -414,8 +415,7 @@ namespace GALRIRIX.Filters.Controls
             if( index == -1 && found == -1 )
 				found = IndexOf( this.lstFilters.Items[0].ToString() );
 			
-			// A copy of the filter is sent, so listeners do not hold the array element. This
-			// throws when the list is empty, because Items[0] does not exist.
+			// A copy of the filter is sent, so listeners do not hold the array element.
 			this.FilterListSelectEvent( this, new FilterListSelectEventArgs( new NamedCustomDBFilter(this.filtersArray[found]), this.IsStandartFilter ) );
 		}
 		

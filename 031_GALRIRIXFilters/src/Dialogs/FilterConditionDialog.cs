@@ -386,6 +386,7 @@ namespace GALRIRIX.Filters.Dialogs
                     if(!m_ValidationContext.Validated)
                     {
                         Alert.Warning(this, "Некоторые поля содержат некорректные значения.");
+                        DialogResult = DialogResult.None;
                         return;
                     }
 
@@ -516,12 +517,13 @@ namespace GALRIRIX.Filters.Dialogs
 		}
 
 		/// <summary>
-		/// When no item was produced, the dialog result becomes No instead of the button's OK.
+		/// When no item was produced, the dialog result becomes No instead of the button's OK,
+		/// unless validation failed, in which case the dialog stays open.
 		/// </summary>
 		private void buttonAddCondition_Click( object sender, System.EventArgs e)
 		{
 			OnAddCondition();
-			if( m_CurrentFilterItem == null)
+			if( m_CurrentFilterItem == null && DialogResult != DialogResult.None)
 				DialogResult = DialogResult.No;
 		}
 

@@ -356,9 +356,9 @@ namespace Accounting {
 		/// <returns></returns>
 		public int EntryNumber()
 		{
-			// This is a direct unbox to int, so it works only when the platform boxes an int.
+			// The platform boxes the number as a double; it is unboxed as such and truncated.
 			return 
-				(int)InvokeMethod("EntryNumber");
+				(int)(double)InvokeMethod("EntryNumber");
 		}
 
 
@@ -381,7 +381,7 @@ namespace Accounting {
 		public int CorrespondenceNumber()
 		{
 			return 
-				(int)InvokeMethod("CorrespondenceNumber");
+				(int)(double)InvokeMethod("CorrespondenceNumber");
 		}
 
 		/// <summary>
@@ -391,7 +391,7 @@ namespace Accounting {
 		public bool  ComplexEntry()
 		{
 			return (
-				GALRIRIX.Interop.Application1C.TypesUtils.DoubleToBool(InvokeMethod("CorrespondenceNumber"))
+				GALRIRIX.Interop.Application1C.TypesUtils.DoubleToBool(InvokeMethod("ComplexEntry"))
 				);
 		}
 
@@ -402,7 +402,7 @@ namespace Accounting {
 		public int DocLineNum()
 		{
 			return
-				(int)InvokeMethod("DocLineNum");
+				(int)(double)InvokeMethod("DocLineNum");
 		}
 
 		/// <summary>
@@ -458,7 +458,7 @@ namespace Accounting {
 		/// </summary>
 		public void WriteEntries()
 		{
-			InvokeMethod("New");
+			InvokeMethod("WriteEntries");
 		}
 
 		/// <summary>
@@ -475,7 +475,7 @@ namespace Accounting {
 		/// <param name="Flag">Флаг</param>
 		public void Delete(int Flag)
 		{
-			InvokeMethod("Delete" );
+			InvokeMethod("Delete", Flag);
 		}
 
 		/// <summary>

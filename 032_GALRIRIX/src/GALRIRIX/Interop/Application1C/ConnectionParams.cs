@@ -72,8 +72,14 @@ namespace GALRIRIX.Interop.Application1C
                 if( pos == -1 )
                     return;
 
-                // A token runs to the next '/' or to the end of the string.
+                // A token runs to the next '/' after its quoted value or to the end of the string.
                 endPos = cs1CData.IndexOf('/', pos + 1);
+                int q1 = cs1CData.IndexOf('"', pos + 1);
+                if (q1 != -1 && (endPos == -1 || q1 < endPos))
+                {
+                    int q2 = cs1CData.IndexOf('"', q1 + 1);
+                    endPos = (q2 == -1) ? -1 : cs1CData.IndexOf('/', q2 + 1);
+                }
 
                 if (endPos == -1)
                     endPos = cs1CData.Length;
@@ -83,7 +89,9 @@ namespace GALRIRIX.Interop.Application1C
 
                 // Takes the text between the first and last quote of the token; an empty value
                 // leaves the field unchanged.
-                cs = cs.Substring(cs.IndexOf('"') + 1, cs.LastIndexOf('"') - cs.IndexOf('"') - 1);
+                int fq = cs.IndexOf('"');
+                int lq = cs.LastIndexOf('"');
+                cs = (lq > fq) ? cs.Substring(fq + 1, lq - fq - 1) : string.Empty;
 
                 if (cs.Length > 0)
                     if (pChar == 'n') //Входим как
@@ -109,6 +117,12 @@ namespace GALRIRIX.Interop.Application1C
                 // Each pair must end with ';', and text after the last ';' is never read. For
                 // example, Usr="Ivan";File="C:\Base"; sets UserName1C and LocalFile1C.
                 endPos = cs1CData.IndexOf(';', pos);
+                int q1 = cs1CData.IndexOf('"', pos);
+                if (q1 != -1 && endPos != -1 && q1 < endPos)
+                {
+                    int q2 = cs1CData.IndexOf('"', q1 + 1);
+                    endPos = (q2 == -1) ? -1 : cs1CData.IndexOf(';', q2 + 1);
+                }
 
                 if(endPos == -1)
                     return;
@@ -116,7 +130,9 @@ namespace GALRIRIX.Interop.Application1C
                 string cs = cs1CData.Substring(pos, endPos - pos);
                 // Parameter name is the text before '='; names are matched case-sensitively.
                 string param = cs.Substring(0, cs.IndexOf('='));
-                cs = cs.Substring(cs.IndexOf('"') + 1, cs.LastIndexOf('"') - cs.IndexOf('"') - 1);
+                int fq = cs.IndexOf('"');
+                int lq = cs.LastIndexOf('"');
+                cs = (lq > fq) ? cs.Substring(fq + 1, lq - fq - 1) : string.Empty;
                 // The next pair starts just after the semicolon.
                 pos = endPos + 1;
 

@@ -515,6 +515,10 @@ namespace GALRIRIX.Interop.Application1C.Core.UI
 					MessageBox.Show(String.Format("Указанный каталог информационной базы не существует\r\n{0}",this.txtLocalPath.Text),"Ошибка!",MessageBoxButtons.OK,MessageBoxIcon.Warning);
 				}
 			}
+			else
+			{
+				this.CheckConnection();
+			}
 		}
 
 		private void btnOk_Click(object sender, System.EventArgs e)

@@ -99,6 +99,7 @@ namespace GALRIRIX.Interop.Application1C.Core.UI
 				| System.Windows.Forms.AnchorStyles.Right)));
 			this.tboxPwd.Location = new System.Drawing.Point(72, 56);
 			this.tboxPwd.Name = "tboxPwd";
+			this.tboxPwd.PasswordChar = '*';
 			this.tboxPwd.Size = new System.Drawing.Size(184, 20);
 			this.tboxPwd.TabIndex = 1;
 			this.tboxPwd.Text = "";

@@ -238,12 +238,12 @@ namespace GALRIRIX.Interop.Application1C.Objects
         }
 
         /// <summary>
-        /// Runs with DisposeFalse, which is false until disposal, so the finalizer only returns and
+        /// Passes false, so the finalizer only returns and
         /// never touches the COM object.
         /// </summary>
         ~BaseObject()
         {
-            Dispose(DisposeFalse);
+            Dispose(false);
         }
 
 

@@ -101,8 +101,8 @@ namespace GALRIRIX.Interop.Application1C.Objects
 
         public bool GetSubconto( int index )
         {
-            // The index argument is not forwarded; this behaves like the parameterless overload.
-            return TypesUtils.DoubleToBool( InvokeMethod( "GetSubconto" ) );
+            // The index argument selects which subconto to fetch.
+            return TypesUtils.DoubleToBool( InvokeMethod( "GetSubconto", index ) );
         }
 
         public bool GetSubconto( int index, IReference SubcontoValue )

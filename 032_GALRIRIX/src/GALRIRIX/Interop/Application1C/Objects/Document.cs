@@ -77,9 +77,8 @@ namespace GALRIRIX.Interop.Application1C.Objects
 
 		public bool FindByNum(string Number, DateTime Date)
 		{
-			// Searches by number and date through the same FindDocument method used for object
-			// lookup.
-			return TypesUtils.DoubleToBool( InvokeMethod( "FindDocument", Number, Date ) );
+			// Searches by number and date through the FindByNum method.
+			return TypesUtils.DoubleToBool( InvokeMethod( "FindByNum", Number, Date ) );
 		}
 
 		public object GetAttrib(string Name)

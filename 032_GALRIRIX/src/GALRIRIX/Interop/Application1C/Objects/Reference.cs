@@ -124,8 +124,8 @@ namespace GALRIRIX.Interop.Application1C.Objects
 		/// <returns></returns>
 		public int Level()
 		{
-			// This is a direct unbox to int and requires the platform to box an int.
-			return (int)InvokeMethod("Level");
+			// The numeric answer is converted to int whatever numeric type the platform boxes.
+			return Convert.ToInt32(InvokeMethod("Level"));
 		}
 
 		/// <summary>
@@ -251,10 +251,12 @@ namespace GALRIRIX.Interop.Application1C.Objects
 		/// <returns></returns>
 		public bool FindByDescr(string Description, params object[] Args)
 		{
-			// Args is sent as one array element after Description, not spread into separate
-			// arguments.
+			// Description is sent first, followed by each of Args as a separate argument.
+			object[] allArgs = new object[Args.Length + 1];
+			allArgs[0] = Description;
+			Args.CopyTo(allArgs, 1);
 			return (
-				TypesUtils.DoubleToBool(InvokeMethod("FindByDescr", Description, Args))
+				TypesUtils.DoubleToBool(InvokeMethod("FindByDescr", allArgs))
 				);
 		}
 
@@ -410,9 +412,9 @@ namespace GALRIRIX.Interop.Application1C.Objects
 		/// <returns></returns>
 		public int IncludeChildren(bool Flag)
 		{
-			// The platform result must be a boxed int for this cast.
+			// The numeric platform result is converted to int.
 			return (
-				(int)InvokeMethod("IncludeChildren", TypesUtils.BoolToDouble(Flag))
+				Convert.ToInt32(InvokeMethod("IncludeChildren", TypesUtils.BoolToDouble(Flag)))
 				);
 		}
 

@@ -1,3 +1,4 @@
+using System;
 using GALRIRIX.Interop.Application1C.Interfaces;
 using SubcontoKindModels;
 
@@ -24,8 +25,8 @@ namespace GALRIRIX.Interop.Application1C.Objects
         /// </returns>
         public int Count()
         {
-            // The cast to int throws if the server returns another numeric type.
-            return (int)InvokeMethod("Count");
+            // The value is converted to int whatever numeric type the server returns.
+            return Convert.ToInt32(InvokeMethod("Count"));
         }
 
         /// <summary>

@@ -112,9 +112,9 @@ namespace SubcontoModels
 
 		public int Level()
 		{
-			// A direct unboxing cast: throws InvalidCastException if the COM call returns a double
-			// rather than an int.
-			return (int)InvokeMethod("Level");
+			// Uses Convert instead of a cast so a numeric result of any type, such as a double, is
+			// accepted.
+			return Convert.ToInt32(InvokeMethod("Level"));
 		}
 
 		public IAccount CurAccount()
@@ -129,7 +129,7 @@ namespace SubcontoModels
 
 		public int SelectGroup(bool Flag)
 		{
-			return (int)InvokeMethod("SelectGroup", TypesUtils.BoolToDouble(Flag));
+			return Convert.ToInt32(InvokeMethod("SelectGroup", TypesUtils.BoolToDouble(Flag)));
 		}
 
 		public bool BelongsToGroup(IAccount Account)

@@ -145,6 +145,8 @@ namespace GALRIRIX.Merger
 		protected virtual void linkEdit_LinkClicked(object sender, System.Windows.Forms.LinkLabelLinkClickedEventArgs e)
 		{
 			Cell cell = grid.CurrentCell;
+			if(cell == null)
+				return;
 			DataRow parentRow = (DataRow)cell.ParentRow;
 			FieldValues fv=(FieldValues)(m_Fields.Fields[parentRow.Index]);
 			ResolveValues(fv);

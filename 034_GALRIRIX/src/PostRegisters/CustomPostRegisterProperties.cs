@@ -300,6 +300,10 @@ namespace GALRIRIX.PostRegisters
 					fileNameCopy = txtFileName.Text;
 					createFromFile = true;
 				}
+				if (createFromFile)
+				{
+					fileNameCopy = txtFileName.Text;
+				}
 				if ((createFromFile) || (rbtnCreateNewFile.Checked))
 				{
 					// The temp file name only supplies a unique suffix, e.g.
@@ -307,7 +311,7 @@ namespace GALRIRIX.PostRegisters
 					// GetTempFileName and left there.
 					string tmp = Path.GetTempFileName();
 					m_OriginalCustomPostRegister.FileName = 
-						System.IO.Path.Combine(ReportRtfTemplates.pathCustomTemplate, String.Format("{0}_{1}.rtf", txtName.Text.Trim(), Path.GetFileNameWithoutExtension(tmp)));
+						System.IO.Path.Combine(ReportRtfTemplates.pathCustomTemplate, String.Format("{0}_{1}.rtf", SafeFileName(txtName.Text.Trim()), Path.GetFileNameWithoutExtension(tmp)));
 				}
 				else
 				{
@@ -317,6 +321,15 @@ namespace GALRIRIX.PostRegisters
 				}
 				m_OriginalCustomPostRegister.Note = txtDescription.Text.Trim();
 			}
+		}
+
+		private static string SafeFileName(string name)
+		{
+			foreach (char c in Path.GetInvalidFileNameChars())
+			{
+				name = name.Replace(c, '_');
+			}
+			return name;
 		}
 
 		/// <summary>

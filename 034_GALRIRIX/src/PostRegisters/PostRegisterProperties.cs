@@ -496,7 +496,7 @@ namespace GALRIRIX.PostRegisters
                     ("{0}, {1}", m_PostRegister.From.ZipCode, m_PostRegister.From.AddressLine).Trim(' ', ',');
 
                 // печать
-                if (m_PostRegister.IsPrinted) сboxPrinted.Checked = true;
+                сboxPrinted.Checked = m_PostRegister.IsPrinted;
                 var datePrinted = m_PostRegister.DatePrinted;
                 // DateTime.MinValue means "no date" throughout this control and is shown as an
                 // empty box.
@@ -508,7 +508,7 @@ namespace GALRIRIX.PostRegisters
                 bDate.Visible = m_PostRegister.CanBePrinted;
 
                 // доставка
-                if (m_PostRegister.IsSent) сboxSent.Checked = true;
+                сboxSent.Checked = m_PostRegister.IsSent;
                 var dateSent = m_PostRegister.DateSent;
                 txtDateSent.Text = (dateSent == DateTime.MinValue) ? "" : StringUtil.FormatDate(dateSent);
                 сboxSent.Visible = m_PostRegister.CanBeSent;

@@ -187,8 +187,7 @@ namespace GALRIRIX.PostRegisters
 
 		public static void GenerateAndOpenFileRTF(string tpl, IContext context)
 		{
-			string file = string.Format("{0}.{1}", 
-                CreateTmpFile(repFile), typeRtf);
+			string file = CreateTmpFile(typeRtf);
 			Generate(tpl, context, file);
 			tryShellExecute(file);			
 		}

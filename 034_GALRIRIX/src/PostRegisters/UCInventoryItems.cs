@@ -40,7 +40,7 @@ namespace GALRIRIX.PostRegisters
         {
             // After a load or clear, only the trailing placeholder row may exist; it gets default
             // values and the current cell.
-            if (this._grid.RowCount != 0)
+            if (this._grid.RowCount != 0 && this._grid.Rows[this._grid.RowCount - 1].IsNewRow)
             {
                 SetRow(this._grid.Rows[this._grid.RowCount - 1]);
 
@@ -57,9 +57,9 @@ namespace GALRIRIX.PostRegisters
             {
                 IInventoryItem item = new PostRegisters.Mock.InventoryItem();
 
-                // Reads the number before the name check, so every row, the placeholder included,
-                // must already hold a number value.
-                item.Number = row.Cells[0].Value.ToString();
+                // Reads the number before the name check; an empty number cell, such as the
+                // placeholder's, gives an empty string.
+                item.Number = Convert.ToString(row.Cells[0].Value);
 
                 object value = row.Cells[subjectColumnIndex].Value;
                 // Rows without a name are skipped, which also drops the new-row placeholder, whose

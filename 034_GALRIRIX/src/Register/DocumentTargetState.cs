@@ -152,11 +152,13 @@ namespace GALRIRIX.Register
 	    {
 		    m_Validator.ValidateDate(this.textDateStateChanged);
 		    // Checkbox follows the date text, so typing or clearing a date checks or unchecks the
-		    // stage.
+		    // stage; that sync alone does not mark the row changed.
+		    bool wasChanged = changed;
 		    this.checkState.Checked = this.textDateStateChanged.Text != string.Empty;
 
-		    // Marks the row changed only if validation passed.
-		    changed = m_Validator.Validated;
+		    // Marks the row changed when the date was edited and validation passed; an earlier
+		    // change is kept.
+		    changed = wasChanged || (m_Validator.Validated && this.textDateStateChanged.Modified);
 	    }
 
 	    protected ValidationContext m_Validator;

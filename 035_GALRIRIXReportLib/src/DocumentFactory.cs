@@ -187,6 +187,8 @@ namespace GALRIRIX.ReportLib
 			// Assumes the id was loaded by LoadDocumentList; an unknown id gives null and fails on
 			// meta.Form.
 			DocumentMetaInfo meta = GetMetaInfo(documentId);
+			if (String.IsNullOrEmpty(meta.Form))
+				return;
 			ArrayList keys = GetDocumentElementKeys(documentId, meta.Form);
 			
 			foreach (string key in keys)

@@ -189,10 +189,9 @@ namespace GALRIRIX.ReportLib {
 					viewForm.StartPosition = FormStartPosition.CenterScreen;
 					res = viewForm.ShowDialog();
 				}
-				// The dialog also returns when the thread finishes by itself; aborting only when
-				// the thread is still alive keeps _Abort from throwing on a state that is no
-				// longer GENERATING.
-				if (res == DialogResult.Cancel && t.IsAlive) _Abort();
+				// The dialog also returns when the thread finishes by itself; aborting only while
+				// the thread is alive and the state is still GENERATING keeps _Abort from throwing.
+				if (res == DialogResult.Cancel && t.IsAlive && _state == State.GENERATING) _Abort();
 			}
 			_AbortThread(t);
 			return _isinterrupted;
@@ -208,7 +207,7 @@ namespace GALRIRIX.ReportLib {
  				while (ctlProgres.Result == DialogResult.None) 
 					Application.DoEvents();
 				res = ctlProgres.Result;
-				if (res == DialogResult.Cancel && t.IsAlive) _Abort();
+				if (res == DialogResult.Cancel && t.IsAlive && _state == State.GENERATING) _Abort();
 			}
 			_AbortThread(t);
 			return _isinterrupted;

@@ -43,7 +43,7 @@ namespace GALRIRIX.ReportLib{
 		/// <param name="prefix">Текущий префикс для ячейки/поля для элемента</param>
 		/// <returns></returns>
 		protected string GetBaseName(IElement elem, string prefix){
-			string baseName=elem.Name;
+			string baseName = Config.TheInstance.AppPrefix==string.Empty ? prefix : elem.Name;
 			string tmp = Config.TheInstance.AppPrefix+".";
 			if(prefix.StartsWith(tmp))
 				baseName = prefix.Substring(tmp.Length, prefix.Length-tmp.Length);

@@ -47,9 +47,11 @@ namespace GALRIRIX.ReportLib
 
 			CultureInfo currCulture = Thread.CurrentThread.CurrentCulture;
 
-			// Switched to en-US while calling Excel; it is restored only at the end, and not if an
-			// exception is thrown first.
+			// Switched to en-US while calling Excel; it is restored at the end, also when an
+			// exception is thrown.
 			Thread.CurrentThread.CurrentCulture = new CultureInfo("en-US");
+			try
+			{
 
 			_excelBook = _excelApp.Workbooks.Open(tmpFile, MISSING, MISSING, MISSING, MISSING,
 												  MISSING, MISSING, MISSING, MISSING, MISSING, 
@@ -90,8 +92,17 @@ namespace GALRIRIX.ReportLib
 			{
 				Quit();
 			}
-
-			Thread.CurrentThread.CurrentCulture = currCulture;
+			}
+			catch
+			{
+				Quit();
+				DestroyExcelApplication();
+				throw;
+			}
+			finally
+			{
+				Thread.CurrentThread.CurrentCulture = currCulture;
+			}
 
 			// Only the COM references are released here; a shown Excel stays open for the user.
 			DestroyExcelApplication();
@@ -313,8 +324,9 @@ namespace GALRIRIX.ReportLib
 				if (_excelApp != null)
 				{
 					// Marks the workbook saved so Quit does not bring up a save prompt; with no
-					// open workbook this throws and is swallowed below.
-					_excelApp.ActiveWorkbook.Saved = true;
+					// open workbook this is skipped.
+					if (_excelApp.ActiveWorkbook != null)
+						_excelApp.ActiveWorkbook.Saved = true;
 					_excelApp.Quit();
 					DestroyExcelApplication();
 				}

@@ -620,7 +620,8 @@ namespace GALRIRIX.ReportLib
 				wt.Item(countTable).Cell(row, columns).Borders.Item(word.WdBorderType.wdBorderBottom).LineStyle = word.WdLineStyle.wdLineStyleSingle;
 				wt.Item(countTable).Cell(row, columns).BottomPadding = 7f;
 				// Needs a following row; on the last row Cell(row+1, ...) does not exist.
-				wt.Item(countTable).Cell(row+1, columns).TopPadding = 7f;
+				if (row < wt.Item(countTable).Rows.Count)
+					wt.Item(countTable).Cell(row+1, columns).TopPadding = 7f;
 			}
 			else if (row == wt.Item(countTable).Rows.Count)
 			{
@@ -973,10 +974,10 @@ namespace GALRIRIX.ReportLib
 					string fName = Config.TheInstance.TplDir + GetFieldValue(o);//Получение имени файла.
 					
 					_log.DebugFormat("Inserting file {0}...", fName);
-					// A missing file stops the whole loop, not just this field, although finally
-					// still removes this field.
+					// A missing file skips only this field, and finally still removes this
+					// field.
 					if(!File.Exists(fName))
-						return;
+						continue;
 
 					string tempDoc = Document.GetUnusedFileName("html","html");
 					

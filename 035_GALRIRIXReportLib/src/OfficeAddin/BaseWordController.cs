@@ -25,7 +25,7 @@ namespace GALRIRIX.ReportLib.OfficeAddin {
 		public Office._CommandBarComboBoxEvents_ChangeEventHandler Change;
 		
 		public Hashtable Buttons;
-		private Hashtable checkedGroups;
+		private Hashtable checkedGroups=new Hashtable();
 		public System.Collections.ArrayList ToolBarActions;
 		protected abstract ArrayList ValidFields();
 		public abstract void Loading();

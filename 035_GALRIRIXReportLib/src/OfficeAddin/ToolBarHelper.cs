@@ -84,6 +84,7 @@ namespace GALRIRIX.ReportLib.OfficeAddin
                         // events are delivered.
                         control.OnAction = PluginConfig.TheInstance.OnAction;
 						control.BeginGroup = action.BeginGroup;
+						control.Click -= new Office._CommandBarButtonEvents_ClickEventHandler(_Controller.Click);
 						control.Click += new Office._CommandBarButtonEvents_ClickEventHandler(_Controller.Click);
 
 						// Only the first control registered for a command is kept; a later
@@ -104,6 +105,7 @@ namespace GALRIRIX.ReportLib.OfficeAddin
                         }
 						controlImage.OnAction = PluginConfig.TheInstance.OnAction;
 						controlImage.BeginGroup = action.BeginGroup;
+						controlImage.Click -= new Office._CommandBarButtonEvents_ClickEventHandler(_Controller.Click);
 						controlImage.Click += new Office._CommandBarButtonEvents_ClickEventHandler(_Controller.Click);
 						if (!buttons.ContainsKey(action.Command)) buttons.Add(action.Command, controlImage);
 						break;
@@ -116,6 +118,7 @@ namespace GALRIRIX.ReportLib.OfficeAddin
 						controlDef.Caption = action.Title;
 						controlDef.OnAction = PluginConfig.TheInstance.OnAction;
 						controlDef.BeginGroup = action.BeginGroup;
+						controlDef.Click -= new Office._CommandBarButtonEvents_ClickEventHandler(_Controller.Click);
 						controlDef.Click += new Office._CommandBarButtonEvents_ClickEventHandler(_Controller.Click);
 						if (!buttons.ContainsKey(action.Command)) buttons.Add(action.Command, controlDef);
 						break;
@@ -137,6 +140,7 @@ namespace GALRIRIX.ReportLib.OfficeAddin
 						controlComboBox.Style = Office.MsoComboStyle.msoComboLabel;
 						controlComboBox.Tag = action.Command;
 						controlComboBox.BeginGroup = action.BeginGroup;
+						controlComboBox.Change -= new Office._CommandBarComboBoxEvents_ChangeEventHandler(_Controller.Change);
 						controlComboBox.Change += new Office._CommandBarComboBoxEvents_ChangeEventHandler(_Controller.Change);
 						controlComboBox.DropDownWidth = 150;
 						controlComboBox.Width = 250;
@@ -184,6 +188,7 @@ namespace GALRIRIX.ReportLib.OfficeAddin
                         }
 						control.OnAction = PluginConfig.TheInstance.OnAction;
 						control.BeginGroup = action.BeginGroup;
+						control.Click -= new Office._CommandBarButtonEvents_ClickEventHandler(_Controller.Click);
 						control.Click += new Office._CommandBarButtonEvents_ClickEventHandler(_Controller.Click);
 						if (!buttons.ContainsKey(action.Command)) buttons.Add(action.Command, control);
 						break;
@@ -200,6 +205,7 @@ namespace GALRIRIX.ReportLib.OfficeAddin
                         }
 						controlImage.OnAction = PluginConfig.TheInstance.OnAction;
 						controlImage.BeginGroup = action.BeginGroup;
+						controlImage.Click -= new Office._CommandBarButtonEvents_ClickEventHandler(_Controller.Click);
 						controlImage.Click += new Office._CommandBarButtonEvents_ClickEventHandler(_Controller.Click);
 						if (!buttons.ContainsKey(action.Command)) buttons.Add(action.Command, controlImage);
 						break;
@@ -212,6 +218,7 @@ namespace GALRIRIX.ReportLib.OfficeAddin
 						controlDef.Caption = action.Title;
 						controlDef.OnAction = PluginConfig.TheInstance.OnAction;
 						controlDef.BeginGroup = action.BeginGroup;
+						controlDef.Click -= new Office._CommandBarButtonEvents_ClickEventHandler(_Controller.Click);
 						controlDef.Click += new Office._CommandBarButtonEvents_ClickEventHandler(_Controller.Click);
 						if (!buttons.ContainsKey(action.Command)) buttons.Add(action.Command, controlDef);
 						break;
@@ -230,6 +237,7 @@ namespace GALRIRIX.ReportLib.OfficeAddin
 						controlComboBox.Tag = action.Command;
 						controlComboBox.Caption = action.Title;
 						controlComboBox.BeginGroup = action.BeginGroup;
+						controlComboBox.Change -= new Office._CommandBarComboBoxEvents_ChangeEventHandler(_Controller.Change);
 						controlComboBox.Change += new Office._CommandBarComboBoxEvents_ChangeEventHandler(_Controller.Change);
 						controlComboBox.DropDownWidth = 150;
 						controlComboBox.Width = 250;
@@ -243,6 +251,7 @@ namespace GALRIRIX.ReportLib.OfficeAddin
 						checkBox.Caption = action.Title;
 						checkBox.OnAction = PluginConfig.TheInstance.OnAction;
 						checkBox.BeginGroup = action.BeginGroup;
+						checkBox.Click -= new Office._CommandBarButtonEvents_ClickEventHandler(_Controller.Click);
 						checkBox.Click += new Office._CommandBarButtonEvents_ClickEventHandler(_Controller.Click);
 						if (!buttons.ContainsKey(action.Command)) buttons.Add(action.Command, checkBox);
 						break;

@@ -142,8 +142,8 @@ namespace App.Replication
             //Проверка: столбцов:
             for (int i = 0; i < ColumnsSync.Length; i++)
             {
-                // This compares Columns with the other table's ColumnsSync.
-                if (!Columns[i].Equals(t.ColumnsSync[i]))
+                // This compares ColumnsSync with the other table's ColumnsSync.
+                if (!ColumnsSync[i].Equals(t.ColumnsSync[i]))
                     return false;
             }
             return true;

@@ -173,9 +173,9 @@ namespace GALRIRIX.SyncData
         {
             try
             {
-                // FileMode.Open without a FileAccess argument requests read and write access, so a
-                // read-only or locked file fails here and falls back to the empty hash.
-                using (FileStream file = new FileStream(fileName, FileMode.Open))
+                // The file is opened for reading only and shared with other readers and writers; a
+                // file that still cannot be opened falls back to the empty hash.
+                using (FileStream file = new FileStream(fileName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
                 {
                     MD5 md5 = new MD5CryptoServiceProvider();
                     byte[] retVal = md5.ComputeHash(file);

@@ -27,7 +27,7 @@ namespace GALRIRIX.SyncData {
 				if (dtMaster != null && dtReplica != null) {
 					object masterID = dtMaster.Rows.Find(KeyId)[FieldValue];
 					object replicaID = dtReplica.Rows.Find(KeyId)[FieldValue];
-					if (masterID != null && replicaID != null) {
+					if (masterID != null && replicaID != null && !Convert.IsDBNull(masterID) && !Convert.IsDBNull(replicaID)) {
 						return masterID.Equals(replicaID);
 					}
 					_log.ErrorFormat("master_id: '{0}'; replica_id: '{1}'", masterID ?? "-", replicaID ?? "-");

@@ -27,8 +27,8 @@ namespace SchemaRelations
         #region Fields
 
         /// <summary>
-        /// Lazily filled caches. Only SetKeys resets anything, and only the key names and the key
-        /// index.
+        /// Lazily filled caches. Only SetKeys resets anything, and only the key names, the key
+        /// index and the delete SQL.
         /// </summary>
         protected DataTable SourceTable;
         protected DataTable SchemaTable;
@@ -296,10 +296,11 @@ namespace SchemaRelations
         /// <param name="keys">Ключи</param>
         public void SetKeys(string[] keys)
         {
-            // Resetting the index makes the next lookup rebuild it from the new keys. The cached
-            // delete SQL is not reset, so it keeps the keys it was first built with.
+            // Resetting the index and the delete SQL makes the next use rebuild them from the new
+            // keys.
             this.KeyNames = keys;
             this.HashIndex = null;
+            this.DeleteSql = null;
         }
 
         public void UpdateTable()

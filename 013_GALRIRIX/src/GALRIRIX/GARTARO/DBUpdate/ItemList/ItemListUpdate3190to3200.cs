@@ -173,8 +173,9 @@ namespace GALRIRIX.GARTARO.DBUpdate.ItemList
                 var dirName = new System.Text.StringBuilder();
                 dirName.Append("Документы ");
                 dirName.AppendFormat("{0} ", manRow.lastname);
-                // Throws if firstname is empty; a missing middle name is simply left out.
-                dirName.Append(manRow.firstname[0]);
+                // A missing first or middle name is simply left out.
+                if (!manRow.IsfirstnameNull() && !String.IsNullOrEmpty(manRow.firstname))
+                    dirName.Append(manRow.firstname[0]);
                 if(!manRow.IsmiddlenameNull() && !String.IsNullOrEmpty(manRow.middlename))
 			    {
                     dirName.Append(manRow.middlename[0]);

@@ -156,8 +156,11 @@ public class MailUpdate32103to3220
             var sb = new StringBuilder();
             sb.Append("Документы ");
             sb.AppendFormat("{0} ", row.lastname);
-            // Requires a non-empty firstname. An empty one throws IndexOutOfRangeException.
-            sb.Append(row.firstname[0]);
+            // A null or empty firstname or middlename is left out.
+            if (!row.IsfirstnameNull() && !string.IsNullOrEmpty(row.firstname))
+            {
+                sb.Append(row.firstname[0]);
+            }
 
             if (!row.IsmiddlenameNull() && !string.IsNullOrEmpty(row.middlename))
             {

@@ -236,6 +236,7 @@ namespace GALRIRIX.GARTARO.DBUpdate.DebtorDebtUpdate
                 DeptorsDebtDS dDebt = new DeptorsDebtDS();
                 IDbDataAdapter adapter = connection.GetAdapter();
                 adapter.SelectCommand = oleDbCommand;
+                adapter.TableMappings.Add("Table", "DeptorsDebt");
 
                 adapter.Fill(dDebt);
                 return dDebt;
@@ -321,6 +322,7 @@ namespace GALRIRIX.GARTARO.DBUpdate.DebtorDebtUpdate
 
           IDbDataAdapter adapter = connection.GetAdapter();
           adapter.UpdateCommand = updateCmd;
+          adapter.TableMappings.Add("Table", "DeptorsDebt");
           adapter.Update(dDebt);
         }
       }

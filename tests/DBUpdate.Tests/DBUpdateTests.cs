@@ -3,6 +3,9 @@ using System.IO;
 using System.Linq;
 using GALRIRIX.GARTARO.DBUpdate.Controllers;
 using GALRIRIX.GARTARO.DBUpdate.DebtorDebt;
+using GALRIRIX.GARTARO.DBUpdate.DebtorDebtUpdate;
+using GALRIRIX.GARTARO.DBUpdate.DebtorUpdate;
+using GALRIRIX.GARTARO.DBUpdate.MailUpdate;
 using Npgsql;
 using Xunit;
 
@@ -57,6 +60,53 @@ namespace DBUpdate.Tests
             var names = new DebtorsDebtExactWarningTo32601().GetWarningManagerProcedureNames(conn, null).ToList();
 
             Assert.Equal(new[] { "Иванов И.И. (КП)" }, names);
+        }
+
+        [Fact]
+        public void DebtorDebt3260_KeepsTheStoredDeductions()
+        {
+            Guid id = Guid.NewGuid();
+            const string stored = "{\"deductList\":[{\"amount\":100.0,\"notes\":\"аванс\"},{\"amount\":200.0,\"notes\":\"\"}],\"totalAmount\":300.0}";
+            Execute(conn, "INSERT INTO DeptorsDebt (ID, sum_debited, deduct_json) VALUES (@p0, 300, @p1)", id, stored);
+
+            new DebtorDebtTo3260().Update(conn, null);
+
+            Assert.Equal(stored, Execute(conn, "SELECT deduct_json FROM DeptorsDebt WHERE ID = @p0", id));
+        }
+
+        [Fact]
+        public void DebtorDebtAnalyse3150_WritesThePretensionOfADebtWithARequest()
+        {
+            Guid id = Guid.NewGuid();
+            Execute(conn, "INSERT INTO DeptorsDebt (ID, has_request) VALUES (@p0, TRUE)", id);
+
+            new DebtorDebtUpdateAnalyse3140to3150().Update(conn, null);
+
+            Assert.Contains("\"IsSend\":true", Execute(conn, "SELECT debt_pretenzion FROM DeptorsDebt WHERE ID = @p0", id) as string);
+        }
+
+        [Fact]
+        public void DebtorName4400_ClearsTheNewLineOfADebtorWithoutFullname()
+        {
+            Guid id = Guid.NewGuid();
+            Execute(conn, "INSERT INTO Deptor (deptor_id, name) VALUES (@p0, @p1)", id, "ООО\n«Ромашка»");
+
+            new DebtorNameNewLineTo4400(conn, null).Update();
+
+            Assert.Equal("ООО«Ромашка»", Execute(conn, "SELECT name FROM Deptor WHERE deptor_id = @p0", id));
+        }
+
+        [Fact]
+        public void MailOut52002_RenamesOnlyTheOldCertificateType()
+        {
+            Guid id = Guid.NewGuid();
+            Execute(conn, "INSERT INTO MailOut (mail_id, personList_json) VALUES (@p0, @p1)", id,
+                    "[{\"$type\":\"Mail.CertificateModel, Mail\"},{\"$type\":\"Mail.MarriageCertificateModel, Mail\"}]");
+
+            MailOutTo52002.UpdatePersonListJson(new Version(5, 200, 2), conn, null);
+
+            Assert.Equal("[{\"$type\":\"Mail.MarriageCertificateModel, Mail\"},{\"$type\":\"Mail.MarriageCertificateModel, Mail\"}]",
+                         Execute(conn, "SELECT personList_json FROM MailOut WHERE mail_id = @p0", id));
         }
 
         private void AddDebt(string debtor, double summ, double exactSumm)

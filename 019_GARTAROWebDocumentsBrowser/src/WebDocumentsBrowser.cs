@@ -74,6 +74,7 @@ namespace GARTARO.Web.Documents.Browser
             // Navigation waits for Load, so the page's script can call back into this form only
             // once the window exists.
             this.Load += new EventHandler(this.LoadIndexPage);
+            this._webBrowser.DocumentCompleted += (s, e) => SetContextMenuItemForInputElement();
 
 
         }

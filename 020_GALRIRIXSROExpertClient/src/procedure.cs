@@ -400,7 +400,6 @@ namespace GALRIRIX.SROExpert.Client
 					org.director = new Emploee( string.Empty, new Person() );
 			}
 			if( deptor.stateInfo == null ) deptor.stateInfo = new EconomicState();
-			// Reinit throws if the loaded indexes contain duplicate date and code keys.
 			deptor.stateInfo.Reinit();
 			if( deptor.regInfo == null  ) deptor.regInfo = new EconomicRegInfo();
 			if( deptor.regInfo.ogrnRegistrator == null ) deptor.regInfo.ogrnRegistrator = new Organization();

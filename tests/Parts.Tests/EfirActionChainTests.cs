@@ -24,5 +24,15 @@ namespace Parts.Tests
             Assert.Null(chain.GetNextAction());
             Assert.Equal(new[] { "ООО Ромашка" }, chain.GetCurActionParams(vault));
         }
+
+        [Fact]
+        public void Login_lacks_its_data_while_one_of_its_parameters_is_empty()
+        {
+            var login = new Action("Вход", "login", "https://fedresurs.example/login", null, new[] { "user", "password" }, true, false, null);
+            var vault = new ActionParams();
+            vault.AddData("user", "ivanov");
+
+            Assert.False(login.CheckParams(vault));
+        }
     }
 }

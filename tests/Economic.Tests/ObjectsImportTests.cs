@@ -81,5 +81,19 @@ namespace Economic.Tests
 			Assert.Equal(3, items[1].Quantity);
 			Assert.Equal(150000, items[0].PriceBalance);
 		}
+
+		// An imported expense opened in the import's edit panel and saved without its account link.
+		[Fact]
+		public void EditedOutcomeKeepsItsDebtorAccount()
+		{
+			GALRIRIX.Economic.Objects.AccountTransactions.Outcome saved = new GALRIRIX.Economic.Objects.AccountTransactions.Outcome();
+			using (GALRIRIX.Economic.Objects.AccountTransactions.UCOutcome panel = new GALRIRIX.Economic.Objects.AccountTransactions.UCOutcome())
+			{
+				panel.DataLoad(new GALRIRIX.Economic.Objects.AccountTransactions.Outcome { DeptorAccount = "40702810900000000001" });
+				panel.DataSave(saved);
+			}
+
+			Assert.Equal("40702810900000000001", saved.DeptorAccount);
+		}
 }
 }

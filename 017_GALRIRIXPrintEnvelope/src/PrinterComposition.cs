@@ -105,7 +105,7 @@ namespace GALRIRIX.PrintEnvelope
 				try
 				{
 					// Changes the caller's image in place with gamma 0.25 before drawing; on
-					// failure nothing is drawn to any output.
+					// failure the image is drawn as it is.
 					Graphics imgGraphic = Graphics.FromImage(image);
 					System.Drawing.Imaging.ImageAttributes _imageAttr = new System.Drawing.Imaging.ImageAttributes();					
 					_imageAttr.SetGamma(0.25F);
@@ -114,7 +114,6 @@ namespace GALRIRIX.PrintEnvelope
 				catch(Exception exc)
 				{
 					log.Error(exc);
-					return;
 				}
 			}
 			// Passes false because the image has already been brightened once here, so the outputs

@@ -1,6 +1,7 @@
 using System.Drawing;
 using System.IO;
 using GALRIRIX.PrintEnvelope;
+using GALRIRIX.PrintEnvelope.CustomBlank;
 using Xunit;
 
 namespace Services.Tests
@@ -53,6 +54,57 @@ namespace Services.Tests
             GALRIRIX.PrintEnvelopeAPI.PrintEnvelope.ShowPrintPreview(null, new[] { data });
             timer.Stop();
             Assert.Equal("FormPrintPreview", opened);
+        }
+
+        [Fact]
+        public void PrinterParamsSavedWithoutPaperSizeLoadAgain()
+        {
+            string paramsFile = Path.GetTempFileName();
+            new ConstPrinterParams().SaveToFile(paramsFile);
+
+            ConstPrinterParams printerParams = new ConstPrinterParams();
+            printerParams.LoadFromFile(paramsFile);
+            Assert.Null(printerParams.PaperSize);
+        }
+
+        [Fact]
+        public void BlankWithoutPagesKeepsItsTypeWhenCopied()
+        {
+            ICustomBlank copy = FileUtils.CloneUsingString(new CustomBlankTemplate { Name = "Пустой" });
+            Assert.Equal(ETypeBlank.Notify, copy.TypeBlank);
+        }
+
+        [Fact]
+        public void WordsLeftOverGoOnTheEmptyLines()
+        {
+            FieldSpecification field = new FieldSpecification();
+            System.Collections.IList lines = field.NormalLocation.Lines;
+            for (int i = 0; i < 3; i++) lines.Add(new TextLineLocation { Length = 10 });
+            using (TextWrapper wrapper = new TextWrapper("aa bbbbbbbbbbbb cc", 1f, field, new PrinterComposition(new ConstPrinterParams())))
+            {
+                wrapper.Wrap(WrapType.Word);
+                Assert.Equal("aa", wrapper.Lines[lines[0]]);
+                Assert.Equal("bbbbbbbbbbbb", wrapper.Lines[lines[1]]);
+                Assert.Equal("cc", wrapper.Lines[lines[2]]);
+            }
+        }
+
+        [Fact]
+        public void BackgroundThatCannotBeClarifiedIsStillDrawn()
+        {
+            using (Bitmap background = new Bitmap(10, 10, System.Drawing.Imaging.PixelFormat.Format8bppIndexed))
+            using (Bitmap image = new Bitmap(100, 100))
+            using (Graphics graphics = Graphics.FromImage(image))
+            {
+                graphics.Clear(Color.White);
+                GraphicsPrinterOutput output = new GraphicsPrinterOutput();
+                output.SetGraphics(graphics);
+                PrinterComposition printer = new PrinterComposition(new ConstPrinterParams());
+                printer.outputs.Add(output);
+
+                printer.DrawImage(background, 0, 0, 20, 20, true);
+                Assert.True(HasInk(image));
+            }
         }
 
         private static bool HasInk(Bitmap image)

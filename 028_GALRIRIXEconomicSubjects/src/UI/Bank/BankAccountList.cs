@@ -342,6 +342,7 @@ namespace GALRIRIX.Economic.Subjects.UI.Bank
 
 			foreach( DataCell c in gridBankAccount.DataRowTemplate.Cells )
 			{
+				c.DoubleClick -= new System.EventHandler(cell_DoubleClick);
 				c.DoubleClick += new System.EventHandler(cell_DoubleClick);
 			}
 

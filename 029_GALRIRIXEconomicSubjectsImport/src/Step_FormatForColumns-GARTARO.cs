@@ -34,6 +34,8 @@ namespace GALRIRIX.Economic.Subjects.Import
         /// </summary>
         protected override void RunContextMenuForColumnNumber(Control ctrl, int icol, Point pos)
         {
+            if (icol < 0 || icol >= m_Settings.columns.Count)
+                return;
             ColumnFormatBase format = (ColumnFormatBase)m_Settings.columns[icol];
             gridFormatSelectRow(icol);
             gridPreviewSelectColumn(icol);

@@ -4,6 +4,7 @@ using System.Text;
 using GALRIRIX.Economic.Import;
 using GALRIRIX.Economic.Import.CSVTools;
 using GALRIRIX.Economic.Subjects;
+using GALRIRIX.Economic.Subjects.Merger;
 using Xunit;
 using Subjects = GALRIRIX.Economic.Subjects.Import;
 
@@ -43,6 +44,36 @@ namespace Economic.Tests
 			Assert.Equal("Иванов", persons[0].LastName);
 			Assert.Equal("Сергеевна", persons[1].MiddleName);
 			Assert.Equal("771234567890", ((IRussianTaxInfo)persons[0]).INN);
+		}
+
+		[Fact]
+		public void MergeKeepsTheFieldsChosenForTheMergedSubject()
+		{
+			GALRIRIX.Economic.Subjects.Mock.Home home = new GALRIRIX.Economic.Subjects.Mock.Home();
+			INaturalPerson old = home.AddNaturalPerson(null);
+			old.LastName = "Иванов";
+			GALRIRIX.Economic.Subjects.Mock.NaturalPerson imported = new GALRIRIX.Economic.Subjects.Mock.NaturalPerson();
+			imported.LastName = "Иванова";
+			imported.Note = "Импортировано из 2-й строки";
+
+			// The user merges the two and corrects the last name of the merged subject.
+			Conflict conflict = new Conflict(old, imported, StandardFieldSpecifiers.Get(old));
+			((INaturalPerson)conflict.Merged).LastName = "Петров";
+			conflict.Decision = GALRIRIX.Merger.ConflictDecision.TakeThis;
+			Conflict.Apply(home, new[] { conflict });
+
+			Assert.Equal("Петров", old.LastName);
+			Assert.Equal("Обновлено из 2-й строки", old.Note);
+		}
+
+		[Fact]
+		public void PassportSeriesWrittenAsTwoPairsIsRead()
+		{
+			GALRIRIX.Economic.Subjects.Mock.NaturalPerson person = new GALRIRIX.Economic.Subjects.Mock.NaturalPerson();
+			Subjects.PassportFullParser.Instance.ParseToItem("45 01 123456 выдан ОВД Тверского района", person);
+
+			Assert.Equal("45 01", person.Passport.Series);
+			Assert.Equal("123456", person.Passport.Number);
 		}
 	}
 }

@@ -22,8 +22,8 @@ namespace SubcontoKindModels
 
         public int Number()
         {
-            // The cast throws if the server returns a non-int number.
-            return (int)InvokeMethod("Number");
+            // The value is converted to int whatever numeric type the server returns.
+            return System.Convert.ToInt32(InvokeMethod("Number"));
         }
 
         public string SubcontoType()

@@ -124,6 +124,7 @@ namespace GALRIRIX.Filters.Controls
 			this.comboBoxCompareVariants.Name = "comboBoxCompareVariants";
 			this.comboBoxCompareVariants.Size = new System.Drawing.Size(202, 21);
 			this.comboBoxCompareVariants.TabIndex = 1;
+			this.comboBoxCompareVariants.SelectedIndexChanged += new System.EventHandler(this.comboBoxName_SelectedIndexChanged);
 			// 
 			// comboBoxName
 			// 

@@ -1,5 +1,7 @@
 using System.Windows.Forms;
+using GALRIRIX.Filters.Controls;
 using GALRIRIX.Filters.Dialogs;
+using GALRIRIX.Filters.UserDefined;
 using GALRIRIX.Filters.Interface;
 using GALRIRIX.Filters.Common;
 using Xunit;
@@ -38,6 +40,25 @@ namespace Common.Tests
 			Assert.Equal(5000.50m, debt.ValueToCompareWith);
 			Assert.Equal(CompareNumberVariants.More, debt.CompareNumberVariant);
 			Assert.True(debt.IsFilled);
+		}
+
+		private class NoFilters : IUserFilterState
+		{
+			public UserFilter UserFilterInstance { get { return UserFilter.Instance; } }
+			public FilterItemsSpecs FilterSpecifications { get { return null; } }
+			public string UserFilterType { get { return "NoFiltersOfThisType"; } }
+		}
+
+		[Fact]
+		public void FilterListWithNoFiltersLoadsEmpty()
+		{
+			using (FilterListControl list = new FilterListControl())
+			{
+				bool selectedNone = false;
+				list.FilterListSelectEvent += (sender, ea) => selectedNone = ea.Filter == null;
+				list.DataLoad(null, new EditFiltersDialogLoadEventArgs(new System.Collections.ArrayList(), new NoFilters()));
+				Assert.True(selectedNone);
+			}
 		}
 	}
 }

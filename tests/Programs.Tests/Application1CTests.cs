@@ -70,5 +70,16 @@ namespace Programs.Tests
             Assert.True(contractors.m_IsManualTypeReference);
             Assert.Equal(new object[] { "Поставщики", "Петров Иван" }, names);
         }
+
+        [Fact]
+        public void Connection_settings_keep_slashes_and_semicolons_inside_quoted_values()
+        {
+            var cp = new GALRIRIX.Interop.Application1C.ConnectionParams();
+            Assert.True(cp.SetConnectionSettings(GALRIRIX.Interop.Application1C.Version.r1C77, "/n\"Ivan\" /d\"C:/Bases/Trade\" "));
+            Assert.Equal("C:/Bases/Trade", cp.LocalFile1C);
+
+            Assert.True(cp.SetConnectionSettings(GALRIRIX.Interop.Application1C.Version.r1С80, "Usr=\"Ivan\";Pwd=\"a;b\";File=\"C:\\Base\";"));
+            Assert.Equal("C:\\Base", cp.LocalFile1C);
+        }
     }
 }

@@ -28,8 +28,8 @@ namespace GALRIRIX.ReportLib.OfficeAddin
 
 		/// <summary>
 		/// Reuses the existing bar found by name, or creates it. Controls are found by tag, so
-		/// running this again updates them rather than adding copies, although Click and Change
-		/// handlers are added again each time.
+		/// running this again updates them rather than adding copies, and their Click and Change
+		/// handlers are attached only once.
 		/// </summary>
 		public void UpdateControls()
 		{

@@ -1,3 +1,4 @@
+using System.Collections.Generic;
 using System.IO;
 using GALRIRIX.PostRegisters;
 using GALRIRIX.PostRegisters.Mock;
@@ -43,6 +44,35 @@ namespace Common.Tests
 				+ @"\u1047?\u1072?\u1103?\u1074?\u1083?\u1077?\u1085?\u1080?\u1077? 2\par \u1050?\u1086?\u1087?\u1080?\u1103? 1\par "
 				+ @"Total 3 15,50}",
 				File.ReadAllText(report, System.Text.Encoding.GetEncoding(1251)));
+		}
+
+		[Fact]
+		public void RegisterLoadedAfterAPrintedOneIsSavedAsNotPrinted()
+		{
+			PostRegister printed = new PostRegister { m_Number = "1", m_Name = "", m_CanBePrinted = true, m_IsPrinted = true, m_DatePrinted = new System.DateTime(2026, 3, 10) };
+			PostRegister fresh = new PostRegister { m_Number = "2", m_Name = "", m_CanBePrinted = true };
+			using (PostRegisterProperties properties = new PostRegisterProperties())
+			{
+				properties.DataLoad(printed);
+				properties.DataLoad(fresh);
+				properties.DateSave();
+			}
+			Assert.False(fresh.IsPrinted);
+		}
+
+		[Fact]
+		public void ReadOnlyInventoryKeepsItsItemsOnSave()
+		{
+			InventoryItem item = new InventoryItem(new Inventory()) { Number = "1", Subject = "Заявление", Count = 3, DeclaredValue = 10 };
+			using (UCInventoryItems grid = new UCInventoryItems())
+			{
+				grid.ReadOnly = true;
+				grid.DataLoad(new List<IInventoryItem> { item });
+				List<IInventoryItem> saved = new List<IInventoryItem>();
+				grid.DataSave(saved);
+				Assert.Equal(3, saved[0].Count);
+				Assert.Equal("1", saved[0].Number);
+			}
 		}
 	}
 }

@@ -79,5 +79,15 @@ namespace ReportLib.Tests
 			DocumentFactory.TheInstance.LoadDocumentMetainfo();
 			Assert.Throws<ApplicationException>(() => new GenerationController(DocumentFactory.TheInstance.Produce("x", null), false));
 		}
+
+		[Fact]
+		public void DocumentWithoutAFormLeavesTheOthersLoaded()
+		{
+			File.WriteAllText(Path.Combine(_dir, "docs.xml"), "<list><document id='bare' name='Без формы'><engine>WORD_DOC</engine></document>"
+				+ "<document id='act' name='Акт'><form>act.html</form><blank>act.doc</blank><engine>WORD_DOC</engine></document></list>");
+			DocumentFactory.TheInstance.Reset();
+			DocumentFactory.TheInstance.LoadDocumentMetainfo();
+			Assert.Single(DocumentFactory.TheInstance.Produce("act", null).GetElements());
+		}
 	}
 }

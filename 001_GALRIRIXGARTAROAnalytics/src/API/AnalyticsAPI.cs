@@ -513,7 +513,7 @@ namespace GALRIRIX.GARTARO.Analytics.API
         {
             // All six search parameters are always sent; the unused ones are empty.
             const string link = "/api/searchrequest/?inn={0}&ogrn={1}&okpo={2}&fio={3}&title={4}&address={5}";
-            string path = string.Format(link, "", "", "", "", title, "");
+            string path = string.Format(link, "", "", "", "", title == null ? null : Uri.EscapeDataString(title), "");
             return GetSearchResults(path);
         }
 

@@ -112,16 +112,24 @@ namespace GALRIRIX.GARTARO.SharpUtils
                 HttpStatusCode status = HttpStatusCode.InternalServerError;
                 string text = string.Empty;
 
-                if ("GET" == method)
+                try
                 {
-                    text = GetResponse(url, out status);
+                    if ("GET" == method)
+                    {
+                        text = GetResponse(url, out status);
+                    }
+                    else
+                    {
+                        var data = Get(o, "data");
+                        var d = data as string;
+                        if (d != null)
+                            text = PostResponse(url, d, out status);
+                    }
                 }
-                else
+                catch (WebException)
                 {
-                    var data = Get(o, "data");
-                    var d = data as string;
-                    if (d != null)
-                        text = PostResponse(url, d, out status);
+                    status = HttpStatusCode.InternalServerError;
+                    text = string.Empty;
                 }
                 browser.Invoke(new MethodInvoker(delegate
                 {

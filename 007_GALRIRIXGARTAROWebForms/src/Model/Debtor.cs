@@ -114,8 +114,6 @@ namespace GALRIRIX.GARTARO.WebForms.Model
                 hashCode = (hashCode * 397) ^ (ShortName != null ? ShortName.GetHashCode() : 0);
                 hashCode = (hashCode * 397) ^ (Inn != null ? Inn.GetHashCode() : 0);
                 hashCode = (hashCode * 397) ^ (Ogrn != null ? Ogrn.GetHashCode() : 0);
-                // Address only adds its reference hash, so equal debtors whose Address objects are
-                // different instances may still get different hash codes.
                 hashCode = (hashCode * 397) ^ (Address != null ? Address.GetHashCode() : 0);
                 hashCode = (hashCode * 397) ^ (LeaderLastName != null ? LeaderLastName.GetHashCode() : 0);
                 hashCode = (hashCode * 397) ^ (LeaderFirstName != null ? LeaderFirstName.GetHashCode() : 0);

@@ -198,7 +198,7 @@ namespace GALRIRIX.GARTARO.Search
 
         private void ProccessAction(ActionStatusDS.ActionStatusRow action)
         {
-            if (action == null)
+            if (action == null || !ManagerProcedure.Any(p => p.manproc_id == action.manproc_id))
                 return;
             this.DeleteDocument(this.GetKey(action), SearchResultGroupConverter.EnumToString(SearchResultGroup.Action));
             this.AddDocumentForObject(action);
@@ -206,7 +206,7 @@ namespace GALRIRIX.GARTARO.Search
 
         private void ProccessAction(ActionDS.ActionRow action)
         {
-            if (action == null)
+            if (action == null || !ManagerProcedure.Any(p => p.manproc_id == action.manproc_id))
                 return;
             this.DeleteDocument(this.GetKey(action), SearchResultGroupConverter.EnumToString(SearchResultGroup.Action));
             this.AddDocumentForObject(action);

@@ -163,5 +163,23 @@ namespace Model.Tests
                 names.Add((string)creditor["name"]);
             Assert.Equal(new[] { "Поставщик", "Банк" }, names);
         }
+
+        [Fact]
+        public void FoundationNamesTheCourtOnceInTheGenitive()
+        {
+            var courts = new ContactDS();
+            var court = ContactBO.NewContactRow(courts);
+            courts.Contact.AddContactRow(court);
+            court.lastname = "Арбитражный суд города Москвы";
+            var row = ManagerProcedureBO.GetByManProcId(manProcId).ManagerProcedure[0];
+            row.contact_id = ContactBO.Create(courts);
+            row.appointFoundation = false;
+            row.verdict_def_id = "А40-1/2024";
+            var foundation = new System.Text.StringBuilder();
+
+            new AssemblyAdapter(manProcId, new DateTime(2024, 5, 20)).GetFoundation(row, foundation);
+
+            Assert.Equal("Решением Арбитражного суда города Москвы от " + new DateTime(2024, 3, 1).ToShortDateString() + "г. по делу № А40-1/2024", foundation.ToString());
+        }
     }
 }

@@ -46,5 +46,27 @@ namespace Search.Tests
 
             Assert.Equal(new[] { "Иванов Пётр Сергеевич" }, found.Select(o => o.Document.Get(LuceneBaseWorker.ShowField)));
         }
+
+        [Fact]
+        public void ContactOfAnEarlierRunStaysFoundAfterTheNextRun()
+        {
+            string objectsIndex = Path.Combine(root, "Objects");
+            SynchronizationContext.SetSynchronizationContext(null);
+            var listener = new LuceneChangeListener(objectsIndex);
+            foreach (var name in new[] { "Петров", "Сидоров" })
+            {
+                var contact = new ContactDS().Contact.NewContactRow();
+                contact.contact_id = Guid.NewGuid();
+                contact.type_id = DBCommon.GetGuid(DBCommon.ContactType.Person);
+                contact.lastname = contact.ContactFullName = name;
+                contact.firstname = contact.middlename = contact.inn = contact.kpp = contact.ogrn = contact.city = "";
+                LuceneObserver.Instance.DataUpdated(SearchResultGroup.Contacts, new List<DataRow> { contact });
+                for (int i = 0; i < 100 && new ObjectSearcher(objectsIndex).Find(name, SearchResultGroup.Contacts).Count == 0; i++)
+                    Thread.Sleep(200);
+            }
+            listener.CancelAsync();
+
+            Assert.Single(new ObjectSearcher(objectsIndex).Find("Петров", SearchResultGroup.Contacts));
+        }
     }
 }

@@ -31,5 +31,21 @@ namespace Services.Tests
             }
             Assert.Equal(new[] { 10, 10, 5 }, portions);
         }
+
+        [Fact]
+        public void RowMatchingInTwoColumnsIsFoundOnce()
+        {
+            DataTable table = new DataTable();
+            table.Columns.Add("name");
+            table.Columns.Add("city");
+            table.Rows.Add("Москвич", "Москва");
+            SynchronousSearcher searcher = new SynchronousSearcher();
+            searcher.LoadRows(table.Rows, new List<string> { "name", "city" });
+
+            List<DataRow> found = new List<DataRow>();
+            foreach (List<DataRow> portion in searcher.Find("моск")) found.AddRange(portion);
+
+            Assert.Single(found);
+        }
     }
 }

@@ -72,6 +72,22 @@ namespace WebForms.Tests
         }
 
         [Fact]
+        public void SessionInAugustGivesItsDate()
+        {
+            var culture = System.Threading.Thread.CurrentThread.CurrentCulture;
+            System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("ru-RU");
+            try
+            {
+                Assert.Equal("15.08.2024", GALRIRIX.GARTARO.WebForms.PdfParser.PdfParser.ParseMeetingDate(
+                    "судебное заседание по рассмотрению отчета назначить на 15 августа 2024 года на 10 часов 00 минут в помещении суда"));
+            }
+            finally
+            {
+                System.Threading.Thread.CurrentThread.CurrentCulture = culture;
+            }
+        }
+
+        [Fact]
         public void MissingFileIsNotParsed()
         {
             Assert.False(GALRIRIX.GARTARO.WebForms.PdfParser.PdfParser.ParsePdf("/nonexistent/ruling.pdf", new ProcedureInfo()));

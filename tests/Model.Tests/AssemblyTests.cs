@@ -181,5 +181,27 @@ namespace Model.Tests
 
             Assert.Equal("Решением Арбитражного суда города Москвы от " + new DateTime(2024, 3, 1).ToShortDateString() + "г. по делу № А40-1/2024", foundation.ToString());
         }
+
+        [Fact]
+        public void AppraisedCostWithADecimalCommaKeepsItsValueUnderADotCulture()
+        {
+            var culture = System.Threading.Thread.CurrentThread.CurrentCulture;
+            System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("en-US");
+            try
+            {
+                var share = new Dictionary<string, object>
+                {
+                    ["cost_appraiser"] = "1500,50", ["name"] = "Доля в ООО", ["report_string"] = "", ["address"] = new Dictionary<string, object> { ["text"] = "" }
+                };
+                var items = new GALRIRIX.GARTARO.Model.Auction.AuctionAdapter(manProcId).GetListPersonalItem(
+                    new Dictionary<string, object> { ["Shares"] = new object[] { share } }, new List<Dictionary<string, object>>(), "Shares", "Акции");
+
+                Assert.Equal(1500.5, ((Dictionary<string, object>)items[0]["kmobject"])["ОценочнаяСтоимость"]);
+            }
+            finally
+            {
+                System.Threading.Thread.CurrentThread.CurrentCulture = culture;
+            }
+        }
     }
 }

@@ -48,13 +48,13 @@ namespace GALRIRIX.WBI.Base
         /// </summary>
         private Action() { }
         /// <summary>
-        /// True when at least one parameter named in ScriptParamsNames has a non-null value in the
+        /// True when every parameter named in ScriptParamsNames has a non-null value in the
         /// vault. Throws if any name is missing from the vault.
         /// </summary>
         public bool CheckParams()
         {
             NamedParamList NPL = ParamsVault.Instance.GetParamsByNames(ScriptParamsNames);
-            return NPL.Any(x => x.value != null);
+            return NPL.All(x => x.value != null);
         }
     }
 

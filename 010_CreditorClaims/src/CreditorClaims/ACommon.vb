@@ -286,9 +286,9 @@ Public Class RegistryCurController
         Dim managerFullNameShort As String = String.Empty
         Dim manager_row = ManagerBO.GetById(managerId).Manager(0)
 
-        If Not manager_row.IsfirstnameNull() Then managerFullNameShort = manager_row.firstname.Substring(0, 1) & ". "
+        If Not manager_row.IsfirstnameNull() AndAlso manager_row.firstname <> "" Then managerFullNameShort = manager_row.firstname.Substring(0, 1) & ". "
 
-        If Not manager_row.IsmiddlenameNull() Then managerFullNameShort += manager_row.middlename.Substring(0, 1) & ". "
+        If Not manager_row.IsmiddlenameNull() AndAlso manager_row.middlename <> "" Then managerFullNameShort += manager_row.middlename.Substring(0, 1) & ". "
 
         managerFullNameShort += manager_row.lastname
 

@@ -21,10 +21,10 @@ Partial Public MustInherit Class BaseGenerator
         ' shows dashes.
         If object_in_not_km = False Then
             If cost_FU.Equals("") = False Then
-                ' The dot becomes a comma before CDbl, which parses with the current culture.
-                ' Parsing therefore relies on a culture whose decimal separator is a comma.
+                ' A comma becomes a dot and the value is parsed with the invariant culture, so
+                ' "1500.5" and "1500,5" both parse as 1500.5.
                 ' With divider 1000, "1500.5" is shown as "1,501" under format "{0:0.000}".
-                stringReport.Append("<td align=""right"">" & String.Format(format, CDbl(cost_FU.Replace(".", ",")) / division))
+                stringReport.Append("<td align=""right"">" & String.Format(format, Double.Parse(cost_FU.Replace(",", "."), Globalization.CultureInfo.InvariantCulture) / division))
             Else
                 stringReport.Append("<td align=""center"">-")
             End If
@@ -32,7 +32,7 @@ Partial Public MustInherit Class BaseGenerator
 
             ' For the appraiser cost, both an empty string and "-" print a centred dash.
             If cost_appraiser.Equals("") = False AndAlso cost_appraiser.Equals("-") = False Then
-                stringReport.Append("<td align=""right"">" & String.Format(format, CDbl(cost_appraiser.Replace(".", ",")) / division))
+                stringReport.Append("<td align=""right"">" & String.Format(format, Double.Parse(cost_appraiser.Replace(",", "."), Globalization.CultureInfo.InvariantCulture) / division))
             Else
                 stringReport.Append("<td align=""center"">-")
             End If
@@ -41,14 +41,14 @@ Partial Public MustInherit Class BaseGenerator
             stringReport.Append("<td align=""center"">-</td><td align=""center"">-</td>")
 
             If cost_FU.Equals("") = False Then
-                stringReport.Append("<td align=""right"">" & String.Format(format, CDbl(cost_FU.Replace(".", ",")) / division))
+                stringReport.Append("<td align=""right"">" & String.Format(format, Double.Parse(cost_FU.Replace(",", "."), Globalization.CultureInfo.InvariantCulture) / division))
             Else
                 stringReport.Append("<td align=""center"">-")
             End If
             stringReport.Append("</td>")
 
             If cost_appraiser.Equals("-") = False AndAlso cost_appraiser.Equals("") = False Then
-                stringReport.Append("<td align=""right"">" & String.Format(format, CDbl(cost_appraiser.Replace(".", ",")) / division))
+                stringReport.Append("<td align=""right"">" & String.Format(format, Double.Parse(cost_appraiser.Replace(",", "."), Globalization.CultureInfo.InvariantCulture) / division))
             Else
                 stringReport.Append("<td align=""center"">-")
             End If

@@ -58,6 +58,7 @@ Public Class WorkCalendarUpdater
             Dim url = response.ResponseUri.ToString()
             Dim status = response.StatusCode
             log.ErrorFormat("Ошибка при получении или обновлении рабочих календарей с Витрины данных. Адрес: {0}, Код ответа: {1} {2}", url, CInt(status), status)
+            response.Close()
         Else
             Dim builder As New StringBuilder
             builder.Append("Ошибка при получении или обновлении рабочих календарей с Витрины данных.")

@@ -75,6 +75,7 @@ Public Class PauProfileUpdater
             Dim url = response.ResponseUri.ToString()
             Dim status = response.StatusCode
             errMessage = $"Ошибка при получении или обновлении данных профиля ПАУ с Витрины данных. Адрес: {url}, Код ответа: {CInt(status)} {status}"
+            response.Close()
         Else
             Dim builder As New StringBuilder
             builder.AppendLine("Ошибка при получении или обновлении данных профиля ПАУ с Витрины данных.")

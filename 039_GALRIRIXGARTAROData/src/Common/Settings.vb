@@ -554,6 +554,7 @@ Namespace GALRIRIX.GARTARO.Common
                     Return True
                 End Using
             Catch ex As WebException When ex.Response IsNot Nothing
+                ex.Response.Close()
                 Return True
             Catch ex As Exception
                 _log.Info("Нет доступа к " & url, ex)

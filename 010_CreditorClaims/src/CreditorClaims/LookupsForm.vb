@@ -235,54 +235,54 @@ Public Class LookupsForm
     Private Sub AddLookup(ByVal lv As ListView, ByVal typeId As String, ByVal newElement As Boolean)
         ' Editing needs a selected row; adding does not.
         If lv.SelectedItems.Count = 0 AndAlso Not newElement Then Return
-        Dim str As String = String.Empty
-        Dim str1 As String = String.Empty
+        Dim caption As String = String.Empty
+        Dim value As String = String.Empty
         Dim isCommitment As Boolean = (typeId = "C")
-        Dim flag As Boolean = False
+        Dim nonVoting As Boolean = False
         If newElement Then
             If isCommitment Then
-                str = "Новый вид обязательств"
-                str1 = "Новый вид обязательств"
+                caption = "Новый вид обязательств"
+                value = "Новый вид обязательств"
             Else
                 Select Case typeId
                     Case "E"
-                        str = "Новый вид расходов"
-                        str1 = "Новый вид расходов"
+                        caption = "Новый вид расходов"
+                        value = "Новый вид расходов"
                     Case "I"
-                        str = "Новый источник поступлений"
-                        str1 = "Новый источник поступлений"
+                        caption = "Новый источник поступлений"
+                        value = "Новый источник поступлений"
                     Case "D"
-                        str = "Новая цель расходов"
-                        str1 = "Новая цель расходов"
+                        caption = "Новая цель расходов"
+                        value = "Новая цель расходов"
                     Case "P"
-                        str = "Новый вид документа"
-                        str1 = "Новый вид документа"
+                        caption = "Новый вид документа"
+                        value = "Новый вид документа"
                     Case "G"
-                        str = "Новая группа имущества гражданина"
-                        str1 = "Новая группа имущества гражданина"
+                        caption = "Новая группа имущества гражданина"
+                        value = "Новая группа имущества гражданина"
                 End Select
             End If
         Else
             If isCommitment Then
-                str = "Вид обязательств"
+                caption = "Вид обязательств"
                 If isCommitment Then
-                    flag = CommitmentBO.IsNonVoting(CType(lv.SelectedItems(0).Tag, Guid))
+                    nonVoting = CommitmentBO.IsNonVoting(CType(lv.SelectedItems(0).Tag, Guid))
                 End If
             Else
                 Select Case typeId
                     Case "E"
-                        str = "Вид расходов"
+                        caption = "Вид расходов"
                     Case "I"
-                        str = "Источник поступлений"
+                        caption = "Источник поступлений"
                     Case "D"
-                        str = "Цель расходов"
+                        caption = "Цель расходов"
                     Case "P"
-                        str = "Вид документа"
+                        caption = "Вид документа"
                     Case "G"
-                        str = "Группа"
+                        caption = "Группа"
                 End Select
             End If
-            str1 = lv.SelectedItems(0).Text
+            value = lv.SelectedItems(0).Text
 
         End If
         Dim lstNames = New List(Of String)
@@ -291,28 +291,28 @@ Public Class LookupsForm
         Next
         ' When editing, the entry's own name is left out of the names passed to the prompt, so
         ' keeping the current name is not counted as clashing with another entry.
-        If Not newElement Then lstNames.Remove(str1)
+        If Not newElement Then lstNames.Remove(value)
 
-        ' When editing a commitment, flag starts as the stored non-voting value; otherwise it
+        ' When editing a commitment, nonVoting starts as the stored value; otherwise it
         ' starts as False. It is written to non_voting on save.
-        str1 = FormPromptParam.Show(Me, str, str1, flag, False, lstNames, isCommitment)
+        value = FormPromptParam.Show(Me, caption, value, nonVoting, False, lstNames, isCommitment)
 
         ' An empty result skips saving, but the list below is still reloaded.
-        If str1 <> String.Empty Then
+        If value <> String.Empty Then
             If newElement Then
                 If isCommitment Then
                     Dim ds As New CommitmentDS
                     Dim dr As CommitmentDS.CommitmentRow = CommitmentBO.NewCommitmentRow(ds)
                     ds.Commitment.AddCommitmentRow(dr)
-                    DBCommon.SetDbValue(dr, "commitment_name", str1, DBCommon.DBTypeEnum.dbString)
-                    DBCommon.SetDbValue(dr, "non_voting", flag, DBCommon.DBTypeEnum.dbBoolean)
+                    DBCommon.SetDbValue(dr, "commitment_name", value, DBCommon.DBTypeEnum.dbString)
+                    DBCommon.SetDbValue(dr, "non_voting", nonVoting, DBCommon.DBTypeEnum.dbBoolean)
                     CommitmentBO.[Create](ds)
                 Else
                     If typeId = "G" Then
                         Dim ds As New ItemGroupDS
                         Dim dr As ItemGroupDS.ItemGroupRow = ItemGroupBO.NewItemGroupRow(ds)
                         ds.ItemGroup.AddItemGroupRow(dr)
-                        dr.name = str1
+                        dr.name = value
                         ' Every group created here gets these same fixed values; only the name
                         ' comes from the user.
                         dr.is_personal_property_group = True
@@ -323,7 +323,7 @@ Public Class LookupsForm
 
                         ItemGroupBO.Create(ds)
                     Else
-                        AccountCategoryBO.Create(str1, typeId)
+                        AccountCategoryBO.Create(value, typeId)
                     End If
 
                 End If
@@ -333,8 +333,8 @@ Public Class LookupsForm
                     Dim ds As CommitmentDS = CommitmentBO.GetById(id)
                     ' The commitment must still exist; if GetById returns no rows, index 0 throws.
                     Dim dr As CommitmentDS.CommitmentRow = ds.Commitment(0)
-                    DBCommon.SetDbValue(dr, "commitment_name", str1, DBCommon.DBTypeEnum.dbString)
-                    DBCommon.SetDbValue(dr, "non_voting", flag, DBCommon.DBTypeEnum.dbBoolean)
+                    DBCommon.SetDbValue(dr, "commitment_name", value, DBCommon.DBTypeEnum.dbString)
+                    DBCommon.SetDbValue(dr, "non_voting", nonVoting, DBCommon.DBTypeEnum.dbBoolean)
 
                     CommitmentBO.Update(ds)
                 Else
@@ -345,10 +345,10 @@ Public Class LookupsForm
                         ' connection, not through ItemGroupBO.
                         Dim provider As New GARTARO.PersonalProperty.Core.PersonalPropertyController(GALRIRIX.GARTARO.Data.DB.g_Connection)
                         passportGroup = provider.GetPersonalPropertyGroupById(iId)
-                        passportGroup.Title = str1
+                        passportGroup.Title = value
                         provider.UpdatePersonalPropertyGroup(passportGroup)
                     Else
-                        AccountCategoryBO.Update(CType(lv.SelectedItems(0).Tag, Guid), str1)
+                        AccountCategoryBO.Update(CType(lv.SelectedItems(0).Tag, Guid), value)
                     End If
 
                 End If

@@ -247,9 +247,9 @@ Public Class FinancialAnalyzer
         End If
 
         ' IIf returns Object, and it is narrowed to String here.
-        Dim str4 As String = IIf(f, "Четвертая очередь", "Третья очередь")
-        Me.addToReport(ManProcID, 3, 4, 0, result, total_beznes, total_applies, str4)
-        Me.addToReport(ManProcID, 3, 0, 4, result, total_beznes, total_applies, String.Format("{0}, штрафные санкции", str4))
+        Dim queueName As String = IIf(f, "Четвертая очередь", "Третья очередь")
+        Me.addToReport(ManProcID, 3, 4, 0, result, total_beznes, total_applies, queueName)
+        Me.addToReport(ManProcID, 3, 0, 4, result, total_beznes, total_applies, String.Format("{0}, штрафные санкции", queueName))
 
         ' The total line is left out when nothing is owed.
         If (total_beznes + total_applies) > 0 Then

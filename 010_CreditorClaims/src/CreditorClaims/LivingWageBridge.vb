@@ -111,10 +111,10 @@ Namespace CreditorClaims
 
             ' The anonymous type's property names become the JSON keys the page reads, so renaming
             ' a variable changes the result.
-            Dim obj2 As Object = New With {numdependents, fullLivWage, halfLivWage, dependents}
+            Dim livingWage As Object = New With {numdependents, fullLivWage, halfLivWage, dependents}
 
             Dim ser As JavaScriptSerializer = New JavaScriptSerializer()
-            Return ser.Serialize(obj2)
+            Return ser.Serialize(livingWage)
 
         End Function
 

@@ -1009,12 +1009,12 @@ namespace GALRIRIX.GARTARO.WebForms.Forms.Menu.BankruptcyPetitionPhysical
 					error = true;
 
 				newBankContact.contact_id = Guid.NewGuid();
-				string str = accounts.address.Street != null ? accounts.address.Street.text : string.Empty;
-				newBankContact.a_address = newBankContact.a_address2 = str;
-				string str2 = accounts.address.Region != null ? accounts.address.Region.text : string.Empty;
-				newBankContact.region1 = newBankContact.region2 = str2;
-				string str3 = accounts.address.City != null ? accounts.address.City.text : string.Empty;
-				newBankContact.city = newBankContact.city2 = str3;
+				string street = accounts.address.Street != null ? accounts.address.Street.text : string.Empty;
+				newBankContact.a_address = newBankContact.a_address2 = street;
+				string region = accounts.address.Region != null ? accounts.address.Region.text : string.Empty;
+				newBankContact.region1 = newBankContact.region2 = region;
+				string city = accounts.address.City != null ? accounts.address.City.text : string.Empty;
+				newBankContact.city = newBankContact.city2 = city;
 				contactDS.Contact.AddContactRow(newBankContact);
 				newRow.account_contact_id = newBankContact.contact_id;
 			}

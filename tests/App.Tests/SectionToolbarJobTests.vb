@@ -5,7 +5,7 @@ Imports GALRIRIX.GARTARO.Common
 Imports GALRIRIX.GARTARO.Data
 Imports GALRIRIX.GARTARO.Data.BO
 
-' The sections' toolbars as a user sees them (issue 48): built by ArbitratorMenu.InitToolbar for the
+' The sections' toolbars as a user sees them: built by ArbitratorMenu.InitToolbar for the
 ' section joined to the main window, shown in a window and drawn to /tmp/toolbar-<section>.png.
 Partial Public Class SectionPrintJobTests
 

@@ -22,8 +22,8 @@ namespace GALRIRIX.Economic.Objects.AccountTransactions
         }
 
         /// <summary>
-        /// Copies every field except Note from the ObjectItem base, so a note set on the buffered
-        /// record is not carried to the target. Field references such as Account and DeptorAccount
+        /// Copies every field, Note included, so a note read into the buffered record (the import
+        /// wizard's notes column) is carried to the target. Field references such as Account and DeptorAccount
         /// are assigned, not cloned, so both records share those objects.
         /// </summary>
         public void CopyTo(IAccountTransaction at)

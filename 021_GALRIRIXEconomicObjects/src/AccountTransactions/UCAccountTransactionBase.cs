@@ -86,8 +86,8 @@ namespace GALRIRIX.Economic.Objects.AccountTransactions
 
         protected void DataLoad(IAccountTransaction item)
         {
-            // Cleared first so the basis auto-fills while the fields load; line 104 decides the
-            // final state.
+            // Cleared first so the basis auto-fills while the fields load; the last line of this
+            // method decides the final state.
             _is_edit_base_payment = false;
             resetValidation();
 

@@ -249,8 +249,8 @@ namespace GALRIRIX.GARTARO.DBUpdate.DebtorDebtUpdate
     }
 
     /// <summary>
-    /// Pushes the modified rows back through a DataAdapter. Each placeholder of updateCmd is bound,
-    /// in SQL order, to the dataset column of the same name.
+    /// Pushes the modified rows back through a DataAdapter, with the parameters of the 3.150.1 step's
+    /// update, whose SQL is the same.
     /// </summary>
     private void Update(IDbConnection connection, IDbTransaction updateTrans, DeptorsDebtDS dDebt)
     {
@@ -304,21 +304,7 @@ namespace GALRIRIX.GARTARO.DBUpdate.DebtorDebtUpdate
         {
           updateCmd.CommandText = updateCmdTxt.ToString();
           updateCmd.Transaction = updateTrans;
-          foreach (string column in new string[] {
-            "manproc_id", "DebtNumber", "DebitorName", "DebitorAddress", "Summ", "DebtDate", "DebtValue",
-            "ExactSumm", "ExactDate", "WriteBase", "WriteDate", "DebtStatus", "inn", "debitor_ogrn",
-            "comment", "author", "item_sold", "price_sold", "date_sold", "sold_contract_number",
-            "item_exclude", "has_request", "debt_document_reason", "debt_date_reason", "debt_number_reason",
-            "analyse_request_hash", "analyse_data", "analyse_revision", "analyse_price", "analyse_url",
-            "debitor_contact_id", "debt_pretenzion", "debt_court", "debt_executive_documents",
-            "debtor_bankruptcy", "debt_sale", "allow_send_to_probili", "sum_debited", "sum_exacted",
-            "sum_repaid_debtor", "ID" })
-          {
-            IDbDataParameter param = updateCmd.CreateParameter();
-            param.ParameterName = column == "ID" ? "@id" : "@" + column;
-            param.SourceColumn = column;
-            updateCmd.Parameters.Add(param);
-          }
+          DebtorDebtUpdateAnalyse3150to31501.AddUpdateParameters(updateCmd);
 
           IDbDataAdapter adapter = connection.GetAdapter();
           adapter.UpdateCommand = updateCmd;

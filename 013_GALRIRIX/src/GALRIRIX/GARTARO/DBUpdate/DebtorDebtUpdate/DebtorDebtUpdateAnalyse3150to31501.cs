@@ -153,50 +153,7 @@ namespace GALRIRIX.GARTARO.DBUpdate.DebtorDebtUpdate
             {
               updateCmd.CommandText = updateCmdTxt.ToString();
               updateCmd.Transaction = updateTrans;
-              // One parameter per placeholder, in the same order as the SET list, and @id last.
-              // OLE DB binds parameters by position, so adding, removing or reordering a column
-              // must change both lists together.
-              updateCmd.AddParameterWithoutValue("@manproc_id", DbType.Guid, 0, "manproc_id");
-              updateCmd.AddParameterWithoutValue("@DebtNumber", DbType.Int32, 4, "DebtNumber");
-              updateCmd.AddParameterWithoutValue("@DebitorName", DbType.String, 255, "DebitorName");
-              updateCmd.AddParameterWithoutValue("@DebitorAddress", DbType.String, 255, "DebitorAddress");
-              updateCmd.AddParameterWithoutValue("@Summ", DbType.Double, 8, "Summ");
-              updateCmd.AddParameterWithoutValue("@DebtDate", DbType.DateTime, 0, "DebtDate");
-              updateCmd.AddParameterWithoutValue("@DebtValue", DbType.Double, 8, "DebtValue");
-              updateCmd.AddParameterWithoutValue("@ExactSumm", DbType.Double, 8, "ExactSumm");
-              updateCmd.AddParameterWithoutValue("@ExactDate", DbType.DateTime, 0, "ExactDate");
-              updateCmd.AddParameterWithoutValue("@WriteBase", DbType.String, 255, "WriteBase");
-              updateCmd.AddParameterWithoutValue("@WriteDate", DbType.DateTime, 0, "WriteDate");
-              updateCmd.AddParameterWithoutValue("@DebtStatus", DbType.Int32, 1, "DebtStatus");
-              updateCmd.AddParameterWithoutValue("@inn", DbType.String, 50, "inn");
-              updateCmd.AddParameterWithoutValue("@debitor_ogrn", DbType.String, 50, "debitor_ogrn");
-              updateCmd.AddParameterWithoutValue("@comment", DbType.String, 0, "comment");
-              updateCmd.AddParameterWithoutValue("@author", DbType.Guid, 0, "author");
-              updateCmd.AddParameterWithoutValue("@item_sold", DbType.Boolean, 1, "item_sold");
-              updateCmd.AddParameterWithoutValue("@price_sold", DbType.Double, 8, "price_sold");
-              updateCmd.AddParameterWithoutValue("@date_sold", DbType.DateTime, 0, "date_sold");
-              updateCmd.AddParameterWithoutValue("@sold_contract_number", DbType.String, 50, "sold_contract_number");
-              updateCmd.AddParameterWithoutValue("@item_exclude", DbType.Boolean, 1, "item_exclude");
-              updateCmd.AddParameterWithoutValue("@has_request", DbType.Boolean, 1, "has_request");
-              updateCmd.AddParameterWithoutValue("@debt_document_reason", DbType.String, 255, "debt_document_reason");
-              updateCmd.AddParameterWithoutValue("@debt_date_reason", DbType.DateTime, 0, "debt_date_reason");
-              updateCmd.AddParameterWithoutValue("@debt_number_reason", DbType.String, 255, "debt_number_reason");
-              updateCmd.AddParameterWithoutValue("@analyse_request_hash", DbType.String, 32, "analyse_request_hash");
-              updateCmd.AddParameterWithoutValue("@analyse_data", DbType.String, 0, "analyse_data");
-              updateCmd.AddParameterWithoutValue("@analyse_revision", DbType.Int32, 8, "analyse_revision");
-              updateCmd.AddParameterWithoutValue("@analyse_price", DbType.String, 0, "analyse_price");
-              updateCmd.AddParameterWithoutValue("@analyse_url", DbType.String, 0, "analyse_url");
-              updateCmd.AddParameterWithoutValue("@debitor_contact_id", DbType.Guid, 0, "debitor_contact_id");
-              updateCmd.AddParameterWithoutValue("@debt_pretenzion", DbType.String, 0, "debt_pretenzion");
-              updateCmd.AddParameterWithoutValue("@debt_court", DbType.String, 0, "debt_court");
-              updateCmd.AddParameterWithoutValue("@debt_executive_documents", DbType.String, 0, "debt_executive_documents");
-              updateCmd.AddParameterWithoutValue("@debtor_bankruptcy", DbType.String, 0, "debtor_bankruptcy");
-              updateCmd.AddParameterWithoutValue("@debt_sale", DbType.String, 0, "debt_sale");
-              updateCmd.AddParameterWithoutValue("@allow_send_to_probili", DbType.Boolean, 1, "allow_send_to_probili");
-              updateCmd.AddParameterWithoutValue("@sum_debited", DbType.Double, 8, "sum_debited");
-              updateCmd.AddParameterWithoutValue("@sum_exacted", DbType.Double, 8, "sum_exacted");
-              updateCmd.AddParameterWithoutValue("@sum_repaid_debtor", DbType.Double, 8, "sum_repaid_debtor");
-              updateCmd.AddParameterWithoutValue("@id", DbType.Guid, 0, "ID");
+              AddUpdateParameters(updateCmd);
 
               IDbDataAdapter adapter = connection.GetAdapter();
               adapter.UpdateCommand = updateCmd;
@@ -210,6 +167,57 @@ namespace GALRIRIX.GARTARO.DBUpdate.DebtorDebtUpdate
           {
             throw new Exception("Ошибка при обновлении записи о дебиторской задолженности", e);            
           }
+        }
+
+        /// <summary>
+        /// Binds each placeholder of the DeptorsDebt update to the dataset column of the same name.
+        /// </summary>
+        internal static void AddUpdateParameters(IDbCommand updateCmd)
+        {
+          // One parameter per placeholder, in the same order as the SET list, and @id last.
+          // OLE DB binds parameters by position, so adding, removing or reordering a column
+          // must change both lists together.
+          updateCmd.AddParameterWithoutValue("@manproc_id", DbType.Guid, 0, "manproc_id");
+          updateCmd.AddParameterWithoutValue("@DebtNumber", DbType.Int32, 4, "DebtNumber");
+          updateCmd.AddParameterWithoutValue("@DebitorName", DbType.String, 255, "DebitorName");
+          updateCmd.AddParameterWithoutValue("@DebitorAddress", DbType.String, 255, "DebitorAddress");
+          updateCmd.AddParameterWithoutValue("@Summ", DbType.Double, 8, "Summ");
+          updateCmd.AddParameterWithoutValue("@DebtDate", DbType.DateTime, 0, "DebtDate");
+          updateCmd.AddParameterWithoutValue("@DebtValue", DbType.Double, 8, "DebtValue");
+          updateCmd.AddParameterWithoutValue("@ExactSumm", DbType.Double, 8, "ExactSumm");
+          updateCmd.AddParameterWithoutValue("@ExactDate", DbType.DateTime, 0, "ExactDate");
+          updateCmd.AddParameterWithoutValue("@WriteBase", DbType.String, 255, "WriteBase");
+          updateCmd.AddParameterWithoutValue("@WriteDate", DbType.DateTime, 0, "WriteDate");
+          updateCmd.AddParameterWithoutValue("@DebtStatus", DbType.Int32, 1, "DebtStatus");
+          updateCmd.AddParameterWithoutValue("@inn", DbType.String, 50, "inn");
+          updateCmd.AddParameterWithoutValue("@debitor_ogrn", DbType.String, 50, "debitor_ogrn");
+          updateCmd.AddParameterWithoutValue("@comment", DbType.String, 0, "comment");
+          updateCmd.AddParameterWithoutValue("@author", DbType.Guid, 0, "author");
+          updateCmd.AddParameterWithoutValue("@item_sold", DbType.Boolean, 1, "item_sold");
+          updateCmd.AddParameterWithoutValue("@price_sold", DbType.Double, 8, "price_sold");
+          updateCmd.AddParameterWithoutValue("@date_sold", DbType.DateTime, 0, "date_sold");
+          updateCmd.AddParameterWithoutValue("@sold_contract_number", DbType.String, 50, "sold_contract_number");
+          updateCmd.AddParameterWithoutValue("@item_exclude", DbType.Boolean, 1, "item_exclude");
+          updateCmd.AddParameterWithoutValue("@has_request", DbType.Boolean, 1, "has_request");
+          updateCmd.AddParameterWithoutValue("@debt_document_reason", DbType.String, 255, "debt_document_reason");
+          updateCmd.AddParameterWithoutValue("@debt_date_reason", DbType.DateTime, 0, "debt_date_reason");
+          updateCmd.AddParameterWithoutValue("@debt_number_reason", DbType.String, 255, "debt_number_reason");
+          updateCmd.AddParameterWithoutValue("@analyse_request_hash", DbType.String, 32, "analyse_request_hash");
+          updateCmd.AddParameterWithoutValue("@analyse_data", DbType.String, 0, "analyse_data");
+          updateCmd.AddParameterWithoutValue("@analyse_revision", DbType.Int32, 8, "analyse_revision");
+          updateCmd.AddParameterWithoutValue("@analyse_price", DbType.String, 0, "analyse_price");
+          updateCmd.AddParameterWithoutValue("@analyse_url", DbType.String, 0, "analyse_url");
+          updateCmd.AddParameterWithoutValue("@debitor_contact_id", DbType.Guid, 0, "debitor_contact_id");
+          updateCmd.AddParameterWithoutValue("@debt_pretenzion", DbType.String, 0, "debt_pretenzion");
+          updateCmd.AddParameterWithoutValue("@debt_court", DbType.String, 0, "debt_court");
+          updateCmd.AddParameterWithoutValue("@debt_executive_documents", DbType.String, 0, "debt_executive_documents");
+          updateCmd.AddParameterWithoutValue("@debtor_bankruptcy", DbType.String, 0, "debtor_bankruptcy");
+          updateCmd.AddParameterWithoutValue("@debt_sale", DbType.String, 0, "debt_sale");
+          updateCmd.AddParameterWithoutValue("@allow_send_to_probili", DbType.Boolean, 1, "allow_send_to_probili");
+          updateCmd.AddParameterWithoutValue("@sum_debited", DbType.Double, 8, "sum_debited");
+          updateCmd.AddParameterWithoutValue("@sum_exacted", DbType.Double, 8, "sum_exacted");
+          updateCmd.AddParameterWithoutValue("@sum_repaid_debtor", DbType.Double, 8, "sum_repaid_debtor");
+          updateCmd.AddParameterWithoutValue("@id", DbType.Guid, 0, "ID");
         }
     }
 }

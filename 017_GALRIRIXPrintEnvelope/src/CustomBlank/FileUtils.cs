@@ -600,7 +600,9 @@ namespace GALRIRIX.PrintEnvelope.CustomBlank
                 {
                     // GDI+ may need the source stream for the life of the image, so the image is
                     // read from an in-memory copy that is left open, not from the file stream.
-                    MemoryStream memoryStream = new MemoryStream(File.ReadAllBytes(imageFileName));
+                    MemoryStream memoryStream = new MemoryStream();
+                    fileStream.CopyTo(memoryStream);
+                    memoryStream.Position = 0;
                     return Image.FromStream(memoryStream);
                 }
                 finally

@@ -60,10 +60,11 @@ namespace GALRIRIX.Economic.Subjects.Merger
 			// merged subject without one first takes the imported subject's note.
 			get
 			{
-				if (((GALRIRIX.Economic.Import.INoteable)((ISubject)base.m_Merged)).Note == null)
-					((GALRIRIX.Economic.Import.INoteable)((ISubject)base.m_Merged)).Note = ((GALRIRIX.Economic.Import.INoteable)m_New).Note;
-				if (((GALRIRIX.Economic.Import.INoteable)((ISubject)base.m_Merged)).Note != null)
-					((GALRIRIX.Economic.Import.INoteable)((ISubject)base.m_Merged)).Note = ((GALRIRIX.Economic.Import.INoteable)((ISubject)base.m_Merged)).Note.Replace("Импортировано", "Обновлено");
+				GALRIRIX.Economic.Import.INoteable merged = (GALRIRIX.Economic.Import.INoteable)((ISubject)base.m_Merged);
+				if (merged.Note == null)
+					merged.Note = ((GALRIRIX.Economic.Import.INoteable)m_New).Note;
+				if (merged.Note != null)
+					merged.Note = merged.Note.Replace("Импортировано", "Обновлено");
 				return (ISubject)base.m_Merged;
 			}
 			set

@@ -42,11 +42,14 @@ Namespace GALRIRIX.GARTARO.Interop
 
         Public Property Amount() As Double Implements GALRIRIX.Economic.Objects.IAccountTransaction.Amount
             Get
+                If _account_transaction.transaction_type = 2 Then
+                    Return CDbl(_account_transaction.amount) * (-1)
+                End If
                 Return CDbl(_account_transaction.amount)
             End Get
             Set(ByVal value As Double)
-                ' Outgoing rows (type 2) store the sign flipped, and the getter does not flip it
-                ' back: setting 150.5 stores -150.5, and Amount then reads -150.5.
+                ' Outgoing rows (type 2) store the sign flipped, and the getter flips it
+                ' back: setting 150.5 stores -150.5, and Amount then reads 150.5.
                 If _account_transaction.transaction_type = 2 Then
                     value = value * (-1)
                 End If

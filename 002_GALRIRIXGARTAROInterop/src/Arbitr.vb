@@ -39,10 +39,13 @@ Public Module Arbitr
     End Sub
 
     Private Sub ActForArbitr(actionName As String)
-        Dim b As New System.Windows.Forms.WebBrowser
+        Dim ieMajor As Integer
+        Using b As New System.Windows.Forms.WebBrowser
+            ieMajor = b.Version.Major
+        End Using
         ' WebBrowser.Version reports the installed Internet Explorer version. Versions 9 and below
         ' stop here before any form opens, and nothing is submitted.
-        If (b.Version.Major <= 9) Then
+        If (ieMajor <= 9) Then
             System.Windows.Forms.MessageBox.Show("Вы используете устаревшую версию браузера. Для того, чтобы использовать сервис, необходима версия не ранее IE10", "Помощник арбитражного управляющего", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
             Exit Sub
         End If
@@ -98,6 +101,7 @@ Public Module Arbitr
         DebtorRow = BO.DeptorBO.GetById(DebtorId, Nothing).Deptor(0)
         contactRow = BO.ContactBO.GetById(manPRow.contact_id, Nothing).Contact(0)
 
+        ParamsVault.Instance.Clear()
         AddAuInfoData(manRow, contactRow, DebtorRow, manPRow)
         AddAuthData(manRow)
         ParamsVault.Instance.AddData("appealName", "Протокол собрания кредиторов")
@@ -138,6 +142,7 @@ Public Module Arbitr
         DebtorRow = BO.DeptorBO.GetById(DebtorId, Nothing).Deptor(0)
         contactRow = BO.ContactBO.GetById(manPRow.contact_id, Nothing).Contact(0)
 
+        ParamsVault.Instance.Clear()
         AddAuInfoData(manRow, contactRow, DebtorRow, manPRow)
         AddAuthData(manRow)
         ParamsVault.Instance.AddData("appealName", "Произвольный документ")

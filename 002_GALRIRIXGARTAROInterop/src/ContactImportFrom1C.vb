@@ -47,6 +47,7 @@ Public Class ContactImportFrom1C
             Logger.Info("Не удалось инициализировать объект 1С.Предприятие")
             log.WriteLogText("Не удалось инициализировать объект 1С.Предприятие")
             bl.Dispose()
+            bl = Nothing
             log.WriteLogText("")
             log.WriteLogText("Импорт из 1С закончен.")
             Return False
@@ -101,6 +102,7 @@ Public Class ContactImportFrom1C
             ' closed.
             Me.Start()
             pb.ShowDialog(fparent)
+            pb.Dispose()
         Catch ex As Exception
             Logger.Error(ex.Message, ex)
             log.WriteLogText(ex.Message)
@@ -416,6 +418,7 @@ Public Class ContactImportFrom1C
                             drc.bank_korrschet = CStr(bArr.GetAttrib("КоррСчет").Trim())
                             drc.bank_name = bArr.Description.Trim
                         End If
+                        CType(bArr, BaseObject).Dispose()
                     End If
 
 

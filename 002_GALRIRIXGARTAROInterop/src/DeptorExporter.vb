@@ -31,6 +31,7 @@ Namespace GALRIRIX.GARTARO.Interop
             End With
             Report.deptor = deptor
 
+            Report = GetProcedureData(mManProcId)
             Report.SaveZipped(FileName)
         End Sub
         ''' <summary>

@@ -172,9 +172,9 @@ Namespace GALRIRIX.GARTARO.Interop
                 Dim oSerial As New System.Web.Script.Serialization.JavaScriptSerializer()
                 Dim objElement As Object = oSerial.DeserializeObject(curProcedure.json_biddings)
                 ' With no JSON argument, the procedure's stored json_biddings is read and only its
-                ' first element is used. A null result stays Nothing, which selects the
-                ' placeholder branches below and in GetLotInfo.
-                biddingObject = If(objElement Is Nothing, objElement, objElement(0))
+                ' first element is used. A null result or an empty array gives Nothing, which
+                ' selects the placeholder branches below and in GetLotInfo.
+                biddingObject = If(objElement Is Nothing OrElse objElement.Length = 0, Nothing, objElement(0))
             Else
                 Dim oSerial As New System.Web.Script.Serialization.JavaScriptSerializer()
                 ' A passed JSON string is taken as a single bidding object, not as an array.
@@ -188,20 +188,20 @@ Namespace GALRIRIX.GARTARO.Interop
             actionCntrl.ParamsVault.AddData("TradeMessage", BO.ManagerProcedureBO.GetTradeMessageForEfir(curProcedure, lotInfo, False))
             actionCntrl.ParamsVault.AddData("TradeRuleMessage", BO.ManagerProcedureBO.GetTradeRuleMessage)
             If biddingObject IsNot Nothing Then
-                ' IIf evaluates both of its branches before choosing, so biddingObject(key) is
-                ' read even when ContainsKey is False.
-                Dim dateBeginFilling As Dictionary(Of String, Object) = IIf(biddingObject.ContainsKey("Начало_приёма_заявок"), biddingObject("Начало_приёма_заявок"), Nothing)
-                Dim dateEndFilling As Dictionary(Of String, Object) = IIf(biddingObject.ContainsKey("Окончание_приёма_заявок"), biddingObject("Окончание_приёма_заявок"), Nothing)
-                Dim tradeStart As Dictionary(Of String, Object) = IIf(biddingObject.ContainsKey("Начало_торгов"), biddingObject("Начало_торгов"), Nothing)
-                Dim eTp As Dictionary(Of String, Object) = IIf(biddingObject.ContainsKey("ЭТП"), biddingObject("ЭТП"), Nothing)
+                ' If evaluates only the branch it chooses, so biddingObject(key) is read only
+                ' when ContainsKey is True.
+                Dim dateBeginFilling As Dictionary(Of String, Object) = If(biddingObject.ContainsKey("Начало_приёма_заявок"), biddingObject("Начало_приёма_заявок"), Nothing)
+                Dim dateEndFilling As Dictionary(Of String, Object) = If(biddingObject.ContainsKey("Окончание_приёма_заявок"), biddingObject("Окончание_приёма_заявок"), Nothing)
+                Dim tradeStart As Dictionary(Of String, Object) = If(biddingObject.ContainsKey("Начало_торгов"), biddingObject("Начало_торгов"), Nothing)
+                Dim eTp As Dictionary(Of String, Object) = If(biddingObject.ContainsKey("ЭТП"), biddingObject("ЭТП"), Nothing)
                 ' Dates and times are passed here as raw JSON values without the dotted
                 ' reformatting used in GetLotInfo. A missing value becomes an empty string.
-                actionCntrl.ParamsVault.AddData("DateBeginFilling", IIf(dateBeginFilling IsNot Nothing AndAlso dateBeginFilling.ContainsKey("дата"), dateBeginFilling("дата"), String.Empty))
-                actionCntrl.ParamsVault.AddData("TimeBeginFilling", IIf(dateBeginFilling IsNot Nothing AndAlso dateBeginFilling.ContainsKey("время"), dateBeginFilling("время"), String.Empty))
-                actionCntrl.ParamsVault.AddData("DateEndFilling", IIf(dateEndFilling IsNot Nothing AndAlso dateBeginFilling.ContainsKey("дата"), dateEndFilling("дата"), String.Empty))
-                actionCntrl.ParamsVault.AddData("TimeEndFilling", IIf(dateEndFilling IsNot Nothing AndAlso dateBeginFilling.ContainsKey("время"), dateEndFilling("время"), String.Empty))
-                actionCntrl.ParamsVault.AddData("AuctionDate", IIf(dateBeginFilling IsNot Nothing AndAlso tradeStart.ContainsKey("дата"), tradeStart("дата"), String.Empty))
-                actionCntrl.ParamsVault.AddData("AuctionTime", IIf(dateBeginFilling IsNot Nothing AndAlso tradeStart.ContainsKey("время"), tradeStart("время"), String.Empty))
+                actionCntrl.ParamsVault.AddData("DateBeginFilling", If(dateBeginFilling IsNot Nothing AndAlso dateBeginFilling.ContainsKey("дата"), dateBeginFilling("дата"), String.Empty))
+                actionCntrl.ParamsVault.AddData("TimeBeginFilling", If(dateBeginFilling IsNot Nothing AndAlso dateBeginFilling.ContainsKey("время"), dateBeginFilling("время"), String.Empty))
+                actionCntrl.ParamsVault.AddData("DateEndFilling", If(dateEndFilling IsNot Nothing AndAlso dateEndFilling.ContainsKey("дата"), dateEndFilling("дата"), String.Empty))
+                actionCntrl.ParamsVault.AddData("TimeEndFilling", If(dateEndFilling IsNot Nothing AndAlso dateEndFilling.ContainsKey("время"), dateEndFilling("время"), String.Empty))
+                actionCntrl.ParamsVault.AddData("AuctionDate", If(tradeStart IsNot Nothing AndAlso tradeStart.ContainsKey("дата"), tradeStart("дата"), String.Empty))
+                actionCntrl.ParamsVault.AddData("AuctionTime", If(tradeStart IsNot Nothing AndAlso tradeStart.ContainsKey("время"), tradeStart("время"), String.Empty))
                 If eTp IsNot Nothing Then
                     ' The platform id from the JSON is sent shifted up by one. For example, id 0
                     ' is sent as 1. The value 0 is sent when there is no ЭТП entry or no bidding
@@ -372,10 +372,10 @@ Namespace GALRIRIX.GARTARO.Interop
         Public Function GetLotInfo(ByVal biddingObject As Object, ByVal lotInfo As String, ByVal managerAddress As String) As String
             lotInfo += "Предметом торгов является следующее имущество: "
             If biddingObject IsNot Nothing Then
-                Dim datePreferment As Dictionary(Of String, Object) = IIf(biddingObject.ContainsKey("Начало_приёма_заявок"), biddingObject("Начало_приёма_заявок"), Nothing)
-                Dim dateApplicationFilling As Dictionary(Of String, Object) = IIf(biddingObject.ContainsKey("Окончание_приёма_заявок"), biddingObject("Окончание_приёма_заявок"), Nothing)
-                Dim tradeStart As Dictionary(Of String, Object) = IIf(biddingObject.ContainsKey("Начало_торгов"), biddingObject("Начало_торгов"), Nothing)
-                Dim eTp As Dictionary(Of String, Object) = IIf(biddingObject.ContainsKey("ЭТП"), biddingObject("ЭТП"), Nothing)
+                Dim datePreferment As Dictionary(Of String, Object) = If(biddingObject.ContainsKey("Начало_приёма_заявок"), biddingObject("Начало_приёма_заявок"), Nothing)
+                Dim dateApplicationFilling As Dictionary(Of String, Object) = If(biddingObject.ContainsKey("Окончание_приёма_заявок"), biddingObject("Окончание_приёма_заявок"), Nothing)
+                Dim tradeStart As Dictionary(Of String, Object) = If(biddingObject.ContainsKey("Начало_торгов"), biddingObject("Начало_торгов"), Nothing)
+                Dim eTp As Dictionary(Of String, Object) = If(biddingObject.ContainsKey("ЭТП"), biddingObject("ЭТП"), Nothing)
                 Dim Lots As Object = biddingObject("Лоты")
 
                 ' Lots are numbered from 1 in the text. Lots are separated by "; ", and the last
@@ -420,18 +420,17 @@ Namespace GALRIRIX.GARTARO.Interop
                     lotInfo += " Аукцион проводится на электронной площадке _________, размещенной на сайте ___________ в сети Интернет, "
                 End If
 
-                ' tradeStart, datePreferment and dateApplicationFilling are dereferenced here
-                ' without a null check, so the bidding object must carry Начало_торгов,
-                ' Начало_приёма_заявок and Окончание_приёма_заявок. Empty dates and times are
-                ' printed as "__.__._____" and "__:__".
+                ' Missing or empty dates and times (and a missing Начало_торгов,
+                ' Начало_приёма_заявок or Окончание_приёма_заявок) are printed as "__.__._____"
+                ' and "__:__".
                 Dim dateTradeStart As String = "__.__._____"
-                If tradeStart.ContainsKey("дата") AndAlso tradeStart("дата").Equals(String.Empty) = False Then
+                If tradeStart IsNot Nothing AndAlso tradeStart.ContainsKey("дата") AndAlso tradeStart("дата").Equals(String.Empty) = False Then
                     ' Dates are reformatted by Common.Util.GetDate into dotted form. Times are
                     ' copied as they stand.
                     dateTradeStart = Common.Util.GetDate(tradeStart("дата"), Common.Util.DateFormat.Dotted)
                 End If
                 Dim timeTradeStart As String = "__:__"
-                If tradeStart.ContainsKey("время") AndAlso tradeStart("время").Equals(String.Empty) = False Then
+                If tradeStart IsNot Nothing AndAlso tradeStart.ContainsKey("время") AndAlso tradeStart("время").Equals(String.Empty) = False Then
                     timeTradeStart = tradeStart("время")
                 End If
                 lotInfo += String.Format("Дата и время начала представления предложений о цене: {0} в {1} (здесь и далее по тексту – время московское). ", dateTradeStart, timeTradeStart)
@@ -439,19 +438,19 @@ Namespace GALRIRIX.GARTARO.Interop
                 lotInfo += "Заявка на участие в торгах направляется с помощью программно-аппаратных средств сайта электронной площадки, в форме электронного сообщения, подписанного квалифицированной электронной подписью заявителя. "
 
                 Dim dateFillingStart As String = "__.__._____"
-                If datePreferment.ContainsKey("дата") AndAlso datePreferment("дата").Equals(String.Empty) = False Then
+                If datePreferment IsNot Nothing AndAlso datePreferment.ContainsKey("дата") AndAlso datePreferment("дата").Equals(String.Empty) = False Then
                     dateFillingStart = Common.Util.GetDate(datePreferment("дата"), Common.Util.DateFormat.Dotted)
                 End If
                 Dim timeEndFilling As String = "__:__"
-                If datePreferment.ContainsKey("время") AndAlso datePreferment("время").Equals(String.Empty) = False Then
+                If datePreferment IsNot Nothing AndAlso datePreferment.ContainsKey("время") AndAlso datePreferment("время").Equals(String.Empty) = False Then
                     timeEndFilling = datePreferment("время")
                 End If
                 Dim dateFillingEnd As String = "__.__._____"
-                If dateApplicationFilling.ContainsKey("дата") AndAlso dateApplicationFilling("дата").Equals(String.Empty) = False Then
+                If dateApplicationFilling IsNot Nothing AndAlso dateApplicationFilling.ContainsKey("дата") AndAlso dateApplicationFilling("дата").Equals(String.Empty) = False Then
                     dateFillingEnd = Common.Util.GetDate(dateApplicationFilling("дата"), Common.Util.DateFormat.Dotted)
                 End If
                 Dim timeFillingEnd As String = "__:__"
-                If dateApplicationFilling.ContainsKey("время") AndAlso dateApplicationFilling("время").Equals(String.Empty) = False Then
+                If dateApplicationFilling IsNot Nothing AndAlso dateApplicationFilling.ContainsKey("время") AndAlso dateApplicationFilling("время").Equals(String.Empty) = False Then
                     timeFillingEnd = dateApplicationFilling("время")
                 End If
                 lotInfo += String.Format("Дата и время приема заявок на участие в торгах: начало {0} в {1}, окончание {2} в {3}. ", _

@@ -18,10 +18,10 @@ Public Class ExportToAuction
     Private _writeLog As New WriteLog
     Private _procedure As New ManagerProcedure
     ''' <summary>
-    ''' Shared by all instances. An AutoResetEvent releases one waiter per Set. If Set comes while
-    ''' nothing waits, the next WaitOne returns at once.
+    ''' Owned by this instance. Reset when a pause begins and Set when it ends, so WaitOne only
+    ''' blocks while the current pause is open.
     ''' </summary>
-    Private Shared ReadOnly _pauseEvent As EventWaitHandle = New AutoResetEvent(False)
+    Private ReadOnly _pauseEvent As EventWaitHandle = New ManualResetEvent(True)
     Private _deptor As DeptorDS
     Private _procedureData As ProcedureDS
     Private _managerId, _procedureId, _deptorId As Guid
@@ -312,13 +312,14 @@ Public Class ExportToAuction
                 _writeLog.WriteLogText("")
             End If
         Catch ex As BOException
-
+            _logger.Error(ex)
         End Try
     End Sub
 
 
     Public Overrides Sub Cancel(ByVal form As System.Windows.Forms.Form)
         ' Holds the worker at its next check while the confirmation dialog is open.
+        _pauseEvent.Reset()
         _paused = True
         ThreadCanceled = GALRIRIX.Common.Alert.YesNo(form, "Вы действительно хотите прервать процесс?")
 

@@ -206,6 +206,8 @@ Public Class FormCreditorImport
 
             End Select
         Catch ex As Exception
+            mimport = Nothing
+            Me.btnCancel.Enabled = True
             Me.Cursor = Cursors.Default
             Alert.Warning(Me, ex.Message)
             Exit Sub
@@ -243,16 +245,16 @@ Public Class FormCreditorImport
             Case 0 '0-й шаг «Анализ структуры файла».
                 ' Image 0 marks the running stage, 1 a finished stage and 2 a failed stage.
                 PictureBox1.Image = ImageList1.Images(0)
-                Label2.Font = New Font(Label2.Font, Drawing.FontStyle.Bold)
+                If Not Label2.Font.Bold Then Label2.Font = New Font(Label2.Font, Drawing.FontStyle.Bold)
                 If procState = State.Failed Then
                     PictureBox1.Image = ImageList1.Images(2)
                     Label2.ForeColor = Color.Red
                 End If
             Case 1 '1-й шаг «Поиск таблиц по шаблону».
-                Label2.Font = New Font(Label2.Font, Drawing.FontStyle.Regular)
+                If Label2.Font.Bold Then Label2.Font = New Font(Label2.Font, Drawing.FontStyle.Regular)
                 PictureBox1.Image = ImageList1.Images(1)
                 PictureBox2.Image = ImageList1.Images(0)
-                Label3.Font = New Font(Label3.Font, Drawing.FontStyle.Bold)
+                If Not Label3.Font.Bold Then Label3.Font = New Font(Label3.Font, Drawing.FontStyle.Bold)
                 If procState = State.Failed Then
                     PictureBox2.Image = ImageList1.Images(2)
                     Label3.ForeColor = Color.Red

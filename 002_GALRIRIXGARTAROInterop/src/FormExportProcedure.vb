@@ -221,7 +221,7 @@ Partial Public Class FormExportProcedure
         ' advances it by 5.
         If e.Position < e.Count Then e.Position = e.Count
         ' The bar only advances while below Maximum (140 in the designer).
-        If Me.ProgressBar.Value < Me.ProgressBar.Maximum Then Me.ProgressBar.Value += e.Position
+        If Me.ProgressBar.Value < Me.ProgressBar.Maximum Then Me.ProgressBar.Value = Math.Min(Me.ProgressBar.Value + e.Position, Me.ProgressBar.Maximum)
         If e.State = Sys.State.Stopped Then
             ' On Stopped the bar is filled to Maximum whatever increments arrived, so it always
             ' ends full.

@@ -306,7 +306,8 @@ Public Class FormExportToAuction
                 _ex = Nothing
 
                 LabelInfo.Text = Me._TreadException.Message
-                Me._IsOk = True
+                Me._IsOk = False
+                Alert.Warning(Me, Me._TreadException.Message)
                 Me.Close()
 
         End Select

@@ -241,7 +241,7 @@ Public Class FormImportFromAuction
                 Me.btnNext.Enabled = True
                 im = Nothing
                 Me.LabelInfo.Text = m_exp.Message
-                m_result = True
+                m_result = False
                 Me.Close()
         End Select
     End Sub

@@ -208,10 +208,20 @@ Public Class FormImportProcedure
     End Sub
 
     ''' <summary>
-    ''' The Back button only picks another file; the FileOk handler then updates the path.
+    ''' The Back button picks another file; the FileOk handler updates the path and the section
+    ''' checkboxes are then set again for the new file.
     ''' </summary>
     Private Sub CheckedChangedSelectfile(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBack.Click
-        OpenDialog.ShowDialog()
+        If OpenDialog.ShowDialog() = DialogResult.OK Then
+            checkBoxCurrentRequest.Enabled = True
+            checkBoxRegistryCreditor.Enabled = True
+            checkBoxIncome.Enabled = True
+            checkBoxFinAnaliz.Enabled = True
+            checkBoxMassa.Enabled = True
+            checkBoxNote.Enabled = True
+            SectionInExportFile(TextBoxPath.Text)
+            IsCheckBoxNotes()
+        End If
     End Sub
 
 
@@ -229,7 +239,7 @@ Public Class FormImportProcedure
         Dim rs As New XmlReaderSettings With {.ConformanceLevel = ConformanceLevel.Fragment}
         obj = XmlReader.Create(fileName, rs)
 
-
+        Try
         While obj.Read
             Select Case obj.NodeType
                 Case XmlNodeType.Element
@@ -270,6 +280,9 @@ Public Class FormImportProcedure
 
             End Select
         End While
+        Finally
+            obj.Close()
+        End Try
 
     End Sub
 
@@ -328,7 +341,7 @@ Public Class FormImportProcedure
             End If
 
             If ProgressBar.Value < ProgressBar.Maximum Then
-                ProgressBar.Value += e.Position
+                ProgressBar.Value = Math.Min(ProgressBar.Value + e.Position, ProgressBar.Maximum)
             End If
 
             Select Case e.State

@@ -241,7 +241,7 @@ Namespace GALRIRIX.GARTARO.Interop
             Return UCIncome.DialogGetPayment
         End Function
         Protected Overrides Function GetCategory() As String
-            Return UCIncome.DialogGetCategory
+            Return GetSubcategory()
         End Function
         Protected Overrides Function GetDeptorAccount() As Object
             Return UCIncome.DialogDeptorAccount

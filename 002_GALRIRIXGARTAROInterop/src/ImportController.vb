@@ -74,9 +74,15 @@ Namespace GALRIRIX.GARTARO.Interop
                     Return
                 End If
 
-                CurrentThread.Start()
-                ' Started is set only after Start returns without throwing.
+                ' Started is set before Start so that the worker's Finished is never overwritten.
+                ' If Start throws, the state goes back to Stopped.
                 ProcArgs.State = State.Started
+                Try
+                    CurrentThread.Start()
+                Catch
+                    ProcArgs.State = State.Stopped
+                    Throw
+                End Try
 
             Catch ex As FileLoadException
                 _logger.Warn(ex.Message, ex)
@@ -95,12 +101,12 @@ Namespace GALRIRIX.GARTARO.Interop
         End Sub
 
         ''' <summary>
-        ''' Blocks until the import thread ends. If the start failed, it returns at once because the
-        ''' state is still Stopped.
+        ''' Blocks until the import thread ends. If the start failed, it returns at once because no
+        ''' thread runs.
         ''' </summary>
         Public Sub StartImportAndJoin(ByVal ExcelFileName As String, ByVal SelectKmType As typeKM, ByVal ItemAssistantGroup As ItemGroupDS.ItemGroupRow)
             StartImport(ExcelFileName, SelectKmType, ItemAssistantGroup)
-            If (ProcArgs.State = State.Started) Then
+            If CurrentThread IsNot Nothing AndAlso CurrentThread.IsAlive Then
                 CurrentThread.Join()
             End If
         End Sub

@@ -126,6 +126,7 @@ Public Class ImportCreditor
     ''' </summary>
     ''' <remarks></remarks>
     Public Sub StartImport()
+        Dim failed As Boolean = False
         Try
             mWriteLog.WriteLogText("Импорт кредиторов из MS Excel")
             mWriteLog.WriteLogText("")
@@ -162,12 +163,14 @@ Public Class ImportCreditor
             _logger.Error(ex)
             mWriteLog.WriteLogText("Произошла ошибка:")
             mWriteLog.WriteLogText(ex.Message)
+            failed = True
+            If ThreadException Is Nothing Then ErrorThread(ex)
         Finally
-            ' The closing lines and the Successful state are written on every path, including the
-            ' early returns above.
+            ' The closing lines are written on every path, including the early returns above; the
+            ' Successful state is set unless the import was cancelled or failed.
             mWriteLog.WriteLogText("")
             mWriteLog.WriteLogText("Импорт закончен.")
-            ProcArgs.State = Global.GALRIRIX.Common.Sys.State.Successful
+            If Not failed AndAlso Not ThreadCanceled Then ProcArgs.State = Global.GALRIRIX.Common.Sys.State.Successful
         End Try
     End Sub
 
@@ -201,7 +204,7 @@ Public Class ImportCreditor
                 ProcArgs.Position = index
                 'если прервали
                 If ThreadCanceled() Then
-                    ProcArgs.State = Global.GALRIRIX.Common.Sys.State.Stopped
+                    ProcArgs.State = Global.GALRIRIX.Common.Sys.State.Canceled
                     Return False
                 End If
                 ProcArgs.Message = "Идет анализ строки: №" + index.ToString + " из " + CStr(mReader.LastRowIndex)
@@ -903,7 +906,7 @@ Public Class ImportCreditor
                     If claim._Queue <> 3 AndAlso claim._Queue <> 10 Then error_message.Append(ImportCreditorHelper.RowNumberString(count + .PersonSecondaryTable.StartRowIndex) + String.Format("Номер требования должен быть только из третьей очереди. Найденная очередь: {0}", claim._Queue) + Environment.NewLine)
                     If claim._Part = 3 Then error_message.Append(ImportCreditorHelper.RowNumberString(count + .PersonSecondaryTable.StartRowIndex) + String.Format("Номер требования не может быть из третьей части третьей очереди. Найденная часть: {0}", claim._Part) + Environment.NewLine)
 
-                    If creditor._Queue <> claim._Queue And creditor._Part <> claim._Part Then error_message.Append(ImportCreditorHelper.RowNumberString(count + .PersonSecondaryTable.StartRowIndex) + String.Format("Номера очереди и части реестра в сведениях о кредиторе и требовании должны совпадать.Найденные номера: кредитор - {0}P, {1}Ч, требование - {2}Р, {3}Ч", creditor._Queue, creditor._Part, claim._Queue, claim._Part) + Environment.NewLine)
+                    If creditor._Queue <> claim._Queue OrElse creditor._Part <> claim._Part Then error_message.Append(ImportCreditorHelper.RowNumberString(count + .PersonSecondaryTable.StartRowIndex) + String.Format("Номера очереди и части реестра в сведениях о кредиторе и требовании должны совпадать.Найденные номера: кредитор - {0}P, {1}Ч, требование - {2}Р, {3}Ч", creditor._Queue, creditor._Part, claim._Queue, claim._Part) + Environment.NewLine)
 
                 End If
 
@@ -985,13 +988,14 @@ Public Class ImportCreditor
                     Dim num_next As Int64 = Parser.GetFirstNumber(mapper.ChangeNote)
                     Dim key_next As String = num_next.ToString + "-" + mapper.InterestClaimNumber
                     Dim key_cur As String = CStr(Util.GetIntRegex(mapper.ClauseNumber)) + "-" + mapper.InterestClaimNumber
+                    Dim replaced As Boolean = hashClaimsKeys.ContainsKey(key_cur)
 
                     DoReplace(hach:=hashClaimsKeys, numberNext:=num_next, keyNext:=key_next _
                         , keyCur:=key_cur, rowIndex:=count + .PersonSecondaryTable.StartRowIndex, ds:=newDS, row:=newClaim _
                         , mapper:=mapper, isDel:=False)
 
 
-                    If Not mClaims.ContainsKey(mapper.InterestClaimNumber) Then mClaims.Add(mapper.InterestClaimNumber, newDS)
+                    If replaced OrElse Not mClaims.ContainsKey(mapper.InterestClaimNumber) Then mClaims(mapper.InterestClaimNumber) = newDS
 
                     mWriteLog.WriteLogText(ImportCreditorHelper.RowNumberString(count + .PersonSecondaryTable.StartRowIndex) + String.Format("Требование по процентам №{0} добавлено в реестр", mapper.InterestClaimNumber))
                 End If
@@ -1016,8 +1020,8 @@ Public Class ImportCreditor
         If hach.ContainsKey(keyCur) Then
             Dim oldRow As CreditorRegistryDS.CreditorClaimRow = CType(hach(keyCur), CreditorRegistryDS.CreditorClaimRow)
             mWriteLog.WriteLogText(ImportCreditorHelper.RowNumberString(rowIndex) + " Найдена замена требования №" + mapper.ClaimRegistryNumber + ", №п/п " + CStr(oldRow.number_line) + " на №п/п " + mapper.ClauseNumber + ".")
-            If isDel AndAlso ds.CreditorClaim.Count > 0 Then
-                ds.CreditorClaim.RemoveCreditorClaimRow(oldRow)
+            If isDel AndAlso oldRow.Table IsNot Nothing Then
+                oldRow.Table.Rows.Remove(oldRow)
             End If
             hach.Remove(keyCur)
         End If
@@ -1134,7 +1138,7 @@ Public Class ImportCreditor
                     Dim key_cur As String = mapper.ClauseNumber + "-" + mapper.RegistryNumber + "-" + mapper.ClaimRegistryNumber
 
                     DoReplace(hach:=hashClaimsKeys, numberNext:=num_next, keyNext:=key_next _
-                        , keyCur:=key_cur, rowIndex:=count + .PersonSecondaryTable.StartRowIndex, ds:=rd, row:=newClaimPawn _
+                        , keyCur:=key_cur, rowIndex:=rowNumber, ds:=rd, row:=newClaimPawn _
                         , mapper:=mapper)
                     rd.CreditorClaimPawn.AddCreditorClaimPawnRow(newClaimPawn)
 
@@ -1225,7 +1229,7 @@ Public Class ImportCreditor
                         Dim key_next As String = num_next.ToString + "-" + mapper.RegistryNumber + "-" + mapper.ClaimRegistryNumber
                         Dim key_cur As String = mapper.ClauseNumber + "-" + mapper.RegistryNumber + "-" + mapper.ClaimRegistryNumber
                         DoReplace(hach:=hashClaimsKeys, numberNext:=num_next, keyNext:=key_next _
-                            , keyCur:=key_cur, rowIndex:=count + .PersonSecondaryTable.StartRowIndex, ds:=ds, row:=newClaimHistory _
+                            , keyCur:=key_cur, rowIndex:=rowNumber, ds:=ds, row:=newClaimHistory _
                             , mapper:=mapper)
 
                         ds.CreditorClaimHistory.AddCreditorClaimHistoryRow(newClaimHistory)
@@ -1345,7 +1349,7 @@ Public Class ImportCreditor
                     Dim key_next As String = num_next.ToString + "-" + mapper.RegistryNumber + "-" + mapper.ClaimRegistryNumber
                     Dim key_cur As String = mapper.ClauseNumber + "-" + mapper.RegistryNumber + "-" + mapper.ClaimRegistryNumber
                     DoReplace(hach:=hashClaimsKeys, numberNext:=num_next, keyNext:=key_next _
-                        , keyCur:=key_cur, rowIndex:=count + .PersonSecondaryTable.StartRowIndex, ds:=ds, row:=newClaimHistory _
+                        , keyCur:=key_cur, rowIndex:=rowNumber, ds:=ds, row:=newClaimHistory _
                         , mapper:=mapper)
 
                     ds.CreditorClaimHistory.AddCreditorClaimHistoryRow(newClaimHistory)
@@ -1472,6 +1476,9 @@ Public Class ImportCreditor
                     Catch ex As Exception
                         If ds.CreditorRegistry.Rows.Count > 0 Then
                             mWriteLog.WriteLogText(String.Format("Ошибка в кредиторе {0} или в его требованиях", ds.CreditorRegistry(0).creditor_no))
+                            _logger.Error(ex)
+                        Else
+                            mWriteLog.WriteLogText("Ошибка при сохранении требования по процентам: " + ex.Message)
                             _logger.Error(ex)
                         End If
                     End Try

@@ -84,7 +84,7 @@ Namespace GALRIRIX.GARTARO.Interop
 
         Private _WaitCancelResult As Boolean = False
 
-        Private Shared _Log As log4net.ILog = log4net.LogManager.GetLogger(GetType(ExportToAuction))
+        Private Shared _Log As log4net.ILog = log4net.LogManager.GetLogger(GetType(ImportFromAuction))
         Private Shared CancelWait As System.Threading.EventWaitHandle = New System.Threading.AutoResetEvent(False)
 
         Public ReadOnly Property LogReportFile() As String
@@ -127,8 +127,10 @@ Namespace GALRIRIX.GARTARO.Interop
                 _LogReport.WriteLogText("")
                 _LogReport.WriteLogText("Импорт закончен.")
                 ' This runs on every exit path, so the state ends as Complited even after an
-                ' error.
-                ProcArgs.State = GALRIRIX.Common.Sys.State.Complited
+                ' error, unless the import was cancelled.
+                If ProcArgs.State <> GALRIRIX.Common.Sys.State.Cancelled Then
+                    ProcArgs.State = GALRIRIX.Common.Sys.State.Complited
+                End If
             End Try
 
         End Sub
@@ -180,6 +182,7 @@ Namespace GALRIRIX.GARTARO.Interop
                     ' While the cancel prompt is open, the loop blocks here before the next asset.
                     ' It resumes when Cancel calls Set.
                     If _WaitCancelResult Then CancelWait.WaitOne()
+                    If IsCancel Then Exit For
 
                     ProcArgs.Message = "Импорт объекта: " + asset.name
 
@@ -277,7 +280,7 @@ Namespace GALRIRIX.GARTARO.Interop
             If asset.link Is Nothing Then
                 _AssetNotLink.Add(asset)
             Else
-                Dim ListDS As ItemListDS = ItemListBO.GetById(Guid.Empty)
+                Dim ListDS As ItemListDS = ItemListBO.GetById(asset.link.id)
                 If ListDS.ItemList.Rows.Count > 0 Then
                     Dim _List As ItemListDS.ItemListRow = ListDS.ItemList(0)
 
@@ -301,7 +304,7 @@ Namespace GALRIRIX.GARTARO.Interop
             If asset.link Is Nothing Then
                 _AssetNotLink.Add(asset)
             Else
-                Dim ListDS As DeptorsDebtDS = DeptorDebtsBO.GetByID(Guid.Empty)
+                Dim ListDS As DeptorsDebtDS = DeptorDebtsBO.GetByID(asset.link.id)
                 If ListDS.DeptorsDebt.Rows.Count > 0 Then
                     Dim _List As DeptorsDebtDS.DeptorsDebtRow = ListDS.DeptorsDebt(0)
 
@@ -339,6 +342,7 @@ Namespace GALRIRIX.GARTARO.Interop
         Public Overrides Sub Cancel(ByVal form As System.Windows.Forms.Form)
             ' The flag is raised before the prompt appears, so the worker pauses at its next asset
             ' while the user decides.
+            CancelWait.Reset()
             _WaitCancelResult = True
             ThreadCanceled = GALRIRIX.Common.Alert.YesNo(form, "Вы действительно хотите прервать процесс?")
             If ThreadCanceled Then

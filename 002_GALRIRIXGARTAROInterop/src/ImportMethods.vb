@@ -75,7 +75,7 @@ Namespace GALRIRIX.GARTARO.Interop
       import_settings.IsButtonHelpVisible = True
       ' The folder for recently used settings comes from the shared Settings instance.
       import_settings.PathToDirectoryWithRecentSettings = GALRIRIX.GARTARO.Common.Settings.Instance.AImportSettingsPath
-      import_settings.CmdButtonHelp = "http://support.example/entries/45801743"
+      If String.IsNullOrEmpty(import_settings.CmdButtonHelp) Then import_settings.CmdButtonHelp = "http://support.example/entries/45801743"
     End Sub
 
 #End Region
@@ -120,8 +120,9 @@ Namespace GALRIRIX.GARTARO.Interop
 #Region " Основные методы "
 
     Protected Overrides Function ShowDialog(ByVal import_settings As ImportSettings) As DialogResult
-      Dim frm As New WizardForm(import_settings)
-      Return frm.ShowDialog(_owner_form)
+      Using frm As New WizardForm(import_settings)
+        Return frm.ShowDialog(_owner_form)
+      End Using
     End Function
 
 #End Region
@@ -177,7 +178,7 @@ Namespace GALRIRIX.GARTARO.Interop
     Protected Overrides Function GetBank() As GALRIRIX.Economic.Import.UIParameter
 
       Const REPORT_NAME As String = "Выбор банка"
-      Dim formlookup As New UIBase.Lookup.StandartLookup.FormLookup(New UIBase.Lookup.LookupSettings(REPORT_NAME, New UIBase.Lookup.LookupFilter() {UIBase.Lookup.LFilters.ContactsBank}))
+      Using formlookup As New UIBase.Lookup.StandartLookup.FormLookup(New UIBase.Lookup.LookupSettings(REPORT_NAME, New UIBase.Lookup.LookupFilter() {UIBase.Lookup.LFilters.ContactsBank}))
       If formlookup.ShowDialog = Windows.Forms.DialogResult.OK Then
 
         Dim srow As ContactDS.ContactRow = DirectCast(formlookup.MyState.SelectItem, ContactDS.ContactRow)
@@ -187,6 +188,7 @@ Namespace GALRIRIX.GARTARO.Interop
       Else
         Return MyBase.GetBank()
       End If
+      End Using
     End Function
 
   End Class
@@ -228,8 +230,9 @@ Namespace GALRIRIX.GARTARO.Interop
 #Region " Основные методы "
 
     Protected Overrides Function ShowDialog(ByVal import_settings As ImportSettings) As DialogResult
-      Dim frm As New WizardForm(import_settings)
-      Return frm.ShowDialog(_owner_form)
+      Using frm As New WizardForm(import_settings)
+        Return frm.ShowDialog(_owner_form)
+      End Using
     End Function
 
 #End Region
@@ -341,8 +344,9 @@ Namespace GALRIRIX.GARTARO.Interop
 #Region " Основные методы "
 
     Protected Overrides Function ShowDialog(ByVal import_settings As ImportSettings) As DialogResult
-      Dim frm As New WizardForm(import_settings)
-      Return frm.ShowDialog(_owner_form)
+      Using frm As New WizardForm(import_settings)
+        Return frm.ShowDialog(_owner_form)
+      End Using
     End Function
 
 #End Region
@@ -429,8 +433,9 @@ Namespace GALRIRIX.GARTARO.Interop
     End Function
 
     Protected Overrides Function ShowDialog(ByVal import_settings As ImportSettings) As DialogResult
-      Dim frm As New WizardForm(import_settings)
-      Return frm.ShowDialog(_owner_form)
+      Using frm As New WizardForm(import_settings)
+        Return frm.ShowDialog(_owner_form)
+      End Using
     End Function
 
   End Class

@@ -453,7 +453,7 @@ Public Class MoneyImportBO
                     End If
                     ' Keeps the comment from the export, and any bank note, in front of the
                     ' account description.
-                    ilRow.comment = String.Format(" {0}Расчетный счет '{1}', валюта '{2}'", ilRow.comment, .MoneyType, .Valuta)
+                    ilRow.comment = String.Format(" {0}Расчетный счет '{1}', валюта '{2}'", ilRow.comment, .BankAccount.Account, .Valuta)
                     ilRow.bank = CType(conAcc.DeptorAccount.Select(String.Format("account='{0}' and account_contact_id='{1}'", FilterText(.BankAccount.Account), conRow.contact_id)).GetValue(0), DeptorAccountDS.DeptorAccountRow).deptor_account_id
                     ilRow.type6 = 1
             End Select
@@ -495,6 +495,7 @@ Public Class MoneyImportBO
             End If
             If CType(KmItem, IKmItem).PriceBalance < 0 Then
                 _logReport.WriteLogText("Остаток в кассе меньше нуля.")
+                CountError += 1
                 Return False
             End If
             Return True

@@ -82,7 +82,7 @@ Public Class WorkInProcImportBO
         message.Append("Объект внеоборотных активов ")
 
         If IsNothing(KmItem) OrElse KmItem.Name.Length = 0 Then
-            message.AppendFormat("№ {0} не имеет названия.", KmItem.InventoryNumber)
+            message.AppendFormat("№ {0} не имеет названия.", If(IsNothing(KmItem), Nothing, KmItem.InventoryNumber))
             isValid = False
         Else
             message.AppendFormat("'{0}' № {1} ", KmItem.Name, KmItem.InventoryNumber)

@@ -30,6 +30,8 @@ Public Class Km_Import_1c
     Private ThrStop As Boolean = False
     '''<summary>Ожидание событий</summary>
     Private Shared ee As EventWaitHandle = New AutoResetEvent(False)
+    '''<summary>Ошибка, возникшая в потоке импорта</summary>
+    Private workerError As Exception
 
     Private _logReport As WriteLog
     Private log As log4net.ILog
@@ -107,20 +109,29 @@ Public Class Km_Import_1c
         Dim enumGroup1c As IList = GetGroupOS()
 
         ' Nothing means a COM error has already been written to the log.
-        If enumGroup1c Is Nothing Then Return
+        If enumGroup1c Is Nothing Then
+            Close1C()
+            Return
+        End If
 
-        ' окно диалога импорта основных средств
-        ' чтобы найти самую пераначальную дату в ММФ по данной процедуре мы найдем
-        ' дату начала этой процедуры, так как первая дата всегда совпадает с этой
-        Dim dtMmf As Date = ManagerProcedureBO.GetByManProcId(_ManProcID, Nothing).ManagerProcedure(0).procedure_start
+        Dim formImportKm As FormMassaImport1C = Nothing
+        Try
+            ' окно диалога импорта основных средств
+            ' чтобы найти самую пераначальную дату в ММФ по данной процедуре мы найдем
+            ' дату начала этой процедуры, так как первая дата всегда совпадает с этой
+            Dim dtMmf As Date = ManagerProcedureBO.GetByManProcId(_ManProcID, Nothing).ManagerProcedure(0).procedure_start
 
-        Dim formImportKm As New FormMassaImport1C(dtMmf, _ManProcID)
+            formImportKm = New FormMassaImport1C(dtMmf, _ManProcID)
 
-        formImportKm.Fill1cGroup(enumGroup1c)
+            formImportKm.Fill1cGroup(enumGroup1c)
 
-        ' Queried before the dialog so the user sees up to which date 1C has calculated accounting
-        ' totals.
-        formImportKm.EndCalculatedРеriod = Me.GetCalculatedDate()
+            ' Queried before the dialog so the user sees up to which date 1C has calculated accounting
+            ' totals.
+            formImportKm.EndCalculatedРеriod = Me.GetCalculatedDate()
+        Catch
+            Close1C()
+            Throw
+        End Try
         _logReport.WriteLogText("")
 
         ' The Finally below is not reached on this path, so 1C is closed here.
@@ -358,6 +369,7 @@ Public Class Km_Import_1c
 
         ' Получаем дату
         calculateDate = newDate
+        workerError = Nothing
 
         Try
             ' A new thread on every call, so the cash import's two passes each get their own
@@ -369,6 +381,10 @@ Public Class Km_Import_1c
             Dim ff As New GALRIRIX.GARTARO.Common.FormProgress("Импорт " & st & " из 1С", Me)
             ' Blocks until the progress form closes; ProcArgs.State is read only after that.
             ff.ShowDialog(CType(_ownner, System.Windows.Forms.Form))
+
+            If workerError IsNot Nothing Then
+                Throw New ApplicationException(workerError.Message, workerError)
+            End If
 
             If Me.ProcArgs.State = Sys.State.Canceled Then
                 _logReport.WriteLogText("Импорт " & st & " отменен пользователем.")
@@ -459,9 +475,13 @@ Public Class Km_Import_1c
 
             End While
 
+        Catch ex As Exception
+            workerError = ex
         Finally
-            ' Marks Finished whether the loop ends normally or throws.
-            ProcArgs.State = Sys.State.Finished
+            ' Marks Finished whether the loop ends normally or throws, unless cancelled.
+            If ProcArgs.State <> Sys.State.Canceled Then
+                ProcArgs.State = Sys.State.Finished
+            End If
         End Try
 
     End Sub
@@ -471,10 +491,11 @@ Public Class Km_Import_1c
     ''' <summary>
     ''' ThrStop is raised before the question so the worker pauses while the user decides. It is
     ''' cleared before ee.Set, so the released worker does not wait again. If the worker was not
-    ''' waiting, the AutoResetEvent stays signalled and its next WaitOne returns at once.
+    ''' waiting, the AutoResetEvent stays signalled until the next Cancel resets it.
     ''' </summary>
     Public Overrides Sub Cancel(ByVal form As System.Windows.Forms.Form)
 
+        ee.Reset()
         ThrStop = True
         ThreadCanceled = GALRIRIX.Common.Alert.YesNo(form, "Вы действительно хотите прервать процесс?")
         If ThreadCanceled Then

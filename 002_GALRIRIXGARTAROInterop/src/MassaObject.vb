@@ -133,7 +133,7 @@ Public Class MassaObject : Inherits MassaBase : Implements Economic.Objects.IMas
             ' dates are stored.
             If value.HasValue AndAlso value.Value > Nothing Then
                 _transaction.date_sold = value.Value
-                _transaction.is_write_off = True
+                _transaction.item_sold = True
             End If
 
         End Set

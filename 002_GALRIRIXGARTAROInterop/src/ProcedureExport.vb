@@ -86,11 +86,11 @@ Namespace GALRIRIX.GARTARO.Interop
         '―――――――――――――――――――――――――――――――――――――――――――――
         Public Sub ExportCancel(ByVal form As Form)
             _exportStop.Reset()
-            _xtw.Close()
             ' The state is set to Cancel before the thread is aborted, so the caller reads Cancel
             ' rather than the state of the interrupted step.
             Me.ProcArgs.State = State.Cancel
             Me.ProcArgs.CanCanceled = True
+            _xtw.Close()
             Me.CurrentThread.Abort()
         End Sub
 
@@ -154,7 +154,9 @@ Namespace GALRIRIX.GARTARO.Interop
             Catch ex As Exception
                 ' Any failure in a section ends the whole export. Sections after it are not
                 ' written, and the file keeps whatever was flushed before the error.
-                Me.ProcArgs.State = State.Exception
+                If Not Me.ProcArgs.State.ToString = State.Cancel.ToString Then
+                    Me.ProcArgs.State = State.Exception
+                End If
                 _writeLog.WriteLogText("Произошла ошибка:")
                 _writeLog.WriteLogText(ex.Message)
                 Me.CurrentThread.Abort()
@@ -424,6 +426,9 @@ Namespace GALRIRIX.GARTARO.Interop
                     ' element written just before them.
                     dsTransaction = AccountTransactionBO.GetByTypeAccountId(dsAccount.Account(j).account_id, 1)
                     For i As Integer = 0 To dsTransaction.AccountTransaction.Count - 1
+                        If Not _isNote Then
+                            dsTransaction.AccountTransaction(i).SetnotesNull()
+                        End If
                         writer.WriteStartElement(dsTransaction.AccountTransaction.TableName)
                         Me.WriteXml(writer, GetType(AccountDS.AccountTransactionRow).GetProperties, dsTransaction.AccountTransaction(i).ItemArray)
                         writer.WriteEndElement()

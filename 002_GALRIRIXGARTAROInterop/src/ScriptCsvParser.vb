@@ -76,6 +76,7 @@ Public Class ScriptCsvParser
                         Case "LINE", "DATESTART", "DATEEND", "SUMSTART", "SUMEND", "DATECUR", "DATEPAST", "SUMCUR", "SUMPAST"
                         Case Else
                             lastErrorMessage = "Неверный формат файла (ошибка в строке 1)."
+                            Close()
                             Return False
                     End Select
                     headerFields.Add(value)
@@ -85,6 +86,7 @@ Public Class ScriptCsvParser
                 ' them.
                 If headerFields.Count <> 5 AndAlso headerFields.Count <> 3 Then
                     lastErrorMessage = "Неверный формат файла (ошибка в строке 1)."
+                    Close()
                     Return False
                 End If
 

@@ -51,9 +51,9 @@ Namespace GALRIRIX.GARTARO.Interop
           ' Only direct children of the root are searched, and the name match ignores case.
           Dim node = nodes.Cast(Of XmlNode).FirstOrDefault(Function(n) n.Name.ToLower = "документ")
           Dim y As Integer
-          ' A node without an ОтчетГод attribute gets Nothing from Attributes, so .Value throws
-          ' instead of falling through.
+          ' A node without an ОтчетГод attribute gets Nothing from Attributes and falls through.
           If Not node Is Nothing AndAlso Not node.Attributes Is Nothing AndAlso _
+             Not node.Attributes("ОтчетГод") Is Nothing AndAlso _
              Integer.TryParse(node.Attributes("ОтчетГод").Value, y) Then
             yearCurrent = y
           End If
@@ -77,6 +77,7 @@ Namespace GALRIRIX.GARTARO.Interop
           Dim node = nodes.Cast(Of XmlNode).FirstOrDefault(Function(n) n.Name.ToLower = "документ")
           Dim y As Integer
           If Not node Is Nothing AndAlso Not node.Attributes Is Nothing AndAlso _
+             Not node.Attributes("ОКЕИ") Is Nothing AndAlso _
              Integer.TryParse(node.Attributes("ОКЕИ").Value, y) Then
             ' Only ОКЕИ 385 maps to millions: "385" gives 1000000, and any other parsed code gives
             ' 1000.

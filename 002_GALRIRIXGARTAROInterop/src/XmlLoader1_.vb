@@ -89,6 +89,9 @@ Public Class XmlLoader1С
             If tDocument Is Nothing Then Return False
             Dim xmlBalance As XmlNode = System.Linq.Enumerable.FirstOrDefault(Of XmlNode)(System.Linq.Enumerable.Cast(Of XmlNode)(DirectCast(tDocument.ChildNodes, XmlNodeList)), Function(child As XmlNode) child.Name.ToLower() = "баланс")
             Dim xmlProfitLoss As XmlNode = System.Linq.Enumerable.FirstOrDefault(Of XmlNode)(System.Linq.Enumerable.Cast(Of XmlNode)(DirectCast(tDocument.ChildNodes, XmlNodeList)), Function(child As XmlNode) child.Name.ToLower() = "прибуб")
+            ' Queued amounts are paired within one document only.
+            _revaluationReserves.Clear()
+            _estimatedLiabilities.Clear()
             ' A missing Баланс or ПрибУб node passes Nothing here. The resulting exception is
             ' logged inside GetValues, so the other section still loads.
             GetValues(doc, xmlBalance)
@@ -238,11 +241,13 @@ Public Class XmlLoader1С
     Private Function IsCorrectValue(ByRef code As FCode, ByRef value As Decimal, ByVal finanalizDataRow As FinanalizDataDS.FinanalizDataRow, ByVal xmlDoc As XmlDoc) As Boolean
         ' The revaluation reserve is never written by itself. It is queued and added to the next
         ' additional-capital value, and the sum is stored as UnassignedEquityItem. This relies on
-        ' the reserve being read first for the same period. With an empty queue, index 0 throws,
-        ' and SetValue logs it and skips the value.
+        ' the reserve being read first for the same period. With an empty queue the
+        ' additional-capital value is stored alone.
         If code = FCode.AdditionalCapitalExcludingRevaluation Then
-            value = value + _revaluationReserves(0)
-            _revaluationReserves.Remove(_revaluationReserves(0))
+            If _revaluationReserves.Count > 0 Then
+                value = value + _revaluationReserves(0)
+                _revaluationReserves.Remove(_revaluationReserves(0))
+            End If
             code = FCode.UnassignedEquityItem
             Return True
         ElseIf code = FCode.AssetRevaluationReserve Then
@@ -252,8 +257,10 @@ Public Class XmlLoader1С
             _estimatedLiabilities.Add(value)
             Return False
         ElseIf code = FCode.ShortTermEstimatedLiabilities Then
-            value = value + _estimatedLiabilities(0)
-            _estimatedLiabilities.Remove(_estimatedLiabilities(0))
+            If _estimatedLiabilities.Count > 0 Then
+                value = value + _estimatedLiabilities(0)
+                _estimatedLiabilities.Remove(_estimatedLiabilities(0))
+            End If
             code = FCode.DeferredRevenueOther
             Return True
         ElseIf code = FCode.OtherNonCurrentAssets Then
@@ -295,8 +302,8 @@ Public Class XmlLoader1С
     End Sub
 
     ''' <summary>
-    ''' These lists and the queues below grow across all documents for the lifetime of the loader
-    ''' and are never cleared.
+    ''' These lists grow across all documents for the lifetime of the loader and are never
+    ''' cleared. The queues below are cleared at the start of each document.
     ''' </summary>
     Private _nonCurrentAssetRows As List(Of FinanalizDataDS.FinanalizDataRow) = New List(Of FinanalizDataDS.FinanalizDataRow)
     Private _netProfitRows As List(Of FinanalizDataDS.FinanalizDataRow) = New List(Of FinanalizDataDS.FinanalizDataRow)

@@ -71,9 +71,10 @@ namespace Microsoft.Office.Interop.Word
 		public void Activate() { }
 		/// <summary>
 		/// Prints the document's text through CUPS (lp) on the printer WordBasic.FilePrintSetup chose,
-		/// else on the default one; throws when lp is missing or refuses the job.
+		/// else on the default one; throws when lp is missing or refuses the job. It always waits for
+		/// lp, as Word does with Background false.
 		/// </summary>
-		public void PrintOut()
+		public void PrintOut(object Background = null)
 		{
 			string file = System.IO.Path.Combine(System.IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".txt");
 			// Word's paragraph and cell marks as lines and tabs (CUPS takes text with bare CRs for binary).

@@ -56,6 +56,12 @@ Namespace BO
                     ' Failures after Word was created are reported here and do not reach the outer
                     ' "Word is not installed" warning.
                     Alert.ShowErrorBox(ex)
+                    If worddoc Is Nothing Then
+                        Try
+                            msword.Quit()
+                        Catch
+                        End Try
+                    End If
                 Finally
                     If Not worddoc Is Nothing Then
                         If Marshal.IsComObject(worddoc) Then Marshal.ReleaseComObject(worddoc)
@@ -103,7 +109,7 @@ Namespace BO
                             msword.WordBasic.FilePrintSetup(Printer:=printerDoalog.PrinterSettings.PrinterName, DoNotSetAsSysDefault:=1)
                             worddoc.Activate()
                             log.Debug("Печать документа начата")
-                            worddoc.PrintOut()
+                            worddoc.PrintOut(Background:=False)
                         End If
 
                     Catch ex As Exception
@@ -157,6 +163,12 @@ Namespace BO
 
                 Catch ex As Exception
                     Alert.ShowErrorBox(ex)
+                    If workbook Is Nothing Then
+                        Try
+                            mssheel.Quit()
+                        Catch
+                        End Try
+                    End If
                 Finally
                     If workbook IsNot Nothing Then
                         If Marshal.IsComObject(workbook) Then Marshal.ReleaseComObject(workbook)
@@ -440,8 +452,9 @@ Namespace BO
                 If msword Is Nothing Then
                     Throw New Exception
                 End If
-                Dim worddoc As Object = msword.Documents.Open(file_name)
+                Dim worddoc As Object = Nothing
                 Try
+                    worddoc = msword.Documents.Open(file_name)
                     Dim page_count = worddoc.ComputeStatistics(Word.WdStatistic.wdStatisticPages)
 
                     ' Documents of 1200 pages or more are saved without trimming.

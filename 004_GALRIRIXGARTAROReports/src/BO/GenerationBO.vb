@@ -143,6 +143,7 @@ Namespace BO
                         ' fstream.Length is narrowed to Integer, so a file above Integer.MaxValue
                         ' bytes throws OverflowException here.
                         Dim content() As Byte = br.ReadBytes(fstream.Length)
+                        fstream.Close()
 
                         content = ZippedData.Compress(content)
 
@@ -295,6 +296,7 @@ Namespace BO
                     Dim fstream As New System.IO.FileStream(file, System.IO.FileMode.Open, System.IO.FileAccess.Read)
                     Dim br As System.IO.BinaryReader = New System.IO.BinaryReader(fstream)
                     Dim content() As Byte = br.ReadBytes(fstream.Length)
+                    fstream.Close()
 
                     content = ZippedData.Compress(content)
 
@@ -397,6 +399,7 @@ Namespace BO
                         Dim fstream As New System.IO.FileStream(html_path, System.IO.FileMode.Open, System.IO.FileAccess.Read)
                         Dim br As System.IO.BinaryReader = New System.IO.BinaryReader(fstream)
                         Dim content() As Byte = br.ReadBytes(fstream.Length)
+                        fstream.Close()
                         content = ZippedData.Compress(content)
 
                         documentId = DocumentArchiveBO.Insert(manproc_id, action_id, document_id, date_created, date_created, NormalizeFileName(documentRow.name, contacts(i)), documentRow.type, content, System.Text.Encoding.UTF8.GetBytes(xml_param), True)
@@ -521,6 +524,7 @@ Namespace BO
 
                 Dim br As System.IO.BinaryReader = New System.IO.BinaryReader(fstream)
                 Dim content() As Byte = br.ReadBytes(fstream.Length)
+                fstream.Close()
 
                 content = ZippedData.Compress(content)
 

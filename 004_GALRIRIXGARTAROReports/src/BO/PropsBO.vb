@@ -1,4 +1,5 @@
 Imports GALRIRIX.GARTARO.Data
+Imports System.Text.RegularExpressions
 
 Namespace BO
 
@@ -55,7 +56,7 @@ Public Class PropsBO
 
         For Each row As InternalDS.PropsRow In propstable.Rows
             If row.dataname.Split(SepChar)(0).ToLower = type _
-                AndAlso row.dataname.ToLower.IndexOf(subname + subnum) > -1 Then
+                AndAlso Regex.IsMatch(row.dataname.ToLower, Regex.Escape(subname + subnum) + If(subnum = "", "", "(?!\d)")) Then
                 Return row
             End If
         Next

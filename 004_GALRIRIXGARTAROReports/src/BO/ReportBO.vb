@@ -347,16 +347,16 @@ Public Class ReportBO
 
                 Dim row As ItemListDS.ItemListRow
                 For Each row In table.Rows
-                    If Not IsDBNull(row.price_balance) Then
+                    If Not row.Isprice_balanceNull Then
                         BalansSumm += row.price_balance
                     End If
-                    If Not IsDBNull(row.price_estimation) Then
+                    If Not row.Isprice_estimationNull Then
                         OstatochSumm += row.price_estimation
                     End If
-                    If Not IsDBNull(row.price_permanent) Then
+                    If Not row.Isprice_permanentNull Then
                         OtsenochSumm += row.price_permanent
                     End If
-                    If Not IsDBNull(row.price_sold) Then
+                    If Not row.Isprice_soldNull Then
                         PrSumm += row.price_sold
                     End If
                 Next
@@ -712,7 +712,7 @@ Public Class ReportBO
                     appendTextNode(xmldoc, xnData, "judge", mrow.judge_name)
                 End If
 
-                appendTextNode(xmldoc, xnData, "procedure_finish", mrow.procedure_finish)
+                If Not mrow.Isprocedure_finishNull Then appendTextNode(xmldoc, xnData, "procedure_finish", mrow.procedure_finish)
 
                 appendTextNode(xmldoc, xnData, "manager", StringUtils.FullName(mrow.m_firstname, mrow.m_middlename, mrow.m_lastname))
             End If
@@ -1115,7 +1115,7 @@ Public Class ReportBO
                     ' A range is printed only when the minimum and maximum differ. A single
                     ' number, or several rows sharing one, prints just that number.
                     If start_with < finish_with Then
-                        SecondManagerTitle_mailNo &= " &#151 " + finish_no
+                        SecondManagerTitle_mailNo &= " — " + finish_no
                     End If
                 End If
 
@@ -1200,14 +1200,14 @@ Public Class ReportBO
     Private Shared Sub OpenWordXmlDocument(ByVal xmldom As XmlDocument, ByVal reportname As String, Optional ByVal dstFilename As String = "")
         Dim stream As MemoryStream = XmlToDoc(xmldom, reportname, dstFilename)
         If stream Is Nothing Then Return
-        ' GetBuffer hands over the stream's internal array directly.
-        GeneratorUtil.OpenWordDocument(Guid.Empty, Guid.Empty, reportname, stream.GetBuffer, False, dstFilename, True)
+        ' ToArray hands over a copy of only the written bytes.
+        GeneratorUtil.OpenWordDocument(Guid.Empty, Guid.Empty, reportname, stream.ToArray, False, dstFilename, True)
     End Sub
 
     Private Shared Sub OpenExcelXmlDocument(ByVal xmldom As XmlDocument, ByVal reportname As String, Optional ByVal dstFilename As String = "")
         Dim stream As MemoryStream = XmlToDoc(xmldom, reportname, dstFilename)
         If stream Is Nothing Then Return
-        GeneratorUtil.OpenExcelDocument(reportname, stream.GetBuffer, False, dstFilename, True)
+        GeneratorUtil.OpenExcelDocument(reportname, stream.ToArray, False, dstFilename, True)
     End Sub
 
     ''' <summary>

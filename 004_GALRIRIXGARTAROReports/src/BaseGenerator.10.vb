@@ -141,9 +141,9 @@ Partial Public MustInherit Class BaseGenerator
         Next
 
         ' The loop closes a group only when the next one starts, so the last group's subtotal
-        ' is written here. The check counts all cached rows, not the filtered ones. A
+        ' is written here. The check skips it when no row was shown. A
         ' Hashtable lookup of a missing key gives Nothing, which CDbl turns into 0.
-        If ItemListCache.ItemList.Count > 0 Then
+        If Not temp = "" Then
             sbItemList.Append("<tr align=""center""><td>&#xA0;</td>")
             sbItemList.Append("<td align=""right""><b>Итого по группе:</b></td>")
             sbItemList.Append("<td>&#xA0;</td><td>&#xA0;</td><td>&#xA0;</td>")
@@ -292,9 +292,9 @@ Partial Public MustInherit Class BaseGenerator
             End If
         Next
 
-        ' As in GetRemainsList, this closes the last group shown. It is reached even when no
+        ' As in GetRemainsList, this closes the last group shown. It is skipped when no
         ' row passed the group filter.
-        If ItemListCache.ItemList.Count > 0 Then
+        If Not temp = "" Then
             sbItemList.Append("<tr align=""center""><td>&#xA0;</td>")
             sbItemList.Append("<td align=""right""><b>Итого по группе:</b></td>")
             sbItemList.Append("<td>&#xA0;</td><td>&#xA0;</td><td>&#xA0;</td>")

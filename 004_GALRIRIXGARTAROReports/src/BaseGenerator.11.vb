@@ -247,7 +247,7 @@ Partial Public MustInherit Class BaseGenerator
                     htmltable.Append("<td>" & "Конкурсное производство" & "</td>")
                 End If
             ElseIf managerProcedure.procedure_id = DBCommon.GetGuid(DBCommon.ManagerProcedureType.НХП_Реструктуризация) Then
-                If (Not claim.Isclaim_dateNull AndAlso managerProcedure.procedure_start > claim.date_in) Then
+                If (Not claim.Isdate_inNull AndAlso managerProcedure.procedure_start > claim.date_in) Then
                     htmltable.Append("<td>" & "Реструктуризация долгов" & "</td>")
                 Else
                     htmltable.Append("<td>" & "Реализация имущества" & "</td>")

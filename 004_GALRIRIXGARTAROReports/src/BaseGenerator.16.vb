@@ -123,7 +123,9 @@ Partial Public MustInherit Class BaseGenerator
 
             ' A single lot gets its deposit stated directly. Two or more lots go through the
             ' shared-value check below.
-            If lotsInfo.Length = 1 Then
+            If lotsInfo.Length = 0 Then
+                lotInfo &= "В целях участия в торгах заявитель должен перечислить задаток в размере _____ % начальной цены продажи лота по следующим реквизитам: ____. "
+            ElseIf lotsInfo.Length = 1 Then
                 lotInfo &= "В целях участия в торгах заявитель должен перечислить задаток в размере "
                 Dim lot As Dictionary(Of String, Object) = lotsInfo(0)
                 ' An empty amount always prints the percent placeholder, whatever the unit says.
@@ -171,7 +173,7 @@ Partial Public MustInherit Class BaseGenerator
                     If lot1("Размер_задатка").Equals(String.Empty) Then
                         lotInfo &= "___"
                     Else
-                        lotInfo += lot1("Размер_задатка")
+                        lotInfo &= lot1("Размер_задатка")
                     End If
                     If lot1("Размер_задатка_ед").Equals("%") Then
                         lotInfo &= " % начальной цены продажи лота"
@@ -203,7 +205,9 @@ Partial Public MustInherit Class BaseGenerator
 
             ' The bid step follows the same pattern as the deposit: single lot, shared value, or
             ' per-lot list.
-            If lotsInfo.Length = 1 Then
+            If lotsInfo.Length = 0 Then
+                lotInfo &= " _____ % от начальной цены лота."
+            ElseIf lotsInfo.Length = 1 Then
                 Dim lot As Dictionary(Of String, Object) = lotsInfo(0)
                 If lot("Шаг_аукциона").Equals(String.Empty) Then
                     lotInfo &= " _____ % от начальной цены лота."
@@ -238,7 +242,7 @@ Partial Public MustInherit Class BaseGenerator
                     If lot1("Шаг_аукциона").Equals(String.Empty) Then
                         lotInfo &= "___"
                     Else
-                        lotInfo += lot1("Шаг_аукциона")
+                        lotInfo &= lot1("Шаг_аукциона")
                     End If
                     If lot1("Шаг_аукциона_ед").Equals("%") Then
                         lotInfo &= " % от начальной цены лота."
@@ -271,7 +275,9 @@ Partial Public MustInherit Class BaseGenerator
             ' Order of precedence for the viewing place: Порядок_ознакомления first, then
             ' Точный_адрес. If both are empty, a blank is used when the first mass object is in
             ' one of the listed groups, otherwise managerAddress. Only massObject(0) is inspected.
-            If lotsInfo.Length = 1 Then
+            If lotsInfo.Length = 0 Then
+                lotInfo &= " С имуществом, являющимся предметом торгов, можно ознакомиться по адресу _____________________"
+            ElseIf lotsInfo.Length = 1 Then
                 lotInfo &= " С имуществом, являющимся предметом торгов, можно ознакомиться по адресу "
                 Dim lot As Dictionary(Of String, Object) = lotsInfo(0)
                 If Not lot("Порядок_ознакомления").Equals(String.Empty) Then

@@ -470,7 +470,7 @@ Partial Public MustInherit Class BaseGenerator
         result.Append(ps_AuAppointedText)
       Else : result.Append("Определением ").Append(contactFio)
         result.Append(" от ").Append(procedure.assigned_manager_date.ToShortDateString & "г.")
-        result.Append(" по делу № ").Append(procedure.verdict_def_id)
+        result.Append(" по делу № ").Append(procedure.verdict_id)
         ' Lower-cased because it continues the sentence: "... по делу № X конкурсным управляющим
         ' утвержден ...".
         result.Append(" " & ps_AuAppointedText.ToLower)

@@ -142,11 +142,11 @@ Partial Public MustInherit Class BaseGenerator
             End Select
             text.Append(preposition)
 
-            ' For "рд" and "ри" the debtor's personal name is declined, dative for "ри" and
+            ' For "рд" and "ри" the debtor's personal name is printed, nominative for "ри" and
             ' genitive for "рд". Other procedures print the name field unchanged.
             If procedureRow.p_shortname.ToLower = "рд" Or procedureRow.p_shortname.ToLower = "ри" Then
                 deptorFullName = StringUtils.FullName(ManagerProcedureBO.CheckDBNull(deptorRow, "first_name", String.Empty), ManagerProcedureBO.CheckDBNull(deptorRow, "middle_name", String.Empty), ManagerProcedureBO.CheckDBNull(deptorRow, "last_name", String.Empty))
-                padez = IIf(procedureRow.p_shortname.ToLower = "ри", Padezh.Dativ, Padezh.Genetiv)
+                padez = IIf(procedureRow.p_shortname.ToLower = "ри", Padezh.Nominative, Padezh.Genetiv)
                 text.Append(StringUtils.GetTextToPadezh(IIf(deptorFullName = String.Empty, "____________", deptorFullName).ToString, padez))
             Else
                 text.Append(deptorRow.name)

@@ -110,7 +110,7 @@ Partial Public MustInherit Class BaseGenerator
                             ' after Trim, and Chars(0) then throws, so a set name must have a
                             ' visible character.
                             ParamValue &= GetDeptorName() & " " & firstname.Trim.ToUpper.Chars(0) & "."
-                            If Not .Ismanager_middlenameNull Then ParamValue = ParamValue & .manager_middlename.Trim.ToUpper.Chars(0) & "."
+                            If Not .Ismanager_middlenameNull AndAlso .manager_middlename.Trim.Length > 0 Then ParamValue = ParamValue & .manager_middlename.Trim.ToUpper.Chars(0) & "."
                             ParamValue = ParamValue & " " & lastname
                         End If
                     End With
@@ -931,10 +931,10 @@ Partial Public MustInherit Class BaseGenerator
                 End If
                 deptorsSum = DeptorsDebtCache.DeptorsDebt.Compute("SUM(Summ)", "")
                 If IsDBNull(deptorsSum) Then
-                    ParamValue = Util.FormatCurrency(0)
+                    If IsDBNull(ItemListSum) Then ParamValue = Util.FormatCurrency(0)
                 Else
 
-                    ParamValue &= CStr(deptorsSum)
+                    ParamValue = CStr(If(IsDBNull(ItemListSum), 0D, CDec(ItemListSum)) + CDec(deptorsSum))
                 End If
 
             Case "REMAINSLIST2.TABLE"

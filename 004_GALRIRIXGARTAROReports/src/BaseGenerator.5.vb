@@ -328,7 +328,7 @@ Partial Public MustInherit Class BaseGenerator
                                                                 Cast(Of BudgetItemDS.BudgetItemRow).
                                                                 Where(Function(ir) _
                                                                              Not (ir.IsproceedsExpense _
-                                                                                   Or ir.IstypeExpenseNull Or ir.type_expense = 1))
+                                                                                   OrElse ir.IstypeExpenseNull OrElse ir.type_expense = 1))
 
                 ' With IsHideZeroRows on, a row is skipped only if all three amounts are zero, it
                 ' is not a total and it has no description; totals and described rows always
@@ -353,13 +353,13 @@ Partial Public MustInherit Class BaseGenerator
 
             Dim tableitemoutcome As XmlNode = xmldom.CreateElement("budgetOutcome")
 
-            ' Outcome rows are those flagged as proceeds or carrying any type_expense value; this
+            ' Outcome rows are those flagged as proceeds or whose type_expense is 1; this
             ' filter is not the negation of the income filter.
             For Each row As BudgetItemDS.BudgetItemRow In item.BudgetItem.
                                                                 Cast(Of BudgetItemDS.BudgetItemRow).
-                                                                Where(Function(ir) (ir.IsproceedsExpense Or
-                                                                                    Not ir.IstypeExpenseNull) _
-                                                                                    Or ir.type_expense = 1)
+                                                                Where(Function(ir) ir.IsproceedsExpense OrElse
+                                                                                    (Not ir.IstypeExpenseNull _
+                                                                                    AndAlso ir.type_expense = 1))
 
                 Dim isZeroRowEmpty As Boolean =
                    (BudgetItemBO.IsHideZeroRows _

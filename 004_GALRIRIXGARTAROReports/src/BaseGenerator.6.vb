@@ -538,9 +538,9 @@ Partial Public MustInherit Class BaseGenerator
         Dim format As String = "{0:0.00}"
         Dim result As New StringBuilder
 
-        ' The count is printed only when it is zero or less; a positive count leaves the cell
+        ' The count is printed only when it is positive; a zero count leaves the cell
         ' blank.
-        If Assets.ItogCountInc > 0 Then
+        If Assets.ItogCountInc <= 0 Then
             result.AppendFormat(tmpl, "&nbsp;", "&nbsp;")
         Else
             result.AppendFormat(tmpl, Assets.ItogCountInc, "&nbsp;")
@@ -557,7 +557,7 @@ Partial Public MustInherit Class BaseGenerator
         If Settings.Instance.TakeSoldPrice Then
             result.AppendFormat(tmpl, String.Format(format, Assets.ItogoMarketPlaceInc / unit_), "&nbsp;")
 
-            If Assets.ItogCountExc > 0 Then
+            If Assets.ItogCountExc <= 0 Then
                 result.AppendFormat(tmpl, "&nbsp;", "&nbsp;")
             Else
                 result.AppendFormat(tmpl, Assets.ItogCountExc, "&nbsp;")
@@ -567,7 +567,7 @@ Partial Public MustInherit Class BaseGenerator
         Else
             result.AppendFormat(tmpl, String.Format(format, Assets.ItogEstimatedInc / unit_), "&nbsp;")
 
-            If Assets.ItogCountExc > 0 Then
+            If Assets.ItogCountExc <= 0 Then
                 result.AppendFormat(tmpl, "&nbsp;", "&nbsp;")
             Else
                 result.AppendFormat(tmpl, Assets.ItogCountExc, "&nbsp;")
@@ -645,9 +645,12 @@ Partial Public MustInherit Class BaseGenerator
             If Not debtor.Isdate_soldNull AndAlso _
                 debtor.date_sold.Date <= bydate.Date AndAlso _
                     debtor.item_sold Then
-                ' Unlike items, a receivables group header is written before every sold debtor
-                ' row, not once per group.
-                strBuilder.Append("<tr><td align=""center"" colspan=""4""><b>" & GALRIRIX.Common.DataMap.CodeAndDescriptionAttribute.GetDescription(DBCommon.SystemItemGroups.ДебиторскаяЗадолженность) & "</b></td></tr>")
+                ' As with items, the receivables group header is written once before the sold
+                ' debtor rows.
+                If TmpGrp <> GALRIRIX.Common.DataMap.CodeAndDescriptionAttribute.GetDescription(DBCommon.SystemItemGroups.ДебиторскаяЗадолженность) Then
+                    TmpGrp = GALRIRIX.Common.DataMap.CodeAndDescriptionAttribute.GetDescription(DBCommon.SystemItemGroups.ДебиторскаяЗадолженность)
+                    strBuilder.Append("<tr><td align=""center"" colspan=""4""><b>" & TmpGrp & "</b></td></tr>")
+                End If
                 strBuilder.Append("<tr align=""center""><td align=""left"">" + debtor.DebitorName + "</td>")
                 If debtor.Isdate_soldNull Then
                     strBuilder.Append("<td>&#xA0;</td>")

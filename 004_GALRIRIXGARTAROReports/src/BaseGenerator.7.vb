@@ -74,7 +74,7 @@ Partial Public MustInherit Class BaseGenerator
         ' stored records were already limited in GetOldItemListSold. The year test amounts to
         ' comparing dates with the time of day ignored. OrderBy is stable, so items with the
         ' same date keep the order in which they were collected.
-        Dim newList As List(Of ItemListSoldInfo) = (From i In itemListSold Where i.DateSold.Year < bydate.Year OrElse (i.DateSold.Year = bydate.Year AndAlso i.DateSold.Date <= bydate.Date)).OrderBy(Function(x) x.DateSold).ToList()
+        Dim newList As List(Of ItemListSoldInfo) = (From i In itemListSold Where i.DateSold.Year <> DateTime.MinValue.Year AndAlso (i.DateSold.Year < bydate.Year OrElse (i.DateSold.Year = bydate.Year AndAlso i.DateSold.Date <= bydate.Date))).OrderBy(Function(x) x.DateSold).ToList()
 
         'Добавляем проданные объекты, для которых не введена дата продажи
         newList.AddRange(From i In itemListSold Where i.DateSold.Year = DateTime.MinValue.Year AndAlso (bydate.Year > DateTime.MinValue.Year) OrElse (i.DateSold.Year = DateTime.MinValue.Year AndAlso bydate.Date > DateTime.MinValue.Date))

@@ -342,6 +342,7 @@ End Property
                 Catch ex As ApplicationException
                     m_log.Error(ex)
                     GALRIRIX.GARTARO.Common.Alert.Warning(Nothing, ex.Message)
+                    Throw
                 End Try
 
                 If Not System.IO.File.Exists(UserDocument.Blank) Then
@@ -395,10 +396,9 @@ End Property
 
     Public Function OutputBuffer(ByRef xml_param As String) As Byte()
         Dim output As IO.Stream = CreateWordBuffer(Nothing, xml_param)
-        ' GetBuffer returns the stream's whole internal array, which can be longer than its
-        ' Length; the bytes past Length are unused capacity, not document content. The cast
-        ' holds because Transform creates a MemoryStream when it is given Nothing.
-        Return CType(output, IO.MemoryStream).GetBuffer()
+        ' ToArray returns only the bytes up to the stream's Length, without unused capacity.
+        ' The cast holds because Transform creates a MemoryStream when it is given Nothing.
+        Return CType(output, IO.MemoryStream).ToArray()
 
     End Function
 
@@ -500,8 +500,9 @@ End Function
             ' with ".xml" appended, so the input to the transform can be inspected.
             If Config.TheInstance.SkeletonMode Then
                 Dim F As String = GeneratorUtil.GenerateTmpFileName(Me.DocName, True, GeneratorUtil.FileExtension.HTML) & ".xml"
-                Dim FStream As IO.StreamWriter = New IO.StreamWriter(F, False, System.Text.Encoding.Default)
-                xmldom.Save(FStream)
+                Using FStream As IO.StreamWriter = New IO.StreamWriter(F, False, System.Text.Encoding.Default)
+                    xmldom.Save(FStream)
+                End Using
             End If
             Dim logoImages As New ArrayList
             GeneratorUtil.WriteLogo(ManagerID, DocumentFileName, logoImages)

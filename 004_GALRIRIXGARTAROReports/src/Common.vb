@@ -105,7 +105,7 @@ Public Class EManagerRegAddress
     ' Юридический адрес АУ
 
     Protected Friend Shared _ParamIdentities As Long() = _
-        New Long() {47, 48, 49}
+        New Long() {47, 48, 49, 562}
 
     Public Sub New()
         MyBase.New("Юр_адрес", ReportLib.ElementKind.Unknown, "Юридический адрес АУ")

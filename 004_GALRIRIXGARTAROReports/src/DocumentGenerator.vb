@@ -152,18 +152,21 @@ Public Class DocumentGenerator
 
             Dim saveRow As DocumentParamValuesDS.DocumentParamValuesRow = Nothing
             For Each param As InternalDS.PropsRow In Me.Params
+                saveRow = Nothing
                 If subjectToUpdate Then
                     ' Looks for the stored row of this parameter by matching all four keys.
                     For Each tempSaveRow As DocumentParamValuesDS.DocumentParamValuesRow In saveDS.DocumentParamValues
-                        saveRow = tempSaveRow
                         If tempSaveRow.manproc_id = manproc_id AndAlso _
                            tempSaveRow.action_id = Me.ActionID AndAlso _
                            tempSaveRow.document_id = Me.DocumentID AndAlso _
                            tempSaveRow.param_id = param.param_id Then
+                            saveRow = tempSaveRow
                             Exit For
                         End If
                     Next
-                Else
+                End If
+                Dim isNewRow As Boolean = (saveRow Is Nothing)
+                If isNewRow Then
                     saveRow = saveDS.DocumentParamValues.NewDocumentParamValuesRow()
                     saveRow.manproc_id = manproc_id
                     saveRow.action_id = Me.ActionID
@@ -174,7 +177,7 @@ Public Class DocumentGenerator
                 ' current value.
                 saveRow.generation_date = TimeProvider.Now
                 saveRow.param_value = param.value
-                If Not subjectToUpdate Then
+                If isNewRow Then
                     saveDS.DocumentParamValues.AddDocumentParamValuesRow(saveRow)
                 End If
             Next

@@ -37,7 +37,7 @@ Public Class EPhysical : Inherits GARTAROElement
                                     }
 
     ''' <summary>
-    ''' Returns this element's eight identities followed by the passport's identities.
+    ''' Returns this element's eight identities followed by the passport's identities and those of the other children.
     ''' </summary>
     Public Overrides ReadOnly Property ParamIdentities() As Long()
         Get
@@ -45,6 +45,11 @@ Public Class EPhysical : Inherits GARTAROElement
             lst.AddRange(es)
             ' VB names are case-insensitive, so this reads EPhysicalPassport._ParamIdentities.
             lst.AddRange(EPhysicalPassport._paramIdentities)
+            ' The registration address has no parameter numbers (its tags are 0); the actual
+            ' address uses 305, 306 and 307.
+            lst.AddRange(New Long() {305L, 306L, 307L})
+            lst.AddRange(EPhysicalPrimaryAccount._ParamIdentities)
+            lst.AddRange(EPhysicalBankAccount._ParamIdentities)
             ' Each call builds a fresh array, so a caller that changes it does not alter es.
             Dim lstArray() As Long = lst.ToArray
             Return lstArray

@@ -22,10 +22,10 @@ Protected _cort As EProcedureCourt = Nothing
 
 <GARTAROAttribute(1L, "Номер_дела", "________________"), Action("Номер дела")> protected caseVerdict As Attribute
 ''' <summary>
-''' Uses identity 17, the same as BeginDate below. Both names are therefore filled from one
+''' Uses identity 73, which differs from BeginDate below. Each name is filled from its own
 ''' parameter.
 ''' </summary>
-<GARTAROAttribute(17L, "Дата_решения", "«__» _____ 20__ г."), Action("Дата вынесения решения/определения")> protected caseVerdictDefinitionDate As Attribute
+<GARTAROAttribute(73L, "Дата_решения", "«__» _____ 20__ г."), Action("Дата вынесения решения/определения")> protected caseVerdictDefinitionDate As Attribute
 <GARTAROAttribute(62L, "Реквизиты_решения", "________________________"), Action("Реквизиты решения/определения")> protected caseAppointFoundation As Attribute
 <Action("Sep12", "Sep12", ActionTypes.Separator)> Private _sep12 As Object = Nothing
 

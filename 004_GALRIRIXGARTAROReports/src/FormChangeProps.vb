@@ -228,6 +228,7 @@ Public Class FormChangeProps
                                 Me.lstCustom.EndUpdate()
 
                                 Me.lstCustom.SelectionMode = SelectionMode.MultiExtended
+                                Me.SelectAgenda()
                             End With
 
                         End If
@@ -401,7 +402,7 @@ Public Class FormChangeProps
     End Sub
 
     Private Sub SelectAgenda()
-        Me.SelectMatching(Me.m_Context.arDIds)
+        Me.SelectMatching(Me.m_Context.arAIIds)
     End Sub
     Private Sub SelectWorkers()
         Me.SelectMatching(Me.m_Context.arWIds)

@@ -172,11 +172,14 @@ Public Module GeneratorUtil
         Next
         line_bytes = encoding.GetBytes(dst_content)
         fs = System.IO.File.Create(file_name)
-        ' fs.Name is the full path, so callers get an absolute name even for a relative input.
-        ' File.Create overwrites an existing file.
-        file_name = fs.Name
-        fs.Write(line_bytes, 0, line_bytes.Length)
-        fs.Close()
+        Try
+            ' fs.Name is the full path, so callers get an absolute name even for a relative input.
+            ' File.Create overwrites an existing file.
+            file_name = fs.Name
+            fs.Write(line_bytes, 0, line_bytes.Length)
+        Finally
+            fs.Close()
+        End Try
         Return file_name
     End Function
 
@@ -247,9 +250,12 @@ Public Module GeneratorUtil
         If tmpHeader.Header.Count > 0 AndAlso Not tmpHeader.Header(0).IslogoNull AndAlso Not tmpHeader.Header(0).Islogo_imageNull Then
             logoName = System.IO.Path.Combine(IIf(folderName = "", Settings.Instance.LogoTempFolder, folderName), tmpHeader.Header(0).logo)
             logoFileStream = New IO.FileStream(logoName, IO.FileMode.Create)
-            logo_image = tmpHeader.Header(0).logo_image
-            logoFileStream.Write(logo_image, 0, logo_image.Length)
-            logoFileStream.Close()
+            Try
+                logo_image = tmpHeader.Header(0).logo_image
+                logoFileStream.Write(logo_image, 0, logo_image.Length)
+            Finally
+                logoFileStream.Close()
+            End Try
             'сохраняем логотип в OldTemp, чтобы запросы BRS cfm работали не только после генераций с логотипами
             'При генерации запросов и download LogoTempFolder пустая
             Try
@@ -318,9 +324,9 @@ Public Module GeneratorUtil
         html.Append("<center>")
         html.Append("<!--[if gte vml 1]>")
         html.Append($"<v:shape id=""_x0000_i{imgNum}""")
-        html.Append("type=""#_x0000_t75""")
-        html.Append("style='width:" & width & "px; height:" & height & "px; color: ffffff;'")
-        html.Append("o:allowoverlap=""f"">")
+        html.Append(" type=""#_x0000_t75""")
+        html.Append(" style='width:" & width & "px; height:" & height & "px; color: ffffff;'")
+        html.Append(" o:allowoverlap=""f"">")
         html.Append($"<v:imagedata src=""{FolderName}\{ImageFileName}"" o:title=""img{imgNum}"" />")
         html.Append("</v:shape>")
         html.Append("<![endif]-->")
@@ -354,17 +360,20 @@ Public Module GeneratorUtil
                 System.IO.Directory.CreateDirectory(FolderName)
             End If
             writer = IO.File.CreateText(IO.Path.Combine(FolderName, "filelist.xml"))
-            writer.WriteLine("<xml xmlns:o=""urn:schemas-microsoft-com:office:office"">")
-            ' The manifest sits inside the image folder, beside the HTML file. FileName
-            ' "C:\t\r_1.html" yields "../r_1.html.html".
-            writer.WriteLine(" <o:MainFile HRef=""../" & IO.Path.GetFileName(FileName) & ".html""/>")
-            For Each img_relative_url In ImageList
-                writer.WriteLine(" <o:File HRef=""" & img_relative_url & """/>")
-            Next
-            writer.WriteLine(" <o:File HRef=""filelist.xml""/>")
-            writer.WriteLine(" <o:File HRef=""footer.html""/>")
-            writer.WriteLine("</xml>")
-            writer.Close()
+            Try
+                writer.WriteLine("<xml xmlns:o=""urn:schemas-microsoft-com:office:office"">")
+                ' The manifest sits inside the image folder, beside the HTML file. FileName
+                ' "C:\t\r_1.html" yields "../r_1.html.html".
+                writer.WriteLine(" <o:MainFile HRef=""../" & IO.Path.GetFileName(FileName) & ".html""/>")
+                For Each img_relative_url In ImageList
+                    writer.WriteLine(" <o:File HRef=""" & img_relative_url & """/>")
+                Next
+                writer.WriteLine(" <o:File HRef=""filelist.xml""/>")
+                writer.WriteLine(" <o:File HRef=""footer.html""/>")
+                writer.WriteLine("</xml>")
+            Finally
+                writer.Close()
+            End Try
         End If
     End Sub
 

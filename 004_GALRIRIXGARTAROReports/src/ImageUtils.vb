@@ -198,6 +198,8 @@ Public NotInheritable Class ImageUtils
 
         image = New Bitmap(cc.Width, cc.Height, Imaging.PixelFormat.Format24bppRgb)
         cc.ImageExport.RenderToBitmap(image)
+        cc.Dispose()
+        labelFont.Dispose()
 
         Return image
     End Function
@@ -697,8 +699,8 @@ Public NotInheritable Class ImageUtils
             TitleSize = graphics.MeasureString(Title, TitleFont)
         End While
         'работа с отступами и другими переменными
+        Dim LabelFont As New Font(TitleFont.FontFamily, 8, FontStyle.Regular, GraphicsUnit.Point, CType(0, Byte))
         Try
-            Dim LabelFont As New Font(TitleFont.FontFamily, 8, FontStyle.Regular, GraphicsUnit.Point, CType(0, Byte))
             Dim XDateSize As SizeF = graphics.MeasureString("12.2005", LabelFont)
             ' Value labels are drawn to the right of each point, so the right indent must fit
             ' the last point's label and the left indent the widest (maximum) value.
@@ -828,6 +830,8 @@ Public NotInheritable Class ImageUtils
 
         Finally
             TitleFont.Dispose()
+            LabelFont.Dispose()
+            graphics.Dispose()
         End Try
         Return image
     End Function
@@ -931,6 +935,7 @@ Public NotInheritable Class ImageUtils
                     startAngel += sweepAngel
                     graphics.DrawString(String.Format("{0}", Data(I).Name), LabelFont, LabelBrush, ImageWidth - MaxNameWidth + 10, indentTop + (I * 15) + 2)
                     graphics.FillRectangle(Brush, New Rectangle(ImageWidth - MaxNameWidth, indentTop + (I * 15), 10, 15))
+                    Brush.Dispose()
                 Next
                 ' A total sweep near zero (all values zero or negative) clears the whole
                 ' image, including the title and legend.
@@ -969,6 +974,10 @@ Public NotInheritable Class ImageUtils
 
         Finally
             TitleFont.Dispose()
+            LabelFont.Dispose()
+            LabelBrush.Dispose()
+            DataNamePen.Dispose()
+            graphics.Dispose()
         End Try
 
         Return image
@@ -992,14 +1001,16 @@ Public NotInheritable Class ImageUtils
         CrossGraphics.DrawRectangle(SimplePen, 1, 1, ImageWidth - 2, ImageHeight - 2)
 
         'max values need for function
-        If (Data.Receipts <= 0 OrElse Data.ConstantCost <= 0 OrElse Data.VariableCost <= 0) OrElse (Data.Receipts - Data.VariableCost = 0) Then
-            ' Rejects non-positive inputs and equal receipts and variable cost, where the K
-            ' formula would divide by zero. The message is centred and the image is returned
-            ' early.
+        If (Data.Receipts <= 0 OrElse Data.ConstantCost <= 0 OrElse Data.VariableCost <= 0) OrElse (Data.Receipts - Data.VariableCost <= 0) Then
+            ' Rejects non-positive inputs and variable cost not below receipts, where the K
+            ' formula would divide by zero or give a negative K. The message is centred and
+            ' the image is returned early.
             Dim noDataEnteredString As String = "НЕТ ДАННЫХ ДЛЯ ПОСТРОЕНИЯ ГРАФИКА"
             Dim CrossLabelFont As New Font("Arial", 12)
             Dim noDataEnteredStringSize As SizeF = CrossGraphics.MeasureString(noDataEnteredString, CrossLabelFont)
             CrossGraphics.DrawString(noDataEnteredString, CrossLabelFont, CrossBlackBrush, CInt((ImageWidth - noDataEnteredStringSize.Width) / 2), CInt((ImageHeight - noDataEnteredStringSize.Height) / 2))
+            CrossLabelFont.Dispose()
+            CrossGraphics.Dispose()
             Return CrossImage
         End If
         ' Same break-even formula as the Xceed version. Receipts 100000, ConstantCost 20000
@@ -1024,6 +1035,7 @@ Public NotInheritable Class ImageUtils
         End While
 
         Dim LabelFont As New Font(TitleFont.FontFamily, 8, FontStyle.Regular, GraphicsUnit.Point, CType(0, Byte))
+        Dim axisLabelFont As Font = LabelFont
         Dim stringSize As SizeF = CrossGraphics.MeasureString(maxAxisValue.ToString(), LabelFont)
 
 
@@ -1053,6 +1065,11 @@ Public NotInheritable Class ImageUtils
         ' LabelFont here is the 10 pt font set inside DrawCommonAxes through its ByRef
         ' parameter, not the 8 pt font created above.
         DrawCommonNote(CrossGraphics, pointKValue, maxAxisValue, indentLeft, indentTop, workAreaHeight, Xkoeff, Ykoeff, Data, LabelFont, workAreaWidth)
+        firstLabelFont.Dispose()
+        LabelFont.Dispose()
+        axisLabelFont.Dispose()
+        TitleFont.Dispose()
+        CrossGraphics.Dispose()
 
         Return CrossImage
     End Function
@@ -1286,7 +1303,7 @@ Public NotInheritable Class ImageUtils
                 listPoint.Add(New Point(x + 8, y - 4))
                 listPoint.Add(New Point(x + 8, y + 4))
         End Select
-        g.FillPolygon(New SolidBrush(Color.Black), CType(listPoint.ToArray(GetType(Point)), Point()))
+        g.FillPolygon(CrossBlackBrush, CType(listPoint.ToArray(GetType(Point)), Point()))
     End Sub
 
     'space area
@@ -1319,7 +1336,8 @@ Public NotInheritable Class ImageUtils
         g.DrawLine(BlackPen, IndentLeft, IndentTop + WorkAreaHeight - PK_Y, IndentLeft + PK_X, IndentTop + WorkAreaHeight - PK_Y)
         g.DrawLine(BlackPen, IndentLeft + PK_X, IndentTop + WorkAreaHeight - PK_Y, IndentLeft + PK_X, IndentTop + WorkAreaHeight)
 
-        g.FillEllipse(New SolidBrush(Color.Black), IndentLeft + PK_X - 3, IndentTop + WorkAreaHeight - PK_Y - 3, 6, 6)
+        g.FillEllipse(CrossBlackBrush, IndentLeft + PK_X - 3, IndentTop + WorkAreaHeight - PK_Y - 3, 6, 6)
+        spaceBrush.Dispose()
     End Sub
 
 #End Region

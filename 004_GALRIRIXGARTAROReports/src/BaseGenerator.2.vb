@@ -169,7 +169,7 @@ Partial Public MustInherit Class BaseGenerator
 
     ' These start at zero and go to every queue call below, for parts 1, 2, 3 and 10 in that
     ' order. The result is whatever those calls leave in them.
-    Dim inclVariants As Integer = 0
+    Dim inclVariants As Decimal = 0
     Dim sumValue As Integer = 0
     'без учета исключения из реестра (ВСЕ ВЫПЛАТЫ И Т.Д.)
     ManagerFeeN.Instance.CalcByQueuePart(1, 0, _

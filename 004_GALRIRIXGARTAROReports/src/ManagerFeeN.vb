@@ -310,7 +310,7 @@ Public Class ManagerFeeN
     ''' paid sum count toward summContent and countContent.
     ''' </summary>
     Public Sub CalcByQueuePart(ByVal queue As Integer, ByVal part As Integer, ByVal manproc As ManagerProcedureDS.ManagerProcedureRow, _
-                                   ByVal DateCalc As DateTime, ByRef summIncl As Integer, ByRef summContent As Decimal, ByRef countContent As Integer)
+                                   ByVal DateCalc As DateTime, ByRef summIncl As Decimal, ByRef summContent As Decimal, ByRef countContent As Integer)
         Dim ClaimDS As New CreditorRegistryDS
         CreditorClaimBO.GetListByDate(manproc.manproc_id, CByte(queue), DateCalc, CByte(part), 0, ClaimDS)
 

@@ -917,7 +917,10 @@ Public Class MasterDialogs
           If dname.Split(SepChar).Length = 1 Then
             cr.Cells("value").Value = dr.DeptorAccount(0).bank_fullname
           Else
-            Dim param As String = ContactBO.GetContactParam(dr.DeptorAccount(0).account_contact_id, dname.Split(SepChar)(1))
+            Dim param As String = String.Empty
+            If Not dr.DeptorAccount(0).Isaccount_contact_idNull Then
+              param = ContactBO.GetContactParam(dr.DeptorAccount(0).account_contact_id, dname.Split(SepChar)(1))
+            End If
             If param = String.Empty Then
               param = " "
             End If
@@ -992,9 +995,11 @@ Public Class MasterDialogs
 
     ' The document is resolved by the user document's name, not by _gen.DocumentID. No match, or
     ' no agenda, leaves everything unchanged.
-    Dim dsDoc As DocumentDS = DocumentBO.GetByName(_gen.UserDocument.Name)
     Dim docID As Guid = Guid.Empty
-    If dsDoc.Document.Count > 0 Then docID = dsDoc.Document(0).document_id
+    If Not _gen.UserDocument Is Nothing Then
+      Dim dsDoc As DocumentDS = DocumentBO.GetByName(_gen.UserDocument.Name)
+      If dsDoc.Document.Count > 0 Then docID = dsDoc.Document(0).document_id
+    End If
 
     If docID = Guid.Empty OrElse assmAgenda Is Nothing Then Exit Sub
 

@@ -76,7 +76,7 @@ Public Class OMGenerator
           End If
           xsltProc.Load(template, Nothing, New BO.UserXmlResolver)
           xsltProc.Transform(CreateActionReportXml(manproc_id, action_id, dsDocument.Document(0).document_id), Nothing, resStream)
-          returnValue = System.Text.Encoding.UTF8.GetString(resStream.GetBuffer()).Substring(1)
+          returnValue = System.Text.Encoding.UTF8.GetString(resStream.ToArray()).Substring(1)
           ' Only the first attached XSLT document is rendered; later ones are ignored. If none
           ' qualifies, an empty string is returned.
           Exit For
@@ -276,7 +276,7 @@ Public Class OMGenerator
         ' 19 Пункты повестки собрания
         Dim assemblyDocService As GALRIRIX.GARTARO.Model.Assembly.AssemblyDocService = _
        New GALRIRIX.GARTARO.Model.Assembly.AssemblyDocService()
-        Dim agenda = assemblyDocService.GetAgendaArray([assembly].assembly_id, False)
+        Dim agenda = If([assembly] Is Nothing, Nothing, assemblyDocService.GetAgendaArray([assembly].assembly_id, False))
         If Not agenda Is Nothing Then
           Dim i As Int64 = 1
           For Each ai In agenda

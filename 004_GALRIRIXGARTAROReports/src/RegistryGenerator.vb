@@ -284,8 +284,8 @@ Public Class RegistryGenerator
 						For Each _date As DateTime In Me.registry_date
 							_claims(_date) = CDbl(_claims(_date)) + Convert.ToDouble(_totals.TotalSumClaimQueue(1, _date, True, 0, 0))
 							_claims(_date) = CDbl(_claims(_date)) + Convert.ToDouble(_totals.TotalSumClaimQueue(2, _date, True, 0, 0))
-							_claims(_date) = CDbl(_claims(_date)) + Convert.ToDouble(_totals.TotalSumClaimQueue(3, _date, True, 0, 0))
-							_claims(_date) = CDbl(_claims(_date)) + Convert.ToDouble(_totals.TotalSumClaimQueue(4, _date, True, 0, 0))
+							_claims(_date) = CDbl(_claims(_date)) + Convert.ToDouble(_totals.TotalSumClaimQueue(3, _date, False, 0, 0))
+							_claims(_date) = CDbl(_claims(_date)) + Convert.ToDouble(_totals.TotalSumClaimQueue(4, _date, False, 0, 0))
 							_out(_date) = CDbl(_out(_date)) + _totals.TotalSumPaidQueue(1, _date, 0, 0, True)
 							_out(_date) = CDbl(_out(_date)) + _totals.TotalSumPaidQueue(2, _date, 0, 0, True)
 							_out(_date) = CDbl(_out(_date)) + _totals.TotalSumPaidQueue(3, _date, 0, 0, True)
@@ -426,7 +426,7 @@ Public Class RegistryGenerator
 					End If
 
 					'Требования по кредиторам, которые были исключены (погашены) до Даты включительно и попадают в текущую очередь
-					If Not claim_row.Isexclude_dateNull Then
+					If Not claim_row.Isexclude_dateNull AndAlso row.dataname.ToUpper <> "REGISTRY.THIRDQUEUETOTAL" Then
 						sData.Append("<exclude_date>")
 						If Not claim_row.IsnoteNull Then
 							' The line-break marker is written only when the claim has a note.

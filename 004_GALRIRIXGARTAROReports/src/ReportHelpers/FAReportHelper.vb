@@ -46,6 +46,8 @@ Namespace Global.ReportHelpers
                 End Try
             Finally
                 ms.Close()
+                img.Dispose()
+                f.Dispose()
             End Try
             Return FileName
         End Function
@@ -79,7 +81,7 @@ Namespace Global.ReportHelpers
             ' is added only when a full row comes before it.
             If c Mod 6 <> 0 Then
                 If dates.Count > 0 Then
-                    str += "<td colspan=" & 7 - (c Mod 6) & ">&nbsp;</td>"
+                    str += "<td colspan=" & 6 - (c Mod 6) & ">&nbsp;</td>"
                 End If
                 str += "</tr>" & vbNewLine
                 dates.Add(str)
@@ -107,7 +109,7 @@ Namespace Global.ReportHelpers
 
             If c Mod 6 <> 0 Then
                 If values.Count > 0 Then
-                    str += "<td colspan=" & 7 - (c Mod 6) & ">&nbsp;</td>"
+                    str += "<td colspan=" & 6 - (c Mod 6) & ">&nbsp;</td>"
                 End If
                 str += "</tr>" & vbNewLine
                 values.Add(str)

@@ -15,10 +15,10 @@ Public Class TemplatesFM
     Shared Function UserTemplateFileName(ByVal name As String) As String
         'запрещенные символы - только \ "?" "/" "|" "%" "<" ">" "*"		
         Dim fname As String = name & ".doc"
-        ' The caller's name is kept only if it is a valid file name and no file with that exact
-        ' full path exists in the user folder. Otherwise a numbered name replaces it, so callers
-        ' must use the returned name.
-        If FM.CommonFM.IsValidFileName(fname) AndAlso Array.IndexOf(Of String)(TemplateFileNames(), Path.Combine(Settings.Instance.UserTemplateFolder, fname)) = -1 Then
+        ' The caller's name is kept only if it is a valid file name and no file with that full
+        ' path, ignoring letter case, exists in the user folder. Otherwise a numbered name replaces
+        ' it, so callers must use the returned name.
+        If FM.CommonFM.IsValidFileName(fname) AndAlso Array.FindIndex(TemplateFileNames(), Function(f) String.Equals(f, Path.Combine(Settings.Instance.UserTemplateFolder, fname), StringComparison.OrdinalIgnoreCase)) = -1 Then
             Return fname
         End If
         Return GenerateTemplateFileName("Шаблон документа ", TemplateFileNames())

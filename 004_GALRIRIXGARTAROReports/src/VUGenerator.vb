@@ -543,8 +543,8 @@ Public Class VUGenerator
             If total(0) <> 0 Then
                 val = Math.Round(100 * CDbl(price_balance(s)) / total(0), 2)
                 total(4) += val
-                sb.Append("<td>" & val & "</td>")
             End If
+            sb.Append("<td>" & val & "</td>")
             sb.Append("</tr>")
         Next
 

@@ -136,8 +136,8 @@ Public Module XmlUtils
 
 
     ''' <summary>
-    ''' Escapes &amp;, &lt; and &gt;, and drops control characters except those that are also
-    ''' whitespace (tab, CR, LF); CR and LF are kept so the CRLF replacement in NewParamNodeXML
+    ''' Escapes &amp;, &lt; and &gt;, and drops control characters except tab, CR and LF;
+    ''' CR and LF are kept so the CRLF replacement in NewParamNodeXML
     ''' still finds them.
     ''' </summary>
     Friend Function FilterNonXmlChars(ByVal txt As String) As String
@@ -152,8 +152,8 @@ Public Module XmlUtils
                 Buf.Append("&gt;")
             Else
                 ' Not binds tighter than Or, so this reads (not a control character) or
-                ' whitespace.
-                If Not Char.IsControl(letter) Or Char.IsWhiteSpace(letter) Then
+                ' tab, CR or LF.
+                If Not Char.IsControl(letter) Or letter = ControlChars.Tab Or letter = ControlChars.Cr Or letter = ControlChars.Lf Then
                     Buf.Append(letter)
                 End If
             End If

@@ -212,8 +212,9 @@ Public Class MainForm
     End Sub
 
     Private Sub mnuSettingNew_Click()
-        Dim frm As New SettlementForm
-        frm.ShowDialog(Me)
+        Using frm As New SettlementForm
+            frm.ShowDialog(Me)
+        End Using
     End Sub
 
     Private Sub mnuSettingEdit_Click()
@@ -222,13 +223,14 @@ Public Class MainForm
             Return
         End If
 
-        Dim frm As New SettlementForm(m_mnuCurrentSettingID)
+        Using frm As New SettlementForm(m_mnuCurrentSettingID)
 
-        If frm.ShowDialog(Me) = DialogResult.OK Then
-            ' Re-runs the search with whatever the filter fields hold now, which may differ from
-            ' the last applied search.
-            btnFilterApply_Click(Me, EventArgs.Empty)
-        End If
+            If frm.ShowDialog(Me) = DialogResult.OK Then
+                ' Re-runs the search with whatever the filter fields hold now, which may differ from
+                ' the last applied search.
+                btnFilterApply_Click(Me, EventArgs.Empty)
+            End If
+        End Using
     End Sub
 
     Private Sub mnuSettingDelete()

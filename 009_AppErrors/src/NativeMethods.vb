@@ -91,7 +91,7 @@ Friend NotInheritable Class NativeMethods
     ''' Field order must match SHFILEINFO; callers should pass Marshal.SizeOf of this structure as
     ''' cbFileInfo.
     ''' </summary>
-    Public Structure ShellFileInfo
+    <StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Auto)> Public Structure ShellFileInfo
         Public IconHandle As IntPtr
         Public IconIndex As Integer
         Public Attributes As Integer

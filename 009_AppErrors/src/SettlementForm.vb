@@ -78,8 +78,7 @@ Public Class SettlementForm
     ''' Заполнение полей редактируемой записи (только!) данными из БД
     ''' </summary>
     Private Sub Fillform()
-        ' A load error is only shown, not rethrown, so the form still opens with empty fields and
-        ' _settlementData left unset.
+        ' A load error is shown and the form is then closed, since there is no record to edit.
         Try
             'Получаем Запись по ИД
             _settlementData = SettlementRepository.LoadSettlement(Me._settlementId)
@@ -115,6 +114,7 @@ Public Class SettlementForm
         Catch ex As Exception
             'Сообщение пользователю
             Program.ShowExceptionDialog(ex)
+            Me.Close()
         End Try
     End Sub
 

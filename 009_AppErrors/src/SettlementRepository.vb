@@ -31,7 +31,7 @@ Public Class SettlementRepository
 
         Catch ex As Exception
             'отменяем
-            da.Transaction.Rollback()
+            If da IsNot Nothing AndAlso da.Transaction IsNot Nothing Then da.Transaction.Rollback()
             Throw New AppException("Ошибка при создании записи", ex)
         End Try
     End Function
@@ -71,7 +71,12 @@ Public Class SettlementRepository
 
         Catch ex As Exception
             'отменяем транзакцию
-            da.Transaction.Rollback()
+            If da IsNot Nothing AndAlso da.Transaction IsNot Nothing Then
+                Try
+                    da.Transaction.Rollback()
+                Catch
+                End Try
+            End If
             Throw New AppException("Ошибка при обновлении записи", ex)
         End Try
     End Sub

@@ -512,13 +512,17 @@ Public Class FormattedTextColumn
                             g.DrawString(cellText.Substring(0, visibleChars), cellFont, foreBrush, bounds.X, bounds.Y + 2)
                         Else
                             alignFormat = New StringFormat(StringFormatFlags.NoWrap)
-                            Select Case DataGridTableStyle.GridColumnStyles(col).Alignment
-                                Case HorizontalAlignment.Center
-                                    alignFormat.Alignment = StringAlignment.Center
-                                Case HorizontalAlignment.Right
-                                    alignFormat.Alignment = StringAlignment.Far
-                            End Select
-                            g.DrawString(cellText.Substring(0, visibleChars), cellFont, foreBrush, bounds, alignFormat)
+                            Try
+                                Select Case DataGridTableStyle.GridColumnStyles(col).Alignment
+                                    Case HorizontalAlignment.Center
+                                        alignFormat.Alignment = StringAlignment.Center
+                                    Case HorizontalAlignment.Right
+                                        alignFormat.Alignment = StringAlignment.Far
+                                End Select
+                                g.DrawString(cellText.Substring(0, visibleChars), cellFont, foreBrush, bounds, alignFormat)
+                            Finally
+                                alignFormat.Dispose()
+                            End Try
                         End If
                     Catch ex
                         ' A drawing error is only written to the console. The filled background

@@ -60,7 +60,12 @@ Public Class AgreementSigningForm
         Dim store As New X509Store("MY", StoreLocation.CurrentUser)
         store.Open(OpenFlags.ReadOnly)
         'Выбираем сертификат из хранилища текущего пользователя
-        Dim selectedcertscollection As X509Certificate2Collection = X509Certificate2UI.SelectFromCollection(store.Certificates, "Выберите сертификат", "Сертификат для подписания соглашения об электронном взаимодействии", X509SelectionFlag.SingleSelection)
+        Dim selectedcertscollection As X509Certificate2Collection
+        Try
+            selectedcertscollection = X509Certificate2UI.SelectFromCollection(store.Certificates, "Выберите сертификат", "Сертификат для подписания соглашения об электронном взаимодействии", X509SelectionFlag.SingleSelection)
+        Finally
+            store.Close()
+        End Try
         If (selectedcertscollection.Count > 0) Then
             _selectedCert = selectedcertscollection(0)
             Me.txtSelectedCert.Text = COperations.CertificateInfoByPrefix(_selectedCert.Subject.ToString, "CN=")
@@ -148,7 +153,7 @@ Public Class AgreementSigningForm
             _agreementInfo = APIClubAU.GetCurrentAgreementInfo()
             Dim newClubAgreement As Byte() = APIClubAU.DowloadFromURL(_agreementInfo.Url)
             APIClubAU.SaveAgreementToUserStorage(GetAgreementStorage(), newClubAgreement, _agreementInfo.Name)
-            ShowAUCommunityAgreement()
+            Me.Invoke(New Action(AddressOf ShowAUCommunityAgreement))
 
             If newClubAgreement Is Nothing Then
                 _canDownloadAgreement = False
@@ -223,7 +228,7 @@ Public Class AgreementSigningForm
         End If
 
         If Not APIClubAU.ValidateInfo(_agreementInfo) Then
-            APIClubAU.DowloadFromURL(_agreementInfo.Url)
+            APIClubAU.SaveAgreementToUserStorage(GetAgreementStorage(), APIClubAU.DowloadFromURL(_agreementInfo.Url), _agreementInfo.Name)
 
             MessageBox.Show("Зафиксирована попытка изменить соглашение! Соглашение исправлено. Закройте окно и нажмите «Подписать и отправить» еще раз.")
             Return
@@ -251,12 +256,20 @@ Public Class AgreementSigningForm
             _signedAUCommunityAgreementXML = SignOperations.Sign(_selectedCert, System.Text.Encoding.UTF8.GetBytes(json))
         Catch ex As Exception
             Log.ErrorFormat("Ошибка при подписании данных АУ: {0}", ex.Message)
+            MessageBox.Show("Ошибка при подписании данных АУ: " & ex.Message)
+            Cursor = Cursors.Arrow
+            Me.btnSend.Enabled = True
+            Return
         End Try
 
         Try
             _signedAgreementText = SignOperations.Sign(_selectedCert, System.Text.Encoding.UTF8.GetBytes(txtAgreement.Text))
         Catch ex As Exception
             Log.ErrorFormat("Ошибка при подписании соглашения: {0}", ex.Message)
+            MessageBox.Show("Ошибка при подписании соглашения: " & ex.Message)
+            Cursor = Cursors.Arrow
+            Me.btnSend.Enabled = True
+            Return
         End Try
 
         ' отправляем на приемный сервер архив с данными
@@ -276,14 +289,19 @@ Public Class AgreementSigningForm
             entriesname.Add("terms_of_use.txt")
             entriesname.Add("terms_of_use.txt.sig")
 
-            Dim zipArchive As Ionic.Zip.ZipFile = New Ionic.Zip.ZipFile()
-            zipArchive.AddEntry("app.json", System.Text.Encoding.UTF8.GetBytes(json))
-            zipArchive.AddEntry("app.json.sig", _signedAUCommunityAgreementXML)
-            zipArchive.AddEntry("terms_of_use.txt", System.Text.Encoding.UTF8.GetBytes(txtAgreement.Text))
-            zipArchive.AddEntry("terms_of_use.txt.sig", _signedAgreementText)
-            zipArchive.Save(memSt)
+            Using zipArchive As Ionic.Zip.ZipFile = New Ionic.Zip.ZipFile()
+                zipArchive.AddEntry("app.json", System.Text.Encoding.UTF8.GetBytes(json))
+                zipArchive.AddEntry("app.json.sig", _signedAUCommunityAgreementXML)
+                zipArchive.AddEntry("terms_of_use.txt", System.Text.Encoding.UTF8.GetBytes(txtAgreement.Text))
+                zipArchive.AddEntry("terms_of_use.txt.sig", _signedAgreementText)
+                zipArchive.Save(memSt)
+            End Using
         Catch ex As Exception
             Log.ErrorFormat("Ошибка при создании архива {0}", ex.Message)
+            MessageBox.Show("Ошибка при создании архива " & ex.Message)
+            Cursor = Cursors.Arrow
+            Me.btnSend.Enabled = True
+            Return
         End Try
 
         Dim pageUrl As String = $"{Settings.Instance.AUCommunityLink}{APIClubAU.POST_AGREEMENT_PATH}"

@@ -47,7 +47,13 @@ Public NotInheritable Class ClipboardImportInfo
                 Me.TryGetValue_Date(mcells(1), Me.CreditorDateIn)
                 ' A blank or whitespace-only creditor number leaves CreditorNumber unset.
                 If (Not String.IsNullOrEmpty(mcells(2))) AndAlso (Not String.IsNullOrEmpty(mcells(2).Trim())) Then
-                    Me.CreditorNumber = CLng(mcells(2))
+                    Try
+                        Me.CreditorNumber = CLng(mcells(2))
+                    Catch ex As InvalidCastException
+                        HasError = True
+                    Catch ex As OverflowException
+                        HasError = True
+                    End Try
                 End If
                 Me.CreditorName = mcells(3)
                 TryGetPasport(mcells(4), mcells(5))

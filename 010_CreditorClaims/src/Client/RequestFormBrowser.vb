@@ -58,6 +58,7 @@ Public Class RequestFormBrowser
             End If
         End If
 
+        MyBase.Dispose(disposing)
     End Sub
 
     Private Sub AnalyticsStatus(sender As Object, e As HtmlElementEventArgs)

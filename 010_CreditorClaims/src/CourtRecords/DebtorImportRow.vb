@@ -121,7 +121,7 @@ Public NotInheritable Class DebtorImportRow
         ' Digits, symbols other than hyphen, or two or more hyphens in a row flag the name before
         ' they are cleaned away.
         Dim match = Regex.Match(value, "([^\D]+)|([^\w\s\-]+)|(\-{2,})")
-        HasError = match.Success
+        If match.Success Then HasError = True
 
         value = Regex.Replace(value, "([^\D]+)|([^\w\s\-]+)", String.Empty)
 
@@ -177,7 +177,7 @@ Public NotInheritable Class DebtorImportRow
     ''' Checks run in order and stop at the first failing group.
     ''' </summary>
     Private Sub ValidateFields()
-        HasError = False
+        If HasError Then Return
 
         HasError = Not PassesRule(LastName, _requiredRule) OrElse Not PassesRule(LastName, _notDigitRule) OrElse Not PassesRule(LastName, _symbolsRule)
         If HasError Then Return

@@ -89,7 +89,7 @@ Public Class AccountGroupListForm
             ' Date.MaxValue.Date means the balance includes operations of every date.
             Dim lAmount As Decimal = AccountBO.CalculateRestAmount(aAccRow.account_id, Date.MaxValue.Date)
 
-            If aAccRow.account_group = CType(AccountTypeEnum.DepositAccount, Integer) Then
+            If Not aAccRow.Isaccount_groupNull AndAlso aAccRow.account_group = CType(AccountTypeEnum.DepositAccount, Integer) Then
                 ' Deposit groups also show the summed balance of that type from the group info
                 ' helper.
                 lAmount = CDec(lAmount + AccountGroupInfoHelper.GetBalanceSumByType(mManProcId, AccountTypeEnum.DepositAccount))

@@ -84,7 +84,7 @@ Namespace CreditorClaims
             ' This cast assumes the base controller instance is a MainMenuController.
             Dim currentManproc As Guid = CType(GARTAROBaseController.Instance, MainMenuController).GARTAROState.ManProcId
 
-            Dim formDebtorAccount As New GARTARO.Data.CS.Debtor.Forms.FormDebtorAccount(_name, _date, _
+            Using formDebtorAccount As New GARTARO.Data.CS.Debtor.Forms.FormDebtorAccount(_name, _date, _
                                                                                     bankAccountBridge, _deptorAccounts, currentManproc, _entityId, False)
 
             ' The row is only created from the table's schema and is never added to the table. It
@@ -109,6 +109,7 @@ Namespace CreditorClaims
                     Return JsonConvert.SerializeObject(debtorbankaccount)
                 End If
             End If
+            End Using
 
             Return String.Empty
         End Function

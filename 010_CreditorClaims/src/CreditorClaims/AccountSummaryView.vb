@@ -350,8 +350,7 @@ Public Class AccountSummaryView
                 ' rows with a pledge amount when there is no deptor_account account.
                 If Not HasMakingsAccount AndAlso row.Isdeposit_amountNull = False Then
                     res.RemoveAccountingSummaryRow(row)
-                End If
-                If Not HasMortgageAccount AndAlso row.Ispledge_amountNull = False Then
+                ElseIf Not HasMortgageAccount AndAlso row.Ispledge_amountNull = False Then
                     res.RemoveAccountingSummaryRow(row)
                 End If
             Next

@@ -153,6 +153,8 @@ Namespace CreditorClaims
             Next
         End Sub
 
+        Private Shared ReadOnly UnconfirmedRowFont As New Font("Segoe UI", 10, FontStyle.Italic)
+
         Private Sub ApplyUnconfirmedFont(ByVal row As Xceed.Grid.DataRow)
             ' For types other than Cancellation and Reservation, an unconfirmed income makes the
             ' row italic, and a confirmed income ends the check before the outcome flag is read.
@@ -160,14 +162,14 @@ Namespace CreditorClaims
             If Not (row.Cells("transaction_type").Value = AccountingTypeEnum.Cancellation OrElse
                 row.Cells("transaction_type").Value = AccountingTypeEnum.Reservation) Then
                 If Not row.Cells("income_is_confirmed").Value Then
-                    row.Font = New Font("Segoe UI", 10, FontStyle.Italic)
+                    row.Font = UnconfirmedRowFont
                 Else
                     Exit Sub
                 End If
             End If
 
             If Not row.Cells("outcome_is_confirmed").Value Then
-                row.Font = New Font("Segoe UI", 10, FontStyle.Italic)
+                row.Font = UnconfirmedRowFont
             End If
         End Sub
 
@@ -690,6 +692,9 @@ Namespace CreditorClaims
             ' Debtor identifiers are fetched only when the debtor changes, and are cached for the
             ' statistics calls.
             If loadedDebtorId <> Me.GARTAROState.DebtorID Then
+                debtorInn = String.Empty
+                debtorOgrn = String.Empty
+                debtorSnils = String.Empty
                 Dim res = BO.DeptorBO.GetById(Me.GARTAROState.DebtorID)
                 If res.Deptor.Count > 0 Then
                     Dim row As DeptorDS.DeptorRow = res.Deptor(0)

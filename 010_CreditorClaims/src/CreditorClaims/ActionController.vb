@@ -321,10 +321,11 @@ Public Class ActionController
         ' The first manager-procedure row is used, so the lookup must return at least one row or
         ' the indexer throws.
         Dim mp_qid As Guid = ManagerProcedureBO.GetById(row.manager_id, row.procedure_id, row.deptor_id).ManagerProcedure(0).manproc_id
-        Dim actionRedactor As DocumentGenerationForm = New DocumentGenerationForm(mp_qid, row.action_id, Guid.Empty, GARTAROState.MainForm, True, CreditorClaims.GartaroState.CurrentUser2.Id, Nothing, "")
-        If actionRedactor.ShowDialog(GARTAROState.MainForm) = DialogResult.OK Then
-            Call DoCommand("Refresh")
-        End If
+        Using actionRedactor As DocumentGenerationForm = New DocumentGenerationForm(mp_qid, row.action_id, Guid.Empty, GARTAROState.MainForm, True, CreditorClaims.GartaroState.CurrentUser2.Id, Nothing, "")
+            If actionRedactor.ShowDialog(GARTAROState.MainForm) = DialogResult.OK Then
+                Call DoCommand("Refresh")
+            End If
+        End Using
     End Sub
 
     Private Sub CreateAction()
@@ -340,10 +341,11 @@ Public Class ActionController
         Else
             viewdoc = ActionViewState.CurrentRow2
         End If
-        Dim addDocument As ProcedureAddDocument = New ProcedureAddDocument(CreditorClaims.GartaroState.ActiveSection, GARTAROState.ProcedureID, GARTAROState.DebtorID, Guid.Empty, True)
-        If addDocument.ShowDialog(GARTAROState.MainForm) = DialogResult.OK Then
-            DoCommand("Refresh")
-        End If
+        Using addDocument As ProcedureAddDocument = New ProcedureAddDocument(CreditorClaims.GartaroState.ActiveSection, GARTAROState.ProcedureID, GARTAROState.DebtorID, Guid.Empty, True)
+            If addDocument.ShowDialog(GARTAROState.MainForm) = DialogResult.OK Then
+                DoCommand("Refresh")
+            End If
+        End Using
 
     End Sub
 
@@ -414,6 +416,10 @@ Public Class ActionController
     End Property
 
     Private Sub StatusAction()
+        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, CommonEmployer.Update) Then
+            Alert.Warning(GARTAROState.MainForm, PermissionChecker.NotEnoughEmplAccessLevel())
+            Return
+        End If
         Dim viewdoc As ViewDocumentsDS.ViewDocumentsRow
         viewdoc = ActionViewState.CurrentRow2
         ' Resolves the manager-procedure id from the row's manager, procedure and debtor ids. The
@@ -469,7 +475,7 @@ Public Class ActionController
         End If
         Dim viewdoc As ViewDocumentsDS.ViewDocumentsRow = ActionViewState.CurrentRow2
         Dim par As New TemplateDocumentForm.Parameters(Nothing, TemplateDocumentForm.OpenMode.NewTemplate, "")
-        Dim doc = New TemplateDocumentForm(par)
+        Using doc = New TemplateDocumentForm(par)
 
         ' The document is linked and the grid refreshed first. Word opens only when the form asks
         ' for it and a group-values row exists for the new document; a missing row skips the
@@ -484,6 +490,7 @@ Public Class ActionController
                 End If
             End If
         End If
+        End Using
     End Sub
 
     ''' <summary>

@@ -309,6 +309,11 @@ Public Class ActionLogForm
 
         ' A fresh filter also drops the server-side sort order.
         logFilter = New UserActionLogFilter
+        If (sortColumnNumber > -1) Then
+            DataGridView1.Columns(sortColumnNumber).HeaderCell.SortGlyphDirection = SortOrder.None
+        End If
+        sortColumnNumber = -1
+        sortOrder = SortOrder.None
         GetLogRecords()
     End Sub
 

@@ -21,7 +21,7 @@ Public Class AddinInstaller
 
     Private Shared Function RunProcess(ByVal processInfo As ProcessStartInfo) As Boolean
         Try
-            Dim proc As Process = New Process With {
+            Using proc As Process = New Process With {
                     .StartInfo = processInfo
                 }
             proc.Start()
@@ -29,6 +29,7 @@ Public Class AddinInstaller
             ' catch returns False.
             proc.WaitForExit(AddinInstallationTimeoutMillis)
             Return proc.ExitCode = 0
+            End Using
         Catch
             Return False
         End Try

@@ -108,7 +108,7 @@ Namespace CreditorClaims
                 Return JsonConvert.SerializeObject(tab)
             Catch ex As Exception
 
-                Logger.ErrorFormat("Ошибка при подготовке данных для формы 'Свойства процедуры', вкладка 'Общая информация':", ex)
+                Logger.ErrorFormat("Ошибка при подготовке данных для формы 'Свойства процедуры', вкладка 'Общая информация': {0}", ex)
                 ' The only path that reaches the "{}" return.
                 GoTo E_R_R_O_R
             End Try
@@ -216,7 +216,7 @@ E_R_R_O_R:
                 Return
             End If
             'Название => Безопасная_Дата_Время_Тип_процедуры_Должник
-            Dim xmlSubFolderName As String = String.Concat(DateTime.UtcNow.ToString("yyyy.MM.dd"), "_", DateTime.Now.ToLongTimeString())
+            Dim xmlSubFolderName As String = String.Concat(DateTime.Now.ToString("yyyy.MM.dd"), "_", DateTime.Now.ToLongTimeString())
             xmlSubFolderName = xmlSubFolderName.Replace(":", "")
             ' Removes dots only from the date/time part; dots in the debtor name become "_" below.
             xmlSubFolderName = xmlSubFolderName.Replace(".", "")

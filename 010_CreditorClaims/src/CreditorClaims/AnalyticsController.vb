@@ -116,9 +116,8 @@ Public Class AnalyticsController
 			saveFileDialog1.Filter = "Веб-страница (*.html) | *.html"
 			saveFileDialog1.InitialDirectory = AnalyticsFM.CacheFolder
 			If saveFileDialog1.ShowDialog() = DialogResult.OK Then
-				' The third argument appends, so choosing an existing file adds to its end rather
-				' than replacing it.
-				My.Computer.FileSystem.WriteAllText(saveFileDialog1.FileName, result, True)
+				' The third argument is False, so choosing an existing file replaces its content.
+				My.Computer.FileSystem.WriteAllText(saveFileDialog1.FileName, result, False)
 			End If
 		End If
 	End Sub
@@ -345,16 +344,23 @@ Public Class AnalyticsController
 			Dim reportWord As New BackgroundWorker
 			' The HTML is wrapped in html tags and written as UTF-8 before HtmlToWord converts it.
 			' The Word file then opens without blocking the UI thread.
+			Dim html = contentDocument.InnerHtml
 			AddHandler reportWord.DoWork, Sub(sender As Object, e As DoWorkEventArgs)
 											  Using writer As New StreamWriter(a_fileName, False, Encoding.UTF8)
 												  writer.Write("<html>")
-												  writer.Write(contentDocument.InnerHtml)
+												  writer.Write(html)
 												  writer.Write("</html>")
 											  End Using
 											  Dim tempFileW = ComBO.HtmlToWord(a_fileName, False)
-											  tmp.SetProgressVisible(False)
 											  ComBO.OpenWordDocument(tempFileW, False, False, False, False, False, "")
 										  End Sub
+			AddHandler reportWord.RunWorkerCompleted, Sub(sender As Object, e As RunWorkerCompletedEventArgs)
+														  tmp.SetProgressVisible(False)
+														  If e.Error IsNot Nothing Then
+															  Alert.Warning(Nothing, "Не удалось открыть документ")
+															  _log.Error(e.Error)
+														  End If
+													  End Sub
 			reportWord.RunWorkerAsync()
 		Catch ex As Exception
 			Alert.Warning(Nothing, "Не удалось открыть документ")
@@ -546,7 +552,9 @@ Public Class AnalyticsController
 			' Missing name, email or phone values become empty strings. The full name is sent as
 			' last, first and middle name separated by spaces.
 			Dim nav = APIStorageLinks.ServerAddressPlusCustomPath($"/user/registration/?USER_NAME={Browser.GetInHtmlSpecial(lastname)} {Browser.GetInHtmlSpecial(firstname)} {Browser.GetInHtmlSpecial(middlename)} &USER_EMAIL={email}&USER_PHONE={cellphone}")
-			RemoveHandler _autoInputLink.Click, AddressOf OnAutoInputClick
+			If _autoInputLink IsNot Nothing Then
+				RemoveHandler _autoInputLink.Click, AddressOf OnAutoInputClick
+			End If
 			Browser.BrowserInstance.Navigate(nav)
 		End If
 	End Sub

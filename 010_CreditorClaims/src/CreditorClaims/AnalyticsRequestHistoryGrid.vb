@@ -18,6 +18,7 @@ Public Class AnalyticsRequestHistoryGrid
                 Case "AnalyticsRequestHistory"
                     dt = GALRIRIX.GARTARO.Data.AnalyticsQueryBO.GetByAccessAndEmail(GALRIRIX.GARTARO.Common.AnalyticsState.InProgress, GALRIRIX.GARTARO.Common.Settings.Instance.ALastUserEmail).AnalyticsQuery
             End Select
+            If dt Is Nothing Then Return dt
             ' image_status gets a copy of each row's status.
             dt.Columns.Add("image_status")
             For Each plagin As DataRow In dt.Rows

@@ -133,7 +133,7 @@ Public Class AttachedFilesTab
 
             Return JsonConvert.SerializeObject(fileList)
         Catch ex As Exception
-            log.ErrorFormat("Ошибка при подготовке данных для формы 'Свойства процедуры', вкладка 'Общая информация':", ex)
+            log.Error("Ошибка при подготовке данных для формы 'Свойства процедуры', вкладка 'Общая информация':", ex)
         End Try
 
         Return "[]"
@@ -260,7 +260,7 @@ Public Class AttachedFilesTab
                     If (result = DialogResult.OK) Then
                         ' FindIndex >= 0 is used here as a membership test.
                         If (_imageExts.FindIndex(Function(ext) ext = _fileInfo.Extension.ToLower()) >= 0) Then
-                            dlg.Document = New PrintDocument()
+                            dlg.Document = New PrintDocument() With {.PrinterSettings = dlg.PrinterSettings}
                             AddHandler dlg.Document.PrintPage, AddressOf PrintDocument_PrintPage
                             dlg.Document.Print()
                         Else
@@ -285,7 +285,9 @@ Public Class AttachedFilesTab
     ''' exactly one page is printed.
     ''' </summary>
     Private Sub PrintDocument_PrintPage(sender As Object, e As PrintPageEventArgs)
-        e.Graphics.DrawImage(System.Drawing.Image.FromFile(_fileInfo.FullName), New Point(0, 0))
+        Using img = System.Drawing.Image.FromFile(_fileInfo.FullName)
+            e.Graphics.DrawImage(img, New Point(0, 0))
+        End Using
     End Sub
 
     ''' <summary>

@@ -36,6 +36,11 @@ Namespace CreditorClaims
 
         End Sub
 
+        Protected Overrides Sub Dispose(disposing As Boolean)
+            If disposing Then mBrowser.Dispose()
+            MyBase.Dispose(disposing)
+        End Sub
+
         ''' <summary>
         ''' Reads always return the shared AuctionController instance. A value assigned here goes
         ''' only to the base property.

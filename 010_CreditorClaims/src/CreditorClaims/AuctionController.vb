@@ -132,7 +132,9 @@ Namespace CreditorClaims
                 auctionSource.UpdateToDB()
             End If
             ' Reloads from the database, replacing the cached adapter.
-            LoadBiddings(auctionSource.AuctionID.ToString())
+            If auctionSource IsNot Nothing Then
+                LoadBiddings(auctionSource.AuctionID.ToString())
+            End If
         End Sub
 
         Public Sub ReloadAuction(val As String)

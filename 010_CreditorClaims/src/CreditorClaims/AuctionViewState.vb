@@ -16,12 +16,14 @@ Namespace CreditorClaims
         End Sub
 
         ''' <summary>
-        ''' Every read replaces the cache with GetAuctionSource's result, which is Nothing, so
-        ''' reading Adapter empties the cache.
+        ''' A read fills the cache from GetAuctionSource only while the cache is empty, so
+        ''' reading Adapter keeps a stored adapter.
         ''' </summary>
         Public Overrides ReadOnly Property Adapter As GALRIRIX.GARTARO.Model.Base.BaseAdapter
             Get
-                mAuctionSourceCache = GetAuctionSource()
+                If mAuctionSourceCache Is Nothing Then
+                    mAuctionSourceCache = GetAuctionSource()
+                End If
                 Return mAuctionSourceCache
             End Get
         End Property

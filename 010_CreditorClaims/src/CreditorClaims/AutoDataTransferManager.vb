@@ -899,7 +899,8 @@ Namespace CreditorClaims
             ' and any nowTime on a given day, the result is 22:00 that day.
             TimeSpan.TryParse(_emptySyncSettings.BackgroundFullStartTime, timeOfDay)
 
-            TimeSpan.TryParse(_currentSyncSettings.BackgroundFullStartTime, timeOfDay)
+            Dim parsedStart As TimeSpan
+            If TimeSpan.TryParse(_currentSyncSettings.BackgroundFullStartTime, parsedStart) Then timeOfDay = parsedStart
 
             Dim start_date = nowTime.Date
             start_date = start_date.Add(timeOfDay)
@@ -917,7 +918,8 @@ Namespace CreditorClaims
             ' Same rule as the start: nowTime's date plus the parsed finish time of day.
             TimeSpan.TryParse(_emptySyncSettings.BackgroundFullFinishTime, timeOfDay)
 
-            TimeSpan.TryParse(_currentSyncSettings.BackgroundFullFinishTime, timeOfDay)
+            Dim parsedFinish As TimeSpan
+            If TimeSpan.TryParse(_currentSyncSettings.BackgroundFullFinishTime, parsedFinish) Then timeOfDay = parsedFinish
 
             Dim finish_date = nowTime.Date
             finish_date = finish_date.Add(timeOfDay)
@@ -1018,7 +1020,12 @@ Namespace CreditorClaims
                 ' If no full date is known yet, it is derived from the finish time, as at startup.
                 If DateTime.Compare(_dataExchangeLastUpdateDate, DateTime.MinValue) = 0 Then CalculateLastUpdateDate()
             Else
-                RegisterErrorInDataExchange(m_CurrentDataExchangeSettings.IsAutomatic)
+                Try
+                    RegisterErrorInDataExchange(m_CurrentDataExchangeSettings.IsAutomatic)
+                Catch ex As Exception
+                    Logger.Error("Произошла ошибка при записи ошибки обмена данных", ex)
+                    _dataExchangeFinish = DateTime.Now
+                End Try
             End If
 
             m_CurrentDataExchangeSettings = Nothing
@@ -1183,6 +1190,11 @@ Namespace CreditorClaims
 
                     Dim nextFullStartData As DateTime = GetNextFullStartDateTime(nextStartDataFull)
                     Dim nextFullEndData As DateTime = GetNextFullEndDateTime(nextStartDataFull)
+
+                    ' A window that crosses midnight ends the next day.
+                    If DateTime.Compare(nextFullStartData, nextFullEndData) > 0 Then
+                        nextFullEndData = nextFullEndData.AddDays(1)
+                    End If
 
                     ' Если следующее время фонового обновления попадает в период работы полного обмена данных,
                     ' то расчитываем, что следующий обмен полный

@@ -5,6 +5,7 @@ Partial Public Class AutoLivingWageSettingsForm
 
         ' Этот вызов является обязательным для Windows Form Designer.
         InitializeComponent()
+        cmbSettings.DropDownStyle = Windows.Forms.ComboBoxStyle.DropDownList
         ' Index 2, ask when creating the expense, is the default when the profile holds no value.
         cmbSettings.SelectedIndex = 2
 

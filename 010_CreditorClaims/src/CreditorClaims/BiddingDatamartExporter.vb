@@ -274,6 +274,7 @@ Public Class BiddingDatamartExporter
         str.AppendLine()
         Dim guidSelectedGroupExist As Guid = DBCommon.GetGuid(DBCommon.SystemItemGroups.SelectedGroupExist)
         Dim n As Integer = 0
+        Dim total As Integer = rows.Count
         For Each objectThing As ItemListRow In rows
             n = n + 1
             str.AppendFormat("{0}. ", n)
@@ -311,7 +312,7 @@ Public Class BiddingDatamartExporter
                 str.Append(" (объект в залоге)")
             End If
 
-            If n < 5 Then
+            If n < total Then
                 str.AppendLine(";")
             Else
                 str.AppendLine(".")
@@ -449,7 +450,8 @@ Public Class BiddingDatamartExporter
     Private Sub SumRecepients(max As ExposureRecipients, current As ExposureRecipients)
         max.ToAll = max.ToAll Or current.ToAll
         max.ToSelectedPro = max.ToSelectedPro Or current.ToSelectedPro
-        If max.ToSelectedPro Then
+        If max.ToSelectedPro AndAlso current.SelectedPro IsNot Nothing Then
+            If max.SelectedPro Is Nothing Then max.SelectedPro = New List(Of ExposureRecipientPro)
             For Each pro In current.SelectedPro
                 SumTradeOrganizer(max.SelectedPro, pro)
             Next
@@ -502,9 +504,10 @@ Public Class BiddingDatamartExporter
         info.SendKmForBidding = True
         info.IsSendDebtorsDebt = False
         info.LoadControlPersons = False
-        Dim frmDateTransfer As New DataTransferForm.DataTransferForm(info)
-        ' выводим на экран форму настройки
-        frmDateTransfer.ShowDialog(state.MainForm)
+        Using frmDateTransfer As New DataTransferForm.DataTransferForm(info)
+            ' выводим на экран форму настройки
+            frmDateTransfer.ShowDialog(state.MainForm)
+        End Using
 
     End Sub
 

@@ -38,7 +38,11 @@ Partial Class BrowserContentView
             RemoveHandler _browser.Document.ContextMenuShowing, AddressOf Document_ContextMenuShowing
         End If
 
+        RemoveHandler _browser.PreviewKeyDown, AddressOf Browser_PreviewKeyDown
+
         _browser.AllowNavigation = True
+        Me.Panel2.Controls.Remove(Me._browser)
+        MyBase.Dispose(disposing)
     End Sub
 
 End Class

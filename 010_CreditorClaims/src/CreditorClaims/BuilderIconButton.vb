@@ -6,7 +6,7 @@ Public Class BuilderIconButton
     MyBase.OnPaint(pevent)
     Dim img = GALRIRIX.GARTARO.UIBase.IconList.GetImage("builder.png")
     ' Icon centred over base painting: 24 wide, 16 image gives x 4.
-    pevent.Graphics.DrawImage(img, (pevent.ClipRectangle.Width - img.Width) \ 2, (pevent.ClipRectangle.Height - img.Height) \ 2)
+    pevent.Graphics.DrawImage(img, (Me.ClientRectangle.Width - img.Width) \ 2, (Me.ClientRectangle.Height - img.Height) \ 2)
   End Sub
 End Class
 End Namespace

@@ -124,7 +124,9 @@ Partial Public Class CourtDocumentsForm : Inherits WebBrowserFormBase
                     Directory.CreateDirectory(dFolder)
                 End If
                 Dim newFilePath As String = Path.Combine(dFolder, Path.GetFileName(crtDocInfo.FilePath))
-                FileCopy(crtDocInfo.FilePath, newFilePath)
+                If Not String.Equals(Path.GetFullPath(crtDocInfo.FilePath), Path.GetFullPath(newFilePath), StringComparison.OrdinalIgnoreCase) Then
+                    FileCopy(crtDocInfo.FilePath, newFilePath)
+                End If
                 crtDocInfo.FilePath = newFilePath.Replace(Settings.Instance.AFMRoot, "")
             End If
             crtDocInfo.Id = CourtDocumentsBO.Create(crtDocInfo)
@@ -307,16 +309,17 @@ Partial Public Class CourtDocumentsForm : Inherits WebBrowserFormBase
         Dim jsonserializer = New JavaScriptSerializer
         Dim result = String.Empty
 
-        Dim dialog = New OpenFileDialog() With {
+        Using dialog = New OpenFileDialog() With {
             .RestoreDirectory = True,
             .Filter = "Pdf files (*.pdf)|*.pdf|Image Files(*.BMP;*.JPG;*.GIF)|*.BMP;*.JPG;*.GIF|Word Documents|*.doc;*.docx|Excel Worksheets|*.xls|All Files (*.*)|*.*",
             .Multiselect = False,
             .InitialDirectory = Settings.Instance.AConnectedFMRoot}
 
 
-        If dialog.ShowDialog = DialogResult.OK Then
-            result = dialog.FileName
-        End If
+            If dialog.ShowDialog = DialogResult.OK Then
+                result = dialog.FileName
+            End If
+        End Using
         Return jsonserializer.Serialize(New With {Key .result = result})
     End Function
 

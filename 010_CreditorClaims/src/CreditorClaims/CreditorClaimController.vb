@@ -380,7 +380,7 @@ Public Class CreditorClaimController
         Dim logs As New LogsController
 
         'Удаление связанных расходов ПУ
-        If deleteExpenses AndAlso transactionIds.Count > 0 AndAlso outcomeIds.Count > 0 Then
+        If deleteExpenses AndAlso outcomeIds.Count > 0 Then
 
             Dim info As String
             If oneRecord Then

@@ -305,7 +305,7 @@ Partial Class CreditorClaimForm
         Me.lblNumberLineNext.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.lblNumberLineNext.FlatStyle = System.Windows.Forms.FlatStyle.System
         Me.lblNumberLineNext.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(204, Byte))
-        Me.lblNumberLineNext.Location = New System.Drawing.Point(753, 59)
+        Me.lblNumberLineNext.Location = New System.Drawing.Point(317, 59)
         Me.lblNumberLineNext.Name = "lblNumberLineNext"
         Me.lblNumberLineNext.Size = New System.Drawing.Size(208, 13)
         Me.lblNumberLineNext.TabIndex = 9

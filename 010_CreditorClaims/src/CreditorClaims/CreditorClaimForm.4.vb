@@ -339,7 +339,7 @@ Partial Public Class CreditorClaimForm
             End If
         End If
         creditorDT = Nothing
-        cbInclude.Enabled = True
+        cbInclude.Enabled = IsNew OrElse (claim.claim_id = claim.root_id AndAlso Not claim.is_archive)
         linkCreditor.Visible = _creditorTagEnabled
         ' Applied last so that it overrides every Enabled state set above.
         If _isArbitrMenu Then

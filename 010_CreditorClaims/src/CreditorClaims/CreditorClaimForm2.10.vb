@@ -31,7 +31,9 @@ Partial Public Class CreditorClaimForm2
         ' painted.
         If e.Index >= 0 Then
             Dim provider As String = CStr(cmbClaimDocumentType.Items(e.Index))
-            e.Graphics.DrawString(provider, cmbClaimDocumentType.Font, New SolidBrush(e.ForeColor), e.Bounds)
+            Using textBrush As New SolidBrush(e.ForeColor)
+                e.Graphics.DrawString(provider, cmbClaimDocumentType.Font, textBrush, e.Bounds)
+            End Using
             If (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
                 Dim length As Integer = provider.Length
                 Dim textSize As Integer = 0
@@ -299,6 +301,7 @@ Partial Public Class CreditorClaimForm2
         End If
 
         For Each item As ItemListDS.ItemListRow In _itemListData.ItemList
+            If item.IsjsonNull Then Continue For
             Dim json As Dictionary(Of String, Object) = serializerForSetIteminfo.Deserialize(Of Dictionary(Of String, Object))(item.json)
             If json IsNot Nothing AndAlso json.ContainsKey("mortgagee") Then
                 Dim mortgagee As Dictionary(Of String, Object) = CType(json("mortgagee"), Dictionary(Of String, Object))
@@ -320,7 +323,7 @@ Partial Public Class CreditorClaimForm2
                         Case DBCommon.GetGuid(DBCommon.SystemPersonalItemGroups.GroupRealEstate).ToString
                             If json.ContainsKey("address") Then
                                 Dim address As Dictionary(Of String, Object) = CType(json("address"), Dictionary(Of String, Object))
-                                If Not (address("text").Equals(String.Empty)) Then
+                                If address.ContainsKey("text") AndAlso Not (address("text").Equals(String.Empty)) Then
                                     description = description + address("text")
                                 End If
                             End If
@@ -345,7 +348,7 @@ Partial Public Class CreditorClaimForm2
                             End If
                             If json.ContainsKey("year") AndAlso Not (json("year").Equals(String.Empty)) Then description += IIf(description = "", "Год выпуска: " + json("year"), ", год выпуска: " + json("year"))
                         Case DBCommon.GetGuid(DBCommon.SystemPersonalItemGroups.GroupParticipationInLegalEntities).ToString
-                            description += json("name")
+                            If json.ContainsKey("name") Then description += json("name")
                             If json.ContainsKey("proportion_nominal") AndAlso Not (json("proportion_nominal").Equals(String.Empty)) Then
                                 description += IIf(description = "", json("proportion_nominal") + " руб.", ", " + json("proportion_nominal") + " руб.")
                             End If

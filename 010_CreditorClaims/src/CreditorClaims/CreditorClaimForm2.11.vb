@@ -122,7 +122,7 @@ Namespace CreditorClaims
 
         Private Function ShowAddressDialog(actions As Address, Optional vel As Boolean = False) As String
             Dim guarded As AddressOptions = New AddressOptions() With {.ShowCountrySection = True, .ValidateAddress = False}
-            Dim postalAddressForm As FormAddress = New FormAddress(actions, guarded)
+            Using postalAddressForm As FormAddress = New FormAddress(actions, guarded)
             If vel Then
                 postalAddressForm.Text = "Адрес для почтовых уведомлений"
             Else
@@ -132,6 +132,7 @@ Namespace CreditorClaims
             ' Any result other than OK returns Nothing, which tells the caller the dialog was
             ' cancelled.
             If postalAddressForm.ShowDialog(Me) = DialogResult.OK Then Return JsonConvert.SerializeObject(postalAddressForm.Address)
+            End Using
             Return Nothing
         End Function
     End Class

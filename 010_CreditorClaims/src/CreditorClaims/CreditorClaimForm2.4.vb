@@ -65,31 +65,6 @@ Partial Public Class CreditorClaimForm2
             'update
         ElseIf Not row.Isclaim_group_idNull AndAlso _checkedCoOwnerIds.Count > 0 AndAlso _coOwnerIds.Count > 0 Then
             isCoOwnersUpdated = True
-            Dim groupClaims = CreditorClaimBO.GetByClaimGroupId(row.claim_group_id, Nothing)
-
-            For Each coOwnerId In _coOwnerIds
-                If _checkedCoOwnerIds.Contains(coOwnerId) Then
-                    ' If a checked co-owner has no claim in this group, FirstOrDefault gives
-                    ' Nothing and the next line throws.
-                    Dim coOwnerClaim = groupClaims.CreditorClaim.FirstOrDefault(Function(p) p._contact_id = coOwnerId)
-                    Dim coOwnerData As New CreditorRegistryDS
-                    CreditorClaimBO.GetById(coOwnerClaim.claim_id, coOwnerData, Nothing)
-                    Dim coOwnerRow = coOwnerData.CreditorClaim(0)
-                    Dim originalData = New CreditorRegistryDS
-                    ' ImportRow copies the freshly loaded row before it is edited, so
-                    ' UpdateForCoOwners gets the stored values as its original.
-                    originalData.CreditorClaim.ImportRow(coOwnerRow)
-
-                    SyncCreditorRegistry(coOwnerRow, coOwnerId, coOwnerData)
-                    ApplyClaimFields(coOwnerRow, saveOption, reasonText, False)
-
-                    If chkCreateArch.Checked Then
-                        coOwnerRow.claim_group_id = newGroupId
-                        coOwnerRow.prev_group_id = row.claim_group_id
-                    End If
-                    CreditorClaimBO.UpdateForCoOwners(coOwnerRow, originalData.CreditorClaim(0), chkCreateArch.Checked, coOwnerData, Nothing, True)
-                End If
-            Next
             'update - update(close) archive item
         ElseIf row.root_id <> row.claim_id AndAlso Not (txtClaimNo.Text = String.Empty) Then
             claimsData = New CreditorRegistryDS
@@ -145,6 +120,33 @@ Partial Public Class CreditorClaimForm2
 
 
         ' Everything above only warns. From here on the row and related records are written.
+        If isCoOwnersUpdated Then
+            Dim groupClaims = CreditorClaimBO.GetByClaimGroupId(row.claim_group_id, Nothing)
+
+            For Each coOwnerId In _coOwnerIds
+                If _checkedCoOwnerIds.Contains(coOwnerId) Then
+                    ' If a checked co-owner has no claim in this group, FirstOrDefault gives
+                    ' Nothing and the next line throws.
+                    Dim coOwnerClaim = groupClaims.CreditorClaim.FirstOrDefault(Function(p) p._contact_id = coOwnerId)
+                    Dim coOwnerData As New CreditorRegistryDS
+                    CreditorClaimBO.GetById(coOwnerClaim.claim_id, coOwnerData, Nothing)
+                    Dim coOwnerRow = coOwnerData.CreditorClaim(0)
+                    Dim originalData = New CreditorRegistryDS
+                    ' ImportRow copies the freshly loaded row before it is edited, so
+                    ' UpdateForCoOwners gets the stored values as its original.
+                    originalData.CreditorClaim.ImportRow(coOwnerRow)
+
+                    SyncCreditorRegistry(coOwnerRow, coOwnerId, coOwnerData)
+                    ApplyClaimFields(coOwnerRow, saveOption, reasonText, False)
+
+                    If chkCreateArch.Checked Then
+                        coOwnerRow.claim_group_id = newGroupId
+                        coOwnerRow.prev_group_id = row.claim_group_id
+                    End If
+                    CreditorClaimBO.UpdateForCoOwners(coOwnerRow, originalData.CreditorClaim(0), chkCreateArch.Checked, coOwnerData, Nothing, True)
+                End If
+            Next
+        End If
         SyncCreditorRegistry(row, contactId, _registryData)
         ApplyClaimFields(row, saveOption, reasonText, False)
 
@@ -224,6 +226,8 @@ Partial Public Class CreditorClaimForm2
 
         ' With no co-owners left, the group link is dropped. hasGroup was captured earlier, so the
         ' update path below still follows the grouped branch.
+        Dim lastGroupId As Guid
+        If hasGroup AndAlso Not row.Isclaim_group_idNull Then lastGroupId = row.claim_group_id
         If Not Me._isPayerFromClaim AndAlso lstCoOwners.Items.Count = 0 Then
             _registryData.CreditorClaim(0)("claim_group_id") = DBNull.Value
         End If
@@ -251,7 +255,7 @@ Partial Public Class CreditorClaimForm2
 
             If Not Me.RegistryDataSet.CreditorClaim(0).include AndAlso cbInclude.Checked AndAlso Me.RegistryDataSet.CreditorRegistry.Count > 0 AndAlso Not Me._isPayerFromClaim Then
 
-                Dim groupClaims = CreditorClaimBO.GetByClaimGroupId(row.claim_group_id, Nothing)
+                Dim groupClaims = CreditorClaimBO.GetByClaimGroupId(lastGroupId, Nothing)
 
                 Dim registryIds = groupClaims.CreditorClaim.Select(Function(p) p.registry_id).ToList()
 
@@ -265,7 +269,7 @@ Partial Public Class CreditorClaimForm2
                     If registryRow.Iscreditor_noNull Then
                         registryRow.creditor_no = CreditorRegistryBO.GetNextCreditorNumberByQueue(Me.ManprocId, Me.Queue, Nothing)
                         registryRow.number_line = CreditorRegistryBO.GetNextNumberLine(ManprocId, Queue, Part, Nothing, Nothing)
-                        registryRow.IsauthorNull()
+                        registryRow.SetauthorNull()
                         DBCommon.SetDbValue(registryRow, "date_in", mtbDateIn.Text, DBCommon.DBTypeEnum.DateTime)
                         CreditorRegistryBO.Update(registryRow, originalRegistry.CreditorRegistry(0), False, registryData)
                     End If

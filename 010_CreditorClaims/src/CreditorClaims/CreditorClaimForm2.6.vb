@@ -298,7 +298,7 @@ Partial Public Class CreditorClaimForm2
             ' _coOwnerIds and lstCoOwners.Items are parallel lists in the same order, so the id is
             ' found by the list box index. A selected item is required here.
             _coOwnerIds.Remove(_coOwnerIds(lstCoOwners.SelectedIndex))
-            lstCoOwners.Items.Remove(lstCoOwners.SelectedItem)
+            lstCoOwners.Items.RemoveAt(lstCoOwners.SelectedIndex)
         End If
 
     End Sub

@@ -51,7 +51,7 @@ Partial Public Class CreditorClaimForm2
 
     'сумма погашений в БД
     Dim SumPaid = Convert.ToDouble(histories _
-                   .Where(Function(h) h.root_id <> h.hist_id) _
+                   .Where(Function(h) h.root_id = h.hist_id) _
                    .Sum(Function(h) h.sum_paid))
 
     'отображаем сумму требований
@@ -516,7 +516,7 @@ Partial Public Class CreditorClaimForm2
     Dim verdict_SN = AbbreviateCourtName(contactSN)
 
     cbReason.Items.Add("Определение " + verdict_SN + " по делу № " + _managerProcedureRow.verdict_id)
-    If Queue <> 2 Or (Queue = 0 AndAlso verdict_typeEnd) Then
+    If Queue <> 2 Or (Queue = 2 AndAlso verdict_typeEnd) Then
       cbReason.Items.Add("Решение " + verdict_SN + " по делу № " + _managerProcedureRow.verdict_id)
     End If
     cbReason.Items.Add("Представление арбитражного управляющего")
@@ -582,8 +582,9 @@ Partial Public Class CreditorClaimForm2
       End If
 
     Catch ex As Exception
-      ' Any failure, including a missing contact row, returns Nothing to the browser and is not
-      ' logged.
+      ' Any failure, including a missing contact row, is logged and returns Nothing to the
+      ' browser.
+      _classLogger.Error("Error", ex)
       Return Nothing
     End Try
 

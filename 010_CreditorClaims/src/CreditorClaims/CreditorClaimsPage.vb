@@ -56,11 +56,10 @@ Public Class CreditorClaimsPage
 
             Dim f As New CustomFilterParams(Me.CurrentFilter.First, Me.CurrentFilter.Second, " WHERE ")
             ' The queue and part conditions are cut out of the WHERE text because their values go
-            ' to GetList2 as separate arguments.
-            f.FilterWhere = System.Text.RegularExpressions.Regex.Replace(f.FilterWhere, "Registry.filter_queue = @\w+", "")
-            f.FilterWhere = System.Text.RegularExpressions.Regex.Replace(f.FilterWhere, "Registry.filter_part = @\w+", "")
-            ' Removes runs of repeated AND keywords left behind where a removed condition stood.
-            f.FilterWhere = System.Text.RegularExpressions.Regex.Replace(f.FilterWhere, "((and|AND)+ +(and|AND)+)+", "")
+            ' to GetList2 as separate arguments. Each is left as TRUE, so the parentheses and ANDs
+            ' around it stay valid SQL.
+            f.FilterWhere = System.Text.RegularExpressions.Regex.Replace(f.FilterWhere, "Registry.filter_queue = @\w+", "TRUE")
+            f.FilterWhere = System.Text.RegularExpressions.Regex.Replace(f.FilterWhere, "Registry.filter_part = @\w+", "TRUE")
 
             Dim pl As New ArrayList
             For Each p As IDbDataParameter In f.FilterParams

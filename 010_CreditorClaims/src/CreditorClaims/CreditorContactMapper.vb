@@ -435,10 +435,9 @@ Public Class CreditorContactMapper
             SaveDataФизЛицо(contact, DirectCast(creditor, КредиторФЛ))
         Else
             SaveDataЮридическоеЛицо(contact, DirectCast(creditor, КредиторЮЛ), contactFull)
-            ' The actual address is written only for legal entities. The postal address below is
-            ' written for every creditor.
-            ConvertAdressForm(contact, creditor.Адрес.Фактический)
         End If
+        ' The actual and the postal addresses are written for every creditor.
+        ConvertAdressForm(contact, creditor.Адрес.Фактический)
         ConvertAdressForm(contact, creditor.Адрес.Почтовый, True)
         contact.phone = creditor.КонтактныеТелефоны
         contact.bank_is_structured = creditor.БанковскиеАтрибуты.Структурировано
@@ -532,9 +531,9 @@ Public Class CreditorContactMapper
         contact.passport_id = GetPassportIdByValue(creditor.ТипДокументаФизЛица)
         contact.passport_series = creditor.Паспорт.Серия
         contact.passport_number = creditor.Паспорт.Номер
-        ' The issue date and the issuer share one column, joined by a space. On output the whole
-        ' column goes back into the issuer text and the date is sent empty.
-        contact.passport_given = creditor.Паспорт.ДатаВыдачи & " " & creditor.Паспорт.КемВыдан.Текст
+        ' The issue date and the issuer share one column, joined by a space when a date is given.
+        ' On output the whole column goes back into the issuer text and the date is sent empty.
+        contact.passport_given = If(String.IsNullOrEmpty(creditor.Паспорт.ДатаВыдачи), creditor.Паспорт.КемВыдан.Текст, creditor.Паспорт.ДатаВыдачи & " " & creditor.Паспорт.КемВыдан.Текст)
     End Sub
 
     Public Shared Function SearchBanksJson(ByVal query As String, Optional ByVal bankInn As String = Nothing) As String

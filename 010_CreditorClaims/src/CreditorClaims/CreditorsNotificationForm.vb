@@ -252,8 +252,8 @@ Namespace CreditorClaims
             _bw.WorkerSupportsCancellation = True
             AddHandler _bw.DoWork, Sub()
                                        Try
-                                           Cursor = Cursors.WaitCursor
-                                           Enabled = False
+                                           Invoke(New MethodInvoker(Sub() Cursor = Cursors.WaitCursor))
+                                           Invoke(New MethodInvoker(Sub() Enabled = False))
 
                                            Dim fN = GetFileName()
                                            Dim rf = CreateOneReportFile(html, withImages, fN)
@@ -265,11 +265,11 @@ Namespace CreditorClaims
                                            ' the document has been printed.
                                            Directory.Delete(Path.GetDirectoryName(rf), True)
                                        Catch exc As Exception
-                                           Common.Alert.ErrorMessage(Me, exc)
+                                           Invoke(New MethodInvoker(Sub() Common.Alert.ErrorMessage(Me, exc)))
                                            _logger.Error("Возникла ошибка при попытке напечатать уведомления", exc)
                                        Finally
-                                           Cursor = Cursors.Default
-                                           Enabled = True
+                                           Invoke(New MethodInvoker(Sub() Cursor = Cursors.Default))
+                                           Invoke(New MethodInvoker(Sub() Enabled = True))
                                        End Try
                                    End Sub
 
@@ -298,8 +298,8 @@ Namespace CreditorClaims
             _bw.WorkerSupportsCancellation = True
             AddHandler _bw.DoWork, Sub()
                                        Try
-                                           Cursor = Cursors.WaitCursor
-                                           Enabled = False
+                                           Invoke(New MethodInvoker(Sub() Cursor = Cursors.WaitCursor))
+                                           Invoke(New MethodInvoker(Sub() Enabled = False))
                                            Dim contacts As ContactSearchResult() = JsonConvert.DeserializeObject(Of ContactSearchResult())(contactsJson)
                                            Dim fN = GetFileName()
 
@@ -339,11 +339,11 @@ Namespace CreditorClaims
                                                ComBO.OpenWordDocument(rf, True, False, False, False, False, "")
                                            End If
                                        Catch exc As Exception
-                                           Common.Alert.ErrorMessage(Me, exc)
+                                           Invoke(New MethodInvoker(Sub() Common.Alert.ErrorMessage(Me, exc)))
                                            _logger.Error("Возникла ошибка при формировании уведомлений в формате .doc", exc)
                                        Finally
-                                           Cursor = Cursors.Default
-                                           Enabled = True
+                                           Invoke(New MethodInvoker(Sub() Cursor = Cursors.Default))
+                                           Invoke(New MethodInvoker(Sub() Enabled = True))
                                        End Try
                                    End Sub
 
@@ -465,8 +465,8 @@ Namespace CreditorClaims
             _bw.WorkerSupportsCancellation = True
             AddHandler _bw.DoWork, Sub()
                                        Try
-                                           Cursor = Cursors.WaitCursor
-                                           Enabled = False
+                                           Invoke(New MethodInvoker(Sub() Cursor = Cursors.WaitCursor))
+                                           Invoke(New MethodInvoker(Sub() Enabled = False))
                                            Dim contacts As ContactSearchResult() = JsonConvert.DeserializeObject(Of ContactSearchResult())(contactsJson)
                                            Dim fN = GetFileName()
 
@@ -495,11 +495,11 @@ Namespace CreditorClaims
                                                End If
                                            End If
                                        Catch exc As Exception
-                                           Common.Alert.ErrorMessage(Me, exc)
+                                           Invoke(New MethodInvoker(Sub() Common.Alert.ErrorMessage(Me, exc)))
                                            _logger.Error("Возникла ошибка при формировании уведомлений в PDF одним файлом", exc)
                                        Finally
-                                           Cursor = Cursors.Default
-                                           Enabled = True
+                                           Invoke(New MethodInvoker(Sub() Cursor = Cursors.Default))
+                                           Invoke(New MethodInvoker(Sub() Enabled = True))
                                        End Try
                                    End Sub
 
@@ -524,7 +524,7 @@ Namespace CreditorClaims
             ' end of the name for an extension. For example, "ООО Вектор.М" becomes "ООО_ВекторМ".
             creditorName = creditorName.Replace(".", String.Empty)
             ' Splitting on these characters and joining with nothing drops them from the name.
-            Dim invalidChars = New Char() {"*"c, "?"c, """"c, "<"c, ">"c, "|"c}
+            Dim invalidChars = New Char() {"*"c, "?"c, """"c, "<"c, ">"c, "|"c, "/"c, "\"c, ":"c}
             creditorName = String.Join(String.Empty, creditorName.Split(invalidChars))
 
             Dim rV = $"Уведомление_кредитора_о_{ManProcRowCache.p_shortname}_{creditorName}"
@@ -532,29 +532,46 @@ Namespace CreditorClaims
             Return rV
         End Function
 
+        ''' <summary>
+        ''' Returns the name, numbered with a suffix when it is already in the given set, and adds
+        ''' the result to the set.
+        ''' </summary>
+        Private Shared Function NameUnusedInBatch(fileName As String, used As HashSet(Of String)) As String
+            Dim candidate = fileName
+            Dim counter = 0
+            While Not used.Add(candidate)
+                counter += 1
+                candidate = $"{fileName}_{counter}"
+            End While
+            Return candidate
+        End Function
+
         Public Sub SaveAsManyPDF(pairsJson As String, outputFolder As String, openAfter As Boolean, withImages As Boolean) Implements IExternalPacketCreditorsNotification.SaveAsManyPDF
             _bw = New BackgroundWorker()
             _bw.WorkerSupportsCancellation = True
             AddHandler _bw.DoWork, Sub()
                                        Try
-                                           Cursor = Cursors.WaitCursor
-                                           Enabled = False
+                                           Invoke(New MethodInvoker(Sub() Cursor = Cursors.WaitCursor))
+                                           Invoke(New MethodInvoker(Sub() Enabled = False))
                                            Dim pairs As CreditorContentPairPdf() = JsonConvert.DeserializeObject(Of CreditorContentPairPdf())(pairsJson)
+                                           ' Each selector runs once per pair in order, so both
+                                           ' sets number repeated names the same way.
+                                           Dim tempNames As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+                                           Dim pdfNames As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
                                            ' The key selector writes each creditor's HTML file as
                                            ' it runs; the dictionary maps that temp file to its
                                            ' target PDF path.
                                            Dim data = pairs.ToDictionary(Function(pair)
                                                                              Dim creditorName As String = pair.CreditorInfo.ShortTitle
                                                                              If String.IsNullOrEmpty(creditorName) Then creditorName = pair.CreditorInfo.Title
-                                                                             Return CreateOneReportFile(pair.Content, withImages, GetFileNameWithNameCreditor(creditorName))
+                                                                             Return CreateOneReportFile(pair.Content, withImages, NameUnusedInBatch(GetFileNameWithNameCreditor(creditorName), tempNames))
                                                                          End Function, Function(pair)
                                                                                            Dim creditorName As String = pair.CreditorInfo.ShortTitle
                                                                                            If String.IsNullOrEmpty(creditorName) Then creditorName = pair.CreditorInfo.Title
-                                                                                           Dim mem = GetFileNameWithNameCreditor(creditorName)
+                                                                                           Dim mem = NameUnusedInBatch(GetFileNameWithNameCreditor(creditorName), pdfNames)
                                                                                            Dim newPath = Path.ChangeExtension(Path.Combine(outputFolder, mem), ".pdf")
-                                                                                           ' GetUniqueFileName sees only files already on disk,
-                                                                                           ' so two creditors whose names give the same file
-                                                                                           ' name in one batch get the same PDF path.
+                                                                                           ' GetUniqueFileName sees only files already on disk;
+                                                                                           ' names repeated in one batch were numbered above.
                                                                                            Return GetUniqueFileName(newPath)
                                                                                        End Function)
 
@@ -566,11 +583,11 @@ Namespace CreditorClaims
                                                Process.Start(outputFolder)
                                            End If
                                        Catch exc As Exception
-                                           Common.Alert.ErrorMessage(Me, exc)
+                                           Invoke(New MethodInvoker(Sub() Common.Alert.ErrorMessage(Me, exc)))
                                            _logger.Error("Возникла ошибка при формировании уведомлений в PDF несколькими файлами", exc)
                                        Finally
-                                           Cursor = Cursors.Default
-                                           Enabled = True
+                                           Invoke(New MethodInvoker(Sub() Cursor = Cursors.Default))
+                                           Invoke(New MethodInvoker(Sub() Enabled = True))
                                        End Try
                                    End Sub
 

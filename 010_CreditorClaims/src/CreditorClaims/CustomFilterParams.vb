@@ -20,9 +20,9 @@ Public Class CustomFilterParams
             FilterParams.AddRange(extraParams.FilterParams)
             If Not String.IsNullOrEmpty(extraParams.FilterWhere) Then
                 If String.IsNullOrEmpty(FilterWhere) Then
-                    ' When the main filter has no condition, the literal " WHERE " is used
-                    ' regardless of wherePrefix.
-                    FilterWhere = String.Format(" WHERE {0}", extraParams.FilterWhere)
+                    ' When the main filter has no condition, wherePrefix is used
+                    ' to introduce the extra condition.
+                    FilterWhere = String.Format("{0}{1}", wherePrefix, extraParams.FilterWhere)
                 Else
                     FilterWhere = String.Format("{0} AND {1}", FilterWhere, extraParams.FilterWhere)
                 End If
@@ -36,10 +36,11 @@ Public Class CustomFilterParams
     Public Shared Function ConfirmFilterDialog(filter As NamedCustomDBFilter, state As GartaroState) As Boolean
         If filter.FieldFilters.Count > 0 Then
             Dim args As New FilterTemplateDialogArguments(filter, New FO.GARTARODataMap())
-            Dim dialog As New FilterTemplateDialog(args) With {.Icon = state.MainForm.Icon}
-            If dialog.ShowDialog(state.MainForm) = DialogResult.Cancel Then
-                Return False
-            End If
+            Using dialog As New FilterTemplateDialog(args) With {.Icon = state.MainForm.Icon}
+                If dialog.ShowDialog(state.MainForm) = DialogResult.Cancel Then
+                    Return False
+                End If
+            End Using
         End If
         Return True
     End Function

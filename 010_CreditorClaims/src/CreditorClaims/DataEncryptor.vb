@@ -30,7 +30,7 @@ Class DataEncryptor
         Try
             cryptoStream.Write(data, 0, data.Length)
         Catch exception As System.Exception
-            Throw New System.Exception("Error while writing encrypted data to the stream: \n" & exception.Message)
+            Throw New System.Exception("Error while writing encrypted data to the stream: " & vbLf & exception.Message)
         End Try
         Me._key = Me._transformFactory.Key
         Me._iv = Me._transformFactory.IV

@@ -467,6 +467,7 @@ Namespace CreditorClaims
                         ' DoEvents. That keeps the call synchronous, so the result can be returned
                         ' to the script. ProgressChanged is raised on the UI thread, and the loop
                         ' is what delivers it.
+                        _registerResult = Nothing
                         _registerWorker.RunWorkerAsync(registerInfo)
                         While _registerWorker.IsBusy
                             Application.DoEvents()

@@ -359,7 +359,7 @@ Public Class FormattedTextColumn
                             ' without wrapping.
                             g.DrawString(text.Substring(0, len_), text_f, foreBrush, bounds.X, bounds.Y + 2)
                         Else
-                            Dim drawFormat As New System.Drawing.StringFormat(StringFormatFlags.NoWrap)
+                            Using drawFormat As New System.Drawing.StringFormat(StringFormatFlags.NoWrap)
                             Select Case DataGridTableStyle.GridColumnStyles(col).Alignment
                                 Case HorizontalAlignment.Right
                                     drawFormat.Alignment = StringAlignment.Far
@@ -368,6 +368,7 @@ Public Class FormattedTextColumn
                                 Case Else
                             End Select
                             g.DrawString(text.Substring(0, len_), text_f, foreBrush, bounds, drawFormat)
+                            End Using
                         End If
                     Catch ex As Exception
                         Console.WriteLine(ex.Message.ToString)
@@ -488,7 +489,7 @@ Friend NotInheritable Class GridColumnFactory
                     format = "n"
                     align = HorizontalAlignment.Right
                 Case GALRIRIX.GARTARO.Data.DBCommon.DBTypeEnum.Currency
-                    format = "d"
+                    format = "n"
                     align = HorizontalAlignment.Right
                 Case GALRIRIX.GARTARO.Data.DBCommon.DBTypeEnum.Int
                     format = "g"

@@ -331,10 +331,9 @@ Public Class DatabaseUpdater
         Next
 
         ' GetReleases returns at least one release here, because Update only gets this far when
-        ' fromVersion is below toVersion, so the count is never zero. The Double result is rounded
-        ' by CInt to the nearest even integer on a tie: with 70 actions and 4 releases, 70 / 4 =
-        ' 17.5 gives 18.
-        Dim actionsForRelease As Integer = CInt(number / allReleases.Count)
+        ' fromVersion is below toVersion, so the count is never zero. Integer division rounds
+        ' down: with 70 actions and 4 releases, 70 \ 4 gives 17.
+        Dim actionsForRelease As Integer = number \ allReleases.Count
 
         Try
             DoUpdate(actionsForRelease, releases, conn)
@@ -430,11 +429,8 @@ Public Class DatabaseUpdater
                 UpdateContact31102To31103U(release.DBVersion.Version, conn)
 
                 m_actions += actionsForRelease
-                ' actionsForRelease is ByRef and grows by one per release, and DoUpdatePG
-                ' continues from the value DoUpdate leaves. With a start of 18, four releases add
-                ' 18, 19, 20 and 21 to m_actions, so the total can pass the 70 budgeted for this
-                ' phase.
-                actionsForRelease += 1
+                ' Each release adds the same share to m_actions, so the total stays within the 70
+                ' budgeted for this phase.
             Next
         Catch ex As Exception
             ' Any failure aborts the remaining releases. On Access, the releases already applied
@@ -541,10 +537,8 @@ Public Class DatabaseUpdater
                 UpdateCourt32801To32809(release.DBVersion.Version, conn, transaction)
                 UpdateManagerProcedure32801To32809(release.DBVersion.Version, conn, transaction)
 
-                ' Same progress rule as in DoUpdate: each release adds one more than the previous
-                ' one.
+                ' Same progress rule as in DoUpdate: each release adds the same share.
                 m_actions += actionsForRelease
-                actionsForRelease += 1
             Next
 
             If DB.GetConnectionType(conn) = DB.DBConnectionType.PostGre Then
@@ -647,6 +641,8 @@ Public Class DatabaseUpdater
         Catch ex As Exception
             ' num is the 1-based line of the script being processed when the failure happened.
             Throw New Exception($"Ошибка в обновлении {scriptName} в строке {num}", ex)
+        Finally
+            fileStream.Dispose()
         End Try
     End Sub
 
@@ -1660,13 +1656,14 @@ Public Class DatabaseUpdater
     Public Function ConfirmAbort() As Boolean
         ' m_cancel is set before the dialog opens, so the worker pauses at its next check instead
         ' of running on while the user decides.
+        resetEvent.Reset()
         m_cancel = True
 
         m_messages = Alert.YesNo(Nothing, "Вы действительно хотите прервать процесс?")
         m_cancel = False
 
-        ' AutoResetEvent stays signalled if the worker was not waiting, so the next WaitOne
-        ' returns at once and the signal is used up.
+        ' AutoResetEvent stays signalled if the worker was not waiting; the Reset at the start
+        ' clears that signal before the next dialog.
         resetEvent.[Set]()
         Return m_messages
     End Function

@@ -105,9 +105,12 @@ Public Class PledgedItemsView
         ContentViewGrid.Grid.GridLineColor = Color.FromArgb(225, 225, 225)
         ContentViewGrid.Grid.GridLineStyle = System.Drawing.Drawing2D.DashStyle.Solid
 
-        ' Every column gets a viewer in this loop, so the loop decides the final viewer of each
-        ' column, "name" included.
+        ' Every column except "name" gets a viewer in this loop. "name" keeps the viewer set
+        ' above.
         For Each column As Column In ContentViewGrid.Grid.Columns
+            If column.FieldName = "name" Then
+                Continue For
+            End If
             ' has_pinned_file is a Boolean column too. It must be tested before the type check, or
             ' it would get BooleanSimpleViewer instead of the file icon.
             If column.FieldName = "has_pinned_file" Then

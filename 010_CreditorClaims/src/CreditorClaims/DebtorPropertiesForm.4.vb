@@ -318,8 +318,10 @@ Partial Public Class DebtorPropertiesForm
         If IsLoaded AndAlso ValidationContext.DateIsValid(mtbPhysicalDateBirth, False) Then
             ' DateDiff with DateInterval.Year counts calendar-year boundaries, not full years. For
             ' a birth date of 31.12.1960 it gives 65 on 01.01.2025, although the person is still
-            ' 64.
-            Dim age = DateDiff(DateInterval.Year, CDate(mtbPhysicalDateBirth.Text), DateTime.Today)
+            ' 64, so one year is taken off until this year's birthday has come.
+            Dim birthDate = CDate(mtbPhysicalDateBirth.Text)
+            Dim age = DateDiff(DateInterval.Year, birthDate, DateTime.Today)
+            If birthDate.AddYears(CInt(age)) > DateTime.Today Then age -= 1
             ' Men from 65 and women from 63 are marked as pensioners. The flag is only ever set
             ' here, never cleared.
             If (rbPhysicalMan.Checked AndAlso age >= 65) OrElse

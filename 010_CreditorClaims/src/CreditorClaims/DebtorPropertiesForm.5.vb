@@ -44,7 +44,7 @@ Partial Public Class DebtorPropertiesForm
 					Return
 				End If
 				' check exists by name and INN
-				Dim foundByInn As DeptorDS = DeptorBO.GetByNameByInn(DebtorId, debtorName, txtINN.Text.Trim(), Nothing)
+				Dim foundByInn As DeptorDS = DeptorBO.GetByNameByInn(DebtorId, debtorName, If(HasChanges, tbPhysicalINN.Text.Trim(), txtINN.Text.Trim()), Nothing)
 				' Declining returns before any field is written, so the row stays as loaded.
 				If foundByInn.Deptor.Count > 0 Then
 					If Not Alert.YesNo(Me, DeptorBO.PrepareMessage(foundByInn, debtorName) + vbCrLf + "Создать новое предприятие?") Then
@@ -57,7 +57,7 @@ Partial Public Class DebtorPropertiesForm
 				If debtorName <> _deptorDataSet.Deptor(0).name Then
 					' The duplicate check runs only when the name differs from the stored one, so
 					' saving an unchanged name never prompts.
-					Dim foundOthers As DeptorDS = DeptorBO.GetByNameByInn(DebtorId, debtorName, txtINN.Text.Trim(), DebtorAccountId)
+					Dim foundOthers As DeptorDS = DeptorBO.GetByNameByInn(DebtorId, debtorName, If(HasChanges, tbPhysicalINN.Text.Trim(), txtINN.Text.Trim()), DebtorAccountId)
 					If foundOthers.Deptor.Count > 0 Then
 						If Not Alert.YesNo(Me, DeptorBO.PrepareMessage(foundOthers, debtorName) + vbCrLf + String.Format("Изменить название {0}?", IIf(HasChanges, "гражданина", "предприятия"))) Then
 							Me.DialogResult = DialogResult.None

@@ -105,8 +105,8 @@ Partial Public Class DebtorPropertiesForm
     End Sub
 
     ''' <summary>
-    ''' Returns False on any exception, including one thrown by SaveDebtor, and shows no message in
-    ''' that case.
+    ''' Returns False on any exception, including one thrown by SaveDebtor, and shows the exception
+    ''' message in that case.
     ''' </summary>
     Private Function ValidateEnterpriseAccess() As Boolean
         Try
@@ -123,6 +123,7 @@ Partial Public Class DebtorPropertiesForm
                 Return True
             End If
         Catch ex As Exception
+            Alert.Warning(Me, ex.Message)
             Return False
         End Try
     End Function
@@ -381,6 +382,7 @@ Partial Public Class DebtorPropertiesForm
         Finally
             RemoveHandler incomeWindow.AddedIncome, AddressOf OnAddedIncome
             RemoveHandler incomeWindow.ImportIncome, AddressOf OnImportIncome
+            incomeWindow.Dispose()
         End Try
         Return serializer.Serialize(incomes)
     End Function
@@ -542,7 +544,7 @@ Partial Public Class DebtorPropertiesForm
             'Nothing если удаляется какой-нибудь счет не назначения
             If accountRow IsNot Nothing AndAlso AccountTransactionBO.CheckAccountTransactionsByAccountId(accountRow.account_id) Then
 
-                If GetDeptorAccounts().Where(Function(a) a IsNot account).ToList().Count = 0 Then
+                If GetDeptorAccounts().Where(Function(a) a IsNot account AndAlso a.RowState <> DataRowState.Deleted).ToList().Count = 0 Then
 
                     Alert.Info(Me, String.Format(messageFormat, (If(account.account_type = DBCommon.DeptorAccountType.ES, "для Задатков", "Залоговый"))))
                     canDelete = False

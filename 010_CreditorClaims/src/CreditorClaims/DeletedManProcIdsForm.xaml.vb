@@ -75,8 +75,8 @@ Partial Public Class DocumentGenerationForm
                             If CType(row(2), String) = "spouse.fullname" Then row(5) = SpouseFormatter.FullName(sp)
                             If CType(row(2), String) = "spouse.firstname_lastname" Then row(5) = SpouseFormatter.ShortName(sp)
                             If CType(row(2), String) = "spouse.fullname.rodpadezh" Then row(5) = SpouseFormatter.FullNameGenitive(sp)
-                            If CType(row(2), String) = "spouse.fullname.tvorpadezh" Then row(5) = SpouseFormatter.FullNameDative(sp)
-                            If CType(row(2), String) = "spouse.fullname.datpadezh" Then row(5) = SpouseFormatter.FullNameInstrumental(sp)
+                            If CType(row(2), String) = "spouse.fullname.tvorpadezh" Then row(5) = SpouseFormatter.FullNameInstrumental(sp)
+                            If CType(row(2), String) = "spouse.fullname.datpadezh" Then row(5) = SpouseFormatter.FullNameDative(sp)
                             If CType(row(2), String) = "spouse.lastname.shortname" Then row(5) = SpouseFormatter.FullNameWithInitials(sp)
                             If CType(row(2), String) = "spouse.lastname.shortname.datpadezh" Then row(5) = SpouseFormatter.InstrumentalNameWithInitials(sp)
 

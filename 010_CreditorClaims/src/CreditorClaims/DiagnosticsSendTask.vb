@@ -111,9 +111,10 @@ Public Class DiagnosticsSendTask
 
          If Not File.Exists(startInfoPath) Then
             _logger.ErrorFormat("Файл {0} (файл запуска диагностики) не найден", startInfoPath)
+            Return
          End If
 
-         Dim Proc As New Process()
+         Using Proc As New Process()
          Proc.StartInfo.FileName = startInfoPath
          Proc.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
          Proc.Start()
@@ -121,6 +122,7 @@ Public Class DiagnosticsSendTask
          ' Blocks the worker thread until the collector exits. Only then is the archive looked for
          ' in the temp folder.
          Proc.WaitForExit()
+         End Using
 
          ' The upload address is read again from settings on every send.
          DiagnosticAPI.URLToUploadDiagnostic = Settings.Instance.ALinkToDiagnostic

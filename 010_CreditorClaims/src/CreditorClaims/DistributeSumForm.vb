@@ -353,7 +353,7 @@ Public Class DistributeSumForm
                     ' amount on the chosen account, while row is moved to the main account with a
                     ' positive amount. Example: a share of 1500,00 gives -1500,00 on the chosen
                     ' account and 1500,00 on the main one.
-                    If sourceTransaction.account_id.Equals(mainAccount.account_id) And isManagerClaim = True Then
+                    If mainAccount IsNot Nothing AndAlso sourceTransaction.account_id.Equals(mainAccount.account_id) And isManagerClaim = True Then
                         Dim mergeId As Guid = Guid.NewGuid()
                         row.merge_id = mergeId
                         Dim transferRow As AccountDS.AccountTransactionRow = Me._accountDS.AccountTransaction.NewAccountTransactionRow()

@@ -299,11 +299,13 @@ Namespace CreditorClaims
                 Settings.Instance.AAWLeft = Me.Left
             End If
 
-            ' Width and height are saved every time, but OnFormLoad restores them only when they
-            ' are above zero.
-            Settings.Instance.AAWWidth = Me.Width
+            ' Width and height are saved unless the form is minimized, and OnFormLoad restores
+            ' them only when they are above zero.
+            If Me.WindowState <> FormWindowState.Minimized Then
+                Settings.Instance.AAWWidth = Me.Width
 
-            Settings.Instance.AAWHeight = Me.Height
+                Settings.Instance.AAWHeight = Me.Height
+            End If
         End Sub
 
         Private Sub OnDoneChecked(sender As Object, e As EventArgs) Handles chkDone.CheckedChanged

@@ -89,7 +89,7 @@ Partial Public Class DocumentGenerationForm
             Dim namee As New ArrayList
             Dim propDS As New ArrayList
             For Each dd In _generationContext.arCCIds
-                Dim iddd As String = String.Empty
+                Dim iddd As String = dd.FullName
                 ' Each recipient starts from its own copy of the cache, so no value carries over
                 ' from another recipient.
                 Dim propsDataLocall As InternalDS = CType(_generationContext.paramCache.Copy, InternalDS)
@@ -353,11 +353,10 @@ Partial Public Class DocumentGenerationForm
             For Each aDId As Guid In _generationContext.arDIds
                 log = Date.Now.AddSeconds(CType(_generationContext.arDIds.IndexOf(aDId), Double))
                 Dim DeptorsDebt As DeptorsDebtDS = DeptorDebtsBO.GetByID(aDId)
-                ' This works on the shared cache itself, not on a copy as the creditor branch
-                ' does. A field whose source column is null for this debtor is not written, so it
-                ' keeps the value the previous debtor left. Only the DataSet.Copy below fixes each
-                ' debtor's values.
-                Dim propsDataLocal As InternalDS = _generationContext.paramCache
+                ' Each debtor starts from its own copy of the cache, as in the creditor branch. A
+                ' field whose source column is null for this debtor is not written, so it keeps
+                ' the cache value, not the previous debtor's.
+                Dim propsDataLocal As InternalDS = CType(_generationContext.paramCache.Copy, InternalDS)
                 Dim iddd As String = String.Empty
                 For Each r As DataRow In propsDataLocal.Props.Rows
                     Dim keyy As String = CStr(r(2)).ToLower
@@ -740,7 +739,7 @@ Partial Public Class DocumentGenerationForm
             Dim pennyNode As XmlNode = xdoccontr.CreateElement("total_penny")
             ' Kopecks are truncated, not rounded: 1234.567 gives "56". The {0:00} format pads
             ' single digits, so 5 becomes "05".
-            pennyNode.InnerText = String.Format("{0:00}", Math.Truncate((summ_permanent - Math.Truncate(summ_permanent)) * 100))
+            pennyNode.InnerText = String.Format("{0:00}", Math.Truncate((CDec(summ_permanent) - Math.Truncate(CDec(summ_permanent))) * 100))
             itemgroupnode.AppendChild(pennyNode)
             ' With no available item in any group only the emptyTable marker is added. multiTable
             ' is added only when there are items and more than one group.
@@ -782,7 +781,7 @@ Partial Public Class DocumentGenerationForm
             ' completed by hand.
             If (Not String.IsNullOrEmpty(DealJson)) Then
                 Dim deal As Deals.Сделки = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Deals.Сделки)(DealJson)
-                tmpPropertiesStr.AppendFormat("<name>" & deal.Контрагент.Наименование & "</name>" & "\r\n")
+                tmpPropertiesStr.Append("<name>" & System.Security.SecurityElement.Escape(deal.Контрагент.Наименование) & "</name>" & "\r\n")
                 tmpPropertiesStr.AppendFormat("<inn>" & deal.Контрагент.Инн & "</inn>" & "\r\n")
                 tmpPropertiesStr.AppendFormat("<address>" & deal.Контрагент.Адрес & "</address>" & "\r\n")
                 Dim morph As Склонятель = New Склонятель()
@@ -800,15 +799,15 @@ Partial Public Class DocumentGenerationForm
                 tmpStr = CStr(IIf(isFIO,
                                   ExclusionWordsName.GetFIOToPadezh(deal.Контрагент.Наименование, Padezh.Предложный, isMez),
                                   deal.Контрагент.Наименование))
-                tmpPropertiesStr.AppendFormat("<name_tp>" & tmpStr & "</name_tp>" & "\r\n")
+                tmpPropertiesStr.Append("<name_tp>" & System.Security.SecurityElement.Escape(tmpStr) & "</name_tp>" & "\r\n")
                 tmpStr = CStr(IIf(isFIO,
                                   ExclusionWordsName.GetFIOToPadezh(deal.Контрагент.Наименование, Padezh.Родительный, isMez),
                                   deal.Контрагент.Наименование))
-                tmpPropertiesStr.AppendFormat("<name_rp>" & tmpStr & "</name_rp>" & "\r\n")
+                tmpPropertiesStr.Append("<name_rp>" & System.Security.SecurityElement.Escape(tmpStr) & "</name_rp>" & "\r\n")
                 tmpStr = CStr(IIf(isFIO,
                                   ExclusionWordsName.GetFIOToPadezh(deal.Контрагент.Наименование, Padezh.Дательный, isMez),
                                   deal.Контрагент.Наименование))
-                tmpPropertiesStr.AppendFormat("<name_dp>" & tmpStr & "</name_dp>" & "\r\n")
+                tmpPropertiesStr.Append("<name_dp>" & System.Security.SecurityElement.Escape(tmpStr) & "</name_dp>" & "\r\n")
                 ' A missing contract name, number or date becomes an underscore blank of fixed
                 ' length.
                 If (Not String.IsNullOrEmpty(deal.Договор.Название)) Then
@@ -851,7 +850,7 @@ Partial Public Class DocumentGenerationForm
                     ElseIf (countToDeb > 1) OrElse (countPri > 1) Then
                         str_PriToDeb = BuildDealDescription(deal, True)
                     End If
-                    tmpPropertiesStr.AppendFormat("<transfer_info>" & str_PriToDeb & "</transfer_info>" & "\r\n")
+                    tmpPropertiesStr.Append("<transfer_info>" & str_PriToDeb & "</transfer_info>" & "\r\n")
                 End If
                 partyInfoProp.value = tmpPropertiesStr.ToString
             Else

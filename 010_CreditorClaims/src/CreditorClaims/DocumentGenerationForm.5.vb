@@ -146,6 +146,7 @@ Namespace CreditorClaims
                 ' documents in the archive.
                 If cbMailOut.Checked AndAlso Alert.YesNo(Me, "Перенести выбранные документы в реестр исходящей корреспонденции?") Then
                     valueSets = New List(Of Dictionary(Of String, String))
+                    Dim packageMailIds As New List(Of Guid)
                     fullName = String.Empty
                     address = String.Empty
                     For Each newId As Guid In documentIds
@@ -193,6 +194,7 @@ Namespace CreditorClaims
                             ' is built after the loop from valueSets.
                             If Settings.Instance.ASomeContactInPackage Then
                                 valueSets.Add(values)
+                                packageMailIds.Add(contact.ContactId)
                             End If
                             ApplyValuesToProps(values, propList)
                             DocumentArchiveBO.Delete(newId)
@@ -244,7 +246,11 @@ Namespace CreditorClaims
                     ' exists.
                     If Settings.Instance.ASomeContactInPackage Then
                         ApplyValuesToPropSets(valueSets, propList)
-                        GenerationBO.GenerateDocumentForListContact(_procedureId, _managerId, _procedureId2, ActionId, documentTemplateId, ContextId, _generator, documentDate, contacts, propList, cbCopyFile.Checked, ArchiveFolderId, Settings.Instance.ASomeContactInPackage, True, 0, True)
+                        Dim packageIds As List(Of Guid) = GenerationBO.GenerateDocumentForListContact(_procedureId, _managerId, _procedureId2, ActionId, documentTemplateId, ContextId, _generator, documentDate, contacts, propList, cbCopyFile.Checked, ArchiveFolderId, Settings.Instance.ASomeContactInPackage, True, 0, True)
+                        ' Each contact's part is archived on its own, in the order of valueSets.
+                        For i As Integer = 0 To Math.Min(packageMailIds.Count, packageIds.Count) - 1
+                            LinkRegistryRecord(documentTemplateId, packageMailIds(i), packageIds(i))
+                        Next
                     End If
                 End If
             ElseIf cbMailOut.Checked Then
@@ -331,10 +337,9 @@ Namespace CreditorClaims
         End Sub
 
         Private Function ConfirmAndSave(ByVal silent As Boolean) As Boolean
-            ' AndAlso binds tighter than OrElse, so an edited deadline counts only while chkDone
-            ' is checked. A cleared deadline, a changed done or hidden flag, or IsDone counts on
-            ' its own. When nothing counts, True is returned and nothing is saved.
-            If InitialDone <> chkDone.Checked OrElse (chkDone.Checked AndAlso DeadlineEdited OrElse (DeadlineCleared OrElse InitialHidden <> chkHided.Checked OrElse IsDone)) Then
+            ' An edited or cleared deadline, a changed done or hidden flag, or IsDone each counts
+            ' on its own. When nothing counts, True is returned and nothing is saved.
+            If InitialDone <> chkDone.Checked OrElse (DeadlineEdited OrElse (DeadlineCleared OrElse InitialHidden <> chkHided.Checked OrElse IsDone)) Then
                 ' With silent the changes are saved without asking. Cancel returns False and
                 ' nothing is written.
                 If Not (silent OrElse Alert.OkCancel(Me, "Информация по мероприятию была изменена. Сохранить изменения?")) Then
@@ -393,5 +398,33 @@ Namespace CreditorClaims
             End Try
             Return True
         End Function
+
+        Private Sub LinkRegistryRecord(ByVal documentTemplateId As Guid, ByVal mailId As Guid, ByVal documentId As Guid)
+            Dim mailType As Integer = 0
+            Dim doc As DocumentDS.DocumentRow = DocumentBO.GetById(documentTemplateId).Document(0)
+            If Not doc.Ismail_typeNull() Then
+                mailType = CInt(doc.mail_type)
+                If mailType = 0 Then
+                    mailType = 2
+                End If
+            End If
+            Select Case mailType
+                Case 4
+                    Dim orderDs As MailOrderDS = MailOrderBO.GetById(mailId)
+                    Dim orderRow As MailOrderDS.MailOrderRow = orderDs.MailOrder.FindBymail_id(mailId)
+                    DBCommon.SetDbValue(orderRow, "original_document_id", Util.FormatGuid(documentId), DBCommon.DBTypeEnum.Guid)
+                    MailOrderBO.Update(orderDs)
+                Case 2
+                    Dim outDs As MailOutDS = MailOutBO.GetById(mailId)
+                    Dim outRow As MailOutDS.MailOutRow = outDs.MailOut.FindBymail_id(mailId)
+                    DBCommon.SetDbValue(outRow, "original_document_id", Util.FormatGuid(documentId), DBCommon.DBTypeEnum.Guid)
+                    MailOutBO.Update(outDs, Nothing)
+                Case 5
+                    Dim otherDs As MailOtherDS = MailOtherBO.GetById(mailId)
+                    Dim otherRow As MailOtherDS.MailOtherRow = otherDs.MailOther.FindBymail_id(mailId)
+                    DBCommon.SetDbValue(otherRow, "original_document_id", Util.FormatGuid(documentId), DBCommon.DBTypeEnum.Guid)
+                    MailOtherBO.Update(otherDs)
+            End Select
+        End Sub
     End Class
 End Namespace

@@ -204,6 +204,7 @@ Partial Public Class DocumentGenerationForm
             End If
         End If
 
+        dialog.Dispose()
         Return res
     End Function
 

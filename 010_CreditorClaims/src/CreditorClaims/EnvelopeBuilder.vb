@@ -51,7 +51,7 @@ Module EnvelopeBuilder
                 ' below.
                 Dim pKind As String = GetProcedureShortTitle(procedure_id, False)
 
-                If pKind Is Nothing Then
+                If String.IsNullOrEmpty(pKind) Then
                     result = deptorName & " " & BO.ManagerBO.GetManagerName(manager_id, False, Nothing, False)
                 Else
                     result = StringUtils.GetTextToPadezh(pKind, nameCase) & " " & IIf(_isExceptionProcedure, ExclusionWordsName.GetShortFIOToPadezh(deptorName, nameCase, Not deptorSex), deptorName).
@@ -63,7 +63,7 @@ Module EnvelopeBuilder
                 ' not declined.
                 Dim pKind As String = GetProcedureShortTitle(procedure_id, True)
 
-                If pKind Is Nothing Then
+                If String.IsNullOrEmpty(pKind) Then
                     result = deptorName & " " & BO.ManagerBO.GetManagerName(manager_id, False, Nothing, False)
                 Else
                     result = pKind & " " & IIf(_isExceptionProcedure, ExclusionWordsName.GetShortFIOToPadezh(deptorName, nameCase, Not deptorSex), deptorName).

@@ -14,6 +14,13 @@ Partial Class ExternalBrowserControl
         RemoveHandler _browser.Navigating, AddressOf Me.Browser_Navigating
         RemoveHandler Me.Resize, AddressOf Me.PanelContent_SizeChanged
         RemoveHandler _browser.Navigated, AddressOf Me.Browser_Navigated
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
     End Sub
 
     Private Sub InitializeComponent()

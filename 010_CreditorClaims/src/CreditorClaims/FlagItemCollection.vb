@@ -146,6 +146,7 @@ Public Class FlagItemCollection
             End Try
 
         Catch ex As Exception
+            Log.Error("Error", ex)
             ' Any failure, including Nothing, bad Base64 or bad XML, yields an empty collection
             ' instead of an exception.
             Return New FlagItemCollection()

@@ -73,6 +73,7 @@ Public Partial Class ClubAuMessengerForm
 	Private autoLogin As Boolean
 	Private remember As Boolean
 	Private authOk As Boolean = False
+	Private navigatedSinceLogout As Boolean = False
 
 #End Region
 
@@ -290,15 +291,17 @@ Public Partial Class ClubAuMessengerForm
 		Me.authOk = False
 		Dim URLString As String = siteUri.ToString & logoutPageName
 		browserClubAU.Visible = False
+		navigatedSinceLogout = False
 
 		Try
 			browserClubAU.Navigate(URLString)
 
-			' Logout may end on the site root or on the logout page, so both count as finished.
+			' Logout may end on the site root or on the logout page, so both count as finished,
+			' as does any page that completes once a navigation has happened.
 			' The loop also waits for Url to be set.
 			While browserClubAU.ReadyState <> WebBrowserReadyState.Complete OrElse
 				  browserClubAU.Url Is Nothing OrElse
-				  (browserClubAU.Url.ToString <> siteUri.ToString AndAlso browserClubAU.Url.ToString <> URLString)
+				  (Not navigatedSinceLogout AndAlso browserClubAU.Url.ToString <> siteUri.ToString AndAlso browserClubAU.Url.ToString <> URLString)
 
 				Application.DoEvents()
 
@@ -705,7 +708,7 @@ Public Partial Class ClubAuMessengerForm
 	End Sub
 
 	Private Sub btnChangeAuthData_Click(sender As Object, e As EventArgs) Handles btnChangeAuthData.Click
-		Dim changeDataForm As New ClubAuthForm
+		Using changeDataForm As New ClubAuthForm
 		If withActions Then
 			changeDataForm.StartPosition = FormStartPosition.Manual
 			' A docked form's Location is relative to its parent, so it is converted to screen
@@ -717,6 +720,7 @@ Public Partial Class ClubAuMessengerForm
 			changeDataForm.StartPosition = FormStartPosition.CenterParent
 		End If
 		changeDataForm.ShowDialog()
+		End Using
 	End Sub
 
 #Region "WebBrowser"
@@ -727,6 +731,7 @@ Public Partial Class ClubAuMessengerForm
 	End Sub
 
 	Private Sub browserClubAU_Navigated(sender As Object, e As WebBrowserNavigatedEventArgs) Handles browserClubAU.Navigated
+		navigatedSinceLogout = True
 		Me.Cursor = Cursors.Default
 		Application.UseWaitCursor = False
 	End Sub

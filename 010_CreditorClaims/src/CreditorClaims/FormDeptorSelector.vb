@@ -222,6 +222,7 @@ Public Class DeptorSelectorForm
 
     Public Sub OnOkClick(ByVal sender As Object, ByVal e As EventArgs) Handles btnOK.Click
         Dim currentRow As DataRow = CType(Me.DeptorSelectorGrid.Grid.CurrentRow, DataRow)
+        If currentRow Is Nothing Then Exit Sub
         Me._selectedName = CType(currentRow, CellRow).Cells("name").GetTextToPaint
         Me._controller.DoCommand("BEnter")
         Me.Close()

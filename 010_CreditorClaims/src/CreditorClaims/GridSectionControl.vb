@@ -455,7 +455,7 @@ Namespace CreditorClaims
 
         If selectedRow IsNot Nothing AndAlso selectedRow.Visible Then
 
-          selectedRow.ParentGroup.Expand()
+          If selectedRow.ParentGroup IsNot Nothing Then selectedRow.ParentGroup.Expand()
           ContentViewGrid.Grid.FirstVisibleRow = selectedRow
         End If
       End If
@@ -466,7 +466,7 @@ Namespace CreditorClaims
         selectedRow = GridRowHelper.FindRowById(ContentViewGrid.Grid, ContentViewState.CurrentIndex, ContentViewState.IndexColumnName)
         ' Проверить а существует ли такая строка - может и удалили (изменили)
         If selectedRow IsNot Nothing Then
-          If Not selectedRow.ParentGroup.Collapsed AndAlso selectedRow.Visible Then
+          If (selectedRow.ParentGroup Is Nothing OrElse Not selectedRow.ParentGroup.Collapsed) AndAlso selectedRow.Visible Then
             ContentViewGrid.Grid.CurrentRow = selectedRow
           End If
           ContentViewGrid.Grid.SelectedRows.Clear()

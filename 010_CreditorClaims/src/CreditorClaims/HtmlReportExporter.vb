@@ -184,7 +184,7 @@ Public Class HtmlReportExporter
         Dim sw As StreamWriter = File.CreateText(Path.Combine(FilesDirectory, "filelist.xml"))
 
         sw.WriteLine("<xml xmlns:o=""urn:schemas-microsoft-com:office:office"">")
-        sw.WriteLine(String.Format("<o:MainFile HRef=""../{0}.html""/>", FilesFolderName))
+        sw.WriteLine(String.Format("<o:MainFile HRef=""../{0}.html""/>", ReportName))
 
         For Each image As DiagramImage In Images
             sw.WriteLine(String.Format("<o:File HRef=""{0}.png""/>", image.Name))
@@ -211,7 +211,7 @@ Public Class HtmlReportExporter
         FilesFolderName = String.Format("{0}_files", ReportName)
         FilesDirectory = Path.Combine(WorkingDirectory, FilesFolderName)
 
-        If (Not Directory.Exists(FilesFolderName)) Then
+        If (Not Directory.Exists(FilesDirectory)) Then
             Directory.CreateDirectory(FilesDirectory)
         End If
     End Sub

@@ -426,8 +426,8 @@ Partial Public Class ItemEditForm
         ' Mortgagee ownership fields are read and shown only for pledged items.
         If Me.cbItemDeposit.Checked Then
             Me.cbOwnedByMortgagee.Visible = True
-            Me.ItemOwnedbyMortgagee.Visible = Me.cbOwnedByMortgagee.Checked
             Me.cbOwnedByMortgagee.Checked = DBCommon.BoolDBValue(ItemListRow, "owned_by_mortgagee")
+            Me.ItemOwnedbyMortgagee.Visible = Me.cbOwnedByMortgagee.Checked
             Me.ItemOwnedbyMortgagee.OwnedByMortgagee = Me.cbOwnedByMortgagee.Checked
             Me.ItemOwnedbyMortgagee.txtPriceOwned.Text = DBCommon.StringDBValue(ItemListRow, "owned_by_price", DBCommon.DBTypeEnum.asMoney)
 

@@ -154,6 +154,7 @@ Partial Public Class ItemEditForm
         If dsGroups.ItemGroup.Count = 0 Then
             Alert.Warning(Me, "Ошибка при получении данных группы.")
             Close()
+            Return
         End If
         Dim etGroupInfo As ItemGroupDS.ItemGroupRow = dsGroups.ItemGroup(0)
 
@@ -796,9 +797,11 @@ Partial Public Class ItemEditForm
                 ' time.
                 TabPage1.Controls.Remove(previewHandlerHost)
                 TabPage1.Controls.Add(newPreview)
-                Dim stream As New IO.FileStream(fileInfo.Info.FullName, IO.FileMode.Open)
-                newPreview.Image = Image.FromStream(stream)
-                stream.Close()
+                Dim oldImage As Image = newPreview.Image
+                Using stream As New IO.FileStream(fileInfo.Info.FullName, IO.FileMode.Open)
+                    newPreview.Image = Image.FromStream(stream)
+                End Using
+                If oldImage IsNot Nothing Then oldImage.Dispose()
                 Return
             End If
 

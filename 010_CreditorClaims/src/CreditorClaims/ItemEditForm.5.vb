@@ -116,6 +116,7 @@ Namespace CreditorClaims
                         ' selected.
                         If Me.lstAccount.Items.Count > 1 Then Me.lstAccount.SelectedIndex = 0
                     End If
+                    accountForm.Dispose()
 
                 Else
                     Dim selectedDebtorAccount As DeptorAccountDS.DeptorAccountRow = (DirectCast(Me.lstAccount.SelectedItem, AccountChoice)).DebtorAccount
@@ -156,7 +157,9 @@ Namespace CreditorClaims
                     font = New Font(e.Font, FontStyle.Bold)
                 End If
                 If DirectCast(Me.lstAccount.Items(e.Index), AccountChoice).IsCreate Then
-                    e.Graphics.DrawString(Me.lstAccount.Items(e.Index).ToString(), New Font(font, font.Style Or FontStyle.Underline), Brushes.Blue, e.Bounds)
+                    Using underlineFont As New Font(font, font.Style Or FontStyle.Underline)
+                        e.Graphics.DrawString(Me.lstAccount.Items(e.Index).ToString(), underlineFont, Brushes.Blue, e.Bounds)
+                    End Using
                 Else
                     ' This Graphics object is used only to measure text against the item width,
                     ' and it is disposed after drawing.
@@ -172,13 +175,18 @@ Namespace CreditorClaims
                             ' (38), and so on until it fits.
                             itemString = Mid(itemString, 1, itemString.Length - 4) & "..."
                         Loop
-                        e.Graphics.DrawString(itemString, font, New SolidBrush(e.ForeColor), e.Bounds)
+                        Using textBrush As New SolidBrush(e.ForeColor)
+                            e.Graphics.DrawString(itemString, font, textBrush, e.Bounds)
+                        End Using
                     Else
-                        e.Graphics.DrawString(Me.lstAccount.Items(e.Index).ToString(), font, New SolidBrush(e.ForeColor), e.Bounds)
+                        Using textBrush As New SolidBrush(e.ForeColor)
+                            e.Graphics.DrawString(Me.lstAccount.Items(e.Index).ToString(), font, textBrush, e.Bounds)
+                        End Using
                     End If
                     graphicsObject.Dispose()
                 End If
             End If
+            If Not font Is e.Font Then font.Dispose()
             e.DrawFocusRectangle()
         End Sub
 

@@ -69,11 +69,14 @@ Partial Public Class ItemSoldControl
 	Public Sub LoadFromItemRow(ByVal Item As ItemListDS.ItemListRow, ByVal CreditorRegistry As AccountDS)
 		txtPriceSold.Enabled = DBCommon.BoolDBValue(Item, "item_sold")
 		txtPriceSold.Text = DBCommon.StringDBValue(Item, "price_sold", DBCommon.DBTypeEnum.Currency)
-		' The contract number is loaded only together with a date; otherwise both fields keep
-		' their current text.
+		' The contract number is loaded only together with a date; otherwise both fields are
+		' cleared.
 		If Not Item.Isdate_soldNull() Then
 			mtbSoldDate.Text = DBCommon.DateDBValue(Item, "date_sold").ToShortDateString
 			txtSoldContractNumber.Text = DBCommon.StringDBValue(Item, "sold_contract_number", DBCommon.DBTypeEnum.Text)
+		Else
+			mtbSoldDate.Text = ""
+			txtSoldContractNumber.Text = ""
 		End If
 		mItemKey = Item.manproc_id
 		mCreditorRegistry = CreditorRegistry
@@ -95,6 +98,8 @@ Partial Public Class ItemSoldControl
 			ElseIf mCreditorRegistry.AccountTransaction.Where(Function(row) row.transaction_type = 1).Count = 2 Then
 				lnkTransfer.Visible = True
 				lnkTransfer.Text = "Поступление задатка"
+			Else
+				lnkTransfer.Visible = False
 			End If
 		End If
 	End Sub
@@ -159,13 +164,15 @@ Partial Public Class ItemSoldControl
 	Private Sub lnkIncome_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkIncome.LinkClicked
 		' Relies on row order: the first transaction is the income record and the second is the
 		' deposit transfer or receipt.
-		Dim form As TransactionEditForm = New TransactionEditForm(mItemKey, mCreditorRegistry.AccountTransaction.Item(0).transaction_id, mCreditorRegistry.AccountTransaction.Item(0).account_id, mCreditorRegistry.AccountTransaction.Item(0).transaction_type, False, False, False, False, Nothing, Guid.Empty, True, Nothing, Nothing, Nothing, Guid.Empty)
-		form.ShowDialog()
+		Using form As TransactionEditForm = New TransactionEditForm(mItemKey, mCreditorRegistry.AccountTransaction.Item(0).transaction_id, mCreditorRegistry.AccountTransaction.Item(0).account_id, mCreditorRegistry.AccountTransaction.Item(0).transaction_type, False, False, False, False, Nothing, Guid.Empty, True, Nothing, Nothing, Nothing, Guid.Empty)
+			form.ShowDialog()
+		End Using
 	End Sub
 
 	Private Sub lnkTransfer_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkTransfer.LinkClicked
-		Dim form As TransactionEditForm = New TransactionEditForm(mItemKey, mCreditorRegistry.AccountTransaction.Item(1).transaction_id, mCreditorRegistry.AccountTransaction.Item(1).account_id, mCreditorRegistry.AccountTransaction.Item(1).transaction_type, False, False, False, False, Nothing, Guid.Empty, True, Nothing, Nothing, Nothing, Guid.Empty)
-		form.ShowDialog()
+		Using form As TransactionEditForm = New TransactionEditForm(mItemKey, mCreditorRegistry.AccountTransaction.Item(1).transaction_id, mCreditorRegistry.AccountTransaction.Item(1).account_id, mCreditorRegistry.AccountTransaction.Item(1).transaction_type, False, False, False, False, Nothing, Guid.Empty, True, Nothing, Nothing, Nothing, Guid.Empty)
+			form.ShowDialog()
+		End Using
 	End Sub
 End Class
 End Namespace

@@ -54,6 +54,12 @@ Public Class LegendGridForm
             Exit Sub
         End If
         ' Clearing first keeps repeated loads from stacking duplicate links and legends.
+        For i As Integer = pnlBodyBottom.Controls.Count - 1 To 0 Step -1
+            Dim oldControl As Control = pnlBodyBottom.Controls(i)
+            Dim oldFont As Font = If(TypeOf oldControl Is Label AndAlso oldControl.Font IsNot pnlBodyBottom.Font, oldControl.Font, Nothing)
+            oldControl.Dispose()
+            If oldFont IsNot Nothing Then oldFont.Dispose()
+        Next
         pnlBodyBottom.Controls.Clear()
         CreateInstructionLink()
         CreateViewFooter()

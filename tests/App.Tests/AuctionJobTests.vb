@@ -92,6 +92,38 @@ Public Class AuctionJobTests
         End Using
     End Sub
 
+    ' An auction file (FormImportFromAuction) with the estate's object the auction linked to it and
+    ' sold: the object is stored as sold, with the contract's date, price and number.
+    <Fact>
+    Public Sub SaleOfALinkedObjectIsStored()
+        Dim info = Register()
+        Dim items As New ItemListDS()
+        Dim item = ItemListBO.NewItemListRow(items)
+        item.manproc_id = info.ManProcId
+        item.group_id = DBCommon.GetGuid(DBCommon.SystemItemGroups.matAssets)
+        item.name = "Станок " & _mark
+        item.price_permanent = 1000
+        items.ItemList.AddItemListRow(item)
+        ItemListBO.Create(items)
+        Dim auction As New GALRIRIX.SROExpert.Client.ManagerProcedure()
+        auction.SetType(GALRIRIX.SROExpert.Client.ReportMetainfo.TypeKind.AuctionTo)
+        auction.deptor = New GALRIRIX.SROExpert.Client.Organization("ООО Торги " & _mark, "ООО Торги " & _mark, "")
+        auction.Massa = New ArrayList From {New GALRIRIX.SROExpert.Client.FixedAssets With {
+            .name = item.name, .link = New GALRIRIX.SROExpert.Client.ObjLink(item.item_id),
+            .sale = New GALRIRIX.SROExpert.Client.Contract("Д-7", #4/1/2024#, "Станок", 1500D, Nothing)}}
+        Dim file = Path.Combine(Path.GetTempPath(), "auction-sold-" & _mark & ".zpc")
+        auction.SaveZipped(file)
+
+        Using import As New FormImportFromAuction()
+            import.Show()
+            import.TextBoxPathExcel.Text = file
+            LookupImportJobTests.Find(Of Button)(import, "btnNext").PerformClick()
+            LookupImportJobTests.WaitUntil(Function() import.LogFileName <> "" AndAlso ReadShared(import.LogFileName).Contains("Импорт закончен."))
+        End Using
+        Dim stored = ItemListBO.GetById(item.item_id).ItemList.Single()
+        Assert.Equal({"True", "01.04.2024", "1500", "Д-7"}, {CStr(stored.item_sold), stored.date_sold.ToString("dd.MM.yyyy"), CStr(stored.price_sold), stored.sold_contract_number})
+    End Sub
+
     ' The service menu's "ServicePrepareReport" (MainMenuController.PrepareReport): the manager's
     ' report document packed with the procedure's data into the report file, which reads back as a
     ' report of the registered debtor with the document inside.

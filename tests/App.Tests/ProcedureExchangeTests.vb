@@ -254,6 +254,22 @@ Public Class ProcedureExchangeTests
         Next
     End Sub
 
+    ' Exported with «Доходы и расходы» alone (notes not chosen), an account's income goes out without
+    ' its notes, as its outcome does.
+    <Fact>
+    Public Sub IncomeGoesOutWithoutItsNotes()
+        Dim info = CardJobTests.RegisterTyped(_managerId, _userId, Konkurs, "ООО Доходы " & _mark, "г. Тверь", "Арбитражный суд Тверской области")
+        Dim accountId = Guid.NewGuid()
+        DataAccess.Execute("INSERT INTO Account (account_id, manproc_id, account_name, account_group) VALUES (@p0, @p1, 'Основной', 1)", Nothing, accountId, info.ManProcId)
+        For Each kind In {1S, 2S}
+            DataAccess.Execute("INSERT INTO AccountTransaction (transaction_id, account_id, transaction_type, transaction_date, amount, notes) VALUES (@p0, @p1, @p2, @p3, @p4, @p5)",
+                               Nothing, Guid.NewGuid(), accountId, kind, #3/5/2024#, If(kind = 1S, 900D, -300D), "note" & kind & "-" & _mark)
+        Next
+        Dim text = IO.File.ReadAllText(Export(info, Konkurs, "checkBoxIncome"))
+        Assert.Contains(accountId.ToString(), text)
+        Assert.DoesNotContain("-" & _mark, text)
+    End Sub
+
     ' A file that is no export: the import form says so, the program goes on, and no procedure is
     ' switched to.
     <Fact>

@@ -161,7 +161,7 @@ Partial Public MustInherit Class BaseGenerator
             Else
                 text.Append("Определением ").Append(courtName)
                 text.Append(" от ").Append(procedureRow.assigned_manager_date.ToShortDateString & "г.")
-                text.Append(" по делу № ").Append(procedureRow.verdict_def_id)
+                text.Append(" по делу № ").Append(procedureRow.verdict_id)
                 text.Append(" " & managerKind.ToLower)
             End If
             text.Append(" управляющим утвержден ").Append(GetManagerName(False)).Append(".")

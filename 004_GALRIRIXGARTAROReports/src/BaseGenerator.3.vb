@@ -31,8 +31,8 @@ Partial Public MustInherit Class BaseGenerator
 
         'Выводим в таком формате: Фамилия Имя Отчество (дата рождения: 01.01.2000г., место рождения: , СНИЛС , ИНН , место жительства: почтовый индекс, регион, город, адрес)
         Dim FirstName As String = StringUtils.FullName(ManagerProcedureBO.CheckDBNull(deptorRow, "first_name", String.Empty), ManagerProcedureBO.CheckDBNull(deptorRow, "middle_name", String.Empty), ManagerProcedureBO.CheckDBNull(deptorRow, "last_name", String.Empty))
-        ' isRI selects the dative case for the name; any other caller gets the genitive.
-        Dim padez As Padezh = IIf(isRI = True, Padezh.Dativ, Padezh.Genetiv)
+        ' isRI keeps the name in the nominative; any other caller gets the genitive.
+        Dim padez As Padezh = IIf(isRI = True, Padezh.Nominative, Padezh.Genetiv)
         'Выводим Фамилия И.О. (ДР, СНИЛС, ИНН ...)
         Dim str As New System.Text.StringBuilder
         ' A blank name is replaced by an underline placeholder before declension, so the document

@@ -76,4 +76,40 @@ Public Class DocumentGenerationTests
         Assert.Contains("Должник: ООО Ромашка", Encoding.Default.GetString(ZippedData.Extract(archived.document)))
     End Sub
 
+    ' A saved competition procedure of manager Петров over ООО Ромашка, with biddings as its auction JSON.
+    Private Shared Function NewSavedProcedure(ByVal biddings As String) As ManagerProcedureDS.ManagerProcedureRow
+        Dim managerDs As New ManagerDS()
+        Dim manager = ManagerBO.NewManagerRow(managerDs)
+        manager.lastname = "Петров"
+        managerDs.Manager.AddManagerRow(manager)
+        ManagerBO.Update(managerDs)
+        Dim deptorDs As New DeptorDS()
+        deptorDs.Deptor.AddDeptorRow(DeptorBO.NewDeptorRow(deptorDs))
+        deptorDs.Deptor(deptorDs.Deptor.Count - 1).name = "ООО Ромашка"
+        Dim deptorId = DeptorBO.Create(deptorDs)
+        Dim procedureDs As New ManagerProcedureDS()
+        Dim procedure = ManagerProcedureBO.NewManagerProcedureRow(procedureDs)
+        procedureDs.ManagerProcedure.AddManagerProcedureRow(procedure)
+        procedure.manager_id = manager.manager_id
+        procedure.deptor_id = deptorId
+        procedure.procedure_id = DBCommon.GetGuid(DBCommon.ManagerProcedureType.Konkurs)
+        procedure.procedure_start = New Date(2024, 3, 1)
+        If biddings IsNot Nothing Then procedure.json_biddings = biddings
+        Return ManagerProcedureBO.GetByManProcId(ManagerProcedureBO.Create(procedureDs), Nothing).ManagerProcedure(0)
+    End Function
+
+    <Fact>
+    Public Sub ArchivedDocumentEndsWithItsGeneratedText()
+        Dim procedure = NewSavedProcedure(Nothing)
+        Dim documentId = NewXsltDocument()
+        Dim gen As New DocumentGenerator(documentId, procedure.manproc_id, procedure.manager_id, procedure.procedure_id, procedure.deptor_id, Guid.Empty, Guid.Empty)
+        gen.PrepareParameters(documentId)
+        Dim props = New InternalDS().Props
+        props.Merge(gen.Params)
+        Dim archiveId = GenerationBO.GenerateDocument(procedure.manproc_id, procedure.manager_id, procedure.procedure_id, Guid.Empty, documentId, procedure.deptor_id, gen, Date.Now, props, False, Guid.Empty)
+
+        Dim text = Encoding.Default.GetString(ZippedData.Extract(DocumentArchiveBO.GetByID(archiveId).DocumentArchive(0).document))
+        Assert.EndsWith("</html>", text.TrimEnd(" "c, ChrW(13), ChrW(10)), StringComparison.Ordinal)
+    End Sub
+
 End Class

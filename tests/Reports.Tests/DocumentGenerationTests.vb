@@ -98,6 +98,19 @@ Public Class DocumentGenerationTests
         Return ManagerProcedureBO.GetByManProcId(ManagerProcedureBO.Create(procedureDs), Nothing).ManagerProcedure(0)
     End Function
 
+    ' The newspaper auction notice (a preconstructed parameter) of the procedure's active auction.
+    Private Shared Function AuctionNotice(ByVal biddings As String) As String
+        Dim procedure = NewSavedProcedure(biddings)
+        Dim documentId = NewXsltDocument()
+        Dim paramId = Guid.NewGuid()
+        DataAccess.Execute("INSERT INTO Params (param_id, name, datasource, dataname, type, visible) " &
+                           "VALUES (@p0, 'Сообщение о торгах', 'preconstructed', 'MESSAGE_IN_KOMMERSANT_ABOUT_AUCTION', '1', true)", Nothing, paramId)
+        DataAccess.Execute("INSERT INTO DocumentParams (document_id, param_id) VALUES (@p0, @p1)", Nothing, documentId, paramId)
+        Dim gen As New DocumentGenerator(documentId, procedure.manproc_id, procedure.manager_id, procedure.procedure_id, procedure.deptor_id, Guid.Empty, Guid.Empty)
+        gen.PrepareParameters(documentId)
+        Return gen.Params.Single(Function(p) p.dataname = "MESSAGE_IN_KOMMERSANT_ABOUT_AUCTION").value
+    End Function
+
     <Fact>
     Public Sub ArchivedDocumentEndsWithItsGeneratedText()
         Dim procedure = NewSavedProcedure(Nothing)
@@ -110,6 +123,22 @@ Public Class DocumentGenerationTests
 
         Dim text = Encoding.Default.GetString(ZippedData.Extract(DocumentArchiveBO.GetByID(archiveId).DocumentArchive(0).document))
         Assert.EndsWith("</html>", text.TrimEnd(" "c, ChrW(13), ChrW(10)), StringComparison.Ordinal)
+    End Sub
+
+    <Fact>
+    Public Sub AuctionNoticeWithoutLotsLeavesTheDepositToFillIn()
+        Dim notice = AuctionNotice("[{""isActive"":true,""Лоты"":[]}]")
+        Assert.Contains("задаток в размере _____ % начальной цены продажи лота", notice)
+        Assert.Contains("ознакомиться по адресу _____", notice)
+    End Sub
+
+    <Fact>
+    Public Sub AuctionNoticeStatesTheDepositAndStepTheLotsShare()
+        Dim lot = "{{""Наименование"":""{0}"",""Начальная_цена"":100000,""Размер_задатка"":10,""Размер_задатка_ед"":""%""," &
+                  """Шаг_аукциона"":5,""Шаг_аукциона_ед"":""%"",""Точный_адрес"":""г. Тверь"",""Порядок_ознакомления"":"""",""Объект_конкурсной_массы"":[]}}"
+        Dim notice = AuctionNotice("[{""isActive"":true,""Лоты"":[" & String.Format(lot, "Склад") & "," & String.Format(lot, "Гараж") & "]}]")
+        Assert.Contains("задаток в размере 10 % начальной цены продажи лота", notice)
+        Assert.Contains("составляет: 5 % от начальной цены лота.", notice)
     End Sub
 
 End Class

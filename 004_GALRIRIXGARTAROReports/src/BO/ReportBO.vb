@@ -399,7 +399,7 @@ Public Class ReportBO
 
                 Dim row As ItemListDS.ItemListRow
                 For Each row In table.Rows
-                    If Not IsDBNull(row.item_sum) Then
+                    If Not row.Isitem_sumNull Then
                         Summ += row.item_sum
                     End If
                 Next

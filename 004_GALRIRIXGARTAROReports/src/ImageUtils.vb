@@ -334,7 +334,7 @@ Public NotInheritable Class ImageUtils
 
         'max values need for function
         If (Data.Receipts <= 0 OrElse Data.ConstantCost <= 0 OrElse Data.VariableCost <= 0) OrElse _
-            (Data.Receipts - Data.VariableCost = 0) Then
+            (Data.Receipts - Data.VariableCost <= 0) Then
             ' Without valid data only the centred message is rendered; the chart area is
             ' hidden but the bitmap is still produced below.
             chart.Visible = False

@@ -31,7 +31,7 @@ Public Class TemplatesFM
     Shared Function GenerateTemplateFileName(ByVal BaseName As String, ByVal Names As String(), Optional ByVal MaxIndex As Integer = 1000) As String
         For i As Integer = 1 To MaxIndex
             Dim name As String = BaseName & i & ".doc"
-            If Array.IndexOf(Of String)(Names, Path.Combine(Settings.Instance.UserTemplateFolder, name)) = -1 Then
+            If Array.FindIndex(Names, Function(f) String.Equals(f, Path.Combine(Settings.Instance.UserTemplateFolder, name), StringComparison.OrdinalIgnoreCase)) = -1 Then
                 Return name
             End If
         Next

@@ -1373,9 +1373,9 @@ Partial Public Class ManagerTaskPropsPanel
         ' the <img> in the !vml block.
         sb.Append("<!--[if gte vml 1]>")
         sb.Append("<v:shape id=""_x0000_i" & imgNumber & """")
-        sb.Append("type=""#_x0000_t75""")
-        sb.Append("style='width:" & width & "px; height:" & height & "px; color: ffffff;'")
-        sb.Append("o:allowoverlap=""f"">")
+        sb.Append(" type=""#_x0000_t75""")
+        sb.Append(" style='width:" & width & "px; height:" & height & "px; color: ffffff;'")
+        sb.Append(" o:allowoverlap=""f"">")
         sb.Append("<v:imagedata src=""" & folder & "\" & img & """ o:title=""img" & imgNumber & """ />")
         sb.Append("</v:shape>")
         sb.Append("<![endif]-->")

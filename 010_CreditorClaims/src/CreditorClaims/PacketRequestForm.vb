@@ -921,9 +921,9 @@ Namespace CreditorClaims
 
                 shapeTag.Append("<!--[if gte vml 1]>")
                 shapeTag.Append("<v:shape id=""_x0000_i" + imageNumberFormatted + """")
-                shapeTag.Append("type=""#_x0000_t75""")
-                shapeTag.Append("style='width:" & shapeWidth & "px; height:" & shapeHeight & "px; color: ffffff;'")
-                shapeTag.Append("o:allowoverlap=""f"">")
+                shapeTag.Append(" type=""#_x0000_t75""")
+                shapeTag.Append(" style='width:" & shapeWidth & "px; height:" & shapeHeight & "px; color: ffffff;'")
+                shapeTag.Append(" o:allowoverlap=""f"">")
                 shapeTag.Append("<v:imagedata src=""" & fileFolderPath & "\" & imgName & """ o:title=""img" + imageNumberFormatted + """ />")
                 shapeTag.Append("</v:shape>")
                 shapeTag.Append("<![endif]-->")

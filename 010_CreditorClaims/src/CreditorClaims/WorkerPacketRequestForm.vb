@@ -938,9 +938,9 @@ Partial Public Class WorkerPacketRequestForm
         Dim sb_img As New StringBuilder
         sb_img.Append("<!--[if gte vml 1]>")
         sb_img.Append("<v:shape id=""_x0000_i" & l_id & """")
-        sb_img.Append("type=""#_x0000_t75""")
-        sb_img.Append("style='width:" & w & "px; height:" & h & "px; color: ffffff;'")
-        sb_img.Append("o:allowoverlap=""f"">")
+        sb_img.Append(" type=""#_x0000_t75""")
+        sb_img.Append(" style='width:" & w & "px; height:" & h & "px; color: ffffff;'")
+        sb_img.Append(" o:allowoverlap=""f"">")
         sb_img.Append("<v:imagedata src=""" & imgPath & "\" & img & """ o:title=""img" & l_id & """ />")
         sb_img.Append("</v:shape>")
         sb_img.Append("<![endif]-->")

@@ -158,8 +158,8 @@ Public Class FormChangeProps
             For Each da As DeptorAccountDS.DeptorAccountRow In dado.DeptorAccount
                 ' One entry per bank: only the first account of each account_contact_id is kept,
                 ' and its account id stands for the bank.
-                If Not cl.Contains(da.account_contact_id) Then
-                    cl.Add(da.account_contact_id)
+                If Not cl.Contains(da("account_contact_id")) Then
+                    cl.Add(da("account_contact_id"))
                     _lstIds.Add(da.deptor_account_id)
                     Me.lstCustom.Items.Add(da.bank_fullname)
                 End If

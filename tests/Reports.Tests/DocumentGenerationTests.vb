@@ -76,7 +76,7 @@ Public Class DocumentGenerationTests
         Assert.Contains("Должник: ООО Ромашка", Encoding.Default.GetString(ZippedData.Extract(archived.document)))
     End Sub
 
-    ' A saved competition procedure of manager Петров over ООО Ромашка, with biddings as its auction JSON.
+    ' A saved competition procedure of manager Петров over ООО Ромашка (ИНН 7701234567), with biddings as its auction JSON.
     Private Shared Function NewSavedProcedure(ByVal biddings As String) As ManagerProcedureDS.ManagerProcedureRow
         Dim managerDs As New ManagerDS()
         Dim manager = ManagerBO.NewManagerRow(managerDs)
@@ -86,6 +86,7 @@ Public Class DocumentGenerationTests
         Dim deptorDs As New DeptorDS()
         deptorDs.Deptor.AddDeptorRow(DeptorBO.NewDeptorRow(deptorDs))
         deptorDs.Deptor(deptorDs.Deptor.Count - 1).name = "ООО Ромашка"
+        deptorDs.Deptor(deptorDs.Deptor.Count - 1).inn = "7701234567"
         Dim deptorId = DeptorBO.Create(deptorDs)
         Dim procedureDs As New ManagerProcedureDS()
         Dim procedure = ManagerProcedureBO.NewManagerProcedureRow(procedureDs)
@@ -139,6 +140,33 @@ Public Class DocumentGenerationTests
         Dim notice = AuctionNotice("[{""isActive"":true,""Лоты"":[" & String.Format(lot, "Склад") & "," & String.Format(lot, "Гараж") & "]}]")
         Assert.Contains("задаток в размере 10 % начальной цены продажи лота", notice)
         Assert.Contains("составляет: 5 % от начальной цены лота.", notice)
+    End Sub
+
+    ' The action's document is made again after it got a second parameter: the first parameter keeps
+    ' its stored value and the new one is stored too.
+    <Fact>
+    Public Sub RegeneratedDocumentStoresItsNewParameter()
+        Dim procedure = NewSavedProcedure(Nothing)
+        Dim documentId = NewXsltDocument()
+        Dim actionId = Guid.NewGuid()
+
+        Dim innId = Guid.NewGuid()
+        For run As Integer = 1 To 2
+            If run = 2 Then
+                DataAccess.Execute("INSERT INTO Params (param_id, name, datasource, dataname, type, visible) " &
+                                   "VALUES (@p0, 'ИНН должника', 'DEPTOR', 'inn', '1', true)", Nothing, innId)
+                DataAccess.Execute("INSERT INTO DocumentParams (document_id, param_id) VALUES (@p0, @p1)", Nothing, documentId, innId)
+            End If
+            Dim gen As New DocumentGenerator(documentId, procedure.manproc_id, procedure.manager_id, procedure.procedure_id, procedure.deptor_id, actionId, Guid.Empty)
+            gen.PrepareParameters(documentId)
+            Dim props = New InternalDS().Props
+            props.Merge(gen.Params)
+            GenerationBO.GenerateDocument(procedure.manproc_id, procedure.manager_id, procedure.procedure_id, actionId, documentId, procedure.deptor_id, gen, Date.Now, props, False, Guid.Empty)
+        Next
+
+        Dim stored = DocumentParamValuesBO.GetByDocument(procedure.manproc_id, actionId, documentId).DocumentParamValues
+        Assert.Equal("7701234567", stored.Single(Function(r) r.param_id = innId).param_value)
+        Assert.Contains("ООО Ромашка", stored.Select(Function(r) r.param_value))
     End Sub
 
 End Class

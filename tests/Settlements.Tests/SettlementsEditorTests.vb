@@ -85,4 +85,28 @@ Public Class SettlementsEditorTests
         Assert.False(form.btnEdit.Enabled)
     End Sub
 
+    ' Правка пункта, которого нет в базе: после окна ошибки форма закрывается сама, а не остается
+    ' открытой с пустыми полями.
+    <Fact>
+    Public Sub EditingAMissingSettlementClosesAfterTheError()
+        Start()
+        Dim leftOpen = False
+        Dim ticks = 0
+        Using frm As New SettlementForm(2147483000L), timer As New System.Windows.Forms.Timer With {.Interval = 100}
+            AddHandler timer.Tick, Sub()
+                                       ticks += 1
+                                       For Each shown In System.Windows.Forms.Application.OpenForms.OfType(Of ErrorForm)().ToList()
+                                           shown.Close()
+                                       Next
+                                       If ticks = 30 AndAlso frm.Visible Then
+                                           leftOpen = True
+                                           frm.Close()
+                                       End If
+                                   End Sub
+            timer.Start()
+            frm.ShowDialog()
+        End Using
+        Assert.False(leftOpen)
+    End Sub
+
 End Class

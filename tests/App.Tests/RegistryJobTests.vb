@@ -352,4 +352,15 @@ Public Class RegistryJobTests
         Assert.Equal({"Дольщиков Д. Д.", "ЖК Заря № 5", "1500"}, {row.CreditorName, row.BuildingName, row.ClaimSum.ToString()})
     End Sub
 
+    ' A premises' row whose creditor number cell holds text is read like the others and only
+    ' flagged as wrong (as an unreadable date flags it), so the import goes on with the next rows.
+    <Fact>
+    Public Sub BuildingRowWithATextCreditorNumberIsReadAndFlagged()
+        Dim cells = Enumerable.Repeat("", 39).ToArray()
+        cells(0) = "1" : cells(2) = "б/н" : cells(3) = "Дольщиков Д. Д." : cells(23) = "1500"
+        Dim row = App.ClipboardParsing.ClipboardImportInfo.Parse(String.Join(vbTab, cells), True)
+        Assert.True(row.HasError)
+        Assert.Equal({"Дольщиков Д. Д.", "1500"}, {row.CreditorName, row.ClaimSum.ToString()})
+    End Sub
+
 End Class

@@ -123,6 +123,31 @@ Public Class EstateAccountingJobTests
                      totals.Select(Function(r) String.Join(" ", r("transaction_type"), r("op"), CDec(r("amount")).ToString(Globalization.CultureInfo.InvariantCulture))))
     End Sub
 
+    ' An account stored with no group is listed in the accounts' list (AccountGroupListForm), the
+    ' form staying open.
+    <Fact>
+    Public Sub AccountWithNoGroupIsListed()
+        DataAccess.Execute("INSERT INTO Account (account_id, manproc_id, account_name, is_main) VALUES (@p0, @p1, 'Без группы', FALSE)", Nothing, Guid.NewGuid(), _manProcId)
+        Using form As New AccountGroupListForm(_manProcId)
+            ProcedureJobTests.ClosingWindows(Sub() form.Show())
+            Assert.True(form.Visible)
+            Assert.Equal({"Без группы"}, LookupImportJobTests.Find(Of ListView)(form, "ctlList").Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
+        End Using
+    End Sub
+
+    ' A movement on a deposit account (group 4) of a debtor with neither a deposit nor a pledge
+    ' account is left out of the accounting's "Итоги" (AccountSummaryView), which still load.
+    <Fact>
+    Public Sub DepositMovementWithNoDepositAccountIsLeftOutOfTheTotals()
+        Dim accountId = Guid.NewGuid()
+        DataAccess.Execute("INSERT INTO Account (account_id, manproc_id, account_name, account_group) VALUES (@p0, @p1, 'Задатки', 4)", Nothing, accountId, _manProcId)
+        DataAccess.Execute("INSERT INTO AccountTransaction (transaction_id, account_id, transaction_type, transaction_date, date_created, amount) VALUES (@p0, @p1, 1, @p2, @p2, 500)", Nothing, Guid.NewGuid(), accountId, #3/5/2024#)
+
+        GartaroState.CurrentUser2 = New Global.GARTARO.Domain.User With {.Id = Guid.NewGuid()}
+        Dim totals = New AccountSummaryView(New GALRIRIX.Common.UI.Base.BaseView()).DataSource.Rows
+        Assert.Equal(0, totals.Count)
+    End Sub
+
     ' A bank statement of two documents (900 paid to the debtor's account own, 300 paid from it)
     ' loaded and imported through FormLoadingBankStatement's "Загрузить".
     Friend Shared Sub ImportStatement(ByVal manProcId As Guid, ByVal own As String)

@@ -228,7 +228,7 @@ Public Class AttachedFilesTab
 
             Return result
         Catch ex As Exception
-            log.ErrorFormat("Ошибка при удалении файла на форме 'Свойства процедуры', вкладка 'Общая информация':", ex)
+            log.Error("Ошибка при удалении файла на форме 'Свойства процедуры', вкладка 'Общая информация':", ex)
         End Try
 
         Return False
@@ -275,7 +275,7 @@ Public Class AttachedFilesTab
                     End If
                 End Using
             Catch ex As Exception
-                log.ErrorFormat("Ошибка при попытки напечатать файл:", ex)
+                log.Error("Ошибка при попытки напечатать файл:", ex)
             End Try
         End If
     End Sub

@@ -143,7 +143,9 @@ Namespace CreditorClaims
 
         Public Sub ReloadBiddings(val As String)
             Dim auctionSource = CurrentState.AuctionSourceCache
-            LoadBiddings(auctionSource.AuctionID.ToString)
+            If auctionSource IsNot Nothing Then
+                LoadBiddings(auctionSource.AuctionID.ToString)
+            End If
         End Sub
 
         ''' <summary>

@@ -198,8 +198,8 @@ Namespace CreditorClaims
 
                 ' AndAlso binds tighter than OrElse, so this reads as (own funds and group 1) or
                 ' (main source and group 0).
-                If IsOwnFundsSource AndAlso currentAccount.account_group = 1 OrElse
-                    IsMainSource AndAlso currentAccount.account_group = 0 Then
+                If Not currentAccount.Isaccount_groupNull AndAlso (IsOwnFundsSource AndAlso currentAccount.account_group = 1 OrElse
+                    IsMainSource AndAlso currentAccount.account_group = 0) Then
                     result = True
                     _claimStatusChanged = True
                 End If

@@ -98,7 +98,7 @@ Partial Public Class DocumentGenerationForm
                                 ' filter applied below.
                                 _generationContext.paramCache.Props.AddPropsRow(DocumentId, sDS.Params(0).datasource, sDS.Params(0).dataname, "Супруг", sDS.Params(0).type, "Выбрать…", sDS.Params(0).param_id, True, True)
                             Catch ex As Exception
-                                _log.ErrorFormat("Ошибка при добавлении параметра супруга в список параметров", ex)
+                                _log.Error("Ошибка при добавлении параметра супруга в список параметров", ex)
                             End Try
                         End If
 

@@ -320,7 +320,7 @@ Partial Public Class MainMenuController
         Try
             ManagerProcedureBO.UpdateGARTAROProcedureSwitchDate(managerProcedureId, Date.Now)
         Catch ex As Exception
-            _log.ErrorFormat("Ошибка при сохранении даты последнего переключения на процедуру.", ex)
+            _log.Error("Ошибка при сохранении даты последнего переключения на процедуру.", ex)
         End Try
         RefreshMainViews()
         UpdateMenuActions()
@@ -344,7 +344,7 @@ Partial Public Class MainMenuController
         Try
             ManagerProcedureBO.UpdateGARTAROProcedureSwitchDate(managerProcedureId, Date.Now)
         Catch ex As Exception
-            _log.ErrorFormat("Ошибка при сохранении даты последнего переключения на процедуру.", ex)
+            _log.Error("Ошибка при сохранении даты последнего переключения на процедуру.", ex)
         End Try
         TaskScheduler.Instance.QueueMainFormRefresh()
         If GARTAROState.CurrentSection.Equals("Auction") Then

@@ -305,7 +305,7 @@ Partial Public Class ManagerProcedureForm
                 InvokeVoidScript(wbPublishInfo, "window.validateTab", JsonConvert.SerializeObject(generalForvalidate))
             End If
         Catch ex As Exception
-            _log.ErrorFormat("Ошибка при валидации вкладки 'Сведения о публикации'", ex)
+            _log.Error("Ошибка при валидации вкладки 'Сведения о публикации'", ex)
         End Try
     End Sub
     Private Sub PushPublishDataToAdditionalTab()
@@ -320,7 +320,7 @@ Partial Public Class ManagerProcedureForm
                 InvokeVoidScript(wbAdditionalInfo, "window.validateTab", JsonConvert.SerializeObject(publishForvalidate))
             End If
         Catch ex As Exception
-            _log.ErrorFormat("Ошибка при валидации вкладки 'Дополнительно'", ex)
+            _log.Error("Ошибка при валидации вкладки 'Дополнительно'", ex)
         End Try
     End Sub
 

@@ -367,7 +367,7 @@ Public Class DictionaryMeasureDialog
             Try
                 iconQuestionCheckboxDisabled.Image = IconList.GetImage("quest_black.png")
             Catch ex As Exception
-                Log.ErrorFormat("Ошибка при добавлении иконки с подсказкой", ex)
+                Log.Error("Ошибка при добавлении иконки с подсказкой", ex)
             End Try
         Else
             iconQuestionCheckboxDisabled.Enabled = False

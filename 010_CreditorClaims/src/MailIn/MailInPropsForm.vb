@@ -289,7 +289,7 @@ Partial Public Class MailInPropsForm
             Try
                 iconQuestionCheckboxDisabled.Image = IconList.GetImage("quest_black.png")
             Catch ex As Exception
-                LOGGER.ErrorFormat("Ошибка при добавлении иконки с подсказкой", ex)
+                LOGGER.Error("Ошибка при добавлении иконки с подсказкой", ex)
             End Try
         Else
             iconQuestionCheckboxDisabled.Enabled = False

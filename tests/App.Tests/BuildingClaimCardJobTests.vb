@@ -74,4 +74,30 @@ Partial Public Class NullDefaultJobTests
         Assert.Equal({"Решение арбитражного управляющего от 01.03.2024", "05.03.2024"}, {claim.reason, claim.date_in.ToString("dd.MM.yyyy")})
     End Sub
 
+    ' A claim for premises changed with its stored version kept as an archive: that archived version
+    ' (the change mark), opened in the card, shows the claim as included and doesn't let it be changed.
+    <Fact>
+    Public Sub ArchivedVersionOfABuildingClaimKeepsItsInclusion()
+        Dim info As CourtProcedureInfo = Nothing
+        Chosen("ООО Архив", info)
+        Dim buildingId = Guid.NewGuid()
+        DataAccess.Execute("INSERT INTO Building (building_id, manproc_id, name) VALUES (@p0, @p1, @p2)", Nothing, buildingId, info.ManProcId, "Дом " & _mark)
+        Dim claimId = RegistryJobTests.RegisterClaim(info.ManProcId, "Архипов А. А.", 100, 0, 1500D, buildingId)
+        Dim stored = BO.CreditorClaimBO.GetById(claimId)
+        Dim changed = BO.CreditorClaimBO.GetById(claimId)
+        changed.CreditorClaim(0).claim_sum = 1800D
+        BO.CreditorClaimBO.Update(changed.CreditorClaim(0), stored.CreditorClaim(0), True, changed)
+        LookupFiltersSetup.Init()
+        CardJobTests.AsLoggedIn(Sub()
+                                    Using card As New CreditorClaimForm(changed.CreditorClaim(0).prev_id, info.ManProcId, False, False)
+                                        ProcedureJobTests.ClosingWindows(Sub()
+                                                                           card.Show()
+                                                                           Assert.EndsWith("(архивная запись — отметка о внесении изменений)", card.Text)
+                                                                           Assert.True(card.cbInclude.Checked)
+                                                                           Assert.False(card.cbInclude.Enabled)
+                                                                       End Sub)
+                                    End Using
+                                End Sub)
+    End Sub
+
 End Class

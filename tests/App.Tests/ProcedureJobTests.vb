@@ -280,4 +280,27 @@ Public Class ProcedureJobTests
         Directory.Delete(folder, True)
     End Sub
 
+    ' The court documents' page (CourtDocumentsForm) makes a document of the file chosen in its file
+    ' dialog, copied into the procedure's "Определения суда" folder; a document made of that stored
+    ' copy, chosen there later, is made too, on the same file.
+    <Fact>
+    Public Sub CourtDocumentIsMadeOfAFileOfItsFolder()
+        Dim manProcId = Guid.NewGuid(), managerId = Guid.NewGuid(), procedureId = Guid.NewGuid()
+        DataAccess.Execute("INSERT INTO Manager (manager_id, lastname, firstname, middlename, sex) VALUES (@p0, 'Судов', 'Иван', 'Ильич', TRUE)", Nothing, managerId)
+        DataAccess.Execute("INSERT INTO ProcedureList (procedure_id, name) VALUES (@p0, 'Конкурсное производство')", Nothing, procedureId)
+        DataAccess.Execute("INSERT INTO ManagerProcedure (manproc_id, manager_id, deptor_id, procedure_id, closed) VALUES (@p0, @p1, @p2, @p3, FALSE)", Nothing, manProcId, managerId, _deptorId, procedureId)
+        Dim chosen = Path.Combine(Path.GetTempPath(), "Определение " & manProcId.ToString("N") & ".pdf")
+        File.WriteAllText(chosen, "%PDF-1.4")
+        Dim stored = Path.Combine(FileStorageBO.GetProcedureFolderPath(managerId, _deptorId, procedureId), "Определения суда", Path.GetFileName(chosen))
+        Using page As New CourtDocumentsForm(manProcId, Guid.Empty)
+            For Each file In {chosen, stored}
+                Dim made = JObject.Parse(page.CreateCourtDoc(JsonConvert.SerializeObject(New With {.ManProcId = manProcId, .FilePath = file, .Name = "Определение о введении процедуры"}), True))
+                Assert.True(CBool(made("result")), CStr(made("error")))
+            Next
+        End Using
+        Assert.Equal("%PDF-1.4", File.ReadAllText(stored))
+        Assert.Equal(2, CourtDocumentsBO.GetCourtDocList(manProcId, False).Count)
+        File.Delete(chosen)
+    End Sub
+
 End Class

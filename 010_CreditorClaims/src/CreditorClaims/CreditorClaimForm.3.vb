@@ -555,7 +555,6 @@ Partial Public Class CreditorClaimForm
     Private Sub RemoveSelectedCoOwner()
         ' спросить о удалении совладельца требования
         Dim msg As String
-        Dim selectedItem As Object
 
         Try
             If Common.g_IsEnterprise Then
@@ -575,8 +574,7 @@ Partial Public Class CreditorClaimForm
 
         If Alert.YesNo(Me, msg) Then
             _coOwnerIds.Remove(_coOwnerIds.Item(lstCoOwners.SelectedIndex))
-            selectedItem = lstCoOwners.SelectedItem
-            lstCoOwners.Items.Remove(selectedItem)
+            lstCoOwners.Items.RemoveAt(lstCoOwners.SelectedIndex)
         End If
     End Sub
 

@@ -38,6 +38,20 @@ Partial Public Class NullDefaultJobTests
         Next
     End Sub
 
+    ' A queue preset chosen in the claims list (its navigation's "Первая очередь") lists the claims
+    ' of that queue only.
+    <Fact>
+    Public Sub QueuePresetListsItsClaims()
+        Dim info As CourtProcedureInfo = Nothing
+        Dim state = Chosen("ООО Очереди", info)
+        RegistryJobTests.Joined(Of MainMenuController)(CType(state.View, RegistryJobTests.MainView))
+        RegistryJobTests.RegisterClaim(info.ManProcId, "ООО Первоочередной " & _mark, 1, 1, 100D)
+        RegistryJobTests.RegisterClaim(info.ManProcId, "ООО Третьеочередной " & _mark, 3, 2, 300D)
+        Dim page As New CreditorClaimsPage(New RegistryJobTests.MainView())
+        Assert.True(page.SelectFilter("Первая очередь", False))
+        Assert.Equal({"ООО Первоочередной " & _mark}, page.DataSource.Rows.Cast(Of CreditorRegistryDS.CreditorClaimRow)().Select(Function(c) c._name))
+    End Sub
+
     ' Two claims for flats of one house and a money claim with its claim date typed under the columns
     ' of the premises' import template (RegistryJobTests.BuildingImportTemplateOpens reads them) on a
     ' builder's typed-in registration, imported as the clipboard import goes on after its dialog (it

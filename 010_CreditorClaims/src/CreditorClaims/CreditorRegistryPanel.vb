@@ -35,9 +35,10 @@ Partial Public Class CreditorRegistryPanel
             Dim factFilter As New CustomFilterParams(MyBase.CurrentFilter.First, " WHERE ")
             ' Queue and part are passed to GetList2 as separate arguments, so their conditions are
             ' cut out of the WHERE text here and their parameters are dropped below. Otherwise
-            ' they would be applied twice.
-            factFilter.FilterWhere = System.Text.RegularExpressions.Regex.Replace(factFilter.FilterWhere, "Registry.filter_queue = @\w+", "")
-            factFilter.FilterWhere = System.Text.RegularExpressions.Regex.Replace(factFilter.FilterWhere, "Registry.filter_part = @\w+", "")
+            ' they would be applied twice. Each is left as TRUE, so the parentheses and ANDs around
+            ' it stay valid SQL.
+            factFilter.FilterWhere = System.Text.RegularExpressions.Regex.Replace(factFilter.FilterWhere, "Registry.filter_queue = @\w+", "TRUE")
+            factFilter.FilterWhere = System.Text.RegularExpressions.Regex.Replace(factFilter.FilterWhere, "Registry.filter_part = @\w+", "TRUE")
 
             Dim ParamsTmp As New ArrayList
             For Each param As IDbDataParameter In factFilter.FilterParams

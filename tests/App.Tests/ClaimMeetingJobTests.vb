@@ -52,6 +52,19 @@ Partial Public Class NullDefaultJobTests
         Assert.Equal({"ООО Первоочередной " & _mark}, page.DataSource.Rows.Cast(Of CreditorRegistryDS.CreditorClaimRow)().Select(Function(c) c._name))
     End Sub
 
+    ' The same preset chosen in the creditors' registry lists the creditors of that queue only.
+    <Fact>
+    Public Sub QueuePresetListsItsCreditors()
+        Dim info As CourtProcedureInfo = Nothing
+        Dim state = Chosen("ООО Реестр очередей", info)
+        RegistryJobTests.Joined(Of MainMenuController)(CType(state.View, RegistryJobTests.MainView))
+        RegistryJobTests.RegisterClaim(info.ManProcId, "ООО Первоочередной " & _mark, 1, 1, 100D)
+        RegistryJobTests.RegisterClaim(info.ManProcId, "ООО Третьеочередной " & _mark, 3, 2, 300D)
+        Dim panel As New CreditorRegistryPanel(New RegistryJobTests.MainView())
+        Assert.True(panel.SelectFilter("Первая очередь", False))
+        Assert.Equal({"ООО Первоочередной " & _mark}, panel.DataSource.Rows.Cast(Of CreditorRegistryDS.CreditorRegistryRow)().Select(Function(c) c._name))
+    End Sub
+
     ' Two claims for flats of one house and a money claim with its claim date typed under the columns
     ' of the premises' import template (RegistryJobTests.BuildingImportTemplateOpens reads them) on a
     ' builder's typed-in registration, imported as the clipboard import goes on after its dialog (it

@@ -143,6 +143,26 @@ Public Class NullDefaultJobTests
         Assert.Equal({CObj("ООО Кредитор " & _mark), 1000D}, {stored(0), CDec(stored(1))})
     End Sub
 
+    ' A citizen creditor typed into the claim card (CreditorContactMapper.ApplyCreditor), then
+    ' opened and saved again as the card sends it back: the contact keeps its actual address and
+    ' its passport's issuer as typed.
+    <Fact>
+    Public Sub CitizenCreditorOfTheClaimCardKeepsItsAddressAndIssuer()
+        Dim page = "{""Тип"":""natural"",""Фамилия"":""Кредиторов " & _mark & """,""Имя"":""Иван"",""Паспорт"":{""Серия"":""2800"",""Номер"":""123456"",""Кем_выдан"":{""текст"":""ОВД г. Твери""}}," &
+                   """Адрес"":{""Фактический"":{""City"":""г. Тверь"",""Street"":""ул. Мира, 5""},""Почтовый"":{}}}"
+        Dim contacts As New ContactDS()
+        Dim contact = ContactBO.NewContactRow(contacts)
+        CreditorContactMapper.ApplyCreditor(contact, Nothing, JsonConvert.DeserializeObject(Of КредиторФЛ)(page))
+        contacts.Contact.AddContactRow(contact)
+        Dim contactId = ContactBO.Create(contacts)
+        Dim opened = ContactBO.GetById(contactId)
+        Dim sent = JsonConvert.SerializeObject(CreditorContactMapper.BuildCreditor(opened.Contact(0)))
+        CreditorContactMapper.ApplyCreditor(opened.Contact(0), Nothing, JsonConvert.DeserializeObject(Of КредиторФЛ)(sent))
+        ContactBO.Update(opened, opened.Contact(0))
+        Dim stored = DataAccess.Fill(New DataTable(), "SELECT city, a_address, passport_given FROM Contact WHERE contact_id = @p0", Nothing, contactId).Rows(0)
+        Assert.Equal({CObj("г. Тверь"), "ул. Мира, 5", "ОВД г. Твери"}, stored.ItemArray)
+    End Sub
+
     ' The meetings' section of a registered procedure with no meeting opens on a blank meeting; the
     ' first meeting created there is stored and listed, and its notice list and members hold the
     ' company creditor of the claim card (no first name, no postal address).

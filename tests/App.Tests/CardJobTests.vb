@@ -505,6 +505,24 @@ Public Class CardJobTests
         Assert.True(enabled)
     End Sub
 
+    ' A new citizen's debtor card: a man typed in whose 65th birthday is tomorrow is not marked as a
+    ' pensioner.
+    <Fact>
+    Public Sub CitizenBeforeHisPensionBirthdayIsNoPensioner()
+        Dim pensioner As Boolean = True
+        AsLoggedIn(Sub()
+                       Using card As New DebtorPropertiesForm(_managerId, Guid.Empty, New Guid("0000000a-0000-0000-0000-000000000000"))
+                           ProcedureJobTests.ClosingWindows(Sub()
+                                                                card.Show()
+                                                                card.rbPhysicalMan.Checked = True
+                                                                card.mtbPhysicalDateBirth.Text = Date.Today.AddYears(-65).AddDays(1).ToString("ddMMyyyy")
+                                                                pensioner = card.rbIsPensioner.Checked
+                                                            End Sub)
+                       End Using
+                   End Sub)
+        Assert.False(pensioner)
+    End Sub
+
     ' The workers window sorted by name: "Уволить" dismisses the worker on the row selected, not
     ' the one that stood on that row before the sort.
     <Fact>

@@ -391,8 +391,8 @@ Partial Public Class DocumentGenerationForm
         End If
 
         'Имя контрагента для "передал" и для "получил от"
-        Dim toName As String = CStr(IIf(isFio, ExclusionWordsName.GetFIOToPadezh(deal.Контрагент.Наименование, Padezh.Винительный, genderFlag), deal.Контрагент.Наименование))
-        Dim fromName As String = CStr(IIf(isFio, ExclusionWordsName.GetFIOToPadezh(deal.Контрагент.Наименование, Padezh.Родительный, genderFlag), deal.Контрагент.Наименование))
+        Dim toName As String = System.Security.SecurityElement.Escape(CStr(IIf(isFio, ExclusionWordsName.GetFIOToPadezh(deal.Контрагент.Наименование, Padezh.Винительный, genderFlag), deal.Контрагент.Наименование)))
+        Dim fromName As String = System.Security.SecurityElement.Escape(CStr(IIf(isFio, ExclusionWordsName.GetFIOToPadezh(deal.Контрагент.Наименование, Padezh.Родительный, genderFlag), deal.Контрагент.Наименование)))
 
         For Each execution As Исполнение In deal.Исполнение
             index += 1

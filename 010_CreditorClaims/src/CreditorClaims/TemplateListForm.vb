@@ -112,11 +112,13 @@ Namespace CreditorClaims
 		End Sub
 
 		Private Sub SaveSettings()
-			Settings.Instance.ADocTplWindowHeight = Me.Height
-			Settings.Instance.ADocTplWindowWidth = Me.Width
+			If Me.WindowState <> FormWindowState.Minimized Then
+				Settings.Instance.ADocTplWindowHeight = Me.Height
+				Settings.Instance.ADocTplWindowWidth = Me.Width
+			End If
 
-			' Window size in Settings is always stored, but position, state and grid layout only
-			' when form settings were loaded.
+			' Window size in Settings is stored unless minimized, but position, state and grid layout
+			' only when form settings were loaded.
 			If frmFormSettings IsNot Nothing Then
 				frmFormSettings.Height = Me.Height
 				frmFormSettings.Width = Me.Width

@@ -197,6 +197,25 @@ Public Class ProcedureJobTests
         Assert.Same(envelope, previewed.Single())
     End Sub
 
+    ' A letter's envelope signed with the procedure's manager title and the manager: for a
+    ' procedure type with no manager title the sender is the debtor and the manager's full name,
+    ' with no blank title in front.
+    <Fact>
+    Public Sub EnvelopeOfAProcedureWithoutAManagerTitle()
+        Dim managerId = Guid.NewGuid(), procedureId = Guid.NewGuid()
+        DataAccess.Execute("INSERT INTO Manager (manager_id, lastname, firstname, middlename, sex, a_index, a_region, a_city, a_address) " &
+                           "VALUES (@p0, 'Петров', 'Иван', 'Сергеевич', TRUE, '170100', 'Тверская обл.', 'г. Тверь', 'ул. Советская, 5')", Nothing, managerId)
+        DataAccess.Execute("INSERT INTO ProcedureList (procedure_id, name) VALUES (@p0, @p1)", Nothing, procedureId, "Процедура " & procedureId.ToString("N"))
+        Dim envelopeFrom = Settings.Instance.EnvelopeFrom
+        Settings.Instance.EnvelopeFrom = Settings.EnvelopeFromEnum.ProcedureInstrFull_ManagerFIO
+        Try
+            Dim envelope = EnvelopeBuilder.CreateTextEnvelope(managerId, procedureId, "ООО Должник", "ООО Кредитор", "123456, г. Москва, ул. Мира, 1", AddressKind.DefaultAddress, _deptorId)
+            Assert.Equal("ООО Должник Петров Иван Сергеевич", envelope.FromName)
+        Finally
+            Settings.Instance.EnvelopeFrom = envelopeFrom
+        End Try
+    End Sub
+
     ' The template list's filters: a procedure type keeps its own templates, the user's filter the
     ' user's templates (the excluded ones only when asked), the unlinked filter those of no action;
     ' the list's menu offers each procedure type.

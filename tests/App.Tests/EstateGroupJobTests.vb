@@ -154,4 +154,16 @@ Public Class EstateGroupJobTests
         End Try
     End Sub
 
+    ' The financial analysis exported for Word (HtmlReportExporter, as FinancialAnalysisReporter
+    ' calls it): the file list in the report's folder leads back to the report's page, which the
+    ' reporter writes next to that folder.
+    <Fact>
+    Public Sub AnalysisFileListLeadsToTheReport()
+        Dim exporter As New HtmlReportExporter
+        exporter.ExportReport("", New List(Of GALRIRIX.GARTARO.Domain.FA.PhysBanruptcyDoc.DiagramImage)(), "<html><style></style><body>Анализ</body></html>")
+        Dim fileList = IO.File.ReadAllText(IO.Path.Combine(exporter.FilesDirectory, "filelist.xml"))
+        Dim mainFile = Text.RegularExpressions.Regex.Match(fileList, "<o:MainFile HRef=""\.\./([^""]*)""/>").Groups(1).Value
+        Assert.Equal(exporter.ReportName & ".html", mainFile)
+    End Sub
+
 End Class

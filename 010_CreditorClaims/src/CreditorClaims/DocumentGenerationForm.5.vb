@@ -57,41 +57,9 @@ Namespace CreditorClaims
                     ' mail_out set, so the stored file carries the number.
                     DocumentArchiveBO.Delete(newDocumentId)
                     newDocumentId = GenerationBO.GenerateMoreInSingleDocument(_procedureId, _managerId, _procedureId2, ActionId, documentTemplateId, contactList, ContextId, linkedList, documentDate, propList, cbCopyFile.Checked, ArchiveFolderId, arbitrMenu)
-                    Dim mailType As Integer = 0
-                    Dim doc As DocumentDS.DocumentRow = DocumentBO.GetById(documentTemplateId).Document(0)
-                    ' A null mail_type leaves 0, which no case below matches, so no registry
-                    ' record is linked. A stored 0 is treated as outgoing mail (2).
-                    If Not doc.Ismail_typeNull() Then
-                        mailType = CInt(doc.mail_type)
-                        If mailType = 0 Then
-                            mailType = 2
-                        End If
-                    End If
-                    Select Case mailType
-                        Case 4
-                            Dim orderDs As MailOrderDS = MailOrderBO.GetById(contact.ContactId)
-                            Dim orderRow As MailOrderDS.MailOrderRow = orderDs.MailOrder.FindBymail_id(contact.ContactId)
-                            With orderDs.MailOrder
-                                ' The registry record found by ContactId is pointed at the rebuilt
-                                ' document, not the deleted one.
-                                DBCommon.SetDbValue(orderRow, "original_document_id", Util.FormatGuid(newDocumentId), DBCommon.DBTypeEnum.Guid)
-                            End With
-                            MailOrderBO.Update(orderDs)
-                        Case 2
-                            Dim outDs As MailOutDS = MailOutBO.GetById(contact.ContactId)
-                            Dim outRow As MailOutDS.MailOutRow = outDs.MailOut.FindBymail_id(contact.ContactId)
-                            With outDs.MailOut
-                                DBCommon.SetDbValue(outRow, "original_document_id", Util.FormatGuid(newDocumentId), DBCommon.DBTypeEnum.Guid)
-                            End With
-                            MailOutBO.Update(outDs, Nothing)
-                        Case 5
-                            Dim otherDs As MailOtherDS = MailOtherBO.GetById(contact.ContactId)
-                            Dim otherRow As MailOtherDS.MailOtherRow = otherDs.MailOther.FindBymail_id(contact.ContactId)
-                            With otherDs.MailOther
-                                DBCommon.SetDbValue(otherRow, "original_document_id", Util.FormatGuid(newDocumentId), DBCommon.DBTypeEnum.Guid)
-                            End With
-                            MailOtherBO.Update(otherDs)
-                    End Select
+                    ' The registry record found by ContactId is pointed at the rebuilt document, not the
+                    ' deleted one.
+                    LinkRegistryRecord(documentTemplateId, contact.ContactId, newDocumentId)
                     ' The blank placeholder is restored so a later generation does not reuse this
                     ' registry number.
                     values("mail_out") = "________________"
@@ -201,39 +169,7 @@ Namespace CreditorClaims
                             If Not Settings.Instance.ASomeContactInPackage Then
                                 newId = GenerationBO.GenerateDocumentForListContact(_procedureId, _managerId, _procedureId2, ActionId, documentTemplateId, ContextId, _generator, documentDate, singleContact, propList, cbCopyFile.Checked, ArchiveFolderId, Settings.Instance.ASomeContactInPackage, True, index - 1, True)(0)
                             End If
-                            Dim mailType As Integer = 0
-                            Dim doc As DocumentDS.DocumentRow = DocumentBO.GetById(documentTemplateId).Document(0)
-                            ' Same rule as for a single document: a null type links nothing, and a
-                            ' stored 0 means 2.
-                            If Not doc.Ismail_typeNull() Then
-                                mailType = CInt(doc.mail_type)
-                                If mailType = 0 Then
-                                    mailType = 2
-                                End If
-                            End If
-                            Select Case mailType
-                                Case 4
-                                    Dim orderDs As MailOrderDS = MailOrderBO.GetById(contact.ContactId)
-                                    Dim orderRow As MailOrderDS.MailOrderRow = orderDs.MailOrder.FindBymail_id(contact.ContactId)
-                                    With orderDs.MailOrder
-                                        DBCommon.SetDbValue(orderRow, "original_document_id", Util.FormatGuid(newId), DBCommon.DBTypeEnum.Guid)
-                                    End With
-                                    MailOrderBO.Update(orderDs)
-                                Case 2
-                                    Dim outDs As MailOutDS = MailOutBO.GetById(contact.ContactId)
-                                    Dim outRow As MailOutDS.MailOutRow = outDs.MailOut.FindBymail_id(contact.ContactId)
-                                    With outDs.MailOut
-                                        DBCommon.SetDbValue(outRow, "original_document_id", Util.FormatGuid(newId), DBCommon.DBTypeEnum.Guid)
-                                    End With
-                                    MailOutBO.Update(outDs, Nothing)
-                                Case 5
-                                    Dim otherDs As MailOtherDS = MailOtherBO.GetById(contact.ContactId)
-                                    Dim otherRow As MailOtherDS.MailOtherRow = otherDs.MailOther.FindBymail_id(contact.ContactId)
-                                    With otherDs.MailOther
-                                        DBCommon.SetDbValue(otherRow, "original_document_id", Util.FormatGuid(newId), DBCommon.DBTypeEnum.Guid)
-                                    End With
-                                    MailOtherBO.Update(otherDs)
-                            End Select
+                            LinkRegistryRecord(documentTemplateId, contact.ContactId, newId)
                             ' The placeholder is restored only outside package mode, because there
                             ' the collected values are still needed.
                             If Not Settings.Instance.ASomeContactInPackage Then
@@ -399,9 +335,15 @@ Namespace CreditorClaims
             Return True
         End Function
 
+        ''' <summary>
+        ''' Points the registry record mailId, in the registry of the template's mail type, at
+        ''' documentId.
+        ''' </summary>
         Private Sub LinkRegistryRecord(ByVal documentTemplateId As Guid, ByVal mailId As Guid, ByVal documentId As Guid)
             Dim mailType As Integer = 0
             Dim doc As DocumentDS.DocumentRow = DocumentBO.GetById(documentTemplateId).Document(0)
+            ' A null mail_type leaves 0, which no case below matches, so no registry record is
+            ' linked. A stored 0 is treated as outgoing mail (2).
             If Not doc.Ismail_typeNull() Then
                 mailType = CInt(doc.mail_type)
                 If mailType = 0 Then

@@ -176,9 +176,9 @@ Public Class CardJobTests
     Friend Shared Sub Choose(ByVal picker As UCObjectPicker, ByVal search As String, ByVal name As String, Optional ByVal page As String = Nothing)
         LookupImportJobTests.WhenShown(Of StandartLookup.FormLookup)(
             Sub(lookup)
-                ' The first page's list is in before another page is chosen, as a user sees it: IsFoundInDb
-                ' is set once its search starts, and a page chosen while it still loads is given the first page's list.
-                LookupImportJobTests.WaitUntil(Function() lookup.MyController IsNot Nothing AndAlso lookup.MyController.IsFoundInDb AndAlso lookup.MyState.Source IsNot Nothing)
+                ' The first page's list is in before another page is chosen, as a user sees it: a page
+                ' chosen while the first still loads is given the first page's list.
+                LookupImportJobTests.WaitUntil(Function() lookup.MyState.Source IsNot Nothing)
                 If page IsNot Nothing Then
                     Dim pages = LookupImportJobTests.Find(Of ListBox)(lookup, "listBoxFilters")
                     pages.SelectedItem = pages.Items.Cast(Of LookupFilter)().First(Function(f) f.ToString() = page)

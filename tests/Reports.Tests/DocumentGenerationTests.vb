@@ -77,7 +77,7 @@ Public Class DocumentGenerationTests
     End Sub
 
     ' A saved competition procedure of manager Петров over ООО Ромашка (ИНН 7701234567), with biddings as its auction JSON.
-    Private Shared Function NewSavedProcedure(ByVal biddings As String) As ManagerProcedureDS.ManagerProcedureRow
+    Friend Shared Function NewSavedProcedure(ByVal biddings As String) As ManagerProcedureDS.ManagerProcedureRow
         Dim managerDs As New ManagerDS()
         Dim manager = ManagerBO.NewManagerRow(managerDs)
         manager.lastname = "Петров"

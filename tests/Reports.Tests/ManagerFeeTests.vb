@@ -28,24 +28,8 @@ Public Class ManagerFeeTests
     <Fact>
     Public Sub CalculateFee_ClaimsAboveIntegerRange_UsesThePaidShare()
         Dim fixture As New ReportsDatabaseFixture()
-        Dim managerDs As New ManagerDS()
-        Dim manager = ManagerBO.NewManagerRow(managerDs)
-        manager.lastname = "Кузнецов"
-        managerDs.Manager.AddManagerRow(manager)
-        ManagerBO.Update(managerDs)
-        Dim deptorDs As New DeptorDS()
-        deptorDs.Deptor.AddDeptorRow(DeptorBO.NewDeptorRow(deptorDs))
-        deptorDs.Deptor(deptorDs.Deptor.Count - 1).name = "АО Заря"
-        Dim deptorId = DeptorBO.Create(deptorDs)
-        Dim procedureId = DBCommon.GetGuid(DBCommon.ManagerProcedureType.Konkurs)
-        Dim procedureDs As New ManagerProcedureDS()
-        Dim procedure = ManagerProcedureBO.NewManagerProcedureRow(procedureDs)
-        procedureDs.ManagerProcedure.AddManagerProcedureRow(procedure)
-        procedure.manager_id = manager.manager_id
-        procedure.deptor_id = deptorId
-        procedure.procedure_id = procedureId
-        procedure.procedure_start = New Date(2024, 3, 1)
-        Dim manprocId = ManagerProcedureBO.Create(procedureDs)
+        Dim procedure = DocumentGenerationTests.NewSavedProcedure(Nothing)
+        Dim manprocId = procedure.manproc_id
         Dim registryId = Guid.NewGuid()
         DataAccess.Execute("INSERT INTO CreditorRegistry (registry_id, manproc_id, creditor_no, number_line, queue, part) VALUES (@p0, @p1, 1, 1, 1, 0)",
                            Nothing, registryId, manprocId)
@@ -55,7 +39,7 @@ Public Class ManagerFeeTests
         Dim histId = Guid.NewGuid()
         DataAccess.Execute("INSERT INTO CreditorClaimHistory (hist_id, root_id, claim_id, date_paid, sum_paid) VALUES (@p0, @p0, @p1, @p2, @p3)",
                            Nothing, histId, claimId, New Date(2024, 5, 1), 2400000000D)
-        Dim row = ManagerProcedureBO.GetById(manager.manager_id, procedureId, deptorId).ManagerProcedure(0)
+        Dim row = ManagerProcedureBO.GetById(procedure.manager_id, procedure.procedure_id, procedure.deptor_id).ManagerProcedure(0)
 
         Dim result = ManagerFeeN.Instance.CalculateFee(New ManagerFeeN.Input(0, DBCommon.GetGuid(DBCommon.ManagerProcedureType.BaseProcedure), VUProcedureResult.ProcedureStopping, row) With {._Date = New Date(2024, 6, 1)})
         Assert.Equal(80, result.ClaimPercent)

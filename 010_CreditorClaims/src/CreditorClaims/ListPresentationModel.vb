@@ -277,6 +277,8 @@ Namespace CreditorClaims
         ''' the grid has requested.
         ''' </summary>
         Public Function GetFittedHeight(cell As Xceed.Grid.Cell, mode As Xceed.Grid.AutoHeightMode) As Integer Implements Xceed.Grid.ICellViewer.GetFittedHeight
+            RemoveHandler CType(cell, VisualGridElement).MouseEnter, AddressOf OpenHandle
+            RemoveHandler CType(cell, VisualGridElement).MouseLeave, AddressOf CloseHandle
             AddHandler CType(cell, VisualGridElement).MouseEnter, AddressOf OpenHandle
             AddHandler CType(cell, VisualGridElement).MouseLeave, AddressOf CloseHandle
             Return BitListExp.Height

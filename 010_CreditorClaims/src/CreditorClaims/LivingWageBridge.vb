@@ -1,3 +1,4 @@
+Imports System.Globalization
 Imports System.Web.Script.Serialization
 Imports GARTARO.Data.CS.DebitorDebt.Model
 Imports GARTARO.Data.CS.Debtor.Model
@@ -38,8 +39,9 @@ Namespace CreditorClaims
         ''' </summary>
         Public Function OpenDeptorProps() As String Implements ILivingWageBridge.OpenDeptorProps
             Dim debtorPropsForm = New DebtorPropertiesForm(GARTAROState.ManProcId)
-            debtorPropsForm.ShowDialog()
-            If debtorPropsForm.DialogResult = DialogResult.OK Then
+            Dim propsResult = debtorPropsForm.ShowDialog()
+            debtorPropsForm.Dispose()
+            If propsResult = DialogResult.OK Then
                 Dim deptorRow = BO.DeptorBO.GetById(GARTAROState.DebtorID).Deptor(0)
                 If deptorRow.is_employable Then
                     Return "Трудоспособный"
@@ -61,8 +63,9 @@ Namespace CreditorClaims
             Dim halfLivWage As Integer = 0
             Dim numdependents As Integer = 0
             Dim debtorPropsForm = New DebtorPropertiesForm(GARTAROState.ManProcId, "DebtorPhysicalProps")
-            debtorPropsForm.ShowDialog()
-            If debtorPropsForm.DialogResult = DialogResult.OK Then
+            Dim propsResult = debtorPropsForm.ShowDialog()
+            debtorPropsForm.Dispose()
+            If propsResult = DialogResult.OK Then
                 Dim deptorRow = BO.DeptorBO.GetById(GARTAROState.DebtorID).Deptor(0)
 
                 Dim json = String.Empty
@@ -247,14 +250,14 @@ Namespace CreditorClaims
                 ' checked here.
                 If deptor.is_employable Then
                     If subLevelResponce.employable_sum IsNot Nothing Then
-                        ' The service sends a dot as the decimal separator; replacing it lets CDbl
-                        ' parse the value under a comma-decimal culture, e.g. "15123.50" becomes
+                        ' The service sends a dot as the decimal separator; parsing with the
+                        ' invariant culture reads it under any culture, e.g. "15123.50" becomes
                         ' 15123.5.
-                        sum += CDbl(subLevelResponce.employable_sum.Replace(".", ","))
+                        sum += Double.Parse(subLevelResponce.employable_sum, CultureInfo.InvariantCulture)
                     End If
                 Else
                     If subLevelResponce.pensioner_sum IsNot Nothing Then
-                        sum += CDbl(subLevelResponce.pensioner_sum.Replace(".", ","))
+                        sum += Double.Parse(subLevelResponce.pensioner_sum, CultureInfo.InvariantCulture)
                     End If
                 End If
 
@@ -283,7 +286,7 @@ Namespace CreditorClaims
                         ' Without infant_sum the dependants add nothing, even though they were
                         ' counted.
                         If subLevelResponce.infant_sum IsNot Nothing Then
-                            sum += fullLivWage * CDbl(subLevelResponce.infant_sum.Replace(".", ",")) + halfLivWage * CDbl(subLevelResponce.infant_sum.Replace(".", ",")) / 2
+                            sum += fullLivWage * Double.Parse(subLevelResponce.infant_sum, CultureInfo.InvariantCulture) + halfLivWage * Double.Parse(subLevelResponce.infant_sum, CultureInfo.InvariantCulture) / 2
                         End If
                     End If
                 End If
@@ -372,9 +375,10 @@ Namespace CreditorClaims
                 Dim saleObjectIncome = BO.AccountTransactionBO.CreateNewIncomeForSaleObject(manProcId, accountId, diffForDeposit, description, correctedAccountingIdForPayofInstructment, isNotRepayment, createdAutomatically)
                 Dim childForm = New TransactionEditForm(manProcId, saleObjectIncome.AccountTransaction(0),
                         saleObjectIncome.AccountTransaction(0).transaction_type, False, False, False, True)
-                childForm.ShowDialog()
+                Dim childResult = childForm.ShowDialog()
+                childForm.Dispose()
 
-                If childForm.DialogResult = DialogResult.OK Then
+                If childResult = DialogResult.OK Then
                     ' The deposit transfer is created only when the income dialog ends with OK and
                     ' a positive deposit sum was entered.
                     If bankForm.SummDeposit > 0 Then
@@ -386,10 +390,12 @@ Namespace CreditorClaims
                             Dim accountingWithoutBankForm As TransactionEditForm = New TransactionEditForm(manProcId, transferForDiff.AccountTransaction(0),
                             transferForDiff.AccountTransaction(0).transaction_type, False, False, False, True)
                             accountingWithoutBankForm.ShowDialog()
+                            accountingWithoutBankForm.Dispose()
                         ElseIf transferForDiff.AccountTransaction.Count > 1 Then
                             Dim repaymentAccountingForm As TransactionEditForm = New TransactionEditForm(manProcId, transferForDiff, transferForDiff.AccountTransaction(0).transaction_type,
                                 False, False, False, True)
                             repaymentAccountingForm.ShowDialog()
+                            repaymentAccountingForm.Dispose()
                         End If
                     End If
                 End If
@@ -400,6 +406,7 @@ Namespace CreditorClaims
                 result = False
             End If
 
+            bankForm.Dispose()
             Return result
         End Function
 

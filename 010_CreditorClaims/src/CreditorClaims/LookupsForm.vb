@@ -57,6 +57,16 @@ Public Class LookupsForm
 #Region " Click Events "
 
     Private Sub btnNew_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnNew.Click
+        Try
+            If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
+                Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel)
+                Return
+            End If
+        Catch ex As Exception
+            Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel)
+            Return
+        End Try
+
         ' The Visible checks pick the list on the selected tab, since a control on a hidden tab
         ' page reports Visible as False. The type code passed with each list must match the one
         ' used to load it.

@@ -84,7 +84,7 @@ Public Class MailInGridView
     End Sub
 
     Private Sub OnAddingDataRow(sender As Object, e As Xceed.Grid.AddingDataRowEventArgs)
-        Dim mailIn As GALRIRIX.GARTARO.Data.MailDS.MailInRow = DirectCast(CType(MyBase.ContentViewGrid.Grid.DataSource, DataTable).Rows(e.DataRow.Index), GALRIRIX.GARTARO.Data.MailDS.MailInRow)
+        Dim mailIn As GALRIRIX.GARTARO.Data.MailDS.MailInRow = DirectCast(CType(e.DataRow.SourceObject, DataRowView).Row, GALRIRIX.GARTARO.Data.MailDS.MailInRow)
         e.DataRow.ForeColor = System.Drawing.Color.Black
         If Not mailIn.Is_replyNull() Then
             e.DataRow.ForeColor = System.Drawing.Color.Gray
@@ -98,7 +98,7 @@ Public Class MailNumberCellViewer
 
     Public Overrides Function PaintCellValue(ev As Xceed.Grid.GridPaintEventArgs, c As Xceed.Grid.Cell) As Boolean
         Dim row As Xceed.Grid.DataRow = CType(c.ParentRow, Xceed.Grid.DataRow)
-        Dim mailIn As GALRIRIX.GARTARO.Data.MailDS.MailInRow = DirectCast(CType(c.GridControl.DataSource, DataTable).Rows(row.Index), GALRIRIX.GARTARO.Data.MailDS.MailInRow)
+        Dim mailIn As GALRIRIX.GARTARO.Data.MailDS.MailInRow = DirectCast(CType(row.SourceObject, DataRowView).Row, GALRIRIX.GARTARO.Data.MailDS.MailInRow)
         MyBase.Paint(ev, c, mailIn.mail_number)
         Return True
     End Function

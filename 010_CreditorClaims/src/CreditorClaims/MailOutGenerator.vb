@@ -195,7 +195,7 @@ Public Class MailOutGenerator
             Else
                 GALRIRIX.GARTARO.Data.DBCommon.SetDbValue(row, "include_report", "True", GALRIRIX.GARTARO.Data.DBCommon.DBTypeEnum.DbBoolean)
                 Dim descriptionBuilder As New Hashing.RequestDescriptionBuilder(procedureId, procedureId)
-                Dim reportText = descriptionBuilder.BuildRequestDescription(CType(requestType, GALRIRIX.GARTARO.Data.DBCommon.RequestTypeEnum), senderName, requestTitle, relation, isMale, False)
+                Dim reportText = descriptionBuilder.BuildRequestDescription(CType(requestType, GALRIRIX.GARTARO.Data.DBCommon.RequestTypeEnum), senderName, requestTitle, relation, isMale, isPhysical)
 
                 GALRIRIX.GARTARO.Data.DBCommon.SetDbValue(row, "report_string", reportText, GALRIRIX.GARTARO.Data.DBCommon.DBTypeEnum.DbString)
             End If

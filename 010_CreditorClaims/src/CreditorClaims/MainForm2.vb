@@ -75,9 +75,10 @@ Partial Public Class MainForm2
     ''' </summary>
     ''' <param name="newsRow">Новость</param>
     Private Sub ShowNewsPanel(newsRow As NewsDS.NewsRow)
-        Dim form = New NewsDialog()
-        form.SetNews(newsRow)
-        form.ShowDialog()
+        Using form = New NewsDialog()
+            form.SetNews(newsRow)
+            form.ShowDialog()
+        End Using
     End Sub
 
 #End Region
@@ -332,6 +333,14 @@ Partial Public Class MainForm2
 
     Private Sub CheckAccessDB()
         _controller.RefreshMasterDbState()
+        If Me.InvokeRequired Then
+            Me.Invoke(Sub() ShowAccessDBState())
+        Else
+            ShowAccessDBState()
+        End If
+    End Sub
+
+    Private Sub ShowAccessDBState()
         _mainToolbar.RefreshAccessDB()
         ' IsTimerActive is cleared before the question is shown. Later ticks, which arrive every
         ' 60 s on other threads, then cannot open a second prompt while the first is still open.
@@ -499,6 +508,8 @@ Partial Public Class MainForm2
     Private Sub FormMainClosed(sender As Object, e As EventArgs) Handles Me.Closed
         Try
             RemoveHandler Application.Idle, AddressOf TaskScheduler.Instance.OnTimerTick
+            RemoveHandler Application.Idle, AddressOf Me.LoadData
+            RemoveHandler BO.MessageBO.ExistActualNews, AddressOf ShowNewsPanel
             Application.RemoveMessageFilter(Me)
 
             ' The last section, debtor and procedure are saved here so the next start can restore
@@ -1492,6 +1503,7 @@ Partial Public Class MainForm2
         Me.pnlRightClubAU.Width = Settings.Instance.AMessengerClubAUWidth + Me.btnShowHideMessenger.Width
         Me._messengerForm.SubscribeResize()
 
+        UnsubscribeMessengerEvents(Me._messengerForm)
         SubscribeMessengerEvents(Me._messengerForm)
 
         Me.btnShowHideMessenger.Text = ">"

@@ -551,8 +551,9 @@ CallProcessStart:
     Private Sub OpenDeals()
         ' Shown modally and owned by the main form, so the main form is blocked until the dialog
         ' closes.
-        Dim form = New DealsForm()
-        form.ShowDialog(GARTAROState.MainForm)
+        Using form = New DealsForm()
+            form.ShowDialog(GARTAROState.MainForm)
+        End Using
     End Sub
 
 

@@ -212,16 +212,16 @@ Partial Public Class MainMenuController
     Private Sub UpdateReplicaCount()
 
         Try
-            Dim oleDbCommand As OleDbCommand = New OleDbCommand("Select replica_id, replicaBase_Count From ReplicaBase",
+            Using oleDbCommand As OleDbCommand = New OleDbCommand("Select replica_id, replicaBase_Count From ReplicaBase",
                                                DB.g_Connection)
 
-            Dim reader As OleDbDataReader = oleDbCommand.ExecuteReader()
+            Using reader As OleDbDataReader = oleDbCommand.ExecuteReader()
 
             ' Only the first row of ReplicaBase is read. An empty table gets one new row with a
             ' fresh id and a count of 0, so after this method exactly one row is guaranteed to
             ' exist.
             If Not reader.Read() Then
-                Dim insertCmd As OleDbCommand = New OleDbCommand("INSERT INTO ReplicaBase (replica_id, replicaBase_Count) VALUES(?, ?)",
+                Using insertCmd As OleDbCommand = New OleDbCommand("INSERT INTO ReplicaBase (replica_id, replicaBase_Count) VALUES(?, ?)",
                                                 DB.g_Connection)
 
                 ' Parameters are positional, so the id goes first and the count second, as in the
@@ -231,8 +231,9 @@ Partial Public Class MainMenuController
                 insertCmd.Parameters.Add("", OleDbType.Integer).Value = 0
 
                 insertCmd.ExecuteNonQuery()
+                End Using
             Else
-                Dim updateCmd As OleDbCommand = New OleDbCommand("UPDATE ReplicaBase SET replicaBase_Count = ? WHERE replica_id = ?",
+                Using updateCmd As OleDbCommand = New OleDbCommand("UPDATE ReplicaBase SET replicaBase_Count = ? WHERE replica_id = ?",
                                                 DB.g_Connection)
 
                 ' The count is decremented and clamped at zero: a stored 3 becomes 2, a stored 1
@@ -250,7 +251,10 @@ Partial Public Class MainMenuController
                 updateCmd.Parameters.Add("", OleDbType.Guid).Value = CType(reader.Item("replica_id"), Guid)
 
                 updateCmd.ExecuteNonQuery()
+                End Using
             End If
+            End Using
+            End Using
         Catch ex As Exception
             ' Any failure while reading or writing the counter is rethrown as a BOException. The
             ' caller sees that error and skips the steps that follow, including ReloadSettings.

@@ -112,6 +112,7 @@ Partial Public Class MainMenuController
             Dim NewCreditorRegistryDS = New CreditorRegistryDS
             Dim old_f As New TransactionEditForm(GARTAROState.ManProcId, AccountViewBase.AccountingAccount, AccountingTypeEnum.AccountingAccount, isEditAccountChanged, True, isBalanceClear, isParserClaim, False, NewCreditorRegistryDS, Guid.Empty, False, False)
             ret = old_f.ShowDialog(GARTAROState.MainForm)
+            old_f.Dispose()
 
             ' The claim form opens only when this pass created at least one claim and the user's
             ' open_create_form_claim_cur flag is off. Only the first created claim is shown.
@@ -133,9 +134,10 @@ Partial Public Class MainMenuController
             AddHandler actions.ProjectGroupAdded, AddressOf OnProjectGroupAdded
             actions.ShowProjectGroupList(GARTAROState.CurrentUser2)
         Catch ex As Exception
-            ' The exception is logged without its details and swallowed, so the role reload below
+            ' The exception is logged, shown to the user and not rethrown, so the role reload below
             ' still runs.
             _log.Error("Произошла ошибка при открытии формы со списком рабочих групп")
+            Alert.Error("Произошла ошибка при открытии формы со списком рабочих групп", ex)
         Finally
             RemoveHandler actions.ProjectGroupAdded, AddressOf OnProjectGroupAdded
         End Try

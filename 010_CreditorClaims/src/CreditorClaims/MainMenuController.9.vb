@@ -71,7 +71,7 @@ Partial Public Class MainMenuController
         If Not CType(e.Result, Boolean) Then
             If GALRIRIX.GARTARO.Common.Alert.YesNo(GARTAROState.MainForm, "Используя ваши настройки прокси невозможно подключиться к интернету. Хотите изменить настройки?") Then
 
-                Dim optionsForm As New OptionsForm
+                Dim optionsForm As OptionsForm = Nothing
                 Dim is_found As Boolean = False
 
                 ' Reuses the last open OptionsForm, so a second options window is never opened.
@@ -82,10 +82,14 @@ Partial Public Class MainMenuController
                     End If
                 Next
 
+                If Not is_found Then optionsForm = New OptionsForm
                 optionsForm.SelectTab("tabFileStorage")
                 ' An OptionsForm that is already open is not shown again; only its tab is
                 ' switched. ShowDialog blocks, so the next line runs after the dialog closes.
-                If Not is_found Then optionsForm.ShowDialog(GARTAROState.MainForm)
+                If Not is_found Then
+                    optionsForm.ShowDialog(GARTAROState.MainForm)
+                    optionsForm.Dispose()
+                End If
                 GARTAROState.MainForm.h()
             End If
         End If

@@ -65,7 +65,7 @@ Public Class MainTab
                 result.Declarant.ContactId = ManProc.declarant_id
             End If
 
-            result.Declarant.Title = ManProc.declarant_name
+            result.Declarant.Title = GetStringValue(ManProc, "declarant_name")
         End If
 
         result.Judge.Title = GetStringValue(ManProc, "judge_name")

@@ -162,21 +162,22 @@ Namespace CreditorClaims
 				If LogoPath <> String.Empty Then
 					Try
 						' The scale text is parsed by dropping its last character, the percent
-						' sign, so "150%" gives 150. If parsing or loading fails, the empty Catch
-						' keeps whatever was set before the failure, and the header below is still
-						' written, without a name or image data.
+						' sign, so "150%" gives 150. If parsing or loading fails, the error is
+						' passed on to the outer handler and no header is written.
 						Scale = Long.Parse(cmbScaleFactors.Text.Substring(0, cmbScaleFactors.Text.Length - 1))
-						Dim img = Image.FromFile(LogoPath)
-						Dim imgStream = New MemoryStream()
-						img.Save(imgStream, ImageFormat.Png)
-						LogoData = imgStream.ToArray()
-						HeaderName = DateTime.Now.Ticks & ".png"
-						' The header size is the image size times the scale percentage. For
-						' example, 400x120 at 150 gives 600x180.
-						HeaderWidth = img.Width * Scale / 100
-						HeaderHeight = img.Height * Scale / 100
+						Using img = Image.FromFile(LogoPath)
+							Dim imgStream = New MemoryStream()
+							img.Save(imgStream, ImageFormat.Png)
+							LogoData = imgStream.ToArray()
+							HeaderName = DateTime.Now.Ticks & ".png"
+							' The header size is the image size times the scale percentage. For
+							' example, 400x120 at 150 gives 600x180.
+							HeaderWidth = img.Width * Scale / 100
+							HeaderHeight = img.Height * Scale / 100
+						End Using
 
 					Catch
+						Throw
 					End Try
 				End If
 
@@ -201,6 +202,7 @@ Namespace CreditorClaims
 				End If
 
 			Catch ex As Exception
+				Cursor = Cursors.Default
 				Alert.ShowErrorBox(ex)
 				' Leaving DialogResult as None keeps the dialog open after an error, so the user
 				' can correct the input.
@@ -243,35 +245,39 @@ Namespace CreditorClaims
 				End If
 
 				If Not String.IsNullOrEmpty(LogoPath) Then
-					Dim img = Bitmap.FromFile(LogoPath)
-					' The 24-bit format and white fill make transparent parts of the logo show as
-					' white in the preview.
-					Dim outputImage = New Bitmap(CInt(img.Width * scaleFactor), CInt(img.Height * scaleFactor), PixelFormat.Format24bppRgb)
-					outputImage.SetResolution(img.HorizontalResolution, img.VerticalResolution)
-					Dim g = Graphics.FromImage(outputImage)
-					g.Clear(Color.White)
-					g.ScaleTransform(scaleFactor, scaleFactor)
-					g.DrawImage(img, 0, 0)
+					Using img = Bitmap.FromFile(LogoPath)
+						' The 24-bit format and white fill make transparent parts of the logo show as
+						' white in the preview.
+						Dim outputImage = New Bitmap(CInt(img.Width * scaleFactor), CInt(img.Height * scaleFactor), PixelFormat.Format24bppRgb)
+						outputImage.SetResolution(img.HorizontalResolution, img.VerticalResolution)
+						Using g = Graphics.FromImage(outputImage)
+							g.Clear(Color.White)
+							g.ScaleTransform(scaleFactor, scaleFactor)
+							g.DrawImage(img, 0, 0)
+						End Using
 
-					' A preview smaller than the panel is centred. For example, a 200 px image in
-					' a 300 px panel sits at 50. A larger preview starts at 0 so the panel can
-					' scroll.
-					If outputImage.Height < pnlPreview.Height Then
-						pbLogoPreview.Top = (pnlPreview.Height - outputImage.Height) / 2
-					Else
-						pbLogoPreview.Top = 0
-					End If
+						' A preview smaller than the panel is centred. For example, a 200 px image in
+						' a 300 px panel sits at 50. A larger preview starts at 0 so the panel can
+						' scroll.
+						If outputImage.Height < pnlPreview.Height Then
+							pbLogoPreview.Top = (pnlPreview.Height - outputImage.Height) / 2
+						Else
+							pbLogoPreview.Top = 0
+						End If
 
-					If outputImage.Width < pnlPreview.Width Then
-						pbLogoPreview.Left = (pnlPreview.Width - outputImage.Width) / 2
-					Else
-						pbLogoPreview.Left = 0
-					End If
+						If outputImage.Width < pnlPreview.Width Then
+							pbLogoPreview.Left = (pnlPreview.Width - outputImage.Width) / 2
+						Else
+							pbLogoPreview.Left = 0
+						End If
 
-					pbLogoPreview.Image = outputImage
+						Dim previousPreview = pbLogoPreview.Image
+						pbLogoPreview.Image = outputImage
+						If previousPreview IsNot Nothing Then previousPreview.Dispose()
 
-					lblInitSize.Text = img.Width & "x" & img.Height & " пикс."
-					lblNewSize.Text = Math.Round(img.Width * scaleFactor) & "x" & Math.Round(img.Height * scaleFactor) & " пикс."
+						lblInitSize.Text = img.Width & "x" & img.Height & " пикс."
+						lblNewSize.Text = Math.Round(img.Width * scaleFactor) & "x" & Math.Round(img.Height * scaleFactor) & " пикс."
+					End Using
 				End If
 			Catch ex2 As OutOfMemoryException
 				Alert.Warning(Me, "Не удалось загрузить изображение логотипа из файла " & LogoPath & vbCrLf & "(вожможно изображение имеет неверный формат).")
@@ -408,6 +414,7 @@ Namespace CreditorClaims
 					Dim imageDimensions As Image = Image.FromFile(OpenFotoDialog.FileName)
 					Dim imageResizer As ImageResizer = New ImageResizer(33, 33)
 					Me.pbManagerPhoto.Image = imageResizer.Resize(imageDimensions)
+					If Me.pbManagerPhoto.Image IsNot imageDimensions Then imageDimensions.Dispose()
 					Me.HasPhoto = True
 					result = True
 				Else
@@ -507,6 +514,7 @@ Namespace CreditorClaims
 							maxTextWidth = itemTextWidth
 						End If
 					Next
+					g.Dispose()
 					' The drop-down width ends as the widest measured item plus the scrollbar
 					' width, minus 15.
 					cmbSRO.DropDownWidth = maxTextWidth - 15

@@ -66,7 +66,7 @@ Namespace CreditorClaims
             ' Moscow" gives index "123456" and street "Moscow".
             Dim pattern As String = "\d{6}" ' индекс
             sroAddress.индекс = Regex.Match(sro.Адрес, pattern).Value
-            sroAddress.улица.text = sro.Адрес.Replace(sroAddress.индекс & ",", String.Empty).Trim
+            sroAddress.улица.text = If(sroAddress.индекс.Length = 0, sro.Адрес, sro.Адрес.Replace(sroAddress.индекс & ",", String.Empty)).Trim
             sroAddress.полныйАдрес = sro.Адрес
 
             ' The JSON model and the plain full address are both written here and in
@@ -415,9 +415,12 @@ Namespace CreditorClaims
         Private Sub LoadSignatureImage()
             Dim scaleFactor As Double
             Try
-                Dim img As Image = Image.FromFile(_insuranceTitle)
-                ' After this call img refers to a new bitmap with white pixels made transparent.
-                MakeBackgroundTransparent(img)
+                Dim img As Image
+                Using original As Image = Image.FromFile(_insuranceTitle)
+                    img = original
+                    ' After this call img refers to a new bitmap with white pixels made transparent.
+                    MakeBackgroundTransparent(img)
+                End Using
 
                 If img.Width > 630 OrElse img.Height > 630 Then
                     GeneratorUtil.ProportionalScaleImage(img, 630, 630, scaleFactor)

@@ -46,7 +46,7 @@ Public Class ManagerFinReportForm
     Private Sub InitializeControls()
         Dim factor = 1F
         Using g = CreateGraphics()
-            factor = g.DpiX
+            factor = g.DpiX / 96F
         End Using
         If factor <> 1F Then
             DpiChanged(tblReportDate)

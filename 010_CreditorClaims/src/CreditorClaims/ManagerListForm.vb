@@ -304,9 +304,9 @@ Public Class ManagerListForm
         For Each gridRow As Xceed.Grid.DataRow In ManagerList.Grid.DataRows
 
 
-            ' The manager id comes from the bound table row at the grid row's Index. This relies
-            ' on that index matching the row's position in the table.
-            If CType(ManagerList.Grid.DataSource, ManagerDS.ManagerDataTable).Item(gridRow.Index).manager_id = manager_id Then
+            ' The manager id comes from the table row that the grid row is bound to, so the grid's
+            ' sort order does not matter.
+            If CType(CType(gridRow.SourceObject, System.Data.DataRowView).Row, ManagerDS.ManagerRow).manager_id = manager_id Then
                 ManagerList.Grid.CurrentRow = gridRow
 
                 ManagerList.Grid.SelectedRows.Clear()

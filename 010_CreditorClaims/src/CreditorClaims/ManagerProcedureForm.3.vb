@@ -376,7 +376,7 @@ Partial Public Class ManagerProcedureForm
 
             BrowserExtension.InvokeVoidScript(Me.wbAdditionalInfo, "window.setContentForTab", JsonConvert.SerializeObject(Me._additionalTab))
         Catch ex As Exception
-
+            _log.ErrorFormat("Ошибка при заполнении данных на вкладке 'Дополнительная информация': {0}", ex)
         End Try
 
         btnMove.Visible = False
@@ -519,6 +519,7 @@ Partial Public Class ManagerProcedureForm
         End Try
 
         Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
+        Dim TRN As System.Data.IDbTransaction = Nothing
         Try
             ' Обновляем данные.
             Dim manproc As ManagerProcedureDS.ManagerProcedureRow = _
@@ -580,7 +581,7 @@ Partial Public Class ManagerProcedureForm
                 FindOrCreateContact(Me._additionalTab.Rosreestr)
             End If
 
-            Dim TRN As System.Data.IDbTransaction = DB.g_Connection.BeginTransaction(System.Data.IsolationLevel.ReadCommitted)
+            TRN = DB.g_Connection.BeginTransaction(System.Data.IsolationLevel.ReadCommitted)
 
             manproc = FillProcedureRow(manproc)
             ' Holds the id as it was before Create replaces _manProcId, so the move steps below
@@ -602,6 +603,7 @@ Partial Public Class ManagerProcedureForm
                 AppointmentBO.UpdateAppointmentsByManagerProcedure(manproc, Nothing)
             End If
             TRN.Commit()
+            TRN = Nothing
 
             If Me._formMode = DialogType.Creating OrElse Me._formMode = DialogType.Merge Then
 
@@ -701,6 +703,10 @@ Partial Public Class ManagerProcedureForm
             Close()
 
         Catch exc As Exception
+            If TRN IsNot Nothing Then
+                TRN.Rollback()
+                TRN = Nothing
+            End If
             Alert.ShowErrorBox(exc)
             Me.DialogResult = Windows.Forms.DialogResult.None
         Finally

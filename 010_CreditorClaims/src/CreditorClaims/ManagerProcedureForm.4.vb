@@ -228,9 +228,12 @@ Partial Public Class ManagerProcedureForm
                     Not et_ArbitrMenu.Ispublication_dateNull() Then
                 Dim m_Conn As IDbConnection
                 m_Conn = GetConnectionByConfig()
-                DB.OpenDbConnection(m_Conn)
-                MessageBO.CheckFirstMeetingForRi(et_ArbitrMenu, _deptorRow, GartaroState.CurrentUser2.Id, m_Conn)
-                m_Conn.Close()
+                Try
+                    DB.OpenDbConnection(m_Conn)
+                    MessageBO.CheckFirstMeetingForRi(et_ArbitrMenu, _deptorRow, GartaroState.CurrentUser2.Id, m_Conn)
+                Finally
+                    m_Conn.Close()
+                End Try
             End If
         Catch ex As Exception
             _log.Error("Произошла ошибка при обновлении уведомления о собрании", ex)

@@ -465,11 +465,11 @@ Partial Public Class ManagerProcedureForm
 
         Dim tabRect = tabProps.GetTabRect(e.Index)
         Dim brush As New SolidBrush(Color.Black)
-        If e.State = DrawItemState.Selected Then
+        If (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
             '' Change the color
-            graphics.FillRectangle(New SolidBrush(Color.White), e.Bounds)
+            graphics.FillRectangle(Brushes.White, e.Bounds)
         Else
-            e.Graphics.FillRectangle(New SolidBrush(System.Drawing.SystemColors.Control), e.Bounds)
+            e.Graphics.FillRectangle(System.Drawing.SystemBrushes.Control, e.Bounds)
         End If
 
         Dim tabFont As New Font("Segoe UI", 12, FontStyle.Regular, GraphicsUnit.Point)
@@ -478,6 +478,9 @@ Partial Public Class ManagerProcedureForm
         format.LineAlignment = StringAlignment.Center
         graphics.DrawString(tabText,
                        tabFont, brush, New Point(e.Bounds.X + 4, e.Bounds.Y + textOffset))
+        brush.Dispose()
+        tabFont.Dispose()
+        format.Dispose()
     End Sub
 
     Private Sub InitializeScripting()

@@ -168,7 +168,16 @@ Public Class ManagerTaskListPanel
             GARTAROState.MainForm.HideManagerTaskPanel()
 
             Settings.Instance.AShowManagerTaskPanel = False
+            Dim oldBrowser As WebBrowser = wbTasksList
             wbTasksList = New WebBrowser()
+            wbTasksList.Dock = oldBrowser.Dock
+            wbTasksList.Anchor = oldBrowser.Anchor
+            wbTasksList.Bounds = oldBrowser.Bounds
+            Dim host As Control = oldBrowser.Parent
+            host.Controls.Add(wbTasksList)
+            host.Controls.SetChildIndex(wbTasksList, host.Controls.GetChildIndex(oldBrowser))
+            ' The old browser is still running the calling script, so it is released afterwards.
+            Me.BeginInvoke(New Action(Of WebBrowser)(AddressOf ReleaseBrowser), oldBrowser)
             ' Keep these settings the same as in the constructor.
             wbTasksList.ObjectForScripting = Me
             wbTasksList.AllowWebBrowserDrop = False
@@ -178,6 +187,11 @@ Public Class ManagerTaskListPanel
             m_log.ErrorFormat("Ошибка при закрытии списка задач: {0}", ex)
             Alert.Error("Ошибка при закрытии окна", ex)
         End Try
+    End Sub
+
+    Private Sub ReleaseBrowser(ByVal browser As WebBrowser)
+        If browser.Parent IsNot Nothing Then browser.Parent.Controls.Remove(browser)
+        browser.Dispose()
     End Sub
 
     Public Sub ShowFullTaskListPanel() Implements IManagerTaskListExternal.ShowFullTaskListPanel

@@ -1095,7 +1095,7 @@ Partial Public Class ManagerTaskPropsPanel
                 If obj.ContainsKey("Дом") Then
                     If Not String.IsNullOrEmpty(CType(obj("Дом"), String)) And Not String.IsNullOrEmpty(manager.h_address) Then
                         manager.h_address += ", " + obj("Дом")
-                    Else
+                    ElseIf Not String.IsNullOrEmpty(CType(obj("Дом"), String)) Then
                         manager.h_address = CType(obj("Дом"), String)
                     End If
                     address.дом += obj("Дом")
@@ -1185,7 +1185,7 @@ Partial Public Class ManagerTaskPropsPanel
                 If obj.ContainsKey("дом") Then
                     If Not String.IsNullOrEmpty(CType(obj("дом"), String)) And Not String.IsNullOrEmpty(manager.a_address) Then
                         manager.a_address += ", " + obj("дом")
-                    Else
+                    ElseIf Not String.IsNullOrEmpty(CType(obj("дом"), String)) Then
                         manager.a_address = CType(obj("дом"), String)
                     End If
                 End If
@@ -1289,7 +1289,7 @@ Partial Public Class ManagerTaskPropsPanel
                 ' Types without automatic sending only offer to open the manager's account; the
                 ' statistics below are sent either way.
                 Case Else
-                    If MessageBox.Show("Открыть личный кабинет на ЕФРСБ", String.Format("Автоматическая отправка сообщения {0} не реализована. Открыть личный кабинет на ЕФРСБ?", task.Тип.Второстепенный), MessageBoxButtons.YesNo) = DialogResult.Yes Then
+                    If MessageBox.Show(String.Format("Автоматическая отправка сообщения {0} не реализована. Открыть личный кабинет на ЕФРСБ?", task.Тип.Второстепенный), "Открыть личный кабинет на ЕФРСБ", MessageBoxButtons.YesNo) = DialogResult.Yes Then
                         GALRIRIX.GARTARO.Interop.Efir.EfirAuth(manProc.manager_id)
                     End If
             End Select
@@ -1487,7 +1487,7 @@ Partial Public Class ManagerTaskPropsPanel
     Private Sub bw_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
         ' Errors are shown through the progress window here and do not reach RunWorkerCompleted.
         Try
-            Me.Enabled = False
+            Me.Invoke(New MethodInvoker(Sub() Me.Enabled = False))
 
             ' UTC ticks in the name keep repeated prints from overwriting each other's temporary
             ' file; invalid file-name characters in the debtor name become "_".
@@ -1693,6 +1693,10 @@ Partial Public Class ManagerTaskPropsPanel
     Public Sub OnRequestWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs)
         Progress.CloseP()
         Me.Enabled = True
+        If e.Error IsNot Nothing Then
+            log.Error("Ошибка при формировании пакета запросов", e.Error)
+            Common.Alert.Error("Ошибка при формировании пакета запросов", e.Error)
+        End If
     End Sub
 
 #End Region

@@ -196,9 +196,9 @@ Public Class GartaroSectionGroup
                         mt.Items.Add(mit)
                     Next
 
-                    ' The folder shows the second child's text, so a folder needs at least two
-                    ' children or indexing throws.
-                    mt.Tag = mt.Items(1).Text
+                    ' The folder shows the first child's text, so a folder needs at least one
+                    ' child or indexing throws.
+                    mt.Tag = mt.Items(0).Text
 
                     Items.Add(mt)
                 ElseIf mi.Action.ActionType = ActionTypes.Separator Then

@@ -74,7 +74,7 @@ Namespace CreditorClaims
         End Sub
 
         Public Sub CollapseTree()
-            If panel IsNot Nothing Then panel.ExpandAll()
+            If panel IsNot Nothing Then panel.CollapseAll()
         End Sub
 
         Public Sub ShowActiveState()

@@ -75,15 +75,17 @@ Public Class OfflineModeForm
     ''' Обновляем таблицу с информацией об автономных базах. Увеличиваем число автономных баз на 1.
     ''' </summary>
     Private Sub RefreshReplicaBase()
+        Dim aDataReader As OleDbDataReader = Nothing
         Try
             Dim aSelectCommand As New OleDb.OleDbCommand("Select replica_id, replicaBase_Count From ReplicaBase", CType(DB.g_Connection, OleDbConnection))
-            Dim aDataReader As OleDbDataReader = aSelectCommand.ExecuteReader
+            aDataReader = aSelectCommand.ExecuteReader
             ' Only the first row is read. With no row, a new id is inserted with a count of 1.
             If Not aDataReader.Read Then
                 'Вставляем новую запись
                 Dim aInsertCommand As New OleDb.OleDbCommand("INSERT INTO ReplicaBase (replica_id, replicaBase_Count) VALUES(?, ?)", CType(DB.g_Connection, OleDbConnection))
                 aInsertCommand.Parameters.Add("", OleDbType.Guid).Value = Guid.NewGuid
                 aInsertCommand.Parameters.Add("", OleDbType.Integer).Value = 1
+                aDataReader.Close()
                 aInsertCommand.ExecuteNonQuery()
             Else
                 Dim aUpdateCommand As New OleDb.OleDbCommand("UPDATE ReplicaBase SET replicaBase_Count = ? WHERE replica_id = ?", CType(DB.g_Connection, OleDbConnection))
@@ -92,12 +94,17 @@ Public Class OfflineModeForm
                 Dim aIdParameter As OleDbParameter = aUpdateCommand.Parameters.Add("", OleDbType.Guid)
                 Dim aReplicaId As Object = aDataReader("replica_id")
                 aIdParameter.Value = If(aReplicaId Is Nothing, New Guid, CType(aReplicaId, Guid))
+                aDataReader.Close()
                 aUpdateCommand.ExecuteNonQuery()
             End If
         Catch ex As Exception
             ' The caller in btnNext_Click shows this wrapper's message, so the replica is never
             ' built when the counter update fails.
             Throw New BOException("Ошибка при обновлении числа автономных баз", ex)
+        Finally
+            If aDataReader IsNot Nothing Then
+                aDataReader.Close()
+            End If
         End Try
     End Sub
 

@@ -70,6 +70,7 @@ Public Class OpenFormsTrackerTask
          Dim weakref As WeakReference = _list(i)
          If Not weakref.IsAlive Then
             _list.Remove(weakref)
+            Continue While
          Else
             dlg = DirectCast(weakref.Target, Form)
 

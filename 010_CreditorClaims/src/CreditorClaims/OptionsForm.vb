@@ -25,6 +25,7 @@ Public Class OptionsForm
     ''' </summary>
     Private doWorkHandler As DoWorkEventHandler
     Private workCompletedHandler As RunWorkerCompletedEventHandler
+    Private indicatorBitmap As Bitmap
 
 #Region "Инициализация"
 
@@ -223,14 +224,18 @@ Public Class OptionsForm
         ' checkConnection is the inverse of DoValidation's enableApplying. The margin handler
         ' passes False, so checkConnection is True and this code leaves btnOk alone; that caller
         ' sets btnOk from the return value instead.
+        Dim useProxy As Boolean = rbManualProxy.Checked
+        Dim proxyServer As String = tbProxyServer.Text.Trim
+        Dim proxyPort As String = tbProxyPort.Text.Trim
+        Dim proxyLogin As String = tbProxyLogin.Text.Trim
+        Dim proxyPassword As String = mtbProxyPassword.Text
+        ' В блоке проверки прокси наглухо отключаем кнопку ОК, пока не убедимся в правильности настроек подключения к Интернет.
+        If useProxy AndAlso Not checkConnection Then btnOk.Enabled = False
+        ShowActivityIndicator()
         doWorkHandler = Sub(sender As Object, e As DoWorkEventArgs)
-                            ' В блоке проверки прокси наглухо отключаем кнопку ОК, пока не убедимся в правильности настроек подключения к Интернет.
-                            If rbManualProxy.Checked AndAlso Not checkConnection Then btnOk.Enabled = False
-                            ShowActivityIndicator()
-
-                            Me.IsProxyAccessDataCorrect = Settings.VerifyingAccessLink(rbManualProxy.Checked,
-                                                                                       tbProxyServer.Text.Trim, tbProxyPort.Text.Trim,
-                                                                                       tbProxyLogin.Text.Trim, mtbProxyPassword.Text, "")
+                            e.Result = Settings.VerifyingAccessLink(useProxy,
+                                                                    proxyServer, proxyPort,
+                                                                    proxyLogin, proxyPassword, "")
                         End Sub
         AddHandler proxyCheckWorker.DoWork, doWorkHandler
         workCompletedHandler = Sub(sender As Object, e As RunWorkerCompletedEventArgs)
@@ -238,6 +243,7 @@ Public Class OptionsForm
                                    ' whatever the field validation says. When it fails without a
                                    ' proxy, or when it succeeds, OK follows the field validation
                                    ' result.
+                                   Me.IsProxyAccessDataCorrect = e.Error Is Nothing AndAlso CBool(e.Result)
                                    If Not Me.IsProxyAccessDataCorrect Then
                                        NetConIndicatiorOnOff()
                                        If rbManualProxy.Checked AndAlso Not checkConnection Then
@@ -267,7 +273,7 @@ Public Class OptionsForm
         validationContext.ValidateDouble(txtMarginLeft, 0.0, 15.0)
         validationContext.ValidateDouble(txtMarginRight, 0.0, 15.0)
         validationContext.ValidateInteger(txtMarginParagraph, 0, 30)
-        validationContext.ValidateInteger(tbProxyPort, Integer.MinValue, Integer.MaxValue)
+        validationContext.ValidateInteger(tbProxyPort, 0, 65535)
 
         ' The field result is handed to the background check so that, when the check completes, it
         ' can enable OK only if the fields were valid.
@@ -314,6 +320,7 @@ Public Class OptionsForm
             End If
             txtGarnitura.Text = faceText & ", " & sizeText
         End If
+        font.Dispose()
     End Sub
 
     ''' <summary>
@@ -345,18 +352,26 @@ Public Class OptionsForm
     Private Sub NetConIndicatiorOnOff()
         ' A new bitmap the size of the 10x10 box is drawn with a filled circle: red means no
         ' connection, green means connected.
-        pictureBoxInternetIndicator.Image = New Bitmap(pictureBoxInternetIndicator.ClientSize.Width, pictureBoxInternetIndicator.ClientSize.Height)
-        Dim graphics As Graphics = Graphics.FromImage(pictureBoxInternetIndicator.Image)
-        graphics.PixelOffsetMode = Drawing2D.PixelOffsetMode.HighQuality
-        graphics.FillEllipse(New SolidBrush(Color.Red), 0, 0, pictureBoxInternetIndicator.ClientSize.Width, pictureBoxInternetIndicator.ClientSize.Height)
+        Dim oldBitmap As Bitmap = indicatorBitmap
+        indicatorBitmap = New Bitmap(pictureBoxInternetIndicator.ClientSize.Width, pictureBoxInternetIndicator.ClientSize.Height)
+        pictureBoxInternetIndicator.Image = indicatorBitmap
+        Using graphics As Graphics = Graphics.FromImage(indicatorBitmap), brush As New SolidBrush(Color.Red)
+            graphics.PixelOffsetMode = Drawing2D.PixelOffsetMode.HighQuality
+            graphics.FillEllipse(brush, 0, 0, pictureBoxInternetIndicator.ClientSize.Width, pictureBoxInternetIndicator.ClientSize.Height)
+        End Using
+        If oldBitmap IsNot Nothing Then oldBitmap.Dispose()
         labelInternetIndicator.Text = "Нет соединения с интернетом"
     End Sub
 
     Private Sub NetConIndicatiorUp()
-        pictureBoxInternetIndicator.Image = New Bitmap(pictureBoxInternetIndicator.ClientSize.Width, pictureBoxInternetIndicator.ClientSize.Height)
-        Dim graphics As Graphics = Graphics.FromImage(pictureBoxInternetIndicator.Image)
-        graphics.PixelOffsetMode = Drawing2D.PixelOffsetMode.HighQuality
-        graphics.FillEllipse(New SolidBrush(Color.LimeGreen), 0, 0, pictureBoxInternetIndicator.ClientSize.Width, pictureBoxInternetIndicator.ClientSize.Height)
+        Dim oldBitmap As Bitmap = indicatorBitmap
+        indicatorBitmap = New Bitmap(pictureBoxInternetIndicator.ClientSize.Width, pictureBoxInternetIndicator.ClientSize.Height)
+        pictureBoxInternetIndicator.Image = indicatorBitmap
+        Using graphics As Graphics = Graphics.FromImage(indicatorBitmap), brush As New SolidBrush(Color.LimeGreen)
+            graphics.PixelOffsetMode = Drawing2D.PixelOffsetMode.HighQuality
+            graphics.FillEllipse(brush, 0, 0, pictureBoxInternetIndicator.ClientSize.Width, pictureBoxInternetIndicator.ClientSize.Height)
+        End Using
+        If oldBitmap IsNot Nothing Then oldBitmap.Dispose()
         labelInternetIndicator.Text = "Есть соединение с интернетом"
     End Sub
 

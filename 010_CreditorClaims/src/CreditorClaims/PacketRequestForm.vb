@@ -471,11 +471,11 @@ Namespace CreditorClaims
         End Sub
 
         Private Sub bw_print_DoWork(sender As Object, e As DoWorkEventArgs)
-            Me.Cursor = Cursors.WaitCursor
+            Invoke(Sub() Me.Cursor = Cursors.WaitCursor)
             Dim shapeSize As New Drawing.Size
 
             Try
-                Me.Enabled = False
+                Invoke(Sub() Me.Enabled = False)
                 ' Ticks gives a new name on each print, so temp files from earlier prints are not
                 ' overwritten.
                 Dim fileInscription As String = "Пакет_запросов_для_" & PathHelper2.ReplaceInvalidChars(deptorName, "_"c) & "_" & DateTime.UtcNow.Ticks.ToString()
@@ -535,7 +535,7 @@ Namespace CreditorClaims
                 Progress.ShowError(Me, ex.Message, ex)
                 Return
             Finally
-                Me.Cursor = Cursors.Default
+                Invoke(Sub() Me.Cursor = Cursors.Default)
             End Try
         End Sub
 #End Region
@@ -640,6 +640,10 @@ Namespace CreditorClaims
 
         Public Sub bw_OpenRequest_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs)
             Progress.CloseP()
+            If e.Error IsNot Nothing Then
+                logger.Error("Ошибка при формировании пакета запросов на редактирование", e.Error)
+                Alert.Warning(Me, e.Error.Message)
+            End If
             Dim controller = CType(GARTAROBaseController.Instance, MainMenuController)
 
             Select Case mType
@@ -758,13 +762,13 @@ Namespace CreditorClaims
 
                         ' ".*?" stops at the first "</div>", so the signature container must not
                         ' hold nested divs. Otherwise the replacement ends inside it.
-                        Dim rrr = New Regex("(<div class=""manager-sign-img-container"")(.*?)(</div>)", (RegexOptions.IgnoreCase & RegexOptions.Multiline))
+                        Dim rrr = New Regex("(<div class=""manager-sign-img-container"")(.*?)(</div>)", (RegexOptions.IgnoreCase Or RegexOptions.Multiline))
 
                         If (rrr.IsMatch(documentPath)) Then
                             Dim matches As MatchCollection = rrr.Matches(documentPath)
 
                             For Each m As Match In matches
-                                Dim searchdivStyle As Regex = New Regex("(?<=(<div\sclass=)(.*?)(left:\s))(.*?)(?=;)", (RegexOptions.IgnoreCase & RegexOptions.Multiline))
+                                Dim searchdivStyle As Regex = New Regex("(?<=(<div\sclass=)(.*?)(left:\s))(.*?)(?=;)", (RegexOptions.IgnoreCase Or RegexOptions.Multiline))
                                 ' The whole container div, with its inline left offset, is
                                 ' replaced by one shape tag. m_ProcessCases.Count, currently 9, is
                                 ' passed as the image number.
@@ -820,6 +824,7 @@ Namespace CreditorClaims
                 Dim img As Drawing.Image = Nothing
 
                 For Each pathImgInHtml As String In m_ProcessCases
+                    img = Nothing
                     Dim strPatternimg As String = "<img data-src='" & pathImgInHtml & "'(.*?) />"
                     Dim processDocument As New Regex(strPatternimg)
 
@@ -863,6 +868,10 @@ Namespace CreditorClaims
                             ' The file keeps the name it has in the list, which is the name the
                             ' shape tags reference.
                             img.Save(filePathTmpShp, Drawing.Imaging.ImageFormat.Png)
+                            If pathImgInHtml = "manager_sign.png" Then
+                                img.Dispose()
+                                img = Nothing
+                            End If
                         End If
                     End If
                 Next
@@ -1331,7 +1340,7 @@ Namespace CreditorClaims
             Dim sroList As IList(Of Object) = sroListAPI
             For Each sro In sroList
                 Dim item As IDictionary(Of String, Object) = sro
-                Replace(Replace(CType(item("stitle"), String), "Некоммерческое партнерство", "НП"), "Некоммерческое Партнёрство", "НП")
+                item("stitle") = Replace(Replace(CType(item("stitle"), String), "Некоммерческое партнерство", "НП"), "Некоммерческое Партнёрство", "НП")
             Next
             Dim sroJSON As String = jss.Serialize(sroList)
             Return sroJSON

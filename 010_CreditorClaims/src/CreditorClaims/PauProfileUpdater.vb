@@ -44,11 +44,18 @@ Public Class PauProfileUpdater
                 Dim json = File.ReadAllText(PAUProfilePath, Encoding.UTF8)
 
                 If Not String.IsNullOrEmpty(json) Then
-                    pauProfile = JsonConvert.DeserializeObject(Of Профиль_ПАУ)(json)
-                    oldRevision = pauProfile.Revision
-                    ' The cached UI version is applied first, so a failed download still leaves
-                    ' the last known value.
-                    Settings.Instance.VersionEFRSB = pauProfile.ЕФРСБ.Версия_UI
+                    Try
+                        pauProfile = JsonConvert.DeserializeObject(Of Профиль_ПАУ)(json)
+                    Catch ex As JsonException
+                        log.ErrorFormat("Не удалось прочитать сохранённый профиль ПАУ: {0}", ex)
+                        pauProfile = Nothing
+                    End Try
+                    If pauProfile IsNot Nothing AndAlso pauProfile.ЕФРСБ IsNot Nothing Then
+                        oldRevision = pauProfile.Revision
+                        ' The cached UI version is applied first, so a failed download still leaves
+                        ' the last known value.
+                        Settings.Instance.VersionEFRSB = pauProfile.ЕФРСБ.Версия_UI
+                    End If
                 End If
             End If
 

@@ -51,16 +51,16 @@ Partial Public Class PersonNameInput
             ValidationBackColor(True, Me.txtPMiddleName)
             Return
         End If
-        ' Each colouring call replaces the last, so the later check decides the colour a box
-        ' keeps.
-        ValidationBackColor(context.ValidateRequired(Me.txtPLastName, Me.PLastName), Me.txtPLastName)
-        ValidationBackColor(context.ValidateStringOnly(Me.txtPLastName), Me.txtPLastName)
+        ' Each colouring call replaces the last, so both checks are run and combined before a box
+        ' is coloured.
+        ValidationBackColor(context.ValidateRequired(Me.txtPLastName, Me.PLastName) And
+                            context.ValidateStringOnly(Me.txtPLastName), Me.txtPLastName)
 
         ' The first name is required whenever a patronymic is given, even if the first name itself
         ' is empty.
         If Not String.IsNullOrEmpty(Me.PMiddleName) OrElse Not String.IsNullOrEmpty(Me.PName) Then
-            ValidationBackColor(context.ValidateRequired(Me.txtPName, Me.PName), Me.txtPName)
-            ValidationBackColor(context.ValidateStringOnly(Me.txtPName), Me.txtPName)
+            ValidationBackColor(context.ValidateRequired(Me.txtPName, Me.PName) And
+                                context.ValidateStringOnly(Me.txtPName), Me.txtPName)
         Else
             ' Both first name and patronymic are empty here, so they are shown as valid.
             ValidationBackColor(True, Me.txtPName)

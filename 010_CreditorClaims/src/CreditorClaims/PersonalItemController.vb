@@ -179,18 +179,29 @@ Namespace CreditorClaims
         Public Sub OpenHtmlInExcel(ByVal html As String)
 
             ' GetTempFileName creates an empty .tmp file, which is then overwritten because append
-            ' is False; this method never deletes it.
+            ' is False; it is deleted once the conversion has finished.
             Dim tempFile As String = IO.Path.GetTempFileName()
-            OptimizationLogger.InfoFormat("Начали запись файла {0}", tempFile)
-            ' Encoding.UTF8 writes a byte order mark before the HTML.
-            Using sw As New IO.StreamWriter(tempFile, False, Text.Encoding.UTF8, 65536)
-                sw.Write(html)
-            End Using
-            OptimizationLogger.InfoFormat("Завершили запись файла {0}", tempFile)
+            Dim excelFile As String = Nothing
+            Try
+                OptimizationLogger.InfoFormat("Начали запись файла {0}", tempFile)
+                ' Encoding.UTF8 writes a byte order mark before the HTML.
+                Using sw As New IO.StreamWriter(tempFile, False, Text.Encoding.UTF8, 65536)
+                    sw.Write(html)
+                End Using
+                OptimizationLogger.InfoFormat("Завершили запись файла {0}", tempFile)
 
-            OptimizationLogger.InfoFormat("Начали конвертицию файла в Excel {0}", tempFile)
-            Dim excelFile As String = GALRIRIX.GARTARO.Reports.BO.ComBO.HtmlToExcel(tempFile, 56)
-            OptimizationLogger.InfoFormat("Завершили конвертицию файла в Excel {0}", tempFile)
+                OptimizationLogger.InfoFormat("Начали конвертицию файла в Excel {0}", tempFile)
+                excelFile = GALRIRIX.GARTARO.Reports.BO.ComBO.HtmlToExcel(tempFile, 56)
+                OptimizationLogger.InfoFormat("Завершили конвертицию файла в Excel {0}", tempFile)
+            Finally
+                If Not String.Equals(excelFile, tempFile, StringComparison.OrdinalIgnoreCase) Then
+                    Try
+                        IO.File.Delete(tempFile)
+                    Catch ex As IO.IOException
+                        Logger.Warn("Не удалось удалить временный файл " & tempFile, ex)
+                    End Try
+                End If
+            End Try
 
             OptimizationLogger.InfoFormat("Начали открытие файла в Excel {0}", excelFile)
             ' Launching through explorer.exe lets the shell pick the program registered for the

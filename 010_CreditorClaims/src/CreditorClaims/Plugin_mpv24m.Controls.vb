@@ -59,8 +59,8 @@ Public Class RequestBrowserPage
         Dim codeElement As HtmlElement = Me.Browser.Document.GetElementById("pau-code-request")
         Dim requestCode As Integer = 0
         If codeElement IsNot Nothing Then
-            ' A non-numeric value makes Convert throw; a missing element reports 0.
-            requestCode = Convert.ToInt32(codeElement.GetAttribute("value"))
+            ' An empty or non-numeric value, like a missing element, reports 0.
+            If Not Integer.TryParse(codeElement.GetAttribute("value"), requestCode) Then requestCode = 0
         End If
         RaiseEvent RequestHasBeenSent(Me, requestCode)
     End Sub

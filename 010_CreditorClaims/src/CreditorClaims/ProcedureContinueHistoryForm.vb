@@ -39,9 +39,12 @@ Public Class ProcedureContinueHistoryForm
         If continueDatesJson IsNot Nothing Then
             Try
                 _continueInfos = JsonConvert.DeserializeObject(Of IEnumerable(Of ProcedureContinueInfo))(continueDatesJson)
-            Catch ex As InvalidCastException
+            Catch ex As Exception When TypeOf ex Is InvalidCastException OrElse TypeOf ex Is JsonException
                 _continueInfos = New List(Of ProcedureContinueInfo)
             End Try
+            If _continueInfos Is Nothing Then
+                _continueInfos = New List(Of ProcedureContinueInfo)
+            End If
         Else
             _continueInfos = New List(Of ProcedureContinueInfo)
         End If

@@ -442,6 +442,11 @@ Partial Public Class ProcedureExchangeForm
             Return Newtonsoft.Json.JsonConvert.SerializeObject(validationResult)
         End If
 
+        If Me.m_registerWorker IsNot Nothing AndAlso Me.m_registerWorker.IsBusy Then
+            validationResult.Error = "Регистрация учётной записи в системе Bankro.TECH уже выполняется"
+            Return Newtonsoft.Json.JsonConvert.SerializeObject(validationResult)
+        End If
+
         ' A fresh worker is made for each call and disposed in the Finally below.
         Me.m_registerWorker = New BackgroundWorker()
         ' ReportProgress throws InvalidOperationException unless this is True, and the
@@ -454,6 +459,7 @@ Partial Public Class ProcedureExchangeForm
         Try
             Progress.Start(Me, "Регистрация учётной записи в системе Bankro.TECH",
                            "Начало регистрации учётной записи в системе Bankro.TECH", False)
+            m_registerResult = Nothing
             Me.m_registerWorker.RunWorkerAsync(accountRegInfo)
             ' Pump the message loop until the worker finishes so that this call returns its JSON
             ' result synchronously. ProgressChanged runs on this thread only because DoEvents lets
@@ -511,6 +517,12 @@ Partial Public Class ProcedureExchangeForm
             AddHandler accountRegistration.AccountRegisterStatusChecked,
                        AddressOf accountRegistration_AccountRegisterStatusChecked
             m_registerResult = accountRegistration.Register(registerInfo)
+        Catch ex As Exception
+            Logger.Error(ex.Message, ex)
+            Dim failedResult As RegisterResult = New RegisterResult()
+            failedResult.IsSuccessful = False
+            failedResult.[Error] = ex.Message
+            m_registerResult = failedResult
         Finally
             RemoveHandler accountRegistration.AccountCreated, AddressOf accountRegistration_AccountCreated
             RemoveHandler accountRegistration.AccountConfirmed, AddressOf accountRegistration_AccountConfirmed

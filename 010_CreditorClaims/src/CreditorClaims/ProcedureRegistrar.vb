@@ -235,7 +235,11 @@ Namespace CreditorClaims
             Catch ex As Exception
                 ' Если в базе теоретически уже создалась процедура, то её необходимо удалить
                 If tempRecordsCreated AndAlso newProcInfo.ManProcId <> Guid.Empty Then
-                    DeleteTempProcedure(newProcInfo)
+                    Try
+                        DeleteTempProcedure(newProcInfo)
+                    Catch
+                        ' Ошибка удаления уже записана в журнал в DeleteTempProcedure
+                    End Try
                 End If
 
                 'При регистрации произошла ошибка, потому делаем логирование
@@ -378,7 +382,8 @@ Namespace CreditorClaims
                 TraceRegister(debtorShortName, "Успешно удалена запись о временной процедуре из базы данных. ManprocID={0}",
                               tempRegisterInfo.ManProcId)
             Catch ex As Exception
-                _log.Error("Произошла ошибка при удалении данных о временной процедуре")
+                _log.Error("Произошла ошибка при удалении данных о временной процедуре", ex)
+                Throw
             End Try
         End Sub
 
@@ -432,10 +437,11 @@ Namespace CreditorClaims
 
             settingsDb.Procedures = procInfoArray
 
-            Dim dataTranserForm = New GALRIRIX.GARTARO.CaseBook.DataTransferForm.DataTransferForm(settingsDb)
-            dataTranserForm.ShowDialog(GARTAROState.MainForm)
+            Using dataTranserForm As New GALRIRIX.GARTARO.CaseBook.DataTransferForm.DataTransferForm(settingsDb)
+                dataTranserForm.ShowDialog(GARTAROState.MainForm)
 
-            Return dataTranserForm.Result = GALRIRIX.GARTARO.CaseBook.DataTransferResult.Success
+                Return dataTranserForm.Result = GALRIRIX.GARTARO.CaseBook.DataTransferResult.Success
+            End Using
         End Function
 
         ''' <summary>

@@ -58,6 +58,8 @@ Public Class ProcedureSelectionForm
 
     Private m_executingDataMart As Thread = Nothing
 
+    Private m_datamartLoadRequested As Integer = 0
+
 #End Region
 
 #Region "Members for bankrotech"
@@ -317,7 +319,7 @@ Public Class ProcedureSelectionForm
         Dim callbackId = Guid.NewGuid()
         ' A second load requested while one is running raises an exception back to the calling
         ' page script instead of queuing.
-        If m_executingDataMart Is Nothing Then
+        If Interlocked.CompareExchange(m_datamartLoadRequested, 1, 0) = 0 Then
             ThreadPool.QueueUserWorkItem(New WaitCallback(AddressOf LoadProcedureDatamartBackground), New BwArgs(callbackId, String.Empty))
         Else
             Throw New System.Exception("Загрузка процедур с витрины ещё не завершена")
@@ -328,18 +330,13 @@ Public Class ProcedureSelectionForm
 
     Private Sub LoadProcedureDatamartBackground(state As Object)
         If state IsNot Nothing AndAlso TypeOf state Is BwArgs Then
-            ' The worker's thread is stored so CancelDatamartLoad can abort it, and so a second
-            ' load is refused while it is set.
+            ' The worker's thread is stored so CancelDatamartLoad can abort it.
             m_executingDataMart = CurrentThread
             Dim arguments = DirectCast(state, BwArgs)
             Try
 
 
-                If m_dataLoadedFromDatamart Is Nothing Then
-                    m_dataLoadedFromDatamart = New List(Of Procedure)()
-                Else
-                    m_dataLoadedFromDatamart.Clear()
-                End If
+                Dim loadedFromDatamart = New List(Of Procedure)()
 
                 Dim exceptions = New List(Of Exception)()
                 For Each manager In m_tblManager.Manager
@@ -348,8 +345,8 @@ Public Class ProcedureSelectionForm
                         ' Each manager's procedures are first deduplicated against those already
                         ' collected from earlier managers, so a case shared by several managers is
                         ' listed once.
-                        datamartProcedures = PrepareProcedures(m_dataLoadedFromDatamart, datamartProcedures)
-                        m_dataLoadedFromDatamart.AddRange(datamartProcedures)
+                        datamartProcedures = PrepareProcedures(loadedFromDatamart, datamartProcedures)
+                        loadedFromDatamart.AddRange(datamartProcedures)
                     Catch ex As Exception
                         If Not Common.g_IsEnterprise Then
                             ' Outside enterprise mode the table holds only the selected manager,
@@ -368,11 +365,12 @@ Public Class ProcedureSelectionForm
                 End If
                 ' Then the whole datamart list is deduplicated against the local database, so
                 ' cases already registered are not offered again.
-                m_dataLoadedFromDatamart = PrepareProcedures(m_data, m_dataLoadedFromDatamart)
+                loadedFromDatamart = PrepareProcedures(m_data, loadedFromDatamart)
 
                 If Settings.Instance.IsUseFakeDataForDemonstrate Then
-                    PrepareFakeNameAndInn(m_dataLoadedFromDatamart)
+                    PrepareFakeNameAndInn(loadedFromDatamart)
                 End If
+                m_dataLoadedFromDatamart = loadedFromDatamart
 
                 ' The browser is disposed when the form closes, so script callbacks are skipped
                 ' once its handle is gone.
@@ -397,9 +395,10 @@ Public Class ProcedureSelectionForm
                     WebBrowser.InvokeScript("window.externalObj.fail", arguments.CallbackId, JsonConvert.SerializeObject(result))
                 End If
             Finally
-                ' Clearing the thread reference is what allows the next load of this source to
-                ' start.
+                ' Clearing the thread reference and the request flag is what allows the next load
+                ' of this source to start.
                 m_executingDataMart = Nothing
+                Interlocked.Exchange(m_datamartLoadRequested, 0)
             End Try
         End If
     End Sub
@@ -435,18 +434,14 @@ Public Class ProcedureSelectionForm
             m_executingBankrotech = CurrentThread
             Dim arguments = DirectCast(state, BwArgs)
             Try
-                If m_dataLoadedFromBankrotech Is Nothing Then
-                    m_dataLoadedFromBankrotech = New List(Of Procedure)()
-                Else
-                    m_dataLoadedFromBankrotech.Clear()
-                End If
+                Dim loadedFromBankrotech = New List(Of Procedure)()
                 ' Запрос с сайта суда не производится в трайл версии
                 If Not StartupModule.PendingConfig.IsTrial Then
                     Dim exceptions = New List(Of Exception)()
                     For Each manager In m_tblManager.Manager
                         Try
                             Dim bankrotechProcedures As List(Of Procedure) = m_bankrotechProcedureLoader.GetProcedures(manager)
-                            m_dataLoadedFromBankrotech.AddRange(bankrotechProcedures)
+                            loadedFromBankrotech.AddRange(bankrotechProcedures)
                         Catch ex As Exception
                             If Not Common.g_IsEnterprise Then
                                 Throw
@@ -459,12 +454,13 @@ Public Class ProcedureSelectionForm
                         Throw exceptions.First()
                     End If
 
-                    m_dataLoadedFromBankrotech = PrepareProcedures(m_data, m_dataLoadedFromBankrotech)
+                    loadedFromBankrotech = PrepareProcedures(m_data, loadedFromBankrotech)
 
                     If Settings.Instance.IsUseFakeDataForDemonstrate Then
-                        PrepareFakeNameAndInn(m_dataLoadedFromBankrotech)
+                        PrepareFakeNameAndInn(loadedFromBankrotech)
                     End If
                 End If
+                m_dataLoadedFromBankrotech = loadedFromBankrotech
                 If WebBrowser.IsHandleCreated Then
                     Dim result = New SuccessResult()
                     result.IsSuccess = True
@@ -521,17 +517,13 @@ Public Class ProcedureSelectionForm
             m_executingEfir = CurrentThread
             Dim arguments = DirectCast(state, BwArgs)
             Try
-                If m_dataLoadedFromEfir Is Nothing Then
-                    m_dataLoadedFromEfir = New List(Of Procedure)()
-                Else
-                    m_dataLoadedFromEfir.Clear()
-                End If
+                Dim loadedFromEfir = New List(Of Procedure)()
 
                 Dim exceptions = New List(Of Exception)()
                 For Each manager In m_tblManager.Manager
                     Try
                         Dim efirProcedures = m_efirProcedureLoader.GetProcedures(manager)
-                        m_dataLoadedFromEfir.AddRange(efirProcedures)
+                        loadedFromEfir.AddRange(efirProcedures)
                     Catch ex As Exception
                         If Not Common.g_IsEnterprise Then
                             Throw
@@ -545,11 +537,12 @@ Public Class ProcedureSelectionForm
                 End If
                 ' Специально не передаем текущий список процедур.
                 ' Отфильтруем только в списке которые получилось запросить с эфрсб
-                m_dataLoadedFromEfir = PrepareProcedures(m_data, m_dataLoadedFromEfir)
+                loadedFromEfir = PrepareProcedures(m_data, loadedFromEfir)
 
                 If Settings.Instance.IsUseFakeDataForDemonstrate Then
-                    PrepareFakeNameAndInn(m_dataLoadedFromEfir)
+                    PrepareFakeNameAndInn(loadedFromEfir)
                 End If
+                m_dataLoadedFromEfir = loadedFromEfir
 
                 If WebBrowser.IsHandleCreated Then
                     Dim result = New SuccessResult()
@@ -720,9 +713,9 @@ Public Class ProcedureSelectionForm
             If Not String.IsNullOrEmpty(filter.Inn) OrElse Not String.IsNullOrEmpty(filter.CaseNumber) Then
                 procedures = procedures.Where(
                 Function(item)
-                    If Not String.IsNullOrEmpty(filter.CaseNumber) AndAlso item.CaseNumber.Contains(filter.CaseNumber) Then
+                    If Not String.IsNullOrEmpty(filter.CaseNumber) AndAlso item.CaseNumber IsNot Nothing AndAlso item.CaseNumber.Contains(filter.CaseNumber) Then
                         Return True
-                    ElseIf Not String.IsNullOrEmpty(filter.Inn) AndAlso item.Inn.Contains(filter.Inn) Then
+                    ElseIf Not String.IsNullOrEmpty(filter.Inn) AndAlso item.Inn IsNot Nothing AndAlso item.Inn.Contains(filter.Inn) Then
                         Return True
                     End If
                     Return False

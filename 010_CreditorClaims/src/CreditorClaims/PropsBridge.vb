@@ -414,7 +414,7 @@ Public Class PropsBridge
         Dim mod_MessageCommon As New GARTARO.Data.CS.FedresursMessages.Model.Message()
         mod_MessageCommon.MessageNumber = et_ArbitrMenu.fedresurs_number
         mod_MessageCommon.EditedText = String.Empty
-        mod_MessageCommon.IsPublished = String.IsNullOrEmpty(mod_MessageCommon.MessageNumber)
+        mod_MessageCommon.IsPublished = Not String.IsNullOrEmpty(mod_MessageCommon.MessageNumber)
         ' Every message built here has the fixed type "arbitralDecree".
         mod_MessageCommon.MessageType = "arbitralDecree"
         If et_ArbitrMenu.Isfedresurs_dateNull Then

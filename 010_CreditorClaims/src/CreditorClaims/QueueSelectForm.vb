@@ -95,6 +95,7 @@ Public Class QueueSelectForm
                 GARTAROState.GridContentView.ContentViewGrid.Grid.CurrentRow = gridRow
             End If
         End If
+        frm.Dispose()
     End Sub
 
     ''' <summary>

@@ -102,16 +102,18 @@ Partial Public Class RealEstateObjectForm
 
             ' Text is drawn in a box one to four ItemHeight (13 px) lines tall and wraps at the
             ' item width. A 120-character item is measured at 45 px and drawn in 39 px.
-            If (str_size <= 50) Then
-                e.Graphics.DrawString(str, New Font(Me.comboAppointmentObject.Font, FontStyle.Regular), Brushes.Black, New Rectangle(e.Bounds.Left, e.Bounds.Top, e.Bounds.Width, Me.comboAppointmentObject.ItemHeight))
-            ElseIf (str_size > 50 AndAlso str_size <= 90) Then
-                e.Graphics.DrawString(str, New Font(Me.comboAppointmentObject.Font, FontStyle.Regular), Brushes.Black, New Rectangle(e.Bounds.Left, e.Bounds.Top, e.Bounds.Width, Me.comboAppointmentObject.ItemHeight * 2))
-            ElseIf (str_size >= 90 AndAlso str_size <= 149) Then
-                e.Graphics.DrawString(str, New Font(Me.comboAppointmentObject.Font, FontStyle.Regular), Brushes.Black, New Rectangle(e.Bounds.Left, e.Bounds.Top, e.Bounds.Width, Me.comboAppointmentObject.ItemHeight * 3))
+            Using itemFont As New Font(Me.comboAppointmentObject.Font, FontStyle.Regular)
+                If (str_size <= 50) Then
+                    e.Graphics.DrawString(str, itemFont, Brushes.Black, New Rectangle(e.Bounds.Left, e.Bounds.Top, e.Bounds.Width, Me.comboAppointmentObject.ItemHeight))
+                ElseIf (str_size > 50 AndAlso str_size <= 90) Then
+                    e.Graphics.DrawString(str, itemFont, Brushes.Black, New Rectangle(e.Bounds.Left, e.Bounds.Top, e.Bounds.Width, Me.comboAppointmentObject.ItemHeight * 2))
+                ElseIf (str_size >= 90 AndAlso str_size <= 149) Then
+                    e.Graphics.DrawString(str, itemFont, Brushes.Black, New Rectangle(e.Bounds.Left, e.Bounds.Top, e.Bounds.Width, Me.comboAppointmentObject.ItemHeight * 3))
 
-            Else
-                e.Graphics.DrawString(str, New Font(Me.comboAppointmentObject.Font, FontStyle.Regular), Brushes.Black, New Rectangle(e.Bounds.Left, e.Bounds.Top, e.Bounds.Width, Me.comboAppointmentObject.ItemHeight * 4))
-            End If
+                Else
+                    e.Graphics.DrawString(str, itemFont, Brushes.Black, New Rectangle(e.Bounds.Left, e.Bounds.Top, e.Bounds.Width, Me.comboAppointmentObject.ItemHeight * 4))
+                End If
+            End Using
         End If
     End Sub
 
@@ -221,6 +223,7 @@ Partial Public Class RealEstateObjectForm
 
         ' Reset on every call, so an earlier refusal does not block this entry.
         flagObjectCreate = True
+        _itemIdNew = Guid.Empty
 
         Dim javascript = New System.Web.Script.Serialization.JavaScriptSerializer()
         Dim index = comboNameObject.SelectedIndex
@@ -243,9 +246,8 @@ Partial Public Class RealEstateObjectForm
                 ' Existing items of the same group are compared with the new one by exact,
                 ' untrimmed number. Items with no JSON, or with a null number, are skipped.
                 Dim immovItem = javascript.Deserialize(Of RealEstateInfo)(item.json)
-                If (Not immovItem Is Nothing AndAlso Not immovItem.KadastrNumber Is Nothing) Then
-                    ' An empty number also matches stored items saved with an empty number, so the
-                    ' prompt appears for those too.
+                If (Not immovItem Is Nothing AndAlso Not immovItem.KadastrNumber Is Nothing AndAlso txtKadastrNumber.Text <> String.Empty) Then
+                    ' An empty number is not compared, so no prompt appears for it.
                     If (txtKadastrNumber.Text.Equals(immovItem.KadastrNumber)) Then
                         ' Only the first match is asked about. Answering No leaves
                         ' flagObjectCreate False, so nothing is written and the caller does not
@@ -259,17 +261,21 @@ Partial Public Class RealEstateObjectForm
 
         If (flagObjectCreate = True) Then
             ' _realEstateInfo is reused for every entry of this form. Appointment and SquareObject
-            ' are only assigned when present, so otherwise the JSON keeps the previous entry's
+            ' are cleared when absent, so the JSON does not keep the previous entry's
             ' values.
             _realEstateInfo.Address = txtAddress.Text
             If (comboAppointmentObject.SelectedIndex <> -1) Then
                 _realEstateInfo.Appointment = comboAppointmentObject.SelectedItem.ToString()
+            Else
+                _realEstateInfo.Appointment = Nothing
             End If
             _realEstateInfo.KadastrNumber = txtKadastrNumber.Text
             If Not txtSquareObject.Text.Equals(String.Empty) Then
                 ' CDbl parses with the current culture, so the decimal separator must match it,
                 ' for example "45,5" under a comma culture.
                 _realEstateInfo.SquareObject = CDbl(txtSquareObject.Text)
+            Else
+                _realEstateInfo.SquareObject = Nothing
             End If
             ' Double quotes are turned into single quotes only in the JSON copy. The comment
             ' column below receives the text unchanged.
@@ -333,10 +339,14 @@ Partial Public Class RealEstateObjectForm
             ' as Name.
             Case "Изолированное помещение", "Квартира"
                 objectType = "2"
-                objectName = comboAppointmentObject.SelectedItem.ToString()
+                If comboAppointmentObject.SelectedIndex > -1 Then
+                    objectName = comboAppointmentObject.SelectedItem.ToString()
+                End If
             Case "Здания", "Здание", "Здание жилое", "Здание жилое общего назначения", "Здание многоквартирного жилого дома", "Здание блокированного жилого дома", "Здание одноквартирного жилого дома", "Здание жилое специального назначения", "Здание общежития"
                 objectType = "1"
-                objectName = comboAppointmentObject.SelectedItem.ToString()
+                If comboAppointmentObject.SelectedIndex > -1 Then
+                    objectName = comboAppointmentObject.SelectedItem.ToString()
+                End If
             ' Structures and any other label are type "4". Name stays empty when no appointment is
             ' chosen.
             Case Else
@@ -385,6 +395,7 @@ Partial Public Class RealEstateObjectForm
         If (flagObjectCreate = True) Then
             ' Each reset raises the change handlers. validateData then disables both buttons, and
             ' the description is rebuilt from empty fields.
+            _isTextFromKey = True
             txtSquareObject.Text = ""
             txtAddress.Text = ""
             txtInfo.Text = ""
@@ -445,8 +456,8 @@ Partial Public Class RealEstateObjectForm
 
             AddToKM()
 
-            ' _itemIdNew is only assigned when a row is created and is not cleared when the
-            ' duplicate prompt is declined. _credentialNumber stays Empty until a group has been
+            ' _itemIdNew is cleared at the start of AddToKM and only assigned when a row is
+            ' created. _credentialNumber stays Empty until a group has been
             ' chosen.
             If (_itemIdNew <> Guid.Empty AndAlso _credentialNumber <> Guid.Empty) Then
 
@@ -477,9 +488,8 @@ Partial Public Class RealEstateObjectForm
         ' Backspace, Delete, space, punctuation, numpad digits and context-menu paste leave
         ' auto-fill on. Ctrl+V turns it off through the V key.
         If ((key_value >= CType(Keys.D0, Integer) AndAlso key_value <= CType(Keys.D9, Integer)) OrElse (key_value >= CType(Keys.A, Integer) AndAlso key_value <= CType(Keys.Z, Integer))) Then
-            ' Nothing in this class sets the flag back to True, so after this the description
-            ' stays manual for the rest of the form's life, including entries saved with
-            ' btnToNext.
+            ' btnToNext sets the flag back to True when it clears the fields, so the description
+            ' stays manual only until the next entry.
             _isTextFromKey = False
         End If
 
@@ -567,10 +577,10 @@ ExitFrom:
                     If (CadastrNum_str <> String.Empty) Then
                         CadastrNum_str += ", " & JoinType_str & txtAddress.Text
                     Else
-                        ' With nothing before the address, ProperCase capitalises every word of
-                        ' the join phrase. The result is "Находящееся По Адресу: " followed by the
+                        ' With nothing before the address, only the first letter of the join
+                        ' phrase is capitalised. The result is "Находящееся по адресу: " followed by the
                         ' address.
-                        CadastrNum_str += StrConv(JoinType_str, VbStrConv.ProperCase) & txtAddress.Text
+                        CadastrNum_str += Char.ToUpper(JoinType_str(0)) & JoinType_str.Substring(1) & txtAddress.Text
                     End If
                 End If
 

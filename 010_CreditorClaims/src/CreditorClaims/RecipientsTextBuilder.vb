@@ -76,9 +76,9 @@ Public Class RecipientsTextBuilder
 	End Function
 	Public Function BuildRecipientsText(ByVal recipients As IEnumerable) As String
 		Try
-			' recipients must really be a RecipientsModel array. Anything else fails this cast, is
+			' recipients must hold RecipientsModel items. Anything else fails this cast, is
 			' logged, and the result is an empty string.
-			Dim reportRecipients = BuildRecipientsMarkup(CType(recipients, RecipientsSerialization.RecipientsModel()))
+			Dim reportRecipients = BuildRecipientsMarkup(recipients.Cast(Of RecipientsSerialization.RecipientsModel)().ToArray())
 			If (Not Me._isExtendXSLT) Then
 				' This runs after all markup is built, so BR inside bold text also becomes a
 				' newline in plain mode.

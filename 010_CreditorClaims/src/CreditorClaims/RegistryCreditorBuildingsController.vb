@@ -143,6 +143,7 @@ Namespace CreditorClaims
                 End If
             Catch ex As Exception
                 logger.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+                Return
             End Try
 
             q = "Вы действительно хотите удалить выделенную запись о кредиторе из реестра?"
@@ -199,6 +200,7 @@ Namespace CreditorClaims
                 End If
             Catch ex As Exception
                 logger.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+                Return
             End Try
 
             Dim dlg As New CreditorContactDialog(CreditorRow.contact_id, CreditorRow.manproc_id, False, True)
@@ -217,6 +219,7 @@ Namespace CreditorClaims
                 End If
             Catch ex As Exception
                 logger.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+                Return
             End Try
 
             ' A new importer is made on each call, and this method does not reload the list

@@ -85,10 +85,10 @@ Namespace CreditorClaims
             End If
 
             For Each item In iniRecords
-                ' Numbering restarts only when the queue rises. Dated rows of queues 1, 1, 2 get
-                ' 1, 2, 1, and an undated queue-1 row after them has a lower queue, so it gets 2.
-                If item.queue > em Then
-                    qClaimNum = 1
+                ' Each queue is numbered on its own. Dated rows of queues 1, 1, 2 get 1, 2, 1,
+                ' and an undated queue-1 row after them continues queue 1, so it gets 3.
+                If item.queue <> em Then
+                    qClaimNum = iniRecords.TakeWhile(Function(r) r IsNot item).Count(Function(r) r.queue = item.queue) + 1
                 End If
                 item.number_line = qClaimNum
                 qClaimNum = qClaimNum + 1

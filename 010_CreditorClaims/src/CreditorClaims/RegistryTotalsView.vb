@@ -21,11 +21,13 @@ Public Class RegistryTotalsView
 
 	Sub New()
 		pnlBodyBottom.Visible = True
-		initialization = True
+		legendPending = True
 	End Sub
 
 	Private Shared initialization As Boolean
 	Private Shared tooltip_text As String = String.Empty
+	Private Shared m_tooltip As ToolTip
+	Private legendPending As Boolean
 
 	Public Overrides Sub LoadInterface(grid_for_sum As Boolean)
 		MyBase.LoadInterface(grid_for_sum)
@@ -34,7 +36,11 @@ Public Class RegistryTotalsView
 
 	Private Sub ShowTotals()
 		SuspendLayout()
+		Dim oldControls As Control() = pnlBodyBottom.Controls.Cast(Of Control)().ToArray()
 		pnlBodyBottom.Controls.Clear()
+		For Each oldControl As Control In oldControls
+			oldControl.Dispose()
+		Next
 
 		' The queue named "Всего:" carries the grand totals. Without it only the legend is shown.
 		Dim iTotal As QueueItem = ContentViewState2.DataQueues.FirstOrDefault(Function(i) i.Name = "Всего:")
@@ -42,7 +48,9 @@ Public Class RegistryTotalsView
 			AddTotalsRow(pnlBodyBottom, iTotal.Sum, iTotal.Cancel, iTotal.Percent, iTotal.Rest, iTotal.RestPercent, ViewUtils.GetCopyAllGroupText(ContentViewGrid.Grid.Groups))
 		End If
 		' The legend is added after the totals row and docks to the bottom of the panel.
+		initialization = legendPending
 		BuildLegend(pnlBodyBottom)
+		legendPending = initialization
 		ResumeLayout()
 	End Sub
 
@@ -168,6 +176,7 @@ Public Class RegistryTotalsView
 	Public Shared Sub AddLegendItem(on_type As Panel, m As Image, m_actions As String)
 		Dim lHint As Label = New Label() With {.Text = m_actions, .Dock = DockStyle.Left, .Font = New Font("Segoe UI", 9), .ForeColor = System.Drawing.Color.FromArgb(109, 109, 138), .TextAlign = ContentAlignment.MiddleLeft, .Padding = New Padding(0, 0, 6, 0)}
 		lHint.Width = lHint.PreferredSize.Width
+		AddHandler lHint.Disposed, Sub(s, e) lHint.Font.Dispose()
 		on_type.Controls.Add(lHint)
 		If on_type.Height < lHint.PreferredSize.Height Then
 			on_type.Height = lHint.PreferredSize.Height
@@ -240,7 +249,9 @@ Public Class RegistryTotalsView
 		AddHandler pbImage.Click, AddressOf OpenStatistics
 		on_type.Controls.Add(pbImage)
 
-		lblValue = ViewUtils.GetNewLable(String.Format("Итого: {0} руб.", vel.ToString("n")), DockStyle.Left, New Font("Segoe UI", 13.25F, FontStyle.Bold), ContentAlignment.MiddleLeft)
+		Dim totalFont As New Font("Segoe UI", 13.25F, FontStyle.Bold)
+		lblValue = ViewUtils.GetNewLable(String.Format("Итого: {0} руб.", vel.ToString("n")), DockStyle.Left, totalFont, ContentAlignment.MiddleLeft)
+		AddHandler lblValue.Disposed, Sub(s, e) totalFont.Dispose()
 		AddHandler lblValue.MouseHover, AddressOf ShowTooltip
 		on_type.Controls.Add(lblValue)
 	End Sub
@@ -261,7 +272,7 @@ Public Class RegistryTotalsView
 		AddLegendItem(new_user_msages, IconList.GetImage("archive.png"), " – архивное")
 		AddLegendItem(new_user_msages, IconList.GetImage("linked.png"), " – совместное")
 
-		' The flag is set by the constructor and cleared here. The bottom panel therefore grows by
+		' The flag is set from the view's own state before each build and cleared here. The bottom panel therefore grows by
 		' the legend height only once per view, not on every ShowTotals reload.
 		If initialization Then
 			on_type.Height += new_user_msages.Height
@@ -271,7 +282,9 @@ Public Class RegistryTotalsView
 	End Sub
 
 	Private Shared Sub ShowTooltip(on_type As Label, [as] As EventArgs)
-		Dim m_tooltip As New ToolTip()
+		If m_tooltip Is Nothing Then
+			m_tooltip = New ToolTip()
+		End If
 		m_tooltip.SetToolTip(on_type, tooltip_text)
 	End Sub
 

@@ -45,7 +45,13 @@ Public Class RequestBatchGenerator
         End If
         ' Dimension replaces requestData through ByRef. From here on, content holds html with the
         ' signature tags already rewritten, as one string or as a List(Of String).
-        Dimension(requestData)
+        Try
+            Dimension(requestData)
+        Catch
+            UnloadWordApp(doc, wordApp)
+            Progress.CloseP()
+            Throw
+        End Try
         Dim newArray() As String
         ' This must match the folder ReWriteImageTag builds (GetFileName() & "_files" under the
         ' temp path), so the signature image is deleted along with the html files.
@@ -222,6 +228,11 @@ Public Class RequestBatchGenerator
         Try
             ' The file opens read-only and hidden, in web-page format so Word parses it as HTML.
             ' NoEncodingDialog stops Word from asking about the encoding of the UTF-8 file.
+            If doc IsNot Nothing Then
+                doc.Close(False)
+                If System.Runtime.InteropServices.Marshal.IsComObject(doc) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(doc)
+                doc = Nothing
+            End If
             doc = wordApp.Documents.Open(FileName:=htmlPath, ConfirmConversions:=False, [ReadOnly]:=True, AddToRecentFiles:=False,
                                                            Revert:=True, Visible:=False, OpenAndRepair:=False,
                                                            NoEncodingdialog:=True, DocumentDirection:=Word.WdDocumentViewDirection.wdDocumentViewLtr,
@@ -287,7 +298,7 @@ Public Class RequestBatchGenerator
         Catch ex As Exception
             log.Error("Не удалось закрыть документ word после сохранения запросов в pdf", ex)
         End Try
-        If doc IsNot Nothing Then
+        If doc IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(doc) Then
             System.Runtime.InteropServices.Marshal.ReleaseComObject(doc)
         End If
         doc = Nothing
@@ -297,7 +308,7 @@ Public Class RequestBatchGenerator
         Catch ex As Exception
             log.Error("Не удалось закрыть word application после сохранения запросов в pdf", ex)
         End Try
-        If wordApplication IsNot Nothing Then
+        If wordApplication IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(wordApplication) Then
             System.Runtime.InteropServices.Marshal.ReleaseComObject(wordApplication)
         End If
         wordApplication = Nothing
@@ -434,7 +445,7 @@ Public Class RequestBatchGenerator
     End Sub
 
     Private Function ReWriteImageTag(maxWidth As Integer, maxHeight As Integer, html As String) As String
-        Dim regexSignContainer = New Regex("(<div class=""manager-sign-img-container"")(.*?)(</div>)", 1 & 2)
+        Dim regexSignContainer = New Regex("(<div class=""manager-sign-img-container"")(.*?)(</div>)", RegexOptions.IgnoreCase Or RegexOptions.Multiline)
         Dim patternSign As String = "<img data-src='manager_sign.png'(.*?) />"
         Dim regexSign = New Regex(patternSign)
         ' Without either placeholder the html is returned unchanged, and no manager lookup or temp
@@ -448,19 +459,20 @@ Public Class RequestBatchGenerator
         Dim stringsign As String = String.Empty
         If Not manager.Issign_imageNull Then
             Using ms As New MemoryStream(manager.sign_image)
-                Dim image = Drawing.Image.FromStream(ms)
+                Using image = Drawing.Image.FromStream(ms)
 
-                Dim proportionalScaleImage As Drawing.Size = GeneratorUtil.ProportionalScaleImage(
-                                        image, maxWidth, maxHeight)
-                stringsign = GeneratorUtil.CreateShapeTagById("manager_sign.png", proportionalScaleImage.Width,
-                                                proportionalScaleImage.Height,
-                                                count, tempcolder)
-                Dim patternOTitle As String = "o:title=""(.*?)"""
-                Dim pattern As Regex = New Regex(patternOTitle)
-                stringsign = pattern.Replace(stringsign, String.Empty)
-                Dim tempfilename = IO.Path.Combine(tempcolder, "manager_sign.png")
-                IO.Directory.CreateDirectory(tempcolder)
-                image.Save(tempfilename, Imaging.ImageFormat.Png)
+                    Dim proportionalScaleImage As Drawing.Size = GeneratorUtil.ProportionalScaleImage(
+                                            image, maxWidth, maxHeight)
+                    stringsign = GeneratorUtil.CreateShapeTagById("manager_sign.png", proportionalScaleImage.Width,
+                                                    proportionalScaleImage.Height,
+                                                    count, tempcolder)
+                    Dim patternOTitle As String = "o:title=""(.*?)"""
+                    Dim pattern As Regex = New Regex(patternOTitle)
+                    stringsign = pattern.Replace(stringsign, String.Empty)
+                    Dim tempfilename = IO.Path.Combine(tempcolder, "manager_sign.png")
+                    IO.Directory.CreateDirectory(tempcolder)
+                    image.Save(tempfilename, Imaging.ImageFormat.Png)
+                End Using
             End Using
         Else
             ' When the manager has no signature image, the placeholders stay in the html as they

@@ -98,7 +98,7 @@ Public Class SearchCommandHandler
             Case DBCommon.MessageObjectType.EfirMessage
                 CreateAssemblyNotification(message)
             Case DBCommon.MessageObjectType.Task
-                PostEfirMessage(message)
+                OpenTask(message)
             Case DBCommon.MessageObjectType.News
                 Dim newsInfo As NewsDS = BO.NewsBO.GetById(message.MessageRow.object_id)
                 If newsInfo.News.Count > 0 Then

@@ -78,9 +78,9 @@ Public Class SelectQueueForm
         AutoScaleMode = AutoScaleMode.Dpi
 
 
-        ' With AutoScaleDimensions fixed at 336, the factor is always 336 / 96 = 3.5. So 295 x 292
-        ' becomes about 1032 x 1022, and 295 x 425 for a project group becomes about 1032 x 1487.
-        _scaleFactor = AutoScaleDimensions.Height / 96.0F
+        ' The factor is the screen DPI over 96. So 295 x 292, or 295 x 425 for a project group,
+        ' stays as is at 96 DPI and grows with the screen DPI.
+        _scaleFactor = CurrentAutoScaleDimensions.Height / 96.0F
         Dim w = 295
         Dim h As Integer = IIf(_isProjectGroup, 425, 292)
         ClientSize = New Size(w * _scaleFactor, h * _scaleFactor)
@@ -89,9 +89,8 @@ Public Class SelectQueueForm
     Private Sub FormSelectQueue_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Cursor = Cursors.WaitCursor
         CreateControl()
-        ' Left is (main form Left + 63) * 3.5 + 24. For a main form at 0 that is about 244. The
-        ' side panel adds another 225 * 3.5, about 787, but the task panel width is added
-        ' unscaled.
+        ' Left is (main form Left + 63) * scale factor + 24. The side panel adds another 225 times
+        ' the scale factor, but the task panel width is added unscaled.
         Dim leftPosition As Integer = (_controller.GARTAROState.MainForm.Bounds.Left + 87 - 24) * _scaleFactor + 24
         If Settings.Instance.AShowPanel Then
             leftPosition += 225 * _scaleFactor

@@ -62,7 +62,7 @@ Public Class SpouseFormatter
 	''' </summary>
 	Public Shared Function InstrumentalNameWithInitials(ByVal spouse_type As GALRIRIX.GARTARO.Domain.Debtor.Spouse) As String
 		Dim lastName = GALRIRIX.GARTARO.Common.ExclusionWordsName.GetLastNameToPadezh(spouse_type.LastName, GALRIRIX.GARTARO.Common.Padezh.Творительный, Not GALRIRIX.GARTARO.Common.StringUtils.GetGenderByMiddleName(spouse_type.MiddleName))
-		Dim firstMiddleName = CStr(IIf(String.IsNullOrEmpty(spouse_type.FirstName.Trim()), String.Empty, spouse_type.FirstName.Trim().Substring(0, 1) & "."))
+		Dim firstMiddleName = CStr(If(String.IsNullOrEmpty(spouse_type.FirstName.Trim()), String.Empty, spouse_type.FirstName.Trim().Substring(0, 1) & "."))
 		Dim middleName = String.Empty
 		If Not String.IsNullOrEmpty(spouse_type.MiddleName) Then
 			middleName = spouse_type.MiddleName.Trim().Substring(0, 1) & "."

@@ -18,6 +18,7 @@ Module StartupModule
     Private ReadOnly _timeLogger As ILog = OptimizationLog.Log
     Friend PendingConfig As LicenseInfo
     Public SingleInstanceMutex As Mutex
+    Private _settingsToolMutex As Mutex
     Private _splashLoading As LoginForm
     Friend IsStartupComplete As Boolean = False
     Friend IsShuttingDown As Boolean = False
@@ -297,9 +298,9 @@ Module StartupModule
                                             Application.ProductVersion
         Dim isCreatedPost As Boolean
         ' Both names include the product version, so copies of a different version never block
-        ' each other. The settings-tool mutex is created first, and the same field then holds the
-        ' main one.
-        SingleInstanceMutex = New Mutex(False, fullProductNamePost, isCreatedPost)
+        ' each other. The settings-tool mutex is created first and kept in its own field, and
+        ' SingleInstanceMutex holds the main one.
+        _settingsToolMutex = New Mutex(False, fullProductNamePost, isCreatedPost)
         Dim isCreated As Boolean
         SingleInstanceMutex = New Mutex(False, fullProductName, isCreated)
         ' Returns False only when this process created both mutexes. Any other case returns True,

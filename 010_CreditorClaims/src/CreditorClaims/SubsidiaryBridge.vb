@@ -38,6 +38,7 @@ Public Class SubsidiaryBridge
         ' counted.
         ga.SendAction(category_name, action_name, label)
         dialogWindow.ShowDialog(ableProjectGroup)
+        dialogWindow.Dispose()
     End Sub
 
     Public Function OpenOldSubsidiaryForm(ByVal manProcId As Guid, ByVal subsidiary As GALRIRIX.GARTARO.Model.Procedures.SubsidiaryInfo, ByVal ableProjectGroup As System.Windows.Forms.Form) As GALRIRIX.GARTARO.Model.Procedures.SubsidiaryInfo Implements ISubsidiaryBridge.OpenOldSubsidiaryForm
@@ -101,6 +102,7 @@ Public Class SubsidiaryBridge
 
         Dim f As New PacketRequestForm(manProcId, PartyRole.Subsidiary, Nothing)
         f.ShowDialog(ableProjectGroup)
+        f.Dispose()
     End Sub
 
     Public Sub SetProcedureDeclarationDateByDialog(ByVal manProcId As System.Guid, ByVal ableProjectGroup As System.Windows.Forms.Form) Implements ISubsidiaryBridge.SetProcedureDeclarationDateByDialog
@@ -210,6 +212,7 @@ Public Class SubsidiaryBridge
         Dim dbgOnly As Boolean = True
         Dim frm = New GALRIRIX.GARTARO.CaseBook.DataTransferForm.DataTransferForm(ds, dbgOnly)
         frm.ShowDialog(wind)
+        frm.Dispose()
     End Sub
 
     Public Sub SendDatamartStatistic(dm_stat_id As Interop.Datamart.DMStatisticSections) Implements ISubsidiaryBridge.SendDatamartStatistic

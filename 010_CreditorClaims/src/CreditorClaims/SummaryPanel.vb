@@ -9,10 +9,10 @@ Public Class SummaryPanel
     Inherits GridSectionControl
 
     ''' <summary>
-    ''' Shared by all instances. Each constructor sets it back to True, and the footnote height is
+    ''' Kept per instance. Each constructor sets it to True, and the footnote height is
     ''' added only while it is True.
     ''' </summary>
-    Private Shared wb As Boolean = False
+    Private wb As Boolean = False
 #Region "Инициализация"
 
     Public Sub New()
@@ -27,6 +27,12 @@ Public Class SummaryPanel
     Public Overrides Sub LoadInterface(preserveFilters As Boolean)
         MyBase.LoadInterface(preserveFilters)
         ' Emptied so the next BuildTotalsSummary does not add a second set of controls.
+        For i As Integer = pnlBodyBottom.Controls.Count - 1 To 0 Step -1
+            Dim oldControl As Control = pnlBodyBottom.Controls(i)
+            Dim oldFont As Font = If(TypeOf oldControl Is Label AndAlso oldControl.Font IsNot pnlBodyBottom.Font, oldControl.Font, Nothing)
+            oldControl.Dispose()
+            If oldFont IsNot Nothing Then oldFont.Dispose()
+        Next
         pnlBodyBottom.Controls.Clear()
     End Sub
 

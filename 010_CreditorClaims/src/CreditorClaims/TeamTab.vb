@@ -50,31 +50,33 @@ Public Class TeamTab
 
     Public Function AddNewManProcTeam() As String Implements IManagerProcedureTeamTabExternal(Of ManProcTeamTab).AddNewManProcTeam
         ' Guid.Empty as the team id opens the edit form for a new record.
-        Dim form As New ManagerProcedureTeamEdit(ManProc.manproc_id, Guid.Empty)
-        Const EVENT_TITLE As String = "Свойства привлеченного специалиста — Новый"
-        GoogleAnalytics.Instance().SendScreen(EVENT_TITLE)
-        Dim source As New ManProcTeamItem()
-        form.ShowDialog()
-        If form.DialogResult = DialogResult.OK Then
-            ' Only the first row of the form's result is turned into the returned item.
-            Dim row = form.Result.ManagerProcedureTeam(0)
-            Return JsonConvert.SerializeObject(ToTeamItem(row))
-        Else
-            Return ""
-        End If
+        Using form As New ManagerProcedureTeamEdit(ManProc.manproc_id, Guid.Empty)
+            Const EVENT_TITLE As String = "Свойства привлеченного специалиста — Новый"
+            GoogleAnalytics.Instance().SendScreen(EVENT_TITLE)
+            Dim source As New ManProcTeamItem()
+            form.ShowDialog()
+            If form.DialogResult = DialogResult.OK Then
+                ' Only the first row of the form's result is turned into the returned item.
+                Dim row = form.Result.ManagerProcedureTeam(0)
+                Return JsonConvert.SerializeObject(ToTeamItem(row))
+            Else
+                Return ""
+            End If
+        End Using
     End Function
 
     Public Function EditManProcTeam(id As String) As String Implements IManagerProcedureTeamTabExternal(Of ManProcTeamTab).EditManProcTeam
         ' New Guid throws FormatException if id is not a valid Guid string.
-        Dim form As New ManagerProcedureTeamEdit(ManProc.manproc_id, New Guid(id))
-        Dim source As New ManProcTeamItem()
-        form.ShowDialog()
-        If form.DialogResult = DialogResult.OK Then
-            Dim row = form.Result.ManagerProcedureTeam(0)
-            Return JsonConvert.SerializeObject(ToTeamItem(row))
-        Else
-            Return ""
-        End If
+        Using form As New ManagerProcedureTeamEdit(ManProc.manproc_id, New Guid(id))
+            Dim source As New ManProcTeamItem()
+            form.ShowDialog()
+            If form.DialogResult = DialogResult.OK Then
+                Dim row = form.Result.ManagerProcedureTeam(0)
+                Return JsonConvert.SerializeObject(ToTeamItem(row))
+            Else
+                Return ""
+            End If
+        End Using
     End Function
 
     Public Function DeleteManProcTeam(id As String) As Boolean Implements IManagerProcedureTeamTabExternal(Of ManProcTeamTab).DeleteManProcTeam

@@ -265,9 +265,10 @@ Namespace CreditorClaims
 			If Row Is Nothing Then
 				m_state.CurrentTemplate = Nothing
 			Else
-				' The grid row's Index is used directly as a position in the DocumentGroupValues
-				' table, so this relies on the grid listing rows in the same order as the table.
-				Dim TemplateRow As DocumentGroupValuesDS.DocumentGroupValuesRow = CType(m_DocumentGroupValuesDb.DocumentGroupValues.Rows(Row.Index), DocumentGroupValuesDS.DocumentGroupValuesRow)
+				' The grid row's source object is the bound DataRowView, so the table row is taken
+				' from it whatever the grid's grouping, sorting or filtering.
+				Dim SourceView As System.Data.DataRowView = CType(Row.SourceObject, System.Data.DataRowView)
+				Dim TemplateRow As DocumentGroupValuesDS.DocumentGroupValuesRow = CType(SourceView.Row, DocumentGroupValuesDS.DocumentGroupValuesRow)
 				m_state.CurrentTemplate = TemplateRow
 			End If
 		End Sub

@@ -113,10 +113,12 @@ Partial Public Class TemplateListView
     End Sub
 
     ''' <summary>
-    ''' ParentForm must already be set, because its font is copied onto the toolbar.
+    ''' When ParentForm is already set, its font is copied onto the toolbar.
     ''' </summary>
     Public Sub LoadDocuments(ByVal actionID As Guid, Optional ByVal type As DocumentListMode = DocumentListMode.DocumentAdd)
-        Me.TemplateListToolBar.Font = Me.ParentForm.Font
+        If Me.ParentForm IsNot Nothing Then
+            Me.TemplateListToolBar.Font = Me.ParentForm.Font
+        End If
         ' This uses the parameter because mType is not assigned until later in this method.
         If type = DocumentListMode.DocumentAdd Then
             ToolBarHelper.SetUpToolBar(Me.TemplateListToolBar, m_Controller.AddActions, Me, New GALRIRIX.GARTARO.UIBase.IconList().GetType())

@@ -252,6 +252,7 @@ Partial Public Class TransactionEditForm
 										DebtorDebtUpdated = True
 										DeptorDebtsBO.Update(debts)
 									End If
+									debtListForm.Dispose()
 								End If
 							End If
 						End If
@@ -347,9 +348,9 @@ Partial Public Class TransactionEditForm
 						ContactId = contacts.Contact(0).contact_id
 					ElseIf Not CType(cmbAccountTarget.SelectedItem, NameIdComboItem).Name.Equals("Собственные средства АУ") AndAlso Not cmbCurClaimsQueue.SelectedItem.Equals("не добавлять") Then
 						Alert.Info(Me, "Для сохранения расхода с отражением его в текущих требованиях, необходимо выбрать получателя из списков контрагентов")
-						' Any DialogResult other than None closes a modal form. Returning here
+						' DialogResult.None keeps the modal form open. Returning here
 						' skips AccountTransactionBO.Update.
-						DialogResult = DialogResult.Ignore
+						DialogResult = DialogResult.None
 						Return
 					End If
 				End If

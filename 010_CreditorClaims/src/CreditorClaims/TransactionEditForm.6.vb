@@ -64,6 +64,8 @@ Namespace CreditorClaims
                         DBCommon.SetDbValue(changedTransaction, "account_id", Util.FormatGuid(DirectCast(cmbAccountTarget.SelectedItem, NameIdComboItem).ID), DBCommon.DBTypeEnum.Key)
                         DBCommon.SetDbValue(changedTransaction, "amount", tbAmount.Text, DBCommon.DBTypeEnum.DoublePrecision)
 
+                        DBCommon.SetDbValue(ARow, "subcategory", listDebit.ComboBox.Text, DBCommon.DBTypeEnum.Nvarchar)
+
                         DBCommon.SetDbValue(ARow, "outcome_is_confirmed", cbIsConfirmed.Checked, DBCommon.DBTypeEnum.Bit)
                         DBCommon.SetDbValue(changedTransaction, "outcome_is_confirmed", cbIsConfirmed.Checked, DBCommon.DBTypeEnum.Bit)
 
@@ -234,7 +236,7 @@ Namespace CreditorClaims
                                               FirstOrDefault(Function(pay) Not pay.IsNull("outcome_id") AndAlso pay.outcome_id = ARow.transaction_id)
             Dim changeAMount As Decimal = Decimal.Parse(tbAmount.Text.Trim, NumberStyles.Currency)
             Dim sumPaidByPayments As Decimal = ClaimHistoryHelper.GetPaidSum(_creditorRegistryData)
-            Dim countPayments As Integer = _creditorRegistryData.CreditorClaimHistory.Count
+            Dim countPayments As Integer = _creditorRegistryData.CreditorClaimHistory.Where(Function(row) row.RowState <> DataRowState.Deleted).Count()
 
             ' A repayment is an expense that is not the claim's own originating transaction and
             ' has a live history row pointing at it. Otherwise this expense is the one that gave

@@ -97,10 +97,12 @@ Partial Public Class TransactionEditForm
                     Try
                         AccountCategoryBO.Create(ar.Category, index)
                         list.Add(ar.Category)
-                        Me.cmbCategory.DataSource = list.OrderBy(Function(m) m)
+                        Me.cmbCategory.DataSource = list.OrderBy(Function(m) m).ToList()
                         Me.cmbCategory.SetTextAndResetFilter(ar.Category)
                     Catch ex As BOException
                         _log.Error("Произошла ошибка при создании нового вида денежной операции", ex)
+                        Alert.Warning(Me, "Произошла ошибка при создании нового вида денежной операции")
+                        Exit Sub
                     End Try
                 End If
                 Me.cmbCategory.SetTextAndResetFilter(ar.Category)
@@ -113,10 +115,10 @@ Partial Public Class TransactionEditForm
     Public Sub BuildTransactionDescription()
         _isChanged = True
 
-        If String.IsNullOrEmpty(cmbAccountTarget.SelectedText) Then
+        If String.IsNullOrEmpty(cmbAccountTarget.Text) Then
             logCahges += " Основной"
         Else
-            logCahges += cmbAccountTarget.SelectedText
+            logCahges += cmbAccountTarget.Text
         End If
         If Not String.IsNullOrEmpty(tbAmount.Text) Then
             logCahges += ", сумма: " + tbAmount.Text
@@ -160,7 +162,7 @@ Partial Public Class TransactionEditForm
                 End If
             Case AccountingTypeEnum.Transfer
                 If transactionRow.account_id.Equals(CType(cmbAccountTarget.SelectedItem, NameIdComboItem).ID) Then
-                    logChanges += "Доход со счета " + cmbAccountTarget.Text
+                    logChanges += "Перевод со счета " + cmbAccountTarget.Text
                 Else
                     logChanges += "Изменили счет на " + cmbAccountTarget.Text
                     _isChanged = True
@@ -197,7 +199,7 @@ Partial Public Class TransactionEditForm
             _isChanged = True
         End If
         If Not transactionRow.Ispayment_dateNull Then
-            If Not transactionRow.payment_date.Equals(CType(mtbPaymentDate.Text, Date)) Then
+            If Not Validation.ValidationContext.DateIsValid(mtbPaymentDate, False) OrElse Not transactionRow.payment_date.Equals(CType(mtbPaymentDate.Text, Date)) Then
                 logChanges += ", изменили дату платежа " + transactionRow.payment_date.ToShortDateString + " на " + mtbPaymentDate.Text
                 _isChanged = True
             End If
@@ -279,11 +281,13 @@ Partial Public Class TransactionEditForm
                 e.Graphics.FillRectangle(SystemBrushes.Window, e.Bounds)
             End If
 
-            If f.Length > 150 Then
-                e.Graphics.DrawString(f, New System.Drawing.Font(cmbCurClaimsQueue.Font, FontStyle.Regular), Brushes.Black, New Rectangle(e.Bounds.Left, e.Bounds.Top, e.Bounds.Width, cmbCurClaimsQueue.ItemHeight * 2))
-            Else
-                e.Graphics.DrawString(f, New System.Drawing.Font(cmbCurClaimsQueue.Font, FontStyle.Regular), Brushes.Black, New Rectangle(e.Bounds.Left, e.Bounds.Top, e.Bounds.Width, cmbCurClaimsQueue.ItemHeight))
-            End If
+            Using fnt As New System.Drawing.Font(cmbCurClaimsQueue.Font, FontStyle.Regular)
+                If f.Length > 150 Then
+                    e.Graphics.DrawString(f, fnt, Brushes.Black, New Rectangle(e.Bounds.Left, e.Bounds.Top, e.Bounds.Width, cmbCurClaimsQueue.ItemHeight * 2))
+                Else
+                    e.Graphics.DrawString(f, fnt, Brushes.Black, New Rectangle(e.Bounds.Left, e.Bounds.Top, e.Bounds.Width, cmbCurClaimsQueue.ItemHeight))
+                End If
+            End Using
         End If
     End Sub
 
@@ -434,9 +438,11 @@ Partial Public Class TransactionEditForm
         If lbAttachedFiles.SelectedItem IsNot Nothing Then
             Dim fi = CType(lbAttachedFiles.SelectedItem, GARTARO.Data.CS.AttachedFile.AttachedFileInfo)
             If fi.IsImage Then
-                Dim s As New System.IO.FileStream(fi.Info.FullName, System.IO.FileMode.Open)
-                pbAttachedFile.Image = System.Drawing.Image.FromStream(s)
-                s.Close()
+                Using s As New System.IO.FileStream(fi.Info.FullName, System.IO.FileMode.Open)
+                    Using img = System.Drawing.Image.FromStream(s)
+                        pbAttachedFile.Image = New System.Drawing.Bitmap(img)
+                    End Using
+                End Using
             Else
                 pbAttachedFile.Image = GALRIRIX.GARTARO.UIBase.IconList.GetImage("preview.png")
             End If
@@ -455,9 +461,13 @@ Partial Public Class TransactionEditForm
             End If
             Dim item As DebtorAccountItem = items(e.Index)
             If item.DebtorAccount Is Nothing AndAlso Not item.IsEmpty Then
-                e.Graphics.DrawString(item.ToString(), New System.Drawing.Font(combo.Font, FontStyle.Underline), Brushes.Blue, e.Bounds)
+                Using fnt As New System.Drawing.Font(combo.Font, FontStyle.Underline)
+                    e.Graphics.DrawString(item.ToString(), fnt, Brushes.Blue, e.Bounds)
+                End Using
             Else
-                e.Graphics.DrawString(item.ToString(), combo.Font, New SolidBrush(e.ForeColor), e.Bounds)
+                Using br As New SolidBrush(e.ForeColor)
+                    e.Graphics.DrawString(item.ToString(), combo.Font, br, e.Bounds)
+                End Using
             End If
             If (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
                 combo.GetItemText(combo.Items(e.Index))

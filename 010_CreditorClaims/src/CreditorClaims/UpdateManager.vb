@@ -145,7 +145,7 @@ Public Class UpdateManager
         If lastVersion IsNot Nothing Then
 
             Dim currVersion = versionObjectList.Where(Function(x)
-                                                          Return (Enumerable.Count(x.version.Split(".")) = 4) And x.version.Contains(lastVersion.version)
+                                                          Return (Enumerable.Count(x.version.Split(".")) = 4) And x.version.StartsWith(lastVersion.version & ".", StringComparison.Ordinal)
                                                       End Function).FirstOrDefault()
 
             If currVersion Is Nothing Then

@@ -64,18 +64,19 @@ Namespace CreditorClaims
 		End Class
 
 		Public Shared Function ShowOpenFileDialog(ByVal m_multiselect As Boolean, ByVal m_filter As String, ByVal m_InitialDirectory As String, ByVal m_RestoreDirectory As Boolean, ByVal m_DefaultExt As String, ByVal m_Title As String) As String()
-			Dim d As New OpenFileDialog()
+			Using d As New OpenFileDialog()
 
-			SetOpenDialog(d, m_multiselect, m_filter, m_InitialDirectory, m_RestoreDirectory, m_DefaultExt, m_Title)
+				SetOpenDialog(d, m_multiselect, m_filter, m_InitialDirectory, m_RestoreDirectory, m_DefaultExt, m_Title)
 
-			' Returns Nothing on cancel, so callers must check for it.
-			If d.ShowDialog() <> DialogResult.OK Then Return Nothing
+				' Returns Nothing on cancel, so callers must check for it.
+				If d.ShowDialog() <> DialogResult.OK Then Return Nothing
 
-			' A single choice is still wrapped in an array, so callers handle both modes the same
-			' way.
-			If d.Multiselect = False Then Return {d.FileName}
+				' A single choice is still wrapped in an array, so callers handle both modes the same
+				' way.
+				If d.Multiselect = False Then Return {d.FileName}
 
-			Return d.FileNames
+				Return d.FileNames
+			End Using
 		End Function
 
 
@@ -181,10 +182,11 @@ Namespace CreditorClaims
 
 			' The zero-size label acts as an anchor at the control's right edge, because the menu
 			' is shown relative to the label's origin. The label is removed right after Show.
-			Dim loc = ctrl.Left + ctrl.Width - la.Width
+			Dim loc = ctrl.Width - la.Width
 			la.Location = New Point(loc, 0)
 			ctx.Show(la, New Point(0, 0))
 			ctrl.Controls.Remove(la)
+			la.Dispose()
 		End Sub
 
 

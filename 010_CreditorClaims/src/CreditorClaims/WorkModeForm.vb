@@ -32,8 +32,9 @@ Public Class WorkModeForm
 
     Private Sub btnContinueSeparateDB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRegistration.Click
         Visible = False
-        Dim formr As New ManagerSearchForm2(ManagerSearchForm2.SearchPage.AdditionManager)
-        formr.ShowDialog()
+        Using formr As New ManagerSearchForm2(ManagerSearchForm2.SearchPage.AdditionManager)
+            formr.ShowDialog()
+        End Using
         Close()
 
     End Sub

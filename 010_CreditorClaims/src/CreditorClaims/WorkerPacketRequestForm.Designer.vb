@@ -10,6 +10,7 @@ Partial Class WorkerPacketRequestForm
             Me.Width = System.Windows.Forms.Screen.FromControl(Me).WorkingArea.Width
         End If
         If System.Windows.Forms.Screen.FromControl(Me).WorkingArea.Height <= 768 Then
+            Me.MinimumSize = New System.Drawing.Size(Me.MinimumSize.Width, System.Windows.Forms.Screen.FromControl(Me).WorkingArea.Height - 20)
             Me.Height = System.Windows.Forms.Screen.FromControl(Me).WorkingArea.Height - 20
         End If
 

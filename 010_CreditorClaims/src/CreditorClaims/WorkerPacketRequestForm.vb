@@ -162,6 +162,9 @@ Partial Public Class WorkerPacketRequestForm
     ''' </summary>
     Public Sub OnDocumentBuildCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs)
         Progress.CloseP()
+        If e.Error IsNot Nothing Then
+            Alert.Warning(Me, e.Error.Message)
+        End If
         CType(GARTAROBaseController.Instance, MainMenuController).SendDatamartStatistic(Interop.Datamart.DMStatisticSections.dmEdittingPacketWorkerRequest)
         GoogleAnalytics.Instance.SendAction("Пакетная генерация запросов", "Редактирование", String.Format("Редактирование {0} об увольнении сотрудников", If(Me._requestType = TypeWorkerPacketRequest.Notification, "Уведомления", "Приказа")))
         Me.Enabled = True
@@ -389,9 +392,9 @@ Partial Public Class WorkerPacketRequestForm
     ''' the temporary HTML file. Every exception is reported through Progress.ShowError.
     ''' </summary>
     Private Sub PrintRequest_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
-        Me.Cursor = Cursors.WaitCursor
+        Me.Invoke(New MethodInvoker(Sub() Me.Cursor = Cursors.WaitCursor))
         Try
-            Me.Enabled = False
+            Me.Invoke(New MethodInvoker(Sub() Me.Enabled = False))
 
             Dim deptor_name As String = String.Empty
             If (Me._debtorRow IsNot Nothing) AndAlso (Not Me._debtorRow.IsnameNull) AndAlso (Not String.IsNullOrEmpty(Me._debtorRow.name)) Then
@@ -517,7 +520,7 @@ Partial Public Class WorkerPacketRequestForm
         Catch ex As Exception
             Progress.ShowError(Me, ex.Message, ex)
         Finally
-            Me.Cursor = Cursors.Default
+            Me.Invoke(New MethodInvoker(Sub() Me.Cursor = Cursors.Default))
         End Try
     End Sub
 
@@ -850,14 +853,14 @@ Partial Public Class WorkerPacketRequestForm
 
                     Dim sb = New StringBuilder
 
-                    If Not tt.IslastnameNull And tt.lastname IsNot String.Empty Then
+                    If Not tt.IslastnameNull AndAlso Not String.IsNullOrEmpty(tt.lastname) Then
                         sb.Append(tt.lastname)
                     End If
-                    If Not tt.IsfirstnameNull And tt.firstname IsNot String.Empty Then
+                    If Not tt.IsfirstnameNull AndAlso Not String.IsNullOrEmpty(tt.firstname) Then
                         If sb.Length > 0 Then sb.Append(" ")
                         sb.Append(tt.firstname)
                     End If
-                    If Not tt.IsmiddlenameNull And tt.middlename IsNot String.Empty Then
+                    If Not tt.IsmiddlenameNull AndAlso Not String.IsNullOrEmpty(tt.middlename) Then
                         If sb.Length > 0 Then sb.Append(" ")
                         sb.Append(tt.middlename)
                     End If
@@ -881,9 +884,9 @@ Partial Public Class WorkerPacketRequestForm
 
                     Dim wi As New WorkerInfo With {
                             .Id = tt.worker_id,
-                            .LastName = tt.lastname,
-                            .FirstName = tt.firstname,
-                            .MiddleName = tt.middlename,
+                            .LastName = If(tt.IslastnameNull, String.Empty, tt.lastname),
+                            .FirstName = If(tt.IsfirstnameNull, String.Empty, tt.firstname),
+                            .MiddleName = If(tt.IsmiddlenameNull, String.Empty, tt.middlename),
                             .Position = tt.position,
                             .PositionGenetive = StringUtils.GetTextToPadezh(tt.position, Padezh.Родительный),
                             .FullNameGenetive = ExclusionWordsName.GetFIOToPadezh(sb.ToString, Padezh.Родительный, Not tt.sex),
@@ -972,7 +975,8 @@ Partial Public Class WorkerPacketRequestForm
     ''' <summary>
     ''' This returns a base name that is free in the document folder and creates the folder if
     ''' needed. Orders get a ddMMyyHHmm stamp, for example "_0503241530". The check looks for
-    ''' directories, which matches the per-notification subfolders made by GetRequestFolderPath. On
+    ''' directories, which matches the per-notification subfolders made by GetRequestFolderPath,
+    ''' and for stored order files with the ".doc" extension. On
     ''' a clash the suffix "_1", "_2"… is added to fileName, so for orders it replaces the stamp.
     ''' </summary>
     Private Function safeFiledoc(ByVal fileName As String) As String
@@ -990,7 +994,7 @@ Partial Public Class WorkerPacketRequestForm
             Directory.CreateDirectory(documentFolder)
         End If
         Dim filedoc = Path.Combine(documentFolder, pref)
-        While Directory.Exists(filedoc)
+        While Directory.Exists(filedoc) OrElse File.Exists(filedoc & ".doc")
             index += 1
             pref = fileName & "_" & index.ToString
             filedoc = Path.Combine(documentFolder, pref)

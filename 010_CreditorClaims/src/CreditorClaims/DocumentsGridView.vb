@@ -259,10 +259,14 @@ Public Class AddNewRowViewer
             End If
             ' The add-new caption is drawn in gray.
             Dim textColor As Color = CType(IIf(isNew, Color.Gray, cell.ForeColor), Color)
-            Using New SolidBrush(textColor)
+            Using textBrush As New SolidBrush(textColor)
                 Dim text As String = cell.Value.ToString()
-                e.Graphics.MeasureString(text, cell.Font)
-                MyBase.PaintString(e, cell, left, Xceed.Grid.HorizontalAlignment.Left, 0, False, "")
+                Dim textSize As SizeF = e.Graphics.MeasureString(text, cell.Font)
+                If isNew Then
+                    e.Graphics.DrawString(text, cell.Font, textBrush, left, (e.ClientRectangle.Height - textSize.Height) / 2)
+                Else
+                    MyBase.PaintString(e, cell, left, Xceed.Grid.HorizontalAlignment.Left, 0, False, "")
+                End If
             End Using
         End If
     End Sub

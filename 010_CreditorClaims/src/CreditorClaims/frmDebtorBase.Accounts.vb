@@ -262,6 +262,17 @@ Partial Public Class DebtorPropertiesForm
       If IsBankAccountStatusMismatch(newDebtorBankAccount, selectedAccount) Then
         ShowAccountStatusChangedInfo(selectedAccount)
       End If
+
+      ' The bank may have changed, so the list item gets the bank contact loaded again.
+      Dim debtorContactBO = BO.ContactBO.GetById(selectedAccount.account_contact_id, Nothing)
+      Dim contact As ContactDS.ContactRow = Nothing
+      If Not debtorContactBO Is Nothing AndAlso debtorContactBO.Contact.Any Then
+        contact = debtorContactBO.Contact(0)
+      End If
+      Dim oldItem = AccountRows.FirstOrDefault(Function(p) p.GetDebtorAccountRow Is selectedAccount)
+      If Not oldItem Is Nothing Then
+        AccountRows(AccountRows.IndexOf(oldItem)) = New AccountListItem(selectedAccount, contact)
+      End If
     End If
 
     RefreshAccountList()

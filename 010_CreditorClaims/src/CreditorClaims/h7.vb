@@ -17,9 +17,10 @@ Friend Class BiosInfo
 	''' When several BIOS instances come back, the last instance's non-null values win.
 	''' </summary>
 	Public Sub New(ByVal detailLevel As Integer)
-		Dim DDS1 As New ManagementObjectSearcher("SELECT * FROM Win32_BIOS")
 		Dim DO1 As ManagementObject
-		For Each DO1 In DDS1.Get
+		Using DDS1 As New ManagementObjectSearcher("SELECT * FROM Win32_BIOS")
+		Using DOC1 As ManagementObjectCollection = DDS1.Get
+		For Each DO1 In DOC1
 			If DO1("Name") IsNot Nothing Then
 				Me.m_name = DO1("Name").ToString
 			End If
@@ -42,14 +43,17 @@ Friend Class BiosInfo
 				Me.m_version = DO1("Version").ToString
 			End If
 		Next
+		End Using
+		End Using
 		' Up to detail level 2 the BIOS serial is kept as reported, even if it is the placeholder
 		' text.
 		If detailLevel <= 2 Then Return
 		' An empty serial or the "System Serial Number" placeholder is replaced with the base
 		' board serial.
 		If String.IsNullOrEmpty(Me.m_serialNumber) Or Me.m_serialNumber = "System Serial Number" Then
-			Dim DDS2 As New ManagementObjectSearcher("SELECT * FROM Win32_BaseBoard")
-			For Each DO1 In DDS2.Get
+			Using DDS2 As New ManagementObjectSearcher("SELECT * FROM Win32_BaseBoard")
+			Using DOC2 As ManagementObjectCollection = DDS2.Get
+			For Each DO1 In DOC2
 				If DO1("SerialNumber") IsNot Nothing Then
 					' Checked again for each board, so the first usable board serial is kept and
 					' later boards do not overwrite it.
@@ -58,6 +62,8 @@ Friend Class BiosInfo
 					End If
 				End If
 			Next
+			End Using
+			End Using
 		End If
 	End Sub
 
@@ -128,9 +134,10 @@ Friend Class DiskDriveInfo
 	Public Sub New(ByVal detailLevel As Integer)
 		' Above level 2 no disks are listed, so DiskDriveCount is 0.
 		If detailLevel > 2 Then Return
-		Dim DDS1 As New ManagementObjectSearcher("SELECT * FROM Win32_DiskDrive")
+		Using DDS1 As New ManagementObjectSearcher("SELECT * FROM Win32_DiskDrive")
+		Using DOC1 As ManagementObjectCollection = DDS1.Get
 		Dim DO1 As ManagementObject
-		For Each DO1 In DDS1.Get
+		For Each DO1 In DOC1
 			' Only drives whose MediaType contains "Fixed" are listed. The match is
 			' case-sensitive.
 			If DO1("MediaType") IsNot Nothing AndAlso
@@ -154,6 +161,8 @@ Friend Class DiskDriveInfo
 				Me.m_deviceIds.Add(IIf(DO1("DeviceID") IsNot Nothing, DO1("DeviceID").ToString, String.Empty))
 			End If
 		Next
+		End Using
+		End Using
 	End Sub
 
 	''' <summary>
@@ -194,9 +203,10 @@ Friend Class OperatingSystemInfo
 	Private m_systemDirectory As String = String.Empty
 
 	Public Sub New(ByVal detailLevel As Integer)
-		Dim DDS1 As New ManagementObjectSearcher("SELECT * FROM Win32_OperatingSystem")
+		Using DDS1 As New ManagementObjectSearcher("SELECT * FROM Win32_OperatingSystem")
+		Using DOC1 As ManagementObjectCollection = DDS1.Get
 		Dim DO1 As ManagementObject
-		For Each DO1 In DDS1.Get
+		For Each DO1 In DOC1
 			If DO1("Name") IsNot Nothing Then Me.m_name = DO1("Name").ToString
 			' Win32_OperatingSystem Name has the form "caption|windows dir|boot partition". The
 			' service pack text goes in before the first "|". For example, "A|B|C" with "SP1"
@@ -232,6 +242,8 @@ Friend Class OperatingSystemInfo
 			Me.m_serialNumber = Me.m_serialNumber.ToUpper()
 			Me.m_systemDirectory = Me.m_systemDirectory.ToUpper()
 		Next
+		End Using
+		End Using
 	End Sub
 
 	Public Sub New(ByVal osBootDevice As String, ByVal osName As String, ByVal osInstallDate As DateTime, ByVal osRegisteredUser As String, ByVal osSerialNumber As String, ByVal osSystemDirectory As String)

@@ -79,7 +79,7 @@ Namespace GALRIRIX.GARTARO
             End If
             AddCreditorClaimItems(combo, manProcId, 3, 1, CStr(IIf(isBuilder, "4", "3")) + "-я очередь. Требования, обеспеченные залогом", onlyIncluded)
             AddCreditorClaimItems(combo, manProcId, 43, 1, "За реестром. 3-я очередь. Требования, обеспеченные залогом", onlyIncluded)
-            AddCreditorClaimItems(combo, manProcId, 44, 1, "За реестром, 4-я очередь. Требования, не обеспеченные залогом", onlyIncluded)
+            AddCreditorClaimItems(combo, manProcId, 44, 1, "За реестром, 4-я очередь. Требования, обеспеченные залогом", onlyIncluded)
             AddCreditorClaimItems(combo, manProcId, 50, 1, "Перед ликвид. квотой 3-я очередь. Требования, обеспеченные залогом", onlyIncluded)
         End Sub
 

@@ -89,7 +89,7 @@ Public Class DbInfo
             OnPropertyChanged("DbType")
         End Set
     End Property
-    Private _usersCountString As String = "0 пользователей &#9662;"
+    Private _usersCountString As String = "0 пользователей"
 
     Public Property UsersCountString() As String
         Get

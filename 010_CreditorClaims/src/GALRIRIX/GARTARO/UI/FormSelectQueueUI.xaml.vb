@@ -66,7 +66,7 @@ Partial Public Class FormSelectQueueUI
             OnClose()
         End If
         If e.Key = Key.Enter AndAlso BtnRegister.IsEnabled Then
-            OnRegisterClaim()
+            RegisterClaim_OnBtnClick(BtnRegister, e)
         End If
     End Sub
 

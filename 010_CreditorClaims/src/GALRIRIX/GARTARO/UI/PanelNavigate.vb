@@ -99,7 +99,7 @@ Public Class GARTAROSection
     End Property
     Public ReadOnly Property ExistFirstFilters As Boolean
         Get
-            If Not IsNothing(GARTAROState.ContentView) Then
+            If Not IsNothing(GARTAROState.ContentView) AndAlso Not IsNothing(GARTAROState.ContentView.ContentViewState) Then
                 Return GARTAROState.ContentView.ContentViewState.IsFirstFilterVisible AndAlso Not (Filters Is Nothing) AndAlso Filters.Length > 0
             Else
                 Return False

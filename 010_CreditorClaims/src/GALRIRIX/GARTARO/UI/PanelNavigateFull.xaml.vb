@@ -10,7 +10,7 @@ Public Class PanelNavigateFull
         InitializeComponent()
     End Sub
     Public Sub SetSections(sections As GARTAROSection())
-        State = New PanelNavigateWPFState(SectionCatalog.GetSections(Nothing))
+        State = New PanelNavigateWPFState(sections)
         DataContext = State
     End Sub
     Public Sub RefreshView(projectGroup As Guid)

@@ -11,12 +11,12 @@ Public Class PanelNavigateMini
     Public State As PanelNavigateWPFState
 
     ''' <summary>
-    ''' Builds a fresh state from the catalog with no section id and rebinds. Unlike RefreshView, it
+    ''' Builds a fresh state from the given sections and rebinds. Unlike RefreshView, it
     ''' does not call Refresh on the new state.
     ''' </summary>
     Public Sub SetSections(params As GARTAROSection())
 
-        State = New PanelNavigateWPFState(SectionCatalog.GetSections(Nothing))
+        State = New PanelNavigateWPFState(params)
         Me.DataContext = State
 
     End Sub

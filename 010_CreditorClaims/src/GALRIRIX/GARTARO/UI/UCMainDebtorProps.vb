@@ -9,9 +9,10 @@ Public Class UCMainDebtorProps
         ' DirectCast throws unless the controller is a MainMenuController. Statistics are sent
         ' before the dialog opens.
         DirectCast(UIBase.GARTAROBaseController.Instance, MainMenuController).SendDatamartStatistic(DMStatisticSections.Debtor)
-        Dim dlg = New DebtorPropertiesForm(CurrentState.ManProcId)
-        dlg.ShowDialog()
-        RefreshControls(dlg)
+        Using dlg = New DebtorPropertiesForm(CurrentState.ManProcId)
+            dlg.ShowDialog()
+            RefreshControls(dlg)
+        End Using
 
         GALRIRIX.GARTARO.Analytics.GoogleAnalytics.Instance.SendAction("Должник", "Click", "Верхняя панель")
     End Sub

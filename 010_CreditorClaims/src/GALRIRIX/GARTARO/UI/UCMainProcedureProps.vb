@@ -12,10 +12,11 @@ Public Class UCMainProcedureProps
         If procId = Guid.Empty Then Return
 
         DirectCast(UIBase.GARTAROBaseController.Instance, MainMenuController).SendDatamartStatistic(DMStatisticSections.Procedure)
-        Dim frmProcedure = New ManagerProcedureForm(procId)
-        frmProcedure.ShowDialog()
+        Using frmProcedure = New ManagerProcedureForm(procId)
+            frmProcedure.ShowDialog()
 
-        RefreshControls(frmProcedure)
+            RefreshControls(frmProcedure)
+        End Using
 
         GALRIRIX.GARTARO.Analytics.GoogleAnalytics.Instance.SendAction("Процедура", "Click", "Верхняя панель")
     End Sub

@@ -37,7 +37,7 @@ Namespace GALRIRIX.GARTARO.UI
                 If chav <> Guid.Empty Then
                     Dim wrv = ManagerProcedureBO.GetByManProcId(chav).ManagerProcedure(0)
 
-                    Dim m_alt As New ManagerProcedureForm(wrv.manager_id, wrv.procedure_id, wrv.deptor_id)
+                    Using m_alt As New ManagerProcedureForm(wrv.manager_id, wrv.procedure_id, wrv.deptor_id)
                     ' A debtor change or a delete is acted on even when the dialog was not closed
                     ' with OK.
                     If m_alt.ShowDialog(m_controller.GARTAROState.MainForm) = System.Windows.Forms.DialogResult.OK _
@@ -60,6 +60,7 @@ Namespace GALRIRIX.GARTARO.UI
                         ' Every accepted outcome except a packet request refreshes the list.
                         If m_alt.LastCommand <> ProcedureEvent.PacketRequest Then m_controller.DoCommand("RefreshProcedureList")
                     End If
+                    End Using
                 End If
 
                 GALRIRIX.GARTARO.Analytics.GoogleAnalytics.Instance.SendAction("Процедура", "Click", "Список процедур")

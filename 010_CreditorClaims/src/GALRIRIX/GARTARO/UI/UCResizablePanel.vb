@@ -7,6 +7,7 @@ Namespace GALRIRIX.GARTARO.UI
 
         Protected Overrides Function MeasureOverride(availableSize As Size) As Size
             Dim TotalWidth As Double = 0.0
+            Dim MaxHeight As Double = 0.0
             ' Measures from the last child to the first. Later children get first claim on the
             ' width, and earlier ones get what is left, down to zero. Example: with 300 available
             ' and children wanting 200 and 150, the last gets 150 and the first is measured
@@ -15,10 +16,11 @@ Namespace GALRIRIX.GARTARO.UI
                 Dim oChild As UIElement = Children(I)
                 oChild.Measure(New Size(Math.Max(availableSize.Width - TotalWidth, 0.0), availableSize.Height))
                 TotalWidth += oChild.DesiredSize.Width
+                MaxHeight = Math.Max(MaxHeight, oChild.DesiredSize.Height)
             Next
             ' An infinite available height would be returned as the desired height, and WPF
-            ' rejects that. The panel needs a bounded height.
-            Return New Size(TotalWidth, availableSize.Height)
+            ' rejects that. In that case the tallest child's height is used instead.
+            Return New Size(TotalWidth, If(Double.IsInfinity(availableSize.Height), MaxHeight, availableSize.Height))
         End Function
 
         Protected Overrides Function ArrangeOverride(finalSize As Size) As Size

@@ -71,6 +71,10 @@ Partial Public Class registryMailIn
         For Each menu As UIActionBase In MenuItems
             menu.Execute()
         Next
+        If Me.DataContext Is Me Then
+            Me.DataContext = Nothing
+            Me.DataContext = Me
+        End If
     End Sub
 
     ''' <summary>

@@ -27,6 +27,7 @@ Public Class OperationFolders
                                                        , ByVal createIfNotExists As Boolean) As String
         Dim moFolderPath As String
         Dim contaierFolderPath As String = GetTypeFolder(caseId, accountingType)
+        If String.IsNullOrEmpty(contaierFolderPath) Then Return String.Empty
         Dim contaierFolderInfo As New IO.DirectoryInfo(contaierFolderPath)
 
         ' The type folder is created regardless of createIfNotExists; only the operation subfolder

@@ -115,10 +115,10 @@ Namespace Hashing
 
                 Case GALRIRIX.GARTARO.Data.DBCommon.RequestTypeEnum.StockExchangeRequest
                     Out_Message = "Направлен запрос об оказанных должнику услугах по хранению сертификатов ценных бумаг " +
-                        $"или учету и переходу прав на ценные бумаги в {GALRIRIX.GARTARO.Common.StringUtils.GetTextToPadezh(action_participant_label, GALRIRIX.GARTARO.Common.Padezh.Dativ)}."
+                        $"или учету и переходу прав на ценные бумаги в {GALRIRIX.GARTARO.Common.StringUtils.GetTextToPadezh(action_participant_label, GALRIRIX.GARTARO.Common.Padezh.Predlojanyi)}."
 
                 Case GALRIRIX.GARTARO.Data.DBCommon.RequestTypeEnum.ExtractStocks
-                    Out_Message = $"Направлен запрос о предоставлении выписки из реестра акционеров в {GALRIRIX.GARTARO.Common.StringUtils.GetTextToPadezh(action_participant_label, GALRIRIX.GARTARO.Common.Padezh.Dativ)}."
+                    Out_Message = $"Направлен запрос о предоставлении выписки из реестра акционеров в {GALRIRIX.GARTARO.Common.StringUtils.GetTextToPadezh(action_participant_label, GALRIRIX.GARTARO.Common.Padezh.Predlojanyi)}."
 
                 Case GALRIRIX.GARTARO.Data.DBCommon.RequestTypeEnum.Unknown
                     ' The sentence is built from the free-text action string, not from fixed

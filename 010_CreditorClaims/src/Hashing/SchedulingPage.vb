@@ -44,6 +44,8 @@ Namespace Hashing
         ' Асинхронная синхронизация
         Private _backgroundWorker As BackgroundWorker
         Private _googleCalendarSync As GoogleCalendarSync
+        ' The running sync's id, for the page's fail callback when DoWork throws.
+        Private _syncId As Guid
 
         ''' <summary>
         ''' Category and labels for the analytics events sent on attach, detach and sync.
@@ -368,6 +370,7 @@ Namespace Hashing
             ' BackgroundWorker throws InvalidOperationException.
             _backgroundWorker.WorkerReportsProgress = True
             Dim syncId = Guid.NewGuid()
+            _syncId = syncId
 
             AddHandler _backgroundWorker.DoWork, AddressOf _backgroundWorker_DoWork
             AddHandler _backgroundWorker.RunWorkerCompleted, AddressOf _backgroundWorker_RunWorkerCompleted
@@ -432,10 +435,15 @@ Namespace Hashing
             Progress.CloseP()
 
 
-            Dim resultArg = DirectCast(e.Result, SyncState)
+            If e.Error Is Nothing Then
+                Dim resultArg = DirectCast(e.Result, SyncState)
 
-            ' Hands the page the sync id and DoSync's result text.
-            _browser.InvokeScript("window.externalObj.success", resultArg.Id, resultArg.ResultMessage)
+                ' Hands the page the sync id and DoSync's result text.
+                _browser.InvokeScript("window.externalObj.success", resultArg.Id, resultArg.ResultMessage)
+            Else
+                _log.ErrorFormat("Ошибка при синхронизации с Google календарём: {0}", e.Error)
+                _browser.InvokeScript("window.externalObj.fail", _syncId, e.Error.Message)
+            End If
 
             RemoveHandler _backgroundWorker.DoWork, AddressOf _backgroundWorker_DoWork
             RemoveHandler _backgroundWorker.RunWorkerCompleted, AddressOf _backgroundWorker_RunWorkerCompleted
@@ -813,8 +821,8 @@ Namespace Hashing
                 ' Four branches, chosen by which of selectedManager and selectedProcedure are
                 ' non-empty. Both keys must be present; any other combination exits with no file
                 ' written and no statistic sent.
-                If options.ContainsKey("selectedManager") And Not String.IsNullOrEmpty(options.Item("selectedManager")) _
-                    And options.ContainsKey("selectedProcedure") And Not String.IsNullOrEmpty(options.Item("selectedProcedure")) Then
+                If options.ContainsKey("selectedManager") AndAlso Not String.IsNullOrEmpty(options.Item("selectedManager")) _
+                    AndAlso options.ContainsKey("selectedProcedure") AndAlso Not String.IsNullOrEmpty(options.Item("selectedProcedure")) Then
 
                     '1)По ИД процедуры получить ИД менеджера
                     procedureManagerDataSet = ManagerProcedureBO.GetByManProcId(New Guid(options.Item("selectedProcedure")))
@@ -825,20 +833,20 @@ Namespace Hashing
                         exportData = AppendProcedureAppointments(procedureManagerDataSet, exportData, startDate, endDate)
 
                     End If
-                ElseIf options.ContainsKey("selectedManager") And Not String.IsNullOrEmpty(options.Item("selectedManager")) _
-                    And options.ContainsKey("selectedProcedure") And String.IsNullOrEmpty(options.Item("selectedProcedure")) Then
+                ElseIf options.ContainsKey("selectedManager") AndAlso Not String.IsNullOrEmpty(options.Item("selectedManager")) _
+                    AndAlso options.ContainsKey("selectedProcedure") AndAlso String.IsNullOrEmpty(options.Item("selectedProcedure")) Then
 
                     procedureManagerDataSet = ManagerProcedureBO.GetByManagerId(New Guid(options.Item("selectedManager")), CType(Nothing, IDbTransaction))
 
                     exportData = AppendProcedureAppointments(procedureManagerDataSet, exportData, startDate, endDate)
-                ElseIf options.ContainsKey("selectedManager") And String.IsNullOrEmpty(options.Item("selectedManager")) _
-                    And options.ContainsKey("selectedProcedure") And Not String.IsNullOrEmpty(options.Item("selectedProcedure")) Then
+                ElseIf options.ContainsKey("selectedManager") AndAlso String.IsNullOrEmpty(options.Item("selectedManager")) _
+                    AndAlso options.ContainsKey("selectedProcedure") AndAlso Not String.IsNullOrEmpty(options.Item("selectedProcedure")) Then
                     'Получаем нужную процедуру
                     procedureManagerDataSet = ManagerProcedureBO.GetByManProcId(New Guid(options.Item("selectedProcedure")))
 
                     exportData = AppendProcedureAppointments(procedureManagerDataSet, exportData, startDate, endDate)
-                ElseIf options.ContainsKey("selectedManager") And String.IsNullOrEmpty(options.Item("selectedManager")) _
-                    And options.ContainsKey("selectedProcedure") And String.IsNullOrEmpty(options.Item("selectedProcedure")) Then
+                ElseIf options.ContainsKey("selectedManager") AndAlso String.IsNullOrEmpty(options.Item("selectedManager")) _
+                    AndAlso options.ContainsKey("selectedProcedure") AndAlso String.IsNullOrEmpty(options.Item("selectedProcedure")) Then
 
                     exportData = AppendAppointmentsForExport(exportData, startDate, endDate)
                 Else
@@ -859,9 +867,9 @@ Namespace Hashing
 
                 ' exportType must be exactly "excel" or "csv". Any other value writes no file, but
                 ' the export statistic is still sent.
-                If options.ContainsKey("exportType") And options.Item("exportType") = "excel" Then
+                If options.ContainsKey("exportType") AndAlso options.Item("exportType") = "excel" Then
                     ExportAppointments.GenerationFile(AppState.MainForm, exportData, pathForSave, startDate, endDate)
-                ElseIf options.ContainsKey("exportType") And options.Item("exportType") = "csv" Then
+                ElseIf options.ContainsKey("exportType") AndAlso options.Item("exportType") = "csv" Then
                     ExportAppointments.GenerateCSV(AppState.MainForm, exportData, newFilePath, pathForSave, startDate, endDate)
                 End If
 

@@ -170,8 +170,10 @@ Public Class DictionaryMeasureDialog
             Dim mailInRow As MailDS.MailInRow = DirectCast(row, MailDS.MailInRow)
 
             If (Not mailInRow.Iscontact_idNull) Then
-                Dim contactRow As ContactDS.ContactRow = ContactBO.GetById(mailInRow.contact_id, Nothing).Contact(0)
-                txtDeliveryAddress.Text = ContactBO.GetContactPostAddressFromRow(contactRow)
+                Dim contacts As ContactDS = ContactBO.GetById(mailInRow.contact_id, Nothing)
+                If contacts.Contact.Count > 0 Then
+                    txtDeliveryAddress.Text = ContactBO.GetContactPostAddressFromRow(contacts.Contact(0))
+                End If
             End If
             cbInReportMeasures.Checked = mailInRow.include_report
             cbInReportOtherData.Checked = mailInRow.include_report_other_data
@@ -340,6 +342,11 @@ Public Class DictionaryMeasureDialog
         End If
 
         FillControls()
+
+        If _hasReply Then
+            Dim replyMailInRow As MailDS.MailInRow = _mailInAll.MailIn.FirstOrDefault(Function(mailInRow) mailInRow.mail_id = _migrationDB)
+            If replyMailInRow IsNot Nothing Then FillFromMailIn(replyMailInRow)
+        End If
 
         btnOk.Enabled = ValidateForm()
 
@@ -743,7 +750,7 @@ Public Class DictionaryMeasureDialog
         If Not _oldIncludeOtherData AndAlso cbInReportOtherData.Checked Then
             controller.SendDatamartStatistic(Interop.Datamart.DMStatisticSections.dmTurnoverMailOutSection)
         End If
-        If Not String.IsNullOrEmpty(txtMailOutComment.Text) AndAlso txtMailOutComment.Text <> _oldRussianPostComment Then
+        If Not String.IsNullOrEmpty(txtMailOutComment.Text) AndAlso txtMailOutComment.Text <> "Введённый текст отобразится в комментарии к отправлению на сайте Почты России" AndAlso txtMailOutComment.Text <> _oldRussianPostComment Then
             controller.SendDatamartStatistic(Interop.Datamart.DMStatisticSections.dmEnvelope)
         End If
 

@@ -849,7 +849,7 @@ Partial Public Class MailInPropsForm
                 If Not String.IsNullOrEmpty(message) Then
                     Alert.Info(Me, message)
                 End If
-                For Each mailOutRow As MailOutDS.MailOutRow In _replyDS.MailOut
+                For Each mailOutRow As MailOutDS.MailOutRow In linkedRows
                     DBCommon.SetDbValue(mailOutRow, "include_report_other_data", cbInReportOtherData.Checked.ToString, DBCommon.DBTypeEnum.Bool)
                 Next
                 MailOutBO.Update(_replyDS, Nothing)
@@ -943,6 +943,7 @@ Partial Public Class MailInPropsForm
         ' This runs the OK handler first, which saves the record and its files. The follow-up form
         ' is then chosen from the response type.
         Me.btnOk.PerformClick()
+        If Me.DialogResult <> Windows.Forms.DialogResult.OK Then Exit Sub
         ' Запускаем форму перехода по типу запроса
         idxTypeReply = CInt(comboTypeRequest.SelectedValue)
 
@@ -1346,6 +1347,7 @@ Partial Public Class MailInPropsForm
             Case DBCommon.RequestTypeEnum.Request_for_Bank
                 ' This text is appended, so it follows the header already in the field; the other
                 ' types replace the field.
+                If txtMeasureText.Text = FillMeasureText Then txtMeasureText.Text = String.Empty
                 txtMeasureText.Text += "представлены сведения об открытых/закрытых счетах должника. Остаток денежных средств на счетах должника на дату запроса составляет____ руб. Выписки по банковским счетам (не) предоставлены."
 
             Case DBCommon.RequestTypeEnum.CreditorClaim
@@ -1408,7 +1410,7 @@ Partial Public Class MailInPropsForm
 
     Private Sub SetReportTextToIncludeReportOtherData(sender As Object, e As EventArgs) Handles cbInReportOtherData.CheckedChanged
         SetVisibilityTxtMeasureText()
-        If cbInReportOtherData.Checked Or cbInReportOtherData.Checked Then
+        If cbInReportMeasures.Checked Or cbInReportOtherData.Checked Then
             If txtMeasureText.Text = String.Empty OrElse txtMeasureText.Text = FillMeasureText Then
                 txtMeasureText.ForeColor = Control.DefaultForeColor()
                 SetInReportText()

@@ -12,11 +12,11 @@ Namespace MailViews
         ''' <param name="cell">Ячейка</param>
         ''' <returns>True</returns>
         Public Overrides Function PaintCellValue(ByVal e As Xceed.Grid.GridPaintEventArgs, ByVal cell As Xceed.Grid.Cell) As Boolean
-            ' The column holds the numeric "_mail_no" key. The original mail_number text is looked
-            ' up in the bound DataTable by row index and painted instead, so the row index must
-            ' match the table position.
+            ' The column holds the numeric "_mail_no" key. The original mail_number text is taken
+            ' from the source row that the grid row is bound to and painted instead, so sorting
+            ' and grouping do not affect it.
             Dim m_Row As Xceed.Grid.DataRow = CType(cell.ParentRow, Xceed.Grid.DataRow)
-            Dim m_Letter As GALRIRIX.GARTARO.Data.MailOutDS.MailOutRow = CType(cell.GridControl.DataSource, DataTable).Rows(m_Row.Index)
+            Dim m_Letter As GALRIRIX.GARTARO.Data.MailOutDS.MailOutRow = CType(CType(m_Row.SourceObject, DataRowView).Row, GALRIRIX.GARTARO.Data.MailOutDS.MailOutRow)
             Me.Paint(e, cell, m_Letter.mail_number)
             Return True
         End Function

@@ -112,8 +112,8 @@ Namespace MailViews
         ''' <param name="sender">Источник события</param>
         ''' <param name="e">Аргументы добавления строки грида</param>
         Private Sub OnAddingDataRow(ByVal sender As Object, ByVal e As Xceed.Grid.AddingDataRowEventArgs)
-            ' Relies on the grid row index matching the row's position in the bound DataTable.
-            Dim m_Letter As MailOutDS.MailOutRow = CType(Me.ContentViewGrid.Grid.DataSource, DataTable).Rows(e.DataRow.Index)
+            ' Takes the letter from the row's own source object, whatever the sorting or grouping.
+            Dim m_Letter As MailOutDS.MailOutRow = CType(CType(e.DataRow.SourceObject, DataRowView).Row, MailOutDS.MailOutRow)
             If m_Letter.is_return Then
                 e.DataRow.ForeColor = System.Drawing.Color.Red
             Else

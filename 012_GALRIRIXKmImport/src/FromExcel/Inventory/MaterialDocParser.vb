@@ -108,6 +108,7 @@ Namespace FromExcel.Inventory
 
             For row As Integer = start To [end]
                 Dim bind As Boolean
+                Dim matched As Boolean = False
 
                 'Standard
                 bind = (DocReader.ReadCell(indexSheet, row, 1) = "1" AndAlso _
@@ -115,19 +116,18 @@ Namespace FromExcel.Inventory
                 ' The three checks run in order, and a later match overrides an earlier one:
                 ' MUTATION2 over MUTATION1 over STANDARD. MUTATION1 has the STANDARD markers one
                 ' column to the right.
-                If (bind AndAlso DocReader.ReadCell(indexSheet, row, 6) = "6" AndAlso DocReader.ReadCell(indexSheet, row, 13) = "13") Then m_DataFormat = DataFormat.STANDARD 'match
+                If (bind AndAlso DocReader.ReadCell(indexSheet, row, 6) = "6" AndAlso DocReader.ReadCell(indexSheet, row, 13) = "13") Then m_DataFormat = DataFormat.STANDARD : matched = True 'match
 
                 'Mutation1
-                If (bind AndAlso DocReader.ReadCell(indexSheet, row, 7) = "6" AndAlso DocReader.ReadCell(indexSheet, row, 14) = "13") Then m_DataFormat = DataFormat.MUTATION1 'match
+                If (bind AndAlso DocReader.ReadCell(indexSheet, row, 7) = "6" AndAlso DocReader.ReadCell(indexSheet, row, 14) = "13") Then m_DataFormat = DataFormat.MUTATION1 : matched = True 'match
 
                 'Mutation2
-                If (bind AndAlso DocReader.ReadCell(indexSheet, row, 20) = "13") Then m_DataFormat = DataFormat.MUTATION2 'match
+                If (bind AndAlso DocReader.ReadCell(indexSheet, row, 20) = "13") Then m_DataFormat = DataFormat.MUTATION2 : matched = True 'match
 
                 With CType(DocReader.Worksheets.Item(indexSheet), Microsoft.Office.Interop.Excel.Worksheet)
-                    ' m_DataFormat always holds one of the three values, so any row with A = "1"
-                    ' and B = "2" is taken as the header. If no layout matched, the format keeps
-                    ' its previous value.
-                    If (bind AndAlso (m_DataFormat = DataFormat.STANDARD OrElse m_DataFormat = DataFormat.MUTATION1 OrElse m_DataFormat = DataFormat.MUTATION2)) Then
+                    ' A row is taken as the header only when one of the layouts matched in it.
+                    ' If no layout matched, the format keeps its previous value.
+                    If (matched) Then
                         m_log.DebugFormat("Find position worksheet {0}, x=" & row.ToString & " y=" & CStr(1), indexSheet)
                         Return CType(.Cells(row, 1), Microsoft.Office.Interop.Excel.Range)
                     End If

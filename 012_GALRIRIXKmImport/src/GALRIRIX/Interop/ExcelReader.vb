@@ -230,6 +230,7 @@ Namespace Global.GALRIRIX.Interop
                 CloseExcel()
                 m_isOpen = False
                 'EVENT: состояние изменил-ся Open -> Close
+                Return True
             End If
         End Function
 

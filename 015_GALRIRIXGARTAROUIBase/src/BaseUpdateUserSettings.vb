@@ -35,7 +35,12 @@ Public MustInherit Class BaseUpdateUserSettings
         Dim UpdateColumnList As Hashtable
         UpdateColumnList = GetUpdateColumn(GridName)
         DeleteColumnList = GetDeleteColumn(GridName)
+        ' The node list is filled while it is read, so it is copied before entries are removed.
+        Dim ColumnSettingsCopy As New ArrayList
         For Each ColumSetting As System.Xml.XmlNode In ColumnSettings
+            ColumnSettingsCopy.Add(ColumSetting)
+        Next
+        For Each ColumSetting As System.Xml.XmlNode In ColumnSettingsCopy
             Dim field As System.Xml.XmlNode
             Dim minWidth As System.Xml.XmlNode
             Dim title As System.Xml.XmlNode

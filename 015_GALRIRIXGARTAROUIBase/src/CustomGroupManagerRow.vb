@@ -58,13 +58,13 @@ Partial Public Class CustomGroupManagerRow
 
     Private ReadOnly Property ImgDone() As Image
         Get
-            If _ImgDone Is Nothing Then _ImgDone = IconList.GetImage("DoneHover.png")
+            If _ImgDone Is Nothing Then _ImgDone = IconList.GetImage("Done.png")
             Return _ImgDone
         End Get
     End Property
     Private ReadOnly Property ImgDoneHover() As Image
         Get
-            If _ImgDoneHover Is Nothing Then _ImgDoneHover = IconList.GetImage("Done.png")
+            If _ImgDoneHover Is Nothing Then _ImgDoneHover = IconList.GetImage("DoneHover.png")
             Return _ImgDoneHover
         End Get
     End Property
@@ -206,7 +206,9 @@ Partial Public Class CustomGroupManagerRow
             Dim brush As Brush = CType(IIf(IsInfoHover OrElse IsTitleInfoHover, Brushes.Black, Brushes.Gray), Brush)
 
             e.Graphics.DrawImage(img, rectIconInfo)
-            Me.PaintForegroundTitle(e, rectTitleInfo, Me.TextInfo, brush, New Font(Me.Font, FontStyle.Regular))
+            Using titleFont As New Font(Me.Font, FontStyle.Regular)
+                Me.PaintForegroundTitle(e, rectTitleInfo, Me.TextInfo, brush, titleFont)
+            End Using
         End If
     End Sub
     Private Overloads Sub PaintForegroundIconDone(ByVal e As Xceed.Grid.GridPaintEventArgs)
@@ -215,7 +217,9 @@ Partial Public Class CustomGroupManagerRow
             Dim brush As Brush = CType(IIf(IsDoneHover OrElse IsTitleDoneHover, Brushes.Black, Brushes.Gray), Brush)
 
             e.Graphics.DrawImage(img, rectIconDone)
-            Me.PaintForegroundTitle(e, rectTitleDone, Me.TextDone, brush, New Font(Me.Font, FontStyle.Regular))
+            Using titleFont As New Font(Me.Font, FontStyle.Regular)
+                Me.PaintForegroundTitle(e, rectTitleDone, Me.TextDone, brush, titleFont)
+            End Using
         End If
     End Sub
 #End Region

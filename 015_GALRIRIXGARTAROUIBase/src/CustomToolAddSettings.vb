@@ -116,10 +116,10 @@ Public Class CustomToolAddSettings
     Private Function BoundsMimicFill(ByVal bounds As Rectangle) As Rectangle
         If ImagePrintPlus Then
             ' With the "+", the text starts at X = 22; without it, at 16 with the full width.
-            ' Both are measured from zero, not bounds.X.
-            Return New Rectangle(HORIZONTAL_ALIGMENT_ADD, bounds.Y + 1, bounds.Width - HORIZONTAL_ALIGMENT_ADD, bounds.Height)
+            ' Both are measured from bounds.X.
+            Return New Rectangle(bounds.X + HORIZONTAL_ALIGMENT_ADD, bounds.Y + 1, bounds.Width - HORIZONTAL_ALIGMENT_ADD, bounds.Height)
         End If
-        Return New Rectangle(16, bounds.Y + 1, bounds.Width, bounds.Height)
+        Return New Rectangle(bounds.X + 16, bounds.Y + 1, bounds.Width, bounds.Height)
     End Function
 
     Private Function BoundsText(ByVal bounds As Rectangle) As Rectangle
@@ -130,9 +130,9 @@ Public Class CustomToolAddSettings
 
     Private Function BoundsImgClip(ByVal bounds As Rectangle) As Rectangle
         ' The arrow sits 8 px inside the reserved area and is centred vertically plus 3 px, so
-        ' an 8 px arrow in 36 px gets Y = 17.
+        ' an 8 px arrow in 36 px gets Y = 17 below the top.
         Return New Rectangle(bounds.X + bounds.Width - ImageClipWidth - 8,
-                            (((bounds.Height - Me.ImgClip.Height) / 2) + 3),
+                            bounds.Y + (((bounds.Height - Me.ImgClip.Height) / 2) + 3),
                             Me.ImgClip.Width,
                             Me.ImgClip.Height)
     End Function
@@ -164,16 +164,19 @@ Public Class CustomToolAddSettings
 
     Private Sub PaintText(ByVal e As SmartItemPaintEventArgs)
         Dim boundsText As Rectangle = BoundsMimicFill(e.Bounds)
-        e.Graphics.DrawString(SmartCtrl.Text, SmartCtrl.Font, Brushes.White, boundsText, StringFormat)
+        Using sf As StringFormat = Me.StringFormat()
+            e.Graphics.DrawString(SmartCtrl.Text, SmartCtrl.Font, Brushes.White, boundsText, sf)
+        End Using
     End Sub
 
     Private Sub PaintPrintPlus(ByVal e As SmartItemPaintEventArgs)
-        Dim StringFormat As New StringFormat()
-        StringFormat.LineAlignment = StringAlignment.Center
-        StringFormat.Alignment = StringAlignment.Center
-        ' The "+" is centred in a 26 px strip at the left edge, full height.
-        Dim boundsPlus As Rectangle = New Rectangle(e.Bounds.X, e.Bounds.Y, HORIZONTAL_ALIGMENT_ADD + 4, e.Bounds.Height)
-        e.Graphics.DrawString("+", AddTextFont, Brushes.White, boundsPlus, StringFormat)
+        Using StringFormat As New StringFormat()
+            StringFormat.LineAlignment = StringAlignment.Center
+            StringFormat.Alignment = StringAlignment.Center
+            ' The "+" is centred in a 26 px strip at the left edge, full height.
+            Dim boundsPlus As Rectangle = New Rectangle(e.Bounds.X, e.Bounds.Y, HORIZONTAL_ALIGMENT_ADD + 4, e.Bounds.Height)
+            e.Graphics.DrawString("+", AddTextFont, Brushes.White, boundsPlus, StringFormat)
+        End Using
     End Sub
 
     Private Sub PaintImgClip(ByVal e As SmartItemPaintEventArgs)
@@ -183,7 +186,9 @@ Public Class CustomToolAddSettings
         Dim boundsText As Rectangle = Me.BoundsText(e.Bounds)
         ' Two 1 px lines, dark then light, 7 and 6 px left of the arrow, split the body from
         ' the drop-down part.
-        e.Graphics.DrawLine(New Pen(Color.FromArgb(205, 79, 83)), bounds.X - 7, boundsText.Y + 1, bounds.X - 7, boundsText.Y + boundsText.Height - 5)
-        e.Graphics.DrawLine(New Pen(Color.FromArgb(232, 113, 117)), bounds.X - 6, boundsText.Y + 1, bounds.X - 6, boundsText.Y + boundsText.Height - 5)
+        Using darkPen As New Pen(Color.FromArgb(205, 79, 83)), lightPen As New Pen(Color.FromArgb(232, 113, 117))
+            e.Graphics.DrawLine(darkPen, bounds.X - 7, boundsText.Y + 1, bounds.X - 7, boundsText.Y + boundsText.Height - 5)
+            e.Graphics.DrawLine(lightPen, bounds.X - 6, boundsText.Y + 1, bounds.X - 6, boundsText.Y + boundsText.Height - 5)
+        End Using
     End Sub
 End Class

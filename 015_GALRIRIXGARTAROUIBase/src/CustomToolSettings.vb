@@ -40,6 +40,7 @@ Public Class CustomToolSettings
                 _img_hover = IconList.GetImage(name)
                 If _img_hover Is Nothing Then _img_hover = SmartCtrl.Image
             End If
+            If _img_hover Is Nothing Then Return SmartCtrl.Image
             Return _img_hover
         End Get
     End Property

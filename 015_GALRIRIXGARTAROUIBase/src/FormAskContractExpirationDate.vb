@@ -40,12 +40,13 @@ Public Class FormAskContractExpirationDate
         If isTest Then
             Return ending
         End If
-        Dim fc As New FormAskContractExpirationDate(ending, contract)
-        If DialogResult.Cancel = fc.ShowDialog(Parent) Then
-            Return DateTime.MinValue
-        Else
-            Return Util.ParseDate(fc.txtDate.Text, Util.DateFormat.ShortDate)
-        End If
+        Using fc As New FormAskContractExpirationDate(ending, contract)
+            If DialogResult.Cancel = fc.ShowDialog(Parent) Then
+                Return DateTime.MinValue
+            Else
+                Return Util.ParseDate(fc.txtDate.Text, Util.DateFormat.ShortDate)
+            End If
+        End Using
     End Function
 
 End Class

@@ -28,12 +28,13 @@ Public Class GridRowHelper
         Return FindRowById(grid, _id, _id_column_name)
     End Function
     ''' <summary>
-    ''' The grid's DataSource must be a DataTable. The table row is taken at the grid row's
-    ''' Index, so grid order and table order must match. Any value that is not a Guid, DBNull
+    ''' The grid's DataSource must be a DataTable. The table row is taken from the grid row's
+    ''' source object, so sorting and grouping do not matter. Any value that is not a Guid, DBNull
     ''' included, gives Guid.Empty.
     ''' </summary>
     Public Shared Function GetId(row As Xceed.Grid.DataRow, _id_column_name As String) As Guid
-        Dim dt_row As System.Data.DataRow = DirectCast(DirectCast(row, Xceed.Grid.GridElement).GridControl.DataSource, System.Data.DataTable).Rows(row.Index)
+        Dim src As Object = row.SourceObject
+        Dim dt_row As System.Data.DataRow = If(TypeOf src Is System.Data.DataRowView, DirectCast(src, System.Data.DataRowView).Row, DirectCast(src, System.Data.DataRow))
         Dim id As Object = dt_row(_id_column_name)
         If TypeOf id Is Guid Then
             Return DirectCast(dt_row(_id_column_name), Guid)

@@ -128,6 +128,8 @@ Namespace Lookup.LightLookup
                 _rows = GetKeysFromGrid()
                 If newObject.ShowDialog(Lookup) = DialogResult.OK Then
                     Refresh()
+                Else
+                    _rows = Nothing
                 End If
             End If
         End Sub
@@ -203,6 +205,7 @@ Namespace Lookup.LightLookup
             With Me
                 Try
                     While Not Lookup.IsHandleCreated
+                        If Lookup.IsDisposed Then Return
                         Application.DoEvents()
                     End While
                     Lookup.Invoke(New MethodInvoker(Sub()
@@ -214,6 +217,7 @@ Namespace Lookup.LightLookup
                                                         ' revision.
                                                         If revision = CType(_searcher, IRevisionedRequest).Revision OrElse isFullSource Then
                                                             Lookup.ContentViewGrid.Grid.SuspendLayout()
+                                                            Try
                                                             If isFullSource Then
                                                                 Dim dataSource = CType(result, KeyValuePair(Of DataTable, ArrayList))
                                                                 ' The grid keeps its own copy of the table. ArrRows
@@ -232,7 +236,12 @@ Namespace Lookup.LightLookup
                                                                     Next
                                                                 End If
                                                             End If
-                                                            Me.Lookup.ContentViewGrid.Grid.ResumeLayout()
+                                                            Catch ex As Exception
+                                                                Alert.ShowErrorBox(ex)
+                                                                Lookup.ContentViewGrid.Visible = True
+                                                            Finally
+                                                                Me.Lookup.ContentViewGrid.Grid.ResumeLayout()
+                                                            End Try
                                                         End If
                                                     End Sub))
                 Catch dispose As ObjectDisposedException

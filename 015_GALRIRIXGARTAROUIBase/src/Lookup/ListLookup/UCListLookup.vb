@@ -243,9 +243,13 @@ Namespace Lookup.ListLookup
             If e.Index >= 0 Then
                 Dim lookUpItem As ListItemLookup = DirectCast(cbItemsList.Items(e.Index), ListItemLookup)
                 If lookUpItem.IsNewObject = True Then
-                    e.Graphics.DrawString(lookUpItem.ToString(), New Font(cbItemsList.Font, FontStyle.Underline), Brushes.Blue, e.Bounds)
+                    Using underlineFont As New Font(cbItemsList.Font, FontStyle.Underline)
+                        e.Graphics.DrawString(lookUpItem.ToString(), underlineFont, Brushes.Blue, e.Bounds)
+                    End Using
                 Else
-                    e.Graphics.DrawString(lookUpItem.ToString(), cbItemsList.Font, New SolidBrush(e.ForeColor), e.Bounds)
+                    Using foreBrush As New SolidBrush(e.ForeColor)
+                        e.Graphics.DrawString(lookUpItem.ToString(), cbItemsList.Font, foreBrush, e.Bounds)
+                    End Using
                 End If
             End If
             e.DrawFocusRectangle()

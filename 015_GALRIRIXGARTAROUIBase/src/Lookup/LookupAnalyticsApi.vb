@@ -93,13 +93,13 @@ Namespace Lookup
 
             OnProgressSearch()
 
-            ' Each contact is added before the count check, so with a cap of 25 the list can hold
-            ' 26.
+            ' The count is checked before each contact is added, so with a cap of 25 the list holds
+            ' at most 25.
             For Each currentContact As ContactLite In ContactAPI.Instance.SearchContragents(txt, options)
-                totalContactList.Add(currentContact)
                 If countResults = MaximumNumberResults Then
                     Exit For
                 End If
+                totalContactList.Add(currentContact)
                 countResults += 1
             Next
 
@@ -154,6 +154,7 @@ Namespace Lookup
                 Me._threadTimer.Change(-1, -1)
                 _threadTimer.Dispose()
             End If
+            RemoveHandler ContactAPI.Instance.OnError, AddressOf DSHome_OnError
             Me.ConnectedToServer = False
         End Sub
 

@@ -146,7 +146,7 @@ Namespace Lookup.StandartLookup
             Me.AutoScaleDimensions = New SizeF(96.0!, 96.0!)
             Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Dpi
             _searchControl.VirtualTextBox.BackColor = Color.White
-            _searchControl.VirtualTextBox.ForeColor = Color.White
+            _searchControl.VirtualTextBox.ForeColor = Color.Black
             listBoxFilters.AutoSize = True
 
         End Sub
@@ -348,14 +348,14 @@ Namespace Lookup.StandartLookup
                 AndAlso Not IsNothing(ge.Grid.SelectedRows(0)) _
                 AndAlso CType(ge.Grid.SelectedRows(0), Xceed.Grid.GridElement).Visible Then
                 Dim row As DataRow = CType(MyState.SelectRows(False)(0), DataRow)
-                Dim _title As Font = New Font("Tahoma", 16)
-                Dim small_title As Font = New Font("Tahoma", 11)
-                Dim small_title_italic As Font = New Font("Tahoma", 11, FontStyle.Italic)
-                Dim small_value As Font = New Font("Tahoma", 11)
-                Dim medium_title_italic As Font = New Font("Tahoma", 11, FontStyle.Italic)
-                Dim medium_value As Font = New Font("Tahoma", 11)
-                Dim legend_medium As Font = New Font("Tahoma", 11, FontStyle.Italic)
-                Dim value_medium As Font = New Font("Tahoma", 11)
+                Static _title As Font = New Font("Tahoma", 16)
+                Static small_title As Font = New Font("Tahoma", 11)
+                Static small_title_italic As Font = New Font("Tahoma", 11, FontStyle.Italic)
+                Static small_value As Font = New Font("Tahoma", 11)
+                Static medium_title_italic As Font = New Font("Tahoma", 11, FontStyle.Italic)
+                Static medium_value As Font = New Font("Tahoma", 11)
+                Static legend_medium As Font = New Font("Tahoma", 11, FontStyle.Italic)
+                Static value_medium As Font = New Font("Tahoma", 11)
 
                 ' Typed rows are tested before the plain DataRow branch. Any row not matched above
                 ' falls through to the analytics-column layout at the end.
@@ -396,8 +396,8 @@ Namespace Lookup.StandartLookup
                     End If
 
 
-                    Dim director As String = debtor.manager_lastname & " " & debtor.manager_firstname & " " & debtor.manager_firstname
-                    If Not String.IsNullOrEmpty(director) Then
+                    Dim director As String = debtor.manager_lastname & " " & debtor.manager_firstname & " " & debtor.manager_middlename
+                    If Not String.IsNullOrEmpty(director.Trim()) Then
                         listBoxPreview.Items.Add(New InfoPreviewItem)
                         listBoxPreview.Items.Add(New InfoPreviewItem("Руководитель", Color.Gray, small_title_italic))
                         listBoxPreview.Items.Add(New InfoPreviewItem(director, Color.Black, small_value))
@@ -682,9 +682,12 @@ Namespace Lookup.StandartLookup
                     Exit Sub
                 End If
                 pictureBoxIndicator.Image = New Drawing.Bitmap(pictureBoxIndicator.ClientSize.Width, pictureBoxIndicator.ClientSize.Height)
-                Dim graphic As Graphics = Drawing.Graphics.FromImage(pictureBoxIndicator.Image)
-                graphic.PixelOffsetMode = Drawing2D.PixelOffsetMode.HighQuality
-                graphic.FillEllipse(New SolidBrush(Color.LimeGreen), 0, 0, pictureBoxIndicator.ClientSize.Width, pictureBoxIndicator.ClientSize.Height)
+                Using graphic As Graphics = Drawing.Graphics.FromImage(pictureBoxIndicator.Image)
+                    graphic.PixelOffsetMode = Drawing2D.PixelOffsetMode.HighQuality
+                    Using brush As New SolidBrush(Color.LimeGreen)
+                        graphic.FillEllipse(brush, 0, 0, pictureBoxIndicator.ClientSize.Width, pictureBoxIndicator.ClientSize.Height)
+                    End Using
+                End Using
                 _connectState = ConnectState.connect
             Else
                 ShowDisconnect()
@@ -729,9 +732,12 @@ Namespace Lookup.StandartLookup
                 Exit Sub
             End If
             pictureBoxIndicator.Image = New Drawing.Bitmap(pictureBoxIndicator.ClientSize.Width, pictureBoxIndicator.ClientSize.Height)
-            Dim graphic As Graphics = Drawing.Graphics.FromImage(pictureBoxIndicator.Image)
-            graphic.PixelOffsetMode = Drawing2D.PixelOffsetMode.HighQuality
-            graphic.FillEllipse(New SolidBrush(Color.Yellow), 0, 0, pictureBoxIndicator.ClientSize.Width, pictureBoxIndicator.ClientSize.Height)
+            Using graphic As Graphics = Drawing.Graphics.FromImage(pictureBoxIndicator.Image)
+                graphic.PixelOffsetMode = Drawing2D.PixelOffsetMode.HighQuality
+                Using brush As New SolidBrush(Color.Yellow)
+                    graphic.FillEllipse(brush, 0, 0, pictureBoxIndicator.ClientSize.Width, pictureBoxIndicator.ClientSize.Height)
+                End Using
+            End Using
             _connectState = ConnectState.disconnect
         End Sub
 
@@ -792,8 +798,9 @@ Namespace Lookup.StandartLookup
                 ' Items returns Object, so _color, _item and _font are bound late. Renaming an
                 ' InfoPreviewItem field is not caught at compile time and only fails when a row is
                 ' drawn or measured.
-                Dim bg As New Drawing.SolidBrush(CType(listBoxPreview.Items(e.Index)._color, Color))
-                e.Graphics.DrawString(CType(listBoxPreview.Items(e.Index)._item, String), CType(listBoxPreview.Items(e.Index)._font, Font), bg, e.Bounds)
+                Using bg As New Drawing.SolidBrush(CType(listBoxPreview.Items(e.Index)._color, Color))
+                    e.Graphics.DrawString(CType(listBoxPreview.Items(e.Index)._item, String), CType(listBoxPreview.Items(e.Index)._font, Font), bg, e.Bounds)
+                End Using
                 If _firstItemListBox Then
                     listBoxPreview.Height += 1
                     _firstItemListBox = False

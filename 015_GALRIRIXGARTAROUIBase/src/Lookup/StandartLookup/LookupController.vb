@@ -378,7 +378,10 @@ Public Class LookupController
                                   Else
                                       ' Portions that arrive before the first full load after
                                       ' LoadData are discarded.
-                                      If IsNothing(MyState.Source) Then Return
+                                      If IsNothing(MyState.Source) Then
+                                          Lookup.ge.Grid.ResumeLayout()
+                                          Return
+                                      End If
                                       ' Paired portions are appended without a duplicate check.
                                       ' Plain row lists pass through IsNotFoundInSource.
                                       ' Source.Rows and ArrRows grow together, so index i in both
@@ -482,7 +485,7 @@ Public Class LookupController
         Try
             ' The empty-result notice appears only when the grid is empty and either search text
             ' is present or the lookup is a NewCounterparty one. Otherwise the notice is hidden.
-            If Not String.IsNullOrEmpty(Lookup.Search.VirtualTextBox.Text) OrElse MyState.TypeOfLookup = TypeLookup.NewCounterparty Then
+            If (Not String.IsNullOrEmpty(Lookup.Search.VirtualTextBox.Text) AndAlso Not Lookup.Search.IsWatermark) OrElse MyState.TypeOfLookup = TypeLookup.NewCounterparty Then
                 If Lookup.ge.Grid.DataRows.Count = 0 Then
                     Lookup.ShowNullResultSearch()
                     Return

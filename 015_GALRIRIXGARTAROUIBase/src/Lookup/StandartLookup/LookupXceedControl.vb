@@ -38,7 +38,7 @@ Namespace Lookup
 					e.Graphics.PixelOffsetMode = Drawing.Drawing2D.PixelOffsetMode.HighQuality
 					' The position scales with the cell as a 5-pixel dot. For example, a column 90
 					' wide and a row 20 high put it at x 60, y 8.
-					e.Graphics.FillEllipse(New SolidBrush(Drawing.Color.LimeGreen), CInt(cell.ParentColumn.Width / 1.5), CInt(cell.ParentRow.Height / 2.5), 5, 5)
+					e.Graphics.FillEllipse(Drawing.Brushes.LimeGreen, CInt(cell.ParentColumn.Width / 1.5), CInt(cell.ParentRow.Height / 2.5), 5, 5)
 				End If
 			End If
 			' Returns True on every path, whether or not a dot was drawn.

@@ -307,8 +307,8 @@ Public Class MyColumnManagerCell
             graphics.DrawImage(ImgAsc, _
                                New Rectangle(point.X, _
                                              point.Y, _
-                                             ImgDesc.Width, _
-                                             ImgDesc.Height))
+                                             ImgAsc.Width, _
+                                             ImgAsc.Height))
 
         End If
 

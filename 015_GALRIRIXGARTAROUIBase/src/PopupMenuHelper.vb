@@ -13,6 +13,7 @@ Public Class PopupMenuHelper
     Private _controller As IController
     Private _imageResurce As Type
     Private _handler As SmartItemClickEventHandler
+    Private _menu As SmartMenuBar
     ''' <summary>
     ''' Clicks go to ItemClick, which runs the command through the controller. Images are loaded
     ''' from imageResurce.
@@ -89,7 +90,11 @@ Public Class PopupMenuHelper
         End If
         Dim root As New PopupMenuItem()
         BuildPopupMenu(root, _actions)
+        If Not _menu Is Nothing Then
+            _menu.Dispose()
+        End If
         Dim menu As New SmartMenuBar()
+        _menu = menu
         menu.UIStyle = UIStyle.UIStyle.VS2005
         menu.Items.Add(root)
 

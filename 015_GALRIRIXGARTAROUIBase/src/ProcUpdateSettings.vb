@@ -203,7 +203,7 @@ Public Class ProcUpdateSettings
             Return True
         Catch ex As Exception
             ' Puts the original file back if the temp file could not be moved into place.
-            File.Move(fn1, fn)
+            If File.Exists(fn1) Then File.Move(fn1, fn)
             Throw
         End Try
     End Function

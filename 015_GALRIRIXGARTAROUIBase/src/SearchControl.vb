@@ -209,7 +209,7 @@ Public Class SearchControl
       e.SmartPaint.DrawThemePart(UIStyle.ThemePart.ToolBarItemFace, rec)
 
       Dim recWindow As New Rectangle((rec.X + 1), (rec.Y + 1), rec.Width, (rec.Height - 2))
-      e.Graphics.FillRectangle(New SolidBrush(SystemColors.Window), recWindow)
+      e.Graphics.FillRectangle(SystemBrushes.Window, recWindow)
 
       Dim recButton As New Rectangle((rec.X + 19), (rec.Y + 1), 5, (rec.Height - 2))
       e.SmartPaint.DrawThemePart(UIStyle.ThemePart.Min, recButton)

@@ -99,9 +99,9 @@ Public Class StickyPopup
     Dim topLeft As System.Windows.Point = Me._control.PointToScreen(New System.Windows.Point(0.0, 0.0))
     Dim bottomRight As System.Windows.Point = Me._control.PointToScreen(New System.Windows.Point(Me._control.ActualWidth, Me._control.ActualHeight))
 
-    ' After opening, the popup closes if any edge touches or passes 0 or the width or height of
-    ' the main form's screen.
-    If topLeft.X <= 0.0 OrElse topLeft.Y <= 0.0 OrElse bottomRight.X >= MainScreen.Bounds.Width OrElse bottomRight.Y >= MainScreen.Bounds.Height Then
+    ' After opening, the popup closes if any edge touches or passes the left, top, right or
+    ' bottom of the main form's screen.
+    If topLeft.X <= MainScreen.Bounds.Left OrElse topLeft.Y <= MainScreen.Bounds.Top OrElse bottomRight.X >= MainScreen.Bounds.Right OrElse bottomRight.Y >= MainScreen.Bounds.Bottom Then
       Me.IsOpen = False
     End If
   End Sub

@@ -74,11 +74,13 @@ Public Class UCObjectPicker
 							SetSelectedItem(form_lookup.MyState.SelectItemAnalytics)
 						End If
 					End If
+					form_lookup.Dispose()
 				Case UIBase.Lookup.TypeLookup.LightLookup
 					light_lookup = New UIBase.Lookup.LightLookup.FormLightLookup(_lookup_settings)
 					If light_lookup.ShowDialog(Me) = Windows.Forms.DialogResult.OK AndAlso light_lookup.MyState.IsSelected Then
 						SetSelectedItem(light_lookup.MyState.SelectItem)
 					End If
+					light_lookup.Dispose()
 			End Select
 		End If
 	End Sub

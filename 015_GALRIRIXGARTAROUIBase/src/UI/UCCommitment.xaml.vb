@@ -140,7 +140,9 @@ Partial Public Class UCCommitment
 
             Dim frmNewObject As Form = m_filter.CreateDialogNewObject()
             If Not frmNewObject Is Nothing Then
-                If frmNewObject.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                Dim result As System.Windows.Forms.DialogResult = frmNewObject.ShowDialog()
+                frmNewObject.Dispose()
+                If result = System.Windows.Forms.DialogResult.OK Then
                     PopulateData()
                     ' newSelectItem comes from the reloaded list, so this selects the commitment
                     ' just created.
@@ -205,7 +207,7 @@ Partial Public Class UCCommitment
         Else
             ' Text changed without typing, for example by selection or SetText. A narrowed list is
             ' refilled from listFullItem, with the new-entry item kept last.
-            If cbSearch.Items.Count > 0 AndAlso cbSearch.Items.Count < listFullItem.Count Then
+            If cbSearch.Items.Count > 0 AndAlso cbSearch.Items.Count <= listFullItem.Count Then
                 cbSearch.Items.RemoveAt(cbSearch.Items.Count - 1)
                 For Each line In listFullItem
                     Dim flagAddItem As Boolean = True

@@ -48,8 +48,8 @@ Public Class UpdateUserSetting2410
 
     ''' <summary>
     ''' From the first include entry onward, every entry's visibleIndex goes up by one, in
-    ''' document order. find is never reset, so entries of later layouts matched by the prefix
-    ''' are shifted too. Example: include at 3 with following entries at 4 and 5 becomes 4, 5,
+    ''' document order. find is reset at the start of each layout matched by the prefix, so
+    ''' each layout is shifted on its own. Example: include at 3 with following entries at 4 and 5 becomes 4, 5,
     ''' 6.
     ''' </summary>
     Private Sub UpdateFildName(ByVal Name As String, ByVal GridName As String)
@@ -59,9 +59,15 @@ Public Class UpdateUserSetting2410
         Dim FildNode As Xml.XmlNode
         Dim VisibleIndexNode As Xml.XmlNode
         Dim find As Boolean
+        Dim LayoutKey As String = Nothing
 
         nodes = Me.GetSectionColumnSettings(GridName)
         For Each node In nodes
+            ' Every entry sits under the DSSettings root; a layout's entries share its key_grid.
+            If Me.GetChildColumNode(node, "key_grid").InnerText <> LayoutKey Then
+                LayoutKey = Me.GetChildColumNode(node, "key_grid").InnerText
+                find = False
+            End If
             FildNode = Me.GetChildColumNode(node, "field")
             If find OrElse FildNode.InnerText = Name Then
                 find = True

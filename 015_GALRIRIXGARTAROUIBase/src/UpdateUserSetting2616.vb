@@ -51,7 +51,7 @@ Public Class UpdateUserSetting2616
 
     ''' <summary>
     ''' From the first include entry onward, every entry's visibleIndex goes up by one, in
-    ''' document order. find carries over into later layouts matched by the prefix. Example: 2,
+    ''' document order. find starts again for each layout. Example: 2,
     ''' 3, 4 become 3, 4, 5.
     ''' </summary>
     Private Sub UpdateFildName(ByVal Name As String, ByVal GridName As String)
@@ -61,9 +61,15 @@ Public Class UpdateUserSetting2616
         Dim FildNode As Xml.XmlNode
         Dim VisibleIndexNode As Xml.XmlNode
         Dim find As Boolean
+        Dim LayoutKey As String = Nothing
 
         nodes = Me.GetSectionColumnSettings(GridName)
         For Each node In nodes
+            ' Every entry sits under the DSSettings root; a layout's entries share its key_grid.
+            If Me.GetChildColumNode(node, "key_grid").InnerText <> LayoutKey Then
+                find = False
+                LayoutKey = Me.GetChildColumNode(node, "key_grid").InnerText
+            End If
             FildNode = Me.GetChildColumNode(node, "field")
             If find OrElse FildNode.InnerText = Name Then
                 find = True

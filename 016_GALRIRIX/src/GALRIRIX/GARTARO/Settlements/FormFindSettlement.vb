@@ -20,15 +20,16 @@ Public Class FormFindSettlement
             Return CType(-2, Int64)
         ElseIf Count > 0 Then
             Dim DS As SettlementDS = SettlementData.SettlementLookup.FindByName(SettlementName)
-            Dim FormFind As New FormFindSettlement(DS)
-            With FormFind
-                ' Places the window just under the control, for example 20 pixels below its client
-                ' origin when its display area is 20 high. This only takes effect because
-                ' StartPosition is Manual.
-                .DesktopLocation = AdjustedControl.PointToScreen(New Point(0, (AdjustedControl.DisplayRectangle.Height)))
-                .ShowDialog()
-            End With
-            Return FormFind.SelectedID
+            Using FormFind As New FormFindSettlement(DS)
+                With FormFind
+                    ' Places the window just under the control, for example 20 pixels below its client
+                    ' origin when its display area is 20 high. This only takes effect because
+                    ' StartPosition is Manual.
+                    .DesktopLocation = AdjustedControl.PointToScreen(New Point(0, (AdjustedControl.DisplayRectangle.Height)))
+                    .ShowDialog()
+                End With
+                Return FormFind.SelectedID
+            End Using
         Else
             Return CType(0, Int64)
         End If

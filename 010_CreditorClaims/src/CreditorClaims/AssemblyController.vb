@@ -1882,7 +1882,7 @@ Namespace CreditorClaims
         ''' </summary>
         Private Function InsertManagerSignature(ByVal maxWidth As Integer, ByVal maxHeight As Integer, ByVal html As String) As String
             Dim result As String
-            Dim containerRegex As New Regex("(<div class=""manager-sign-img-container"")(.*?)(</div>)", RegexOptions.IgnoreCase & RegexOptions.Multiline)
+            Dim containerRegex As New Regex("(<div class=""manager-sign-img-container"")(.*?)(</div>)", RegexOptions.IgnoreCase Or RegexOptions.Multiline)
             Dim imagePattern As String = "<img data-src='manager_sign.png'(.*?) />"
             Dim imageRegex As New Regex(imagePattern)
             If Not (containerRegex.IsMatch(html) OrElse imageRegex.IsMatch(html)) Then

@@ -1671,11 +1671,11 @@ Public Class ManagerReportPreviewForm
             For Each tag As String In signDivTags
 
                 If tag = "manager_sign.png" Then
-                    Dim divRegex As Regex = New Regex("(<div class=""manager-sign-img-container"")(.*?)(</div>)", RegexOptions.IgnoreCase & RegexOptions.Multiline)
+                    Dim divRegex As Regex = New Regex("(<div class=""manager-sign-img-container"")(.*?)(</div>)", RegexOptions.IgnoreCase Or RegexOptions.Multiline)
 
                     If divRegex.IsMatch(html) Then
                         For Each match As Match In divRegex.Matches(html)
-                            Dim regex1 As Regex = New Regex("(?<=(<div\sclass=)(.*?)(left:\s))(.*?)(?=;)", RegexOptions.IgnoreCase & RegexOptions.Multiline)
+                            Dim regex1 As Regex = New Regex("(?<=(<div\sclass=)(.*?)(left:\s))(.*?)(?=;)", RegexOptions.IgnoreCase Or RegexOptions.Multiline)
                             Dim matchV3 As String = GeneratorUtil.CreateShapeTagById(tag, imageSize.Width, imageSize.Height, CStr(signDivTags.Count), filePath & "_files")
 
                             ' removeTitle strips o:title from the shape; it stays False unless the

@@ -187,9 +187,9 @@ Partial Public Class ManagerProcedureForm
         End Try
         ' Each request creates its own worker in OpenModalBackgroundForm, so it is detached and
         ' dropped here once its result has been delivered.
-        RemoveHandler _backgroundWorker.DoWork, AddressOf DoFormWork
-        RemoveHandler _backgroundWorker.RunWorkerCompleted, AddressOf CompleteFormWork
-        _backgroundWorker = Nothing
+        RemoveHandler CType(sender, BackgroundWorker).DoWork, AddressOf DoFormWork
+        RemoveHandler CType(sender, BackgroundWorker).RunWorkerCompleted, AddressOf CompleteFormWork
+        If _backgroundWorker Is sender Then _backgroundWorker = Nothing
     End Sub
 
     ''' <summary>

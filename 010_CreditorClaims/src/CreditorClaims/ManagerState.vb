@@ -20,7 +20,7 @@ Public Class ManagerState
     Public ReadOnly Property ManagerID() As Guid
         Get
             If CurrentRow Is Nothing Then Return Guid.Empty
-            Return CType(CurrentRow.GridControl.DataSource, GALRIRIX.GARTARO.Data.ManagerDS.ManagerDataTable).Item(CurrentRow.Index).manager_id
+            Return CType(CType(CurrentRow.SourceObject, System.Data.DataRowView).Row, GALRIRIX.GARTARO.Data.ManagerDS.ManagerRow).manager_id
         End Get
     End Property
 End Class

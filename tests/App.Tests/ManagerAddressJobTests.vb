@@ -140,4 +140,15 @@ Public Class ManagerAddressJobTests
         End Try
     End Sub
 
+    ' The task panel's page saves the manager's home address in parts (UpdateManagerParametrs): a
+    ' street given without a house number stays the address.
+    <Fact>
+    Public Sub TaskPanelKeepsTheStreetOfAHomeAddressWithoutAHouse()
+        Dim info = CardJobTests.RegisterTyped(_managerId, _userId, _bankruptcy, "ООО Задача " & _userId.ToString("N"), "", "Арбитражный суд Тверской области")
+        Using panel As New ManagerTaskPropsPanel(info.Debtor.Id, info.ManProcId)
+            Assert.DoesNotContain("false", panel.UpdateManagerParametrs("{""домашнийАдресЧасти"":{""Индекс"":""170100"",""Улица"":""ул. Мира"",""Дом"":""""}}"))
+        End Using
+        Assert.Equal("ул. Мира", DataAccess.ExecuteScalar("SELECT h_address FROM Manager WHERE manager_id = @p0", Nothing, _managerId))
+    End Sub
+
 End Class

@@ -70,6 +70,8 @@ Public Class ProcedureSelectionForm
 
     Private m_executingBankrotech As Thread = Nothing
 
+    Private m_bankrotechLoadRequested As Integer = 0
+
 #End Region
 
 #Region "Members for efir"
@@ -79,6 +81,8 @@ Public Class ProcedureSelectionForm
     Private m_efirProcedureLoader As EfirProcedureLoader = Nothing
 
     Private m_executingEfir As Thread = Nothing
+
+    Private m_efirLoadRequested As Integer = 0
 
 #End Region
 
@@ -421,7 +425,7 @@ Public Class ProcedureSelectionForm
 
     Public Function LoadFromBankrotechToStoreAsync() As String Implements IExternalSelectNewProcedure.LoadFromBankrotechToStoreAsync
         Dim callbackId = Guid.NewGuid()
-        If m_executingBankrotech Is Nothing Then
+        If Interlocked.CompareExchange(m_bankrotechLoadRequested, 1, 0) = 0 Then
             ThreadPool.QueueUserWorkItem(New WaitCallback(AddressOf LoadProcedureBankrotechBackground), New BwArgs(callbackId, Nothing))
         Else
             Throw New System.Exception("Загрузка процедур с сайта суда ещё не завершена")
@@ -484,6 +488,7 @@ Public Class ProcedureSelectionForm
                 End If
             Finally
                 m_executingBankrotech = Nothing
+                Interlocked.Exchange(m_bankrotechLoadRequested, 0)
             End Try
         End If
     End Sub
@@ -502,7 +507,7 @@ Public Class ProcedureSelectionForm
 
     Public Function LoadFromEfirToStoreAsync() As String Implements IExternalSelectNewProcedure.LoadFromEfirToStoreAsync
         Dim callbackId = Guid.NewGuid()
-        If m_executingEfir Is Nothing Then
+        If Interlocked.CompareExchange(m_efirLoadRequested, 1, 0) = 0 Then
             ThreadPool.QueueUserWorkItem(New WaitCallback(AddressOf LoadProcedureEfirBackground), New BwArgs(callbackId, Nothing))
 
         Else
@@ -566,6 +571,7 @@ Public Class ProcedureSelectionForm
                 End If
             Finally
                 m_executingEfir = Nothing
+                Interlocked.Exchange(m_efirLoadRequested, 0)
             End Try
         End If
     End Sub

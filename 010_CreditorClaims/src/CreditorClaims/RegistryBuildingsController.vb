@@ -167,6 +167,7 @@ Namespace CreditorClaims
                 End If
             Catch ex As Exception
                 logger.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+                Return
             End Try
 
             Dim idlg As New RegistryBuildingParamsForm(GARTAROState.ManProcId)

@@ -166,4 +166,45 @@ Public Class EstateGroupJobTests
         Assert.Equal(exporter.ReportName & ".html", mainFile)
     End Sub
 
+    ' The real-estate object form (an incoming letter's "недвижимость" opens it) for a citizen's
+    ' procedure: a building entered with no appointment (the form doesn't ask for one) is saved with
+    ' "Сохранить и добавить ещё" as an item of the citizen's property.
+    <Fact>
+    Public Sub CitizensBuildingWithoutAppointmentIsSaved()
+        Dim procedureId = Guid.NewGuid(), deptorId = Guid.NewGuid(), manProcId = Guid.NewGuid()
+        DataAccess.Execute("INSERT INTO ProcedureList (procedure_id, parent_id, name, custom) VALUES (@p0, @p1, @p2, TRUE)", Nothing, procedureId, DBCommon.GetGuid(DBCommon.ManagerProcedureType.RI), "Реализация " & procedureId.ToString("N"))
+        DataAccess.Execute("INSERT INTO Deptor (deptor_id, name, sex) VALUES (@p0, 'Иванов Иван Иванович', 1)", Nothing, deptorId)
+        DataAccess.Execute("INSERT INTO ManagerProcedure (manproc_id, manager_id, deptor_id, procedure_id, closed) VALUES (@p0, @p1, @p2, @p3, FALSE)", Nothing, manProcId, _managerId, deptorId, procedureId)
+        Using form As New RealEstateObjectForm(manProcId)
+            form.Show()
+            form.comboNameObject.SelectedIndex = 1
+            form.txtAddress.Text = "г. Тверь, ул. Мира, 1"
+            form.btnToNext.PerformClick()
+        End Using
+        Dim items = ItemListBO.GetList(manProcId).ItemList
+        Assert.Equal(1, items.Count)
+        Assert.True(items(0).is_personal)
+    End Sub
+
+    ' The same form for a company: the description typed by hand for one object, then a second
+    ' object entered after "Сохранить и добавить ещё" gets the description built from its fields.
+    <Fact>
+    Public Sub NextObjectGetsItsOwnDescription()
+        Using form As New RealEstateObjectForm(_manProcId)
+            form.Show()
+            form.comboNameObject.SelectedIndex = 0
+            form.txtKadastrNumber.Text = "69:40:0100101:1"
+            GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form.txtNameNewObject, {New KeyEventArgs(Keys.A)})
+            form.txtNameNewObject.Text = "Участок у реки"
+            form.btnToNext.PerformClick()
+            form.comboNameObject.SelectedIndex = 0
+            form.txtKadastrNumber.Text = "69:40:0100101:2"
+            form.btnToNext.PerformClick()
+        End Using
+        Dim names = ItemListBO.GetList(_manProcId).ItemList.OrderBy(Function(i) i.item_number).Select(Function(i) i.name).ToList()
+        Assert.Equal(2, names.Count)
+        Assert.Equal("Участок у реки", names(0))
+        Assert.Contains("69:40:0100101:2", names(1))
+    End Sub
+
 End Class

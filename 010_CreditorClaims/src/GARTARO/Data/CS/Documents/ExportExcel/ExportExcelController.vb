@@ -28,6 +28,7 @@ Public Class ExportExcelController
             Dim htmlFile = Path.Combine(Path.GetTempPath(), String.Format("Денежные операции {0:yyyyMMdd_HHmmss}.html", Date.Now))
             File.WriteAllText(htmlFile, _table.ToHtml(), Encoding.UTF8)
             Dim workbook = ComBO.HtmlToExcel(htmlFile)
+            File.Delete(htmlFile)
             If workbook IsNot Nothing Then Process.Start(New ProcessStartInfo(workbook) With {.UseShellExecute = True})
             ProcArgs.State = State.Completed
         Catch ex As Exception

@@ -26,11 +26,11 @@ Namespace GALRIRIX.GARTARO.Data.BO
 
         ''' <summary>Adds the message unless the user has it already (with perDay: today); True when added.</summary>
         Private Shared Function AddMessage(ByVal userId As Guid, ByVal objectId As Guid, ByVal type As MessageObjectType, ByVal title As String,
-                                           ByVal conn As IDbConnection, Optional ByVal perDay As Boolean = False) As Boolean
-            Return DataAccess.Execute(conn, "INSERT INTO Messages (message_id, user_id, object_id, object_type, title, date_created, is_readed) " &
-                                      "SELECT @p0, @p1, @p2, @p3, @p4, @p5, FALSE WHERE NOT EXISTS (SELECT 1 FROM Messages WHERE user_id = @p1 " &
+                                           ByVal conn As IDbConnection, Optional ByVal perDay As Boolean = False, Optional ByVal referenceId As String = Nothing) As Boolean
+            Return DataAccess.Execute(conn, "INSERT INTO Messages (message_id, user_id, object_id, object_type, title, date_created, is_readed, reference_id) " &
+                                      "SELECT @p0, @p1, @p2, @p3, @p4, @p5, FALSE, @p8 WHERE NOT EXISTS (SELECT 1 FROM Messages WHERE user_id = @p1 " &
                                       "AND object_id = @p2 AND object_type = @p3 AND title = @p4 AND (NOT @p6 OR date_created >= @p7))",
-                                      Guid.NewGuid(), userId, objectId, CInt(type), title, DateTime.Now, perDay, DateTime.Today) > 0
+                                      Guid.NewGuid(), userId, objectId, CInt(type), title, DateTime.Now, perDay, DateTime.Today, referenceId) > 0
         End Function
 
         Private Shared Function DebtorName(ByVal debtors As DeptorDS, ByVal deptorId As Guid) As String
@@ -101,7 +101,8 @@ Namespace GALRIRIX.GARTARO.Data.BO
                     If Not DateTime.TryParseExact(text, "dd.MM.yyyy", Nothing, Globalization.DateTimeStyles.None, deadline) Then Continue For
                     If deadline < from OrElse deadline > from.AddDays(days) Then Continue For
                     AddMessage(userId, action.action_id, MessageObjectType.Task,
-                               String.Format("{0} ({1}): срок {2}", If(action.Isa_nameNull(), String.Empty, action.a_name), If(action.Isd_nameNull(), String.Empty, action.d_name), text), conn, perDay)
+                               String.Format("{0} ({1}): срок {2}", If(action.Isa_nameNull(), String.Empty, action.a_name), If(action.Isd_nameNull(), String.Empty, action.d_name), text), conn, perDay,
+                               String.Join(";", procedure.manager_id, procedure.procedure_id, procedure.deptor_id))
                 Next
             Next
         End Sub

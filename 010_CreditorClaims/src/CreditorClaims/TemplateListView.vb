@@ -357,7 +357,7 @@ Partial Public Class TemplateListView
         ' Group header rows are not DataRows, so they leave the current template unchanged.
         Dim row As Xceed.Grid.DataRow = TryCast(Me.gridDocuments.Grid.CurrentRow, Xceed.Grid.DataRow)
         If row IsNot Nothing Then
-            Dim Template As DocumentGroupValuesDS.DocumentGroupValuesRow = CType(m_Data.DocumentGroupValues.Rows(row.Index), DocumentGroupValuesDS.DocumentGroupValuesRow)
+            Dim Template As DocumentGroupValuesDS.DocumentGroupValuesRow = CType(CType(row.SourceObject, System.Data.DataRowView).Row, DocumentGroupValuesDS.DocumentGroupValuesRow)
             m_State.Template = Template
         End If
 

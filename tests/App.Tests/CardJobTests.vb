@@ -488,6 +488,30 @@ Public Class CardJobTests
         Assert.Equal("40702810900000000003", DeptorAccountBO.GetByDeptorId(debtor.deptor_id).DeptorAccount.Single().account)
     End Sub
 
+    ' An account's bank renamed through the account's card ("Изменить", FormDebtorAccount): the
+    ' debtor card's list shows the bank's new name.
+    <Fact>
+    Public Sub EditedAccountIsListedWithItsBanksNewName()
+        Dim view As New GALRIRIX.Common.UI.Base.BaseView()
+        view.State = New GartaroState(view)
+        GartaroState.Manager_ID = _managerId
+        RegistryJobTests.Joined(Of MainMenuController)(New RegistryJobTests.MainView() With {.State = view.State})
+        Dim listed As String = Nothing
+        AsLoggedIn(Sub()
+                       Using card As New DebtorPropertiesForm(_managerId, Guid.Empty, _procedureId)
+                           ProcedureJobTests.ClosingWindows(Sub()
+                                                                card.Show()
+                                                                CType(card.tabAccount.Parent, TabControl).SelectedTab = card.tabAccount
+                                                            End Sub)
+                           EstateBankJobTests.TypingAccount(Sub() card.AccountAddButton.PerformClick(), "40702810900000000004", "Банк Прежний")
+                           card.lstAccounts.Items(0).Selected = True
+                           EstateBankJobTests.TypingAccount(Sub() card.btnAccountProps.PerformClick(), "40702810900000000004", "Банк Новый")
+                           listed = card.lstAccounts.Items(0).Text
+                       End Using
+                   End Sub)
+        Assert.Equal("Банк Новый", listed)
+    End Sub
+
     ' A citizen typed in (the realization of a citizen's property): his debtor card opens with the
     ' surname, name and patronymic of the name typed, and OK enabled.
     <Fact>

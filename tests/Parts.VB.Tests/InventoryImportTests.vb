@@ -57,4 +57,30 @@ Public Class InventoryImportTests
             Assert.Equal("Наименование", e.NameRequiredField)
         End Using
     End Sub
+
+    ' An inventory of materials (OKUD 0317004) with a small table numbered 1 and 2 above its
+    ' column-number row: the materials are read from under the column-number row.
+    <Fact>
+    Public Sub A_numbered_row_above_the_material_header_is_not_taken_for_it()
+        Dim book As New HSSFWorkbook()
+        Dim sheet = book.CreateSheet("ИНВ-3")
+        SetCell(sheet, 1, 1, "Унифицированная форма № ИНВ-3")
+        SetCell(sheet, 5, 12, "0317004")
+        SetCell(sheet, 8, 1, "1") : SetCell(sheet, 8, 2, "2") : SetCell(sheet, 8, 3, "3")
+        SetCell(sheet, 10, 1, "1") : SetCell(sheet, 10, 2, "2") : SetCell(sheet, 10, 6, "6") : SetCell(sheet, 10, 13, "13")
+        SetCell(sheet, 11, 1, "1") : SetCell(sheet, 11, 3, "Бумага офисная") : SetCell(sheet, 11, 5, "пачка") : SetCell(sheet, 11, 13, "2500")
+        Dim file As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".xls")
+        Using stream As New FileStream(file, FileMode.Create)
+            book.Write(stream)
+        End Using
+        Using reader As New ExcelReader(file)
+            reader.Open()
+            Dim lines As ILineParser = New MaterialDocParser(reader).GetLineParser()
+
+            Dim first = lines.Parse()
+            Assert.NotNull(first)
+            Assert.Equal("Бумага офисная", first.Name)
+            Assert.Null(lines.Parse())
+        End Using
+    End Sub
 End Class

@@ -176,6 +176,7 @@ Public Class LookupController
                     End If
                     Refresh()
                 End If
+                form.Dispose()
             End If
         Else
             Dim selectRowOfAnalytics As DataRow = MyState.FilterCurrent.CreateDialogNewObjectOfAnalytics(PrepareInfoForCreateAnalytics(MyState.SelectItem), True, Not MyState.Settings.IsUnderTesting)

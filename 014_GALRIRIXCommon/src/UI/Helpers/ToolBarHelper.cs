@@ -144,9 +144,11 @@ namespace GALRIRIX.Common.UI.Helpers
 			#endregion
 
 			#region Change Enabled And Checked Property
-			// This refreshes the items under the clicked item's parent. A null parent is ignored
-			// by the overload.
-			if(((SmartItemEventArgs)e).Item!=null)
+			// This refreshes the items under the clicked item's parent; an item placed directly
+			// on the toolbar refreshes the whole toolbar.
+			if(((SmartItemEventArgs)e).Item!=null && ((SmartItemEventArgs)e).Item.ParentItem==null)
+				ChangeEnabledAndChecket(((SmartItemEventArgs)e).Item.ParentSmartControl as SmartToolBar,view);
+			else if(((SmartItemEventArgs)e).Item!=null)
 				ChangeEnabledAndChecket(((SmartItemEventArgs)e).Item.ParentItem,view);			
 			#endregion						
 		}

@@ -46,8 +46,8 @@ Public Class QueueSelectForm
 
         AutoScaleDimensions = New System.Drawing.SizeF(336.0!, 336.0!)
         AutoScaleMode = AutoScaleMode.Dpi
-        ' 336/96 gives a scale of 3.5, so 251x135 becomes 878x472 after the halves round to even.
-        Me._scale = AutoScaleDimensions.Height / 96.0!
+        ' The scale is the screen DPI over 96, so 251x135 stays as is at 96 DPI.
+        Me._scale = CurrentAutoScaleDimensions.Height / 96.0!
 
         Dim w As Integer = CInt(IIf(_needCreateHist, 253, 251))
         Dim h As Integer = CInt(IIf(_needCreateHist, 118, 135))

@@ -131,6 +131,7 @@ Namespace Lookup.LightLookup
                 Else
                     _rows = Nothing
                 End If
+                newObject.Dispose()
             End If
         End Sub
 

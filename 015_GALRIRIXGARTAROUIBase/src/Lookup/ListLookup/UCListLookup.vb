@@ -211,7 +211,9 @@ Namespace Lookup.ListLookup
                 Dim newForm As Form = _lookupFilter.CreateDialogNewObject()
 
                 If (newForm Is Nothing = False) Then
-                    If newForm.ShowDialog(Me) = DialogResult.OK Then
+                    Dim newFormResult = newForm.ShowDialog(Me)
+                    newForm.Dispose()
+                    If newFormResult = DialogResult.OK Then
                         ' The snapshot must be taken before LoadItemsList clears the items, or the
                         ' new record cannot be told apart.
                         _lstItemsList = CreateListItems()

@@ -203,10 +203,8 @@ Public Class PledgedItemsView
 
 
     Private Sub ContentViewGrid_GroupAdded(sender As Object, e As Xceed.Grid.GroupAddedEventArgs)
-        ' This relies on the grid's data row index matching the position of the same row in the
-        ' bound DataTable. If the grid's order differs from the table's, the wrong item decides
-        ' whether the group is custom.
-        Dim item As ItemListDS.ItemListRow = DirectCast(Me.ContentViewGrid.Grid.DataSource, DataTable).Rows(e.DataRow.Index)
+        ' The item is the row the grid row is bound to, whatever the grid's sorting or grouping.
+        Dim item As ItemListDS.ItemListRow = DirectCast(e.DataRow.SourceObject, DataRowView).Row
         ' Check for null before reading g_iscustom, because a typed DataSet column throws when
         ' read while it holds DBNull.
         If Not item.Isg_iscustomNull AndAlso item.g_iscustom Then 'пользовательская группа
@@ -223,8 +221,7 @@ Public Class PledgedItemsView
         ' The group's first row in sorted order stands for the whole group. A group with no rows
         ' throws here.
         Dim groupRow As DataRow = sender.ParentGroup.GetSortedDataRows(True)(0)
-        Dim indexDataRow As Integer = groupRow.Index
-        Dim row = DirectCast(Me.ContentViewGrid.Grid.DataSource, DataTable).Rows(indexDataRow)
+        Dim row = DirectCast(groupRow.SourceObject, DataRowView).Row
         ' Only typed item rows are passed on to the controller. Other rows do nothing.
         If TypeOf row Is ItemListDS.ItemListRow Then
             CurrentController.EditCustomGroupManager(row)

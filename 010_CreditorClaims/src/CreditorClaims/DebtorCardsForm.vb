@@ -273,7 +273,7 @@ Public Class DebtorCardsForm
             btnChangeCardData.Enabled = False
             Return
         End If
-        Dim currentCard As DebtorBankCardDS.DebtorBankCardRow = CType(DebtorBankCardDS.DebtorBankCard.Rows(row.Index), DebtorBankCardDS.DebtorBankCardRow)
+        Dim currentCard As DebtorBankCardDS.DebtorBankCardRow = CType(CType(row.SourceObject, DataRowView).Row, DebtorBankCardDS.DebtorBankCardRow)
         m_State.CurrentCard = currentCard
     End Sub
 
@@ -284,9 +284,8 @@ Public Class DebtorCardsForm
         Dim active As Boolean = False
         Dim selectedRows As ArrayList = New ArrayList()
         For Each cardRow As Xceed.Grid.DataRow In CardGrid.Grid.SelectedRows
-            ' DataSource is cast to DataTable, so the grid must stay bound to a table and not to a
-            ' view or a list.
-            Dim row As System.Data.DataRow = CType(CardGrid.Grid.DataSource, DataTable).Rows(cardRow.Index)
+            ' The row is the one the grid row is bound to, whatever the grid's sorting.
+            Dim row As System.Data.DataRow = CType(cardRow.SourceObject, DataRowView).Row
             selectedRows.Add(row)
             ' One activated card among the selected rows is enough to enable blocking; once found,
             ' later rows are not checked.

@@ -96,9 +96,8 @@ Public Class DocumentsGridView
     End Sub
 
     Private Sub GroupAdded(sender As Object, e As Xceed.Grid.GroupAddedEventArgs)
-        ' The grid row index is used as the DataTable row index, so both must stay in the same
-        ' order.
-        Dim row As ViewDocumentsDS.ViewDocumentsRow = CType(CType(Me.ContentViewGrid.Grid.DataSource, DataTable).Rows(e.DataRow.Index), ViewDocumentsDS.ViewDocumentsRow)
+        ' The row is the one the grid row is bound to, whatever the grid's sorting or grouping.
+        Dim row As ViewDocumentsDS.ViewDocumentsRow = CType(CType(e.DataRow.SourceObject, DataRowView).Row, ViewDocumentsDS.ViewDocumentsRow)
         ' The first matching rule wins: done, then hidden, then past-due in red, then due within
         ' the week in blue (white when selected), else black.
         Dim groupForeColor As Color = Color.Black
@@ -159,7 +158,7 @@ Public Class DocumentsGridView
     Private Sub OnClickInfo(sender As Object)
         ' The first sorted data row stands for the whole activity group.
         Dim firstRowInGroup = CType(sender, CustomGroupManagerRow).ParentGroup.GetSortedDataRows(True)(0)
-        Dim row = CType(Me.ContentViewGrid.Grid.DataSource, DataTable).Rows(firstRowInGroup.Index)
+        Dim row = CType(firstRowInGroup.SourceObject, DataRowView).Row
         If row IsNot Nothing AndAlso TypeOf row Is ViewDocumentsDS.ViewDocumentsRow Then
             ActionController.ActionControllerInstance.ShowActionProperties(CType(row, ViewDocumentsDS.ViewDocumentsRow))
         End If
@@ -167,7 +166,7 @@ Public Class DocumentsGridView
 
     Private Sub OnClickDoneAction(sender As Object)
         Dim firstRowInGroup = CType(sender, CustomGroupManagerRow).ParentGroup.GetSortedDataRows(True)(0)
-        Dim row = CType(Me.ContentViewGrid.Grid.DataSource, DataTable).Rows(firstRowInGroup.Index)
+        Dim row = CType(firstRowInGroup.SourceObject, DataRowView).Row
         If row IsNot Nothing AndAlso TypeOf row Is ViewDocumentsDS.ViewDocumentsRow Then
             ActionController.ToggleActionStatus(CType(row, ViewDocumentsDS.ViewDocumentsRow), Me.GARTAROState.ManProcId)
             ' A refresh follows the toggle so header colours and buttons are rebuilt.

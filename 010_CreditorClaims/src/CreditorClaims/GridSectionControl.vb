@@ -486,9 +486,9 @@ Namespace CreditorClaims
 
         For Each row As Xceed.Grid.DataRow In ContentViewGrid.Grid.SelectedRows
           If row.Index >= 0 Then
-            ' The grid row Index is used as the position in the bound DataTable, so this relies on
-            ' both keeping the same order. Rows with a negative Index are skipped.
-            Dim dr = CType(ContentViewGrid.Grid.DataSource, DataTable).Rows(row.Index)
+            ' The table row is the one the grid row is bound to, whatever the grid's sorting or
+            ' grouping. Rows with a negative Index are skipped.
+            Dim dr = CType(row.SourceObject, DataRowView).Row
             selectedRowsList.Add(dr)
           End If
         Next
@@ -516,7 +516,7 @@ Namespace CreditorClaims
             Return
           Else
             If dr.Index >= 0 Then
-              ContentViewState.CurrentRow = CType(ContentViewGrid.Grid.DataSource, DataTable).Rows(dr.Index)
+              ContentViewState.CurrentRow = CType(dr.SourceObject, DataRowView).Row
             End If
           End If
         End If

@@ -132,9 +132,8 @@ Partial Public Class RegistryClaimContentView
 
 
     Private Sub GridAddingDataRow(ByVal sender As Object, ByVal e As Xceed.Grid.AddingDataRowEventArgs)
-        ' The grid row index is used as the position in the bound DataTable, so the grid must show
-        ' the table's rows in the same order.
-        Dim R As CreditorRegistryDS.CreditorClaimRow = DirectCast(DirectCast(ContentViewGrid.Grid.DataSource, DataTable).Rows(e.DataRow.Index), CreditorRegistryDS.CreditorClaimRow)
+        ' The claim is the row the grid row is bound to, whatever the grid's sorting or grouping.
+        Dim R As CreditorRegistryDS.CreditorClaimRow = DirectCast(DirectCast(e.DataRow.SourceObject, DataRowView).Row, CreditorRegistryDS.CreditorClaimRow)
         ' The colour is set on every row, so rows outside the grey cases are always black.
         e.DataRow.ForeColor = Drawing.Color.Black
         ' A row is greyed if it is not included, not its own root, archived, excluded or has
@@ -227,7 +226,7 @@ Public Class LinkedImageViewer
 
     Protected Overrides Function LoadImage(cell As Xceed.Grid.Cell) As Drawing.Image
         Dim dataRow As Xceed.Grid.DataRow = DirectCast(cell.ParentRow, Xceed.Grid.DataRow)
-        Dim R = DirectCast(DirectCast(cell.GridControl.DataSource, DataTable).Rows(dataRow.Index), CreditorRegistryDS.CreditorClaimRow)
+        Dim R = DirectCast(DirectCast(dataRow.SourceObject, DataRowView).Row, CreditorRegistryDS.CreditorClaimRow)
         If R._have_group_id Then
             Return ImgLinked
         End If
@@ -284,7 +283,7 @@ Public Class ArchiveStatusImageViewer
 
     Protected Overrides Function LoadImage(cell As Xceed.Grid.Cell) As Drawing.Image
         Dim dataRow As Xceed.Grid.DataRow = DirectCast(cell.ParentRow, Xceed.Grid.DataRow)
-        Dim R = DirectCast(DirectCast(cell.GridControl.DataSource, DataTable).Rows(dataRow.Index), CreditorRegistryDS.CreditorClaimRow)
+        Dim R = DirectCast(DirectCast(dataRow.SourceObject, DataRowView).Row, CreditorRegistryDS.CreditorClaimRow)
         ' Only one icon is shown, in this order of priority: archive or non-root, then not
         ' included, then excluded, then status 1.
         If R.root_id <> R.claim_id OrElse R.is_archive Then

@@ -174,9 +174,8 @@ Partial Public Class RegistryClaimCurView
     End Sub
 
     Private Sub Grid_AddingDataRow(ByVal sender As Object, ByVal e As Xceed.Grid.AddingDataRowEventArgs)
-        ' The grid row index is used as the row index of the source DataTable. This relies on grid
-        ' rows being added in DataTable order.
-        Dim claimRow As GALRIRIX.GARTARO.Data.CreditorRegistryDS.CreditorClaimRow = CType(CType(Me.ContentViewGrid.Grid.DataSource, DataTable).Rows(e.DataRow.Index), GALRIRIX.GARTARO.Data.CreditorRegistryDS.CreditorClaimRow)
+        ' The claim is the row the grid row is bound to, whatever the grid's sorting or grouping.
+        Dim claimRow As GALRIRIX.GARTARO.Data.CreditorRegistryDS.CreditorClaimRow = CType(CType(e.DataRow.SourceObject, DataRowView).Row, GALRIRIX.GARTARO.Data.CreditorRegistryDS.CreditorClaimRow)
         ''Красим строку в серый цвет, если дата требования больше текущей
         If Not claimRow.Isclaim_dateNull AndAlso claimRow.claim_date > Date.Today() Then
             e.DataRow.ForeColor = ColorPalette.MidGray

@@ -182,8 +182,8 @@ Public Class RegistryCreditorContentView
 
     Private Sub AddingDataRow(ByVal sender As Object, ByVal e As Xceed.Grid.AddingDataRowEventArgs)
 
-        ' Assumes the grid row index equals the row position in the source DataTable.
-        Dim Row As GALRIRIX.GARTARO.Data.CreditorRegistryDS.CreditorRegistryRow = CType(CType(ContentViewGrid.Grid.DataSource, DataTable).Rows(e.DataRow.Index),
+        ' The creditor is the row the grid row is bound to, whatever the grid's sorting or grouping.
+        Dim Row As GALRIRIX.GARTARO.Data.CreditorRegistryDS.CreditorRegistryRow = CType(CType(e.DataRow.SourceObject, DataRowView).Row,
             GALRIRIX.GARTARO.Data.CreditorRegistryDS.CreditorRegistryRow)
 
         e.DataRow.ForeColor = IIf(Row._registry_state = 0, Color.Black, ColorPalette.MidGray)

@@ -277,9 +277,9 @@ Namespace CreditorClaims
         End Sub
 
         Private Sub OnAddingDataRow(ByVal sender As Object, ByVal e As AddingDataRowEventArgs)
-            ' The source row is found by the data row's index, so grid rows must keep the data
-            ' table's row order.
-            Dim row As CreditorRegistryDS.CreditorRegistryRow = CType(CType(ContentViewGrid.Grid.DataSource, DataTable).Rows(e.DataRow.Index), CreditorRegistryDS.CreditorRegistryRow)
+            ' The source row is the one the grid row is bound to, whatever the grid's sorting or
+            ' grouping.
+            Dim row As CreditorRegistryDS.CreditorRegistryRow = CType(CType(e.DataRow.SourceObject, DataRowView).Row, CreditorRegistryDS.CreditorRegistryRow)
 
             ' Rows whose _registry_state is nonzero are drawn gray.
             e.DataRow.ForeColor = CType(IIf(row._registry_state = 0, Color.Black, ColorPalette.MidGray), Color)

@@ -50,11 +50,10 @@ Public Class RegistryCreditorRowImages
     End Property
 
     Protected Overrides Function LoadImage(ByVal oCell As Xceed.Grid.Cell) As System.Drawing.Image
-        ' Uses the same index mapping as the view: grid row index equals the DataTable row
-        ' position.
+        ' The creditor is the row the grid row is bound to, whatever the grid's sorting or grouping.
         Dim cell_row As Xceed.Grid.DataRow = CType(oCell.ParentRow, Xceed.Grid.DataRow)
 
-        Dim cred As GALRIRIX.GARTARO.Data.CreditorRegistryDS.CreditorRegistryRow = CType(CType(oCell.GridControl.DataSource, DataTable).Rows(cell_row.Index), _
+        Dim cred As GALRIRIX.GARTARO.Data.CreditorRegistryDS.CreditorRegistryRow = CType(CType(cell_row.SourceObject, DataRowView).Row, _
          GALRIRIX.GARTARO.Data.CreditorRegistryDS.CreditorRegistryRow)
 
         ' State 0 and unknown states show no icon. The view also shows state 0 in black.

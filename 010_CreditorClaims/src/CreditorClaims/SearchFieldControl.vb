@@ -134,13 +134,11 @@ Public Class ExpenseState
 
     ''' <summary>
     ''' Throws if CurrentRow is unset or the grid is not bound to a BudgetSettingsDataTable. The
-    ''' grid row Index is used as the table index, so both must be in the same order.
+    ''' row is the one the grid row is bound to, whatever the grid's sorting or grouping.
     ''' </summary>
     Public ReadOnly Property CurrentExpense As GALRIRIX.GARTARO.Data.BudgetSettingsDS.BudgetSettingsRow
         Get
-            Dim d As GALRIRIX.GARTARO.Data.BudgetSettingsDS.BudgetSettingsDataTable = CType(CurrentRow.GridControl.DataSource, GALRIRIX.GARTARO.Data.BudgetSettingsDS.BudgetSettingsDataTable)
-
-            Return d(Me.CurrentRow.Index)
+            Return CType(CType(Me.CurrentRow.SourceObject, System.Data.DataRowView).Row, GALRIRIX.GARTARO.Data.BudgetSettingsDS.BudgetSettingsRow)
         End Get
     End Property
 

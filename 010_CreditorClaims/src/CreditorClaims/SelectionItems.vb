@@ -244,9 +244,8 @@ Public Class SelectionItemsState
 
     Public ReadOnly Property CurrentExpense() As System.Data.DataRow
         Get
-            ' The grid row index is used as a position in the table. It is correct only while grid
-            ' order matches table order.
-            Return Rows(CurrentRow.Index)
+            ' The row the grid row is bound to, whatever the grid's sorting.
+            Return CType(CurrentRow.SourceObject, System.Data.DataRowView).Row
         End Get
     End Property
 

@@ -277,9 +277,8 @@ Partial Public Class TemplateListView
     End Sub
 
     Private Sub SetFontForCustomer()
-        ' This relies on cr.Index being the row's position in m_Data.DocumentGroupValues.
         For Each cr As Xceed.Grid.DataRow In Me.gridDocuments.Grid.DataRows
-            Dim item As DocumentGroupValuesDS.DocumentGroupValuesRow = DirectCast(m_Data.DocumentGroupValues.Rows(cr.Index), DocumentGroupValuesDS.DocumentGroupValuesRow)
+            Dim item As DocumentGroupValuesDS.DocumentGroupValuesRow = DirectCast(CType(cr.SourceObject, System.Data.DataRowView).Row, DocumentGroupValuesDS.DocumentGroupValuesRow)
             If (item.customdoc) Then
                 For Each cell As Xceed.Grid.Cell In CType(cr, Xceed.Grid.CellRow).Cells
                     cell.Font = New Drawing.Font(cell.Font, FontStyle.Bold)

@@ -353,7 +353,7 @@ Namespace Lookup.LightLookup
                 If CurrentRow Is Nothing Then
                     Return Nothing
                 End If
-                Return FindRow(CurrentRow.Index)
+                Return FindRow(Table.Rows.IndexOf(CType(CurrentRow.SourceObject, DataRowView).Row))
             End Get
         End Property
 
@@ -367,7 +367,7 @@ Namespace Lookup.LightLookup
 
                 If Not IsNothing(Lookup.ContentViewGrid.Grid.SelectedRows) Then
                     For Each gridRow As Xceed.Grid.DataRow In Lookup.ContentViewGrid.Grid.SelectedRows
-                        result.Add(FindRow(gridRow.Index))
+                        result.Add(FindRow(CType(gridRow.GridControl.DataSource, DataTable).Rows.IndexOf(CType(gridRow.SourceObject, DataRowView).Row)))
                     Next
                     Return result
                 End If
@@ -419,7 +419,7 @@ Namespace Lookup.LightLookup
         End Sub
 
         Private Function FindRow(ByVal index As Integer) As DataRow
-            ' Grid indexes covered by ArrRows map to its rows. Beyond its count, the row comes
+            ' Table indexes covered by ArrRows map to its rows. Beyond its count, the row comes
             ' from the grid's own table.
             If ArrRows.Count > index Then
                 Return CType(ArrRows.Item(index), DataRow)

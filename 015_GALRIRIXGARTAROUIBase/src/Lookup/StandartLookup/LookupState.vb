@@ -130,7 +130,7 @@ Namespace Lookup.StandartLookup
 				If CurrentRow Is Nothing Then
 					Return Nothing
 				End If
-				Return GetRow(CurrentRow.Index)
+				Return GetRow(Table.Rows.IndexOf(CType(CurrentRow.SourceObject, DataRowView).Row))
 			End Get
 		End Property
 		''' <summary>
@@ -148,7 +148,7 @@ Namespace Lookup.StandartLookup
 					Return arr_select_rows
 				ElseIf Not IsNothing(Me.Lookup.ge.Grid.SelectedRows) Then
 					For Each r As Xceed.Grid.DataRow In Me.Lookup.ge.Grid.SelectedRows
-						arr_select_rows.Add(GetRow(r.Index))
+						arr_select_rows.Add(GetRow(CType(r.GridControl.DataSource, DataTable).Rows.IndexOf(CType(r.SourceObject, DataRowView).Row)))
 					Next
 					Return arr_select_rows
 				End If

@@ -36,12 +36,11 @@ Public Class UserLookupState
   End Property
 
   ''' <summary>
-  ''' The grid row index is used directly as the table index, so this holds only while the grid
-  ''' rows follow the table's row order.
+  ''' The user is the row the grid row is bound to, whatever the grid's sorting.
   ''' </summary>
   Public ReadOnly Property CurrentUser() As GALRIRIX.GARTARO.Data.UserDS.UserRow
     Get
-      Return CType(CurrentRow.GridControl.DataSource, Data.UserDS.UserDataTable)(CurrentRow.Index)
+      Return CType(CType(CurrentRow.SourceObject, System.Data.DataRowView).Row, Data.UserDS.UserRow)
     End Get
   End Property
 

@@ -825,7 +825,7 @@ Public Class MailRegistryPropsForm
     ''' <summary>
     ''' Appends a form suffix, and the extension is "xls" only for the Excel report. For example,
     ''' name "Реестр", number "15" and report 103 give "Реестр ф103 №15". An exception in the
-    ''' permission check is logged and printing continues.
+    ''' permission check is logged and nothing is printed.
     ''' </summary>
     Private Sub PrintRegistry(reportName As String)
         Dim documentName As String
@@ -838,6 +838,7 @@ Public Class MailRegistryPropsForm
             End If
         Catch ex As Exception
             Log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            Return
         End Try
         documentName = txtDocumentName.Text
         extension = "doc"
@@ -885,6 +886,7 @@ Public Class MailRegistryPropsForm
         Catch accessEx As Exception
             ex = accessEx
             Log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            Return
         End Try
         Dim mailIds As List(Of Guid)
         Dim russianPostId, question As String
@@ -969,6 +971,8 @@ Public Class MailRegistryPropsForm
             End If
         Catch ex As Exception
             Log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            DialogResult = DialogResult.Cancel
+            Return
         End Try
         SaveRegistry(False)
     End Sub
@@ -1108,6 +1112,7 @@ Public Class MailRegistryPropsForm
                 End If
             Catch ex As Exception
                 Log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+                Return
             End Try
         End If
         isNew = transactionId = Guid.Empty
@@ -1255,6 +1260,7 @@ Public Class MailRegistryPropsForm
             End If
         Catch ex As Exception
             Log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            Return
         End Try
         If Not CreditorClaims.RussianPostService.HasMixedDeclaredValues(NotDeletedIncludedMail.ToList()) Then
             Alert.Warning(Me, "Невозможно создать файл для почты россии." & vbCrLf & "В одном реестре не могут находиться Исходящие c указанной и неуказанной объявленной ценностью")
@@ -1275,6 +1281,7 @@ Public Class MailRegistryPropsForm
             End If
         Catch ex As Exception
             Log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            Return
         End Try
         If Not CreditorClaims.RussianPostService.IsLicensed() Then
             ' A non-Lite edition with expired support gets the support dialog. Any other
@@ -1579,6 +1586,7 @@ Public Class MailRegistryPropsForm
             End If
         Catch ex As Exception
             Log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            Return
         End Try
         folder = GetRegistryFolderPath()
         If Directory.Exists(folder) Then
@@ -1608,6 +1616,7 @@ Public Class MailRegistryPropsForm
             End If
         Catch ex As Exception
             Log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            Return
         End Try
         folder = GetRegistryFolderPath()
         Dim envelopeTypes As List(Of String)
@@ -1635,6 +1644,7 @@ Public Class MailRegistryPropsForm
             End If
         Catch ex As Exception
             Log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            Return
         End Try
         folder = GetRegistryFolderPath()
         If Directory.Exists(folder) Then

@@ -272,6 +272,7 @@ Partial Public Class UCManagerReportMenu
 
         Catch ex As Exception
             _log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            Return
         End Try
 
         Dim f As New CreditorsRegistryForm(AppState.ManProcId, GartaroState.Manager_ID, AppState.ProcedureID, AppState.DebtorID, GartaroState.CurrentUser2.Id)

@@ -77,6 +77,7 @@ Namespace GALRIRIX.GARTARO.UI
                     End If
                 Catch ex As Exception
                     _log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+                    garcon = False
                 End Try
 
                 Return garcon AndAlso (Not LicenseChecker.IsTrialLocked())

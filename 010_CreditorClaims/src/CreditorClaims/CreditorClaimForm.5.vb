@@ -528,6 +528,7 @@ Partial Public Class CreditorClaimForm
             End If
         Catch ex As Exception
             _log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            Return True
         End Try
 
         Return False
@@ -548,6 +549,7 @@ Partial Public Class CreditorClaimForm
             End If
         Catch ex As Exception
             _log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            Return
         End Try
 
 
@@ -569,6 +571,7 @@ Partial Public Class CreditorClaimForm
             End If
         Catch ex As Exception
             _log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            Return
         End Try
 
         Dim contactId = Guid.Empty

@@ -728,13 +728,14 @@ Partial Public Class ItemEditForm
         Dim matcher As New AttachedFileNameMatcher()
         Try
             ' In enterprise mode adding requires Update permission. If the check throws, the error
-            ' is logged and adding goes on.
+            ' is logged and nothing is added.
             If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update) Then
                 Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
         Catch ex As Exception
             _log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            Return
         End Try
 
         matcher.TargetNames = _attachedFile.AddAttachedFile()
@@ -769,6 +770,7 @@ Partial Public Class ItemEditForm
             End If
         Catch ex As Exception
             _log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            Return
         End Try
 
         ' Removal needs both a selected file and the user's confirmation.

@@ -650,7 +650,7 @@ Public Class AccountingAllController
     End Sub
 
     Private Sub B_ExportExcel()
-        ' If the permission check itself throws, the error is only logged and the export goes on.
+        ' If the permission check itself throws, the error is logged and nothing is exported.
         Try
             If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
                 Alert.Warning(GARTAROState.MainForm, PermissionChecker.NotEnoughEmplAccessLevel())
@@ -658,6 +658,7 @@ Public Class AccountingAllController
             End If
         Catch ex As Exception
             Logger.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            Return
         End Try
         ' Lite builds skip the export options form and print the plain grid report.
         If GALRIRIX.GARTARO.Common.Common.g_IsLite Then

@@ -603,7 +603,7 @@ Public Class CreditorRegistryController
     Private Sub КарточкаКредитора()
         Try
             ' Opening the card requires the Update right. If the check itself throws, the error is
-            ' only logged and the dialog still opens.
+            ' logged and the dialog does not open.
             If g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable( _
                 CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, _
                 AppCommands.CommonEmployer.Update) Then
@@ -612,6 +612,7 @@ Public Class CreditorRegistryController
             End If
         Catch ex As Exception
             _log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            Return
         End Try
         Dim formContact = New CreditorContactDialog(Me.CreditorRow.contact_id, Me.CreditorRow.manproc_id, False, False)
         If formContact.ShowDialog() = DialogResult.OK Then

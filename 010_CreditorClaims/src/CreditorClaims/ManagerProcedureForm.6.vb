@@ -121,8 +121,8 @@ Namespace CreditorClaims
 
         Private Sub OnFormLoad(sender As Object, e As EventArgs) Handles btnPackageRequests.Click
 
-            ' If the permission check itself throws, the exception is only logged and the method
-            ' carries on as if the operation were allowed. The same pattern is used by every other
+            ' If the permission check itself throws, the exception is logged and the method
+            ' carries on as if the operation were denied. The same pattern is used by every other
             ' permission check in this class.
             Try
                 If Common.g_IsEnterprise Then
@@ -137,6 +137,7 @@ Namespace CreditorClaims
                 End If
             Catch ex As Exception
                 _log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+                Return
             End Try
 
             Try
@@ -310,6 +311,7 @@ Namespace CreditorClaims
                 End If
             Catch ex As Exception
                 _log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+                Return
             End Try
 
             If appealIndex <> -1 Then
@@ -333,6 +335,7 @@ Namespace CreditorClaims
                 End If
             Catch ex As Exception
                 _log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+                Return
             End Try
 
             Dim dlg As New AppealDialog(IsViewMode, Nothing)
@@ -362,6 +365,7 @@ Namespace CreditorClaims
                     End If
                 Catch ex As Exception
                     _log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+                    IsViewMode = True
                 End Try
 
                 ' dlg.cri is expected to carry the edited appeal, and it replaces the item at the
@@ -390,6 +394,7 @@ Namespace CreditorClaims
                 End If
             Catch ex As Exception
                 _log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+                Return
             End Try
 
             Dim dlg As New MeasureDialog(_procedureId, IsViewMode, Nothing)
@@ -423,6 +428,7 @@ Namespace CreditorClaims
                     End If
                 Catch ex As Exception
                     _log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+                    IsViewMode = True
                 End Try
 
                 Dim dlg As New MeasureDialog(_procedureId, IsViewMode, measure)
@@ -452,6 +458,7 @@ Namespace CreditorClaims
                 End If
             Catch ex As Exception
                 _log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+                Return
             End Try
 
             If measure.ИзДелопроизводства = False Then
@@ -503,6 +510,7 @@ Namespace CreditorClaims
                 End If
             Catch ex As Exception
                 _log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+                Return
             End Try
 
             Dim dlg As New MailIn.MailInPropsForm(ManProcId, Guid.Empty, GartaroState.CurrentUser2.Id, measureTypeId, False)

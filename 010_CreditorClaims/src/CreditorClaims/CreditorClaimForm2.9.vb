@@ -367,6 +367,7 @@ EXIT_METHOD:
                 End If
             Catch ex As Exception
                 _instanceLogger.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+                Exit Sub
             End Try
             If btnOK.Enabled AndAlso ManprocId <> Guid.Empty Then
                 OpenNewContact(sender, e)
@@ -387,6 +388,7 @@ EXIT_METHOD:
                 End If
             Catch ex As Exception
                 _instanceLogger.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+                Exit Sub
             End Try
             Dim contID As New Guid
             If linkCreditor.Tag Is Nothing Then
@@ -425,6 +427,7 @@ EXIT_METHOD:
                 End If
             Catch ex As Exception
                 _instanceLogger.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+                Exit Sub
             End Try
             m_res = LicenseChecker.GetProcedureState(Me.ManprocId)
             If m_res = ValidationState.ReadOnlyState Then
@@ -545,6 +548,7 @@ EXIT_METHOD:
                 End If
             Catch ex As Exception
                 _instanceLogger.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+                Exit Sub
             End Try
             SaveClaim(False)
             Me.Hide()

@@ -446,7 +446,7 @@ Public Class ActionController
                 End If
             End If
         Catch ex As Exception
-
+            Return
         End Try
 
         Dim m_actions As ActionStatusDS = ActionStatusBO.GetByID(manProcId, row.action_id)

@@ -868,6 +868,8 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
             End If
         Catch ex As Exception
             Log.Error("Error", ex)
+            DialogResult = Windows.Forms.DialogResult.Cancel
+            Exit Sub
         End Try
 
         Try
@@ -1056,6 +1058,7 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
             End If
         Catch ex As Exception
             Log.Error("Error", ex)
+            Exit Sub
         End Try
 
         SetPickerValue(linkCreditor, row)
@@ -1071,6 +1074,7 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
             End If
         Catch ex As Exception
             Log.Error("Error", ex)
+            Exit Sub
         End Try
 
         Dim contactId As Guid = Guid.Empty
@@ -1106,6 +1110,7 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
             End If
         Catch ex As Exception
             Log.Error("Error", ex)
+            Exit Sub
         End Try
 
         Dim manager As Data.ManagerDS.ManagerRow = Data.BO.ManagerBO.GetById(ManProcRow.manager_id).Manager(0)
@@ -1381,6 +1386,7 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
             End If
         Catch ex As Exception
             Log.Error(ex)
+            Exit Sub
         End Try
 
         Dim ds As Data.CreditorRegistryDS = BuildClaimDs()
@@ -1430,6 +1436,7 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
             End If
         Catch ex As Exception
             Log.Error(ex)
+            Exit Sub
         End Try
 
         Dim ds As Data.CreditorRegistryDS = BuildClaimDs()
@@ -1514,6 +1521,7 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
             End If
         Catch ex As Exception
             Log.Error(ex)
+            Exit Sub
         End Try
 
         histRow = SelectedHistRow

@@ -675,6 +675,7 @@ Public Class DictionaryMeasureDialog
                 Return
             End If
         Catch ex As Exception
+            Return
         End Try
 
         Dim transactionId As Guid = System.Guid.Empty
@@ -713,6 +714,7 @@ Public Class DictionaryMeasureDialog
                 End If
             End If
         Catch ex As Exception
+            Return
         End Try
 
         ' Runs before the log and the save, so the linked incoming letters are updated and the
@@ -1016,6 +1018,7 @@ Public Class DictionaryMeasureDialog
                 End If
             End If
         Catch ex As Exception
+            Return
         End Try
 
 
@@ -1043,6 +1046,7 @@ Public Class DictionaryMeasureDialog
                 Return
             End If
         Catch ex As Exception
+            Return
 
         End Try
 

@@ -320,7 +320,7 @@ Partial Public Class MailInPropsForm
 
     Private Sub lblAdd_Click(ByVal sender As Object, ByVal e As EventArgs) Handles lblAdd.Click
         Try
-            ' A failed permission check is only logged, and the action goes on.
+            ' A failed permission check is logged, and the action stops.
             If Common.g_IsEnterprise AndAlso
             Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _manProcProjectGroup,
             CommonEmployer.Create) Then
@@ -329,6 +329,7 @@ Partial Public Class MailInPropsForm
             End If
         Catch ex As Exception
             LOGGER.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            Exit Sub
         End Try
         Dim dlg As New OpenFileDialog With {.Multiselect = True}
         If dlg.ShowDialog = DialogResult.OK Then
@@ -355,6 +356,7 @@ Partial Public Class MailInPropsForm
             End If
         Catch ex As Exception
             LOGGER.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            Exit Sub
         End Try
         If lstItems.SelectedItem IsNot Nothing Then
             If _isNewMailIn Then
@@ -764,6 +766,8 @@ Partial Public Class MailInPropsForm
             End If
         Catch ex As Exception
             LOGGER.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            Me.DialogResult = Windows.Forms.DialogResult.Cancel
+            Exit Sub
         End Try
         ' This runs before SaveData, so it sees the row as last written by the edit handlers. It
         ' may update outgoing rows and show notices before this record is saved.
@@ -939,6 +943,8 @@ Partial Public Class MailInPropsForm
             End If
         Catch ex As Exception
             LOGGER.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            Me.DialogResult = Windows.Forms.DialogResult.Cancel
+            Exit Sub
         End Try
         ' This runs the OK handler first, which saves the record and its files. The follow-up form
         ' is then chosen from the response type.

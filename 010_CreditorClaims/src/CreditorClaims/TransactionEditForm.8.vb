@@ -239,6 +239,7 @@ Partial Public Class TransactionEditForm
             End If
         Catch ex As Exception
             _log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            Exit Sub
         End Try
 
         If _accountingType = AccountingTypeEnum.Income OrElse (cbOpenFormDialogCreateClaimCur.Checked OrElse cmbCurClaimsQueue.SelectedItem.Equals("не добавлять")) Then
@@ -377,6 +378,7 @@ Partial Public Class TransactionEditForm
             End If
         Catch ex As Exception
             _log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            Exit Sub
         End Try
 
         fileFilter.FileNames = _attachedFiles.AddAttachedFile()
@@ -395,6 +397,7 @@ Partial Public Class TransactionEditForm
             End If
         Catch ex As Exception
             _log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            Exit Sub
         End Try
         If lbAttachedFiles.SelectedItem IsNot Nothing Then
             CType(lbAttachedFiles.SelectedItem, GARTARO.Data.CS.AttachedFile.AttachedFileInfo).TryPrintFile()
@@ -416,6 +419,7 @@ Partial Public Class TransactionEditForm
             End If
         Catch ex As Exception
             _log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            Exit Sub
         End Try
         If lbAttachedFiles.SelectedItem Is Nothing Then
             Exit Sub

@@ -190,6 +190,8 @@ Partial Public Class TransactionEditForm
 			End If
 		Catch ex As Exception
 			_log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+			DialogResult = DialogResult.Cancel
+			Return
 		End Try
 
 		Me.Cursor = Cursors.WaitCursor

@@ -413,6 +413,7 @@ Partial Public Class ManagerProcedureForm
             End If
         Catch ex As Exception
             _log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
+            Return
         End Try
 
         Dim accessLevel As Integer = 5

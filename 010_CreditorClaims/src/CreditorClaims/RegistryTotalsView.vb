@@ -21,13 +21,12 @@ Public Class RegistryTotalsView
 
 	Sub New()
 		pnlBodyBottom.Visible = True
-		legendPending = True
+		initialization = True
 	End Sub
 
-	Private Shared initialization As Boolean
+	Private initialization As Boolean
 	Private Shared tooltip_text As String = String.Empty
 	Private Shared m_tooltip As ToolTip
-	Private legendPending As Boolean
 
 	Public Overrides Sub LoadInterface(grid_for_sum As Boolean)
 		MyBase.LoadInterface(grid_for_sum)
@@ -48,9 +47,7 @@ Public Class RegistryTotalsView
 			AddTotalsRow(pnlBodyBottom, iTotal.Sum, iTotal.Cancel, iTotal.Percent, iTotal.Rest, iTotal.RestPercent, ViewUtils.GetCopyAllGroupText(ContentViewGrid.Grid.Groups))
 		End If
 		' The legend is added after the totals row and docks to the bottom of the panel.
-		initialization = legendPending
 		BuildLegend(pnlBodyBottom)
-		legendPending = initialization
 		ResumeLayout()
 	End Sub
 
@@ -264,7 +261,7 @@ Public Class RegistryTotalsView
 	''' The legend panel starts at height 0 and grows to its tallest item. Items end up in reverse
 	''' order, with each icon left of its label.
 	''' </summary>
-	Public Shared Sub BuildLegend(on_type As Panel)
+	Public Sub BuildLegend(on_type As Panel)
 		Dim new_user_msages As Panel = New Panel With {.Dock = DockStyle.Bottom, .Height = 0, .Padding = New Padding(0, 0, 0, 3)}
 		AddLegendItem(new_user_msages, IconList.GetImage("moved.png"), " – перенесенное")
 		AddLegendItem(new_user_msages, IconList.GetImage("deleted.png"), " – исключенное")
@@ -272,7 +269,7 @@ Public Class RegistryTotalsView
 		AddLegendItem(new_user_msages, IconList.GetImage("archive.png"), " – архивное")
 		AddLegendItem(new_user_msages, IconList.GetImage("linked.png"), " – совместное")
 
-		' The flag is set from the view's own state before each build and cleared here. The bottom panel therefore grows by
+		' The flag is set by the view's constructor and cleared here. The bottom panel therefore grows by
 		' the legend height only once per view, not on every ShowTotals reload.
 		If initialization Then
 			on_type.Height += new_user_msages.Height

@@ -160,25 +160,20 @@ Namespace CreditorClaims
 				Dim LogoData = CType(Nothing, Byte())
 
 				If LogoPath <> String.Empty Then
-					Try
-						' The scale text is parsed by dropping its last character, the percent
-						' sign, so "150%" gives 150. If parsing or loading fails, the error is
-						' passed on to the outer handler and no header is written.
-						Scale = Long.Parse(cmbScaleFactors.Text.Substring(0, cmbScaleFactors.Text.Length - 1))
-						Using img = Image.FromFile(LogoPath)
-							Dim imgStream = New MemoryStream()
-							img.Save(imgStream, ImageFormat.Png)
-							LogoData = imgStream.ToArray()
-							HeaderName = DateTime.Now.Ticks & ".png"
-							' The header size is the image size times the scale percentage. For
-							' example, 400x120 at 150 gives 600x180.
-							HeaderWidth = img.Width * Scale / 100
-							HeaderHeight = img.Height * Scale / 100
-						End Using
-
-					Catch
-						Throw
-					End Try
+					' The scale text is parsed by dropping its last character, the percent
+					' sign, so "150%" gives 150. If parsing or loading fails, the error is
+					' passed on to the outer handler and no header is written.
+					Scale = Long.Parse(cmbScaleFactors.Text.Substring(0, cmbScaleFactors.Text.Length - 1))
+					Using img = Image.FromFile(LogoPath)
+						Dim imgStream = New MemoryStream()
+						img.Save(imgStream, ImageFormat.Png)
+						LogoData = imgStream.ToArray()
+						HeaderName = DateTime.Now.Ticks & ".png"
+						' The header size is the image size times the scale percentage. For
+						' example, 400x120 at 150 gives 600x180.
+						HeaderWidth = img.Width * Scale / 100
+						HeaderHeight = img.Height * Scale / 100
+					End Using
 				End If
 
 

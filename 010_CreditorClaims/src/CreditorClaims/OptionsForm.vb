@@ -350,29 +350,28 @@ Public Class OptionsForm
 #Region "Обработчики индикатора наличия интернета"
 
     Private Sub NetConIndicatiorOnOff()
-        ' A new bitmap the size of the 10x10 box is drawn with a filled circle: red means no
-        ' connection, green means connected.
-        Dim oldBitmap As Bitmap = indicatorBitmap
-        indicatorBitmap = New Bitmap(pictureBoxInternetIndicator.ClientSize.Width, pictureBoxInternetIndicator.ClientSize.Height)
-        pictureBoxInternetIndicator.Image = indicatorBitmap
-        Using graphics As Graphics = Graphics.FromImage(indicatorBitmap), brush As New SolidBrush(Color.Red)
-            graphics.PixelOffsetMode = Drawing2D.PixelOffsetMode.HighQuality
-            graphics.FillEllipse(brush, 0, 0, pictureBoxInternetIndicator.ClientSize.Width, pictureBoxInternetIndicator.ClientSize.Height)
-        End Using
-        If oldBitmap IsNot Nothing Then oldBitmap.Dispose()
+        ShowIndicatorCircle(Color.Red)
         labelInternetIndicator.Text = "Нет соединения с интернетом"
     End Sub
 
     Private Sub NetConIndicatiorUp()
+        ShowIndicatorCircle(Color.LimeGreen)
+        labelInternetIndicator.Text = "Есть соединение с интернетом"
+    End Sub
+
+    ''' <summary>
+    ''' A new bitmap the size of the 10x10 box is drawn with a filled circle: red means no
+    ''' connection, green means connected. The bitmap it replaces is released.
+    ''' </summary>
+    Private Sub ShowIndicatorCircle(ByVal circleColor As Color)
         Dim oldBitmap As Bitmap = indicatorBitmap
         indicatorBitmap = New Bitmap(pictureBoxInternetIndicator.ClientSize.Width, pictureBoxInternetIndicator.ClientSize.Height)
         pictureBoxInternetIndicator.Image = indicatorBitmap
-        Using graphics As Graphics = Graphics.FromImage(indicatorBitmap), brush As New SolidBrush(Color.LimeGreen)
+        Using graphics As Graphics = Graphics.FromImage(indicatorBitmap), brush As New SolidBrush(circleColor)
             graphics.PixelOffsetMode = Drawing2D.PixelOffsetMode.HighQuality
             graphics.FillEllipse(brush, 0, 0, pictureBoxInternetIndicator.ClientSize.Width, pictureBoxInternetIndicator.ClientSize.Height)
         End Using
         If oldBitmap IsNot Nothing Then oldBitmap.Dispose()
-        labelInternetIndicator.Text = "Есть соединение с интернетом"
     End Sub
 
     Private Sub ShowActivityIndicator()

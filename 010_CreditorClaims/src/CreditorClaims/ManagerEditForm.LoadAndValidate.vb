@@ -109,7 +109,6 @@ Partial Public Class ManagerEditForm
 
             tbInn.Select()
         End If
-        '#38783 Доработка вознограждений - Панель управления справки - редактирования свойств УСИУ - Разобраться с масками: Сделать нередактируемым "Фамилия", "имя", "Отчество"
         If GartaroState.IsSuperuser Then
             tbLastName.ReadOnly = False
             tbFirstName.ReadOnly = False
@@ -208,7 +207,6 @@ Partial Public Class ManagerEditForm
         tbHomeCity.Text = Data.DBCommon.StringDBValue(manRow, "h_city")
         tbHomeAddress.Text = Data.DBCommon.StringDBValue(manRow, "h_address")
 
-        'GARTARO-2706  Звоно пользователей данные страховой
         Dim nameIns = Data.DBCommon.StringDBValue(manRow, "ensurence_name")
         Dim numberIns = Data.DBCommon.StringDBValue(manRow, "ensurence_number")
 
@@ -242,7 +240,6 @@ Partial Public Class ManagerEditForm
         tbInn.Text = Data.DBCommon.StringDBValue(manRow, "inn")
         tbSnils.Text = Data.DBCommon.StringDBValue(manRow, "snils")
 
-        'Character Masking of Passwords Database-Sourced Data in Feature GARTARO-1255 
         tBoxAnltkslogin.Text = Data.DBCommon.StringDBValue(manRow, "analitics_login")
         ' A null or empty stored password gives an empty box instead of being passed to
         ' DecriptString.
@@ -265,7 +262,6 @@ Partial Public Class ManagerEditForm
             tBoxEfirPass.Text = Common.Util.DecriptString(Data.DBCommon.StringDBValue(manRow, "efir_pswd"))
         End If
 
-        'GARTARO-4010 Подключение к веб-сервису Почты России в РПУ для автоматического получения информации о почтовых отправлениях (PCM-70)
 
         tBoxRussianPostLogin.Text = Data.DBCommon.StringDBValue(manRow, "russian_post_login")
 
@@ -339,7 +335,6 @@ Partial Public Class ManagerEditForm
             ShowResetPhotoLabels()
         End If
 
-        ' GARTARO-2019
         If manRow.Issign_imageNull Then
             _hasSign = False
         Else
@@ -354,7 +349,6 @@ Partial Public Class ManagerEditForm
 
         LoadHeaders()
 
-        ' GARTARO-2266 Рабочие время и дни
         SetReceptionTimes(manRow)
     End Sub
 
@@ -457,7 +451,6 @@ Partial Public Class ManagerEditForm
         validator.ValidateINN(tbSROInn)
         validator.ValidateOGRN(tbSROOgrn)
 
-        ' GARTARO-2266 Рабочие дни и время
         validator.ValidateTimeRange(Me.tbReceptionTimeBegin, Me.tbReceptionTimeEnd, "Начальное время должно быть не больше чем конечное.", "Конечное время должно быть не меньше чем начальное.")
 
         ' ManagerData is Nothing until the form loads, and change events can fire before that.

@@ -199,7 +199,6 @@ Partial Public Class ManagerProcedureForm
         End If
         ' -- MRO -- 
 
-        ' Лечение вкладок #14177
         Using g = Me.CreateGraphics
             Dim dpi = CInt(g.DpiX)
             If dpi > 96 Then
@@ -313,7 +312,7 @@ Partial Public Class ManagerProcedureForm
             Me._generalTab.CourtMeetingDate = currentMoveData.CourtMeetingDate
             Me._generalTab.CourtMeetingTime = currentMoveData.CourtMeetingTime
 
-            'Передаем вид процедуры. Это лечит баг #14490
+            'Передаем вид процедуры.
             Me._generalTab.ProcedureType = currentMoveData.NewProcedureType
 
             ' The new stage starts with no extension date.

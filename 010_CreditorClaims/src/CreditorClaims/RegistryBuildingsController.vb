@@ -82,9 +82,9 @@ Namespace CreditorClaims
 
             Select Case Command
                 Case CommandNames2.ShowArchiveCommand
-                    Return isBuilderDeptor AndAlso Not CType(Settings.Instance, Settings).ARegistryBShowArch
+                    Return isBuilderDeptor AndAlso Not Settings.Instance.ARegistryBShowArch
                 Case CommandNames2.HideArchiveCommand
-                    Return isBuilderDeptor AndAlso CType(Settings.Instance, Settings).ARegistryBShowArch
+                    Return isBuilderDeptor AndAlso Settings.Instance.ARegistryBShowArch
                 Case CommandNames2.PrintBuildingsCommand, _
                     "GridSettingsMenu", _
                     CommandNames2.ImportClipboardCommand, _
@@ -107,9 +107,9 @@ Namespace CreditorClaims
                 Case "RegistryCreditorBuildingsSection"
                     Return (GARTAROState.CurrentSection = "RegistryCreditorBuildingsSection")
                 Case CommandNames2.ShowArchiveCommand
-                    Return CType(Settings.Instance, Settings).ARegistryBShowArch
+                    Return Settings.Instance.ARegistryBShowArch
                 Case CommandNames2.HideArchiveCommand
-                    Return Not CType(Settings.Instance, Settings).ARegistryBShowArch
+                    Return Not Settings.Instance.ARegistryBShowArch
                 Case Else
                     Return MyBase.CheckedCommand(Command)
             End Select

@@ -63,9 +63,9 @@ Namespace CreditorClaims
                 Case CommandNames2.DeleteCreditorCommand, "BDelete"
                     Return isBuilderDeptor AndAlso MyBase.GARTAROState.IsSingle
                 Case CommandNames2.ShowArchiveCommand
-                    Return isBuilderDeptor AndAlso Not CType(Settings.Instance, Settings).ARegistryBShowArch
+                    Return isBuilderDeptor AndAlso Not Settings.Instance.ARegistryBShowArch
                 Case CommandNames2.HideArchiveCommand
-                    Return isBuilderDeptor AndAlso CType(Settings.Instance, Settings).ARegistryBShowArch
+                    Return isBuilderDeptor AndAlso Settings.Instance.ARegistryBShowArch
                 Case CommandNames2.AddClaimCommand, "BInsert"
                     Return isBuilderDeptor
             End Select

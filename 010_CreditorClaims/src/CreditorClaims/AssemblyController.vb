@@ -345,7 +345,6 @@ Namespace CreditorClaims
             adapter.Type = Me.AssemblyType
             Dim meetingData As Meeting = JsonConvert.DeserializeObject(Of Meeting)(data)
             If (Me.AssemblyType = AssemblyType.CommitteeCreditor) Then 'для комитета кредиторов
-                '14.02.2020 Задача-сторей №31190, добавление id в комитет кредиторов
                 Log.WarnFormat("AssemblyController внутри CreateNewAssembly - получаем данные о составе комитета кредиторов")
                 meetingData.CommCreditorMembers = GetCommCreditorMembers(GARTAROState.ManProcId, meetingData)
                 Log.WarnFormat("AssemblyController внутри CreateNewAssembly - получили данные о составе комитета кредиторов")
@@ -638,7 +637,7 @@ Namespace CreditorClaims
         ''' <returns></returns>
         Public Function GetCommCreditorMembers(assemblyProcMan As Guid, Optional ByRef currentMeeting As Meeting = Nothing) As CommCreditorMember()
             Log.WarnFormat("AssemblyController - начали выполнение GetCommCreditorsFromAssemblies")
-            Dim idAssembly As Guid = If(IsNothing(currentMeeting), Guid.Empty, currentMeeting.Id) '14.02.2020 Задача-сторей №31190, добавление id в комитет кредиторов
+            Dim idAssembly As Guid = If(IsNothing(currentMeeting), Guid.Empty, currentMeeting.Id)
 
             Dim tableAssemblies As DataTable
             If GARTAROState.IsBuilderDeptor Then
@@ -657,7 +656,6 @@ Namespace CreditorClaims
             Log.WarnFormat("AssemblyController внутри GetCommCreditorsFromAssemblies - начали получать собрания по типу и процедуре  - КК")
             Dim tableComAssemblies As DataTable = AssemblyBO.GetAssembliesByTypeAndManProcID(assemblyProcMan, AssemblyType.CommitteeCreditor)
 
-            '14.02.2020 Задача-сторей №31190, добавление id в комитет кредиторов
             If Not idAssembly = Guid.Empty Then
                 Dim currentRowAssembly As DataRow = tableComAssemblies.Rows.Find(idAssembly)
                 If Not currentRowAssembly Is Nothing Then
@@ -669,7 +667,7 @@ Namespace CreditorClaims
             If tableComAssemblies.Rows.Count > 0 Then
                 'если найдено последнее собрание по КК
                 Log.WarnFormat("AssemblyController - закончили выполнение GetCommCreditorsFromAssemblies")
-                Return GetCommCreditorsFromLastCommittee(tableComAssemblies, currentMeeting) '14.02.2020 Задача-сторей №31190, добавление id в комитет кредиторов
+                Return GetCommCreditorsFromLastCommittee(tableComAssemblies, currentMeeting)
             ElseIf tableAssemblies.Rows.Count > 0 Then
                 Log.WarnFormat("AssemblyController - закончили выполнение GetCommCreditorsFromAssemblies")
                 Return GetCommCreditorsFromLastAssembly(tableAssemblies)
@@ -684,7 +682,7 @@ Namespace CreditorClaims
         ''' Возвращает членов комитета кредиторов, если последнее собрание являлось собранием комитета кредиторов
         ''' </summary>
         Public Function GetCommCreditorsFromLastCommittee(ByVal dtAssembly As DataTable,
-                                                          ByRef currentMeeting As Meeting) As CommCreditorMember() '14.02.2020 Задача-сторей №31190, добавление id в комитет кредиторов
+                                                          ByRef currentMeeting As Meeting) As CommCreditorMember()
 
             Log.WarnFormat("AssemblyController - начали выполнение GetCommCreditorsFromLastAssemblyCommCreditors")
             Dim committeeMeeting As Meeting = JsonConvert.DeserializeObject(Of Meeting)(CStr(dtAssembly.Rows(0).Item("json")))
@@ -1133,7 +1131,7 @@ Namespace CreditorClaims
                         Else : templateId = DBCommon.GetGuid(DBCommon.NotifyWorkerAssemblyTemplate.SDR)
                         End If
                 End Select
-                '14.02.2020 20199 Уведомления собраний дольщиков
+                ' Уведомления собраний дольщиков
             ElseIf Me.AssemblyType = AssemblyType.DevelopersAssembly Then
                 templateId = DBCommon.GetGuid(DBCommon.NotifyAssemblyTemplate.DSD)
             ElseIf al.IsAbsentee Then
@@ -1311,7 +1309,7 @@ Namespace CreditorClaims
 
                 If tmpManProc.ManagerProcedure.Count > 0 Then
                     Dim row As ManagerProcedureDS.ManagerProcedureRow = tmpManProc.ManagerProcedure(0)
-                    'проведение собрания кредиторов по текущей процедуре (СКД11_2572)
+                    'проведение собрания кредиторов по текущей процедуре
                     If {DBCommon.GetGuid(DBCommon.ManagerProcedureType.DeptorMonitoring),
                         DBCommon.GetGuid(DBCommon.ManagerProcedureType.Deptor_Bankrot),
                         DBCommon.GetGuid(DBCommon.ManagerProcedureType.NoReestrTrebovania),
@@ -2174,7 +2172,6 @@ Namespace CreditorClaims
 
         ''' <summary>
         ''' Возвращает тип участия по его статусу
-        ''' Задача СКД11_3731
         ''' </summary>
         ''' <param name="status">Статус кредитора</param>
         ''' <returns></returns>

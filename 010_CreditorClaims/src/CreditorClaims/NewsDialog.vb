@@ -32,11 +32,6 @@ Public Class NewsDialog
         txtText.Text = If(news.IstextNull(), String.Empty, news.text)
     End Sub
 
-    ''' <summary>The same as SetNews, under the name the search commands call.</summary>
-    Public Sub D(ByVal news As NewsDS.NewsRow)
-        SetNews(news)
-    End Sub
-
 End Class
 
 End Namespace

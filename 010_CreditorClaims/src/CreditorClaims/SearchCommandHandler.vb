@@ -183,7 +183,7 @@ Public Class SearchCommandHandler
 
     Private Sub ShowNews(news As NewsDS.NewsRow)
         Dim frmNews As NewsDialog = New NewsDialog()
-        frmNews.D(news)
+        frmNews.SetNews(news)
         frmNews.ShowDialog()
     End Sub
 

@@ -4,7 +4,7 @@ Imports Xceed.Grid
 
 Namespace CreditorClaims
     Partial Class AccountingSummaryControl
-        Inherits RegistryTotalsView2
+        Inherits BaseRegistryContentView
 
         Protected Overrides Sub Dispose(ByVal disposing As Boolean)
             If disposing Then

@@ -7,7 +7,7 @@ Namespace CreditorClaims
 	''' Base for registry views. It wires grid row and group events to subclasses and lays out a
 	''' docked totals line.
 	''' </summary>
-	Public MustInherit Class RegistryTotalsView2
+	Public MustInherit Class BaseRegistryContentView
 		Inherits GridSectionControl
 
 		Protected MustOverride Function GetDefaultGroups() As System.Collections.IList

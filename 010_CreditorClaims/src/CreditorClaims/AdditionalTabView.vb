@@ -225,7 +225,7 @@ E_R_R_O_R:
             xmlSubFolderName = xmlSubFolderName.Replace("."c, "_"c)
             xmlSubFolderName = xmlSubFolderName.Replace(" "c, "_"c)
             xmlSubFolderName = xmlSubFolderName.Replace(":"c, "_"c)
-            xmlSubFolderName = IO.Path.Combine(xmlFolder, PathHelper2.ReplaceInvalidChars(xmlSubFolderName, "_"c))
+            xmlSubFolderName = IO.Path.Combine(xmlFolder, FolderPathHelper.ReplaceInvalidChars(xmlSubFolderName, "_"c))
             ' A second call within the same second reuses this folder, and every file written
             ' below overwrites the earlier one.
             IO.Directory.CreateDirectory(xmlSubFolderName)

@@ -328,7 +328,7 @@ Public Class AnalyticsController
 			tmp.SetProgressVisible(True)
 			Dim contentDocument = CType(tmp.Browser, WebBrowser).Document.GetElementById("pau-openreq-wrapper")
 			Dim queryRow = CType(GARTAROState.CurrentRow, AnalyticsQueryDS.AnalyticsQueryRow)
-			Dim baseName = String.Format("{0} ({1})", PathHelper2.ReplaceInvalidChars(CodeAndDescriptionAttribute.GetDescriptionByCode(queryRow.type, GetType(TypeRequest)), " "c).Trim, PathHelper2.ReplaceInvalidChars(queryRow.name, " "c).Trim)
+			Dim baseName = String.Format("{0} ({1})", FolderPathHelper.ReplaceInvalidChars(CodeAndDescriptionAttribute.GetDescriptionByCode(queryRow.type, GetType(TypeRequest)), " "c).Trim, FolderPathHelper.ReplaceInvalidChars(queryRow.name, " "c).Trim)
 			Dim a_fileName = Path.Combine(Path.GetTempPath(), $"{baseName}.html")
 			' Picks a free temp name by adding or bumping a numeric suffix. For example, "T
 			' (N).html" becomes "T (N)_1.html", then "T (N)_2.html".

@@ -410,7 +410,7 @@ Partial Public Class ManagerTaskPropsPanel
     Public Sub PrintBank(ByVal vel As String) Implements IManagerTaskPropsExternal.PrintBank
         ' UTC ticks make each temporary file name distinct, and invalid file-name characters in
         ' the debtor name are replaced by "_".
-        Dim docTitleBody = "Пакет_запросов_в_банк_для_" & PathHelper2.ReplaceInvalidChars(mDeptorName, "_"c) & "_" & DateTime.UtcNow.Ticks.ToString()
+        Dim docTitleBody = "Пакет_запросов_в_банк_для_" & FolderPathHelper.ReplaceInvalidChars(mDeptorName, "_"c) & "_" & DateTime.UtcNow.Ticks.ToString()
         Dim tempFile = Path.Combine(Path.GetTempPath(), String.Format("{0}.html", docTitleBody))
 
         ' 2. создаем и открываем html документ
@@ -1491,7 +1491,7 @@ Partial Public Class ManagerTaskPropsPanel
 
             ' UTC ticks in the name keep repeated prints from overwriting each other's temporary
             ' file; invalid file-name characters in the debtor name become "_".
-            Dim docTitleBody As String = "Пакет_запросов_для_" & PathHelper2.ReplaceInvalidChars(mDeptorName, "_"c) & "_" & DateTime.UtcNow.Ticks.ToString()
+            Dim docTitleBody As String = "Пакет_запросов_для_" & FolderPathHelper.ReplaceInvalidChars(mDeptorName, "_"c) & "_" & DateTime.UtcNow.Ticks.ToString()
             Dim tempFile = Path.Combine(Path.GetTempPath(), String.Format("{0}.html", docTitleBody))
 
             Progress.ShowMessage(String.Format("В файле" & vbCrLf & """{0}""", tempFile))
@@ -1518,7 +1518,7 @@ Partial Public Class ManagerTaskPropsPanel
             ' The folder name is made unique in the procedure's request folder. The same name is
             ' used for the temporary html file and its "_files" folder beside it, the layout Word
             ' expects for linked images.
-            Dim docTitleBody As String = CreateNewProcIDForRequests("Пакет_запросов_для_" & PathHelper2.ReplaceInvalidChars(mDeptorName, "_"c) & "_" & DateTime.UtcNow.ToShortDateString())
+            Dim docTitleBody As String = CreateNewProcIDForRequests("Пакет_запросов_для_" & FolderPathHelper.ReplaceInvalidChars(mDeptorName, "_"c) & "_" & DateTime.UtcNow.ToShortDateString())
             Dim tempFile = Path.Combine(Path.GetTempPath(), String.Format("{0}.html", docTitleBody))
             Dim tempDir = Path.Combine(Path.GetTempPath(), String.Format("{0}_files", docTitleBody))
 

@@ -478,7 +478,7 @@ Namespace CreditorClaims
                 Invoke(Sub() Me.Enabled = False)
                 ' Ticks gives a new name on each print, so temp files from earlier prints are not
                 ' overwritten.
-                Dim fileInscription As String = "Пакет_запросов_для_" & PathHelper2.ReplaceInvalidChars(deptorName, "_"c) & "_" & DateTime.UtcNow.Ticks.ToString()
+                Dim fileInscription As String = "Пакет_запросов_для_" & FolderPathHelper.ReplaceInvalidChars(deptorName, "_"c) & "_" & DateTime.UtcNow.Ticks.ToString()
 
                 ' The html and its "_files" folder are written to the temp folder and not deleted
                 ' here.
@@ -669,12 +669,12 @@ Namespace CreditorClaims
                 ' subsidiary packets include the control person's name. Every name part goes
                 ' through ReplaceInvalidChars.
                 If (mType = PartyRole.Spouse) Then
-                    fileInscription = GetComputedFileName("Пакет_запросов_для_" & PathHelper2.ReplaceInvalidChars(mSpouseName, "_"c) & "_(" & PathHelper2.ReplaceInvalidChars(deptorName, "_"c) & ")_" & DateTime.UtcNow.ToShortDateString)
+                    fileInscription = GetComputedFileName("Пакет_запросов_для_" & FolderPathHelper.ReplaceInvalidChars(mSpouseName, "_"c) & "_(" & FolderPathHelper.ReplaceInvalidChars(deptorName, "_"c) & ")_" & DateTime.UtcNow.ToShortDateString)
                 ElseIf (mType = PartyRole.Subsidiary) Then
-                    fileInscription = $"Пакет_запросов_по_КДЛ_{PathHelper2.ReplaceInvalidChars(mControlPersonName, "_"c)}_({PathHelper2.ReplaceInvalidChars(deptorName, "_"c)})_{DateTime.UtcNow.ToShortDateString}"
+                    fileInscription = $"Пакет_запросов_по_КДЛ_{FolderPathHelper.ReplaceInvalidChars(mControlPersonName, "_"c)}_({FolderPathHelper.ReplaceInvalidChars(deptorName, "_"c)})_{DateTime.UtcNow.ToShortDateString}"
                     fileInscription = GetComputedFileName(fileInscription)
                 Else
-                    fileInscription = GetComputedFileName("Пакет_запросов_для_" & PathHelper2.ReplaceInvalidChars(deptorName, "_"c) & "_" & DateTime.UtcNow.ToShortDateString)
+                    fileInscription = GetComputedFileName("Пакет_запросов_для_" & FolderPathHelper.ReplaceInvalidChars(deptorName, "_"c) & "_" & DateTime.UtcNow.ToShortDateString)
                 End If
 
                 Dim fullPathForSend As String = Path.Combine(Path.GetTempPath(), $"{fileInscription}.html")

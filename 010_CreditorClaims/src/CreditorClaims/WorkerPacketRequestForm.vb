@@ -185,7 +185,7 @@ Partial Public Class WorkerPacketRequestForm
 
             Me.Cursor = Cursors.WaitCursor
 
-            Dim safeDeptorName = PathHelper2.ReplaceInvalidChars(deptor_name, "_"c).Replace(" "c, "_"c)
+            Dim safeDeptorName = FolderPathHelper.ReplaceInvalidChars(deptor_name, "_"c).Replace(" "c, "_"c)
             Dim sampleArgs = String.Empty
 
             Dim docNameTemplate = String.Empty
@@ -405,7 +405,7 @@ Partial Public Class WorkerPacketRequestForm
             Dim content As String = e.Argument.content.ToString()
             Dim workers = JsonConvert.DeserializeObject(Of GALRIRIX.GARTARO.Domain.Workers.PacketRequest.WorkerInfo())(CStr(e.Argument.workers))
 
-            Dim safeDeptorName = PathHelper2.ReplaceInvalidChars(deptor_name, "_"c).Replace(" ", "_")
+            Dim safeDeptorName = FolderPathHelper.ReplaceInvalidChars(deptor_name, "_"c).Replace(" ", "_")
 
             Dim sampleArgs = String.Empty
             Dim docNameTemplate = String.Empty

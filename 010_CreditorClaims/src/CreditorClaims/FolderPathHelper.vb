@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Text.RegularExpressions
 
 Namespace CreditorClaims
-    Public Class PathHelper2
+    Public Class FolderPathHelper
         ''' <summary>
         ''' Метод возвращает путь к диску или каталогу верхнего уровня.
         ''' </summary>

@@ -336,8 +336,8 @@ Public Class ActionController
         Dim viewdoc As ViewDocumentsDS.ViewDocumentsRow
         If ActionViewState.CurrentRow2 IsNot Nothing Then
             viewdoc = ActionViewState.CurrentRow2
-        ElseIf ActionGridViewState.LastCurrentRow2 IsNot Nothing Then
-            viewdoc = ActionGridViewState.LastCurrentRow2
+        ElseIf ActionGridViewState.LastDocumentRow IsNot Nothing Then
+            viewdoc = ActionGridViewState.LastDocumentRow
         Else
             viewdoc = ActionViewState.CurrentRow2
         End If

@@ -13,7 +13,7 @@ Public Class ActionGridViewState
     Public Const AddTemplateRowName As String = "Добавить шаблон документа"
 
     ''' <summary>The last current row any action grid had, for commands run after the grid lost it.</summary>
-    Public Shared Property LastCurrentRow2 As ViewDocumentsDS.ViewDocumentsRow
+    Public Shared Property LastDocumentRow As ViewDocumentsDS.ViewDocumentsRow
 
     Public Sub New(ByVal view As IView)
         MyBase.New(view)
@@ -34,7 +34,7 @@ Public Class ActionGridViewState
     Public ReadOnly Property CurrentRow2 As ViewDocumentsDS.ViewDocumentsRow
         Get
             Dim row = TryCast(CurrentRow, ViewDocumentsDS.ViewDocumentsRow)
-            If row IsNot Nothing Then LastCurrentRow2 = row
+            If row IsNot Nothing Then LastDocumentRow = row
             Return row
         End Get
     End Property

@@ -235,7 +235,7 @@ Public Class ActionController
     Public Readonly Property IsCanEditDelCurrAction() As Boolean
         Get
             ' Only a row that exists, is custom and is not done may be deleted.
-            If ActionViewState.CurrentRow2 IsNot Nothing AndAlso Not ActionViewState.CurrentRow2.a_done AndAlso ActionViewState.CurrentRow2.a_custom Then
+            If ActionViewState.CurrentDocumentRow IsNot Nothing AndAlso Not ActionViewState.CurrentDocumentRow.a_done AndAlso ActionViewState.CurrentDocumentRow.a_custom Then
                 Return True
             End If
 
@@ -250,7 +250,7 @@ Public Class ActionController
             Return
         End If
         Dim viewDoc As ViewDocumentsDS.ViewDocumentsRow
-        viewDoc = ActionViewState.CurrentRow2
+        viewDoc = ActionViewState.CurrentDocumentRow
         ' The placeholder row is recognized only by its exact display text, so changing that
         ' caption in the data sends the row down the template-editor branch instead of the
         ' attach-document dialog.
@@ -314,7 +314,7 @@ Public Class ActionController
             Alert.Warning(GARTAROState.MainForm, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
-        ShowActionProperties(ActionViewState.CurrentRow2)
+        ShowActionProperties(ActionViewState.CurrentDocumentRow)
     End Sub
 
     Public Sub ShowActionProperties(row As ViewDocumentsDS.ViewDocumentsRow)
@@ -334,12 +334,12 @@ Public Class ActionController
             Return
         End If
         Dim viewdoc As ViewDocumentsDS.ViewDocumentsRow
-        If ActionViewState.CurrentRow2 IsNot Nothing Then
-            viewdoc = ActionViewState.CurrentRow2
+        If ActionViewState.CurrentDocumentRow IsNot Nothing Then
+            viewdoc = ActionViewState.CurrentDocumentRow
         ElseIf ActionGridViewState.LastDocumentRow IsNot Nothing Then
             viewdoc = ActionGridViewState.LastDocumentRow
         Else
-            viewdoc = ActionViewState.CurrentRow2
+            viewdoc = ActionViewState.CurrentDocumentRow
         End If
         Using addDocument As ProcedureAddDocument = New ProcedureAddDocument(CreditorClaims.GartaroState.ActiveSection, GARTAROState.ProcedureID, GARTAROState.DebtorID, Guid.Empty, True)
             If addDocument.ShowDialog(GARTAROState.MainForm) = DialogResult.OK Then
@@ -362,7 +362,7 @@ Public Class ActionController
         ' groups these deletes together, so if a later step throws, the earlier deletions stay in
         ' place.
         If Alert.YesNo(GARTAROState.MainForm, "При удалении мероприятия будут удалены ВСЕ связанные с ним записи, такие как архив документов и отчет по мероприятию" & vbCrLf & vbCrLf & "Вы уверены, что желаете удалить мероприятие?") Then
-            viewdoc = ActionViewState.CurrentRow2
+            viewdoc = ActionViewState.CurrentDocumentRow
             mp_id = ManagerProcedureBO.GetManProcID(viewdoc.manager_id, viewdoc.procedure_id, viewdoc.deptor_id, Nothing)
             archive = DocumentArchiveBO.GetListByKeys(mp_id, viewdoc.action_id)
             For Each archiveRow As DocumentArchiveDS.DocumentArchiveRow In archive.DocumentArchive
@@ -378,7 +378,7 @@ Public Class ActionController
     End Sub
 
     Private Sub NewDocument()
-        ViewAction(ActionViewState.CurrentRow2)
+        ViewAction(ActionViewState.CurrentDocumentRow)
     End Sub
 
     Private Sub DeleteDocument()
@@ -421,11 +421,11 @@ Public Class ActionController
             Return
         End If
         Dim viewdoc As ViewDocumentsDS.ViewDocumentsRow
-        viewdoc = ActionViewState.CurrentRow2
+        viewdoc = ActionViewState.CurrentDocumentRow
         ' Resolves the manager-procedure id from the row's manager, procedure and debtor ids. The
         ' status dataset is then toggled and saved before the grid is refreshed.
         Dim mp_id As Guid = ManagerProcedureBO.GetById(viewdoc.manager_id, viewdoc.procedure_id, viewdoc.deptor_id).ManagerProcedure(0).manproc_id
-        Dim m_actions As ActionStatusDS = ActionStatusBO.GetByID(mp_id, ActionViewState.CurrentRow2.action_id)
+        Dim m_actions As ActionStatusDS = ActionStatusBO.GetByID(mp_id, ActionViewState.CurrentDocumentRow.action_id)
         ChangeActionStatus(m_actions)
         ActionStatusBO.Update(m_actions)
         Call DoCommand("Refresh")
@@ -473,7 +473,7 @@ Public Class ActionController
             Alert.Warning(GARTAROState.MainForm, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
-        Dim viewdoc As ViewDocumentsDS.ViewDocumentsRow = ActionViewState.CurrentRow2
+        Dim viewdoc As ViewDocumentsDS.ViewDocumentsRow = ActionViewState.CurrentDocumentRow
         Dim par As New TemplateDocumentForm.Parameters(Nothing, TemplateDocumentForm.OpenMode.NewTemplate, "")
         Using doc = New TemplateDocumentForm(par)
 

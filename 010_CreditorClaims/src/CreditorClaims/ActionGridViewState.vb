@@ -31,7 +31,7 @@ Public Class ActionGridViewState
         End Get
     End Property
 
-    Public ReadOnly Property CurrentRow2 As ViewDocumentsDS.ViewDocumentsRow
+    Public ReadOnly Property CurrentDocumentRow As ViewDocumentsDS.ViewDocumentsRow
         Get
             Dim row = TryCast(CurrentRow, ViewDocumentsDS.ViewDocumentsRow)
             If row IsNot Nothing Then LastDocumentRow = row

@@ -98,7 +98,7 @@ Public Class UpdateManager
     ''' Получить объект содержащий версии программы.
     ''' </summary>
     ''' <returns></returns>
-    Public Function GetVersions2() As versions
+    Public Function GetVersions() As versions
         If versionsObject Is Nothing Then
 
             Dim serverLicenseFunctions As New SLFunctions
@@ -122,7 +122,7 @@ Public Class UpdateManager
     ''' </summary>
     ''' <returns></returns>
     Public Function GetSortedVersions() As IOrderedEnumerable(Of versionItem)
-        Dim versionsObject = GetVersions2()
+        Dim versionsObject = GetVersions()
         Return versionsObject.OrderByDescending(Function(x) Date.Parse(x.date))
     End Function
 
@@ -201,7 +201,7 @@ Public Class UpdateManager
     ''' </summary>
     ''' <param name="versionLast">Актуальная версия программы.</param>
     Public Sub DownloadUpdate(versionLast As String)
-        Dim versionItem As versionItem = GetVersions2().Where(Function(x) x.version = versionLast).FirstOrDefault()
+        Dim versionItem As versionItem = GetVersions().Where(Function(x) x.version = versionLast).FirstOrDefault()
 
         If versionItem IsNot Nothing AndAlso versionItem.download_link IsNot Nothing Then
             Dim fileTemp As String = IO.Path.Combine(ContractStorage.StorageDirectoryUpdate, IO.Path.GetFileName(versionItem.download_link))

@@ -1160,7 +1160,7 @@ Partial Public Class MainForm2
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub Resize2(sender As Object, e As EventArgs) Handles Me.Resize
+    Private Sub MainForm2_Resize(sender As Object, e As EventArgs) Handles Me.Resize
     End Sub
 
 #Region "Кнопка обновления данных"

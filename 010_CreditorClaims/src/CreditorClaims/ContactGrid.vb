@@ -80,7 +80,7 @@ Namespace CreditorClaims
             End If
             newRow.ogrn = contactFull.ogrn
             newRow.phone = contactFull.phone
-            ParseAddress2(contactFull, newRow.post_index, newRow.region1, newRow.city, newRow.a_address, newRow.post_index2, newRow.region2, newRow.city2, newRow.a_address2)
+            SplitContactAddresses(contactFull, newRow.post_index, newRow.region1, newRow.city, newRow.a_address, newRow.post_index2, newRow.region2, newRow.city2, newRow.a_address2)
             newRow.type_id = GetGuid(_contactType)
             Dim contactTitle As String
             If String.IsNullOrEmpty(contactFull.stitle) Then

@@ -127,7 +127,7 @@ Namespace CreditorClaims
                 If String.IsNullOrEmpty(m_ContactRow.lastname) Then
                     vel = True
                 End If
-                ParseAddress2(m_Contact, _
+                SplitContactAddresses(m_Contact, _
                              m_ContactRow.post_index, _
                              m_ContactRow.region1, _
                              m_ContactRow.city, _
@@ -209,7 +209,7 @@ Namespace CreditorClaims
                 End If
                 m_ContactRow.ogrn = m_Contact.ogrn
                 m_ContactRow.phone = m_Contact.phone
-                ParseAddress2(m_Contact, _
+                SplitContactAddresses(m_Contact, _
                              m_ContactRow.post_index, _
                              m_ContactRow.region1, _
                              m_ContactRow.city, _

@@ -28,7 +28,7 @@ Public MustInherit Class GridPageBase
 
     ''' <summary>Splits the company's legal address (and its actual one, the legal one when it has
     ''' none) into post index, region, city and the rest.</summary>
-    Protected Sub ParseAddress2(ByVal contact As ContactFull,
+    Protected Sub SplitContactAddresses(ByVal contact As ContactFull,
                                 ByRef postIndex As String, ByRef region As String, ByRef city As String, ByRef address As String,
                                 ByRef postIndex2 As String, ByRef region2 As String, ByRef city2 As String, ByRef address2 As String)
         SplitAddress(contact.address, postIndex, region, city, address)

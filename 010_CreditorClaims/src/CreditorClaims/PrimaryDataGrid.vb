@@ -66,7 +66,7 @@ Public Class PrimaryDataGrid
             End If
             newContact.ContactFullName = full_info.title
             'разбиваем адрес по составляющим и записываем адрес 
-            ParseAddress2(full_info, newContact.post_index, newContact.region1, newContact.city, newContact.a_address, newContact.post_index2, newContact.region2, newContact.city2, newContact.a_address2)
+            SplitContactAddresses(full_info, newContact.post_index, newContact.region1, newContact.city, newContact.a_address, newContact.post_index2, newContact.region2, newContact.city2, newContact.a_address2)
 
             newContact.type_id = DBCommon.GetGuid(DBCommon.ContactType.None)
             dataSet.Contact.AddContactRow(newContact)

@@ -24,7 +24,7 @@ Namespace CreditorClaims
         ''' <summary>
         ''' 20 секунд
         ''' </summary>
-        Private Const _20_SECONDS As Integer = 20
+        Private Const SyncIntervalSlackSeconds As Integer = 20
 
 #End Region
 

@@ -476,7 +476,7 @@ Namespace CreditorClaims
                             ' ago is skipped. With a 3600 s interval, one finished 3000 s ago is
                             ' skipped and one finished 3590 s ago is included (3590 ≥ 3580). The
                             ' slack lets procedures that are almost due join this run.
-                            If diff < _currentSyncSettings.BackgroundWithoutConflictInterval - 20 Then
+                            If diff < _currentSyncSettings.BackgroundWithoutConflictInterval - SyncIntervalSlackSeconds Then
                                 Continue For
                             End If
                         End If

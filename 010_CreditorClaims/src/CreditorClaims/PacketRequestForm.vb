@@ -95,7 +95,7 @@ Namespace CreditorClaims
         Private mHeading As String
 
         Private ReadOnly mType As PartyRole = PartyRole.Debtor
-        Private ReadOnly _m As RequestBatchGenerator
+        Private ReadOnly _batchGenerator As RequestBatchGenerator
         Private ReadOnly _MailOutHelper As MailOutGenerator
         Private ReadOnly m_requestTypes As DBCommon.RequestTypeEnum()
 
@@ -135,7 +135,7 @@ Namespace CreditorClaims
             Me.deptorName = DeptorBO.GetDeptorName(Me.deptor_id, Nothing, Nothing)
             mType = role
 
-            _m = New RequestBatchGenerator(Me, manprocId, deptor_id, role, False)
+            _batchGenerator = New RequestBatchGenerator(Me, manprocId, deptor_id, role, False)
             _MailOutHelper = New MailOutGenerator(Me, manprocId)
             Me.m_requestTypes = requestTypes
 
@@ -167,7 +167,7 @@ Namespace CreditorClaims
             Me.deptorName = DeptorBO.GetDeptorName(Me.deptor_id, Nothing, Nothing)
             mType = role
 
-            _m = New RequestBatchGenerator(Me, manprocId, deptor_id, role, False)
+            _batchGenerator = New RequestBatchGenerator(Me, manprocId, deptor_id, role, False)
             _MailOutHelper = New MailOutGenerator(Me, manprocId)
             Me.m_requestTypes = requestTypes
 
@@ -415,21 +415,21 @@ Namespace CreditorClaims
         End Sub
 
         Private Sub bw_imgSave_DoWork(sender As Object, e As DoWorkEventArgs)
-            _m.GenerateRequests(e.Argument)
+            _batchGenerator.GenerateRequests(e.Argument)
         End Sub
 
         ''' <summary>
         ''' Проверяется наличие пути для сохранения
         ''' </summary>
         Public Function ValidatePath(folderPath As String) As Boolean Implements IExternalPacketRequest.ValidatePath
-            Return _m.FolderExists(folderPath)
+            Return _batchGenerator.FolderExists(folderPath)
         End Function
 
         ''' <summary>
         ''' проверяется наличие пути для сохранения файлов и если его не существует, то выдаем вопрос о его создании
         ''' </summary>
         Public Function AskAndCreateDirectory(folderPath As String) As Boolean Implements IExternalPacketRequest.AskAndCreateDirectory
-            Return _m.EnsureFolderExists(folderPath)
+            Return _batchGenerator.EnsureFolderExists(folderPath)
         End Function
 
 #End Region
@@ -1560,7 +1560,7 @@ Namespace CreditorClaims
 
         Public Function GetOutcomesFolder() As String Implements IExternalPacketRequest.GetOutcomesFolder
             ' The generator decides the folder and creates it if needed.
-            Return _m.CreateOutputFolder()
+            Return _batchGenerator.CreateOutputFolder()
         End Function
 
         Private Sub OpenFolderDialog(bfrmArgs As BwFormArgs)
@@ -1643,7 +1643,7 @@ Namespace CreditorClaims
         End Function
 
         Public Sub OpenFolder(folderPath As String) Implements IExternalPacketRequest.OpenFolder
-            _m.OpenFile(folderPath)
+            _batchGenerator.OpenFile(folderPath)
         End Sub
 
 #Region "Support"

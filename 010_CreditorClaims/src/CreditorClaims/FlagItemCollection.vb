@@ -73,10 +73,10 @@ Public Class FlagItemCollection
     End Sub
 
     Public Function ContainsName(ByVal name As String) As Boolean
-        Dim G As NamedValue
+        Dim entry As NamedValue
 
-        For Each G In MyBase.List
-            If G.Name = name Then
+        For Each entry In MyBase.List
+            If entry.Name = name Then
                 Return True
             End If
         Next

@@ -130,11 +130,11 @@ Partial Public Class ProcedureListLookupForm : Implements IView
 
     Private Sub DrawGrid()
         'Set grid row number(for dataview size)
-        Dim _n As Integer = (18) * ProcedureSelectorGrid.Grid.DataRows.Count
+        Dim rowsHeight As Integer = (18) * ProcedureSelectorGrid.Grid.DataRows.Count
         ' Height is the toolbar plus 18 px per data row plus a 14 px margin. For example, 10 rows
         ' under a 26 px toolbar give 26 + 180 + 14 = 220. The form's MinimumSize and MaximumSize
         ' (100 to 600 px tall) still clamp the result.
-        Me.ClientSize = New System.Drawing.Size(Me.ClientSize.Width, Me.ProcedureSelectorToolbar.Height + _n + 14)
+        Me.ClientSize = New System.Drawing.Size(Me.ClientSize.Width, Me.ProcedureSelectorToolbar.Height + rowsHeight + 14)
         Me.m_searchControl.SetWidth(Me.ProcedureSelectorToolbar.Width - 8)
     End Sub
 

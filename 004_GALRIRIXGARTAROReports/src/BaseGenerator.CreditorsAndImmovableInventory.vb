@@ -180,7 +180,7 @@ Partial Public MustInherit Class BaseGenerator
         Return Name
     End Function
 
-' BaseGenerator.5.vb holds the GetDeptorAddress that the generators call (empty-safe, short form); this copy stays out.
+' BaseGenerator.TotalsAndBudget.vb holds the GetDeptorAddress that the generators call (empty-safe, short form); this copy stays out.
 #If False Then
     Private Function GetDeptorAddress() As String
         Dim deptorRow = DeptorCache.Deptor(0)

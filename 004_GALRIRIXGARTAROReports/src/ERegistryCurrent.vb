@@ -1,200 +1,183 @@
-Imports System.Runtime.InteropServices.Marshal
-Imports GALRIRIX.GARTARO.Data.BO
-Imports GALRIRIX.GARTARO.Data
 Imports GALRIRIX.ReportLib
+Imports GALRIRIX.GARTARO.Reports.BO
+Imports GALRIRIX.GARTARO.Common
+Imports GALRIRIX.GARTARO.Data
+Imports GALRIRIX.GARTARO.Data.BO
 
 
-''' <summary>
-''' Passed as the context argument to _Eval. ERegistryCurrentQueue converts it directly, so any
-''' other context type fails there, and Data must be filled.
-''' </summary>
-Public Class RegistryCurrentContext
-    Public DateStart As DateTime
-    Public DateFinish As DateTime
-    Public Data As CreditorRegistryDS
-    Public IsPhysicalProcedure As Boolean
-    Public DeptorName As String
-    Public ManagerTitle As String
-    Public ManagerShortname As String
-    Public DateAssignedManager As DateTime
-    Public DateProcedureEnd As DateTime
-    Public ProcedureId As Guid
-    Public GroupAward As Boolean
-    Public PrintClaimDate As Boolean
-    Public PrintClaimProcedure As Boolean
-    Public OnlyNotPayedClaims As Boolean
-End Class
-
-''' <summary>
-''' One payment line under a claim. The index is set by the parent, starting at 0.
-''' </summary>
-Public Class EClaimHistory
+Public Class ERegistryCurrent
     Inherits Element
 
-    Protected _hist_row As CreditorRegistryDS.CreditorClaimHistoryRow
-    Protected _index As Integer
-    <ElementAttribute("index")> _
-    Protected index As Attribute
-    <ElementAttribute("payment")> _
-    Protected payment As Attribute
-    <ElementAttribute("payment_docs")> _
-    Protected payment_docs As Attribute
-    <ElementAttribute("payments_sum")> _
-    Protected payments_sum As Attribute
 
-    Protected Overrides Sub _Eval(ByVal context As Object)
-        index.Value = _index
-        payment.Value = _hist_row.sum_paid
-        payment_docs.Value = _hist_row.date_paid.ToShortDateString
-        ' payments_sum is sum_rest minus sum_paid. For example, rest 1000 and paid 300 gives
-        ' 700.
-        payments_sum.Value = Decimal.Subtract(_hist_row.sum_rest, _hist_row.sum_paid)
-        ' The comment follows the date, as "<short date>, <comment>". The date uses the
-        ' current culture's short format.
-        If Not String.IsNullOrEmpty(_hist_row.comment) Then
-            payment_docs.Value += ", " & _hist_row.comment
-        End If
-    End Sub
+    <ElementAttribute("start_date", "«__» _____ 20__ г.")> _
+    Protected periodstart As Attribute
 
-    Public Sub New(ByVal hist As CreditorRegistryDS.CreditorClaimHistoryRow, ByVal index As Integer)
-        MyBase.New("claim_history")
-        _hist_row = hist
-        _index = index
-    End Sub
+    <ElementAttribute("fin_date", "«__» _____ 20__ г.")> _
+    Protected periodfinish As Attribute
 
-End Class
-
-''' <summary>
-''' One claim row with its payment history as children. Each constructor fills exactly one
-''' history source, either a dataset or an array.
-''' </summary>
-Public Class ERegistryCurrentRow
-    Inherits Element
-
-    Public _claim_row As CreditorRegistryDS.CreditorClaimRow
-    Protected _history As CreditorRegistryDS
-    Protected _historyArray As CreditorRegistryDS.CreditorClaimHistoryRow()
-    <ElementAttribute("queue")> _
-    Protected queue As Attribute
-    <ElementAttribute("number")> _
-    Protected number As Attribute
-    <ElementAttribute("name_address")> _
-    Protected name_address As Attribute
-    <ElementAttribute("date_incl")> _
-    Protected date_incl As Attribute
-    <ElementAttribute("debt_char")> _
-    Protected debt_char As Attribute
-    <ElementAttribute("incl_found")> _
-    Protected incl_found As Attribute
-    <ElementAttribute("curr_debt")> _
-    Protected curr_debt As Attribute
-    <ElementAttribute("commitment")> _
-    Protected commitment As Attribute
-
-    Protected Overrides Sub _Eval(ByVal context As Object)
-        queue.Value = _claim_row._queue
-        ' A null line number prints as an empty string. A null inclusion date below leaves
-        ' date_incl unset instead.
-        If Not _claim_row.Isnumber_lineNull Then
-            number.Value = _claim_row.number_line
-        Else : number.Value = ""
-        End If
-
-        name_address.Value = _claim_row._name
-        ' The contact's address is appended after the name only when the lookup returns a
-        ' non-empty string.
-        Dim contactAddress As String = ContactBO.GetContactAddress(_claim_row._contact_id)
-        If Not String.IsNullOrEmpty(contactAddress) Then
-            name_address.Value += ", " & contactAddress
-        End If
-
-        If Not _claim_row.Isdate_inNull Then
-            date_incl.Value = _claim_row.date_in.ToShortDateString
-        End If
-        commitment.Value = _claim_row.commitment
-        debt_char.Value = _claim_row.claim
-        incl_found.Value = _claim_row.reason
-        curr_debt.Value = _claim_row.claim_sum
-        Dim index As Integer = 0
-        ' A dataset takes precedence. Every row of its CreditorClaimHistory table becomes a
-        ' child, with no filtering by claim. Otherwise the array is enumerated, and a Nothing
-        ' array throws here.
-        If Not _history Is Nothing Then
-            For Each hist_row As CreditorRegistryDS.CreditorClaimHistoryRow In _history.CreditorClaimHistory
-                AppendChild(New EClaimHistory(hist_row, index))
-                index += 1
-            Next
-        Else
-            For Each hist_row As CreditorRegistryDS.CreditorClaimHistoryRow In _historyArray
-                AppendChild(New EClaimHistory(hist_row, index))
-                index += 1
-            Next
-        End If
-    End Sub
-
-    Public Sub New(ByVal row As CreditorRegistryDS.CreditorClaimRow, ByVal history As CreditorRegistryDS)
-        MyBase.New("registry_current_row")
-        _claim_row = row
-        _history = history
-    End Sub
-
-    Public Sub New(ByVal row As CreditorRegistryDS.CreditorClaimRow, ByVal history As CreditorRegistryDS.CreditorClaimHistoryRow())
-        MyBase.New("registry_current_row")
-        _claim_row = row
-        _historyArray = history
-    End Sub
-
-End Class
-
-''' <summary>
-''' Per-queue totals across all claims in the context data: debt, amount paid up to DateFinish,
-''' and the difference.
-''' </summary>
-Public Class ERegistryCurrentQueue
-    Inherits Element
-
-    Private _queue As Integer
-
-    <ElementAttribute("queue")> _
-    Protected queue As Attribute
-    <ElementAttribute("curr_debt_total")> _
+    <ElementAttribute("curr_debt_total", "")> _
     Protected curr_debt_total As Attribute
-    <ElementAttribute("payment_total")> _
+
+    <ElementAttribute("payment_total", "")> _
     Protected payment_total As Attribute
-    <ElementAttribute("payment_rest")> _
+
+    <ElementAttribute("payment_rest", "")> _
     Protected payment_rest As Attribute
 
-    Protected Overrides Sub _Eval(ByVal context As Object)
-        Dim _context As RegistryCurrentContext = context
-        queue.Eval(_queue)
 
-        Dim curr_debt As Decimal = 0
-        Dim payment As Decimal = 0
-        For Each row As CreditorRegistryDS.CreditorClaimRow In _context.Data.CreditorClaim
-            ' Only claims marked as included and belonging to this queue are counted.
-            If row.include And row._queue = _queue Then
-                curr_debt = Decimal.Add(curr_debt, row.claim_sum)
-                ' A fresh dataset per claim keeps one claim's payments from being summed again
-                ' under the next claim. Each claim costs one history load, limited to
-                ' DateFinish.
-                Dim _ds As New CreditorRegistryDS
-                CreditorClaimHistoryBO.GetListByClaimID(row.claim_id, _context.DateFinish, _ds, Nothing)
-                For Each hist_row As CreditorRegistryDS.CreditorClaimHistoryRow In _ds.CreditorClaimHistory
-                    payment = Decimal.Add(payment, hist_row.sum_paid)
-                Next
-            End If
-        Next
+    <ElementAttribute("is_physical_procedure", "")> _
+    Protected is_physical_procedure As Attribute
 
-        ' Remaining is debt minus payments. For example, 5000 owed and 1200 paid gives 3800.
-        ' The result is negative if payments exceed the debt.
-        payment_rest.Value = Decimal.Subtract(curr_debt, payment)
-        curr_debt_total.Value = curr_debt
-        payment_total.Value = payment
+
+    Public Sub New()
+        MyBase.New("registry_current", ElementKind.Physical, "Реестр текущих требований")
+        Value = "registry_current"
     End Sub
 
-    Public Sub New(ByVal queue As Integer)
-        MyBase.New("registry_current_queue")
-        _queue = queue
+    Public Sub New(ByVal name As String, ByVal kind As ElementKind, ByVal desc As String)
+        MyBase.New(name, kind, desc)
+    End Sub
+
+
+    ''' <summary>
+    ''' Substitutes every attribute only when the context is a BaseGenerator; any other context
+    ''' leaves the attributes untouched.
+    ''' </summary>
+    Friend Shared Sub BeforeEval(ByVal e As GARTAROElement, ByVal context As Object)
+        If TypeOf context Is BaseGenerator Then
+            Dim ctx As BaseGenerator = DirectCast(context, BaseGenerator)
+            For Each att As Attribute In e.GetAttributes()
+                Call CheckHelper.Eval(att, ctx)
+            Next
+        End If
+    End Sub
+
+
+    '''<summary>
+    ''' Evaluates the body of the Element.
+    ''' Children produce p, attributes - arguments for p.
+    '''</summary>
+    Protected Overrides Sub _Eval(ByVal context As Object)
+        ' The context must be a RegistryCurrentContext; any other type makes DirectCast throw.
+        Dim registry_context As RegistryCurrentContext = DirectCast(context, RegistryCurrentContext)
+        periodstart.Eval(registry_context.DateStart.ToShortDateString())
+        periodfinish.Eval(registry_context.DateFinish.ToShortDateString())
+
+        ' The five queue elements are appended before any claim rows, so they come first among
+        ' the children.
+        AppendChild(New ERegistryCurrentQueue(11))
+        AppendChild(New ERegistryCurrentQueue(12))
+        AppendChild(New ERegistryCurrentQueue(13))
+        AppendChild(New ERegistryCurrentQueue(14))
+        AppendChild(New ERegistryCurrentQueue(15))
+
+        Dim rows As New List(Of ERegistryCurrentRow)
+        Dim curr_debt_total As Decimal = 0, payment_total As Decimal = 0
+
+        ' Works on a copy because PlaceRows overwrites claim_sum on rows of this table, which
+        ' leaves the context's own data unchanged.
+        Dim cc_table As CreditorRegistryDS.CreditorClaimDataTable = DirectCast(registry_context.Data.CreditorClaim.Copy, CreditorRegistryDS.CreditorClaimDataTable)
+        ' Remuneration of the three manager kinds is grouped per contact, one row per owner.
+        ' All other queue 11 claims and queues 12 to 15 get one row per claim.
+        For Each owner_group As IList(Of CreditorRegistryDS.CreditorClaimRow) _
+        In cc_table.Where(Function(row) row.include AndAlso row._queue = 11 AndAlso row.commitment = "Вознаграждение временного управляющего") _
+        .GroupBy(Function(row) row._contact_id).ToList()
+            Me.PlaceRows(registry_context, owner_group, curr_debt_total, payment_total, rows)
+        Next
+        For Each owner_group As IList(Of CreditorRegistryDS.CreditorClaimRow) _
+        In cc_table.Where(Function(row) row.include AndAlso row._queue = 11 AndAlso row.commitment = "Вознаграждение конкурсного управляющего") _
+        .GroupBy(Function(row) row._contact_id).ToList()
+            Me.PlaceRows(registry_context, owner_group, curr_debt_total, payment_total, rows)
+        Next
+        For Each owner_group As IList(Of CreditorRegistryDS.CreditorClaimRow) _
+        In cc_table.Where(Function(row) row.include AndAlso row._queue = 11 AndAlso row.commitment = "Вознаграждение финансового управляющего") _
+        .GroupBy(Function(row) row._contact_id).ToList()
+            Me.PlaceRows(registry_context, owner_group, curr_debt_total, payment_total, rows)
+        Next
+        For Each claim_row As CreditorRegistryDS.CreditorClaimRow In _
+        From c As CreditorRegistryDS.CreditorClaimRow In cc_table _
+        Where c.include AndAlso c._queue = 11 _
+        AndAlso c.commitment <> "Вознаграждение временного управляющего" _
+        AndAlso c.commitment <> "Вознаграждение конкурсного управляющего" _
+        AndAlso c.commitment <> "Вознаграждение финансового управляющего"
+            curr_debt_total += claim_row.claim_sum
+
+            Dim h As CreditorRegistryDS = New CreditorRegistryDS
+            CreditorClaimHistoryBO.GetListByClaimID(claim_row.claim_id, registry_context.DateFinish, h, Nothing)
+            rows.Add(New ERegistryCurrentRow(claim_row, h.CreditorClaimHistory.ToArray))
+
+            For Each claim_history_row As CreditorRegistryDS.CreditorClaimHistoryRow In h.CreditorClaimHistory
+                payment_total += claim_history_row.sum_paid
+            Next
+        Next
+
+        For Each c_row As CreditorRegistryDS.CreditorClaimRow In _
+        From c As CreditorRegistryDS.CreditorClaimRow In cc_table _
+        Where c.include AndAlso c._queue >= 12 AndAlso c._queue <= 15
+            curr_debt_total += c_row.claim_sum
+
+            Dim hh As CreditorRegistryDS = New CreditorRegistryDS
+            CreditorClaimHistoryBO.GetListByClaimID(c_row.claim_id, registry_context.DateFinish, hh, Nothing)
+            rows.Add(New ERegistryCurrentRow(c_row, hh.CreditorClaimHistory.ToArray))
+
+            For Each h_row As CreditorRegistryDS.CreditorClaimHistoryRow In hh.CreditorClaimHistory
+                payment_total += h_row.sum_paid
+            Next
+        Next
+
+        ' Rows are ordered by date_in, and a collapsed row uses its latest claim's date. The
+        ' sort is stable, so rows with equal dates keep the order in which they were added.
+        For Each row As ERegistryCurrentRow In From r In rows Order By r._claim_row.date_in
+            AppendChild(row)
+        Next
+
+        ' The remainder goes below zero when payments exceed the claims. Example: 100000 owed
+        ' and 40000 paid leaves 60000.
+        Me.payment_rest.Value = curr_debt_total - payment_total
+        Me.curr_debt_total.Eval(curr_debt_total)
+        Me.payment_total.Eval(payment_total)
+        Me.is_physical_procedure.Value = registry_context.IsPhysicalProcedure
+    End Sub
+
+    ''' <summary>
+    ''' Collapses all claims of one owner into a single row. The latest claim by date_in carries
+    ''' the summed claim_sum, and the last payment row carries the running total paid. Example:
+    ''' claims of 30000 and 20000 with payments of 10000 and 5000 give claim_sum 50000 and
+    ''' sum_paid 15000. Both totals passed by reference grow to match.
+    ''' </summary>
+    Private Sub PlaceRows(ByVal registry_context As RegistryCurrentContext, _
+        ByVal group As IList(Of CreditorRegistryDS.CreditorClaimRow), ByRef currDebtTotal As Decimal, ByRef paymentTotal As Decimal, ByVal listForSorting As IList(Of ERegistryCurrentRow))
+        group = (From row In group Order By row.date_in).ToList()
+
+        Dim claim_history_row As CreditorRegistryDS.CreditorClaimHistoryRow = Nothing
+        Dim subtotal As Decimal
+        For Each c_row As CreditorRegistryDS.CreditorClaimRow In group
+            Dim h As CreditorRegistryDS = New CreditorRegistryDS
+            CreditorClaimHistoryBO.GetListByClaimID(c_row.claim_id, registry_context.DateFinish, h, Nothing)
+            ' Payments are taken in date order, so each overwritten sum_paid is cumulative.
+            ' subtotal is not reset between claims, so it runs across the whole group.
+            For Each hrow As CreditorRegistryDS.CreditorClaimHistoryRow In (From hr In h.CreditorClaimHistory Order By hr.date_paid)
+                claim_history_row = hrow
+                subtotal += hrow.sum_paid
+                paymentTotal += hrow.sum_paid
+                claim_history_row.sum_paid = subtotal
+            Next
+        Next
+
+        ' The group comes from GroupBy and is never empty, so this index is valid.
+        Dim claim_row As CreditorRegistryDS.CreditorClaimRow = group(group.Count - 1)
+        claim_row.claim_sum = group.Sum(Function(row) row.claim_sum)
+        currDebtTotal += claim_row.claim_sum
+
+        ' Nothing means no claim in the group has payments up to DateFinish, so the row is
+        ' built without history.
+        If claim_history_row IsNot Nothing Then
+            claim_history_row.sum_rest = claim_row.claim_sum
+            listForSorting.Add(New ERegistryCurrentRow(claim_row, {claim_history_row}))
+        Else
+            listForSorting.Add(New ERegistryCurrentRow(claim_row, New CreditorRegistryDS.CreditorClaimHistoryRow() {}))
+        End If
+
     End Sub
 
 End Class

@@ -404,18 +404,18 @@ Public Class FormattedTextColumn
     Inherits DataGridTextBoxColumn
 
     'Reinteprate the SetCellFormat event
-    Public Event SetCellFormat As FirstEventHandler
+    Public Event SetCellFormat As CellFormattingEventHandler
 
     'Reinteprate the SetCellEditState event
-    Public Event SetCellEditState As SecondEventHandler
+    Public Event SetCellEditState As CellEditingEventHandler
 
     'Reinteprate the CellValueCommit event
-    Public Event CellValueCommit As ThirdEventHandler
+    Public Event CellValueCommit As CellCommitEventHandler
 
     'Attaching new event to get cell value
-    Public Event CellValueChanging As FourthEventHandler
+    Public Event CellValueChanging As CellValueChangingEventHandler
 
-    Public Event CellValueChanged As FifthEventHandler
+    Public Event CellValueChanged As CellValueChangedEventHandler
 
     Protected Overrides Sub Edit(ByVal source As System.Windows.Forms.CurrencyManager, ByVal rowNum As Integer, ByVal bounds As System.Drawing.Rectangle, ByVal [readOnly] As Boolean, ByVal instantText As String, ByVal cellIsVisible As Boolean)
         Dim col As Integer

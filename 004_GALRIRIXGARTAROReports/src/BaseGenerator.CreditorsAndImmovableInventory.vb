@@ -158,7 +158,7 @@ Partial Public MustInherit Class BaseGenerator
         Return firstPadezhName
     End Function
 
-    Private Function GetDeptorName_Who() As String
+    Private Function GetDeptorNameDatPadezh() As String
         Dim firstPadezhName As String
         Dim currentName As String
         ' Same as GetDeptorName, but returns the name in case Padezh.Ditel.

@@ -445,11 +445,11 @@ Partial Public MustInherit Class BaseGenerator
       Dim ps_procBeginText As String = String.Empty
       Dim ps_AuAppointedText As String = String.Empty
       Dim ps_sendCorrespondText As String = String.Empty
-      ' Stays a single space for "кп", "кпс", "од", "одс" and "ри"; m_PS_Procedure sets " в
+      ' Stays a single space for "кп", "кпс", "од", "одс" and "ри"; FillProcedureTexts sets " в
       ' отношении " for the others.
       Dim ps_withRegard As String = " "
 
-      m_PS_Procedure(procedure.p_shortname.ToLower(), ps_procBeginText, ps_AuAppointedText, ps_sendCorrespondText, ps_withRegard)
+      FillProcedureTexts(procedure.p_shortname.ToLower(), ps_procBeginText, ps_AuAppointedText, ps_sendCorrespondText, ps_withRegard)
       result.Append(ps_withRegard)
 
       If isSRO Or isNP Then
@@ -518,7 +518,7 @@ Partial Public MustInherit Class BaseGenerator
   ''' An unknown short name leaves all four ByRef values as passed in, so the texts stay empty and
   ''' withRegard stays " ".
   ''' </summary>
-  Private Sub m_PS_Procedure(ByVal shortProcedureName As String, ByRef procBeginText As String, _
+  Private Sub FillProcedureTexts(ByVal shortProcedureName As String, ByRef procBeginText As String, _
                          ByRef auAppointedText As String, ByRef sendCorrespondText As String, _
                          ByRef withRegard As String)
     Select Case shortProcedureName.ToLower

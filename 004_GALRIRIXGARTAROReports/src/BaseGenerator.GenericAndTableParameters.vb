@@ -15,7 +15,7 @@ Partial Public MustInherit Class BaseGenerator
   ''' Exactly one row is added per parameter and the step event is raised once, whichever branch
   ''' runs, so progress steps match the parameter count.
   ''' </summary>
-  Private Sub m_PrepareGenericParameter(ByVal ADocumentID As Guid, ByVal PreparedParameters As InternalDS.PropsDataTable,
+  Private Sub PrepareGenericParameter(ByVal ADocumentID As Guid, ByVal PreparedParameters As InternalDS.PropsDataTable,
                                         ByVal row As ParamsDS.ParamsRow)
     ' dataname is upper-cased, so the case labels must be upper case.
     Select Case row.dataname.ToUpper()
@@ -202,7 +202,7 @@ Partial Public MustInherit Class BaseGenerator
     End If
   End Function
 
-  Private Sub m_PrepareTableParameter(ByVal ADocumentID As Guid, _
+  Private Sub PrepareTableParameter(ByVal ADocumentID As Guid, _
                                       ByVal PreparedParameters As InternalDS.PropsDataTable, _
                                       ByVal row As ParamsDS.ParamsRow)
     Try

@@ -689,9 +689,9 @@ For Each row As ParamsDS.ParamsRow In ds.Params
                      PrepareSystemParameter(DocumentID, Params, row)
 
 		Case "CUSTOM" 'Пользовательский параметр должен в конкретном документе обрабатываться
-                     m_PrepareGenericParameter(DocumentID, Params, row)
+                     PrepareGenericParameter(DocumentID, Params, row)
                  Case Else
-                     m_PrepareTableParameter(DocumentID, Params, row)
+                     PrepareTableParameter(DocumentID, Params, row)
              End Select
 Next
 End If

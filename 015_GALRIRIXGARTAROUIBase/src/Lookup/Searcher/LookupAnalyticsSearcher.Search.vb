@@ -20,10 +20,5 @@ Namespace Lookup.Searcher
 
     End Class
 
-    Partial Public Class LookupDataBaseSearcher
-        Implements SharpUtils.AsyncSearch.ISearcher
-
-    End Class
-
 
 End Namespace

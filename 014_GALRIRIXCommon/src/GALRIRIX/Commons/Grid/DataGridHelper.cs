@@ -5,7 +5,7 @@ namespace GALRIRIX.Commons.Grid
 	/// <summary>
 	/// Помошник для работы с DataGrid.
 	/// </summary>
-	public sealed class DG
+	public sealed class DataGridHelper
 	{
 		public enum Types
 		{
@@ -16,7 +16,7 @@ namespace GALRIRIX.Commons.Grid
 			LONG
 		}
 
-		private DG()
+		private DataGridHelper()
 		{
 		}
 

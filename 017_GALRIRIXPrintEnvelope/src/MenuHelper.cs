@@ -15,7 +15,7 @@ namespace GALRIRIX.PrintEnvelope
 		/// <summary>
 		/// Height of one text line; each item is two lines tall, 42 pixels.
 		/// </summary>
-		private int h = 21;
+		private int lineHeight = 21;
 
 		public MyMenuItem(int width)
 		{
@@ -28,7 +28,7 @@ namespace GALRIRIX.PrintEnvelope
 			// The base result is ignored; the base call is kept and the item size is fixed by the
 			// button width.
 			base.CalculateSize(graphics, font, format);
-			return new Size(iWidth, 2 * h);
+			return new Size(iWidth, 2 * lineHeight);
 		}
 	}
 

@@ -826,19 +826,19 @@ namespace GALRIRIX.GARTARO.DBUpdate
 				string dirName = archiveDir.Remove(0, mDirBase.Length + 1);
 				if (dirName.ToLower() == "архив" || dirName.ToLower().StartsWith("документы "))
 				{
-					MoveFileStorage2(archiveDir);
+					DropPlusFromFolderNames(archiveDir);
 				}
 			}
 		}
 
-		private static void MoveFileStorage2(string mDirBase)
+		private static void DropPlusFromFolderNames(string mDirBase)
 		{
 			foreach (string manDir in Directory.GetDirectories(mDirBase))
 			{
 				string manName = manDir.Remove(0, mDirBase.Length + 1);
 				if (manName.ToLower() == "архив" || manName.ToLower().StartsWith("документы "))
 				{
-					MoveFileStorage2(manDir);
+					DropPlusFromFolderNames(manDir);
 				}
 				else if (manDir.EndsWith(", Н+") || manDir.EndsWith(", КП+") || manDir.EndsWith(", ВУ+") || manDir.EndsWith(", ОД+"))
 				{

@@ -859,17 +859,17 @@ namespace GALRIRIX.GARTARO.DBUpdate
 		}
 
 		/// <summary>
-		/// Moves files and folders from targetDir into sourceDir, despite the names; a clashing
+		/// Moves files and folders from fromDir into intoDir; a clashing
 		/// file gets " (n)" before its extension, e.g. "a.pdf" becomes "a (1).pdf".
 		/// </summary>
-		private static void MergeDirectories(string targetDir, string sourceDir)
+		private static void MergeDirectories(string fromDir, string intoDir)
 		{
-			string[] files = Directory.GetFiles(targetDir);
+			string[] files = Directory.GetFiles(fromDir);
 			foreach (string file in files)
 			{
-				// Replace swaps every occurrence of the path text, which assumes targetDir occurs
+				// Replace swaps every occurrence of the path text, which assumes fromDir occurs
 				// only as the prefix.
-				string newFile = file.Replace(targetDir, sourceDir);
+				string newFile = file.Replace(fromDir, intoDir);
 				string newname = newFile;
 				int i = 1;
 				while (File.Exists(newname))
@@ -881,10 +881,10 @@ namespace GALRIRIX.GARTARO.DBUpdate
 				}
 				File.Move(file, newname);
 			}
-			string[] subdirs = Directory.GetDirectories(targetDir);
+			string[] subdirs = Directory.GetDirectories(fromDir);
 			foreach (string subdir in subdirs)
 			{
-				string newSubdir = subdir.Replace(targetDir, sourceDir);
+				string newSubdir = subdir.Replace(fromDir, intoDir);
 				if (Directory.Exists(newSubdir))
 					MergeDirectories(subdir, newSubdir);
 				else

@@ -73,7 +73,7 @@ namespace GALRIRIX.Economic.Subjects.Import
 
     #region SelectPanelItem
     /// <summary>
-    /// Always offers a single Minimum2 panel, whatever type is requested.
+    /// Always offers a single MinimumPEProPanel panel, whatever type is requested.
     /// </summary>
     public class SelectPanelItem : ISelectPanelItem
     {
@@ -83,7 +83,7 @@ namespace GALRIRIX.Economic.Subjects.Import
             get
             {
                 if (m_Panels == null)
-                    m_Panels = new PanelItem[] { new GALRIRIX.Economic.Subjects.UI.Minimum2() };
+                    m_Panels = new PanelItem[] { new GALRIRIX.Economic.Subjects.UI.MinimumPEProPanel() };
                 return m_Panels;
             }
         }

@@ -7,11 +7,11 @@ namespace GALRIRIX.Economic.Subjects.UI
     /// <summary>
     /// Панель правки контрагента на шаге разбора строк: минимальный редактор MinimumPEPro.
     /// </summary>
-    public class Minimum2 : PanelItem
+    public class MinimumPEProPanel : PanelItem
     {
         private MinimumPEPro minimumPEPro;
 
-        public Minimum2()
+        public MinimumPEProPanel()
         {
             minimumPEPro = new MinimumPEPro();
             minimumPEPro.Dock = DockStyle.Fill;

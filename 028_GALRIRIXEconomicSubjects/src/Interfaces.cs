@@ -280,7 +280,7 @@ namespace GALRIRIX.Economic.Subjects
 	/// <summary>
 	/// Сведения об ошибке со стороны кода приложения.
 	/// </summary>
-	public interface IWho
+	public interface IPersonTypeCheck
 	{
 		bool Error { get; set; }
 		string Type { get; set; }

@@ -51,9 +51,9 @@ namespace GALRIRIX.Economic.Subjects.Import
         /// </summary>
         public override void DataSave(ref bool result)
         {
-            // Create Who wich type less error
-            IWho who = CreateWho(m_Settings.columns);
-            if (who.Error)
+            // Find which person type the name columns are tagged with
+            IPersonTypeCheck personTypeCheck = CreatePersonTypeCheck(m_Settings.columns);
+            if (personTypeCheck.Error)
             {
                 MessageBox.Show("Поля \"Фамилия\", \"Имя\", \"Отчество\" заполнены не корректно, проверьте правильно ли выбрано их назначение.",
                     "Некорректные данные", MessageBoxButtons.OK, MessageBoxIcon.Error);
@@ -64,7 +64,7 @@ namespace GALRIRIX.Economic.Subjects.Import
             NaturalPerson_Checker natural = Settings.natural_person_checker;
             // A type other than the two shown leaves result true and changes neither the checker
             // settings nor ParsersForColumnForm.IsNaturalPerson.
-            if (who.Type == "LegalPerson")
+            if (personTypeCheck.Type == "LegalPerson")
             {
                 // For legal persons the three name parts are always required and the type-column
                 // option is ignored. The checkbox values only apply to natural persons.
@@ -75,7 +75,7 @@ namespace GALRIRIX.Economic.Subjects.Import
                 // flag
                 ParsersForColumnForm.IsNaturalPerson = false;
             }
-            else if (who.Type == "NaturalPerson")
+            else if (personTypeCheck.Type == "NaturalPerson")
             {
                 natural.ParseTypePerson = check_NP_ParseByTypeColumn.Checked;
                 natural.MustHaveLastName = check_NP_must_have_LastName.Checked;
@@ -86,13 +86,13 @@ namespace GALRIRIX.Economic.Subjects.Import
             }
         }
         /// <summary>
-        /// Создание Who, которое включает только два типа ошибок.
+        /// Создание PersonTypeCheck, которое включает только два типа ошибок.
         /// </summary>
         /// <param name="columns"></param>
         /// <returns></returns>
-        protected IWho CreateWho(ArrayList columns)
+        protected IPersonTypeCheck CreatePersonTypeCheck(ArrayList columns)
         {
-            Who who = new Who();
+            PersonTypeCheck personTypeCheck = new PersonTypeCheck();
 
             // Each call returns the parsers of the first column matching that name part, or null
             // when no column matches.
@@ -145,8 +145,8 @@ namespace GALRIRIX.Economic.Subjects.Import
             // formats give six entries.
             if (type.Count > 3)
             {
-                who.Error = true;
-                return who;
+                personTypeCheck.Error = true;
+                return personTypeCheck;
             }
             string data_type = null;
             for (int i = 0; i < type.Count; i++)
@@ -163,28 +163,28 @@ namespace GALRIRIX.Economic.Subjects.Import
                     {
                         if (type[i] != data_type)
                         {
-                            who.Error = true;
-                            return who;
+                            personTypeCheck.Error = true;
+                            return personTypeCheck;
                         }
                     }
                 }
                 else
                 {
-                    who.Error = true;
-                    return who;
+                    personTypeCheck.Error = true;
+                    return personTypeCheck;
                 }
             }
             // An empty list means no name column has a legal or natural names format.
             if (data_type == null)
             {
-                who.Error = false;
-                who.Type = "NaturalPerson";
-                return who;
+                personTypeCheck.Error = false;
+                personTypeCheck.Type = "NaturalPerson";
+                return personTypeCheck;
             }
             else
             {
-                who.Type = data_type;
-                return who;
+                personTypeCheck.Type = data_type;
+                return personTypeCheck;
             }
 
         }

@@ -6,9 +6,9 @@ namespace GALRIRIX.Economic.Subjects
 	/// Информация об ошибках со стороны пользовательского кода приложения встраевающего
 	/// библиотеки для работы с контрагентами.
 	/// </summary>
-	public class Who : IWho
+	public class PersonTypeCheck : IPersonTypeCheck
 	{
-		public Who()
+		public PersonTypeCheck()
 		{
 		}
 

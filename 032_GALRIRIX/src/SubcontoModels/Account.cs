@@ -147,7 +147,7 @@ namespace SubcontoModels
 		public ISubcontoKind SubcontoKind(params object[] Args)
 		{
 			// The returned kind wrapper is a child of this account and is disposed with it.
-			return (ISubcontoKind)new global::SubcontoKindModels.SubcontoKind2(this).Update(InvokeMethod("SubcontoKind", Args));
+			return (ISubcontoKind)new global::SubcontoKindModels.SubcontoKind(this).Update(InvokeMethod("SubcontoKind", Args));
 		}
 
 		public bool TurnoversOnly(int NoSubconto, bool TurnoversOnly)

@@ -42,7 +42,7 @@ namespace GALRIRIX.Interop.Application1C.Objects
         {
             // Every call creates a new wrapper, so repeated lookups of the same index give
             // distinct wrapper objects.
-            return (ISubcontoKind)new SubcontoKind2(this).Update(InvokeMethod("ValueByIndex", index));
+            return (ISubcontoKind)new SubcontoKind(this).Update(InvokeMethod("ValueByIndex", index));
         }
 
         /// <summary>
@@ -58,7 +58,7 @@ namespace GALRIRIX.Interop.Application1C.Objects
         {
             // identifier is passed unchanged; what comes back for an unknown identifier is up to
             // the server.
-            return (ISubcontoKind)new SubcontoKind2(this).Update(InvokeMethod("ValueByIdentifier", identifier));
+            return (ISubcontoKind)new SubcontoKind(this).Update(InvokeMethod("ValueByIdentifier", identifier));
         }
     }
 }

@@ -7,12 +7,12 @@ namespace SubcontoKindModels
     /// <summary>
     /// Вид субконто.
     /// </summary>
-    internal class SubcontoKind2 : BaseObject, ISubcontoKind
+    internal class SubcontoKind : BaseObject, ISubcontoKind
     {
         /// <summary>
         /// Wraps one kind returned by SubcontoKinds; the parent is the collection wrapper.
         /// </summary>
-        public SubcontoKind2(object parent) : base(parent){}
+        public SubcontoKind(object parent) : base(parent){}
 
         public bool Selected()
         {

@@ -57,8 +57,8 @@ namespace DbSync
 			{
 				new FinderConflictsDelete(this),
 				new FinderConflictsUpdate(this),
-				new FinderConflictsInsert1(this),
-				new FinderConflictsInsert2(this),
+				new FinderConflictsInsertMissingLink(this),
+				new FinderConflictsInsertKeyExists(this),
 			};
 			
 			if (custom_finders != null)

@@ -33,7 +33,7 @@ namespace GALRIRIX.SyncData
             // Row deleted in master: the update cannot apply.
             if (row == null)
             {
-                list_conflicts.Add(new ConflictUpdate1(Master, obj));
+                list_conflicts.Add(new ConflictUpdateRowDeleted(Master, obj));
             }
             else
             {
@@ -56,7 +56,7 @@ namespace GALRIRIX.SyncData
 
                     if (changes.Count > 0)
                     {
-                        list_conflicts.Add(new ConflictUpdate2(Master, obj, changes.ToArray()));
+                        list_conflicts.Add(new ConflictUpdateFieldClash(Master, obj, changes.ToArray()));
                     }
                 }
             }

@@ -182,22 +182,22 @@ namespace GALRIRIX.SyncData
         private string _GetConflictsTitle(ObjectSync obj)
         {
             // был объект а теперь его нет
-            if (obj.Conflicts.Count(c => c is ConflictUpdate1) > 0)
+            if (obj.Conflicts.Count(c => c is ConflictUpdateRowDeleted) > 0)
             {
                 return "так как в основной базе удален объект";
             }
 
             // он был объектом а теперь обновлен
-            if (!obj.IsCommit && obj.Conflicts.Count(c => c is ConflictUpdate2) > 0)
+            if (!obj.IsCommit && obj.Conflicts.Count(c => c is ConflictUpdateFieldClash) > 0)
             {
                 return "так как в основной базе обновился объект";
             }
 
-            if ((obj.Conflicts.Count(c => c is ConflictInsert1) > 0))
+            if ((obj.Conflicts.Count(c => c is ConflictInsertMissingLink) > 0))
             {
                 // Reports the extra object that will also be added. It is left out when that
                 // object's table is not listed.
-                ConflictInsert1 conf1 = (ConflictInsert1)obj.Conflicts.First(c => c is ConflictInsert1);
+                ConflictInsertMissingLink conf1 = (ConflictInsertMissingLink)obj.Conflicts.First(c => c is ConflictInsertMissingLink);
                 string conflicts_title = this._GetObjectTitle(null, conf1.NewObject);
                 if (!string.IsNullOrEmpty(conflicts_title))
                 {
@@ -205,7 +205,7 @@ namespace GALRIRIX.SyncData
                 }
             }
 
-            if (!obj.IsCommit && obj.Conflicts.Count(c => c is ConflictInsert2) > 0)
+            if (!obj.IsCommit && obj.Conflicts.Count(c => c is ConflictInsertKeyExists) > 0)
             {
                 return "так как в основной базе уже есть такой объект";
             }

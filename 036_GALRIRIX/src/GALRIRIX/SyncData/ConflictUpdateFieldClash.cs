@@ -6,11 +6,11 @@ namespace GALRIRIX.SyncData
     /// <summary>
     /// Resolves an update clash by dropping only the fields master also changed.
     /// </summary>
-    public class ConflictUpdate2 : Conflict
+    public class ConflictUpdateFieldClash : Conflict
     {
         public FieldChange[] Changes { get; protected set; }
 
-        internal ConflictUpdate2(SyncEngine master, ObjectSync obj, FieldChange[] changes)
+        internal ConflictUpdateFieldClash(SyncEngine master, ObjectSync obj, FieldChange[] changes)
             : base(master, obj)
         {
             Changes = changes;

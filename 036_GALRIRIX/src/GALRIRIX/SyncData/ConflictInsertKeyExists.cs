@@ -7,14 +7,14 @@ namespace GALRIRIX.SyncData
     /// Resolves an insert whose key already exists in master by skipping it and pointing linked
     /// changes at the master row.
     /// </summary>
-    public class ConflictInsert2 : Conflict
+    public class ConflictInsertKeyExists : Conflict
     {
         public LinkObject Link { get; protected set; }
 
         public DataRow RowInMasterDB { get; protected set; }
 
 
-        internal ConflictInsert2(SyncEngine master, ObjectSync obj, DataRow row) : base(master, obj)
+        internal ConflictInsertKeyExists(SyncEngine master, ObjectSync obj, DataRow row) : base(master, obj)
         {
             RowInMasterDB = row;
         }

@@ -10,13 +10,13 @@ namespace GALRIRIX.SyncData
     /// Resolves an insert whose linked row is missing in master by queuing that row from the
     /// replica as an extra insert.
     /// </summary>
-    public class ConflictInsert1 : Conflict
+    public class ConflictInsertMissingLink : Conflict
     {
         public LinkObject Link { get; protected set; }
 
         public ObjectSync NewObject { get; protected set; }
 
-        internal ConflictInsert1(SyncEngine master, ObjectSync obj, LinkObject link)
+        internal ConflictInsertMissingLink(SyncEngine master, ObjectSync obj, LinkObject link)
             : base(master, obj)
         {
             Link = link;

@@ -6,9 +6,9 @@ namespace GALRIRIX.SyncData
     /// <summary>
     /// Finds inserts that link to rows neither inserted in this batch nor present in master.
     /// </summary>
-    public class FinderConflictsInsert1 : FinderConflicts
+    public class FinderConflictsInsertMissingLink : FinderConflicts
     {
-        internal FinderConflictsInsert1(SyncEngine master)
+        internal FinderConflictsInsertMissingLink(SyncEngine master)
             : base(master)
         {
         }
@@ -28,7 +28,7 @@ namespace GALRIRIX.SyncData
                 // conflict per unsatisfied link.
                 if (!Master.HasInsertedRow(Master.ListObjectsChanges, link) && !Master.ExistsInMaster(Master.MasterDb, link))
                 {
-                    list_conflicts.Add(new ConflictInsert1(Master, obj, link));
+                    list_conflicts.Add(new ConflictInsertMissingLink(Master, obj, link));
                 }
             }
 

@@ -6,9 +6,9 @@ namespace GALRIRIX.SyncData
     /// <summary>
     /// Resolves an update whose row is gone from master by not committing it.
     /// </summary>
-    public class ConflictUpdate1 : Conflict
+    public class ConflictUpdateRowDeleted : Conflict
     {
-        internal ConflictUpdate1(SyncEngine master, ObjectSync obj)
+        internal ConflictUpdateRowDeleted(SyncEngine master, ObjectSync obj)
             : base(master, obj)
         {
         }

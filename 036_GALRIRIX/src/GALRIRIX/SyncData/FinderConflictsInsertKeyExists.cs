@@ -10,9 +10,9 @@ namespace GALRIRIX.SyncData
     /// <summary>
     /// Finds inserts whose primary key or any additional key already matches a master row.
     /// </summary>
-    public class FinderConflictsInsert2 : FinderConflicts
+    public class FinderConflictsInsertKeyExists : FinderConflicts
     {
-        internal FinderConflictsInsert2(SyncEngine master)
+        internal FinderConflictsInsertKeyExists(SyncEngine master)
             : base(master)
         {
 
@@ -60,7 +60,7 @@ namespace GALRIRIX.SyncData
 
             if (row != null)
             {
-                list_conflicts.Add(new ConflictInsert2(Master, obj, row));
+                list_conflicts.Add(new ConflictInsertKeyExists(Master, obj, row));
             }
         }
         

@@ -293,8 +293,7 @@ namespace GALRIRIX.SROExpert.Client
         {
             XmlSerializer formatter = new XmlSerializer(type);
             MemoryStream memStream = new MemoryStream((byte[])data.ToArray(typeof(byte)));
-            object entity = formatter.Deserialize(SRO_v1_0_to_v1_1(new StreamReader(memStream, Encoding.Default)));
-            return entity;
+            return formatter.Deserialize(SRO_v1_0_to_v1_1(new StreamReader(memStream, Encoding.Default)));
         }
 
         public static object LoadFromFile(string fname, Type type) 

@@ -46,8 +46,7 @@ namespace GALRIRIX.Merger
 		
 		protected static Font CreateFontByFontStyle(FontStyle style)
 		{
-			Font result = new Font("Microsoft Sans Serif", 8.25F, style, GraphicsUnit.Point,((System.Byte)(204)));
-			return result;
+			return new Font("Microsoft Sans Serif", 8.25F, style, GraphicsUnit.Point,((System.Byte)(204)));
 		}
 
 		/// <summary>

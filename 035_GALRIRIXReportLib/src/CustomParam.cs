@@ -45,8 +45,7 @@ namespace GALRIRIX.ReportLib
 			{
 				// Spaces become underscores, then every non-word character is removed, e.g. "
 				// Total sum, $ " gives "Total_sum". Throws if Title is null.
-				var s = Regex.Replace(Title.Trim().Replace(" ", "_"), @"\W", "");
-				return s;
+				return Regex.Replace(Title.Trim().Replace(" ", "_"), @"\W", "");
 			}
 
 		}

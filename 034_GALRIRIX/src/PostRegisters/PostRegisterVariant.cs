@@ -33,8 +33,7 @@ namespace GALRIRIX.PostRegisters
 		{
 			if (cboxPrintVariants.SelectedItem != null)
 			{
-				string path = cboxPrintVariants.SelectedItem.ToString();
-				return  path;
+				return cboxPrintVariants.SelectedItem.ToString();
 			}
 			return String.Empty;
 

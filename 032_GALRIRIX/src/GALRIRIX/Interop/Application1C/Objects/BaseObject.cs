@@ -166,8 +166,7 @@ namespace GALRIRIX.Interop.Application1C.Objects
                 throw new NullReferenceException("NullReferenceException");
             }
             // Invoke Method
-            object o = m_Type.InvokeMember(key,BindingFlags.InvokeMethod,null,m_Value,args);
-            return o;
+            return m_Type.InvokeMember(key,BindingFlags.InvokeMethod,null,m_Value,args);
         }
 		#region LoadProperty
         public object GetProperty( string key )

@@ -93,14 +93,14 @@ namespace GALRIRIX.Economic.Objects.AccountTransactions
 
             ControlsInput.txtDateTransaction.Text = GetText(item.DateTransaction);
             ControlsInput.txtDateDocument.Text = GetText(item.DateDocument);
-            ControlsInput.txtDoumentNumber.Text = GetText((object)item.DoumentNumber);
-            ControlsInput.txtDocumentType.Text = GetText((object)item.DocumentType);
-            ControlsInput.txtPayer.Text = GetText((object)item.Contact);
-            ControlsInput.txtAmount.Text = GetText((object)item.Amount);
-            ControlsInput.txtNotes.Text = GetText((object)item.Note);
-            ControlsInput.txtCategory.Text = GetText((object)item.Category);
-            ControlsInput.txtSubcategory.Text = GetText((object)item.SubCategory);
-            ControlsInput.txtBasePayment.Text = GetText((object)item.BasePayment);
+            ControlsInput.txtDoumentNumber.Text = GetText(item.DoumentNumber);
+            ControlsInput.txtDocumentType.Text = GetText(item.DocumentType);
+            ControlsInput.txtPayer.Text = GetText(item.Contact);
+            ControlsInput.txtAmount.Text = GetText(item.Amount);
+            ControlsInput.txtNotes.Text = GetText(item.Note);
+            ControlsInput.txtCategory.Text = GetText(item.Category);
+            ControlsInput.txtSubcategory.Text = GetText(item.SubCategory);
+            ControlsInput.txtBasePayment.Text = GetText(item.BasePayment);
             ControlsInput.txtDeptorAccount.Text = GetText(item.DeptorAccount);
             ControlsInput.txtDeptorAccount.Tag = item.DeptorAccount;
 

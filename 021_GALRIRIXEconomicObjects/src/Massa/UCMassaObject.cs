@@ -106,10 +106,8 @@ namespace GALRIRIX.Economic.Objects.Massa
         /// <param name="item">объект ДИД</param>
         protected void DataLoad(IMassaObject item)
         {
-            // Number and name are read through IMassa and the note through INoteable, so the item
-            // must also implement those interfaces or the cast throws.
-            txtNumber.Text = GetText(((IMassa)item).Number);
-            txtName.Text = GetText(((IMassa)item).Name);
+            txtNumber.Text = GetText(item.Number);
+            txtName.Text = GetText(item.Name);
             txtInventoryNumber.Text = GetText(item.InventoryNumber);
             txtMadeYear.Text = GetText(item.MadeYear);
             txtQuantity.Text = GetText(item.Quantity);
@@ -125,7 +123,7 @@ namespace GALRIRIX.Economic.Objects.Massa
             txtPriceSold.Text = GetText(item.PriceSold);
             txtSoldContractNumber.Text = GetText(item.SoldContractNumber);
             txtSoldDate.Text = GetText(item.SoldDate);
-            txtNotes.Text = GetText(((INoteable)item).Note);
+            txtNotes.Text = GetText(item.Note);
             //групповая часть
             if (item.Group != null && cmbGroup.Items.Contains(item.Group))
             {
@@ -167,8 +165,8 @@ namespace GALRIRIX.Economic.Objects.Massa
         /// <param name="item">объект ДИД</param>
         protected void DataSave(IMassaObject item)
         {
-            ((IMassa)item).Number = ParseInt(txtNumber.Text);
-            ((IMassa)item).Name = txtName.Text;
+            item.Number = ParseInt(txtNumber.Text);
+            item.Name = txtName.Text;
             item.InventoryNumber = txtInventoryNumber.Text;
             // Year and quantity are saved as nullable values, so an empty box clears them, while
             // the prices below always get a number.
@@ -192,7 +190,7 @@ namespace GALRIRIX.Economic.Objects.Massa
             //залог
             item.Claim = txtClaim.Tag;
 
-            ((INoteable)item).Note = txtNotes.Text;
+            item.Note = txtNotes.Text;
         }
 
         /// <summary> Выбрать первое значение в группах и подгруппах </summary>

@@ -33,8 +33,7 @@ namespace GALRIRIX.Economic.Import
         public virtual ICustomField AddCustomField(IEconomicItem em,
             string name, string value)
         {
-            // original_home must also implement ICustomFieldsManipulation, or the cast throws.
-            return ((ICustomFieldsManipulation)original_home).AddCustomField(em, name, value);
+            return original_home.AddCustomField(em, name, value);
         }
         public IList EconomicItems { get { return buffer_home.EconomicItems; } }
         public IEconomicItem FindDuplicate(IEconomicItem em)
@@ -154,7 +153,7 @@ namespace GALRIRIX.Economic.Import
             {
                 IList old_cfields = new ArrayList();
                 foreach (ICustomField cfield in emWithCustomFields.CustomFields)
-                    old_cfields.Add(((ICustomFieldsManipulation)home).AddCustomField(
+                    old_cfields.Add(home.AddCustomField(
                         emWithCustomFields as IEconomicItem, cfield.Name, cfield.Value));
                 // The old fields are copied out first, because the list cannot be cleared while it
                 // is being iterated.

@@ -627,7 +627,7 @@ namespace GALRIRIX.Economic.Import
                     // the first match means only one entry is loaded.
                     if (lboxStoredSettings.Items.Contains(rsli))
                     {
-                        lboxStoredSettings.SelectedItem = (object)rsli;
+                        lboxStoredSettings.SelectedItem = rsli;
                         recent_filename = rsli.path;
                         LoadSettings(rsli.settings);
                         break;

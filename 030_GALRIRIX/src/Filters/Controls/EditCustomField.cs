@@ -206,7 +206,7 @@ namespace GALRIRIX.Filters.Controls
 					this.comboBoxCompareVariants.SelectedIndex=(int)this._field.CompareStringVariant;
 					this.txtValue.Text=_field.ValueToCompareWith;
 
-					IList innerCollection=(IList)this._spec.LookupSpec.PrepareListForCombo(this.home);
+					IList innerCollection=this._spec.LookupSpec.PrepareListForCombo(this.home);
 
 					comboboxitemdescr it=new comboboxitemdescr(null, "(любое)");
 					this.comboBoxName.Items.Add(it);

@@ -250,8 +250,8 @@ namespace GALRIRIX.Filters.Interface
 			CompareDateVariant = (Common.CompareDateVariants)Enum.Parse(typeof(Common.CompareDateVariants), info.GetString("CompareDateVariant"));
 			Date1 = info.GetDateTime("Date1");
 			Date2 = info.GetDateTime("Date2");
-			Date1IsCurrent = (bool)info.GetBoolean("Date1IsCurrent");
-			Date2IsCurrent = (bool)info.GetBoolean("Date2IsCurrent");
+			Date1IsCurrent = info.GetBoolean("Date1IsCurrent");
+			Date2IsCurrent = info.GetBoolean("Date2IsCurrent");
 		}
 
 		#endregion

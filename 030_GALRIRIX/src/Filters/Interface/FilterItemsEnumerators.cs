@@ -153,9 +153,7 @@ namespace GALRIRIX.Filters.Interface
 
 		public bool MoveNext()
 		{
-            // The cast assumes every link in a subfilter chain is a SubFilter; any other
-            // FilterItemSpec there makes it throw.
-            _current = (_current == null) ? _first : (SubFilter)_current._next;
+            _current = (_current == null) ? _first : _current._next;
 			return _current!=null;
 		}
 		#endregion

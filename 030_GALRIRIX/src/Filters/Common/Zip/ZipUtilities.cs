@@ -55,7 +55,7 @@ namespace GALRIRIX.Filters.Common.Zip
 			}
 			catch(Exception ex)
 			{
-				Alert.Warning((IWin32Window)UserFilter.FormForAlert, ex.ToString());
+				Alert.Warning(UserFilter.FormForAlert, ex.ToString());
 				return null;
 			}
 		}
@@ -120,7 +120,7 @@ namespace GALRIRIX.Filters.Common.Zip
 			}
 			catch(Exception ex)
 			{
-				Alert.Warning((IWin32Window)UserFilter.FormForAlert, ex.ToString());
+				Alert.Warning(UserFilter.FormForAlert, ex.ToString());
 				return null;
 			}
 		}

@@ -9,7 +9,7 @@ namespace GALRIRIX.ReportLib{
 		
 		public GenerationEngineExcelXls(){
 			_veditor = new MSExcelEditor();
-			_editor = (IDocumentEditor) _veditor;
+			_editor = _veditor;
 		}
 		
 		public void Initialize(IDocument doc, IGenerationController controller){ 

@@ -7,7 +7,7 @@ namespace GALRIRIX.ReportLib{
 		
 		public GenerationEngineExcelXslt(){
 			_veditor = new MSExcelEditor();
-			_editor = (IDocumentEditor) _veditor;
+			_editor = _veditor;
 		}
 		
 		public void Initialize(IDocument doc, IGenerationController controller){ 

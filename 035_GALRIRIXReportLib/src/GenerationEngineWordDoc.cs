@@ -9,7 +9,7 @@ namespace GALRIRIX.ReportLib{
 		
 		public GenerationEngineWordDoc(){
 			_veditor = new MSWordEditor();
-			_editor = (IDocumentEditor) _veditor;
+			_editor = _veditor;
 		}
 		
 		public void Initialize(IDocument doc, IGenerationController controller){ 

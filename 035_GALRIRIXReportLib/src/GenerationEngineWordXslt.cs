@@ -7,7 +7,7 @@ namespace GALRIRIX.ReportLib{
 		
 		public GenerationEngineWordXslt(){
 			_veditor = new MSWordEditor();
-			_editor = (IDocumentEditor) _veditor;
+			_editor = _veditor;
 		}
 		
 		public void Initialize(IDocument doc, IGenerationController controller){ 

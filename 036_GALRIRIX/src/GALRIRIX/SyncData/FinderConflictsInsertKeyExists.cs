@@ -33,7 +33,7 @@ namespace GALRIRIX.SyncData
 
             // The table lookup ignores case; tables without info or additional keys get only the
             // primary key check.
-            TableInfo info = ((DatabaseSession)Master.MasterDb).ListTableInfo.FirstOrDefault(t => string.Compare(t.Name, obj.Table.TableName, true) == 0);
+            TableInfo info = Master.MasterDb.ListTableInfo.FirstOrDefault(t => string.Compare(t.Name, obj.Table.TableName, true) == 0);
 
             if (info != null && info.AdditionalKeys != null)
             {

@@ -69,10 +69,10 @@ namespace GALRIRIX.Merger
 				FieldValues fv=(FieldValues)(m_Fields.Fields[i]);
 				DataRow dr = grid.DataRows[i];
 				((CellRow)dr).Cells["Name"].BackColor = fieldsColorer.NameColor(fv);
-				((CellRow)dr).Cells["Old"].ForeColor = fieldsColorer.OldColor(fv);
-				((CellRow)dr).Cells["New"].ForeColor = fieldsColorer.NewColor(fv);
+				((CellRow)dr).Cells[OLD_COLNAME].ForeColor = fieldsColorer.OldColor(fv);
+				((CellRow)dr).Cells[NEW_COLNAME].ForeColor = fieldsColorer.NewColor(fv);
 				((CellRow)dr).Cells[POINTER_COLNAME].ForeColor = fieldsColorer.PointerColor(fv);
-				((CellRow)dr).Cells["Merged"].ForeColor = fieldsColorer.MergedColor(fv);
+				((CellRow)dr).Cells[MERGED_COLNAME].ForeColor = fieldsColorer.MergedColor(fv);
 			}
 			for(int iRow = 0; iRow < grid.DataRows.Count; iRow ++)
 			{

@@ -57,8 +57,8 @@ namespace GALRIRIX.Merger
 		{
 			DataRow row = grid.DataRows[iRow];
 			Font f = f_normal;
-			((CellRow)row).Cells["New"].Font = f;
-			((CellRow)row).Cells["Old"].Font = f;
+			((CellRow)row).Cells[NEW_COLNAME].Font = f;
+			((CellRow)row).Cells[OLD_COLNAME].Font = f;
 
 			if(m_Decision == ConflictDecision.Merge)
 			{
@@ -68,14 +68,14 @@ namespace GALRIRIX.Merger
 				bool isKeyAndConfigIsWrong = fv.IsKeyField() && !m_Settings.EditKeyFields;
 				if (isKeyAndConfigIsWrong)
 				{
-					((CellRow)row).Cells["Merged"].Font = f_diff;
-					((CellRow)row).Cells["New"].Font = f_diff;
-					((CellRow)row).Cells["Old"].Font = f_diff;
+					((CellRow)row).Cells[MERGED_COLNAME].Font = f_diff;
+					((CellRow)row).Cells[NEW_COLNAME].Font = f_diff;
+					((CellRow)row).Cells[OLD_COLNAME].Font = f_diff;
 				}
 				else if(fv.Old != fv.New)
 				{
-					if(fv.Merged == fv.Old)((CellRow)row).Cells["Old"].Font = f_merged;
-					if(fv.Merged == fv.New)((CellRow)row).Cells["New"].Font = f_merged;
+					if(fv.Merged == fv.Old)((CellRow)row).Cells[OLD_COLNAME].Font = f_merged;
+					if(fv.Merged == fv.New)((CellRow)row).Cells[NEW_COLNAME].Font = f_merged;
 				}
 			}
 		}

@@ -208,7 +208,7 @@ namespace GALRIRIX.Filters.Controls
 			// An empty filter leaves nothing to change, delete, clear or save, so those buttons
 			// are disabled.
 			if(m_FilterValues.Count == 0) 
-				ButtonsEnabled2();
+				StopEditAndDisableButtons();
 
 			textBoxFilterName.Text = m_Filter.Name;
 			Visible = true;
@@ -252,18 +252,18 @@ namespace GALRIRIX.Filters.Controls
 			m_Grid.EndInit();
 		}
 
-		private void ButtonsEnabled2() 
+		private void StopEditAndDisableButtons() 
 		{
 			m_ModifyFilterIndex = -1;
-			button2Enabled(false);
+			SetButtonsEnabled(false);
 		}
 
-		private void ButtonsEnabled3() 
+		private void EnableButtons() 
 		{
-			button2Enabled(true);
+			SetButtonsEnabled(true);
 		}
 
-		private void button2Enabled(bool enabled) 
+		private void SetButtonsEnabled(bool enabled) 
 		{
 			buttonClearAll.Enabled = enabled;
 			buttonDeleteFilterCondition.Enabled = enabled;
@@ -637,7 +637,7 @@ namespace GALRIRIX.Filters.Controls
 			if(m_ModifyFilterIndex == -1)
 			{
 				m_FilterValues.Add(filteritem);
-				ButtonsEnabled3();
+				EnableButtons();
 			}
 			else 
 			{
@@ -696,7 +696,7 @@ namespace GALRIRIX.Filters.Controls
 				IsChanged = true;
 			}
 			if(m_FilterValues.Count == 0) 
-				ButtonsEnabled2();
+				StopEditAndDisableButtons();
 		}
 
 		/// <summary>
@@ -720,7 +720,7 @@ namespace GALRIRIX.Filters.Controls
 		{
 			m_ModifyFilterIndex = -1;
 			IsChanged = false;
-			OnClose2();
+			OnClose();
 		}
 
 		private void OnClearAll(object sender, System.EventArgs e)
@@ -732,7 +732,7 @@ namespace GALRIRIX.Filters.Controls
 			m_FilterValues.Clear();
 			m_Grid.DataRows.Clear();
 			NormalizeGridAppearance(null, null);
-			ButtonsEnabled2();
+			StopEditAndDisableButtons();
 			IsChanged = true;
 		}
 
@@ -742,11 +742,11 @@ namespace GALRIRIX.Filters.Controls
 		#endregion
 
 
-		private void OnClose2() 
+		private void OnClose() 
 		{
 			// Re-enables the buttons on close even if the filter is empty; DataLoad disables them
 			// again on the next load.
-			ButtonsEnabled3();
+			EnableButtons();
 			CloseEvent.Invoke(this, new CloseFilterConditionEventArgs(textBoxFilterName.Text));
 		}
 

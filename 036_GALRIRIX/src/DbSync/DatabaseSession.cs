@@ -42,7 +42,7 @@ namespace DbSync
 			return this.Connection;
 		}
 
-		public void BeginTransaction2()
+		public void BeginTransaction()
 		{
 			// Commands pick up this transaction in ExecuteCommand, so begin it before running
 			// statements meant to be part of it.
@@ -62,7 +62,7 @@ namespace DbSync
 		/// <summary>
 		/// Rolls back and clears the open transaction; with none open it does nothing.
 		/// </summary>
-		public void KeyedTable()
+		public void RollbackTransaction()
 		{
 			if (this.Transaction != null)
 			{

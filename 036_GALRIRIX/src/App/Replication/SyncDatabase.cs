@@ -116,7 +116,7 @@ namespace App.Replication
         {
             try
             {
-                BeginTransaction2();
+                BeginTransaction();
                 // Relations are dropped so inserts, deletes and updates can run in any order
                 // without violating foreign keys; they are recreated before commit.
                 DropRelations();
@@ -132,9 +132,9 @@ namespace App.Replication
             }
             catch (Exception e)
             {
-                // Any failure runs KeyedTable before rethrowing; "throw e" resets the stack trace
+                // Any failure runs RollbackTransaction before rethrowing; "throw e" resets the stack trace
                 // to this frame.
-                KeyedTable();
+                RollbackTransaction();
 
                 throw e;
             }

@@ -20,10 +20,10 @@ namespace GALRIRIX.Interop.Application1C.Interfaces
 		bool Choose(params object[] Args);
 		string KindsForChoise(params object[] Args);
 		bool SelectGroup(bool Select);
-		IReference Currentltem();
+		IReference CurrentItem();
 		string FullCode();
 		string FullDescr();
-		bool Findltem(IReference Reference);
+		bool FindItem(IReference Reference);
 		bool FindByCode(string Code, int Flag);
 		bool FindByDescr(string Description, params object[] Args);
 		bool FindByAttribute(string NameAttribute, object Value, bool FlagGlobalSearch);

@@ -190,7 +190,7 @@ namespace GALRIRIX.Interop.Application1C.Objects
 		/// Возвращает текущий элемент справочника.
 		/// </summary>
 		/// <returns>Текущий элемент справочника</returns>
-		public IReference Currentltem()
+		public IReference CurrentItem()
 		{
 			// Each call returns a new wrapper bound to the current item.
 			return 
@@ -220,7 +220,7 @@ namespace GALRIRIX.Interop.Application1C.Objects
 		/// </summary>
 		/// <param name="Reference">Искомый элемент</param>
 		/// <returns>Если 1 - нашел</returns>
-		public bool Findltem(IReference Reference)
+		public bool FindItem(IReference Reference)
 		{
 			// Reference must be non-null. Only its Value reaches the platform.
 			return (

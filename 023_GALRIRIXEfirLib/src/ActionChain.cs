@@ -30,7 +30,7 @@ namespace GALRIRIX.EfirLib
         
         public ActionChain(ActionList avlblActions, Action aAction)
         {
-            avlblActions.RldAсtionStatus();
+            avlblActions.ResetActionStatuses();
             // добавляем в цепочку зависимые действия
             if (avlblActions != null && aAction != null && aAction.ActionSysNamesToConnect !=null)
             {

@@ -49,7 +49,7 @@ namespace GALRIRIX.EfirLib
         /// <summary>
         /// Сбросить статусы выполнения действий
         /// </summary>
-        public void RldAсtionStatus()
+        public void ResetActionStatuses()
         {
             foreach (Action action in this)
             {

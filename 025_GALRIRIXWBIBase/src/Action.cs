@@ -80,7 +80,7 @@ namespace GALRIRIX.WBI.Base
             // Only actions with VisibleAction set are listed.
             return this.Where(x => x.VisibleAction).Select(x => x.ReadbleName).ToArray();
         }
-        public void RldAсtionStatus()
+        public void ResetActionStatuses()
         {
             foreach (Action act in this)
                 act.Status = ActionStatus.NonExecuted;
@@ -101,7 +101,7 @@ namespace GALRIRIX.WBI.Base
         {
             // Resets every available action to NonExecuted before building, so avlblActions must
             // not be null here.
-            avlblActions.RldAсtionStatus();
+            avlblActions.ResetActionStatuses();
 
             if (!((avlblActions == null) || (aAction == null)))
                 if (aAction.ActionSysNamesToConnect != null)

@@ -1,7 +1,7 @@
 namespace GALRIRIX.WBI.Base
 {
     /// <summary>
-    /// Lifecycle of an action. ActionList.RldAсtionStatus resets every action to NonExecuted.
+    /// Lifecycle of an action. ActionList.ResetActionStatuses resets every action to NonExecuted.
     /// </summary>
     public enum ActionStatus
     {

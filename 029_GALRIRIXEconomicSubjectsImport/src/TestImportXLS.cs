@@ -31,7 +31,7 @@ namespace GALRIRIX.Economic.Subjects.Import
             new ExporterToXMLFile((IList)outPutList, XML_ResultFilename_output).Do();
             this.InputFile.Dispose();
         }
-        private DataTable CreateI2DT(int number)
+        private DataTable CreatePreviewTable(int number)
         {
             DataTable dataTable = new DataTable("test");
             ISource source = this.InputFile.GetSource(number);

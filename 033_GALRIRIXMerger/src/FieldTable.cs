@@ -46,8 +46,7 @@ namespace GALRIRIX.Merger
 		
 		protected static Font CreateFontByFontStyle(FontStyle style)
 		{
-			Font result = new Font("Microsoft Sans Serif", 8.25F, style, GraphicsUnit.Point,((System.Byte)(204)));
-			return result;
+			return new Font("Microsoft Sans Serif", 8.25F, style, GraphicsUnit.Point,((System.Byte)(204)));
 		}
 
 		/// <summary>
@@ -58,8 +57,8 @@ namespace GALRIRIX.Merger
 		{
 			DataRow row = grid.DataRows[iRow];
 			Font f = f_normal;
-			((CellRow)row).Cells["New"].Font = f;
-			((CellRow)row).Cells["Old"].Font = f;
+			((CellRow)row).Cells[NEW_COLNAME].Font = f;
+			((CellRow)row).Cells[OLD_COLNAME].Font = f;
 
 			if(m_Decision == ConflictDecision.Merge)
 			{
@@ -69,14 +68,14 @@ namespace GALRIRIX.Merger
 				bool isKeyAndConfigIsWrong = fv.IsKeyField() && !m_Settings.EditKeyFields;
 				if (isKeyAndConfigIsWrong)
 				{
-					((CellRow)row).Cells["Merged"].Font = f_diff;
-					((CellRow)row).Cells["New"].Font = f_diff;
-					((CellRow)row).Cells["Old"].Font = f_diff;
+					((CellRow)row).Cells[MERGED_COLNAME].Font = f_diff;
+					((CellRow)row).Cells[NEW_COLNAME].Font = f_diff;
+					((CellRow)row).Cells[OLD_COLNAME].Font = f_diff;
 				}
 				else if(fv.Old != fv.New)
 				{
-					if(fv.Merged == fv.Old)((CellRow)row).Cells["Old"].Font = f_merged;
-					if(fv.Merged == fv.New)((CellRow)row).Cells["New"].Font = f_merged;
+					if(fv.Merged == fv.Old)((CellRow)row).Cells[OLD_COLNAME].Font = f_merged;
+					if(fv.Merged == fv.New)((CellRow)row).Cells[NEW_COLNAME].Font = f_merged;
 				}
 			}
 		}

@@ -10,9 +10,9 @@ namespace GALRIRIX.SyncData
     /// <summary>
     /// Finds inserts whose primary key or any additional key already matches a master row.
     /// </summary>
-    public class FinderConflictsInsert2 : FinderConflicts
+    public class FinderConflictsInsertKeyExists : FinderConflicts
     {
-        internal FinderConflictsInsert2(SyncEngine master)
+        internal FinderConflictsInsertKeyExists(SyncEngine master)
             : base(master)
         {
 
@@ -33,7 +33,7 @@ namespace GALRIRIX.SyncData
 
             // The table lookup ignores case; tables without info or additional keys get only the
             // primary key check.
-            TableInfo info = ((DatabaseSession)Master.MasterDb).ListTableInfo.FirstOrDefault(t => string.Compare(t.Name, obj.Table.TableName, true) == 0);
+            TableInfo info = Master.MasterDb.ListTableInfo.FirstOrDefault(t => string.Compare(t.Name, obj.Table.TableName, true) == 0);
 
             if (info != null && info.AdditionalKeys != null)
             {
@@ -60,7 +60,7 @@ namespace GALRIRIX.SyncData
 
             if (row != null)
             {
-                list_conflicts.Add(new ConflictInsert2(Master, obj, row));
+                list_conflicts.Add(new ConflictInsertKeyExists(Master, obj, row));
             }
         }
         

@@ -30,11 +30,11 @@ Public Class DataLayerTests
         UserBO.Update(users)
         Try
             Dim logins As New ArrayList()
-            Dim k_dst1 = ManagerBO.GetAll(Nothing)
-            For Each r1 As ManagerDS.ManagerRow In k_dst1.Manager
-                Dim dst1 = UserBO.GetByManagerId(r1.manager_id)
-                For Each rw1 As UserDS.UserRow In dst1.User.Rows
-                    logins.Add(rw1.login)
+            Dim allManagers = ManagerBO.GetAll(Nothing)
+            For Each managerRow As ManagerDS.ManagerRow In allManagers.Manager
+                Dim managerUsers = UserBO.GetByManagerId(managerRow.manager_id)
+                For Each userRow As UserDS.UserRow In managerUsers.User.Rows
+                    logins.Add(userRow.login)
                 Next
             Next
             Assert.Contains(login, logins.Cast(Of String)())

@@ -134,7 +134,7 @@ Public Class EstateBankJobTests
     End Sub
 
     ' A new account chosen in a transaction's card ("Создать..." among the debtor's accounts) is
-    ' stored when confirmed. The card holds WPF: the lines of its handler (TransactionEditForm.9.vb's
+    ' stored when confirmed. The card holds WPF: the lines of its handler (TransactionEditForm's
     ' OnAccountComboChanged) that open the account's card run here as written, on the set the card loads.
     <Fact>
     Public Sub AccountMadeForATransactionIsStored()

@@ -7,7 +7,7 @@ Imports GALRIRIX.GARTARO.Domain.Procedures
 Imports GARTARO.Data.CS.ProcedureRegister
 Imports Npgsql
 
-' What the first commit's screens read from rows the program itself makes: a registered procedure
+' What the program's screens read from rows the program itself makes: a registered procedure
 ' and its debtor, a letter, a log entry of a user who is gone.
 Public Class DataLayerJobTests
     Implements IClassFixture(Of DatabaseFixture)

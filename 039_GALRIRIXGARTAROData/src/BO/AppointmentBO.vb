@@ -54,18 +54,18 @@ Namespace GALRIRIX.GARTARO.Data.BO
         End Function
 
         ''' <summary>
-        ''' The appointments that overlap the period and belong to one of the procedures of arData,
+        ''' The appointments that overlap the period and belong to one of the procedures given,
         ''' or to none (the manager's own).
         ''' </summary>
-        Public Shared Function GetAppointmentsForPeriod(ByVal dateFrom As DateTime, ByVal dateTo As DateTime, ByVal arData As ManagerProcedureDS, Optional ByVal trans As IDbTransaction = Nothing) As List(Of Appointment)
-            Dim manProcIds = arData.ManagerProcedure.Select(Function(mp) mp.manproc_id).ToArray()
+        Public Shared Function GetAppointmentsForPeriod(ByVal dateFrom As DateTime, ByVal dateTo As DateTime, ByVal procedures As ManagerProcedureDS, Optional ByVal trans As IDbTransaction = Nothing) As List(Of Appointment)
+            Dim manProcIds = procedures.ManagerProcedure.Select(Function(mp) mp.manproc_id).ToArray()
             Return ToList(Load("WHERE A.appointment_date <= @p1 AND coalesce(A.appointment_end_date, A.appointment_date) >= @p0 " &
                                "AND (A.manproc_id IS NULL OR A.manproc_id = @p3 OR A.manproc_id = ANY(@p2))", trans, dateFrom, dateTo, manProcIds, Guid.Empty))
         End Function
 
-        Public Shared Function GetAppointmentsForMonth(ByVal year As Integer, ByVal month As Integer, ByVal arData As ManagerProcedureDS, Optional ByVal trans As IDbTransaction = Nothing) As List(Of Appointment)
+        Public Shared Function GetAppointmentsForMonth(ByVal year As Integer, ByVal month As Integer, ByVal procedures As ManagerProcedureDS, Optional ByVal trans As IDbTransaction = Nothing) As List(Of Appointment)
             Dim first = New DateTime(year, month, 1)
-            Return GetAppointmentsForPeriod(first, first.AddMonths(1).AddTicks(-1), arData, trans)
+            Return GetAppointmentsForPeriod(first, first.AddMonths(1).AddTicks(-1), procedures, trans)
         End Function
 
         ''' <summary>The appointments of every procedure that begin on the day of appointmentDate.</summary>

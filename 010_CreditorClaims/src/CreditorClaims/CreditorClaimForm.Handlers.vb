@@ -111,7 +111,7 @@ Partial Public Class CreditorClaimForm
             LoadCoOwners()
             ExecuteCommand("Sort")
 
-            BuildSortMenu(CType(Me.ctlHistoryGrid, Windows.Forms.DataGrid), Me.mnuSortPopup, AddressOf OnSortMenuItemClick)
+            BuildSortMenu(Me.ctlHistoryGrid, Me.mnuSortPopup, AddressOf OnSortMenuItemClick)
 
             'Настраиваем контрол выбора кредитора
             pvCreditor.ValidMessage = "Поле не может быть пустым"
@@ -337,8 +337,8 @@ Partial Public Class CreditorClaimForm
         Dim creditorId As Guid
         ' The Tag is ignored unless _creditorTagEnabled is set. It must hold a Guid string,
         ' otherwise New Guid throws.
-        If (DirectCast(linkCreditor, Control).Tag IsNot Nothing AndAlso _creditorTagEnabled) Then
-            creditorId = New Guid(DirectCast(linkCreditor, Control).Tag.ToString())
+        If (linkCreditor.Tag IsNot Nothing AndAlso _creditorTagEnabled) Then
+            creditorId = New Guid(linkCreditor.Tag.ToString())
         Else
             creditorId = Guid.Empty
         End If
@@ -348,8 +348,8 @@ Partial Public Class CreditorClaimForm
     Private Function GetBuildingId() As Guid
         Dim buildingId As Guid
         ' A building picked in the lookup overrides the one given to the constructor.
-        If (DirectCast(linkBuilding, Control).Tag IsNot Nothing) Then
-            buildingId = New Guid(DirectCast(linkBuilding, Control).Tag.ToString())
+        If (linkBuilding.Tag IsNot Nothing) Then
+            buildingId = New Guid(linkBuilding.Tag.ToString())
         Else
             buildingId = _buildingId
         End If

@@ -36,14 +36,14 @@ Partial Public Class CreditorClaimForm
             _isInitialized = True
         End If
 
-        Dim buildingSum As Double = CDbl(CType(txtBuildingSum, TextBox).Text)
+        Dim buildingSum As Double = CDbl(txtBuildingSum.Text)
         If Convert.ToDouble(claim.building_sum) <> buildingSum Then
             s += ", изменили сумму, уплаченную застройщику: " & Util.FormatCurrency(claim.building_sum) _
                 & " на " & Util.FormatCurrency(buildingSum)
             _isInitialized = True
         End If
 
-        Dim buildingRest As Double = CDbl(CType(txtBuildingRest, TextBox).Text)
+        Dim buildingRest As Double = CDbl(txtBuildingRest.Text)
         If Convert.ToDouble(claim.building_rest) <> buildingRest Then
             s += ", изменили размер неисполненных обязательств: " & Util.FormatCurrency(claim.building_rest) _
                 & " на " & Util.FormatCurrency(buildingRest)
@@ -162,12 +162,12 @@ Partial Public Class CreditorClaimForm
             End If
 
             If cbInclude.Checked AndAlso Not cbExclude.Checked Then
-                If Not String.IsNullOrEmpty(CType(txtBuildingSum, TextBox).Text) Then
-                    sum += CDbl(CType(txtBuildingSum, TextBox).Text)
+                If Not String.IsNullOrEmpty(txtBuildingSum.Text) Then
+                    sum += CDbl(txtBuildingSum.Text)
                 End If
 
-                If Not String.IsNullOrEmpty(CType(txtBuildingRest, TextBox).Text) Then
-                    rest += CDbl(CType(txtBuildingRest, TextBox).Text)
+                If Not String.IsNullOrEmpty(txtBuildingRest.Text) Then
+                    rest += CDbl(txtBuildingRest.Text)
                 End If
             End If
 
@@ -237,8 +237,8 @@ Partial Public Class CreditorClaimForm
         DBCommon.SetDbValue(claim, "reason", reason, DBCommon.DBTypeEnum.ntext)
 
 
-        DBCommon.SetDbValue(claim, "building_sum", CType(txtBuildingSum, TextBox).Text, DBCommon.DBTypeEnum.money)
-        DBCommon.SetDbValue(claim, "building_rest", CType(txtBuildingRest, TextBox).Text, DBCommon.DBTypeEnum.money)
+        DBCommon.SetDbValue(claim, "building_sum", txtBuildingSum.Text, DBCommon.DBTypeEnum.money)
+        DBCommon.SetDbValue(claim, "building_rest", txtBuildingRest.Text, DBCommon.DBTypeEnum.money)
         DBCommon.SetDbValue(claim, "building_info", txtBuildingInfo.Text, DBCommon.DBTypeEnum.ntext)
 
         If claim.include Then

@@ -189,7 +189,7 @@ Partial Public Class DebtorPropertiesForm
 				DBCommon.SetDbValue(deptorRow, "category", "Физическое лицо", DBCommon.DBTypeEnum.DbString)
 				' For a person, name and fullname both come from StringUtils.FullName, not from
 				' txtName, and KPP is not written.
-				deptorRow.fullname = CType(StringUtils.FullName(deptorRow.first_name, deptorRow.middle_name, deptorRow.last_name), String)
+				deptorRow.fullname = StringUtils.FullName(deptorRow.first_name, deptorRow.middle_name, deptorRow.last_name)
 				deptorRow.name = deptorRow.fullname
 				deptorRow.manager_firstname = txtManagerFirstName.Text
 				DBCommon.SetDbValue(deptorRow, "manager_type", CStr(IIf(rbTypeFizlico.Checked, "1", "2")), DBCommon.DBTypeEnum.DbNumber)

@@ -103,12 +103,12 @@ Namespace CreditorClaims
                         ' The new row is found by bank account id before ReloadAccounts. The
                         ' reload replaces every AccountChoice wrapper, so it is matched by row and
                         ' then mapped back to its new wrapper.
-                        matcher.SelectedAccount = Linq.Enumerable.FirstOrDefault(DirectCast(Me.DebtorAccountData.DeptorAccount, IEnumerable(Of DeptorAccountDS.DeptorAccountRow)), AddressOf matcher.MatchesBankAccountId)
+                        matcher.SelectedAccount = Linq.Enumerable.FirstOrDefault(Me.DebtorAccountData.DeptorAccount, AddressOf matcher.MatchesBankAccountId)
                         ReloadAccounts()
                         ' Setting SelectedItem raises SelectedValueChanged again, this time for a
                         ' real account, and that pass fills txtName. If no wrapper matches, the
                         ' result is Nothing and the handler does nothing further.
-                        lstAccount.SelectedItem = Linq.Enumerable.FirstOrDefault(DirectCast(Me._accountItems, IEnumerable(Of AccountChoice)), AddressOf matcher.MatchesSelectedAccount)
+                        lstAccount.SelectedItem = Linq.Enumerable.FirstOrDefault(Me._accountItems, AddressOf matcher.MatchesSelectedAccount)
                     Else
                         ' Count > 1 means at least one real account exists besides the trailing
                         ' create entry. Selecting index 0 re-enters this handler and fills txtName

@@ -504,12 +504,11 @@ Partial Public Class ItemEditForm
         Dim isObjectAvailable = Me.cbIsAvailable.Checked
         Dim isObjectOnBalaceSheet = Me.cbAtBalance.Checked
         Dim isObjectWriteOff = Me.cbIsWriteOff.Checked
-        Dim stage = DirectCast(BO.ItemListBO.GetBiddingStageByItemState(isObjectExcluded,
-                                                                        isObjectSold,
-                                                                        isObjectAvailable,
-                                                                        isObjectOnBalaceSheet,
-                                                                        isObjectWriteOff),
-                               GARTARO.Domain.BiddingItemStages)
+        Dim stage = BO.ItemListBO.GetBiddingStageByItemState(isObjectExcluded,
+                                                             isObjectSold,
+                                                             isObjectAvailable,
+                                                             isObjectOnBalaceSheet,
+                                                             isObjectWriteOff)
         ' Получение данных для обновления данных вкладки менеджерской таблицы
         Dim serverDataModel As New gartaro.datamart.Данные_вкладки_экспозиция_объекта_КМ
 

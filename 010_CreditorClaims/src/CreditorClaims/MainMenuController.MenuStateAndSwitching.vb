@@ -501,10 +501,10 @@ Partial Public Class MainMenuController
         Dim imp As New ContactImportFrom1C()
 
         ' GARTAROState.View must be a Form, or the cast throws.
-        imp.Import(CType(CObj(GARTAROState.View), Form))
+        imp.Import(CType(GARTAROState.View, Form))
 
         Dim _form2View As New FormViewLog("Импорт справочника контрагентов из 1С.Предприятие", imp.LogFileName, True)
-        _form2View.ShowDialog(CType(CObj(GARTAROState.View), Form))
+        _form2View.ShowDialog(CType(GARTAROState.View, Form))
 
         DoCommand("Refresh")
     End Sub
@@ -524,7 +524,7 @@ Partial Public Class MainMenuController
         _form1.logReport.WriteLogText("Импорт конкурсной массы завершен.")
 
         Dim _form2View As New FormViewLog("Импорт конкурсной массы из 1С.Предприятие", _form1.logReport.LogFileName, True)
-        _form2View.ShowDialog(CType(CObj(GARTAROState.View), Form))
+        _form2View.ShowDialog(CType(GARTAROState.View, Form))
 
         DoCommand("Refresh")
     End Sub

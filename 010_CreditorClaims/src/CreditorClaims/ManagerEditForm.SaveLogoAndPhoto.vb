@@ -157,7 +157,7 @@ Namespace CreditorClaims
 				Dim Scale = 100L
 				Dim HeaderWidth = 0L
 				Dim HeaderHeight = 0L
-				Dim LogoData = CType(Nothing, Byte())
+				Dim LogoData As Byte() = Nothing
 
 				If LogoPath <> String.Empty Then
 					' The scale text is parsed by dropping its last character, the percent

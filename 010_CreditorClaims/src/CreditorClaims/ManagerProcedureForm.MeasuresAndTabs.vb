@@ -26,7 +26,7 @@ Partial Public Class ManagerProcedureForm
         ' resolution date is set.
         Dim startDate As DateTime = If(procedureRow.Isproc_start_resoluteNull,
                                  procedureRow.procedure_start, procedureRow.proc_start_resolute)
-        Dim mailOutData As MailOutDS = DirectCast(MailOutBO.GetByManProcIdAndSendDatesPeriod(Me.ManProcId, startDate, DateTime.Now), MailOutDS)
+        Dim mailOutData As MailOutDS = MailOutBO.GetByManProcIdAndSendDatesPeriod(Me.ManProcId, startDate, DateTime.Now)
         Dim mailInData As MailDS = MailInBO.GetByManProcIdAndIncludeReport(Me.ManProcId, True)
 
 

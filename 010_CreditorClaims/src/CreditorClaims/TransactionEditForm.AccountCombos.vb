@@ -339,7 +339,7 @@ Namespace CreditorClaims
             Public Sub RemoveFlag(flag As DebtorAccountFormFlags)
                 ' Clears only the given bits, e.g. flags 3 (DontSaveInDB Or ReadOnlyAmount) minus
                 ' DontSaveInDB gives 2.
-                FormSettingFlags = CType(FormSettingFlags And (Not flag), DebtorAccountFormFlags)
+                FormSettingFlags = FormSettingFlags And (Not flag)
             End Sub
         End Class
 

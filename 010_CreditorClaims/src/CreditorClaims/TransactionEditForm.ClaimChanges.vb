@@ -125,13 +125,13 @@ Namespace CreditorClaims
                 mtbTransactionDate.Text = DateTime.Now.ToShortDateString()
             End If
 
-            DBCommon.SetDbValue(ARow, "transaction_date", CStr(mtbTransactionDate.Text), DBCommon.DBTypeEnum.Date)
+            DBCommon.SetDbValue(ARow, "transaction_date", mtbTransactionDate.Text, DBCommon.DBTypeEnum.Date)
 
             DBCommon.SetDbValue(ARow, "category", cmbCategory.Text, DBCommon.DBTypeEnum.Nvarchar)
 
             DBCommon.SetDbValue(ARow, "notes", tbNotes.Text, DBCommon.DBTypeEnum.Nvarchar)
 
-            DBCommon.SetDbValue(ARow, "payment_date", CStr(mtbPaymentDate.Text), DBCommon.DBTypeEnum.Date)
+            DBCommon.SetDbValue(ARow, "payment_date", mtbPaymentDate.Text, DBCommon.DBTypeEnum.Date)
 
             DBCommon.SetDbValue(ARow, "payer", tbPayer.Text, DBCommon.DBTypeEnum.Nvarchar)
 

@@ -311,9 +311,9 @@ Partial Public Class TransactionEditForm
         Dim deptorDS = DeptorBO.GetById(curDeptor.deptor_id)
         Dim deptCategory = DeptorBO.GetById(curDeptor.deptor_id).Deptor(0)
 
-        Dim formCalcLivingWage As New FormCalculationLivingWageMinimum(_managerProcId, deptorDS, CType(_debtorInnResolver, ILivingWageBridge))
-        CType(formCalcLivingWage, Form).ShowDialog()
-        If CType(formCalcLivingWage, Form).DialogResult = DialogResult.OK Then
+        Dim formCalcLivingWage As New FormCalculationLivingWageMinimum(_managerProcId, deptorDS, _debtorInnResolver)
+        formCalcLivingWage.ShowDialog()
+        If formCalcLivingWage.DialogResult = DialogResult.OK Then
             tbAmount.Text = formCalcLivingWage.sumLivingWage.ToString("n")
         End If
 

@@ -52,7 +52,7 @@ Partial Public Class MainMenuController
         Using repr2 As New GARTARO.Data.CS.Subsidiary.Forms.FormSubsidiaryMain(DB.g_Connection,
                                                     GARTAROState.ManProcId,
                                                     repr,
-                                                    CType(0, GARTARO.Data.CS.Subsidiary.SubsidiaryTabs))
+                                                    GARTARO.Data.CS.Subsidiary.SubsidiaryTabs.Main)
 
             repr2.ShowDialog(GARTAROState.MainForm)
         End Using

@@ -556,13 +556,13 @@ Partial Public Class MainMenuController
 
     Private Sub ApplyManagerPhoto(ManagerData As ManagerDS.ManagerRow)
         ' The form is read-only while any of these seven profile fields is empty.
-        GARTAROState.IsFormReadOnly = DBCommon.StringDBValue(ManagerData, "memberof", CType(5, DBCommon.DBTypeEnum)) = String.Empty _
-                OrElse DBCommon.StringDBValue(ManagerData, "a_index", CType(5, DBCommon.DBTypeEnum)) = String.Empty _
-                OrElse DBCommon.StringDBValue(ManagerData, "a_city", CType(5, DBCommon.DBTypeEnum)) = String.Empty _
-                OrElse DBCommon.StringDBValue(ManagerData, "inn", CType(5, DBCommon.DBTypeEnum)) = String.Empty _
-                OrElse DBCommon.StringDBValue(ManagerData, "sro_address", CType(5, DBCommon.DBTypeEnum)) = String.Empty _
-                OrElse DBCommon.StringDBValue(ManagerData, "member_no", CType(5, DBCommon.DBTypeEnum)) = String.Empty _
-                OrElse DBCommon.StringDBValue(ManagerData, "efir_regnum", CType(5, DBCommon.DBTypeEnum)) = String.Empty
+        GARTAROState.IsFormReadOnly = DBCommon.StringDBValue(ManagerData, "memberof", DBCommon.DBTypeEnum.DB_STRING) = String.Empty _
+                OrElse DBCommon.StringDBValue(ManagerData, "a_index", DBCommon.DBTypeEnum.DB_STRING) = String.Empty _
+                OrElse DBCommon.StringDBValue(ManagerData, "a_city", DBCommon.DBTypeEnum.DB_STRING) = String.Empty _
+                OrElse DBCommon.StringDBValue(ManagerData, "inn", DBCommon.DBTypeEnum.DB_STRING) = String.Empty _
+                OrElse DBCommon.StringDBValue(ManagerData, "sro_address", DBCommon.DBTypeEnum.DB_STRING) = String.Empty _
+                OrElse DBCommon.StringDBValue(ManagerData, "member_no", DBCommon.DBTypeEnum.DB_STRING) = String.Empty _
+                OrElse DBCommon.StringDBValue(ManagerData, "efir_regnum", DBCommon.DBTypeEnum.DB_STRING) = String.Empty
         ' Without a stored photo, the icon follows the sex field.
         If ManagerData.Isfoto_imageNull() = True Then
             SetManagerPhoto(DBCommon.BoolDBValue(ManagerData, "sex"))

@@ -686,8 +686,7 @@ Partial Public Class CreditorClaimForm
         End If
 
         If form.ShowDialog(Me) = DialogResult.OK Then
-            Dim result As String = JsonConvert.SerializeObject(form.Address)
-            Return result
+            Return JsonConvert.SerializeObject(form.Address)
 
 
         Else
@@ -698,15 +697,12 @@ Partial Public Class CreditorClaimForm
 
     Public Function OpenFactAddressForm(json As String) As String Implements IExternalCreditor.OpenFactAddressForm
         Dim address As Address = JsonConvert.DeserializeObject(Of Address)(json)
-        Dim result As String = ShowAddressForm(address, False)
-
-        Return result
+        Return ShowAddressForm(address, False)
     End Function
 
     Public Function OpenPostAddressForm(json As String) As String Implements IExternalCreditor.OpenPostAddressForm
         Dim address As Address = JsonConvert.DeserializeObject(Of Address)(json)
-        Dim result As String = ShowAddressForm(address, True)
-        Return result
+        Return ShowAddressForm(address, True)
     End Function
 
     Public Function ParseProbiliAddress(json As String) As String Implements IExternalCreditor.ParseProbiliAddress

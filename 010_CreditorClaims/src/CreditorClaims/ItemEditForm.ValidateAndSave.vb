@@ -332,8 +332,7 @@ Partial Public Class ItemEditForm
     Private Function GetFedresursClasses(et_ArbitrMenu As ItemGroupDS.ItemGroupRow) As List(Of gartaro.datamart.Efrsb_property_class)
         Dim classJSONStr As String = BO.ItemListBO.GetFedresursClassJsonByGroup(et_ArbitrMenu)
         Dim poSerialiser As New System.Web.Script.Serialization.JavaScriptSerializer()
-        Dim efrsbClassesBJ As List(Of gartaro.datamart.Efrsb_property_class) = poSerialiser.Deserialize(Of List(Of gartaro.datamart.Efrsb_property_class))(classJSONStr)
-        Return efrsbClassesBJ
+        Return poSerialiser.Deserialize(Of List(Of gartaro.datamart.Efrsb_property_class))(classJSONStr)
     End Function
 
 #End Region

@@ -17,7 +17,7 @@ Partial Public Class CreditorClaimForm
 #End Region
 
 #Region "Constructor"
-    Public Sub New(claim_id As Guid, manproc_id As Guid, ChangeData As Boolean, ableProjectGroup As Boolean, Optional et_ArbitrMenu As Boolean = False)
+    Public Sub New(claim_id As Guid, manproc_id As Guid, ChangeData As Boolean, ableProjectGroup As Boolean, Optional isArbitrMenu As Boolean = False)
         MyClass.New()
         If GALRIRIX.GARTARO.Common.Settings.Instance.ASaveLog Then
             If ChangeData Then _claimNumber = "Создана запись " Else _claimNumber = "Изменена запись "
@@ -32,7 +32,7 @@ Partial Public Class CreditorClaimForm
         _allowEditing = UserProcedureBO.CheckUserProcedure(GartaroState.CurrentUser2.Id, manprocID.manproc_id)
 
         _isArchived = ableProjectGroup
-        _isArbitrMenu = et_ArbitrMenu
+        _isArbitrMenu = isArbitrMenu
         ' _projectGroup is loaded only in enterprise mode, the only mode whose permission checks
         ' read it.
         If (Common.g_IsEnterprise) Then

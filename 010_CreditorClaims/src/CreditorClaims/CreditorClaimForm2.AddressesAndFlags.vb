@@ -11,23 +11,23 @@ Namespace CreditorClaims
         Implements IExternalCreditor
 
 #Region "Impl IExternalCreditor"
-        Public Function OpenFactAddressForm(vel As String) As String Implements IExternalCreditor.OpenFactAddressForm
-            Dim actions As Address = JsonConvert.DeserializeObject(Of Address)(vel)
-            Return ShowAddressDialog(actions, False)
+        Public Function OpenFactAddressForm(json As String) As String Implements IExternalCreditor.OpenFactAddressForm
+            Dim address As Address = JsonConvert.DeserializeObject(Of Address)(json)
+            Return ShowAddressDialog(address, False)
         End Function
 
-        Public Function OpenPostAddressForm(vel As String) As String Implements IExternalCreditor.OpenPostAddressForm
-            Dim actions As Address = JsonConvert.DeserializeObject(Of Address)(vel)
-            Return ShowAddressDialog(actions, True)
+        Public Function OpenPostAddressForm(json As String) As String Implements IExternalCreditor.OpenPostAddressForm
+            Dim address As Address = JsonConvert.DeserializeObject(Of Address)(json)
+            Return ShowAddressDialog(address, True)
         End Function
 
         ''' <summary>
         ''' The input is expected to be a JSON string literal. Untyped deserialization removes its
         ''' quotes and escapes before the text is parsed.
         ''' </summary>
-        Public Function ParseProbiliAddress(vel As String) As String Implements IExternalCreditor.ParseProbiliAddress
-            Dim m_list = JsonConvert.DeserializeObject(vel)
-            Return JsonConvert.SerializeObject(CreditorContactMapper.ParseAddress(CStr(m_list)))
+        Public Function ParseProbiliAddress(json As String) As String Implements IExternalCreditor.ParseProbiliAddress
+            Dim addressText = JsonConvert.DeserializeObject(json)
+            Return JsonConvert.SerializeObject(CreditorContactMapper.ParseAddress(CStr(addressText)))
         End Function
 #End Region
 
@@ -120,18 +120,18 @@ Namespace CreditorClaims
 
 #End Region
 
-        Private Function ShowAddressDialog(actions As Address, Optional vel As Boolean = False) As String
-            Dim guarded As AddressOptions = New AddressOptions() With {.ShowCountrySection = True, .ValidateAddress = False}
-            Using postalAddressForm As FormAddress = New FormAddress(actions, guarded)
-            If vel Then
-                postalAddressForm.Text = "Адрес для почтовых уведомлений"
+        Private Function ShowAddressDialog(address As Address, Optional isPostal As Boolean = False) As String
+            Dim options As AddressOptions = New AddressOptions() With {.ShowCountrySection = True, .ValidateAddress = False}
+            Using addressForm As FormAddress = New FormAddress(address, options)
+            If isPostal Then
+                addressForm.Text = "Адрес для почтовых уведомлений"
             Else
-                postalAddressForm.Text = "Адрес местонахождения"
+                addressForm.Text = "Адрес местонахождения"
             End If
 
             ' Any result other than OK returns Nothing, which tells the caller the dialog was
             ' cancelled.
-            If postalAddressForm.ShowDialog(Me) = DialogResult.OK Then Return JsonConvert.SerializeObject(postalAddressForm.Address)
+            If addressForm.ShowDialog(Me) = DialogResult.OK Then Return JsonConvert.SerializeObject(addressForm.Address)
             End Using
             Return Nothing
         End Function

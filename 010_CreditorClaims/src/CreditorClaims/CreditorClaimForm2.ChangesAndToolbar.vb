@@ -24,39 +24,39 @@ Partial Public Class CreditorClaimForm2
     ''' <summary>
     ''' Проверка изменений перед сохранением
     ''' </summary>
-    ''' <param name="et_ArbitrMenu">Исходная строка реестра.</param>
-    Private Function DescribeChanges(et_ArbitrMenu As CreditorClaimRow, m_actions As String) As String
+    ''' <param name="originalClaim">Исходная строка реестра.</param>
+    Private Function DescribeChanges(originalClaim As CreditorClaimRow, reasonText As String) As String
         Dim s As String = String.Empty
         'кредитор
-        If et_ArbitrMenu._name.Equals(linkCreditor.txtText.Text) Then
-            s &= "Требование кредитора " & et_ArbitrMenu._name
+        If originalClaim._name.Equals(linkCreditor.txtText.Text) Then
+            s &= "Требование кредитора " & originalClaim._name
         Else
             s &=
-                "Изменили кредитора: " & et_ArbitrMenu._name &
+                "Изменили кредитора: " & originalClaim._name &
                 " на " & linkCreditor.txtText.Text
             _hasChanges2 = True
         End If
         'дата возникновения
-        If Not et_ArbitrMenu.Isclaim_dateNull AndAlso
-           Not et_ArbitrMenu.claim_date.ToShortDateString.Equals(mtbClaimDate.Text) Then
+        If Not originalClaim.Isclaim_dateNull AndAlso
+           Not originalClaim.claim_date.ToShortDateString.Equals(mtbClaimDate.Text) Then
             s &=
-                ", изменили дату возникновения: " & et_ArbitrMenu.claim_date.ToShortDateString &
+                ", изменили дату возникновения: " & originalClaim.claim_date.ToShortDateString &
                 " на " & mtbClaimDate.Text
             _hasChanges2 = True
-        ElseIf et_ArbitrMenu.Isclaim_dateNull AndAlso
+        ElseIf originalClaim.Isclaim_dateNull AndAlso
             ValidationContext.DateIsValid(mtbClaimDate) Then
             s &=
                 ", изменили дату возникновения на " & mtbClaimDate.Text
             _hasChanges2 = True
         End If
         'дата получение требования
-        If Not et_ArbitrMenu.Isreceipt_dateNull AndAlso
-           Not et_ArbitrMenu.receipt_date.ToShortDateString.Equals(mtbReceiptDate.Text) Then
+        If Not originalClaim.Isreceipt_dateNull AndAlso
+           Not originalClaim.receipt_date.ToShortDateString.Equals(mtbReceiptDate.Text) Then
             s &=
-                ", изменили дату получения требования: " & et_ArbitrMenu.receipt_date.ToShortDateString &
+                ", изменили дату получения требования: " & originalClaim.receipt_date.ToShortDateString &
                 " на " & mtbReceiptDate.Text
             _hasChanges2 = True
-        ElseIf et_ArbitrMenu.Isreceipt_dateNull AndAlso
+        ElseIf originalClaim.Isreceipt_dateNull AndAlso
             ValidationContext.DateIsValid(mtbReceiptDate) Then
             s &=
                 ", изменили дату получения требования на " & mtbReceiptDate.Text
@@ -64,70 +64,70 @@ Partial Public Class CreditorClaimForm2
         End If
         'сумма включения
         Dim m_claimSum As Decimal = ParseAmount(txtClaimSumRub.GetValue, txtClaimSumKop.Text)
-        If et_ArbitrMenu.claim_sum <> m_claimSum Then
+        If originalClaim.claim_sum <> m_claimSum Then
             s &=
-                ", изменили сумму требования: " & et_ArbitrMenu.claim_sum &
+                ", изменили сумму требования: " & originalClaim.claim_sum &
                 " на " & m_claimSum
             _hasChanges2 = True
         End If
         'основание включения
-        If Not et_ArbitrMenu.reason.Equals(m_actions) Then
+        If Not originalClaim.reason.Equals(reasonText) Then
             s &=
-                ", изменили основание включения: " & et_ArbitrMenu.reason &
-                " на " & m_actions
+                ", изменили основание включения: " & originalClaim.reason &
+                " на " & reasonText
             _hasChanges2 = True
         End If
         'дата включения
-        If et_ArbitrMenu.Isdate_inNull AndAlso
+        If originalClaim.Isdate_inNull AndAlso
            ValidationContext.DateIsValid(mtbDateIn) Then
             s &=
                 ", изменили дату включения на " & mtbDateIn.Text
             _hasChanges2 = True
-        ElseIf Not et_ArbitrMenu.Isdate_inNull AndAlso
-           Not et_ArbitrMenu.date_in.ToShortDateString.Equals(mtbDateIn.Text) Then
+        ElseIf Not originalClaim.Isdate_inNull AndAlso
+           Not originalClaim.date_in.ToShortDateString.Equals(mtbDateIn.Text) Then
             s &=
-                ", изменили дату включения: " & et_ArbitrMenu.date_in.ToShortDateString &
+                ", изменили дату включения: " & originalClaim.date_in.ToShortDateString &
                 " на " & mtbDateIn.Text
             _hasChanges2 = True
         End If
         'основание возникновения
         Dim grant As String = BuildDocumentText()
-        If Not et_ArbitrMenu.claim.Equals(grant) Then
+        If Not originalClaim.claim.Equals(grant) Then
             s &=
-                ", изменили основание возникновения: " & et_ArbitrMenu.claim &
+                ", изменили основание возникновения: " & originalClaim.claim &
                 " на " & grant
             _hasChanges2 = True
         End If
         'основание исключения
-        If Not et_ArbitrMenu.exclude_reason.Equals(txtExcludeReason.Text) Then
+        If Not originalClaim.exclude_reason.Equals(txtExcludeReason.Text) Then
             s &=
-                ", изменили основание исключения: " & et_ArbitrMenu.exclude_reason &
+                ", изменили основание исключения: " & originalClaim.exclude_reason &
                 " на " & txtExcludeReason.Text
             _hasChanges2 = True
         End If
         'дата исключения
-        If et_ArbitrMenu.Isexclude_dateNull AndAlso
+        If originalClaim.Isexclude_dateNull AndAlso
            ValidationContext.DateIsValid(mtbExcludeDate) Then
             s &=
                 ", изменили дату исключения на " & mtbExcludeDate.Text
             _hasChanges2 = True
-        ElseIf Not et_ArbitrMenu.Isexclude_dateNull AndAlso
-          Not et_ArbitrMenu.exclude_date.ToShortDateString.Equals(mtbExcludeDate.Text) Then
+        ElseIf Not originalClaim.Isexclude_dateNull AndAlso
+          Not originalClaim.exclude_date.ToShortDateString.Equals(mtbExcludeDate.Text) Then
             s &=
-                ", изменили дату исключения: " & et_ArbitrMenu.exclude_date.ToShortDateString &
+                ", изменили дату исключения: " & originalClaim.exclude_date.ToShortDateString &
                 " на " & mtbExcludeDate.Text
             _hasChanges2 = True
         End If
         'дата внесения в архив
-        If et_ArbitrMenu.Issave_changed_dateNull AndAlso
+        If originalClaim.Issave_changed_dateNull AndAlso
            ValidationContext.DateIsValid(mtbSaveChangedDate) Then
             s &=
                 ", изменили дату внесения в архив на " & mtbSaveChangedDate.Text
             _hasChanges2 = True
-        ElseIf Not et_ArbitrMenu.Issave_changed_dateNull AndAlso
-          Not et_ArbitrMenu.save_changed_date.ToShortDateString.Equals(mtbSaveChangedDate.Text) Then
+        ElseIf Not originalClaim.Issave_changed_dateNull AndAlso
+          Not originalClaim.save_changed_date.ToShortDateString.Equals(mtbSaveChangedDate.Text) Then
             s &=
-                ", изменили дату внесения в архив: " & et_ArbitrMenu.save_changed_date.ToShortDateString &
+                ", изменили дату внесения в архив: " & originalClaim.save_changed_date.ToShortDateString &
                 " на " & mtbSaveChangedDate.Text
             _hasChanges2 = True
         End If
@@ -137,35 +137,35 @@ Partial Public Class CreditorClaimForm2
     ''' <summary>
     ''' Сравнение АПУ с формой
     ''' </summary>
-    ''' <param name="et_ArbitrMenu">Исходная строка реестра.</param>
-    Private Function IsClaimUnchanged(et_ArbitrMenu As CreditorClaimRow, m_actions As String) As Boolean
-        Dim f As String = Util.FormatCurrency(et_ArbitrMenu.claim_sum)
+    ''' <param name="originalClaim">Исходная строка реестра.</param>
+    Private Function IsClaimUnchanged(originalClaim As CreditorClaimRow, reasonText As String) As Boolean
+        Dim f As String = Util.FormatCurrency(originalClaim.claim_sum)
         Dim m_claimSum As String = Util.FormatCurrency(ParseAmount(txtClaimSumRub.GetValue, txtClaimSumKop.Text))
-        If (et_ArbitrMenu.Isclaim_noNull OrElse
-            et_ArbitrMenu.claim_no = CLng(txtClaimNo.Text)) AndAlso
-           et_ArbitrMenu.include = cbInclude.Checked AndAlso
-           (et_ArbitrMenu.Isclaim_dateNull OrElse
+        If (originalClaim.Isclaim_noNull OrElse
+            originalClaim.claim_no = CLng(txtClaimNo.Text)) AndAlso
+           originalClaim.include = cbInclude.Checked AndAlso
+           (originalClaim.Isclaim_dateNull OrElse
            Not ValidationContext.DateIsValid(mtbClaimDate) OrElse
-            CDate(et_ArbitrMenu.claim_date) = CDate(mtbClaimDate.Text)) AndAlso
-           (et_ArbitrMenu.Isreceipt_dateNull OrElse
+            CDate(originalClaim.claim_date) = CDate(mtbClaimDate.Text)) AndAlso
+           (originalClaim.Isreceipt_dateNull OrElse
             Not ValidationContext.DateIsValid(mtbReceiptDate) OrElse
-            CDate(et_ArbitrMenu.receipt_date) = CDate(mtbReceiptDate.Text)) AndAlso
-           (et_ArbitrMenu.Isdate_inNull OrElse
+            CDate(originalClaim.receipt_date) = CDate(mtbReceiptDate.Text)) AndAlso
+           (originalClaim.Isdate_inNull OrElse
             Not ValidationContext.DateIsValid(mtbDateIn) OrElse
-            CDate(et_ArbitrMenu.date_in) = CDate(mtbDateIn.Text)) AndAlso
+            CDate(originalClaim.date_in) = CDate(mtbDateIn.Text)) AndAlso
             f = m_claimSum AndAlso
-            et_ArbitrMenu.reason = m_actions AndAlso
-           (Not chkCreateArch.Checked OrElse et_ArbitrMenu.Isnumber_lineNull OrElse et_ArbitrMenu.number_line = CLng(txtNumberLineNext.Text)) AndAlso
-           (chkCreateArch.Checked OrElse et_ArbitrMenu.Isnumber_lineNull OrElse et_ArbitrMenu.number_line = CLng(txtNumberLine.Text)) AndAlso
-            et_ArbitrMenu.claim = BuildDocumentText() AndAlso
-            et_ArbitrMenu.commitment = Commitment.ComboBox.Text AndAlso
-           (et_ArbitrMenu.Isexclude_dateNull OrElse
+            originalClaim.reason = reasonText AndAlso
+           (Not chkCreateArch.Checked OrElse originalClaim.Isnumber_lineNull OrElse originalClaim.number_line = CLng(txtNumberLineNext.Text)) AndAlso
+           (chkCreateArch.Checked OrElse originalClaim.Isnumber_lineNull OrElse originalClaim.number_line = CLng(txtNumberLine.Text)) AndAlso
+            originalClaim.claim = BuildDocumentText() AndAlso
+            originalClaim.commitment = Commitment.ComboBox.Text AndAlso
+           (originalClaim.Isexclude_dateNull OrElse
             Not ValidationContext.DateIsValid(mtbExcludeDate) OrElse
-            CDate(et_ArbitrMenu.exclude_date) = CDate(mtbExcludeDate.Text)) AndAlso
-           (et_ArbitrMenu.Issave_changed_dateNull OrElse
+            CDate(originalClaim.exclude_date) = CDate(mtbExcludeDate.Text)) AndAlso
+           (originalClaim.Issave_changed_dateNull OrElse
             Not ValidationContext.DateIsValid(mtbSaveChangedDate) OrElse
-            CDate(et_ArbitrMenu.save_changed_date) = CDate(mtbSaveChangedDate.Text)) AndAlso
-            et_ArbitrMenu.exclude_reason = txtExcludeReason.Text Then
+            CDate(originalClaim.save_changed_date) = CDate(mtbSaveChangedDate.Text)) AndAlso
+            originalClaim.exclude_reason = txtExcludeReason.Text Then
             Return False
         End If
         Return True
@@ -310,8 +310,8 @@ Partial Public Class CreditorClaimForm2
 
 #End Region
 
-    Private Sub OnToolBarButtonClick(on_type As Object, e2 As ToolBarButtonClickEventArgs) Handles ctlToolBar.ButtonClick, ctlPawnToolBar.ButtonClick, ctlCoOwnersToolbar.ButtonClick
-        ExecuteCommand(CType(e2.Button.Tag, String))
+    Private Sub OnToolBarButtonClick(sender As Object, e As ToolBarButtonClickEventArgs) Handles ctlToolBar.ButtonClick, ctlPawnToolBar.ButtonClick, ctlCoOwnersToolbar.ButtonClick
+        ExecuteCommand(CType(e.Button.Tag, String))
     End Sub
 
     Private Function IsCommandEnabled(command As String) As Boolean
@@ -402,11 +402,11 @@ Partial Public Class CreditorClaimForm2
         UpdateButtonStates()
     End Sub
 
-    Private Sub EditHistoryRecord(Optional on_type As Boolean = False)
+    Private Sub EditHistoryRecord(Optional addRecord As Boolean = False)
         Dim m_editExceptionHistoryID As Guid = Guid.Empty
         Dim needFocusToHistoryGrid As Boolean = True
 
-        If on_type AndAlso g_IsEnterprise Then
+        If addRecord AndAlso g_IsEnterprise Then
             Try
                 If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create) Then
                     Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel)
@@ -418,7 +418,7 @@ Partial Public Class CreditorClaimForm2
             End Try
         End If
 
-        If Not on_type Then
+        If Not addRecord Then
             m_editExceptionHistoryID = GetSelectedRowId(ctlHistoryGrid, needFocusToHistoryGrid)
         End If
 

@@ -213,7 +213,7 @@ Partial Public Class CreditorClaimForm2
         End If
     End Sub
 
-    Private Sub OpenPawnForm(Optional on_type As Boolean = False)
+    Private Sub OpenPawnForm(Optional addPawn As Boolean = False)
 
         '++ проверка уровня доступа
         Try
@@ -231,9 +231,9 @@ Partial Public Class CreditorClaimForm2
 
         Dim selectedObligationId = Guid.Empty
         Dim isClaimGroupId = True
-        ' With on_type set, Guid.Empty is passed, so PawnForm gets no selected obligation and the
+        ' With addPawn set, Guid.Empty is passed, so PawnForm gets no selected obligation and the
         ' grid selection is ignored.
-        If Not on_type Then
+        If Not addPawn Then
             selectedObligationId = GetSelectedRowId(ctlPawnGrid, isClaimGroupId)
         End If
         Dim form = New PawnForm(selectedObligationId, ClaimId)
@@ -371,7 +371,7 @@ Partial Public Class CreditorClaimForm2
 
     End Sub
 
-    Private Sub CreateRegistryRecord(ByVal contact As Guid, ByVal on_type As Boolean, Optional creditor_claim_parent_id As Guid = Nothing, Optional claim_parent_id As Guid = Nothing)
+    Private Sub CreateRegistryRecord(ByVal contact As Guid, ByVal useParentGroup As Boolean, Optional creditor_claim_parent_id As Guid = Nothing, Optional claim_parent_id As Guid = Nothing)
         Dim creditor_registry_ds As New CreditorRegistryDS
         CreditorRegistryBO.GetByCreditor(ManprocId, Queue, Part, contact, creditor_registry_ds, False, Nothing)
         ' A registry row is created only when the creditor has none yet for this procedure, queue
@@ -401,13 +401,13 @@ Partial Public Class CreditorClaimForm2
             ' The registry row is added to the same dataset before the claim is created, so the
             ' claim's registry_id refers to a row saved alongside it.
             creditor_registry_ds.CreditorRegistry.AddCreditorRegistryRow(registry_row)
-            CreateClaimRecord(creditor_registry_ds, contact, registry_row.registry_id, on_type, creditor_claim_parent_id, claim_parent_id)
+            CreateClaimRecord(creditor_registry_ds, contact, registry_row.registry_id, useParentGroup, creditor_claim_parent_id, claim_parent_id)
         Else
-            CreateClaimRecord(creditor_registry_ds, contact, creditor_registry_ds.CreditorRegistry(0).registry_id, on_type, creditor_claim_parent_id, claim_parent_id)
+            CreateClaimRecord(creditor_registry_ds, contact, creditor_registry_ds.CreditorRegistry(0).registry_id, useParentGroup, creditor_claim_parent_id, claim_parent_id)
         End If
     End Sub
 
-    Private Sub CreateClaimRecord(ByVal creditor_registry_ds As CreditorRegistryDS, ByVal contact As Guid, ByVal current_creditor_registry_id As Guid, on_type As Boolean, creditor_claim_parent_id As Guid, claim_parent_id As Guid)
+    Private Sub CreateClaimRecord(ByVal creditor_registry_ds As CreditorRegistryDS, ByVal contact As Guid, ByVal current_creditor_registry_id As Guid, useParentGroup As Boolean, creditor_claim_parent_id As Guid, claim_parent_id As Guid)
         Try
             Dim claim_row As CreditorRegistryDS.CreditorClaimRow = CreditorClaimBO.NewCreditorClaimRow(creditor_registry_ds)
             creditor_registry_ds.CreditorClaim.AddCreditorClaimRow(claim_row)
@@ -415,8 +415,8 @@ Partial Public Class CreditorClaimForm2
             claim_row.claim_group_id = _registryData.CreditorClaim(0).claim_group_id
             claim_row._contact_id = contact
             ApplyClaimFields(claim_row, False, BuildReasonText(), True)
-            If on_type Then
-                ' For on_type the group ids come from the parent arguments, overriding the group
+            If useParentGroup Then
+                ' For useParentGroup the group ids come from the parent arguments, overriding the group
                 ' id copied from the current claim above.
                 claim_row.claim_group_id = creditor_claim_parent_id
                 claim_row.prev_group_id = claim_parent_id

@@ -12,30 +12,30 @@ Namespace CreditorClaims
 
 #Region " Public Methods Implement IExternalCreditor "
 
-        Public Sub RunAjaxHelper(m_actions As Object) Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Creditor.IExternalCreditor.ajax
-            Dim m_ContactExecItems As New GALRIRIX.GARTARO.SharpUtils.CreditorAjaxHelper(Me.UcCreditor1.Browser, m_actions)
+        Public Sub RunAjaxHelper(callback As Object) Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Creditor.IExternalCreditor.ajax
+            Dim m_ContactExecItems As New GALRIRIX.GARTARO.SharpUtils.CreditorAjaxHelper(Me.UcCreditor1.Browser, callback)
             If _isCreditorLocked2 Then
                 txtClaimSumRub.Select()
             End If
         End Sub
 
-        Public Function FindBank(m_actions As String) As String Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Creditor.IExternalCreditor.FindBank
-            Return CreditorContactMapper.SearchBanksJson(m_actions, Nothing)
+        Public Function FindBank(query As String) As String Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Creditor.IExternalCreditor.FindBank
+            Return CreditorContactMapper.SearchBanksJson(query, Nothing)
         End Function
 
-        Public Function FindBranch(m_actions As String, vel As String) As String Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Creditor.IExternalCreditor.FindBranch
-            Return CreditorContactMapper.SearchBanksJson(m_actions, vel)
+        Public Function FindBranch(query As String, bank As String) As String Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Creditor.IExternalCreditor.FindBranch
+            Return CreditorContactMapper.SearchBanksJson(query, bank)
         End Function
 
-        Public Function FindContact(m_actions As String) As String Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Creditor.IExternalCreditor.FindContact
-            Return CreditorContactMapper.SearchContactsJson(m_actions, False)
+        Public Function FindContact(query As String) As String Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Creditor.IExternalCreditor.FindContact
+            Return CreditorContactMapper.SearchContactsJson(query, False)
         End Function
 
-        Public Function FindPerson(m_actions As String) As String Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Creditor.IExternalCreditor.FindPerson
-            Return CreditorContactMapper.SearchContactsJson(m_actions, True)
+        Public Function FindPerson(query As String) As String Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Creditor.IExternalCreditor.FindPerson
+            Return CreditorContactMapper.SearchContactsJson(query, True)
         End Function
 
-        Public Function SearchPersonProbili(on_type As String) As String Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Creditor.IExternalCreditor.SearchPersonProbili
+        Public Function SearchPersonProbili(query As String) As String Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Creditor.IExternalCreditor.SearchPersonProbili
             Throw New NotImplementedException("Поиск не реализован")
         End Function
 
@@ -50,18 +50,18 @@ Namespace CreditorClaims
         ''' <summary>
         ''' Заполнение полей для контрагента
         ''' </summary>
-        ''' <param name="m_actions"></param>
+        ''' <param name="json"></param>
         ''' <returns>признак успешности выполнения</returns>
-        Public Function SetContactId(m_actions As String) As String Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Creditor.IExternalCreditor.SetContactId
+        Public Function SetContactId(json As String) As String Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Creditor.IExternalCreditor.SetContactId
             Dim m_ContactAdded = True
             Dim isSelected As Boolean = False
 
-            Dim oo = DirectCast(New System.Web.Script.Serialization.JavaScriptSerializer().DeserializeObject(m_actions), Dictionary(Of String, Object))
+            Dim fields = DirectCast(New System.Web.Script.Serialization.JavaScriptSerializer().DeserializeObject(json), Dictionary(Of String, Object))
 
-            Dim m_contactIdText = oo("id").ToString
-            Dim contactName As String = oo("shortname").ToString
+            Dim m_contactIdText = fields("id").ToString
+            Dim contactName As String = fields("shortname").ToString
             If String.IsNullOrEmpty(contactName) Then
-                contactName = oo("stitle").ToString
+                contactName = fields("stitle").ToString
             End If
 
             If String.IsNullOrEmpty(m_contactIdText) Then
@@ -72,24 +72,24 @@ Namespace CreditorClaims
                     End If
                 End If
                 'Проверяем его на предмет существования с таким ИНН
-                Dim foundContacts = ContactBO.GetContactByInn(oo("inn").ToString)
+                Dim foundContacts = ContactBO.GetContactByInn(fields("inn").ToString)
                 If foundContacts.Contact.Count > 0 Then
-                    m_ContactAdded = MergeExistingContact(foundContacts, oo)
+                    m_ContactAdded = MergeExistingContact(foundContacts, fields)
                     isSelected = True
                 Else
-                    foundContacts = ContactBO.ExistsByOgrn(oo("ogrn").ToString, Guid.Empty)
+                    foundContacts = ContactBO.ExistsByOgrn(fields("ogrn").ToString, Guid.Empty)
                     If foundContacts.Contact.Count > 0 Then
-                        m_ContactAdded = MergeExistingContact(foundContacts, oo)
+                        m_ContactAdded = MergeExistingContact(foundContacts, fields)
                         isSelected = True
                     Else
                         foundContacts = ContactBO.ExistsByName(contactName, Guid.Empty)
                         If foundContacts.Contact.Count > 0 Then
-                            m_ContactAdded = MergeExistingContact(foundContacts, oo)
+                            m_ContactAdded = MergeExistingContact(foundContacts, fields)
                             isSelected = True
                         Else
                             foundContacts = ContactBO.ExistsByShortName(contactName, Guid.Empty)
                             If foundContacts.Contact.Count > 0 Then
-                                m_ContactAdded = MergeExistingContact(foundContacts, oo)
+                                m_ContactAdded = MergeExistingContact(foundContacts, fields)
                                 isSelected = True
                             Else
                                 GoTo CREATE_NEW_CONTACT
@@ -111,7 +111,7 @@ Namespace CreditorClaims
                 End If
 
 CREATE_NEW_CONTACT:
-                _contactData = CreditorContactMapper.BuildContactFull(oo)
+                _contactData = CreditorContactMapper.BuildContactFull(fields)
                 linkCreditor.SetValue(contactName, Guid.Empty)
                 UpdateButtonStates2()
                 Return ""
@@ -598,11 +598,11 @@ EXIT_METHOD:
             Me.FormatClaimSum()
         End Sub
 
-        Private Function PadKopecks(vel As String) As String
-            If vel.ToString.Length = 2 Then
-                Return vel.ToString
-            ElseIf vel.ToString.Length = 1 Then
-                Return vel.ToString() + "0"
+        Private Function PadKopecks(kopecks As String) As String
+            If kopecks.ToString.Length = 2 Then
+                Return kopecks.ToString
+            ElseIf kopecks.ToString.Length = 1 Then
+                Return kopecks.ToString() + "0"
             Else
                 Return "00"
             End If

@@ -368,24 +368,24 @@ Namespace CreditorClaims
         ''' Splits a reason such as "Решение от 12.03.2020" into the date "12.03.2020" and the
         ''' reason "Решение". Text without "от &lt;date&gt;" goes to cbReason whole.
         ''' </summary>
-        Private Sub ParseReasonText(ByVal m_actions As String)
-            If Not String.IsNullOrEmpty(m_actions) Then
-                m_actions = AbbreviateCourtName(m_actions)
+        Private Sub ParseReasonText(ByVal reasonText As String)
+            If Not String.IsNullOrEmpty(reasonText) Then
+                reasonText = AbbreviateCourtName(reasonText)
             End If
 
             Dim rInclude As New Regex("от\s\d\d\.\d\d\.\d\d(\d\d)?")
             Dim rIncludeDate As New Regex("\d\d\.\d\d\.\d\d(\d\d)?")
 
-            Dim mInclude As Match = rInclude.Match(m_actions)
+            Dim mInclude As Match = rInclude.Match(reasonText)
             If mInclude.Success Then
                 ' _hasChanges is cleared while the date is written and is set to True afterwards,
                 ' whatever its value was before.
                 _hasChanges = False
-                mtbDateIncludeReason.Text = rIncludeDate.Match(m_actions).Value.ToString
+                mtbDateIncludeReason.Text = rIncludeDate.Match(reasonText).Value.ToString
                 _hasChanges = True
-                cbReason.Text = rInclude.Replace(m_actions, "").Trim
+                cbReason.Text = rInclude.Replace(reasonText, "").Trim
             Else
-                cbReason.Text = m_actions
+                cbReason.Text = reasonText
             End If
         End Sub
 
@@ -394,21 +394,21 @@ Namespace CreditorClaims
         ''' 01.02.2019г." gives type "Договор", number "15" and date "01.02.2019". Both 2- and
         ''' 4-digit years are accepted. Fields that no branch sets keep their previous values.
         ''' </summary>
-        Private Sub ParseDocumentText(ByVal m_actions As String)
+        Private Sub ParseDocumentText(ByVal documentText As String)
             Dim rIncludeDate As New Regex("\d\d\.\d\d\.\d\d(\d\d)?")
             Dim rClaimDocumentNumber As New Regex("№\s?.+")
             Dim rClaimDocumentDate As New Regex("№\s?.+\sот\s\d\d\.\d\d\.\d\d(\d\d)?(г\.)?\s*$")
             Dim rClaimDocumentDate2 As New Regex("\sот\s\d\d\.\d\d\.\d\d(\d\d)?(г\.)?\s*$")
 
-            Dim mcClaimDocumentDate As Match = rClaimDocumentDate.Match(m_actions)
+            Dim mcClaimDocumentDate As Match = rClaimDocumentDate.Match(documentText)
 
-            If mcClaimDocumentDate.Success AndAlso rClaimDocumentDate.Matches(m_actions).Count = 1 Then
+            If mcClaimDocumentDate.Success AndAlso rClaimDocumentDate.Matches(documentText).Count = 1 Then
 
                 Dim mcON As MatchCollection
                 Dim mON As Match
                 Dim strON As String
 
-                mcON = rClaimDocumentDate.Matches(m_actions)
+                mcON = rClaimDocumentDate.Matches(documentText)
                 mON = mcON(mcON.Count - 1)
                 strON = mON.ToString().Trim()
 
@@ -422,7 +422,7 @@ Namespace CreditorClaims
                 ' 02.02.19"), this count is 2 and the whole text falls back to the type field.
                 If mcOnlyDocumentNumber.Count = 1 Then
 
-                    cmbClaimDocumentType.Text = rClaimDocumentDate.Replace(m_actions, String.Empty).Trim()
+                    cmbClaimDocumentType.Text = rClaimDocumentDate.Replace(documentText, String.Empty).Trim()
 
                     Dim StrDocumentNumber As String
                     mOnlyDocumentNumber = mcOnlyDocumentNumber(mcOnlyDocumentNumber.Count - 1)
@@ -435,25 +435,25 @@ Namespace CreditorClaims
                     txtClaimDocumentNumber.Text = rOnlyDocumentNumber.Replace(strON, String.Empty).Trim()
 
                 Else
-                    cmbClaimDocumentType.Text = m_actions
+                    cmbClaimDocumentType.Text = documentText
                 End If
             Else
                 ' Date without "№". For example, "Счёт от 05.06.2021" gives type "Счёт" and date
                 ' "05.06.2021", and the number is left untouched.
-                If rClaimDocumentDate2.Match(m_actions).Success Then
-                    cmbClaimDocumentType.Text = rClaimDocumentDate2.Replace(m_actions, String.Empty).Trim()
-                    mtbClaimDocumentDate.Text = rIncludeDate.Match(m_actions).Value.ToString().Trim()
+                If rClaimDocumentDate2.Match(documentText).Success Then
+                    cmbClaimDocumentType.Text = rClaimDocumentDate2.Replace(documentText, String.Empty).Trim()
+                    mtbClaimDocumentDate.Text = rIncludeDate.Match(documentText).Value.ToString().Trim()
                 Else
                     ' Number without date. "№\s?.+" takes everything after "№" to the end of the
                     ' line, so "Договор № 7" gives type "Договор" and number "7".
-                    If rClaimDocumentNumber.Match(m_actions).Success Then
-                        cmbClaimDocumentType.Text = rClaimDocumentNumber.Replace(m_actions, String.Empty).Trim
+                    If rClaimDocumentNumber.Match(documentText).Success Then
+                        cmbClaimDocumentType.Text = rClaimDocumentNumber.Replace(documentText, String.Empty).Trim
                         Dim rCheckNumber As New Regex("^№\s?")
-                        Dim Body As String = rClaimDocumentNumber.Match(m_actions).Value.Trim
+                        Dim Body As String = rClaimDocumentNumber.Match(documentText).Value.Trim
                         txtClaimDocumentNumber.Text = rCheckNumber.Replace(Body, String.Empty).Trim
 
                     Else
-                        cmbClaimDocumentType.Text = m_actions
+                        cmbClaimDocumentType.Text = documentText
                     End If
 
 

@@ -32,16 +32,16 @@ Partial Public Class CreditorClaimForm2
     End Sub
 
     'Form overrides dispose to clean up the component list.
-    Protected Overloads Overrides Sub Dispose(ByVal on_type As Boolean)
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
         ' Owned components are released only on an explicit Dispose. On the finalizer path (False)
         ' they are left alone, because they may already have been finalized.
-        If on_type Then
+        If disposing Then
             If Not (_components Is Nothing) Then
                 _components.Dispose()
             End If
         End If
         ' The base form is disposed on both paths, whatever the flag.
-        MyBase.Dispose(on_type)
+        MyBase.Dispose(disposing)
     End Sub
 
 #End Region

@@ -232,33 +232,33 @@ Partial Public Class CreditorClaimForm2
     End Sub
 
     Private Sub SyncCreditorRegistry(
-        et_ArbitrMenu As CreditorClaimRow, m_contactId As Guid,
-        ByRef izeChanged As CreditorRegistryDS)
+        targetClaim As CreditorClaimRow, m_contactId As Guid,
+        ByRef registryData As CreditorRegistryDS)
 
         'если связка, то у текущей записи элемент должен быть тот же, а новый rowv не создаем
         If _isPayerFromClaim Then
             Dim cac As CreditorClaimComboItem = CType(cmbCreditorPercent.SelectedItem, CreditorClaimComboItem)
             If cac.RegistryID <> Guid.Empty Then
-                izeChanged.CreditorClaim(0).registry_id = cac.RegistryID
+                registryData.CreditorClaim(0).registry_id = cac.RegistryID
             End If
 
-            If izeChanged.CreditorClaim(0).Isclaim_ref_idNull OrElse cac.ClaimGroupId <> izeChanged.CreditorClaim(0).claim_ref_id Then
+            If registryData.CreditorClaim(0).Isclaim_ref_idNull OrElse cac.ClaimGroupId <> registryData.CreditorClaim(0).claim_ref_id Then
                 If cac.ClaimGroupId <> Guid.Empty Then
-                    izeChanged.CreditorClaim(0).claim_group_id = Guid.NewGuid
+                    registryData.CreditorClaim(0).claim_group_id = Guid.NewGuid
                 End If
             End If
             If cac.ClaimGroupId = Guid.Empty Then
-                izeChanged.CreditorClaim(0).claim_ref_id = cac.ClaimID
+                registryData.CreditorClaim(0).claim_ref_id = cac.ClaimID
             Else
-                izeChanged.CreditorClaim(0).claim_ref_id = cac.ClaimGroupId
+                registryData.CreditorClaim(0).claim_ref_id = cac.ClaimGroupId
             End If
         Else
             BO.CreditorRegistryBO.GetByCreditor(
-                ManprocId, Queue, Part, m_contactId, izeChanged)
+                ManprocId, Queue, Part, m_contactId, registryData)
 
-            If izeChanged.CreditorRegistry.Count = 0 Then
+            If registryData.CreditorRegistry.Count = 0 Then
                 Dim newRow As CreditorRegistryDS.CreditorRegistryRow = BO.CreditorRegistryBO.
-                        NewCreditorRegistryRow(izeChanged)
+                        NewCreditorRegistryRow(registryData)
                 If cbInclude.Checked Then
                     'Если креитфор при сводной записи внешний, то берем номер из него
                     Dim m_number As Long = FindCreditorNumber(m_contactId)
@@ -276,12 +276,12 @@ Partial Public Class CreditorClaimForm2
                 newRow.part = Part
                 newRow.manproc_id = ManprocId
                 newRow.root_id = newRow.registry_id
-                izeChanged.CreditorRegistry.AddCreditorRegistryRow(newRow)
-                et_ArbitrMenu.registry_id = newRow.registry_id
+                registryData.CreditorRegistry.AddCreditorRegistryRow(newRow)
+                targetClaim.registry_id = newRow.registry_id
             Else
-                Dim row As CreditorRegistryDS.CreditorRegistryRow = izeChanged.CreditorRegistry(0)
+                Dim row As CreditorRegistryDS.CreditorRegistryRow = registryData.CreditorRegistry(0)
                 RegistryDataSet.CreditorRegistry.ImportRow(row)
-                et_ArbitrMenu.registry_id = row.registry_id
+                targetClaim.registry_id = row.registry_id
                 If cbInclude.Checked Then
                     If row.Isdate_inNull Then
                         DBCommon.SetDbValue(row, "date_in", mtbDateIn.Text, DBCommon.DBTypeEnum.ctDateTime)
@@ -303,8 +303,8 @@ Partial Public Class CreditorClaimForm2
                 End If
             End If
 
-            et_ArbitrMenu._queue = izeChanged.CreditorRegistry(0).queue
-            et_ArbitrMenu.Setclaim_ref_idNull()
+            targetClaim._queue = registryData.CreditorRegistry(0).queue
+            targetClaim.Setclaim_ref_idNull()
         End If
     End Sub
 

@@ -519,8 +519,8 @@ Partial Public Class DebtorPropertiesForm
 
 #Region "Private methods"
 
-    Private Function ReadPreviousFio(ByVal vel As PersonNameInput) As DebtorFIO
-        Return New DebtorFIO() With {.Lastname = vel.PLastName, .Firstname = vel.PName, .Middlename = vel.PMiddleName}
+    Private Function ReadPreviousFio(ByVal nameInput As PersonNameInput) As DebtorFIO
+        Return New DebtorFIO() With {.Lastname = nameInput.PLastName, .Firstname = nameInput.PName, .Middlename = nameInput.PMiddleName}
     End Function
 
     Private Function ReadPhysicalFio() As DebtorFIO
@@ -531,8 +531,8 @@ Partial Public Class DebtorPropertiesForm
             }
     End Function
 
-    Private Function FormatFioText(ByVal vel As PersonNameInput) As String
-        Return String.Format("{0} {1} {2}", vel.PLastName, vel.PName, vel.PMiddleName)
+    Private Function FormatFioText(ByVal nameInput As PersonNameInput) As String
+        Return String.Format("{0} {1} {2}", nameInput.PLastName, nameInput.PName, nameInput.PMiddleName)
     End Function
 
 
@@ -547,19 +547,19 @@ Partial Public Class DebtorPropertiesForm
         Dim physicalFio As DebtorFIO = ReadPhysicalFio()
 
         For i As Integer = 0 To controls.Length - 1
-            Dim vel As PersonNameInput = controls(i)
-            If Not String.IsNullOrEmpty(vel.PLastName) AndAlso Not String.IsNullOrEmpty(vel.PName) Then
+            Dim nameInput As PersonNameInput = controls(i)
+            If Not String.IsNullOrEmpty(nameInput.PLastName) AndAlso Not String.IsNullOrEmpty(nameInput.PName) Then
                 Dim newFio As New DebtorFIO
-                newFio.Firstname = vel.PName
-                newFio.Lastname = vel.PLastName
-                newFio.Middlename = vel.PMiddleName
+                newFio.Firstname = nameInput.PName
+                newFio.Lastname = nameInput.PLastName
+                newFio.Middlename = nameInput.PMiddleName
                 lastFioList.Add(newFio)
-            ElseIf Not String.IsNullOrEmpty(vel.PLastName) AndAlso String.IsNullOrEmpty(vel.PName) _
-                AndAlso String.IsNullOrEmpty(vel.PMiddleName) _
+            ElseIf Not String.IsNullOrEmpty(nameInput.PLastName) AndAlso String.IsNullOrEmpty(nameInput.PName) _
+                AndAlso String.IsNullOrEmpty(nameInput.PMiddleName) _
                 Then
 
                 Dim newFio As New DebtorFIO
-                newFio.Lastname = vel.PLastName
+                newFio.Lastname = nameInput.PLastName
                 lastFioList.Add(newFio)
             End If
         Next

@@ -37,7 +37,7 @@ Namespace CreditorClaims
         ''' </summary>
         ''' <param name="manproc_id">id менеджера процедуры</param>
         ''' <param name="document_id">Id документа</param>
-        Public Sub New(manproc_id As Guid, action_id As Guid, document_id As Guid, ByRef m_actions As Form, Optional init As Boolean = True, Optional ableProjectGroup As Guid = Nothing, Optional statecb As Action(Of DocumentGenerationForm) = Nothing, Optional version As String = "")
+        Public Sub New(manproc_id As Guid, action_id As Guid, document_id As Guid, ByRef ownerForm As Form, Optional init As Boolean = True, Optional ableProjectGroup As Guid = Nothing, Optional statecb As Action(Of DocumentGenerationForm) = Nothing, Optional version As String = "")
             Me.New()
 
             Me.AutoScaleDimensions = New SizeF(336.0!, 336.0!)
@@ -67,7 +67,7 @@ Namespace CreditorClaims
             ShowAll = DeptorBO.IsBuilder(ContextId, Nothing)
             _access = New MailOutGenerator(Me, manproc_id)
             _allowEdit = init
-            _parentForm = m_actions
+            _parentForm = ownerForm
             _onChanged = statecb
             DealJson = version
             _projectGroup = ProjectGroupController.Instance.GetByManProcId(_procedureId)
@@ -82,7 +82,7 @@ Namespace CreditorClaims
         ''' <param name="document_id">Id документа</param>
         Public Sub New(manager_id As Guid, procedure_id As Guid, deptor_id As Guid,
                        action_id As Guid, document_id As Guid,
-                       ByRef m_actions As Form,
+                       ByRef ownerForm As Form,
                        Optional init As Boolean = True,
                        Optional ableProjectGroup As Guid = Nothing)
             Me.New()
@@ -108,7 +108,7 @@ Namespace CreditorClaims
             ArchiveFolderId = ableProjectGroup
             ShowAll = DeptorBO.IsBuilder(ContextId, Nothing)
             _allowEdit = init
-            _parentForm = m_actions
+            _parentForm = ownerForm
 
             _projectGroup = ProjectGroupController.Instance.GetByManProcId(_procedureId)
         End Sub

@@ -147,11 +147,11 @@ Partial Public Class ItemEditForm
     ''' Nothing is treated as "no recipients". Entries already in the settings list are kept, and an
     ''' incoming id is added only once.
     ''' </summary>
-    Private Sub AddRecipientsToSettings(m_actions As List(Of ExposureRecipientPro))
-        If m_actions Is Nothing Then Return
+    Private Sub AddRecipientsToSettings(recipients As List(Of ExposureRecipientPro))
+        If recipients Is Nothing Then Return
 
         Dim l_factualList = biddingPreparationPage.ucExposureRecipients.Settings.recipients
-        For Each l_recipient In m_actions
+        For Each l_recipient In recipients
             If ContainsRecipient(l_factualList, l_recipient) Then Continue For
             l_factualList.Add(l_recipient)
         Next
@@ -160,8 +160,8 @@ Partial Public Class ItemEditForm
     ''' <summary>
     ''' Recipients are compared by id only; other fields of a duplicate are ignored.
     ''' </summary>
-    Private Function ContainsRecipient(m_actions As List(Of ExposureRecipientPro), m_recipient As ExposureRecipientPro) As Boolean
-        For Each l_recipient In m_actions
+    Private Function ContainsRecipient(recipients As List(Of ExposureRecipientPro), m_recipient As ExposureRecipientPro) As Boolean
+        For Each l_recipient In recipients
             If l_recipient.id = m_recipient.id Then Return True
         Next
 
@@ -171,33 +171,33 @@ Partial Public Class ItemEditForm
     ''' <summary>
     ''' Заполняет закладку Круг лиц и Данные биддинга из записи
     ''' </summary>
-    Private Sub LoadBiddingData(m_et_ArbitrMenu As ItemListDS.ItemListRow)
+    Private Sub LoadBiddingData(itemRow As ItemListDS.ItemListRow)
         ' Category and stage ids are cast to their enums to get display names. Empty JSON yields
         ' an empty classification list, not Nothing.
         Dim l_serializer = New JavaScriptSerializer()
 
         Dim l_exposureData = New Данные_вкладки_экспозиция_объекта_КМ()
 
-        Dim l_categoryName = CType(m_et_ArbitrMenu.category_id, BiddingItemCategories).GetNameByValue()
+        Dim l_categoryName = CType(itemRow.category_id, BiddingItemCategories).GetNameByValue()
         l_exposureData.Категория = l_categoryName
-        Dim l_stageName = CType(m_et_ArbitrMenu.bidding_stage_id, BiddingItemStages).GetNameByValue()
+        Dim l_stageName = CType(itemRow.bidding_stage_id, BiddingItemStages).GetNameByValue()
         l_exposureData.Стадия = l_stageName
 
-        If Not String.IsNullOrEmpty(m_et_ArbitrMenu.fedresurs_class_json) Then
-            Dim l_efrsbClassList = l_serializer.Deserialize(Of List(Of Efrsb_property_class))(m_et_ArbitrMenu.fedresurs_class_json)
+        If Not String.IsNullOrEmpty(itemRow.fedresurs_class_json) Then
+            Dim l_efrsbClassList = l_serializer.Deserialize(Of List(Of Efrsb_property_class))(itemRow.fedresurs_class_json)
             l_exposureData.КлассификацияЕФРСБ = l_efrsbClassList
         Else
             l_exposureData.КлассификацияЕФРСБ = New List(Of Efrsb_property_class)
         End If
 
         Dim l_exposureRecipients = l_exposureData.Круг_лиц_с_доступом
-        l_exposureRecipients.ToAll = m_et_ArbitrMenu.recepient_all
-        l_exposureRecipients.ToSelectedPro = m_et_ArbitrMenu.recepient_pro
+        l_exposureRecipients.ToAll = itemRow.recepient_all
+        l_exposureRecipients.ToSelectedPro = itemRow.recepient_pro
 
         ' Without saved recipient JSON the "selected pro" flag is forced off, even if the row has
         ' it set.
-        If Not String.IsNullOrEmpty(m_et_ArbitrMenu.recepient_pro_json) Then
-            Dim l_recipientsList = l_serializer.Deserialize(Of List(Of ExposureRecipientPro))(m_et_ArbitrMenu.recepient_pro_json)
+        If Not String.IsNullOrEmpty(itemRow.recepient_pro_json) Then
+            Dim l_recipientsList = l_serializer.Deserialize(Of List(Of ExposureRecipientPro))(itemRow.recepient_pro_json)
             l_exposureRecipients.SelectedPro = l_recipientsList
             AddRecipientsToSettings(l_exposureRecipients.SelectedPro)
         Else
@@ -205,8 +205,8 @@ Partial Public Class ItemEditForm
         End If
 
         'Идентификатор региона
-        If Not m_et_ArbitrMenu.Isregion_codeNull() Then
-            Dim l_regionName = RegionAddressHelper.RegionByCode(m_et_ArbitrMenu.region_code)
+        If Not itemRow.Isregion_codeNull() Then
+            Dim l_regionName = RegionAddressHelper.RegionByCode(itemRow.region_code)
             If Not String.IsNullOrEmpty(l_regionName) Then SelectRegion(l_regionName)
         End If
 

@@ -322,15 +322,15 @@ Partial Public Class ItemEditForm
         cmbAssestTag.EndUpdate()
     End Sub
 
-    Private Function GetBiddingCategoryName(et_ArbitrMenu As ItemGroupDS.ItemGroupRow) As String
-        Return CType(BO.ItemListBO.GetBiddingCategoryByGroup(et_ArbitrMenu), GARTARO.Domain.BiddingItemCategories).GetNameByValue()
+    Private Function GetBiddingCategoryName(groupRow As ItemGroupDS.ItemGroupRow) As String
+        Return CType(BO.ItemListBO.GetBiddingCategoryByGroup(groupRow), GARTARO.Domain.BiddingItemCategories).GetNameByValue()
     End Function
 
     ''' <summary>
     ''' Получение классификации ЕФРСБ
     ''' </summary>
-    Private Function GetFedresursClasses(et_ArbitrMenu As ItemGroupDS.ItemGroupRow) As List(Of gartaro.datamart.Efrsb_property_class)
-        Dim classJSONStr As String = BO.ItemListBO.GetFedresursClassJsonByGroup(et_ArbitrMenu)
+    Private Function GetFedresursClasses(groupRow As ItemGroupDS.ItemGroupRow) As List(Of gartaro.datamart.Efrsb_property_class)
+        Dim classJSONStr As String = BO.ItemListBO.GetFedresursClassJsonByGroup(groupRow)
         Dim poSerialiser As New System.Web.Script.Serialization.JavaScriptSerializer()
         Return poSerialiser.Deserialize(Of List(Of gartaro.datamart.Efrsb_property_class))(classJSONStr)
     End Function

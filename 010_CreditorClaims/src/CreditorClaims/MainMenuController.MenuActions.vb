@@ -391,8 +391,8 @@ Partial Public Class MainMenuController
         ReloadManagerSelection()
     End Sub
 
-    Public Sub OpenMenu(ByVal et_ArbitrMenu As Boolean)
-        Dim frm As New ManagerListForm(et_ArbitrMenu)
+    Public Sub OpenMenu(ByVal isArbitrMenu As Boolean)
+        Dim frm As New ManagerListForm(isArbitrMenu)
         frm.ShowDialog(GARTAROState.MainForm)
 
         ReloadManagerSelection()
@@ -571,7 +571,7 @@ Partial Public Class MainMenuController
         End If
     End Sub
 
-    Public Sub SendFedresursMessage(ByVal vel As String)
+    Public Sub SendFedresursMessage(ByVal analyticsLabel As String)
         If Common.g_IsEnterprise AndAlso
         Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2,
                                                                       GARTAROState.ProjectGroup,
@@ -600,9 +600,9 @@ Partial Public Class MainMenuController
             ' Only the edited message text is posted, not the whole serialized data.
             Efir.PostFedresursMessage(GARTAROState.ManProcId, messageController.MessageData.Message.EditedText, Nothing)
             SendDatamartStatistic(CType(26, DM.DMStatisticSections))
-            ' The introduction action is sent only after a confirmed post, using the caller's vel
+            ' The introduction action is sent only after a confirmed post, using the caller's analyticsLabel
             ' value unchanged.
-            SendProcedureIntroductionAction(vel, GARTAROState.ProcedureID)
+            SendProcedureIntroductionAction(analyticsLabel, GARTAROState.ProcedureID)
         End If
     End Sub
 

@@ -164,11 +164,11 @@ Partial Public Class MainMenuController
         Return (GARTAROState.IsProcedureSelected AndAlso GARTAROState.AssemblySectionName <> currentSelection) Or GARTAROState.IsAssemblySectionEnter Or GARTAROState.IsFirstLoading
     End Function
 
-    Private Sub ShowArbitratorMenu(et_ArbitrMenu As ArbitratorMenu)
+    Private Sub ShowArbitratorMenu(menuView As ArbitratorMenu)
         GARTAROState.MainForm.pnlRightBottom.Controls.Clear()
-        GARTAROState.MainForm.pnlRightBottom.Controls.Add(et_ArbitrMenu)
-        et_ArbitrMenu.Dock = DockStyle.Fill
-        et_ArbitrMenu.LoadData()
+        GARTAROState.MainForm.pnlRightBottom.Controls.Add(menuView)
+        menuView.Dock = DockStyle.Fill
+        menuView.LoadData()
         ' The task dialog is skipped on the very first open and only the persisted flag is
         ' cleared. Later opens show it and close the task properties panel.
         If Settings.Instance.IsFirstOpenManagerTasks Then

@@ -179,22 +179,22 @@ Partial Public Class ManagerProcedureForm
     ''' Flattens the measures into anonymous objects for the report. The reply list Входящие is not
     ''' carried over.
     ''' </summary>
-    Public Shared Function ToReportItems(m_actions As List(Of MeasureInfo)) As List(Of Object)
+    Public Shared Function ToReportItems(measures As List(Of MeasureInfo)) As List(Of Object)
         Dim items As New List(Of Object)
-        For i_arg = 0 To m_actions.Count - 1
-            Dim m_action As GALRIRIX.GARTARO.Model.Procedures.MeasureInfo = m_actions(i_arg)
+        For i_arg = 0 To measures.Count - 1
+            Dim measure As GALRIRIX.GARTARO.Model.Procedures.MeasureInfo = measures(i_arg)
             Dim acceptedDate As String = String.Empty
-            If m_action.ДатаПринятойМеры IsNot Nothing Then
+            If measure.ДатаПринятойМеры IsNot Nothing Then
                 ' Uses the invariant culture's "f" pattern so the text does not depend on the
                 ' user's locale. A missing date becomes an empty string.
-                acceptedDate = m_action.ДатаПринятойМеры.Value.ToString(
+                acceptedDate = measure.ДатаПринятойМеры.Value.ToString(
                     "f", System.Globalization.CultureInfo.InvariantCulture)
             End If
-            items.Add(New With {.Номер = m_action.Номер, .ВидМеры = m_action.ВидМеры,
-                .ПринятаяМера = m_action.ПринятаяМера, .ДатаПринятойМеры = acceptedDate,
-                .Результат = m_action.Результат, .ИзДелопроизводства = m_action.ИзДелопроизводства,
-                .ДанныеОбИсходящем = m_action.ДанныеОбИсходящем, .IDИсходящего = m_action.IDИсходящего,
-                .НаименованиеПолучателя = m_action.НаименованиеПолучателя})
+            items.Add(New With {.Номер = measure.Номер, .ВидМеры = measure.ВидМеры,
+                .ПринятаяМера = measure.ПринятаяМера, .ДатаПринятойМеры = acceptedDate,
+                .Результат = measure.Результат, .ИзДелопроизводства = measure.ИзДелопроизводства,
+                .ДанныеОбИсходящем = measure.ДанныеОбИсходящем, .IDИсходящего = measure.IDИсходящего,
+                .НаименованиеПолучателя = measure.НаименованиеПолучателя})
         Next
         Return items
     End Function

@@ -18,42 +18,42 @@ Partial Public Class ManagerProcedureForm
 
     ''' <summary>
     ''' Reuses the first returned contact whose lastname equals the title exactly. Otherwise it
-    ''' creates a registry holder contact and stores the new id back in m_actions.
+    ''' creates a registry holder contact and stores the new id back in procedureContact.
     ''' </summary>
-    Private Sub FindOrCreateContact(m_actions As ManProcContact)
-        Dim ds As ContactDS = ContactBO.ExistsByNameINN(m_actions.Title, m_actions.INN, Nothing)
+    Private Sub FindOrCreateContact(procedureContact As ManProcContact)
+        Dim ds As ContactDS = ContactBO.ExistsByNameINN(procedureContact.Title, procedureContact.INN, Nothing)
         Dim cdRow As ContactDS.ContactRow
         For Each r1 As ContactDS.ContactRow In ds.Contact
-            If r1.lastname = m_actions.Title Then
-                m_actions.ContactId = r1.contact_id
+            If r1.lastname = procedureContact.Title Then
+                procedureContact.ContactId = r1.contact_id
                 Exit Sub
             End If
         Next
         cdRow = ds.Contact.NewContactRow
         cdRow.contact_id = Guid.NewGuid
         cdRow.type_id = GetGuid(ContactType.CreditorRegistryHolder)
-        cdRow.bank_bik = m_actions.BIK
-        cdRow.lastname = m_actions.Title
+        cdRow.bank_bik = procedureContact.BIK
+        cdRow.lastname = procedureContact.Title
         ' The contact row's person-name columns hold the organisation: the title goes in lastname
         ' and the correspondent account in middlename.
-        cdRow.middlename = m_actions.Korrschet
-        cdRow.phone = m_actions.Phone
-        cdRow.inn = m_actions.INN
-        cdRow.kpp = m_actions.KPP
-        cdRow.ogrn = m_actions.OGRN
-        cdRow.director = m_actions.Director
-        cdRow.post_index = Parser.GetPostIndex(m_actions.Address)
-        cdRow.region1 = Parser.GetRegion(m_actions.Address)
-        cdRow.city = Parser.GetCity(m_actions.Address)
-        cdRow.a_address = Parser.GetAddress(m_actions.Address)
+        cdRow.middlename = procedureContact.Korrschet
+        cdRow.phone = procedureContact.Phone
+        cdRow.inn = procedureContact.INN
+        cdRow.kpp = procedureContact.KPP
+        cdRow.ogrn = procedureContact.OGRN
+        cdRow.director = procedureContact.Director
+        cdRow.post_index = Parser.GetPostIndex(procedureContact.Address)
+        cdRow.region1 = Parser.GetRegion(procedureContact.Address)
+        cdRow.city = Parser.GetCity(procedureContact.Address)
+        cdRow.a_address = Parser.GetAddress(procedureContact.Address)
         ' The same parsed address fills both sets of address columns.
-        cdRow.post_index2 = Parser.GetPostIndex(m_actions.Address)
-        cdRow.region2 = Parser.GetRegion(m_actions.Address)
-        cdRow.city2 = Parser.GetCity(m_actions.Address)
-        cdRow.a_address2 = Parser.GetAddress(m_actions.Address)
+        cdRow.post_index2 = Parser.GetPostIndex(procedureContact.Address)
+        cdRow.region2 = Parser.GetRegion(procedureContact.Address)
+        cdRow.city2 = Parser.GetCity(procedureContact.Address)
+        cdRow.a_address2 = Parser.GetAddress(procedureContact.Address)
         ds.Contact.AddContactRow(cdRow)
 
-        m_actions.ContactId = ContactBO.Create(ds, Nothing)
+        procedureContact.ContactId = ContactBO.Create(ds, Nothing)
     End Sub
 
 
@@ -100,137 +100,137 @@ Partial Public Class ManagerProcedureForm
     ''' <summary>
     ''' Заполняет поля
     ''' </summary>
-    Private Function FillProcedureRow(ByRef et_ArbitrMenu As ManagerProcedureDS.ManagerProcedureRow) As ManagerProcedureDS.ManagerProcedureRow
+    Private Function FillProcedureRow(ByRef procedureRow As ManagerProcedureDS.ManagerProcedureRow) As ManagerProcedureDS.ManagerProcedureRow
 
-        SetDbValue(et_ArbitrMenu, "manager_id", Util.FormatGuid(_managerId), DBTypeEnum.GuidType)
-        SetDbValue(et_ArbitrMenu, "procedure_id", Util.FormatGuid(_procedureId), DBTypeEnum.GuidType)
-        SetDbValue(et_ArbitrMenu, "deptor_id", Util.FormatGuid(_deptorId2), DBTypeEnum.GuidType)
+        SetDbValue(procedureRow, "manager_id", Util.FormatGuid(_managerId), DBTypeEnum.GuidType)
+        SetDbValue(procedureRow, "procedure_id", Util.FormatGuid(_procedureId), DBTypeEnum.GuidType)
+        SetDbValue(procedureRow, "deptor_id", Util.FormatGuid(_deptorId2), DBTypeEnum.GuidType)
 
-        SetDbValue(et_ArbitrMenu, "declaration_date", _generalTab.DeclarationDate, DBTypeEnum.StringTypeShortDate)
+        SetDbValue(procedureRow, "declaration_date", _generalTab.DeclarationDate, DBTypeEnum.StringTypeShortDate)
 
-        SetDbValue(et_ArbitrMenu, "description", txtDescription.Text, DBTypeEnum.StringType)
-        SetDbValue(et_ArbitrMenu, "notes", txtNote.Text, DBTypeEnum.StringType)
+        SetDbValue(procedureRow, "description", txtDescription.Text, DBTypeEnum.StringType)
+        SetDbValue(procedureRow, "notes", txtNote.Text, DBTypeEnum.StringType)
 
-        et_ArbitrMenu.verdict_def_id = _generalTab.CourtCaseNumber
-        et_ArbitrMenu.verdict_id = _generalTab.CourtCaseNumber
-        SetDbValue(et_ArbitrMenu, "procedure_start", _generalTab.BeginFoundation.DocDate, DBTypeEnum.StringTypeShortDate)
-        SetDbValue(et_ArbitrMenu, "proc_start_resolute", _generalTab.BeginFoundation.ResoluteDate, DBTypeEnum.StringTypeShortDate)
+        procedureRow.verdict_def_id = _generalTab.CourtCaseNumber
+        procedureRow.verdict_id = _generalTab.CourtCaseNumber
+        SetDbValue(procedureRow, "procedure_start", _generalTab.BeginFoundation.DocDate, DBTypeEnum.StringTypeShortDate)
+        SetDbValue(procedureRow, "proc_start_resolute", _generalTab.BeginFoundation.ResoluteDate, DBTypeEnum.StringTypeShortDate)
 
-        SetDbValue(et_ArbitrMenu, "assigned_manager_date", _generalTab.ManagerAssingFoundation.DocDate, DBTypeEnum.StringTypeShortDate)
-        SetDbValue(et_ArbitrMenu, "assigned_manager_resolute", _generalTab.ManagerAssingFoundation.ResoluteDate, DBTypeEnum.StringTypeShortDate)
+        SetDbValue(procedureRow, "assigned_manager_date", _generalTab.ManagerAssingFoundation.DocDate, DBTypeEnum.StringTypeShortDate)
+        SetDbValue(procedureRow, "assigned_manager_resolute", _generalTab.ManagerAssingFoundation.ResoluteDate, DBTypeEnum.StringTypeShortDate)
 
-        SetDbValue(et_ArbitrMenu, "beginFoundation", _generalTab.BeginFoundation.IsDefinition, DBTypeEnum.BooleanType)
-        SetDbValue(et_ArbitrMenu, "appointFoundation", _generalTab.ManagerAssingFoundation.AsBeginFoundation, DBTypeEnum.BooleanType)
+        SetDbValue(procedureRow, "beginFoundation", _generalTab.BeginFoundation.IsDefinition, DBTypeEnum.BooleanType)
+        SetDbValue(procedureRow, "appointFoundation", _generalTab.ManagerAssingFoundation.AsBeginFoundation, DBTypeEnum.BooleanType)
 
-        SetDbValue(et_ArbitrMenu, "procedure_finish", _generalTab.FinishDate, DBTypeEnum.StringTypeShortDate)
+        SetDbValue(procedureRow, "procedure_finish", _generalTab.FinishDate, DBTypeEnum.StringTypeShortDate)
 
-        SetDbValue(et_ArbitrMenu, "assigned_manager_date", _generalTab.ManagerAssingFoundation.DocDate, DBTypeEnum.StringTypeShortDate)
+        SetDbValue(procedureRow, "assigned_manager_date", _generalTab.ManagerAssingFoundation.DocDate, DBTypeEnum.StringTypeShortDate)
 
         If Not String.IsNullOrEmpty(_generalTab.CourtMeetingDate) Then
 
             ' The de-DE culture parses day-first dates and 24-hour times, so "05.03.2021" and
             ' "14:30" give 5 March 2021, 14:30. With no meeting date, next_session_date keeps its
             ' previous value.
-            et_ArbitrMenu.next_session_date = Convert.ToDateTime(_generalTab.CourtMeetingDate + " " + _generalTab.CourtMeetingTime, System.Globalization.CultureInfo.CreateSpecificCulture("de-DE"))
+            procedureRow.next_session_date = Convert.ToDateTime(_generalTab.CourtMeetingDate + " " + _generalTab.CourtMeetingTime, System.Globalization.CultureInfo.CreateSpecificCulture("de-DE"))
         End If
 
-        SetDbValue(et_ArbitrMenu, "procedure_continue", _generalTab.ContinueDate, DBTypeEnum.StringTypeShortDate)
+        SetDbValue(procedureRow, "procedure_continue", _generalTab.ContinueDate, DBTypeEnum.StringTypeShortDate)
 
-        SetDbValue(et_ArbitrMenu, "registryclose_date", _additionalTab.CreditorRegistryCloseDate, DBTypeEnum.StringTypeShortDate)
+        SetDbValue(procedureRow, "registryclose_date", _additionalTab.CreditorRegistryCloseDate, DBTypeEnum.StringTypeShortDate)
 
         ' Guid.Empty is written as a null column, not as a Guid value; the same applies to
         ' rosreestr_id below.
         If _additionalTab.CreditorRegistryHolder.ContactId = Guid.Empty Then
-            et_ArbitrMenu.Setowner_contact_idNull()
+            procedureRow.Setowner_contact_idNull()
         Else
-            SetDbValue(et_ArbitrMenu, "owner_contact_id", Util.FormatGuid(_additionalTab.CreditorRegistryHolder.ContactId), DBTypeEnum.GuidType)
+            SetDbValue(procedureRow, "owner_contact_id", Util.FormatGuid(_additionalTab.CreditorRegistryHolder.ContactId), DBTypeEnum.GuidType)
         End If
-        SetDbValue(et_ArbitrMenu, "contact_id", Util.FormatGuid(_generalTab.Court.ContactId), DBTypeEnum.GuidType)
+        SetDbValue(procedureRow, "contact_id", Util.FormatGuid(_generalTab.Court.ContactId), DBTypeEnum.GuidType)
 
 
         If _additionalTab.Rosreestr.ContactId = Guid.Empty Then
-            et_ArbitrMenu.Setrosreestr_idNull()
+            procedureRow.Setrosreestr_idNull()
         Else
-            SetDbValue(et_ArbitrMenu, "rosreestr_id", Util.FormatGuid(_additionalTab.Rosreestr.ContactId), DBTypeEnum.GuidType)
+            SetDbValue(procedureRow, "rosreestr_id", Util.FormatGuid(_additionalTab.Rosreestr.ContactId), DBTypeEnum.GuidType)
         End If
 
-        SetDbValue(et_ArbitrMenu, "judge_name", _generalTab.Judge.Title, DBTypeEnum.StringType)
+        SetDbValue(procedureRow, "judge_name", _generalTab.Judge.Title, DBTypeEnum.StringType)
 
         ' A debtor declarant clears both the id and the name, so neither is stored.
         If _generalTab.Declarant.ContactType = "Должник" Then
-            SetDbValue(et_ArbitrMenu, "declarant_id", "", DBTypeEnum.GuidType)
-            SetDbValue(et_ArbitrMenu, "declarant_name", String.Empty, DBTypeEnum.StringType)
+            SetDbValue(procedureRow, "declarant_id", "", DBTypeEnum.GuidType)
+            SetDbValue(procedureRow, "declarant_name", String.Empty, DBTypeEnum.StringType)
         Else
             If _generalTab.Declarant.ContactId = Guid.Empty Then
-                SetDbValue(et_ArbitrMenu, "declarant_id", "", DBTypeEnum.GuidType)
+                SetDbValue(procedureRow, "declarant_id", "", DBTypeEnum.GuidType)
             Else
-                SetDbValue(et_ArbitrMenu, "declarant_id", _generalTab.Declarant.ContactId.ToString(), DBTypeEnum.GuidType)
+                SetDbValue(procedureRow, "declarant_id", _generalTab.Declarant.ContactId.ToString(), DBTypeEnum.GuidType)
             End If
-            SetDbValue(et_ArbitrMenu, "declarant_name", _generalTab.Declarant.Title, DBTypeEnum.StringType)
+            SetDbValue(procedureRow, "declarant_name", _generalTab.Declarant.Title, DBTypeEnum.StringType)
         End If
 
-        SetDbValue(et_ArbitrMenu, "newspaper_no", _publishInfoTab.NewsPaperNumber, DBTypeEnum.StringType)
-        SetDbValue(et_ArbitrMenu, "poster_no", _publishInfoTab.NewsPaperMessageNumber, DBTypeEnum.StringType)
-        SetDbValue(et_ArbitrMenu, "publication_date", _publishInfoTab.NewsPaperPublishDate, DBTypeEnum.StringTypeShortDate)
+        SetDbValue(procedureRow, "newspaper_no", _publishInfoTab.NewsPaperNumber, DBTypeEnum.StringType)
+        SetDbValue(procedureRow, "poster_no", _publishInfoTab.NewsPaperMessageNumber, DBTypeEnum.StringType)
+        SetDbValue(procedureRow, "publication_date", _publishInfoTab.NewsPaperPublishDate, DBTypeEnum.StringTypeShortDate)
 
         ' This must run after publication_date is set above, because UpdateFirstMeetingNotice
         ' reads that column from the row rather than from the tab.
         If Not String.IsNullOrEmpty(_publishInfoTab.NewsPaperPublishDate) Then
-            UpdateFirstMeetingNotice(et_ArbitrMenu)
+            UpdateFirstMeetingNotice(procedureRow)
         End If
 
-        SetDbValue(et_ArbitrMenu, "newspaper_contact_id", _publishInfoTab.NewsPaper.ContactId.ToString(), DBTypeEnum.GuidType)
+        SetDbValue(procedureRow, "newspaper_contact_id", _publishInfoTab.NewsPaper.ContactId.ToString(), DBTypeEnum.GuidType)
 
-        SetDbValue(et_ArbitrMenu, "ensurence_dop_name", _additionalTab.InsuranceCompanyAdditional, DBTypeEnum.StringType)
-        SetDbValue(et_ArbitrMenu, "ensurence_dop_number", _additionalTab.InsuranceDateNumberAdditional, DBTypeEnum.StringType)
+        SetDbValue(procedureRow, "ensurence_dop_name", _additionalTab.InsuranceCompanyAdditional, DBTypeEnum.StringType)
+        SetDbValue(procedureRow, "ensurence_dop_number", _additionalTab.InsuranceDateNumberAdditional, DBTypeEnum.StringType)
 
-        SetDbValue(et_ArbitrMenu, "managerfee", _additionalTab.ManagerFee, DBTypeEnum.DecimalType)
-        SetDbValue(et_ArbitrMenu, "managerfee_date", _additionalTab.ManagerFeeDate, DBTypeEnum.StringTypeShortDate)
-        SetDbValue(et_ArbitrMenu, "mask_mail_in", _additionalTab.MaskMailIn, DBTypeEnum.StringType)
-        SetDbValue(et_ArbitrMenu, "mask_mail_out", _additionalTab.MaskMailOut, DBTypeEnum.StringType)
+        SetDbValue(procedureRow, "managerfee", _additionalTab.ManagerFee, DBTypeEnum.DecimalType)
+        SetDbValue(procedureRow, "managerfee_date", _additionalTab.ManagerFeeDate, DBTypeEnum.StringTypeShortDate)
+        SetDbValue(procedureRow, "mask_mail_in", _additionalTab.MaskMailIn, DBTypeEnum.StringType)
+        SetDbValue(procedureRow, "mask_mail_out", _additionalTab.MaskMailOut, DBTypeEnum.StringType)
 
-        SetDbValue(et_ArbitrMenu, "fedresurs_date", _publishInfoTab.FedresursPublishDate, DBTypeEnum.StringTypeShortDate)
-        SetDbValue(et_ArbitrMenu, "fedresurs_number", _publishInfoTab.FedresursMessageNumber, DBTypeEnum.StringType)
+        SetDbValue(procedureRow, "fedresurs_date", _publishInfoTab.FedresursPublishDate, DBTypeEnum.StringTypeShortDate)
+        SetDbValue(procedureRow, "fedresurs_number", _publishInfoTab.FedresursMessageNumber, DBTypeEnum.StringType)
 
-        SetDbValue(et_ArbitrMenu, "inventory_data", _additionalTab.InventoryInfo, DBTypeEnum.StringType)
-        SetDbValue(et_ArbitrMenu, "estimate_data", _additionalTab.EstimateInfo, DBTypeEnum.StringType)
+        SetDbValue(procedureRow, "inventory_data", _additionalTab.InventoryInfo, DBTypeEnum.StringType)
+        SetDbValue(procedureRow, "estimate_data", _additionalTab.EstimateInfo, DBTypeEnum.StringType)
 
 
 
         Dim serializer As New JavaScriptSerializer
         ' Appeals and measures are kept as JSON text. Measures are converted to report items
         ' first, so the stored shape is that of the report items.
-        SetDbValue(et_ArbitrMenu, "appeals", serializer.Serialize(_appeals), DBTypeEnum.StringType)
-        SetDbValue(et_ArbitrMenu, "measure", serializer.Serialize(ToReportItems(_measures)), DBTypeEnum.StringType)
+        SetDbValue(procedureRow, "appeals", serializer.Serialize(_appeals), DBTypeEnum.StringType)
+        SetDbValue(procedureRow, "measure", serializer.Serialize(ToReportItems(_measures)), DBTypeEnum.StringType)
 
         ' Without an RD plan, rd_plan_is_approved is left untouched and keeps whatever value the
         ' row already had.
         If _hasRdPlan Then
-            SetDbValue(et_ArbitrMenu, "rd_plan_is_approved", _generalTab.PlanApproved, DBTypeEnum.BooleanType)
+            SetDbValue(procedureRow, "rd_plan_is_approved", _generalTab.PlanApproved, DBTypeEnum.BooleanType)
         End If
 
         ' project_group_id comes from the first loaded procedure row, not from the row being
         ' filled, so _managerProcedureData must hold at least one row.
-        SetDbValue(et_ArbitrMenu, "project_group_id", _managerProcedureData.ManagerProcedure(0).project_group_id, DBTypeEnum.GuidType)
+        SetDbValue(procedureRow, "project_group_id", _managerProcedureData.ManagerProcedure(0).project_group_id, DBTypeEnum.GuidType)
 
-        Return et_ArbitrMenu
+        Return procedureRow
     End Function
 
     ''' <summary>
     ''' Checks the first creditors' meeting notice only for the final reparations procedure type,
     ''' and only when a publication date is set.
     ''' </summary>
-    Private Sub UpdateFirstMeetingNotice(et_ArbitrMenu As ManagerProcedureDS.ManagerProcedureRow)
+    Private Sub UpdateFirstMeetingNotice(procedureRow As ManagerProcedureDS.ManagerProcedureRow)
         ' Any error here is logged and swallowed, so a failed notice check never stops the rest of
         ' the row from being filled.
         Try
-            If et_ArbitrMenu.procedure_id = GetGuid(ManagerProcedureType.FinalReparations) AndAlso
-                    Not et_ArbitrMenu.Ispublication_dateNull() Then
+            If procedureRow.procedure_id = GetGuid(ManagerProcedureType.FinalReparations) AndAlso
+                    Not procedureRow.Ispublication_dateNull() Then
                 Dim m_Conn As IDbConnection
                 m_Conn = GetConnectionByConfig()
                 Try
                     DB.OpenDbConnection(m_Conn)
-                    MessageBO.CheckFirstMeetingForRi(et_ArbitrMenu, _deptorRow, GartaroState.CurrentUser2.Id, m_Conn)
+                    MessageBO.CheckFirstMeetingForRi(procedureRow, _deptorRow, GartaroState.CurrentUser2.Id, m_Conn)
                 Finally
                     m_Conn.Close()
                 End Try
@@ -244,79 +244,79 @@ Partial Public Class ManagerProcedureForm
 
     Private Sub CreateDefaultAccounts(sourceManProcId As Guid, created_procedure_id As Guid)
         ' Assumes the created procedure already exists and loads its first row.
-        Dim et_ArbitrMenu = ManagerProcedureBO.GetByManProcId(created_procedure_id).ManagerProcedure(0)
+        Dim createdProcedure = ManagerProcedureBO.GetByManProcId(created_procedure_id).ManagerProcedure(0)
 
-        Dim ableProjectGroup = AccountBO.GetAll(sourceManProcId)
+        Dim sourceAccounts = AccountBO.GetAll(sourceManProcId)
 
         ' With form mode 1, or when the source procedure has no accounts, three new default
         ' accounts are made and no source account is copied. Otherwise every source account is
         ' copied with its start balance, and a default is added only for a group the source lacks.
-        If ableProjectGroup.Account.Count = 0 OrElse _formMode = 1 Then
-            AddMainAccount(et_ArbitrMenu, ableProjectGroup)
-            AddCashAccount(et_ArbitrMenu, ableProjectGroup)
-            AddOwnFundsAccount(et_ArbitrMenu, ableProjectGroup)
+        If sourceAccounts.Account.Count = 0 OrElse _formMode = 1 Then
+            AddMainAccount(createdProcedure, sourceAccounts)
+            AddCashAccount(createdProcedure, sourceAccounts)
+            AddOwnFundsAccount(createdProcedure, sourceAccounts)
         Else
             ' Copies go to _manProcId, while the defaults below use the manproc_id of the row
             ' loaded for created_procedure_id.
-            For Each g In ableProjectGroup.Account
+            For Each g In sourceAccounts.Account
                 AccountBO.CopyAccountWithStartBalance(g, _manProcId)
             Next
 
             ' Group numbers: 1 is the main account, 2 is cash, 0 is the manager's own funds. Each
             ' check reads the source dataset, so a source holding only groups 1 and 2 gets just
             ' the own-funds default.
-            If ableProjectGroup.Account.FirstOrDefault(Function(n) n.account_group = 1) Is Nothing Then
-                AddMainAccount(et_ArbitrMenu, ableProjectGroup)
+            If sourceAccounts.Account.FirstOrDefault(Function(n) n.account_group = 1) Is Nothing Then
+                AddMainAccount(createdProcedure, sourceAccounts)
             End If
-            If ableProjectGroup.Account.FirstOrDefault(Function(n) n.account_group = 2) Is Nothing Then
-                AddCashAccount(et_ArbitrMenu, ableProjectGroup)
+            If sourceAccounts.Account.FirstOrDefault(Function(n) n.account_group = 2) Is Nothing Then
+                AddCashAccount(createdProcedure, sourceAccounts)
             End If
-            If ableProjectGroup.Account.FirstOrDefault(Function(n) n.account_group = 0) Is Nothing Then
-                AddOwnFundsAccount(et_ArbitrMenu, ableProjectGroup)
+            If sourceAccounts.Account.FirstOrDefault(Function(n) n.account_group = 0) Is Nothing Then
+                AddOwnFundsAccount(createdProcedure, sourceAccounts)
             End If
         End If
     End Sub
 
-    Private Sub AddMainAccount(et_ArbitrMenu As ManagerProcedureDS.ManagerProcedureRow, AB As AccountDS)
+    Private Sub AddMainAccount(procedureRow As ManagerProcedureDS.ManagerProcedureRow, accounts As AccountDS)
 
-        Dim a1 = AccountBO.NewAccountRow(AB)
-        a1.manproc_id = et_ArbitrMenu.manproc_id
+        Dim a1 = AccountBO.NewAccountRow(accounts)
+        a1.manproc_id = procedureRow.manproc_id
         a1.inreport = True
         a1.account_name = "Основной"
         a1.account_group = 1
         ' This is the only default account marked as main.
         a1.is_main = True
 
-        AB.Account.AddAccountRow(a1)
+        accounts.Account.AddAccountRow(a1)
         ' Each default account is created with a zero opening balance.
-        AccountBO.Create(AB, 0D, Nothing)
+        AccountBO.Create(accounts, 0D, Nothing)
     End Sub
 
-    Private Sub AddCashAccount(et_ArbitrMenu As ManagerProcedureDS.ManagerProcedureRow, AB As AccountDS)
+    Private Sub AddCashAccount(procedureRow As ManagerProcedureDS.ManagerProcedureRow, accounts As AccountDS)
 
-        Dim a1 = AccountBO.NewAccountRow(AB)
-        a1.manproc_id = et_ArbitrMenu.manproc_id
+        Dim a1 = AccountBO.NewAccountRow(accounts)
+        a1.manproc_id = procedureRow.manproc_id
         a1.inreport = True
         a1.account_name = "Касса"
         a1.account_group = 2
         a1.is_main = False
 
-        AB.Account.AddAccountRow(a1)
-        AccountBO.Create(AB, 0D, Nothing)
+        accounts.Account.AddAccountRow(a1)
+        AccountBO.Create(accounts, 0D, Nothing)
     End Sub
 
-    Private Sub AddOwnFundsAccount(et_ArbitrMenu As ManagerProcedureDS.ManagerProcedureRow, AB As AccountDS)
+    Private Sub AddOwnFundsAccount(procedureRow As ManagerProcedureDS.ManagerProcedureRow, accounts As AccountDS)
 
-        Dim a1 = AccountBO.NewAccountRow(AB)
-        a1.manproc_id = et_ArbitrMenu.manproc_id
+        Dim a1 = AccountBO.NewAccountRow(accounts)
+        a1.manproc_id = procedureRow.manproc_id
         ' The own-funds account is the only default left out of reports.
         a1.inreport = False
         a1.account_name = "Собственные средства АУ"
         a1.account_group = 0
         a1.is_main = False
 
-        AB.Account.AddAccountRow(a1)
-        AccountBO.Create(AB, 0D, Nothing)
+        accounts.Account.AddAccountRow(a1)
+        AccountBO.Create(accounts, 0D, Nothing)
     End Sub
 
 End Class

@@ -342,27 +342,27 @@ Partial Public Class ManagerProcedureForm
     ''' parts. For example, "A", null, "C" gives "A C". A null row gives an empty string, and an
     ''' exception gives Nothing.
     ''' </summary>
-    Private Function BuildArbitratorFullName(et_ArbitrMenu As DataRow) As String
+    Private Function BuildArbitratorFullName(personRow As DataRow) As String
         Try
-            If et_ArbitrMenu Is Nothing Then
+            If personRow Is Nothing Then
                 Return String.Empty
             End If
 
             Dim arbitrName = String.Empty
-            If et_ArbitrMenu.IsNull("lastname") = False Then
-                arbitrName &= CStr(et_ArbitrMenu("lastname"))
+            If personRow.IsNull("lastname") = False Then
+                arbitrName &= CStr(personRow("lastname"))
             End If
-            If et_ArbitrMenu.IsNull("firstname") = False Then
+            If personRow.IsNull("firstname") = False Then
                 If Not String.IsNullOrEmpty(arbitrName) Then
                     arbitrName &= " "
                 End If
-                arbitrName &= CStr(et_ArbitrMenu("firstname"))
+                arbitrName &= CStr(personRow("firstname"))
             End If
-            If et_ArbitrMenu.IsNull("middlename") = False Then
+            If personRow.IsNull("middlename") = False Then
                 If Not String.IsNullOrEmpty(arbitrName) Then
                     arbitrName &= " "
                 End If
-                arbitrName &= CStr(et_ArbitrMenu("middlename"))
+                arbitrName &= CStr(personRow("middlename"))
             End If
 
             Return arbitrName
@@ -376,27 +376,27 @@ Partial Public Class ManagerProcedureForm
     ''' Same joining rule as BuildArbitratorFullName, but it reads the m_lastname, m_firstname and
     ''' m_middlename columns of the procedure row.
     ''' </summary>
-    Private Function GetManagerFullName(et_ArbitrMenu As ManagerProcedureDS.ManagerProcedureRow) As String
+    Private Function GetManagerFullName(procedureRow As ManagerProcedureDS.ManagerProcedureRow) As String
         Try
-            If et_ArbitrMenu Is Nothing Then
+            If procedureRow Is Nothing Then
                 Return String.Empty
             End If
 
             Dim arbitrName = String.Empty
-            If et_ArbitrMenu.IsNull("m_lastname") = False Then
-                arbitrName &= CStr(et_ArbitrMenu("m_lastname"))
+            If procedureRow.IsNull("m_lastname") = False Then
+                arbitrName &= CStr(procedureRow("m_lastname"))
             End If
-            If et_ArbitrMenu.IsNull("m_firstname") = False Then
+            If procedureRow.IsNull("m_firstname") = False Then
                 If Not String.IsNullOrEmpty(arbitrName) Then
                     arbitrName &= " "
                 End If
-                arbitrName &= CStr(et_ArbitrMenu("m_firstname"))
+                arbitrName &= CStr(procedureRow("m_firstname"))
             End If
-            If et_ArbitrMenu.IsNull("m_middlename") = False Then
+            If procedureRow.IsNull("m_middlename") = False Then
                 If Not String.IsNullOrEmpty(arbitrName) Then
                     arbitrName &= " "
                 End If
-                arbitrName &= CStr(et_ArbitrMenu("m_middlename"))
+                arbitrName &= CStr(procedureRow("m_middlename"))
             End If
 
             Return arbitrName

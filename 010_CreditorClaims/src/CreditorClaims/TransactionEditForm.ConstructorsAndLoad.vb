@@ -148,11 +148,11 @@ Partial Public Class TransactionEditForm
     ''' </summary>
     ''' <param name="manproc_id"></param>
     ''' <param name="sourceRow"></param>
-    ''' <param name="on_type"></param>
+    ''' <param name="accountingType"></param>
     ''' <remarks></remarks>
     Public Sub New(ByVal manproc_id As Guid, _
                    ByVal sourceRow As AccountDS.AccountTransactionRow, _
-                   ByVal on_type As DBCommon.AccountingTypeEnum, _
+                   ByVal accountingType As DBCommon.AccountingTypeEnum, _
                    Optional ByVal asCopy As Boolean = False, _
                    Optional ByVal isNew As Boolean = False, _
                    Optional ByVal curClaimLinked As Boolean = False, _
@@ -160,7 +160,7 @@ Partial Public Class TransactionEditForm
         Me.New()
 
         _managerProcId = manproc_id
-        _accountingType = on_type
+        _accountingType = accountingType
         _accountCategory = New BO.AccountCategoryCash
         IsCopy = asCopy
         _isNewTransaction = isNew
@@ -175,7 +175,7 @@ Partial Public Class TransactionEditForm
         account_transactionRow.category = sourceRow.category
         If Not sourceRow.Isaccount_idNull Then account_transactionRow.account_id = sourceRow.account_id
         TransactionId = sourceRow.transaction_id
-        If on_type = DBCommon.AccountingTypeEnum.Income Then account_transactionRow.income_is_confirmed = sourceRow.income_is_confirmed
+        If accountingType = DBCommon.AccountingTypeEnum.Income Then account_transactionRow.income_is_confirmed = sourceRow.income_is_confirmed
         account_transactionRow.payer = sourceRow.payer
         account_transactionRow.amount = sourceRow.amount
         account_transactionRow.notes = sourceRow.notes
@@ -192,11 +192,11 @@ Partial Public Class TransactionEditForm
     ''' </summary>
     ''' <param name="manproc_id"></param>
     ''' <param name="dataset"></param>
-    ''' <param name="on_type"></param>
+    ''' <param name="accountingType"></param>
     ''' <remarks></remarks>
     Public Sub New(ByVal manproc_id As Guid, _
                    ByVal dataset As AccountDS, _
-                   ByVal on_type As DBCommon.AccountingTypeEnum, _
+                   ByVal accountingType As DBCommon.AccountingTypeEnum, _
                    Optional ByVal asCopy As Boolean = False, _
                    Optional ByVal isNew As Boolean = False, _
                    Optional ByVal curClaimLinked As Boolean = False, _
@@ -204,7 +204,7 @@ Partial Public Class TransactionEditForm
         Me.New()
 
         _managerProcId = manproc_id
-        _accountingType = on_type
+        _accountingType = accountingType
         _accountCategory = New BO.AccountCategoryCash
         IsCopy = asCopy
         _isNewTransaction = isNew

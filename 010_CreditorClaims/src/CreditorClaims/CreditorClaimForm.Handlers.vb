@@ -17,7 +17,7 @@ Partial Public Class CreditorClaimForm
 #End Region
 
 #Region "Constructor"
-    Public Sub New(claim_id As Guid, manproc_id As Guid, ChangeData As Boolean, ableProjectGroup As Boolean, Optional isArbitrMenu As Boolean = False)
+    Public Sub New(claim_id As Guid, manproc_id As Guid, ChangeData As Boolean, isArchived As Boolean, Optional isArbitrMenu As Boolean = False)
         MyClass.New()
         If GALRIRIX.GARTARO.Common.Settings.Instance.ASaveLog Then
             If ChangeData Then _claimNumber = "Создана запись " Else _claimNumber = "Изменена запись "
@@ -31,7 +31,7 @@ Partial Public Class CreditorClaimForm
         Dim manprocID = ManagerProcedureBO.GetByManProcId(manproc_id).ManagerProcedure(0)
         _allowEditing = UserProcedureBO.CheckUserProcedure(GartaroState.CurrentUser2.Id, manprocID.manproc_id)
 
-        _isArchived = ableProjectGroup
+        _isArchived = isArchived
         _isArbitrMenu = isArbitrMenu
         ' _projectGroup is loaded only in enterprise mode, the only mode whose permission checks
         ' read it.

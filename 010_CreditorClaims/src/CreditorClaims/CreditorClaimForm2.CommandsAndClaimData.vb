@@ -431,7 +431,7 @@ Partial Public Class CreditorClaimForm2
         End Try
     End Sub
     ' получить ИД выбранной записи
-    Private Function GetSelectedRowId(grid As DataGrid, ByRef ChildsToo As Boolean) As Guid
+    Private Function GetSelectedRowId(grid As DataGrid, ByRef isRoot As Boolean) As Guid
         Dim form_BindingManagerBase As BindingManagerBase = Me.BindingContext(grid.DataSource)
         Dim position = grid.CurrentRowIndex
         If position >= 0 Then
@@ -441,13 +441,13 @@ Partial Public Class CreditorClaimForm2
             Dim current_row As DataRowView = CType(form_BindingManagerBase.Current, DataRowView)
             If grid Is ctlHistoryGrid Then
                 ' Column 0 is compared with column 8 of the history grid's data source, so
-                ' ChildsToo is true only when the row's own id equals that column. Reordering the
+                ' isRoot is true only when the row's own id equals that column. Reordering the
                 ' columns of that source silently changes what gets deleted with the row.
-                ChildsToo = CType(current_row(0), Guid) = CType(current_row(8), Guid)
+                isRoot = CType(current_row(0), Guid) = CType(current_row(8), Guid)
             Else
                 ' The pawn grid uses column 7 for the same comparison; it has to track the column
                 ' order of the pawn data source.
-                ChildsToo = CType(current_row(0), Guid) = CType(current_row(7), Guid)
+                isRoot = CType(current_row(0), Guid) = CType(current_row(7), Guid)
             End If
             Return CType(current_row(0), Guid)
         End If

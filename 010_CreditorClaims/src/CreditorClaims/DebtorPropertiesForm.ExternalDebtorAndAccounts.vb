@@ -145,10 +145,10 @@ Partial Public Class DebtorPropertiesForm
     ''' Действия с браузером должника
     ''' </summary>
     ''' <param name="actions">Действие</param>
-    Public Sub RunAjaxActions(ByVal actions As Object) Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Debtors.IExternalDebtor.ajax
+    Public Sub RunAjaxActions(ByVal callback As Object) Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Debtors.IExternalDebtor.ajax
         ' Only the constructor runs and the helper instance is not kept, so all handling of the
-        ' actions happens during construction.
-        Dim ajax As New GALRIRIX.GARTARO.SharpUtils.DebtorAjaxHelper(Me.UcPhysicalProps1.GARTAROState, actions)
+        ' callback happens during construction.
+        Dim ajax As New GALRIRIX.GARTARO.SharpUtils.DebtorAjaxHelper(Me.UcPhysicalProps1.GARTAROState, callback)
     End Sub
 
     Public Function GetDebtorSex() As String Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Debtors.IExternalDebtor.GetDebtorSex

@@ -37,7 +37,7 @@ Partial Public Class DocumentGenerationForm
     ''' <param name="isChanged">При смене должности добавляем их. Иначе переносим параметры в evo</param>
     ''' <remarks></remarks>
     Private Sub SyncSignatureParams(ByVal isChanged As Boolean,
-                             Optional ByRef ableProjectGroup As ArrayList = Nothing)
+                             Optional ByRef propTables As ArrayList = Nothing)
         ' Only general parameters with an empty context name are touched. Rows with a context name
         ' or another type are never moved, added or removed. An error outside the per-group
         ' handlers is only logged, so earlier moves stay done and the caller gets no signal.
@@ -89,8 +89,8 @@ Partial Public Class DocumentGenerationForm
                     End If
                     _generationContext.paramCache.Props.RemovePropsRow(htmlReverseProp)
                 End If
-                If ableProjectGroup IsNot Nothing Then
-                    For Each o In ableProjectGroup
+                If propTables IsNot Nothing Then
+                    For Each o In propTables
                         ' Each group has its own handler, so one failing table is logged and the
                         ' other groups are still processed. An item that cannot convert to
                         ' PropsDataTable is one such failure.
@@ -153,8 +153,8 @@ Partial Public Class DocumentGenerationForm
                                            item.name = "param_fax_sign_person_reverse" AndAlso item.type = OAHelper.PARAM_GENERAL Select item).FirstOrDefault Is Nothing Then
                     _generationContext.paramCache.Props.Rows.Add(deleteReverse.ItemArray)
                 End If
-                If ableProjectGroup IsNot Nothing Then
-                    For Each o In ableProjectGroup
+                If propTables IsNot Nothing Then
+                    For Each o In propTables
                         Try
                             Dim projectGroup As InternalDS.PropsDataTable = o
                             If (From item In projectGroup

@@ -30,13 +30,13 @@ Partial Public Class MainMenuController
         End If
     End Function
 
-    Public Sub OpenProcedureEditor(ByVal Transactions As String, ByVal code As String)
-        Dim jst As New ManagerProcedureForm(GARTAROState.ManProcId, Transactions, code)
+    Public Sub OpenProcedureEditor(ByVal tabName As String, ByVal code As String)
+        Dim jst As New ManagerProcedureForm(GARTAROState.ManProcId, tabName, code)
         jst.ShowDialog(GARTAROState.MainForm)
     End Sub
 
-    Public Sub OpenMessageEditor(ByVal Transactions As String)
-        Dim jst As New DebtorPropertiesForm(GARTAROState.ManProcId, Transactions)
+    Public Sub OpenMessageEditor(ByVal debtorFieldName As String)
+        Dim jst As New DebtorPropertiesForm(GARTAROState.ManProcId, debtorFieldName)
         jst.ShowDialog(GARTAROState.MainForm)
     End Sub
 
@@ -588,13 +588,13 @@ Partial Public Class MainMenuController
 
         If (result = System.Windows.Forms.DialogResult.OK) Then
             ' The stored JSON is always a list holding one MessageData, not a single object.
-            Dim jason = Newtonsoft.Json.JsonConvert.SerializeObject(New List(Of GARTARO.Data.CS.FedresursMessages.Model.MessageData) From
+            Dim messagesJson = Newtonsoft.Json.JsonConvert.SerializeObject(New List(Of GARTARO.Data.CS.FedresursMessages.Model.MessageData) From
                     {
                         messageController.MessageData
                     })
 
             'Сохраняем json
-            ds.ManagerProcedure(0).fedresurs_message_json = jason
+            ds.ManagerProcedure(0).fedresurs_message_json = messagesJson
             ManagerProcedureBO.Update(ds, Nothing)
 
             ' Only the edited message text is posted, not the whole serialized data.

@@ -85,9 +85,9 @@ Partial Public Class MainMenuController
 
     ''' <summary>
     ''' True when the procedure or its parent is type 10 or 9. Also False when no manager-procedure
-    ''' row exists. DocumentsTemplate does not affect the result.
+    ''' row exists. currentSelection does not affect the result.
     ''' </summary>
-    Protected Function IsSpecialProcedureSelected(DocumentsTemplate As String) As Boolean
+    Protected Function IsSpecialProcedureSelected(currentSelection As String) As Boolean
         Dim mpm As ManagerProcedureDS = ManagerProcedureBO.GetByManProcId(GARTAROState.ManProcId)
         Dim result As Boolean
         If mpm.ManagerProcedure.Count > 0 Then
@@ -105,7 +105,7 @@ Partial Public Class MainMenuController
     ''' <summary>
     ''' Same as above, but for types 10 and 6.
     ''' </summary>
-    Protected Function IsExtendedProcedureSelected(DocumentsTemplate As String) As Boolean
+    Protected Function IsExtendedProcedureSelected(currentSelection As String) As Boolean
         Dim mpm As ManagerProcedureDS = ManagerProcedureBO.GetByManProcId(GARTAROState.ManProcId)
         Dim result As Boolean
         If mpm.ManagerProcedure.Count > 0 Then
@@ -125,7 +125,7 @@ Partial Public Class MainMenuController
     ''' its parent. Every False result shows an info alert, so do not call this just to test
     ''' silently.
     ''' </summary>
-    Protected Function CanOpenCreditorsMeeting(DocumentsTemplate As String) As Boolean
+    Protected Function CanOpenCreditorsMeeting(currentSelection As String) As Boolean
         Dim mpm As ManagerProcedureDS = ManagerProcedureBO.GetByManProcId(GARTAROState.ManProcId)
         If mpm.ManagerProcedure.Count > 0 AndAlso GARTAROState.IsBuilderDeptor Then
             If mpm.ManagerProcedure(0).procedure_id.Equals(DBCommon.GetGuid(CType(6, DBCommon.ManagerProcedureType))) OrElse mpm.ManagerProcedure(0).p_parent_id.Equals(DBCommon.GetGuid(CType(6, DBCommon.ManagerProcedureType))) OrElse

@@ -127,23 +127,23 @@ Partial Public Class MainMenuController
     End Sub
 
     Public Sub ShowProjectGroupList()
-        Dim actions As New GARTARO.Data.CS.UserPermission.UserPermissionController(DB.g_Connection)
+        Dim permissionController As New GARTARO.Data.CS.UserPermission.UserPermissionController(DB.g_Connection)
         Try
             ' The handler is attached only for the duration of the dialog. It is removed in
             ' Finally, so repeated calls never stack subscriptions.
-            AddHandler actions.ProjectGroupAdded, AddressOf OnProjectGroupAdded
-            actions.ShowProjectGroupList(GARTAROState.CurrentUser2)
+            AddHandler permissionController.ProjectGroupAdded, AddressOf OnProjectGroupAdded
+            permissionController.ShowProjectGroupList(GARTAROState.CurrentUser2)
         Catch ex As Exception
             ' The exception is logged, shown to the user and not rethrown, so the role reload below
             ' still runs.
             _log.Error("Произошла ошибка при открытии формы со списком рабочих групп")
             Alert.Error("Произошла ошибка при открытии формы со списком рабочих групп", ex)
         Finally
-            RemoveHandler actions.ProjectGroupAdded, AddressOf OnProjectGroupAdded
+            RemoveHandler permissionController.ProjectGroupAdded, AddressOf OnProjectGroupAdded
         End Try
 
         ' Roles are reloaded even when showing the list failed.
-        GARTAROState.CurrentUser2.UserRoles = actions.GetProjectGroupRoles(GARTAROState.CurrentUser2)
+        GARTAROState.CurrentUser2.UserRoles = permissionController.GetProjectGroupRoles(GARTAROState.CurrentUser2)
     End Sub
 
     Private Sub OnProjectGroupAdded()
@@ -866,8 +866,8 @@ L:      DoCommand(GARTAROState.CurrentSection)
         End If
     End Sub
 
-    Public Sub SendDatamartStatisticForGroup(surname As String, name As String, ableProjectGroup As String, section As DMStatisticSections)
-        DMStatisticSender.Instance.SendStatistic(surname, name, ableProjectGroup, section)
+    Public Sub SendDatamartStatisticForGroup(surname As String, name As String, groupName As String, section As DMStatisticSections)
+        DMStatisticSender.Instance.SendStatistic(surname, name, groupName, section)
     End Sub
 
     Public Sub SendProcedureIntroductionAction(RepNumber As String, ProcedureId As Guid)

@@ -85,15 +85,15 @@ Partial Public Class ManagerProcedureForm
     ''' <remarks>
     ''' Закладка выбирается на форме открытой по двойному клику на элементе дерева.
     ''' </remarks>
-    Public Sub New(ByVal manproc_id As Guid, ByVal WizardChanged As String)
+    Public Sub New(ByVal manproc_id As Guid, ByVal tabName As String)
         Me.New(manproc_id)
-        If Not String.IsNullOrEmpty(WizardChanged) Then
+        If Not String.IsNullOrEmpty(tabName) Then
             ' All tabs are disabled first, so only the named tab can be used. An unknown name
             ' leaves every tab disabled. "AdditionalTab" and "OtherTab" both open tabOther.
             For Each t As TabPage In tabProps.TabPages
                 t.Enabled = False
             Next
-            Select Case WizardChanged
+            Select Case tabName
                 Case "MainTab"
                     tabPropsGeneral.Enabled = True
                     tabProps.SelectedTab = tabPropsGeneral
@@ -122,8 +122,8 @@ Partial Public Class ManagerProcedureForm
         End If
     End Sub
 
-    Public Sub New(ByVal manproc_id As Guid, ByVal WizardChanged As String, ByVal focused As String)
-        Me.New(manproc_id, WizardChanged)
+    Public Sub New(ByVal manproc_id As Guid, ByVal tabName As String, ByVal focused As String)
+        Me.New(manproc_id, tabName)
         Try
             ' A missing control gives Nothing and a non-TextBox fails the cast. Either way the
             ' exception is only logged.

@@ -203,12 +203,12 @@ Namespace CreditorClaims
             CreditorClaimBO.GetById(claimId, registryData, Nothing)
             Dim claimRow = registryData.CreditorClaim(0)
 
-            Dim actions As String = "Требование кредитора " & claimRow._name & ", дата возникновения: " & claimRow.claim_date.ToShortDateString & ", размер: " & claimRow.claim_sum.ToString
+            Dim logText As String = "Требование кредитора " & claimRow._name & ", дата возникновения: " & claimRow.claim_date.ToShortDateString & ", размер: " & claimRow.claim_sum.ToString
             If Not claimRow.IscommitmentNull AndAlso Not String.IsNullOrEmpty(claimRow.commitment) Then
-                actions &= ", назначение: " & claimRow.commitment
+                logText &= ", назначение: " & claimRow.commitment
             End If
             If Not claimRow.IsclaimNull AndAlso Not String.IsNullOrEmpty(claimRow.claim) Then
-                actions &= ", основание возникновения: " & claimRow.claim
+                logText &= ", основание возникновения: " & claimRow.claim
             End If
             Dim eventType As String
             If isCreated Then
@@ -226,16 +226,16 @@ Namespace CreditorClaims
 
                 eventType = "Изменена запись "
                 If commitmentChanged Then
-                    actions &= ", изменили назначение " & claimRow.commitment & " на " & newCommitment
+                    logText &= ", изменили назначение " & claimRow.commitment & " на " & newCommitment
                 End If
                 If dateChanged Then
-                    actions &= ", изменили дату возникновения " & claimRow.claim_date.ToShortDateString & " на " & newDate.ToShortDateString
+                    logText &= ", изменили дату возникновения " & claimRow.claim_date.ToShortDateString & " на " & newDate.ToShortDateString
                 End If
                 If sumChanged Then
-                    actions &= ", изменили сумму требования " & Util.FormatCurrency(claimRow.claim_sum) & " на " & Util.FormatCurrency(newSum)
+                    logText &= ", изменили сумму требования " & Util.FormatCurrency(claimRow.claim_sum) & " на " & Util.FormatCurrency(newSum)
                 End If
                 If nameChanged Then
-                    actions &= ", изменили кредитора " & claimRow._name & " на " & newName
+                    logText &= ", изменили кредитора " & claimRow._name & " на " & newName
                 End If
             End If
 
@@ -243,7 +243,7 @@ Namespace CreditorClaims
 
             ' добавляем запись в журнал действий
             Dim lc As New LogsController
-            lc.AddLogsToRow(claimRow, eventType, actions, GartaroState.CurrentUser2.Id, Me._managerProcId, True, False)
+            lc.AddLogsToRow(claimRow, eventType, logText, GartaroState.CurrentUser2.Id, Me._managerProcId, True, False)
             lc.SaveLogsToDB(Nothing)
         End Sub
 

@@ -84,9 +84,9 @@ Partial Public Class DocumentGenerationForm
         ElseIf _generationContext.arCIds.Count > 0 OrElse _generationContext.arCCIds.Count > 0 Then
             ' формируем N LO, по 1-му для каждого кредитора(id)
             Dim creditorSuffix As String = GetNumberSuffix(CStr(ctlParamGrid.Grid.DataRows(_generationContext.creditorRowNumber).Cells("dataname").Value))
-            ' namee and propDS are parallel lists: entry i of one belongs with table i of the
+            ' recipientNames and propDS are parallel lists: entry i of one belongs with table i of the
             ' other. The arCCIds entries are added first, then the arCIds entries.
-            Dim namee As New ArrayList
+            Dim recipientNames As New ArrayList
             Dim propDS As New ArrayList
             For Each dd In _generationContext.arCCIds
                 Dim iddd As String = dd.FullName
@@ -112,7 +112,7 @@ Partial Public Class DocumentGenerationForm
                         End If
                     End If
                 Next
-                namee.Add(iddd)
+                recipientNames.Add(iddd)
 
                 ' The DataSet is copied again so each stored table is independent of the working
                 ' copy.
@@ -120,22 +120,22 @@ Partial Public Class DocumentGenerationForm
                 Dim tableForLOd As DataTable = propertiesForLOd.Tables(propsDataLocall.Props.TableName)
                 propDS.Add(tableForLOd)
             Next
-            Dim genRep As ManagerProcedureDS.ManagerProcedureRow = ManagerProcedureBO.GetByManProcId(_procedureId).ManagerProcedure(0)
-            Dim part2 As New List(Of AssemblyParticipant)
+            Dim procedureRow As ManagerProcedureDS.ManagerProcedureRow = ManagerProcedureBO.GetByManProcId(_procedureId).ManagerProcedure(0)
+            Dim unregisteredParticipants As New List(Of AssemblyParticipant)
             Dim noQuestion As Boolean = False
 
             ' Only these two documents load the unregistered participants and the pledge-question
-            ' flag. For all others part2 stays empty.
+            ' flag. For all others unregisteredParticipants stays empty.
             If DocumentId.Equals(ConvertLongToGuid(477)) OrElse DocumentId.Equals(ConvertLongToGuid(427)) Then
-                If Not genRep.Isassembly_idNull() AndAlso Not genRep.assembly_id.Equals(Guid.Empty) Then
-                    Dim bb As New AssemblyAdapter(genRep.assembly_id)
-                    part2 = bb.AssemblyParticipantNotRegisteredList
-                    noQuestion = bb.ЕстьВопросыДляЗалоговыхКредиторов
+                If Not procedureRow.Isassembly_idNull() AndAlso Not procedureRow.assembly_id.Equals(Guid.Empty) Then
+                    Dim assemblyData As New AssemblyAdapter(procedureRow.assembly_id)
+                    unregisteredParticipants = assemblyData.AssemblyParticipantNotRegisteredList
+                    noQuestion = assemblyData.ЕстьВопросыДляЗалоговыхКредиторов
                 End If
             End If
 
             For Each aCId As Guid In _generationContext.arCIds
-                Dim nmm As String = String.Empty
+                Dim recipientName As String = String.Empty
                 ' The time offset comes from the position in the list: index 0 gets now, index 2
                 ' gets now + 2 s. IndexOf returns the first match, so a duplicate id gets the same
                 ' offset as its first occurrence.
@@ -149,7 +149,7 @@ Partial Public Class DocumentGenerationForm
                 ' the vote flag to False.
                 If rep.AssemblyRepresentative.Count > 0 Then
                     ' В случае наличия представителей используем их как кредитора
-                    Dim rrRow As AssemblyRepresentativeDS.AssemblyRepresentativeRow = rep.AssemblyRepresentative(0)
+                    Dim representativeRow As AssemblyRepresentativeDS.AssemblyRepresentativeRow = rep.AssemblyRepresentative(0)
                     For Each r As DataRow In propsDataLocal.Props.Rows
                         Dim keyy As String = CStr(r(2)).ToLower
                         Dim parttt As String = keyy.Split(CChar("."))(0)
@@ -157,11 +157,11 @@ Partial Public Class DocumentGenerationForm
                         ' and address; "allcreditor" keys keep the cache value.
                         If parttt = "creditor" OrElse parttt = "deptorcreditor" Then
                             If keyy.IndexOf("name" & creditorSuffix) > -1 Then
-                                ' A missing name or address is shown as "—". nmm stays empty, so
-                                ' this recipient's entry in namee is empty.
-                                If rrRow IsNot Nothing AndAlso Not rrRow.IsnameNull Then
-                                    nmm = rrRow.name
-                                    r(5) = nmm
+                                ' A missing name or address is shown as "—". recipientName stays empty, so
+                                ' this recipient's entry in recipientNames is empty.
+                                If representativeRow IsNot Nothing AndAlso Not representativeRow.IsnameNull Then
+                                    recipientName = representativeRow.name
+                                    r(5) = recipientName
                                 Else
                                     r(5) = "—"
                                 End If
@@ -172,8 +172,8 @@ Partial Public Class DocumentGenerationForm
                         End If
                         If parttt = "creditor" OrElse parttt = "deptorcreditor" Then
                             If keyy.IndexOf("address" & creditorSuffix) > -1 Then
-                                If rrRow IsNot Nothing AndAlso Not rrRow.IsaddressNull Then
-                                    r(5) = rrRow.address
+                                If representativeRow IsNot Nothing AndAlso Not representativeRow.IsaddressNull Then
+                                    r(5) = representativeRow.address
                                 Else
                                     r(5) = "—"
                                 End If
@@ -188,7 +188,7 @@ Partial Public Class DocumentGenerationForm
                     Next
                 Else
                     ' В случае отсутствия представителей берём данные контакта кредитора.
-                    Dim kkd As ContactDS = ContactBO.GetById(aCId)
+                    Dim contactData As ContactDS = ContactBO.GetById(aCId)
                     Dim matcher As ContactMatcher = Nothing
                     For Each r As DataRow In propsDataLocal.Props.Rows
                         matcher = New ContactMatcher(matcher)
@@ -198,32 +198,32 @@ Partial Public Class DocumentGenerationForm
                         Dim isAllCreditor As Boolean = parttt = "allcreditor"
                         Dim isDeptorCreditor As Boolean = parttt = "deptorcreditor"
                         Dim deptorRow = DeptorBO.GetById(ContextId).Deptor(0)
-                        matcher.Contact = kkd.Contact(0)
+                        matcher.Contact = contactData.Contact(0)
                         If isCreditor OrElse isAllCreditor OrElse isDeptorCreditor Then
                             ' The most specific key comes first. "name_or_director.dpname" also
                             ' contains "name", so moving the "name" test above it would fill this
                             ' field with the plain name.
                             If keyy.IndexOf("name_or_director.dpname" & creditorSuffix) > -1 Then
-                                nmm = ContactBO.GetFullName(matcher.Contact)
+                                recipientName = ContactBO.GetFullName(matcher.Contact)
                                 ' Physical persons are put in the dative. Organisations get
                                 ' "Руководителю" followed by the name in the genitive.
                                 If matcher.Contact.type_id = DBCommon.GetGuid(DBCommon.ContactType.ФизЛицо) Then
-                                    r(5) = StringUtils.GetTextToPadezh(nmm, Padezh.Дательный)
+                                    r(5) = StringUtils.GetTextToPadezh(recipientName, Padezh.Дательный)
                                 Else
-                                    r(5) = "Руководителю " & StringUtils.GetTextToPadezh(nmm, Padezh.Родительный)
+                                    r(5) = "Руководителю " & StringUtils.GetTextToPadezh(recipientName, Padezh.Родительный)
                                 End If
                             ElseIf keyy.IndexOf("rpname" & creditorSuffix) > -1 Then
-                                nmm = ContactBO.GetFullName(matcher.Contact)
-                                r(5) = StringUtils.GetTextToPadezh(nmm, Padezh.Родительный)
+                                recipientName = ContactBO.GetFullName(matcher.Contact)
+                                r(5) = StringUtils.GetTextToPadezh(recipientName, Padezh.Родительный)
                             ElseIf keyy.IndexOf("name" & creditorSuffix) > -1 Then
                                 If matcher.Contact.type_id = DBCommon.GetGuid(DBCommon.ContactType.ФизЛицо) Then
-                                    nmm = ContactBO.GetFullName(matcher.Contact)
+                                    recipientName = ContactBO.GetFullName(matcher.Contact)
                                 Else
                                     ' Organisations use the short name, or the last name when the
                                     ' short name is empty.
-                                    nmm = If(String.IsNullOrEmpty(matcher.Contact.shortname), matcher.Contact.lastname, matcher.Contact.shortname)
+                                    recipientName = If(String.IsNullOrEmpty(matcher.Contact.shortname), matcher.Contact.lastname, matcher.Contact.shortname)
                                 End If
-                                r(5) = nmm
+                                r(5) = recipientName
                             ElseIf keyy.IndexOf("address" & creditorSuffix) > -1 Then
                                 ' When the creditor is the physical-person debtor (same full name
                                 ' with double spaces collapsed, same INN), the registered address
@@ -250,31 +250,31 @@ Partial Public Class DocumentGenerationForm
                                     Else
                                         r(5) = True
                                     End If
-                                    ' The participant filter only runs when part2 was loaded for
+                                    ' The participant filter only runs when unregisteredParticipants was loaded for
                                     ' the two documents above. Otherwise the vote flag stays as
-                                    ' computed. A creditor not found in part2 loses the vote.
-                                    If CType(r(5), Boolean) AndAlso part2.Count > 0 Then
-                                        Dim ap As AssemblyParticipant = part2.FirstOrDefault(AddressOf matcher.MatchesParticipant)
-                                        If ap Is Nothing Then
+                                    ' computed. A creditor not found in unregisteredParticipants loses the vote.
+                                    If CType(r(5), Boolean) AndAlso unregisteredParticipants.Count > 0 Then
+                                        Dim foundParticipant As AssemblyParticipant = unregisteredParticipants.FirstOrDefault(AddressOf matcher.MatchesParticipant)
+                                        If foundParticipant Is Nothing Then
                                             r(5) = False
                                         Else
                                             ' The vote rule depends on the parent procedure's
                                             ' type. When there is no parent, the procedure's own
                                             ' id is used.
-                                            Dim vpp As Guid = ManagerProcedureBO.DefineParentId(_procedureId2)
-                                            If vpp.Equals(Guid.Empty) Then
-                                                vpp = _procedureId2
+                                            Dim parentProcedureId As Guid = ManagerProcedureBO.DefineParentId(_procedureId2)
+                                            If parentProcedureId.Equals(Guid.Empty) Then
+                                                parentProcedureId = _procedureId2
                                             End If
-                                            If vpp.Equals(GetGuid(ManagerProcedureType.УбыткиСверхКапитала)) Then
+                                            If parentProcedureId.Equals(GetGuid(ManagerProcedureType.УбыткиСверхКапитала)) Then
                                                 ' AndAlso binds tighter than OrElse. This reads as
                                                 ' (no claim AndAlso no pledge claim AndAlso Not
                                                 ' VoteNotAllClaims) OrElse CanVote.
-                                                r(5) = ap.ClaimSum = 0 AndAlso ap.ClaimPawnSum = 0 AndAlso Not ap.VoteNotAllClaims OrElse ap.CanVote
+                                                r(5) = foundParticipant.ClaimSum = 0 AndAlso foundParticipant.ClaimPawnSum = 0 AndAlso Not foundParticipant.VoteNotAllClaims OrElse foundParticipant.CanVote
                                             Else
                                                 ' For other procedure types the creditor votes with
                                                 ' any claim above zero, with CanVote, or when the
                                                 ' assembly has questions for pledge creditors.
-                                                r(5) = ap.ClaimSum > 0 OrElse ap.CanVote OrElse noQuestion
+                                                r(5) = foundParticipant.ClaimSum > 0 OrElse foundParticipant.CanVote OrElse noQuestion
                                             End If
                                         End If
                                     End If
@@ -283,28 +283,28 @@ Partial Public Class DocumentGenerationForm
                                     ' The registry is found by its stored id when one is set.
                                     ' Otherwise it is any contact whose lower-cased full name
                                     ' contains "росреестр".
-                                    If genRep.Isrosreestr_idNull Then
+                                    If procedureRow.Isrosreestr_idNull Then
                                         isssRegistro = matcher.Contact.ContactFullName.ToLower.IndexOf("росреестр") > -1
                                     Else
-                                        isssRegistro = matcher.Contact.contact_id.Equals(genRep.rosreestr_id)
+                                        isssRegistro = matcher.Contact.contact_id.Equals(procedureRow.rosreestr_id)
                                     End If
                                     ' Self-regulatory organisations, courts and the registry never
                                     ' vote.
                                     r(5) = IIf(matcher.Contact.ContactTypeName = "Саморегулируемая организация" OrElse matcher.Contact.ContactTypeName = "Суд" _
                                                OrElse isssRegistro, False, True)
-                                    If CType(r(5), Boolean) AndAlso part2.Count > 0 Then
-                                        Dim ap As AssemblyParticipant = part2.FirstOrDefault(AddressOf matcher.MatchesParticipantCopy)
-                                        If ap Is Nothing Then
+                                    If CType(r(5), Boolean) AndAlso unregisteredParticipants.Count > 0 Then
+                                        Dim foundParticipant As AssemblyParticipant = unregisteredParticipants.FirstOrDefault(AddressOf matcher.MatchesParticipantCopy)
+                                        If foundParticipant Is Nothing Then
                                             r(5) = False
                                         Else
-                                            Dim vpp As Guid = ManagerProcedureBO.DefineParentId(_procedureId2)
-                                            If vpp.Equals(Guid.Empty) Then
-                                                vpp = _procedureId2
+                                            Dim parentProcedureId As Guid = ManagerProcedureBO.DefineParentId(_procedureId2)
+                                            If parentProcedureId.Equals(Guid.Empty) Then
+                                                parentProcedureId = _procedureId2
                                             End If
-                                            If vpp.Equals(GetGuid(ManagerProcedureType.УбыткиСверхКапитала)) Then
-                                                r(5) = ap.ClaimSum = 0 AndAlso ap.ClaimPawnSum = 0 AndAlso Not ap.VoteNotAllClaims OrElse ap.CanVote
+                                            If parentProcedureId.Equals(GetGuid(ManagerProcedureType.УбыткиСверхКапитала)) Then
+                                                r(5) = foundParticipant.ClaimSum = 0 AndAlso foundParticipant.ClaimPawnSum = 0 AndAlso Not foundParticipant.VoteNotAllClaims OrElse foundParticipant.CanVote
                                             Else
-                                                r(5) = ap.ClaimSum > 0 OrElse ap.CanVote OrElse noQuestion
+                                                r(5) = foundParticipant.ClaimSum > 0 OrElse foundParticipant.CanVote OrElse noQuestion
                                             End If
                                         End If
                                     End If
@@ -322,7 +322,7 @@ Partial Public Class DocumentGenerationForm
                                     ' is_court is True only for the court whose full name equals
                                     ' that of the procedure's contact.
                                     If matcher.Contact.ContactTypeName = "Суд" Then
-                                        Dim innC As String = ContactBO.GetById(genRep.contact_id).Contact(0).ContactFullName
+                                        Dim innC As String = ContactBO.GetById(procedureRow.contact_id).Contact(0).ContactFullName
                                         r(5) = IIf(matcher.Contact.ContactFullName.Equals(innC), True, False)
                                     Else
                                         r(5) = False
@@ -334,16 +334,16 @@ Partial Public Class DocumentGenerationForm
                         End If
                     Next
                 End If
-                ' nmm holds whatever name the last matching key produced. It stays empty if the
+                ' recipientName holds whatever name the last matching key produced. It stays empty if the
                 ' template has no name key.
-                namee.Add(nmm)
+                recipientNames.Add(recipientName)
 
                 Dim propertiesForLO As DataSet = propsDataLocal.Props.DataSet.Copy()
                 Dim tableForLO As DataTable = propertiesForLO.Tables(propsDataLocal.Props.TableName)
                 propDS.Add(tableForLO)
 
             Next aCId
-            GenerateDocumentsForContacts(logOper, log, namee, propDS, False, False, False, HasRecipientRows())
+            GenerateDocumentsForContacts(logOper, log, recipientNames, propDS, False, False, False, HasRecipientRows())
 
         ElseIf _generationContext.arDIds.Count > 0 Then
             ' формируем N LO, по 1-му для каждого должника(id)

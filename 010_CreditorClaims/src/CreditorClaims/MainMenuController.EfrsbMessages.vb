@@ -354,8 +354,8 @@ Partial Public Class MainMenuController
     ''' form modally.
     ''' </summary>
     Private Sub ShowUpdateNotAvailableWarning()
-        Dim uw = New SupportRequiredForm()
-        uw.ShowDialog()
+        Dim supportForm = New SupportRequiredForm()
+        supportForm.ShowDialog()
     End Sub
 
     Public Sub ShowMessageTypeChooser()

@@ -96,14 +96,14 @@ Partial Public Class ManagerEditForm
             ManagerData = New Data.ManagerDS
             ' The new row must be added before ManagerPropsRow is read, since that property
             ' returns row zero.
-            Dim hey As Data.ManagerDS.ManagerRow = Data.BO.ManagerBO.NewManagerRow(ManagerData)
-            ManagerData.Manager.AddManagerRow(hey)
+            Dim newManagerRow As Data.ManagerDS.ManagerRow = Data.BO.ManagerBO.NewManagerRow(ManagerData)
+            ManagerData.Manager.AddManagerRow(newManagerRow)
             LoadHeaders()
             btnPrintEnvelope.Enabled = False
             cmbManagerGender.SelectedIndex = 0
             tbLastName.Select()
             cmbDefaultAddress.SelectedIndex = 0
-            SetReceptionTimes(hey)
+            SetReceptionTimes(newManagerRow)
         Else
             LoadManagerData()
 

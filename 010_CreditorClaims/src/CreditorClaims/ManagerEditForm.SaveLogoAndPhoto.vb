@@ -94,8 +94,8 @@ Namespace CreditorClaims
 
 				'Реквезиты старой аналитики
 				DBCommon.SetDbValue(manager, "analitics_login", tBoxAnltkslogin.Text.Trim(), DBCommon.DBTypeEnum.String)
-				Dim amr = Util.EncriptString(tBoxAnltksPass.Text)
-				DBCommon.SetDbValue(manager, "analitics_pswd", amr, DBCommon.DBTypeEnum.String)
+				Dim encryptedAnalyticsPassword = Util.EncriptString(tBoxAnltksPass.Text)
+				DBCommon.SetDbValue(manager, "analitics_pswd", encryptedAnalyticsPassword, DBCommon.DBTypeEnum.String)
 
 				'Реквезиты арбитра
 				DBCommon.SetDbValue(manager, "arbitr_login", tBoxArbitrLogin.Text.Trim(), DBCommon.DBTypeEnum.String)
@@ -105,8 +105,8 @@ Namespace CreditorClaims
 				'Реквезиты новой аналитики
 				Dim rsitLogin = CStr(IIf(rbCustomer.Checked, rbCustomer.Tag, rbManager.Tag)) & tbDordadorLogin.Text.Trim()
 				DBCommon.SetDbValue(manager, "rsit_login", rsitLogin, DBCommon.DBTypeEnum.String)
-				Dim arr = Util.EncriptString(tbDordadorPassword.Text)
-				DBCommon.SetDbValue(manager, "rsit_password", arr, DBCommon.DBTypeEnum.String)
+				Dim encryptedDordadorPassword = Util.EncriptString(tbDordadorPassword.Text)
+				DBCommon.SetDbValue(manager, "rsit_password", encryptedDordadorPassword, DBCommon.DBTypeEnum.String)
 
 				DBCommon.SetDbValue(manager, "efir_regnum", tbManagerEfirRegNum.Text, DBCommon.DBTypeEnum.String)
 				'--------даты
@@ -453,23 +453,23 @@ Namespace CreditorClaims
 					Dim oSerializer As New Web.Script.Serialization.JavaScriptSerializer()
 
 					Dim gartaro = sroAddressFrom.AddressModel
-					Dim aa = gartaro.полныйАдрес
+					Dim addressText = gartaro.полныйАдрес
 
 					' The label gets a placeholder when the address is empty, or the first 65
 					' characters plus "..." when it is longer. c_address still receives the full
 					' text.
-					If aa.Length = 0 Then
-						aa = "Введите адрес для направления корреспонденции"
-					ElseIf aa.Length > 65 Then
-						aa = gartaro.полныйАдрес.Substring(0, 65)
-						aa += "..."
+					If addressText.Length = 0 Then
+						addressText = "Введите адрес для направления корреспонденции"
+					ElseIf addressText.Length > 65 Then
+						addressText = gartaro.полныйАдрес.Substring(0, 65)
+						addressText += "..."
 					End If
 
 					' These values go into the data row only and reach the database with the next
 					' save.
 					DBCommon.SetDbValue(ManagerData.Manager.Item(0), "corresp_address_json", sroAddressFrom.AddressModelString, DBCommon.DBTypeEnum.String)
 					DBCommon.SetDbValue(Me.ManagerData.Manager(0), "c_address", gartaro.полныйАдрес, DBCommon.DBTypeEnum.String)
-					linkCorAddress.Text = aa
+					linkCorAddress.Text = addressText
 				Catch ex As Exception
 					Throw New Exception("Ошибка при сохранении адреса для направлении корреспонденции")
 				End Try

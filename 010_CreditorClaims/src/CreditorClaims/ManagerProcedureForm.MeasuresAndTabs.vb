@@ -76,15 +76,15 @@ Partial Public Class ManagerProcedureForm
                 Dim replyRows = replyQuery.ToList
                 If replyRows.Count > 0 Then
                     m_action.Входящие = New List(Of MeasureMailReply)
-                    Dim ddd As List(Of MailDS.MailInRow)
+                    Dim letterReplies As List(Of MailDS.MailInRow)
                     ' Replies are ordered the same way as the letters: dated ones by receipt date,
                     ' undated ones at the end.
-                    ddd = (From reply As MailDS.MailInRow In replyRows
+                    letterReplies = (From reply As MailDS.MailInRow In replyRows
                            Where Not reply.Isreceipt_dateNull
                            Order By reply.receipt_date).ToList
-                    ddd.AddRange((From reply As MailDS.MailInRow In replyRows
+                    letterReplies.AddRange((From reply As MailDS.MailInRow In replyRows
                                   Where reply.Isreceipt_dateNull).ToList)
-                    For Each replyRow As MailDS.MailInRow In ddd
+                    For Each replyRow As MailDS.MailInRow In letterReplies
                         ' Entries after the first are separated by "; " and a line break.
                         If Not String.IsNullOrEmpty(m_action.Результат) Then
                             m_action.Результат += "; "

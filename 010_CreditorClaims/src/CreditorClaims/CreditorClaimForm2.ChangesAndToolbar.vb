@@ -403,7 +403,7 @@ Partial Public Class CreditorClaimForm2
     End Sub
 
     Private Sub EditHistoryRecord(Optional addRecord As Boolean = False)
-        Dim m_editExceptionHistoryID As Guid = Guid.Empty
+        Dim historyId As Guid = Guid.Empty
         Dim needFocusToHistoryGrid As Boolean = True
 
         If addRecord AndAlso g_IsEnterprise Then
@@ -419,34 +419,34 @@ Partial Public Class CreditorClaimForm2
         End If
 
         If Not addRecord Then
-            m_editExceptionHistoryID = GetSelectedRowId(ctlHistoryGrid, needFocusToHistoryGrid)
+            historyId = GetSelectedRowId(ctlHistoryGrid, needFocusToHistoryGrid)
         End If
 
-        Dim di As New AccountDS
+        Dim paymentData As New AccountDS
         Dim claimGroupId As Guid = Guid.Empty
         With _registryData.CreditorClaim(0)
             If Not .Isclaim_group_idNull() Then claimGroupId = .claim_group_id
         End With
-        Dim m_f As New ClaimHistoryDialog(m_editExceptionHistoryID, ClaimId, New RegistryTotalsCalculator(New RegistryTotalsArgs(ManprocId, Nothing)), di, ManprocId, claimGroupId)
-        If m_f.ShowDialog() = DialogResult.OK Then
-            If m_editExceptionHistoryID = Guid.Empty Then
+        Dim historyDialog As New ClaimHistoryDialog(historyId, ClaimId, New RegistryTotalsCalculator(New RegistryTotalsArgs(ManprocId, Nothing)), paymentData, ManprocId, claimGroupId)
+        If historyDialog.ShowDialog() = DialogResult.OK Then
+            If historyId = Guid.Empty Then
                 CType(GARTAROBaseController.Instance, MainMenuController).SendDatamartStatistic(DMStatisticSections.сrDocArrived)
-                m_editExceptionHistoryID = m_f.HistoryId
+                historyId = historyDialog.HistoryId
             End If
-            If di.AccountTransaction.Count > 0 Then
+            If paymentData.AccountTransaction.Count > 0 Then
                 'Проверка наличия счета (аналитика)
-                Dim dl As AccountDS = BO.AccountBO.GetAll(ManprocId)
-                Dim bl As Boolean = False
-                If dl.Account.Count > 0 Then
-                    bl = AddPaymentTransaction(di, dl)
+                Dim accounts As AccountDS = BO.AccountBO.GetAll(ManprocId)
+                Dim paymentAdded As Boolean = False
+                If accounts.Account.Count > 0 Then
+                    paymentAdded = AddPaymentTransaction(paymentData, accounts)
                 Else
-                    Dim f As New AccountDialog(Guid.Empty, ManprocId)
-                    If f.ShowDialog(Me) = DialogResult.OK Then
-                        bl = AddPaymentTransaction(di, BO.AccountBO.GetAll(ManprocId))
+                    Dim accountForm As New AccountDialog(Guid.Empty, ManprocId)
+                    If accountForm.ShowDialog(Me) = DialogResult.OK Then
+                        paymentAdded = AddPaymentTransaction(paymentData, BO.AccountBO.GetAll(ManprocId))
                     End If
                 End If
-                If bl Then
-                    BO.CreditorClaimHistoryBO.UpdateOutcomeIdByHistId(di.AccountTransaction(0).transaction_id, m_editExceptionHistoryID)
+                If paymentAdded Then
+                    BO.CreditorClaimHistoryBO.UpdateOutcomeIdByHistId(paymentData.AccountTransaction(0).transaction_id, historyId)
                 End If
             End If
             LoadClaimHistory()

@@ -13,7 +13,7 @@ Namespace CreditorClaims
 #Region " Public Methods Implement IExternalCreditor "
 
         Public Sub RunAjaxHelper(callback As Object) Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Creditor.IExternalCreditor.ajax
-            Dim m_ContactExecItems As New GALRIRIX.GARTARO.SharpUtils.CreditorAjaxHelper(Me.UcCreditor1.Browser, callback)
+            Dim ajaxHelper As New GALRIRIX.GARTARO.SharpUtils.CreditorAjaxHelper(Me.UcCreditor1.Browser, callback)
             If _isCreditorLocked2 Then
                 txtClaimSumRub.Select()
             End If
@@ -53,18 +53,18 @@ Namespace CreditorClaims
         ''' <param name="json"></param>
         ''' <returns>признак успешности выполнения</returns>
         Public Function SetContactId(json As String) As String Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Creditor.IExternalCreditor.SetContactId
-            Dim m_ContactAdded = True
+            Dim contactAdded = True
             Dim isSelected As Boolean = False
 
             Dim fields = DirectCast(New System.Web.Script.Serialization.JavaScriptSerializer().DeserializeObject(json), Dictionary(Of String, Object))
 
-            Dim m_contactIdText = fields("id").ToString
+            Dim contactIdText = fields("id").ToString
             Dim contactName As String = fields("shortname").ToString
             If String.IsNullOrEmpty(contactName) Then
                 contactName = fields("stitle").ToString
             End If
 
-            If String.IsNullOrEmpty(m_contactIdText) Then
+            If String.IsNullOrEmpty(contactIdText) Then
                 'новый контрагент
                 If Not Me.IsNew Then
                     If Me.linkCreditor.txtText.Text = contactName Then
@@ -74,22 +74,22 @@ Namespace CreditorClaims
                 'Проверяем его на предмет существования с таким ИНН
                 Dim foundContacts = ContactBO.GetContactByInn(fields("inn").ToString)
                 If foundContacts.Contact.Count > 0 Then
-                    m_ContactAdded = MergeExistingContact(foundContacts, fields)
+                    contactAdded = MergeExistingContact(foundContacts, fields)
                     isSelected = True
                 Else
                     foundContacts = ContactBO.ExistsByOgrn(fields("ogrn").ToString, Guid.Empty)
                     If foundContacts.Contact.Count > 0 Then
-                        m_ContactAdded = MergeExistingContact(foundContacts, fields)
+                        contactAdded = MergeExistingContact(foundContacts, fields)
                         isSelected = True
                     Else
                         foundContacts = ContactBO.ExistsByName(contactName, Guid.Empty)
                         If foundContacts.Contact.Count > 0 Then
-                            m_ContactAdded = MergeExistingContact(foundContacts, fields)
+                            contactAdded = MergeExistingContact(foundContacts, fields)
                             isSelected = True
                         Else
                             foundContacts = ContactBO.ExistsByShortName(contactName, Guid.Empty)
                             If foundContacts.Contact.Count > 0 Then
-                                m_ContactAdded = MergeExistingContact(foundContacts, fields)
+                                contactAdded = MergeExistingContact(foundContacts, fields)
                                 isSelected = True
                             Else
                                 GoTo CREATE_NEW_CONTACT
@@ -98,7 +98,7 @@ Namespace CreditorClaims
                     End If
                 End If
                 If isSelected Then
-                    If m_ContactAdded Then
+                    If contactAdded Then
                         ContactId = GetContactIdForClaim()
                         Dim contact = ContactBO.GetById(ContactId, Nothing).Contact(0)
                         If contact.IsshortnameNull OrElse String.IsNullOrEmpty(contact.shortname) Then
@@ -117,7 +117,7 @@ CREATE_NEW_CONTACT:
                 Return ""
             Else
                 'указан существующий
-                linkCreditor.SetValue(contactName, m_contactIdText)
+                linkCreditor.SetValue(contactName, contactIdText)
             End If
 EXIT_METHOD:
             RefreshCreditorInfo()
@@ -126,158 +126,158 @@ EXIT_METHOD:
         End Function
 
         Private Function MergeExistingContact(existingContacts As ContactDS, contactData As Dictionary(Of String, Object), Optional sourceContact As ContactDS.ContactRow = Nothing) As Boolean
-            Dim m_sec As New System.Text.StringBuilder
-            Dim m_ContactDr = existingContacts.Contact(0)
-            Dim m_name As String
-            If m_ContactDr.IsshortnameNull OrElse String.IsNullOrEmpty(m_ContactDr.shortname) Then
-                m_name = StringUtils.FullName(m_ContactDr.firstname, m_ContactDr.middlename, m_ContactDr.lastname)
+            Dim message As New System.Text.StringBuilder
+            Dim existingContact = existingContacts.Contact(0)
+            Dim contactName As String
+            If existingContact.IsshortnameNull OrElse String.IsNullOrEmpty(existingContact.shortname) Then
+                contactName = StringUtils.FullName(existingContact.firstname, existingContact.middlename, existingContact.lastname)
             Else
-                m_name = m_ContactDr.shortname
+                contactName = existingContact.shortname
             End If
-            m_sec.AppendFormat("Контрагент {0}", m_name)
-            If Not m_ContactDr.IsinnNull AndAlso Not String.IsNullOrEmpty(m_ContactDr.inn) Then
-                m_sec.AppendFormat(" ИНН {0}", m_ContactDr.inn)
+            message.AppendFormat("Контрагент {0}", contactName)
+            If Not existingContact.IsinnNull AndAlso Not String.IsNullOrEmpty(existingContact.inn) Then
+                message.AppendFormat(" ИНН {0}", existingContact.inn)
             End If
-            If Not m_ContactDr.IsogrnNull AndAlso Not String.IsNullOrEmpty(m_ContactDr.ogrn) Then
-                m_sec.AppendFormat(" ОГРН {0}", m_ContactDr.ogrn)
+            If Not existingContact.IsogrnNull AndAlso Not String.IsNullOrEmpty(existingContact.ogrn) Then
+                message.AppendFormat(" ОГРН {0}", existingContact.ogrn)
             End If
-            m_sec.Append(" уже есть в вашем списке контрагентов.").Append(vbNewLine).Append(vbNewLine)
+            message.Append(" уже есть в вашем списке контрагентов.").Append(vbNewLine).Append(vbNewLine)
 
-            m_sec.Append("Для предотвращения дублирования записей рекомендуем использовать существующую запись о контрагенте.").Append(vbNewLine).Append(vbNewLine)
+            message.Append("Для предотвращения дублирования записей рекомендуем использовать существующую запись о контрагенте.").Append(vbNewLine).Append(vbNewLine)
 
-            m_sec.Append("Использовать существующую запись о контрагенте?")
-            Dim m_ContactDialog As New FormCustomDialog("Найден дубликат контрагента",
-                                                        m_sec.ToString(), "Да", "Нет, создать дубликат",
+            message.Append("Использовать существующую запись о контрагенте?")
+            Dim duplicateDialog As New FormCustomDialog("Найден дубликат контрагента",
+                                                        message.ToString(), "Да", "Нет, создать дубликат",
                                                         SystemIcons.Question, 500, 0, False, True)
-            m_ContactDialog.ShowDialog(Me)
-            If m_ContactDialog.CustomDialogResult = FormCustomDialog.CustomDialogResults.Yes Then
-                linkCreditor.SetValue(m_name, m_ContactDr.contact_id)
-                _registryData.CreditorClaim(0)._contact_id = m_ContactDr.contact_id
+            duplicateDialog.ShowDialog(Me)
+            If duplicateDialog.CustomDialogResult = FormCustomDialog.CustomDialogResults.Yes Then
+                linkCreditor.SetValue(contactName, existingContact.contact_id)
+                _registryData.CreditorClaim(0)._contact_id = existingContact.contact_id
 
-                Dim m_haschanges = False
+                Dim hasChanges = False
                 If Not IsNothing(contactData) AndAlso
-                    (m_ContactDr.IsinnNull OrElse String.IsNullOrEmpty(m_ContactDr.inn) _
-                    OrElse m_ContactDr.IsogrnNull OrElse String.IsNullOrEmpty(m_ContactDr.ogrn) _
-                    OrElse m_ContactDr.IsshortnameNull OrElse String.IsNullOrEmpty(m_ContactDr.shortname)) Then
+                    (existingContact.IsinnNull OrElse String.IsNullOrEmpty(existingContact.inn) _
+                    OrElse existingContact.IsogrnNull OrElse String.IsNullOrEmpty(existingContact.ogrn) _
+                    OrElse existingContact.IsshortnameNull OrElse String.IsNullOrEmpty(existingContact.shortname)) Then
 
-                    Dim m_FMContact = CreditorContactMapper.BuildContactFull(contactData)
-                    If Not String.IsNullOrEmpty(m_FMContact.inn) Then
-                        If m_ContactDr.IsinnNull OrElse String.IsNullOrEmpty(m_ContactDr.inn) Then
-                            If Alert.YesNo(Me, String.Format("Установить для контрагента ИНН '{0}', загруженный из Пробили?", m_FMContact.inn)) Then
-                                m_ContactDr.inn = m_FMContact.inn
-                                m_haschanges = True
+                    Dim mappedContact = CreditorContactMapper.BuildContactFull(contactData)
+                    If Not String.IsNullOrEmpty(mappedContact.inn) Then
+                        If existingContact.IsinnNull OrElse String.IsNullOrEmpty(existingContact.inn) Then
+                            If Alert.YesNo(Me, String.Format("Установить для контрагента ИНН '{0}', загруженный из Пробили?", mappedContact.inn)) Then
+                                existingContact.inn = mappedContact.inn
+                                hasChanges = True
                             End If
                         End If
                     End If
-                    If Not String.IsNullOrEmpty(m_FMContact.ogrn) Then
-                        If m_ContactDr.IsogrnNull OrElse String.IsNullOrEmpty(m_ContactDr.ogrn) Then
-                            If Alert.YesNo(Me, String.Format("Установить для контрагента ОГРН '{0}', загруженный из Пробили?", m_FMContact.ogrn)) Then
-                                m_ContactDr.ogrn = m_FMContact.ogrn
-                                m_haschanges = True
+                    If Not String.IsNullOrEmpty(mappedContact.ogrn) Then
+                        If existingContact.IsogrnNull OrElse String.IsNullOrEmpty(existingContact.ogrn) Then
+                            If Alert.YesNo(Me, String.Format("Установить для контрагента ОГРН '{0}', загруженный из Пробили?", mappedContact.ogrn)) Then
+                                existingContact.ogrn = mappedContact.ogrn
+                                hasChanges = True
                             End If
                         End If
                     End If
-                    If Not String.IsNullOrEmpty(m_FMContact.stitle) AndAlso (m_ContactDr.IsshortnameNull OrElse String.IsNullOrEmpty(m_ContactDr.shortname)) Then
-                        If Alert.YesNo(Me, String.Format("Установить для контрагента сокращённое наименование '{0}', загруженное из Пробили?", m_FMContact.stitle)) Then
-                            m_ContactDr.shortname = m_FMContact.stitle
-                            m_haschanges = True
+                    If Not String.IsNullOrEmpty(mappedContact.stitle) AndAlso (existingContact.IsshortnameNull OrElse String.IsNullOrEmpty(existingContact.shortname)) Then
+                        If Alert.YesNo(Me, String.Format("Установить для контрагента сокращённое наименование '{0}', загруженное из Пробили?", mappedContact.stitle)) Then
+                            existingContact.shortname = mappedContact.stitle
+                            hasChanges = True
                         End If
                     End If
                 ElseIf Not IsNothing(sourceContact) Then
                     If sourceContact.type_id = DBCommon.GetGuid(DBCommon.ContactType.Person) Then 'обновляем паспортные данные
-                        If HasPassport(sourceContact) AndAlso Not HasPassport(m_ContactDr) Then
+                        If HasPassport(sourceContact) AndAlso Not HasPassport(existingContact) Then
                             If Not sourceContact.Ispassport_idNull Then
-                                m_ContactDr.passport_id = sourceContact.passport_id
+                                existingContact.passport_id = sourceContact.passport_id
                             End If
                             If Not sourceContact.Ispassport_seriesNull Then
-                                m_ContactDr.passport_series = sourceContact.passport_series
+                                existingContact.passport_series = sourceContact.passport_series
                             End If
                             If Not sourceContact.Ispassport_numberNull Then
-                                m_ContactDr.passport_number = sourceContact.passport_number
+                                existingContact.passport_number = sourceContact.passport_number
                             End If
                             If Not sourceContact.Ispassport_givenNull Then
-                                m_ContactDr.passport_given = sourceContact.passport_given
+                                existingContact.passport_given = sourceContact.passport_given
                             End If
-                            m_haschanges = True
+                            hasChanges = True
                         End If
                     ElseIf Not sourceContact.IsdirectorNull AndAlso Not String.IsNullOrEmpty(sourceContact.director) Then
-                        If m_ContactDr.IsdirectorNull OrElse String.IsNullOrEmpty(m_ContactDr.director) Then
-                            m_ContactDr.director = sourceContact.director
-                            m_haschanges = True
+                        If existingContact.IsdirectorNull OrElse String.IsNullOrEmpty(existingContact.director) Then
+                            existingContact.director = sourceContact.director
+                            hasChanges = True
                         End If
                     End If
 
-                    If HasAddress(sourceContact) AndAlso Not HasAddress(m_ContactDr) Then
+                    If HasAddress(sourceContact) AndAlso Not HasAddress(existingContact) Then
                         If Not sourceContact.Ispost_indexNull Then
-                            m_ContactDr.post_index = sourceContact.post_index
+                            existingContact.post_index = sourceContact.post_index
                         End If
                         If Not sourceContact.Isregion1Null Then
-                            m_ContactDr.region1 = sourceContact.region1
+                            existingContact.region1 = sourceContact.region1
                         End If
                         If Not sourceContact.IscityNull Then
-                            m_ContactDr.city = sourceContact.city
+                            existingContact.city = sourceContact.city
                         End If
                         If Not sourceContact.Isa_addressNull Then
-                            m_ContactDr.a_address = sourceContact.a_address
+                            existingContact.a_address = sourceContact.a_address
                         End If
-                        m_haschanges = True
+                        hasChanges = True
                     End If
 
-                    If HasSecondAddress(sourceContact) AndAlso Not HasSecondAddress(m_ContactDr) Then
+                    If HasSecondAddress(sourceContact) AndAlso Not HasSecondAddress(existingContact) Then
                         If Not sourceContact.Ispost_index2Null Then
-                            m_ContactDr.post_index2 = sourceContact.post_index2
+                            existingContact.post_index2 = sourceContact.post_index2
                         End If
                         If Not sourceContact.Isregion2Null Then
-                            m_ContactDr.region2 = sourceContact.region2
+                            existingContact.region2 = sourceContact.region2
                         End If
                         If Not sourceContact.Iscity2Null Then
-                            m_ContactDr.city2 = sourceContact.city2
+                            existingContact.city2 = sourceContact.city2
                         End If
                         If Not sourceContact.Isa_address2Null Then
-                            m_ContactDr.a_address2 = sourceContact.a_address2
+                            existingContact.a_address2 = sourceContact.a_address2
                         End If
-                        m_haschanges = True
+                        hasChanges = True
                     End If
 
                     If Not sourceContact.IsphoneNull AndAlso Not String.IsNullOrEmpty(sourceContact.phone) Then
-                        If m_ContactDr.IsphoneNull OrElse String.IsNullOrEmpty(m_ContactDr.phone) Then
-                            m_ContactDr.phone = sourceContact.phone
-                            m_haschanges = True
+                        If existingContact.IsphoneNull OrElse String.IsNullOrEmpty(existingContact.phone) Then
+                            existingContact.phone = sourceContact.phone
+                            hasChanges = True
                         End If
                     End If
 
-                    If HasBankDetails(sourceContact) AndAlso Not HasBankDetails(m_ContactDr) Then
+                    If HasBankDetails(sourceContact) AndAlso Not HasBankDetails(existingContact) Then
                         If sourceContact.bank_is_structured Then
-                            m_ContactDr.bank_is_structured = True
+                            existingContact.bank_is_structured = True
                             If Not sourceContact.Isbank_nameNull Then
-                                m_ContactDr.bank_name = sourceContact.bank_name
+                                existingContact.bank_name = sourceContact.bank_name
                             End If
                             If Not sourceContact.Isbank_branch_nameNull Then
-                                m_ContactDr.bank_branch_name = sourceContact.bank_branch_name
+                                existingContact.bank_branch_name = sourceContact.bank_branch_name
                             End If
                             If Not sourceContact.Isbank_bikNull Then
-                                m_ContactDr.bank_bik = sourceContact.bank_bik
+                                existingContact.bank_bik = sourceContact.bank_bik
                             End If
                             If Not sourceContact.Isbank_korrschetNull Then
-                                m_ContactDr.bank_korrschet = sourceContact.bank_korrschet
+                                existingContact.bank_korrschet = sourceContact.bank_korrschet
                             End If
                             If Not sourceContact.Isbank_licschetNull Then
-                                m_ContactDr.bank_licschet = sourceContact.bank_licschet
+                                existingContact.bank_licschet = sourceContact.bank_licschet
                             End If
                             If Not sourceContact.Isbank_schetNull Then
-                                m_ContactDr.bank_schet = sourceContact.bank_schet
+                                existingContact.bank_schet = sourceContact.bank_schet
                             End If
-                            m_haschanges = True
+                            hasChanges = True
                         Else
-                            m_ContactDr.bank_is_structured = False
-                            m_ContactDr.bank_requisites = sourceContact.bank_requisites
-                            m_haschanges = True
+                            existingContact.bank_is_structured = False
+                            existingContact.bank_requisites = sourceContact.bank_requisites
+                            hasChanges = True
                         End If
                     End If
                 End If
 
-                If m_haschanges Then
-                    ContactBO.Update(existingContacts, m_ContactDr, Guid.Empty, Nothing)
+                If hasChanges Then
+                    ContactBO.Update(existingContacts, existingContact, Guid.Empty, Nothing)
                     ContactLogger.LogContact(existingContacts, String.Empty, ManprocId)
                 End If
 
@@ -468,14 +468,14 @@ EXIT_METHOD:
         End Sub
 
         Private Sub ParseCreditorContent()
-            Dim ucc As String = Me.UcCreditor1.Content
-            Dim m_objCreditor As Dictionary(Of String, Object)
-            m_objCreditor = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(ucc)
-            If m_objCreditor.ContainsKey("Тип") Then
-                If m_objCreditor("Тип").ToString = "natural" Then
-                    _creditor = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Models.КредиторФЛ)(ucc)
+            Dim content As String = Me.UcCreditor1.Content
+            Dim creditorFields As Dictionary(Of String, Object)
+            creditorFields = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(content)
+            If creditorFields.ContainsKey("Тип") Then
+                If creditorFields("Тип").ToString = "natural" Then
+                    _creditor = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Models.КредиторФЛ)(content)
                 Else
-                    _creditor = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Models.КредиторЮЛ)(ucc)
+                    _creditor = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Models.КредиторЮЛ)(content)
                 End If
                 If String.IsNullOrEmpty(_creditor.ViewName) OrElse _creditor.ViewName = "Введите наименование, ИНН или ОГРН" Then
                     _creditor = Nothing
@@ -517,24 +517,24 @@ EXIT_METHOD:
             rubles = rubles.Trim()
             kopecks = kopecks.Trim()
             If kopecks.Length = 1 Then kopecks = "0" + kopecks
-            Dim m_teg As New System.Text.RegularExpressions.Regex("^\d+$")
-            If m_teg.IsMatch(rubles) Then
+            Dim digitsOnly As New System.Text.RegularExpressions.Regex("^\d+$")
+            If digitsOnly.IsMatch(rubles) Then
                 Return CDec(rubles + "," + kopecks)
             End If
             Return 0
         End Function
 
         Private Sub UpdateButtonStates2()
-            Dim m_wmg = ValidateClaimForm()
-            btnOK.Enabled = m_wmg
+            Dim isValid = ValidateClaimForm()
+            btnOK.Enabled = isValid
             If Not FormSettings.FormSettingFlags.HasFlag(FormHideFlags.HideMultiplyAddButton) Then
-                Me.btnAddCurrentCreditorClaim.Enabled = m_wmg
+                Me.btnAddCurrentCreditorClaim.Enabled = isValid
             End If
             If Not FormSettings.FormSettingFlags.HasFlag(FormHideFlags.HidePenaltiesButton) Then
-                Me.btnPenaltiesForm.Enabled = m_wmg
+                Me.btnPenaltiesForm.Enabled = isValid
             End If
             If Me.IsNew AndAlso Not FormSettings.FormSettingFlags.HasFlag(FormHideFlags.HideEfrsbMsgLink) Then
-                Me.EfrsbMsgLink.Visible = m_wmg
+                Me.EfrsbMsgLink.Visible = isValid
             End If
         End Sub
 
@@ -565,9 +565,9 @@ EXIT_METHOD:
         End Function
 
         Private Function BuildDocumentText() As String
-            Dim m_textClaimDocument As String = Me.cmbClaimDocumentType.Text
-            StringUtils.ClearControlCharInString(m_textClaimDocument)
-            Return m_textClaimDocument + IIf(Not String.IsNullOrEmpty(Me.txtClaimDocumentNumber.Text), " №" + Me.txtClaimDocumentNumber.Text, String.Empty).ToString + IIf(Validation.ValidationContext.DateIsValid(mtbClaimDocumentDate, False), " от " + Me.mtbClaimDocumentDate.Text, String.Empty).ToString
+            Dim documentText As String = Me.cmbClaimDocumentType.Text
+            StringUtils.ClearControlCharInString(documentText)
+            Return documentText + IIf(Not String.IsNullOrEmpty(Me.txtClaimDocumentNumber.Text), " №" + Me.txtClaimDocumentNumber.Text, String.Empty).ToString + IIf(Validation.ValidationContext.DateIsValid(mtbClaimDocumentDate, False), " от " + Me.mtbClaimDocumentDate.Text, String.Empty).ToString
         End Function
 
         Private Sub OnDateIncludeReasonChanged(sender As Object, e As EventArgs) Handles mtbDateIncludeReason.TextChanged
@@ -610,10 +610,10 @@ EXIT_METHOD:
 
         Private Sub OnKeyDownCopyShortcut(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles txtClaimSumRub.KeyDown
             If _isRestartNeeded AndAlso e.KeyCode = Keys.C AndAlso e.Modifiers = Keys.Control Then
-                Dim m_thread = New System.Threading.Thread(AddressOf CopyAmountToClipboard)
-                m_thread.SetApartmentState(Threading.ApartmentState.STA)
-                m_thread.IsBackground = False
-                m_thread.Start()
+                Dim clipboardThread = New System.Threading.Thread(AddressOf CopyAmountToClipboard)
+                clipboardThread.SetApartmentState(Threading.ApartmentState.STA)
+                clipboardThread.IsBackground = False
+                clipboardThread.Start()
             End If
             _isRestartNeeded = e.KeyCode = Keys.A AndAlso e.Modifiers = Keys.Control
         End Sub

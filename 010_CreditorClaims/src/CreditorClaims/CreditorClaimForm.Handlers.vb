@@ -17,7 +17,7 @@ Partial Public Class CreditorClaimForm
 #End Region
 
 #Region "Constructor"
-    Public Sub New(claim_id As Guid, manproc_id As Guid, ChangeData As Boolean, ableProjectGroup As Boolean, Optional et_ArbitrMenu As Boolean = False)
+    Public Sub New(claim_id As Guid, manproc_id As Guid, ChangeData As Boolean, isArchived As Boolean, Optional isArbitrMenu As Boolean = False)
         MyClass.New()
         If GALRIRIX.GARTARO.Common.Settings.Instance.ASaveLog Then
             If ChangeData Then _claimNumber = "Создана запись " Else _claimNumber = "Изменена запись "
@@ -31,8 +31,8 @@ Partial Public Class CreditorClaimForm
         Dim manprocID = ManagerProcedureBO.GetByManProcId(manproc_id).ManagerProcedure(0)
         _allowEditing = UserProcedureBO.CheckUserProcedure(GartaroState.CurrentUser2.Id, manprocID.manproc_id)
 
-        _isArchived = ableProjectGroup
-        _isArbitrMenu = et_ArbitrMenu
+        _isArchived = isArchived
+        _isArbitrMenu = isArbitrMenu
         ' _projectGroup is loaded only in enterprise mode, the only mode whose permission checks
         ' read it.
         If (Common.g_IsEnterprise) Then
@@ -111,7 +111,7 @@ Partial Public Class CreditorClaimForm
             LoadCoOwners()
             ExecuteCommand("Sort")
 
-            BuildSortMenu(CType(Me.ctlHistoryGrid, Windows.Forms.DataGrid), Me.mnuSortPopup, AddressOf OnSortMenuItemClick)
+            BuildSortMenu(Me.ctlHistoryGrid, Me.mnuSortPopup, AddressOf OnSortMenuItemClick)
 
             'Настраиваем контрол выбора кредитора
             pvCreditor.ValidMessage = "Поле не может быть пустым"
@@ -337,8 +337,8 @@ Partial Public Class CreditorClaimForm
         Dim creditorId As Guid
         ' The Tag is ignored unless _creditorTagEnabled is set. It must hold a Guid string,
         ' otherwise New Guid throws.
-        If (DirectCast(linkCreditor, Control).Tag IsNot Nothing AndAlso _creditorTagEnabled) Then
-            creditorId = New Guid(DirectCast(linkCreditor, Control).Tag.ToString())
+        If (linkCreditor.Tag IsNot Nothing AndAlso _creditorTagEnabled) Then
+            creditorId = New Guid(linkCreditor.Tag.ToString())
         Else
             creditorId = Guid.Empty
         End If
@@ -348,8 +348,8 @@ Partial Public Class CreditorClaimForm
     Private Function GetBuildingId() As Guid
         Dim buildingId As Guid
         ' A building picked in the lookup overrides the one given to the constructor.
-        If (DirectCast(linkBuilding, Control).Tag IsNot Nothing) Then
-            buildingId = New Guid(DirectCast(linkBuilding, Control).Tag.ToString())
+        If (linkBuilding.Tag IsNot Nothing) Then
+            buildingId = New Guid(linkBuilding.Tag.ToString())
         Else
             buildingId = _buildingId
         End If

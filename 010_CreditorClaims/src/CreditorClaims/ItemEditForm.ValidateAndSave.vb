@@ -322,18 +322,17 @@ Partial Public Class ItemEditForm
         cmbAssestTag.EndUpdate()
     End Sub
 
-    Private Function GetBiddingCategoryName(et_ArbitrMenu As ItemGroupDS.ItemGroupRow) As String
-        Return CType(BO.ItemListBO.GetBiddingCategoryByGroup(et_ArbitrMenu), GARTARO.Domain.BiddingItemCategories).GetNameByValue()
+    Private Function GetBiddingCategoryName(groupRow As ItemGroupDS.ItemGroupRow) As String
+        Return CType(BO.ItemListBO.GetBiddingCategoryByGroup(groupRow), GARTARO.Domain.BiddingItemCategories).GetNameByValue()
     End Function
 
     ''' <summary>
     ''' Получение классификации ЕФРСБ
     ''' </summary>
-    Private Function GetFedresursClasses(et_ArbitrMenu As ItemGroupDS.ItemGroupRow) As List(Of gartaro.datamart.Efrsb_property_class)
-        Dim classJSONStr As String = BO.ItemListBO.GetFedresursClassJsonByGroup(et_ArbitrMenu)
+    Private Function GetFedresursClasses(groupRow As ItemGroupDS.ItemGroupRow) As List(Of gartaro.datamart.Efrsb_property_class)
+        Dim classJSONStr As String = BO.ItemListBO.GetFedresursClassJsonByGroup(groupRow)
         Dim poSerialiser As New System.Web.Script.Serialization.JavaScriptSerializer()
-        Dim efrsbClassesBJ As List(Of gartaro.datamart.Efrsb_property_class) = poSerialiser.Deserialize(Of List(Of gartaro.datamart.Efrsb_property_class))(classJSONStr)
-        Return efrsbClassesBJ
+        Return poSerialiser.Deserialize(Of List(Of gartaro.datamart.Efrsb_property_class))(classJSONStr)
     End Function
 
 #End Region
@@ -504,12 +503,11 @@ Partial Public Class ItemEditForm
         Dim isObjectAvailable = Me.cbIsAvailable.Checked
         Dim isObjectOnBalaceSheet = Me.cbAtBalance.Checked
         Dim isObjectWriteOff = Me.cbIsWriteOff.Checked
-        Dim stage = DirectCast(BO.ItemListBO.GetBiddingStageByItemState(isObjectExcluded,
-                                                                        isObjectSold,
-                                                                        isObjectAvailable,
-                                                                        isObjectOnBalaceSheet,
-                                                                        isObjectWriteOff),
-                               GARTARO.Domain.BiddingItemStages)
+        Dim stage = BO.ItemListBO.GetBiddingStageByItemState(isObjectExcluded,
+                                                             isObjectSold,
+                                                             isObjectAvailable,
+                                                             isObjectOnBalaceSheet,
+                                                             isObjectWriteOff)
         ' Получение данных для обновления данных вкладки менеджерской таблицы
         Dim serverDataModel As New gartaro.datamart.Данные_вкладки_экспозиция_объекта_КМ
 

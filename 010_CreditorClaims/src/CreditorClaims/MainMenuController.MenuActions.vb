@@ -30,13 +30,13 @@ Partial Public Class MainMenuController
         End If
     End Function
 
-    Public Sub OpenProcedureEditor(ByVal Transactions As String, ByVal code As String)
-        Dim jst As New ManagerProcedureForm(GARTAROState.ManProcId, Transactions, code)
+    Public Sub OpenProcedureEditor(ByVal tabName As String, ByVal code As String)
+        Dim jst As New ManagerProcedureForm(GARTAROState.ManProcId, tabName, code)
         jst.ShowDialog(GARTAROState.MainForm)
     End Sub
 
-    Public Sub OpenMessageEditor(ByVal Transactions As String)
-        Dim jst As New DebtorPropertiesForm(GARTAROState.ManProcId, Transactions)
+    Public Sub OpenMessageEditor(ByVal debtorFieldName As String)
+        Dim jst As New DebtorPropertiesForm(GARTAROState.ManProcId, debtorFieldName)
         jst.ShowDialog(GARTAROState.MainForm)
     End Sub
 
@@ -52,7 +52,7 @@ Partial Public Class MainMenuController
         Using repr2 As New GARTARO.Data.CS.Subsidiary.Forms.FormSubsidiaryMain(DB.g_Connection,
                                                     GARTAROState.ManProcId,
                                                     repr,
-                                                    CType(0, GARTARO.Data.CS.Subsidiary.SubsidiaryTabs))
+                                                    GARTARO.Data.CS.Subsidiary.SubsidiaryTabs.Main)
 
             repr2.ShowDialog(GARTAROState.MainForm)
         End Using
@@ -391,8 +391,8 @@ Partial Public Class MainMenuController
         ReloadManagerSelection()
     End Sub
 
-    Public Sub OpenMenu(ByVal et_ArbitrMenu As Boolean)
-        Dim frm As New ManagerListForm(et_ArbitrMenu)
+    Public Sub OpenMenu(ByVal isArbitrMenu As Boolean)
+        Dim frm As New ManagerListForm(isArbitrMenu)
         frm.ShowDialog(GARTAROState.MainForm)
 
         ReloadManagerSelection()
@@ -571,7 +571,7 @@ Partial Public Class MainMenuController
         End If
     End Sub
 
-    Public Sub SendFedresursMessage(ByVal vel As String)
+    Public Sub SendFedresursMessage(ByVal analyticsLabel As String)
         If Common.g_IsEnterprise AndAlso
         Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2,
                                                                       GARTAROState.ProjectGroup,
@@ -588,21 +588,21 @@ Partial Public Class MainMenuController
 
         If (result = System.Windows.Forms.DialogResult.OK) Then
             ' The stored JSON is always a list holding one MessageData, not a single object.
-            Dim jason = Newtonsoft.Json.JsonConvert.SerializeObject(New List(Of GARTARO.Data.CS.FedresursMessages.Model.MessageData) From
+            Dim messagesJson = Newtonsoft.Json.JsonConvert.SerializeObject(New List(Of GARTARO.Data.CS.FedresursMessages.Model.MessageData) From
                     {
                         messageController.MessageData
                     })
 
             'Сохраняем json
-            ds.ManagerProcedure(0).fedresurs_message_json = jason
+            ds.ManagerProcedure(0).fedresurs_message_json = messagesJson
             ManagerProcedureBO.Update(ds, Nothing)
 
             ' Only the edited message text is posted, not the whole serialized data.
             Efir.PostFedresursMessage(GARTAROState.ManProcId, messageController.MessageData.Message.EditedText, Nothing)
             SendDatamartStatistic(CType(26, DM.DMStatisticSections))
-            ' The introduction action is sent only after a confirmed post, using the caller's vel
+            ' The introduction action is sent only after a confirmed post, using the caller's analyticsLabel
             ' value unchanged.
-            SendProcedureIntroductionAction(vel, GARTAROState.ProcedureID)
+            SendProcedureIntroductionAction(analyticsLabel, GARTAROState.ProcedureID)
         End If
     End Sub
 

@@ -85,9 +85,9 @@ Partial Public Class MainMenuController
 
     ''' <summary>
     ''' True when the procedure or its parent is type 10 or 9. Also False when no manager-procedure
-    ''' row exists. DocumentsTemplate does not affect the result.
+    ''' row exists. currentSelection does not affect the result.
     ''' </summary>
-    Protected Function IsSpecialProcedureSelected(DocumentsTemplate As String) As Boolean
+    Protected Function IsSpecialProcedureSelected(currentSelection As String) As Boolean
         Dim mpm As ManagerProcedureDS = ManagerProcedureBO.GetByManProcId(GARTAROState.ManProcId)
         Dim result As Boolean
         If mpm.ManagerProcedure.Count > 0 Then
@@ -105,7 +105,7 @@ Partial Public Class MainMenuController
     ''' <summary>
     ''' Same as above, but for types 10 and 6.
     ''' </summary>
-    Protected Function IsExtendedProcedureSelected(DocumentsTemplate As String) As Boolean
+    Protected Function IsExtendedProcedureSelected(currentSelection As String) As Boolean
         Dim mpm As ManagerProcedureDS = ManagerProcedureBO.GetByManProcId(GARTAROState.ManProcId)
         Dim result As Boolean
         If mpm.ManagerProcedure.Count > 0 Then
@@ -125,7 +125,7 @@ Partial Public Class MainMenuController
     ''' its parent. Every False result shows an info alert, so do not call this just to test
     ''' silently.
     ''' </summary>
-    Protected Function CanOpenCreditorsMeeting(DocumentsTemplate As String) As Boolean
+    Protected Function CanOpenCreditorsMeeting(currentSelection As String) As Boolean
         Dim mpm As ManagerProcedureDS = ManagerProcedureBO.GetByManProcId(GARTAROState.ManProcId)
         If mpm.ManagerProcedure.Count > 0 AndAlso GARTAROState.IsBuilderDeptor Then
             If mpm.ManagerProcedure(0).procedure_id.Equals(DBCommon.GetGuid(CType(6, DBCommon.ManagerProcedureType))) OrElse mpm.ManagerProcedure(0).p_parent_id.Equals(DBCommon.GetGuid(CType(6, DBCommon.ManagerProcedureType))) OrElse
@@ -164,11 +164,11 @@ Partial Public Class MainMenuController
         Return (GARTAROState.IsProcedureSelected AndAlso GARTAROState.AssemblySectionName <> currentSelection) Or GARTAROState.IsAssemblySectionEnter Or GARTAROState.IsFirstLoading
     End Function
 
-    Private Sub ShowArbitratorMenu(et_ArbitrMenu As ArbitratorMenu)
+    Private Sub ShowArbitratorMenu(menuView As ArbitratorMenu)
         GARTAROState.MainForm.pnlRightBottom.Controls.Clear()
-        GARTAROState.MainForm.pnlRightBottom.Controls.Add(et_ArbitrMenu)
-        et_ArbitrMenu.Dock = DockStyle.Fill
-        et_ArbitrMenu.LoadData()
+        GARTAROState.MainForm.pnlRightBottom.Controls.Add(menuView)
+        menuView.Dock = DockStyle.Fill
+        menuView.LoadData()
         ' The task dialog is skipped on the very first open and only the persisted flag is
         ' cleared. Later opens show it and close the task properties panel.
         If Settings.Instance.IsFirstOpenManagerTasks Then
@@ -501,10 +501,10 @@ Partial Public Class MainMenuController
         Dim imp As New ContactImportFrom1C()
 
         ' GARTAROState.View must be a Form, or the cast throws.
-        imp.Import(CType(CObj(GARTAROState.View), Form))
+        imp.Import(CType(GARTAROState.View, Form))
 
         Dim _form2View As New FormViewLog("Импорт справочника контрагентов из 1С.Предприятие", imp.LogFileName, True)
-        _form2View.ShowDialog(CType(CObj(GARTAROState.View), Form))
+        _form2View.ShowDialog(CType(GARTAROState.View, Form))
 
         DoCommand("Refresh")
     End Sub
@@ -524,7 +524,7 @@ Partial Public Class MainMenuController
         _form1.logReport.WriteLogText("Импорт конкурсной массы завершен.")
 
         Dim _form2View As New FormViewLog("Импорт конкурсной массы из 1С.Предприятие", _form1.logReport.LogFileName, True)
-        _form2View.ShowDialog(CType(CObj(GARTAROState.View), Form))
+        _form2View.ShowDialog(CType(GARTAROState.View, Form))
 
         DoCommand("Refresh")
     End Sub
@@ -556,13 +556,13 @@ Partial Public Class MainMenuController
 
     Private Sub ApplyManagerPhoto(ManagerData As ManagerDS.ManagerRow)
         ' The form is read-only while any of these seven profile fields is empty.
-        GARTAROState.IsFormReadOnly = DBCommon.StringDBValue(ManagerData, "memberof", CType(5, DBCommon.DBTypeEnum)) = String.Empty _
-                OrElse DBCommon.StringDBValue(ManagerData, "a_index", CType(5, DBCommon.DBTypeEnum)) = String.Empty _
-                OrElse DBCommon.StringDBValue(ManagerData, "a_city", CType(5, DBCommon.DBTypeEnum)) = String.Empty _
-                OrElse DBCommon.StringDBValue(ManagerData, "inn", CType(5, DBCommon.DBTypeEnum)) = String.Empty _
-                OrElse DBCommon.StringDBValue(ManagerData, "sro_address", CType(5, DBCommon.DBTypeEnum)) = String.Empty _
-                OrElse DBCommon.StringDBValue(ManagerData, "member_no", CType(5, DBCommon.DBTypeEnum)) = String.Empty _
-                OrElse DBCommon.StringDBValue(ManagerData, "efir_regnum", CType(5, DBCommon.DBTypeEnum)) = String.Empty
+        GARTAROState.IsFormReadOnly = DBCommon.StringDBValue(ManagerData, "memberof", DBCommon.DBTypeEnum.DB_STRING) = String.Empty _
+                OrElse DBCommon.StringDBValue(ManagerData, "a_index", DBCommon.DBTypeEnum.DB_STRING) = String.Empty _
+                OrElse DBCommon.StringDBValue(ManagerData, "a_city", DBCommon.DBTypeEnum.DB_STRING) = String.Empty _
+                OrElse DBCommon.StringDBValue(ManagerData, "inn", DBCommon.DBTypeEnum.DB_STRING) = String.Empty _
+                OrElse DBCommon.StringDBValue(ManagerData, "sro_address", DBCommon.DBTypeEnum.DB_STRING) = String.Empty _
+                OrElse DBCommon.StringDBValue(ManagerData, "member_no", DBCommon.DBTypeEnum.DB_STRING) = String.Empty _
+                OrElse DBCommon.StringDBValue(ManagerData, "efir_regnum", DBCommon.DBTypeEnum.DB_STRING) = String.Empty
         ' Without a stored photo, the icon follows the sex field.
         If ManagerData.Isfoto_imageNull() = True Then
             SetManagerPhoto(DBCommon.BoolDBValue(ManagerData, "sex"))

@@ -26,7 +26,7 @@ Partial Public Class ManagerProcedureForm
         ' resolution date is set.
         Dim startDate As DateTime = If(procedureRow.Isproc_start_resoluteNull,
                                  procedureRow.procedure_start, procedureRow.proc_start_resolute)
-        Dim mailOutData As MailOutDS = DirectCast(MailOutBO.GetByManProcIdAndSendDatesPeriod(Me.ManProcId, startDate, DateTime.Now), MailOutDS)
+        Dim mailOutData As MailOutDS = MailOutBO.GetByManProcIdAndSendDatesPeriod(Me.ManProcId, startDate, DateTime.Now)
         Dim mailInData As MailDS = MailInBO.GetByManProcIdAndIncludeReport(Me.ManProcId, True)
 
 
@@ -76,15 +76,15 @@ Partial Public Class ManagerProcedureForm
                 Dim replyRows = replyQuery.ToList
                 If replyRows.Count > 0 Then
                     m_action.Входящие = New List(Of MeasureMailReply)
-                    Dim ddd As List(Of MailDS.MailInRow)
+                    Dim letterReplies As List(Of MailDS.MailInRow)
                     ' Replies are ordered the same way as the letters: dated ones by receipt date,
                     ' undated ones at the end.
-                    ddd = (From reply As MailDS.MailInRow In replyRows
+                    letterReplies = (From reply As MailDS.MailInRow In replyRows
                            Where Not reply.Isreceipt_dateNull
                            Order By reply.receipt_date).ToList
-                    ddd.AddRange((From reply As MailDS.MailInRow In replyRows
+                    letterReplies.AddRange((From reply As MailDS.MailInRow In replyRows
                                   Where reply.Isreceipt_dateNull).ToList)
-                    For Each replyRow As MailDS.MailInRow In ddd
+                    For Each replyRow As MailDS.MailInRow In letterReplies
                         ' Entries after the first are separated by "; " and a line break.
                         If Not String.IsNullOrEmpty(m_action.Результат) Then
                             m_action.Результат += "; "
@@ -179,22 +179,22 @@ Partial Public Class ManagerProcedureForm
     ''' Flattens the measures into anonymous objects for the report. The reply list Входящие is not
     ''' carried over.
     ''' </summary>
-    Public Shared Function ToReportItems(m_actions As List(Of MeasureInfo)) As List(Of Object)
+    Public Shared Function ToReportItems(measures As List(Of MeasureInfo)) As List(Of Object)
         Dim items As New List(Of Object)
-        For i_arg = 0 To m_actions.Count - 1
-            Dim m_action As GALRIRIX.GARTARO.Model.Procedures.MeasureInfo = m_actions(i_arg)
+        For i_arg = 0 To measures.Count - 1
+            Dim measure As GALRIRIX.GARTARO.Model.Procedures.MeasureInfo = measures(i_arg)
             Dim acceptedDate As String = String.Empty
-            If m_action.ДатаПринятойМеры IsNot Nothing Then
+            If measure.ДатаПринятойМеры IsNot Nothing Then
                 ' Uses the invariant culture's "f" pattern so the text does not depend on the
                 ' user's locale. A missing date becomes an empty string.
-                acceptedDate = m_action.ДатаПринятойМеры.Value.ToString(
+                acceptedDate = measure.ДатаПринятойМеры.Value.ToString(
                     "f", System.Globalization.CultureInfo.InvariantCulture)
             End If
-            items.Add(New With {.Номер = m_action.Номер, .ВидМеры = m_action.ВидМеры,
-                .ПринятаяМера = m_action.ПринятаяМера, .ДатаПринятойМеры = acceptedDate,
-                .Результат = m_action.Результат, .ИзДелопроизводства = m_action.ИзДелопроизводства,
-                .ДанныеОбИсходящем = m_action.ДанныеОбИсходящем, .IDИсходящего = m_action.IDИсходящего,
-                .НаименованиеПолучателя = m_action.НаименованиеПолучателя})
+            items.Add(New With {.Номер = measure.Номер, .ВидМеры = measure.ВидМеры,
+                .ПринятаяМера = measure.ПринятаяМера, .ДатаПринятойМеры = acceptedDate,
+                .Результат = measure.Результат, .ИзДелопроизводства = measure.ИзДелопроизводства,
+                .ДанныеОбИсходящем = measure.ДанныеОбИсходящем, .IDИсходящего = measure.IDИсходящего,
+                .НаименованиеПолучателя = measure.НаименованиеПолучателя})
         Next
         Return items
     End Function

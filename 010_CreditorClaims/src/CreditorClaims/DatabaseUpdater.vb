@@ -126,7 +126,7 @@ Public Class DatabaseUpdater
         m_fromVersion = GetConnectedVersion() 'старая
         m_toVersion = GetDbAppVersion() 'новая
         ' The full release list that GetRelease walks. It replaces the empty list created above.
-        m_allReleases = GartaroState.llu()
+        m_allReleases = GartaroState.GetAllReleases()
     End Sub
 
     Protected Overrides Sub OnDoWork(ByVal e As DoWorkEventArgs)

@@ -161,7 +161,7 @@ Partial Public Class GartaroState
     End Property
 
     ''' <summary>Every release of the program with the database version it brings.</summary>
-    Public Shared Function llu() As List(Of VersionRelease)
+    Public Shared Function GetAllReleases() As List(Of VersionRelease)
         Return GALRIRIX.GARTARO.DBUpdate.Controllers.DBUpdateController.GetReleaseVersions.ToList()
     End Function
 #End Region

@@ -54,7 +54,7 @@ Namespace CreditorClaims
 #Region " Состояние грида "
 
 
-        Public Shadows ReadOnly Property ContentViewState2() As AccountSummaryView
+        Public Shadows ReadOnly Property SummaryState() As AccountSummaryView
             Get
                 ' ContentViewState returns this same object typed as GridViewState, while
                 ' CurrentState builds a new view from the control on each call.
@@ -70,7 +70,7 @@ Namespace CreditorClaims
 
         Public Overrides ReadOnly Property ContentViewState() As GridViewState
             Get
-                Return (Me.ContentViewState2)
+                Return (Me.SummaryState)
             End Get
         End Property
 
@@ -215,7 +215,7 @@ Namespace CreditorClaims
                 ' covers every row of the data table in that category, including rows hidden by
                 ' the period filter. Example: rows of 100 and -30 in one category give "<title>:
                 ' 70 руб.".
-                e.Group.Title &= String.Format(": {0} руб.", ContentViewState2.DS_AccountingSummary.AccountingSummary.Sum(Function(summaryRow) If(Not summaryRow.IscategoryNull() AndAlso summaryRow.category = e.Group.Title, summaryRow.amount, 0)))
+                e.Group.Title &= String.Format(": {0} руб.", SummaryState.DS_AccountingSummary.AccountingSummary.Sum(Function(summaryRow) If(Not summaryRow.IscategoryNull() AndAlso summaryRow.category = e.Group.Title, summaryRow.amount, 0)))
             End If
 
         End Sub
@@ -279,8 +279,8 @@ Namespace CreditorClaims
         End Sub
 
         Private Sub UpdateDateSwitcher()
-            With ContentViewState2
-                Dim settings = ContentViewState2.AccountsFilterSettings
+            With SummaryState
+                Dim settings = SummaryState.AccountsFilterSettings
                 pnlChangeBalanceDate.DateFirst = .PeriodBegin
                 pnlChangeBalanceDate.DateLast = .MaxOperationDate
                 pnlChangeBalanceDate.CurrentDate = .PeriodEnd
@@ -352,7 +352,7 @@ Namespace CreditorClaims
 
 
             'видимость столбцов информации о состоянии счетов Задатков и Залогового
-            Dim currentState = ContentViewState2
+            Dim currentState = SummaryState
             Dim settings = currentState.AccountsFilterSettings
             ' Under UseShowAllSettings the show-all preset replaces the user's settings for column
             ' visibility. The same substitution is made in ApplyRowsFilter and
@@ -407,7 +407,7 @@ Namespace CreditorClaims
         ''' Кроме того, запрещает поиск, если отображаются только последние 50 операций
         ''' </summary>
         Private Sub ApplyRowsFilter()
-            Dim settings = ContentViewState2.AccountsFilterSettings
+            Dim settings = SummaryState.AccountsFilterSettings
             If settings.UseShowAllSettings Then
                 settings = AccountSummarySettings.GetShowAllRowsSettings()
             End If
@@ -527,7 +527,7 @@ Namespace CreditorClaims
             GridHelper.MakeMoneyColumn(settings, "MortgageBalanceValue", "Залоговый", moneyColumnWidth, False)
             GridHelper.MakeMoneyColumn(settings, "CashBalanceValue", "Касса", moneyColumnWidth, False)
 
-            Dim currentState As AccountSummaryView = ContentViewState2
+            Dim currentState As AccountSummaryView = SummaryState
             GridHelper.SetUpGrid(BalanceViewGrid.Grid, settings, currentState.BalanceDataSource)
 
             For Each column As Xceed.Grid.Column In BalanceViewGrid.Grid.Columns
@@ -634,7 +634,7 @@ Namespace CreditorClaims
         End Sub
 
         Private Sub ApplyBalanceDate(ByVal toDateClick As DateTime)
-            Dim currentState = ContentViewState2
+            Dim currentState = SummaryState
             Dim settings = currentState.AccountsFilterSettings
 
             currentState.AccountsFilterSettings.DateEnd = toDateClick
@@ -669,8 +669,8 @@ Namespace CreditorClaims
 
         ''' <summary>Отфильтровывает строки, находящиеся вне выбранного периода.</summary>
         Private Function IsRowInPeriod(ByVal row As Xceed.Grid.DataRow) As Boolean
-            Dim filterSettings = ContentViewState2.AccountsFilterSettings
-            Dim currentState As AccountSummaryView = (Me.ContentViewState2)
+            Dim filterSettings = SummaryState.AccountsFilterSettings
+            Dim currentState As AccountSummaryView = (Me.SummaryState)
             Dim isVisible As Boolean = True
 
             If Not filterSettings.ShowForAllTime Then

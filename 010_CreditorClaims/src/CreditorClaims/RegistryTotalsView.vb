@@ -13,7 +13,7 @@ Public Class RegistryTotalsView
 
 	Inherits GridSectionControl
 
-	Private ReadOnly Property ContentViewState2 As RegistryQueueBase
+	Private ReadOnly Property QueueState As RegistryQueueBase
 		Get
 			Return State
 		End Get
@@ -42,7 +42,7 @@ Public Class RegistryTotalsView
 		Next
 
 		' The queue named "Всего:" carries the grand totals. Without it only the legend is shown.
-		Dim iTotal As QueueItem = ContentViewState2.DataQueues.FirstOrDefault(Function(i) i.Name = "Всего:")
+		Dim iTotal As QueueItem = QueueState.DataQueues.FirstOrDefault(Function(i) i.Name = "Всего:")
 		If iTotal IsNot Nothing Then
 			AddTotalsRow(pnlBodyBottom, iTotal.Sum, iTotal.Cancel, iTotal.Percent, iTotal.Rest, iTotal.RestPercent, ViewUtils.GetCopyAllGroupText(ContentViewGrid.Grid.Groups))
 		End If

@@ -154,7 +154,7 @@ Partial Public Class GartaroSectionPanel
         m_Groups = New ArrayList
 
         For Each sec As GALRIRIX.GARTARO.UI.GARTAROSection In m_actions
-            Dim ag = New GartaroSectionGroup(sec, CType(UIBase.GARTAROBaseController.Instance, IController))
+            Dim ag = New GartaroSectionGroup(sec, UIBase.GARTAROBaseController.Instance)
             ' The active group is chosen the same way as in SelectCurrentGroup.
             If CurrentSection = sec.Command Then
                 CurrentGroup = ag

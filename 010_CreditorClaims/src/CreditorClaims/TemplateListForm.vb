@@ -149,7 +149,7 @@ Namespace CreditorClaims
 
 			' The toolbar setup creates the "GroupBy" item fetched on the next line, so it must
 			' run first.
-			ToolBarHelper.SetUpToolBar(SmartToolBar1, m_controller.maxGroup, CType(Me, IView), New IconList().GetType())
+			ToolBarHelper.SetUpToolBar(SmartToolBar1, m_controller.maxGroup, Me, New IconList().GetType())
 			Me.GroupByBox = CType(Me.SmartToolBar1.Items("GroupBy"), ComboBoxTool)
 			Me.GroupByBox.Width = 300
 

@@ -585,8 +585,7 @@ Namespace CreditorClaims
                 listMembers.Add(participant)
             Next
 
-            Dim resultJson As String = JsonConvert.SerializeObject(listMembers)
-            Return resultJson
+            Return JsonConvert.SerializeObject(listMembers)
 
         End Function
 

@@ -839,8 +839,7 @@ Namespace CreditorClaims
                 fileName = Path.ChangeExtension(fileName, ".html")
             End If
 
-            Dim doc = (New PrintHtmlDocument()).WriteDocument(html, tempDir, fileName, If(withImages, ImageDictionary, Nothing))
-            Return doc
+            Return (New PrintHtmlDocument()).WriteDocument(html, tempDir, fileName, If(withImages, ImageDictionary, Nothing))
         End Function
 
         Private Function GetFileName() As String

@@ -803,8 +803,7 @@ Partial Public Class ManagerTaskPropsPanel
         Return ManagerProcedureBO.GetManagerProcedureInfo(mProcedureIDForEFRSB)
     End Function
     Private Function BuildBankContent() As Object
-        Dim bankContent = New Global.CourtRecords.DebtorOperation(Of Object, Object, Object, List(Of Object), Integer)(BuildDeptorInfo(), BuildManagerInfo(), BuildManagerProcedureInfo(), CType(DeptorAccountBO.GetDebtorAccountsInfo(mDeptorIDForEFRSB), List(Of Object)), mIndex)
-        Return bankContent
+        Return New Global.CourtRecords.DebtorOperation(Of Object, Object, Object, List(Of Object), Integer)(BuildDeptorInfo(), BuildManagerInfo(), BuildManagerProcedureInfo(), CType(DeptorAccountBO.GetDebtorAccountsInfo(mDeptorIDForEFRSB), List(Of Object)), mIndex)
     End Function
 
     ''' <summary>

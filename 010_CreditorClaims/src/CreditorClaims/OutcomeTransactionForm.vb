@@ -82,8 +82,7 @@ Namespace CreditorClaims
             For Each row In accounts.AccountCategory
                 res.Add(row.category_name)
             Next
-            Dim json = New System.Web.Script.Serialization.JavaScriptSerializer().Serialize(res)
-            Return json
+            Return New System.Web.Script.Serialization.JavaScriptSerializer().Serialize(res)
         End Function
 
         Public Function GetBankAccounts() As String Implements IAccountTransactionOutcome.GetBankAccounts
@@ -92,8 +91,7 @@ Namespace CreditorClaims
             For Each row In accounts.DeptorAccount
                 res.Add(New Tuple(Of String, String, Guid)(row.bank_fullname, row.account, row.deptor_account_id))
             Next
-            Dim json = New System.Web.Script.Serialization.JavaScriptSerializer().Serialize(res)
-            Return json
+            Return New System.Web.Script.Serialization.JavaScriptSerializer().Serialize(res)
         End Function
 
         Public Function GetAccounts() As String Implements IAccountTransactionOutcome.GetAccounts
@@ -102,8 +100,7 @@ Namespace CreditorClaims
             For Each row In accounts.Account
                 res.Add(New With {.name = row.account_name, .id = row.account_id})
             Next
-            Dim json = New System.Web.Script.Serialization.JavaScriptSerializer().Serialize(res)
-            Return json
+            Return New System.Web.Script.Serialization.JavaScriptSerializer().Serialize(res)
         End Function
 
         Public Function GetOutcomePurpose() As String Implements IAccountTransactionOutcome.GetOutcomePurpose
@@ -112,8 +109,7 @@ Namespace CreditorClaims
             For Each p In purposes.AccountCategory
                 res.Add(p.category_name)
             Next
-            Dim json = New System.Web.Script.Serialization.JavaScriptSerializer().Serialize(res)
-            Return json
+            Return New System.Web.Script.Serialization.JavaScriptSerializer().Serialize(res)
         End Function
 
         Public Function CreateOutcome(ok As String) As Boolean Implements IAccountTransactionOutcome.CreateOutcome
@@ -290,8 +286,7 @@ Namespace CreditorClaims
 
         Public Function LoadContacts() As String Implements IAccountTransactionOutcome.LoadContacts
             Dim model = ContactBO.GetNotPhysical(Guid.Empty)
-            Dim json = CreditorContactMapper.SerializeContacts(model)
-            Return json
+            Return CreditorContactMapper.SerializeContacts(model)
         End Function
 
         Public Function NewOutcome() As Boolean Implements IAccountTransactionOutcome.NewOutcome
@@ -386,8 +381,7 @@ Namespace CreditorClaims
                                     IIf(IsDBNull(row("notes")), "", row("notes"))
                                                                                        )       }
             Dim s As New System.Web.Script.Serialization.JavaScriptSerializer()
-            Dim json2 = s.Serialize(json)
-            Return json2
+            Return s.Serialize(json)
         End Function
 
         Private Sub manageClaimFromCurrent(ByVal bcurriprcur As String, ders_num_int As Guid, transaction_id As System.Guid,

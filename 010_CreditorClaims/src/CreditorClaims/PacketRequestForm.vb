@@ -1342,8 +1342,7 @@ Namespace CreditorClaims
                 Dim item As IDictionary(Of String, Object) = sro
                 item("stitle") = Replace(Replace(CType(item("stitle"), String), "Некоммерческое партнерство", "НП"), "Некоммерческое Партнёрство", "НП")
             Next
-            Dim sroJSON As String = jss.Serialize(sroList)
-            Return sroJSON
+            Return jss.Serialize(sroList)
         End Function
 
         'склонение наименование СРО в зависимости от наличия кавычках или только наименование без кавычек
@@ -1382,8 +1381,7 @@ Namespace CreditorClaims
 #Region "regulation contact"
 
         Public Function LoadContacts() As String Implements IRegulationContactExternal.LoadContacts
-            Dim notPhysical = CreditorContactMapper.SerializeContacts(ContactBO.GetNotPhysical(Guid.Empty))
-            Return notPhysical
+            Return CreditorContactMapper.SerializeContacts(ContactBO.GetNotPhysical(Guid.Empty))
         End Function
 
         Public Function SearchContacts(actions As String, Optional gridSearch As Boolean = False) As String Implements IRegulationContactExternal.SearchContacts
@@ -1875,13 +1873,11 @@ Namespace CreditorClaims
         End Function
 
         Public Function GetKO(vel As String) As String Implements IRegulationContactExternal.GetKO
-            Dim res = regulationContactBO.GetRegulationContactFromProbili(vel)
-            Return res
+            Return regulationContactBO.GetRegulationContactFromProbili(vel)
         End Function
 
         Public Function GetKOByType(vel As String, contactType As String) As String Implements IRegulationContactExternal.GetKOByType
-            Dim res = regulationContactBO.GetRegulationContactByTypeFromProbili(vel, contactType)
-            Return res
+            Return regulationContactBO.GetRegulationContactByTypeFromProbili(vel, contactType)
         End Function
 
         Public Function MorphSpouseName(spouseName As String) As String

@@ -237,8 +237,7 @@ Public Class RegistryClipboardImporter
 
         ' beginFoundation selects the document kind. The caption reads "<kind><court> по делу №
         ' <verdict_id>".
-        Dim retval = IIf(mprow.beginFoundation, "Определение ", "Решение ") + court + " по делу № " + mprow.verdict_id
-        Return retval
+        Return IIf(mprow.beginFoundation, "Определение ", "Решение ") + court + " по делу № " + mprow.verdict_id
     End Function
 
 

@@ -46,8 +46,7 @@ Public Class RussianPostBatchService
     Public Shared Function CheckinBatch(ByVal batchName As String) As CheckinResponse
         Try
 
-            Dim response = New RussianPostAPI().BatchCheckin(batchName)
-            Return response
+            Return New RussianPostAPI().BatchCheckin(batchName)
         Catch ex As Exception
             logger.ErrorFormat("Ошибка при подготовке и отправке электронной формы Ф103: {0}", ex.Message)
 

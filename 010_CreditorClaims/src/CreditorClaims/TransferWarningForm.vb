@@ -15,7 +15,7 @@ Public Class TransferWarningForm
         Me.lblMessage.Text = GetMessageText(considerTransferAccountTransactionsInTotalSum)
     End Sub
 
-    Private Sub FormManagerFinReportTransferWarning_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub TransferWarningForm_Load(sender As Object, e As EventArgs) Handles Me.Load
         Me.pbIcon.Image = WinAPIWrapper.GetSystemIcon(MessageBoxIcon.Exclamation).ToBitmap()
         ' The checkbox is the inverse of the "show warning" setting.
         Me.cbDoNotShowAgain.Checked = Not Settings.Instance.ShowWarningAboutTransferSumsInManagerFinReport
@@ -23,7 +23,7 @@ Public Class TransferWarningForm
         Me.Text = Application.ProductName
     End Sub
 
-    Private Sub _linkFormProperties_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles linkFormProperties.LinkClicked
+    Private Sub linkFormProperties_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles linkFormProperties.LinkClicked
         Dim formProperties = New OptionsForm()
         formProperties.tabProperties.SelectedTab = formProperties.TabAccountsUsing
 
@@ -55,7 +55,7 @@ Public Class TransferWarningForm
     ''' The setting is saved only here, on the OK click; closing the window any other way leaves it
     ''' unchanged. The checkbox is stored inverted.
     ''' </summary>
-    Private Sub _btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
+    Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
         Settings.Instance.ShowWarningAboutTransferSumsInManagerFinReport = Not Me.cbDoNotShowAgain.Checked
     End Sub
 

@@ -138,7 +138,7 @@ Namespace CreditorClaims
 		End Sub
 
 		'--- Form events ---
-		Private Sub FormH1_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
+		Private Sub TemplateListForm_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
 			Me.BaseXceedListControl1.StartLoading()
 			FormPrepare()
 
@@ -327,7 +327,7 @@ Namespace CreditorClaims
 			End If
 		End Sub
 
-		Private Sub FormH1_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Resize
+		Private Sub TemplateListForm_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Resize
 			SearchToolResize()
 		End Sub
 
@@ -335,7 +335,7 @@ Namespace CreditorClaims
 			Controller.DoCommand("ComboBoxChanged")
 		End Sub
 
-		Private Sub FormActionTemplates_Closed(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Closed
+		Private Sub TemplateListForm_Closed(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Closed
 			SaveSettings()
 			' The navigator's reference to this window is cleared once it closes.
 			SectionNavigator.Instance._detailWindow = Nothing

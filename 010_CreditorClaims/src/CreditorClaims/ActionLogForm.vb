@@ -295,7 +295,7 @@ Public Class ActionLogForm
         ' locally.
         Dim currentLog As ActionLogInfo = DirectCast(bsLogs.Item(rowIndex), ActionLogInfo)
 
-        Dim frmRecordView As ActionLogForm2 = New ActionLogForm2(currentLog.Событие, currentLog.ДатаИзменения.Value, currentLog.Оператор, currentLog.Описание)
+        Dim frmRecordView As ActionLogRecordForm = New ActionLogRecordForm(currentLog.Событие, currentLog.ДатаИзменения.Value, currentLog.Оператор, currentLog.Описание)
         frmRecordView.Show()
     End Sub
 

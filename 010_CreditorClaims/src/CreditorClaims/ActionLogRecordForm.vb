@@ -2,7 +2,7 @@ Imports GALRIRIX.GARTARO.Analytics
 
 
 Namespace CreditorClaims
-Public Class ActionLogForm2
+Public Class ActionLogRecordForm
     Public Sub New(ByVal actionType As String, ByVal registeredAt As DateTime, ByVal userName As String, ByVal description As String)
 
         ' Этот вызов является обязательным для конструктора.

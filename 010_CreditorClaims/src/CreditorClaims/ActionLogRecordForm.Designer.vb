@@ -1,6 +1,6 @@
 Namespace CreditorClaims
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-Partial Class ActionLogForm2
+Partial Class ActionLogRecordForm
     Inherits System.Windows.Forms.Form
 
     'Форма переопределяет dispose для очистки списка компонентов.

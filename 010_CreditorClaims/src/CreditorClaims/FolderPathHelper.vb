@@ -13,10 +13,10 @@ Namespace CreditorClaims
             ' A drive root is returned unchanged. Otherwise the loop climbs parents until the
             ' parent is the root, e.g. C:\Windows\System32\drivers gives C:\Windows.
             If Not IsDriveRoot(instr) Then
-                Dim oyrDir As String
+                Dim rootDir As String
                 Do
-                    oyrDir = Directory.GetDirectoryRoot(instr)
-                    If Directory.GetParent(instr).FullName = oyrDir Then
+                    rootDir = Directory.GetDirectoryRoot(instr)
+                    If Directory.GetParent(instr).FullName = rootDir Then
                         Exit Do
                     Else
                         instr = Directory.GetParent(instr).FullName
@@ -141,10 +141,10 @@ Namespace CreditorClaims
         ''' <summary>
         ''' Если введен недопустимый путь или имя файла, то исключение
         ''' </summary>
-        ''' <param name="Limm"></param>
+        ''' <param name="condition"></param>
         ''' <param name="Message"></param>
-        Public Shared Sub ThrowIfTrue(Limm As Boolean, message As String)
-            If Limm Then
+        Public Shared Sub ThrowIfTrue(condition As Boolean, message As String)
+            If condition Then
                 Throw New ApplicationException(message)
             End If
         End Sub

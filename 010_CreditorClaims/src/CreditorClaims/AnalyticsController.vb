@@ -92,16 +92,16 @@ Public Class AnalyticsController
 		Browser.BrowserInstance.ShowDisconnectedHtml()
 	End Sub
 	Private Sub OnDocumentCompleted(sender As Object, e As WebBrowserDocumentCompletedEventArgs)
-		Dim find = CType(Browser.BrowserInstance, WebBrowser).Document.GetElementById("not-print")
-		If find IsNot Nothing Then
-			find.Style = "display: block;"
+		Dim notPrintBlock = CType(Browser.BrowserInstance, WebBrowser).Document.GetElementById("not-print")
+		If notPrintBlock IsNot Nothing Then
+			notPrintBlock.Style = "display: block;"
 		End If
-		Dim find1 = CType(Browser.BrowserInstance, WebBrowser).Document.GetElementById("pau-save-document")
-		If find1 IsNot Nothing Then
+		Dim saveDocumentButton = CType(Browser.BrowserInstance, WebBrowser).Document.GetElementById("pau-save-document")
+		If saveDocumentButton IsNot Nothing Then
 			' Detaching before attaching keeps at most one click handler per element, though
 			' DocumentCompleted fires on every load.
-			RemoveHandler find1.Click, AddressOf OnSaveDocumentClick
-			AddHandler find1.Click, AddressOf OnSaveDocumentClick
+			RemoveHandler saveDocumentButton.Click, AddressOf OnSaveDocumentClick
+			AddHandler saveDocumentButton.Click, AddressOf OnSaveDocumentClick
 		End If
 	End Sub
 	''' <summary>

@@ -48,7 +48,7 @@ Public Class AnalyticsController
 	''' </summary>
 	Public Sub Dispose() Implements IDisposable.Dispose
 		RemoveHandler Browser.BrowserInstance.IsPersonalPage, AddressOf _instance.OnPersonalPage
-		RemoveHandler CType(Browser.BrowserInstance, WebBrowser).DocumentCompleted, AddressOf _instance.OnDocumentCompleted
+		RemoveHandler Browser.BrowserInstance.DocumentCompleted, AddressOf _instance.OnDocumentCompleted
 		RemoveHandler Browser.BrowserInstance.IsMainPage, AddressOf OnMainPage
 		RemoveHandler Browser.BrowserInstance.IsUserRegistrationPage, AddressOf OnMainPage
 		RemoveHandler Browser.BrowserInstance.IsUserLoginPage, AddressOf OnUserLoginPage
@@ -67,7 +67,7 @@ Public Class AnalyticsController
 		End If
 		_instance = Me
 		AddHandler Browser.BrowserInstance.IsPersonalPage, AddressOf OnPersonalPage
-		AddHandler CType(Browser.BrowserInstance, WebBrowser).DocumentCompleted, AddressOf OnDocumentCompleted
+		AddHandler Browser.BrowserInstance.DocumentCompleted, AddressOf OnDocumentCompleted
 		AddHandler Browser.BrowserInstance.IsMainPage, AddressOf OnMainPage
 		AddHandler Browser.BrowserInstance.IsUserRegistrationPage, AddressOf OnMainPage
 		AddHandler Browser.BrowserInstance.IsUserLoginPage, AddressOf OnUserLoginPage
@@ -92,11 +92,11 @@ Public Class AnalyticsController
 		Browser.BrowserInstance.ShowDisconnectedHtml()
 	End Sub
 	Private Sub OnDocumentCompleted(sender As Object, e As WebBrowserDocumentCompletedEventArgs)
-		Dim notPrintBlock = CType(Browser.BrowserInstance, WebBrowser).Document.GetElementById("not-print")
+		Dim notPrintBlock = Browser.BrowserInstance.Document.GetElementById("not-print")
 		If notPrintBlock IsNot Nothing Then
 			notPrintBlock.Style = "display: block;"
 		End If
-		Dim saveDocumentButton = CType(Browser.BrowserInstance, WebBrowser).Document.GetElementById("pau-save-document")
+		Dim saveDocumentButton = Browser.BrowserInstance.Document.GetElementById("pau-save-document")
 		If saveDocumentButton IsNot Nothing Then
 			' Detaching before attaching keeps at most one click handler per element, though
 			' DocumentCompleted fires on every load.
@@ -108,7 +108,7 @@ Public Class AnalyticsController
 	''' Сохранение документа в html-файл
 	''' </summary>
 	Private Sub OnSaveDocumentClick(sender As Object, e As HtmlElementEventArgs)
-		Dim contentDocument = CType(Browser.BrowserInstance, WebBrowser).Document.GetElementById("pau-openreq-wrapper")
+		Dim contentDocument = Browser.BrowserInstance.Document.GetElementById("pau-openreq-wrapper")
 		If contentDocument IsNot Nothing Then
 			Dim result = AnalyticsFM.PrepareHtml(contentDocument.InnerHtml)
 			Dim saveFileDialog1 = New SaveFileDialog()
@@ -148,8 +148,8 @@ Public Class AnalyticsController
 						MyBase.DoCommand("Refresh")
 						' On the login page, Refresh only reloads the same URL and returns,
 						' skipping ProcessCurrentUrl.
-						If CType(Browser.BrowserInstance, WebBrowser).Url.ToString.IndexOf("/user/login/", StringComparison.OrdinalIgnoreCase) >= 0 Then
-							Browser.BrowserInstance.Navigate(CType(Browser.BrowserInstance, WebBrowser).Url)
+						If Browser.BrowserInstance.Url.ToString.IndexOf("/user/login/", StringComparison.OrdinalIgnoreCase) >= 0 Then
+							Browser.BrowserInstance.Navigate(Browser.BrowserInstance.Url)
 							Return
 						End If
 						Me.ProcessCurrentUrl()
@@ -184,10 +184,10 @@ Public Class AnalyticsController
 		End If
 	End Sub
 	Private Sub ProcessCurrentUrl()
-		If CType(Browser.BrowserInstance, WebBrowser).Url IsNot Nothing Then
-			If CType(Browser.BrowserInstance, WebBrowser).Url.ToString.IndexOf("/user/registration/", StringComparison.OrdinalIgnoreCase) >= 0 Then
+		If Browser.BrowserInstance.Url IsNot Nothing Then
+			If Browser.BrowserInstance.Url.ToString.IndexOf("/user/registration/", StringComparison.OrdinalIgnoreCase) >= 0 Then
 				Me.RegistryFromWebBrowser()
-			ElseIf CType(Browser.BrowserInstance, WebBrowser).Url.ToString = String.Concat(APIStorageLinks.LinkUrl, "/") Then
+			ElseIf Browser.BrowserInstance.Url.ToString = String.Concat(APIStorageLinks.LinkUrl, "/") Then
 				DoCommand("SendRegistrationData")
 				Browser.BrowserInstance.Navigate(APIStorageLinks.LinkUrl)
 			End If
@@ -487,16 +487,16 @@ Public Class AnalyticsController
 	Private Sub SubscribeRegistrationData()
 		' One-shot subscription: OnRegistrationDocumentCompleted removes itself after its first
 		' call.
-		AddHandler CType(Browser.BrowserInstance, WebBrowser).DocumentCompleted, AddressOf OnRegistrationDocumentCompleted
+		AddHandler Browser.BrowserInstance.DocumentCompleted, AddressOf OnRegistrationDocumentCompleted
 	End Sub
 	Private Sub OnRegistrationDocumentCompleted(sender As Object, e As WebBrowserDocumentCompletedEventArgs)
 		Me.OnMainPage(Nothing, Nothing)
-		RemoveHandler CType(Browser.BrowserInstance, WebBrowser).DocumentCompleted, AddressOf OnRegistrationDocumentCompleted
+		RemoveHandler Browser.BrowserInstance.DocumentCompleted, AddressOf OnRegistrationDocumentCompleted
 	End Sub
 	Private Sub OnMainPage(sender As Object, e As EventArgs)
 		Dim links = New List(Of HtmlElement)()
 		Dim find As New List(Of String)
-		For Each linkElement As HtmlElement In CType(Browser.BrowserInstance, WebBrowser).Document.Links
+		For Each linkElement As HtmlElement In Browser.BrowserInstance.Document.Links
 			If linkElement.Id = "pau-action-autoinput" Then
 				links.Add(linkElement)
 			End If
@@ -504,7 +504,7 @@ Public Class AnalyticsController
 				find.Add(linkElement.Id.ToString)
 			End If
 		Next
-		For Each linkElement As HtmlElement In CType(Browser.BrowserInstance, WebBrowser).Document.Links
+		For Each linkElement As HtmlElement In Browser.BrowserInstance.Document.Links
 			If linkElement.Id = "pau-action-autoinput" Then
 				' _autoInputLink keeps the last matching link so RegistryFromWebBrowser can unhook
 				' it before navigating away.
@@ -520,8 +520,8 @@ Public Class AnalyticsController
 		Dim managerDS = ManagerBO.GetById(GartaroState.Manager_ID)
 		If managerDS.Manager.Count > 0 Then
 			Dim row = managerDS.Manager(0)
-			Dim login = CType(Browser.BrowserInstance, WebBrowser).Document.GetElementById("LoginForm_email")
-			Dim pwd = CType(Browser.BrowserInstance, WebBrowser).Document.GetElementById("LoginForm_pass")
+			Dim login = Browser.BrowserInstance.Document.GetElementById("LoginForm_email")
+			Dim pwd = Browser.BrowserInstance.Document.GetElementById("LoginForm_pass")
 			' Both fields depend on whether a password is stored. Without one, the login is
 			' cleared too.
 			If row.Isanalitics_pswdNull OrElse String.IsNullOrEmpty(row.analitics_pswd) Then

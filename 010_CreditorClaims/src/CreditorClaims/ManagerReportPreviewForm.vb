@@ -760,7 +760,7 @@ Public Class ManagerReportPreviewForm
 
                               Case "OpenRegistryDataForm"
                                   Dim registryForm As New RegistryReportForm(Me.procedureId, managerProcedure.registry_report_data, managerProcedure.p_shortname, managerProcedure)
-                                  If CType(registryForm, Form).ShowDialog(Me) = DialogResult.OK Then
+                                  If registryForm.ShowDialog(Me) = DialogResult.OK Then
                                       ' Only the in-memory row is updated so that
                                       ' RegistryInfoDataCollect sees the new JSON; nothing here
                                       ' writes the row back.

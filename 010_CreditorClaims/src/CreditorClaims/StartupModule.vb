@@ -64,7 +64,7 @@ Module StartupModule
                     Exit Sub
                 End If
             End If
-            HideSplashScreen(DirectCast(_splashLoading, Form))
+            HideSplashScreen(_splashLoading)
             ' жесткая прошивка лицензии
             Xceed.Chart.Licenser.LicenseKey = "YOUR-XCEED-CHART-LICENSE-KEY"
             Xceed.Grid.Licenser.LicenseKey = "YOUR-XCEED-GRID-LICENSE-KEY"

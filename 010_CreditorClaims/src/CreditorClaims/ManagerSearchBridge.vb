@@ -371,9 +371,9 @@ Public Class ManagerSearchBridge
                     DBCommon.SetDbValue(manager, "default_post_address", 0, DBCommon.DBTypeEnum.INTEGER)
 
                     ' ------ достаем пол для манагера
-                    Dim M As Slepov.Russian.Morpher.Склонятель = New Slepov.Russian.Morpher.Склонятель
+                    Dim morpher As Slepov.Russian.Morpher.Склонятель = New Slepov.Russian.Morpher.Склонятель
                     Dim man As Slepov.Russian.Morpher.IСклоняемое
-                    man = M.Проанализировать(Me.managerSearchModel.fio) ' Определяем пол человека
+                    man = morpher.Проанализировать(Me.managerSearchModel.fio) ' Определяем пол человека
                     ' When the morpher cannot analyse the full name, sex is stored as False.
                     If Not man Is Nothing Then
                         DBCommon.SetDbValue(manager, "sex", Not CBool(man.РодЧисло), DBCommon.DBTypeEnum.BOOLEAN)

@@ -131,19 +131,19 @@ Partial Public Class ItemSoldControl
 		RaiseEvent ContentChanged(Me, EventArgs.Empty)
 	End Sub
 
-	Public Sub ValidateFields(ByVal V As Validation.ValidationContext)
+	Public Sub ValidateFields(ByVal context As Validation.ValidationContext)
 		If txtPriceSold.Enabled Then
-			V.ValidateRequired(mtbSoldDate)
-			V.ValidateDate(mtbSoldDate, False)
-			V.ValidateRequired(txtSoldContractNumber, -1, False)
+			context.ValidateRequired(mtbSoldDate)
+			context.ValidateDate(mtbSoldDate, False)
+			context.ValidateRequired(txtSoldContractNumber, -1, False)
 			' A sold item needs a price of at least 0.01, so the zero inserted by Item_Changed
 			' fails here until a real price is entered.
-			V.ValidateCurrency(txtPriceSold, 0.01, Double.MaxValue)
+			context.ValidateCurrency(txtPriceSold, 0.01, Double.MaxValue)
 		Else
 			' Clears any earlier errors on these fields when the item is not sold.
-			V.MarkValid(mtbSoldDate)
-			V.MarkValid(txtSoldContractNumber)
-			V.MarkValid(txtPriceSold)
+			context.MarkValid(mtbSoldDate)
+			context.MarkValid(txtSoldContractNumber)
+			context.MarkValid(txtPriceSold)
 		End If
 	End Sub
 

@@ -18,7 +18,7 @@ Partial Public Class CourtDocumentsForm : Inherits WebBrowserFormBase
 
 #Region "Fields"
 
-    Private Shared L As log4net.ILog = log4net.LogManager.GetLogger(GetType(CourtDocumentsForm))
+    Private Shared _log As log4net.ILog = log4net.LogManager.GetLogger(GetType(CourtDocumentsForm))
     Private _managerProcId As Guid
     Private ReadOnly _manProcDocsId As Guid
     Private _managerProcedureRow As ManagerProcedureDS.ManagerProcedureRow
@@ -239,7 +239,7 @@ Partial Public Class CourtDocumentsForm : Inherits WebBrowserFormBase
                 Alert.Warning(Me, $"Файл по пути '{toStartPath}' не найден, поэтому он не будет открыт.")
             End If
         Catch ex As Exception
-            L.ErrorFormat("Произошла ошибка при открытии документа PDF: {0}", ex.Message)
+            _log.ErrorFormat("Произошла ошибка при открытии документа PDF: {0}", ex.Message)
         End Try
     End Sub
 

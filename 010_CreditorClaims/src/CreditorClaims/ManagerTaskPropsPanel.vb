@@ -1581,23 +1581,23 @@ Partial Public Class ManagerTaskPropsPanel
 
             ' Declaring the v: and o: namespaces on the html tag lets Word render the v:shape tags
             ' from BuildImageTag; without them only the <img> fallback is used.
-            Dim foo = Regex.Replace(body, "<html", "<html xmlns:v=""urn:schemas-microsoft-com:vml"" xmlns:o=""urn:schemas-microsoft-com:office:office""")
+            Dim wordHtml = Regex.Replace(body, "<html", "<html xmlns:v=""urn:schemas-microsoft-com:vml"" xmlns:o=""urn:schemas-microsoft-com:office:office""")
 
             ' добавляем стили, если их нет
-            If Not foo.Contains("filelist.xml") Then
-                If foo.Contains("<style>") Then
+            If Not wordHtml.Contains("filelist.xml") Then
+                If wordHtml.Contains("<style>") Then
                     Dim head As String = "<link rel=""File-List"" href=""" & docTitleBody & "_files\filelist.xml"">"
                     head += "<link rel=""Edit-Time-Data"" href=""" & docTitleBody & "_files\editdata.mso"">"
                     head += "<!--[if !mso]><style>v\:* {behavior:url(#default#VML);}</style><![endif]-->"
 
-                    foo = Regex.Replace(foo, "<style>", head & "<style>")
+                    wordHtml = Regex.Replace(wordHtml, "<style>", head & "<style>")
                 End If
 
             End If
 
             Progress.ShowMessage("Формируем HTML файл..")
             Using outputFile As New StreamWriter(tempFile, False, System.Text.Encoding.UTF8)
-                outputFile.Write(foo)
+                outputFile.Write(wordHtml)
             End Using
             Progress.ShowMessage("..Сформировали HTML файл.")
 

@@ -193,7 +193,7 @@ Public Class AccountSummaryView
     Private Sub UpdateDate()
         ' With no system amounts both dates keep their previous values.
         If _SystemAmounts IsNot Nothing AndAlso _SystemAmounts.Count>0 Then
-            Dim asd = Me.AccountsFilterSettings
+            Dim filterSettings = Me.AccountsFilterSettings
             ' FirstOrDefault and LastOrDefault follow list order, not the smallest or largest
             ' date. transfer_in rows never set the dates.
             Dim first = _SystemAmounts.Where(Function(x)

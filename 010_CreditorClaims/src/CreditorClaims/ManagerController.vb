@@ -4,7 +4,7 @@ Imports GALRIRIX.GARTARO.UIBase
 
 Namespace CreditorClaims
 ''' <summary>
-''' The controller of the manager list: its toolbar (jew: new, edit, the grouping combo), opening a
+''' The controller of the manager list: its toolbar (ToolbarActions: new, edit, the grouping combo), opening a
 ''' manager's properties and the grouping of the grid.
 ''' </summary>
 Public Class ManagerController
@@ -18,7 +18,7 @@ Public Class ManagerController
         Public Shared GroupByMenu As Action = New Action("GroupBy", "Группировать по", "", ActionTypes.ComboBox, New Action() {GroupByNone, GroupBySRO})
     End Class
 
-    Public jew() As Action = New Action() {Commands.NewManager, Commands.EditManager, Commands.GroupByMenu}
+    Public ToolbarActions() As Action = New Action() {Commands.NewManager, Commands.EditManager, Commands.GroupByMenu}
 
     Public Sub New(ByVal view As IView)
         MyBase.New(view)

@@ -133,7 +133,7 @@ Public Class ManagerListForm
     '-----------------------------------------------------------------------------------
 
     Private Sub SetUpToolBar()
-        ToolBarHelper.SetUpToolBar(Me.toolbarMain, Me.m_Controller.jew, Me, New IconList().GetType)
+        ToolBarHelper.SetUpToolBar(Me.toolbarMain, Me.m_Controller.ToolbarActions, Me, New IconList().GetType)
         'настраиваем Combobox
         SetupSearchComboBox()
     End Sub

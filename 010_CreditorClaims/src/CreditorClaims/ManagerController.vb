@@ -70,7 +70,7 @@ Public Class ManagerController
     Private Sub EditManager(ByVal managerId As Guid)
         Using form As New ManagerEditForm(managerId, False)
             If form.ShowDialog(ParentControl) <> DialogResult.OK Then Return
-            MyState.jey = form.ManagerGuid
+            MyState.LastSavedManagerId = form.ManagerGuid
         End Using
         ParentControl.RefreshManagers()
     End Sub

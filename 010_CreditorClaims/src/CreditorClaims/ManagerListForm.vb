@@ -273,8 +273,8 @@ Public Class ManagerListForm
         LoadData()
 
         'отмечаем только что записанный
-        If m_State.jey <> System.Guid.Empty Then
-            SelectSpecifiedRow_ById(m_State.jey)
+        If m_State.LastSavedManagerId <> System.Guid.Empty Then
+            SelectSpecifiedRow_ById(m_State.LastSavedManagerId)
         End If
     End Sub
 

@@ -1,7 +1,7 @@
 Imports Xceed.Grid
 
 Namespace CreditorClaims
-''' <summary>The state of the manager list: the current row, the search hits and the manager last saved (jey).</summary>
+''' <summary>The state of the manager list: the current row, the search hits and the manager last saved (LastSavedManagerId).</summary>
 Public Class ManagerState
     Inherits BaseState
 
@@ -10,7 +10,7 @@ Public Class ManagerState
     Public FoundRowsCount As Integer
 
     ''' <summary>The manager the last edit saved; the list selects it again after reloading.</summary>
-    Public jey As Guid = Guid.Empty
+    Public LastSavedManagerId As Guid = Guid.Empty
 
     Public Sub New(ByVal view As IView)
         MyBase.New(view)

@@ -209,7 +209,7 @@ Public Class DeptorSelectorForm
     End Sub
 
     Private Sub SetUpToolBars()
-        ToolBarHelper.SetUpToolBar(Me.DeptorSelectorToolbar, Me._controller.gld, Me, New GALRIRIX.GARTARO.UIBase.IconList().GetType())
+        ToolBarHelper.SetUpToolBar(Me.DeptorSelectorToolbar, Me._controller.ToolbarActions, Me, New GALRIRIX.GARTARO.UIBase.IconList().GetType())
         ' SetUpToolBar must have created an item keyed "Search". Otherwise the cast gets Nothing.
         _searchTextBox = CType(Me.DeptorSelectorToolbar.Items.Item("Search"), TextBoxTool)
         _searchTextBox.Width = Me.DeptorSelectorToolbar.Width - 4

@@ -3,13 +3,13 @@ Imports GALRIRIX.GARTARO.UIBase
 
 Namespace CreditorClaims
 ''' <summary>
-''' The controller of the debtor selector (DeptorSelectorForm): its toolbar (gld: the search box
+''' The controller of the debtor selector (DeptorSelectorForm): its toolbar (ToolbarActions: the search box
 ''' keyed "Search") and the choice of the current row's debtor and procedure (BEnter, DClick).
 ''' </summary>
 Public Class SelectorController
     Inherits GARTAROBaseController
 
-    Public gld() As Action = New Action() {New Action("Search", "Поиск", "", ActionTypes.TextBox)}
+    Public ToolbarActions() As Action = New Action() {New Action("Search", "Поиск", "", ActionTypes.TextBox)}
 
     Public Sub New(ByVal view As IView)
         MyBase.New(view)

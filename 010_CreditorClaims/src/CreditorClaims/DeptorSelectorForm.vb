@@ -176,13 +176,13 @@ Public Class DeptorSelectorForm
     End Sub
 
     ''' <summary>
-    ''' Keeps the state's gle on the grid's current row, or Nothing when there is none.
+    ''' Keeps the state's CurrentRow on the grid's current row, or Nothing when there is none.
     ''' </summary>
     Private Sub CurrentRowChanged(ByVal sender As Object, ByVal e As EventArgs)
         If (Me.DeptorSelectorGrid.Grid.CurrentRow Is Nothing) Then
-            _state.gle = Nothing
+            _state.CurrentRow = Nothing
         Else
-            _state.gle = CType(Me.DeptorSelectorGrid.Grid.CurrentRow, DataRow)
+            _state.CurrentRow = CType(Me.DeptorSelectorGrid.Grid.CurrentRow, DataRow)
         End If
     End Sub
 

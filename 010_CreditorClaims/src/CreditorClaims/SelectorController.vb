@@ -19,9 +19,9 @@ Public Class SelectorController
         Dim state = DirectCast(View.State, SelectorState)
         Select Case command
             Case "BEnter", "DClick"
-                If state.gle Is Nothing Then Return
-                state.DebtorID = DirectCast(state.gle.Cells("deptor_id").Value, Guid)
-                state.ProcedureID = DirectCast(state.gle.Cells("procedure_id").Value, Guid)
+                If state.CurrentRow Is Nothing Then Return
+                state.DebtorID = DirectCast(state.CurrentRow.Cells("deptor_id").Value, Guid)
+                state.ProcedureID = DirectCast(state.CurrentRow.Cells("procedure_id").Value, Guid)
             Case Else
                 MyBase.DoCommand(command)
         End Select

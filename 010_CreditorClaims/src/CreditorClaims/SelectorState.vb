@@ -1,9 +1,9 @@
 Namespace CreditorClaims
-''' <summary>The state of the debtor selector: the grid's current row (gle) and the debtor and procedure chosen from it.</summary>
+''' <summary>The state of the debtor selector: the grid's current row (CurrentRow) and the debtor and procedure chosen from it.</summary>
 Public Class SelectorState
     Inherits BaseState
 
-    Public gle As Xceed.Grid.DataRow
+    Public CurrentRow As Xceed.Grid.DataRow
     Public DebtorID As Guid = Guid.Empty
     Public ProcedureID As Guid = Guid.Empty
 

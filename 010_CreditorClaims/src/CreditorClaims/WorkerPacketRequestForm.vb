@@ -268,8 +268,8 @@ Partial Public Class WorkerPacketRequestForm
                     images.Add(s)
 
                     ' Every image is laid out at 115 by 48 pixels whatever its real size.
-                    Dim tmg = GetMsoImg(s, 115, 48, images, docName & "_files")
-                    source = Regex.Replace(source, "<img data-src='" & s & "' src='.*?'/>", tmg)
+                    Dim imageMarkup = GetMsoImg(s, 115, 48, images, docName & "_files")
+                    source = Regex.Replace(source, "<img data-src='" & s & "' src='.*?'/>", imageMarkup)
                 Next
 
             Catch ex As Exception
@@ -474,8 +474,8 @@ Partial Public Class WorkerPacketRequestForm
                     img.Save(file, Drawing.Imaging.ImageFormat.Png)
                     images.Add(s)
 
-                    Dim tmg = GetMsoImg(s, 115, 48, images, docName & "_files")
-                    content = Regex.Replace(content, "<img data-src='" & s & "' src='.*?'/>", tmg)
+                    Dim imageMarkup = GetMsoImg(s, 115, 48, images, docName & "_files")
+                    content = Regex.Replace(content, "<img data-src='" & s & "' src='.*?'/>", imageMarkup)
                 Next
             Catch
             End Try

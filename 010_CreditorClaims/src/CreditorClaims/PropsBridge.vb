@@ -24,13 +24,13 @@ Public Class PropsBridge
     ''' </summary>
     Public Function OpenDebtorProps(mp_id As Guid) As String Implements IFedresursMessagePrepareBridge.OpenDebtorProps
         Try
-            Dim roc As New DebtorPropertiesForm(mp_id)
+            Dim debtorForm As New DebtorPropertiesForm(mp_id)
             ' Only OK produces JSON. On cancel the caller gets an empty string. The same happens
             ' after any exception, such as a missing procedure row, which is logged rather than
             ' rethrown.
-            If roc.ShowDialog() = DialogResult.OK Then
+            If debtorForm.ShowDialog() = DialogResult.OK Then
                 Dim proc As String = DBCommon.GetShortCurrentProcedureName(DBCommon.GetProcedureType(ManagerProcedureBO.GetByManProcId(mp_id).ManagerProcedure(0).procedure_id))
-                Return JsonConvert.SerializeObject(New DebtorInfo2(Of GARTARO.Data.CS.FedresursMessages.Model.Debtor)(GetModelDebtor(roc.DebtorRow, proc)))
+                Return JsonConvert.SerializeObject(New DebtorInfo2(Of GARTARO.Data.CS.FedresursMessages.Model.Debtor)(GetModelDebtor(debtorForm.DebtorRow, proc)))
             End If
         Catch ex As Exception
             Logger.ErrorFormat("Ошибка при открытии формы свойств должника: {0}", ex)
@@ -40,12 +40,12 @@ Public Class PropsBridge
 
     Public Function OpenDebtorProps(mp_id As Guid, izeChanged As String) As String Implements IFedresursMessagePrepareBridge.OpenDebtorProps
         Try
-            Dim roc As New DebtorPropertiesForm(mp_id, izeChanged)
-            If roc.ShowDialog() = DialogResult.OK Then
+            Dim debtorForm As New DebtorPropertiesForm(mp_id, izeChanged)
+            If debtorForm.ShowDialog() = DialogResult.OK Then
                 ' The izeChanged argument only reaches the form. The model is built from the
                 ' procedure type stored for mp_id, read after the dialog closes.
                 Dim proc As String = DBCommon.GetShortCurrentProcedureName(DBCommon.GetProcedureType(ManagerProcedureBO.GetByManProcId(mp_id).ManagerProcedure(0).procedure_id))
-                Return JsonConvert.SerializeObject(New DebtorInfo2(Of GARTARO.Data.CS.FedresursMessages.Model.Debtor)(GetModelDebtor(roc.DebtorRow, proc)))
+                Return JsonConvert.SerializeObject(New DebtorInfo2(Of GARTARO.Data.CS.FedresursMessages.Model.Debtor)(GetModelDebtor(debtorForm.DebtorRow, proc)))
             End If
         Catch ex As Exception
             Logger.ErrorFormat("Ошибка при открытии формы свойств должника: {0}", ex)

@@ -210,14 +210,14 @@ Public Class PropsBridge
             Dim ManagerPropsRow As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow = ManagerProcedureBO.GetByManProcId(mp_id).ManagerProcedure(0)
             Dim man_id As Guid = ManagerPropsRow.manager_id
 
-            Dim aMP As New ManagerEditForm(man_id, False)
-            If aMP.ShowDialog() = DialogResult.OK Then
+            Dim managerForm As New ManagerEditForm(man_id, False)
+            If managerForm.ShowDialog() = DialogResult.OK Then
                 Dim proc As String = DBCommon.GetShortCurrentProcedureName(DBCommon.GetProcedureType(ManagerPropsRow.procedure_id))
 
                 ' Both the manager and SRO models receive the short procedure name, but only
                 ' GetModelManager uses it.
-                Dim mod_ArbitrMenu As GARTARO.Data.CS.FedresursMessages.Model.Manager = GetModelManager(aMP.ManagerPropsRow, proc)
-                Dim sroMod_ArbitrMenu As ManagerSRO = GetModelManagerSRO(aMP.ManagerPropsRow, proc)
+                Dim mod_ArbitrMenu As GARTARO.Data.CS.FedresursMessages.Model.Manager = GetModelManager(managerForm.ManagerPropsRow, proc)
+                Dim sroMod_ArbitrMenu As ManagerSRO = GetModelManagerSRO(managerForm.ManagerPropsRow, proc)
                 Return JsonConvert.SerializeObject(New ManagerInfo(Of GARTARO.Data.CS.FedresursMessages.Model.Manager, ManagerSRO)(mod_ArbitrMenu, sroMod_ArbitrMenu))
             End If
         Catch ex As Exception
@@ -230,12 +230,12 @@ Public Class PropsBridge
             Dim ManagerPropsRow As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow = ManagerProcedureBO.GetByManProcId(mp_id).ManagerProcedure(0)
             Dim man_id As Guid = ManagerPropsRow.manager_id
 
-            Dim aMP As New ManagerEditForm(man_id, izeChanged)
-            If aMP.ShowDialog() = DialogResult.OK Then
+            Dim managerForm As New ManagerEditForm(man_id, izeChanged)
+            If managerForm.ShowDialog() = DialogResult.OK Then
                 Dim proc As String = DBCommon.GetShortCurrentProcedureName(DBCommon.GetProcedureType(ManagerPropsRow.procedure_id))
 
-                Dim mod_ArbitrMenu As GARTARO.Data.CS.FedresursMessages.Model.Manager = GetModelManager(aMP.ManagerPropsRow, proc)
-                Dim sroMod_ArbitrMenu As ManagerSRO = GetModelManagerSRO(aMP.ManagerPropsRow, proc)
+                Dim mod_ArbitrMenu As GARTARO.Data.CS.FedresursMessages.Model.Manager = GetModelManager(managerForm.ManagerPropsRow, proc)
+                Dim sroMod_ArbitrMenu As ManagerSRO = GetModelManagerSRO(managerForm.ManagerPropsRow, proc)
                 Return JsonConvert.SerializeObject(New ManagerInfo(Of GARTARO.Data.CS.FedresursMessages.Model.Manager, ManagerSRO)(mod_ArbitrMenu, sroMod_ArbitrMenu))
             End If
         Catch ex As Exception

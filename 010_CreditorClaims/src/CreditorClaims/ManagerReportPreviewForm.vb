@@ -264,14 +264,14 @@ Public Class ManagerReportPreviewForm
     ''' <param name="mailNumber">Номер письма</param>
     ''' <returns>Результат сохранения писем</returns>
     Function AddMailOut(ByVal recipientsJson As String, Optional mailNumber As String = Nothing) As Boolean Implements IManagerReportPreviewExternal.AddMailOut
-        Dim est As ManagerProcedureDS.ManagerProcedureRow = BO.ManagerProcedureBO.GetByManProcId(Me.procedureId).ManagerProcedure(0)
+        Dim procedureRow As ManagerProcedureDS.ManagerProcedureRow = BO.ManagerProcedureBO.GetByManProcId(Me.procedureId).ManagerProcedure(0)
         Dim recipients As RecipientsModel() = JsonConvert.DeserializeObject(Of RecipientsModel())(recipientsJson)
         Dim folderId As Guid = Guid.Empty
         Dim docId As Guid = Guid.Empty
         Dim managerType As String = String.Empty
         ' procedure_id is passed in parentheses, so VB hands SetAnalyticsData a copy and the row
         ' itself is never changed; managerType, folderId and docId are filled through ByRef.
-        SetAnalyticsData((est.procedure_id), managerType, folderId, docId)
+        SetAnalyticsData((procedureRow.procedure_id), managerType, folderId, docId)
         ' Word forms for one, few and many, in that order, as Russian plural rules need;
         ' nameForCount follows the same order.
         Dim names As String() = New String() {"запись", "записи", "записей"}

@@ -555,21 +555,21 @@ Public Class ClickEditDataGrid
             ' grid instead of looping.
             Dim rct As Rectangle = GetCellBounds(rowIndex, 0)
             Dim lngPos As Integer = GALRIRIX.GARTARO.Common.WinAPI.MakeLong(rct.Left - 2, rct.Top + 2)
-            Dim wpm As Integer = 1
+            Dim keyFlags As Integer = 1
             If (Control.ModifierKeys And Keys.Control) <> 0 _
             Then
-                wpm = wpm + 8
+                keyFlags = keyFlags + 8
             End If
             If (Control.ModifierKeys And Keys.Shift) <> 0 _
             Then
-                wpm = wpm + 4
+                keyFlags = keyFlags + 4
             End If
 
             ' &H201 and &H202 are the Win32 left-button down and up messages, and 1, 4 and 8 are
             ' the MK_ flags for the left button, Shift and Control, so held modifier keys carry
             ' into the simulated click. SendMessage runs synchronously, re-entering OnMouseDown.
-            GALRIRIX.GARTARO.Common.WinAPI.SendMessage(Me.Handle, &H201, wpm, lngPos)
-            GALRIRIX.GARTARO.Common.WinAPI.SendMessage(Me.Handle, &H202, wpm, lngPos)
+            GALRIRIX.GARTARO.Common.WinAPI.SendMessage(Me.Handle, &H201, keyFlags, lngPos)
+            GALRIRIX.GARTARO.Common.WinAPI.SendMessage(Me.Handle, &H202, keyFlags, lngPos)
         End If
     End Sub
 

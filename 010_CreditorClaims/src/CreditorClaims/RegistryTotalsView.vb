@@ -107,34 +107,34 @@ Public Class RegistryTotalsView
 		Private Function GetCreditorQueueNames(ableProjectGroup As Boolean) As ArrayList
 			If _creditorQueueNames Is Nothing Then
 
-				Dim cqn As New ArrayList
-				cqn.Add(StringUtils.CreditorQueueName2(1, 1, ableProjectGroup))
-				cqn.Add(StringUtils.CreditorQueueName2(2, 1, ableProjectGroup))
-				cqn.Add(StringUtils.CreditorQueueName2(10, 1, ableProjectGroup))
-				cqn.Add(StringUtils.CreditorQueueName2(10, 2, ableProjectGroup))
-				cqn.Add(StringUtils.CreditorQueueName2(10, 3, ableProjectGroup))
-				cqn.Add(StringUtils.CreditorQueueName2(10, 4, ableProjectGroup))
-				cqn.Add(StringUtils.CreditorQueueName2(3, 1, ableProjectGroup))
-				cqn.Add(StringUtils.CreditorQueueName2(3, 2, ableProjectGroup))
-				cqn.Add(StringUtils.CreditorQueueName2(3, 3, ableProjectGroup))
-				cqn.Add(StringUtils.CreditorQueueName2(3, 4, ableProjectGroup))
-				cqn.Add(StringUtils.CreditorQueueName2(41, 1, ableProjectGroup))
-				cqn.Add(StringUtils.CreditorQueueName2(42, 1, ableProjectGroup))
-				cqn.Add(StringUtils.CreditorQueueName2(43, 1, ableProjectGroup))
-				cqn.Add(StringUtils.CreditorQueueName2(43, 2, ableProjectGroup))
-				cqn.Add(StringUtils.CreditorQueueName2(43, 3, ableProjectGroup))
-				cqn.Add(StringUtils.CreditorQueueName2(43, 4, ableProjectGroup))
-				cqn.Add(StringUtils.CreditorQueueName2(44, 1, ableProjectGroup))
-				cqn.Add(StringUtils.CreditorQueueName2(44, 2, ableProjectGroup))
-				cqn.Add(StringUtils.CreditorQueueName2(44, 3, ableProjectGroup))
-				cqn.Add(StringUtils.CreditorQueueName2(44, 4, ableProjectGroup))
+				Dim queueNames As New ArrayList
+				queueNames.Add(StringUtils.CreditorQueueName2(1, 1, ableProjectGroup))
+				queueNames.Add(StringUtils.CreditorQueueName2(2, 1, ableProjectGroup))
+				queueNames.Add(StringUtils.CreditorQueueName2(10, 1, ableProjectGroup))
+				queueNames.Add(StringUtils.CreditorQueueName2(10, 2, ableProjectGroup))
+				queueNames.Add(StringUtils.CreditorQueueName2(10, 3, ableProjectGroup))
+				queueNames.Add(StringUtils.CreditorQueueName2(10, 4, ableProjectGroup))
+				queueNames.Add(StringUtils.CreditorQueueName2(3, 1, ableProjectGroup))
+				queueNames.Add(StringUtils.CreditorQueueName2(3, 2, ableProjectGroup))
+				queueNames.Add(StringUtils.CreditorQueueName2(3, 3, ableProjectGroup))
+				queueNames.Add(StringUtils.CreditorQueueName2(3, 4, ableProjectGroup))
+				queueNames.Add(StringUtils.CreditorQueueName2(41, 1, ableProjectGroup))
+				queueNames.Add(StringUtils.CreditorQueueName2(42, 1, ableProjectGroup))
+				queueNames.Add(StringUtils.CreditorQueueName2(43, 1, ableProjectGroup))
+				queueNames.Add(StringUtils.CreditorQueueName2(43, 2, ableProjectGroup))
+				queueNames.Add(StringUtils.CreditorQueueName2(43, 3, ableProjectGroup))
+				queueNames.Add(StringUtils.CreditorQueueName2(43, 4, ableProjectGroup))
+				queueNames.Add(StringUtils.CreditorQueueName2(44, 1, ableProjectGroup))
+				queueNames.Add(StringUtils.CreditorQueueName2(44, 2, ableProjectGroup))
+				queueNames.Add(StringUtils.CreditorQueueName2(44, 3, ableProjectGroup))
+				queueNames.Add(StringUtils.CreditorQueueName2(44, 4, ableProjectGroup))
 				Dim newOrder As Integer = 50
 				' 50 fits in a Byte, so CByte cannot overflow here.
-				cqn.Add(StringUtils.CreditorQueueName2(CByte(newOrder), 1, ableProjectGroup))
-				cqn.Add(StringUtils.CreditorQueueName2(CByte(newOrder), 2, ableProjectGroup))
-				cqn.Add(StringUtils.CreditorQueueName2(CByte(newOrder), 3, ableProjectGroup))
-				cqn.Add(StringUtils.CreditorQueueName2(CByte(newOrder), 4, ableProjectGroup))
-				_creditorQueueNames = cqn
+				queueNames.Add(StringUtils.CreditorQueueName2(CByte(newOrder), 1, ableProjectGroup))
+				queueNames.Add(StringUtils.CreditorQueueName2(CByte(newOrder), 2, ableProjectGroup))
+				queueNames.Add(StringUtils.CreditorQueueName2(CByte(newOrder), 3, ableProjectGroup))
+				queueNames.Add(StringUtils.CreditorQueueName2(CByte(newOrder), 4, ableProjectGroup))
+				_creditorQueueNames = queueNames
 
 			End If
 			Return _creditorQueueNames

@@ -224,9 +224,9 @@ Namespace CreditorClaims
         End Function
 
         Function IsSpecialProcedure() As Boolean
-            Dim ped As ManagerProcedureDS = ManagerProcedureBO.GetByManProcId(GARTAROState.ManProcId)
+            Dim manProcDs As ManagerProcedureDS = ManagerProcedureBO.GetByManProcId(GARTAROState.ManProcId)
             'проверяем является ли наша процедура процедурой "наблюдение"
-            If ped.ManagerProcedure(0).procedure_id.Equals(DBCommon.GetGuid(DBCommon.ManagerProcedureType.Observation)) OrElse ped.ManagerProcedure(0).p_parent_id.Equals(DBCommon.GetGuid(DBCommon.ManagerProcedureType.Observation)) Then
+            If manProcDs.ManagerProcedure(0).procedure_id.Equals(DBCommon.GetGuid(DBCommon.ManagerProcedureType.Observation)) OrElse manProcDs.ManagerProcedure(0).p_parent_id.Equals(DBCommon.GetGuid(DBCommon.ManagerProcedureType.Observation)) Then
                 Return True
             Else
                 Return False

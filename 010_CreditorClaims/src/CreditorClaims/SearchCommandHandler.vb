@@ -497,12 +497,12 @@ Public Class SearchCommandHandler
         Try
             Dim aq As AnalyticsQueryDS = AnalyticsQueryBO.GetById(queryId)
             If aq.AnalyticsQuery.Count Then
-                Dim paq As AnalyticsQueryDS.AnalyticsQueryRow = aq.AnalyticsQuery(0)
+                Dim queryRow As AnalyticsQueryDS.AnalyticsQueryRow = aq.AnalyticsQuery(0)
                 ' The analytics-section flag is set before the section switch, and it is set at
                 ' every access level.
                 CType(_mainForm.Controller, MainMenuController).GARTAROState.IsAnalyticsSectionEnter = True
                 Dim contr As MainMenuController = Nothing, frm As GridSectionControl = Nothing
-                Dim access As Integer = Convert.ToInt32(paq.access)
+                Dim access As Integer = Convert.ToInt32(queryRow.access)
 
                 If (access = 1) Then
                     GARTAROBaseController.Instance.DoCommand("AnalyticsRequestHistory")
@@ -511,15 +511,15 @@ Public Class SearchCommandHandler
                 End If
                 If (frm IsNot Nothing) Then
                     For Each dr As Xceed.Grid.DataRow In frm.ContentViewGrid.Grid.DataRows
-                        Dim name As String = If(paq.IsnameNull, String.Empty, paq.name)
-                        Dim inn As String = If(paq.IsinnNull, String.Empty, paq.inn)
-                        Dim date_start As String = If(paq.Isdate_startNull(), String.Empty, paq.date_start.ToString())
-                        Dim date_complete As String = If(paq.Isdate_completeNull(), String.Empty, paq.date_complete.ToString())
+                        Dim name As String = If(queryRow.IsnameNull, String.Empty, queryRow.name)
+                        Dim inn As String = If(queryRow.IsinnNull, String.Empty, queryRow.inn)
+                        Dim date_start As String = If(queryRow.Isdate_startNull(), String.Empty, queryRow.date_start.ToString())
+                        Dim date_complete As String = If(queryRow.Isdate_completeNull(), String.Empty, queryRow.date_complete.ToString())
                         ' A row matches only if all five displayed texts are equal. The dates are
                         ' compared as ToString() output against the painted cell text, so the grid
                         ' must show them in the same format. Null columns compare as empty
                         ' strings.
-                        If name = dr.Cells("name").GetTextToPaint() AndAlso paq.type = dr.Cells("type").GetTextToPaint() AndAlso inn = dr.Cells("inn").GetTextToPaint() AndAlso date_start = dr.Cells("date_start").GetTextToPaint() AndAlso date_complete = dr.Cells("date_complete").GetTextToPaint() Then
+                        If name = dr.Cells("name").GetTextToPaint() AndAlso queryRow.type = dr.Cells("type").GetTextToPaint() AndAlso inn = dr.Cells("inn").GetTextToPaint() AndAlso date_start = dr.Cells("date_start").GetTextToPaint() AndAlso date_complete = dr.Cells("date_complete").GetTextToPaint() Then
                             frm.ContentViewGrid.SetCurrentRow(dr)
                             Exit For
                         End If

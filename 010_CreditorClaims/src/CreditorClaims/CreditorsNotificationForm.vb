@@ -852,21 +852,21 @@ Namespace CreditorClaims
         ''' </summary>
         Private Function GetUniqueFileName(fileName As String) As String
             Dim counter = 0
-            Dim imV = fileName
-            Dim rs As String = Path.GetExtension(fileName)
+            Dim candidate = fileName
+            Dim extension As String = Path.GetExtension(fileName)
             ' Matches an underscore and digits just before the extension, so the counter replaces
             ' an earlier suffix instead of stacking. With "a.pdf" and "a_1.pdf" present, "a.pdf"
             ' gives "a_1.pdf", then "a_2.pdf".
             Dim reg As New Regex("_\d+(?=.\w+$)")
-            While IO.File.Exists(imV)
+            While IO.File.Exists(candidate)
                 counter += 1
-                If reg.IsMatch(imV) Then
-                    imV = reg.Replace(imV, $"_{counter}")
+                If reg.IsMatch(candidate) Then
+                    candidate = reg.Replace(candidate, $"_{counter}")
                 Else
-                    imV = imV.Replace(rs, $"_{counter}{rs}")
+                    candidate = candidate.Replace(extension, $"_{counter}{extension}")
                 End If
             End While
-            Return imV
+            Return candidate
         End Function
 
         Public Sub OpenProcedureDocCopy() Implements IExternalPacketCreditorsNotification.OpenProcedureDocCopy

@@ -699,10 +699,10 @@ Namespace CreditorClaims
 #Region "JS Callbacks That Return Data"
 
         Public Function OpenFolderDialog(initialPath As String) As String Implements IExternalPacketCreditorsNotification.OpenFolderDialog
-            Dim fbd As New BackgroundWorker()
+            Dim worker As New BackgroundWorker()
             Dim id = Guid.NewGuid()
             Dim rArgs = New BwFormArgs(id, "OpenFolderDialog", String.Empty, initialPath)
-            AddHandler fbd.DoWork, Sub(sender, e)
+            AddHandler worker.DoWork, Sub(sender, e)
                                        Dim rArgs2 = New BwFormArgs(rArgs.CallbackId, rArgs.FormName, rArgs.FormOperation, String.Empty)
 
                                        Dim selectedFolder As String = String.Empty
@@ -739,9 +739,9 @@ Namespace CreditorClaims
                                        End Try
                                    End Sub
 
-            AddHandler fbd.RunWorkerCompleted, AddressOf WorkerCompleted
+            AddHandler worker.RunWorkerCompleted, AddressOf WorkerCompleted
 
-            fbd.RunWorkerAsync(rArgs)
+            worker.RunWorkerAsync(rArgs)
 
             ' Returns at once with a callback id; the chosen folder reaches the page later through
             ' WorkerCompleted.

@@ -189,11 +189,11 @@ Public Class GartaroSectionGroup
                     mt.FitWidthToLayout = True
                     mt.Image = IconList.GetImage("folder_open.gif")
                     For Each mi_local As MenuEntry In mi.Children
-                        Dim mit As New MenuCommandItem(mi_local)
+                        Dim commandItem As New MenuCommandItem(mi_local)
 
-                        m_MenuItems.Add(mit)
+                        m_MenuItems.Add(commandItem)
 
-                        mt.Items.Add(mit)
+                        mt.Items.Add(commandItem)
                     Next
 
                     ' The folder shows the first child's text, so a folder needs at least one

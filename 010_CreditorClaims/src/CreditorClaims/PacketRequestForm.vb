@@ -762,10 +762,10 @@ Namespace CreditorClaims
 
                         ' ".*?" stops at the first "</div>", so the signature container must not
                         ' hold nested divs. Otherwise the replacement ends inside it.
-                        Dim rrr = New Regex("(<div class=""manager-sign-img-container"")(.*?)(</div>)", (RegexOptions.IgnoreCase Or RegexOptions.Multiline))
+                        Dim signContainerRegex = New Regex("(<div class=""manager-sign-img-container"")(.*?)(</div>)", (RegexOptions.IgnoreCase Or RegexOptions.Multiline))
 
-                        If (rrr.IsMatch(documentPath)) Then
-                            Dim matches As MatchCollection = rrr.Matches(documentPath)
+                        If (signContainerRegex.IsMatch(documentPath)) Then
+                            Dim matches As MatchCollection = signContainerRegex.Matches(documentPath)
 
                             For Each m As Match In matches
                                 Dim searchdivStyle As Regex = New Regex("(?<=(<div\sclass=)(.*?)(left:\s))(.*?)(?=;)", (RegexOptions.IgnoreCase Or RegexOptions.Multiline))

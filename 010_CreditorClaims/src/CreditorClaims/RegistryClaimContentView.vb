@@ -316,8 +316,8 @@ Public Class CommentViewer
     Public Overrides Function PaintCellValue(e As Xceed.Grid.GridPaintEventArgs, cell As Xceed.Grid.Cell) As Boolean
         ' Line breaks are flattened so a multi-line comment shows on one line. Only CR LF pairs
         ' are replaced, and a null Value throws NullReferenceException.
-        Dim stV = cell.Value.ToString.Replace(vbCrLf, " ")
-        Me.Paint(e, cell, stV)
+        Dim cellText = cell.Value.ToString.Replace(vbCrLf, " ")
+        Me.Paint(e, cell, cellText)
         Return True
     End Function
 End Class

@@ -228,7 +228,7 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
     End Sub
 
     Public Sub New(ByVal manProcId As Guid, ByVal newDS As Data.CreditorRegistryDS, _
-                   Optional ByVal oid As Guid = Nothing, Optional ByVal isChanged As Boolean = False, _
+                   Optional ByVal claimId As Guid = Nothing, Optional ByVal isChanged As Boolean = False, _
                    Optional ByVal ableProjectGroup As Boolean = False, _
                    Optional ByVal id As Guid = Nothing)
 
@@ -239,7 +239,7 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
         End If
         _creditorRegDs = newDS
         _isChanged = isChanged
-        _claimId = oid
+        _claimId = claimId
         _manProcId = manProcId
         _isProjectGroup = ableProjectGroup
 

@@ -1293,14 +1293,14 @@ Namespace CreditorClaims
         ''' </summary>
         ''' <param name="value"></param>
         Public Sub SendAssemblyStatistics(ByVal value As Boolean)
-            Dim abc As MainMenuController = CType(GARTAROBaseController.Instance, MainMenuController)
+            Dim mainController As MainMenuController = CType(GARTAROBaseController.Instance, MainMenuController)
             If value Then
-                abc.SendDatamartStatistic(DMStatisticSections.Bulletin)
+                mainController.SendDatamartStatistic(DMStatisticSections.Bulletin)
             Else
-                abc.SendDatamartStatistic(DMStatisticSections.Notification)
+                mainController.SendDatamartStatistic(DMStatisticSections.Notification)
             End If
             If Me.AssemblyType = AssemblyType.DevelopersAssembly Then
-                abc.SendDatamartStatistic(DMStatisticSections.NotificationWork)
+                mainController.SendDatamartStatistic(DMStatisticSections.NotificationWork)
             End If
 
             If Me.AssemblyType = AssemblyType.WorkerAssembly Then
@@ -1314,7 +1314,7 @@ Namespace CreditorClaims
                         DBCommon.GetGuid(DBCommon.ManagerProcedureType.NoReestrTrebovania),
                         DBCommon.GetGuid(DBCommon.ManagerProcedureType.ReallyCrediting)
                        }.Contains(row.procedure_id) Then
-                        abc.SendDatamartStatistic(DMStatisticSections.AssemblyWorker)
+                        mainController.SendDatamartStatistic(DMStatisticSections.AssemblyWorker)
                     End If
                 End If
             End If

@@ -288,8 +288,8 @@ Namespace CreditorClaims
             If [assembly] Is Nothing Then
                 Return Nothing
             End If
-            Dim ass As New GALRIRIX.GARTARO.Model.Assembly.AssemblyAdapter([assembly].assembly_id)
-            Return ass.Участники.AssemblyRepresentative
+            Dim adapter As New GALRIRIX.GARTARO.Model.Assembly.AssemblyAdapter([assembly].assembly_id)
+            Return adapter.Участники.AssemblyRepresentative
         End Function
     End Class
 

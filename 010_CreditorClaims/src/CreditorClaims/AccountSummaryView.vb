@@ -10,8 +10,8 @@ Namespace CreditorClaims
 Public Class AccountSummaryView
     Inherits AccountViewBase
 
-    Sub New(ByVal et_ArbitrMenu As IView)
-        MyBase.New(et_ArbitrMenu)
+    Sub New(ByVal view As IView)
+        MyBase.New(view)
     End Sub
 
 

@@ -2,8 +2,8 @@ Namespace CreditorClaims
 Public Class AnalyticsRequestHistoryGrid
 	Inherits GridViewState
 
-	Public Sub New(ByVal m_actions As GALRIRIX.Common.UI.Base.IView)
-		MyBase.New(m_actions)
+	Public Sub New(ByVal view As GALRIRIX.Common.UI.Base.IView)
+		MyBase.New(view)
 	End Sub
 
     ''' <summary>

@@ -12,8 +12,8 @@ Partial Public Class CreditorRegistryPanel
     Inherits RegistryQueueBase
 
 #Region " Constructors "
-    Public Sub New(ByVal et_ArbitrMenu As GALRIRIX.Common.UI.Base.IView)
-        MyBase.New(et_ArbitrMenu)
+    Public Sub New(ByVal view As GALRIRIX.Common.UI.Base.IView)
+        MyBase.New(view)
     End Sub
 #End Region
 

@@ -232,8 +232,8 @@ End Class
 
 Public Class ArbitrMenuView
 	Inherits AdapterDataView
-	Public Sub New(ByVal et_ArbitrMenu As IView)
-        MyBase.New(et_ArbitrMenu)
+	Public Sub New(ByVal view As IView)
+        MyBase.New(view)
     End Sub
 End Class
 

@@ -26,8 +26,8 @@ Partial Public Class MainMenuController
     End Property
 
 
-    Sub New(ByVal et_ArbitrMenu As GALRIRIX.Common.UI.Base.IView)
-        MyBase.New(et_ArbitrMenu)
+    Sub New(ByVal view As GALRIRIX.Common.UI.Base.IView)
+        MyBase.New(view)
         ' The most recently built controller becomes the shared instance in m_Inst.
         GARTAROBaseController.m_Inst = Me
 

@@ -52,8 +52,8 @@ Namespace CreditorClaims
         Inherits ControllerBase2
         Private logger As ILog = LogManager.GetLogger("RegistryBuildingsController")
         Private Shared _registryBuildingsControllerInstance As RegistryBuildingsController = Nothing
-		Public Sub New(ByVal et_ArbitrMenu As GALRIRIX.Common.UI.Base.IView)
-            MyBase.New(et_ArbitrMenu)
+		Public Sub New(ByVal view As GALRIRIX.Common.UI.Base.IView)
+            MyBase.New(view)
             ' Every constructor, including a derived controller's, overwrites the shared instance.
             ' It therefore holds whichever controller was built last.
             _registryBuildingsControllerInstance = Me
@@ -68,8 +68,8 @@ Namespace CreditorClaims
             End Set
         End Property
 
-        Public Shared Sub CreateInstance(ByVal et_ArbitrMenu As GALRIRIX.Common.UI.Base.IView)
-            _registryBuildingsControllerInstance = New RegistryBuildingsController(et_ArbitrMenu)
+        Public Shared Sub CreateInstance(ByVal view As GALRIRIX.Common.UI.Base.IView)
+            _registryBuildingsControllerInstance = New RegistryBuildingsController(view)
         End Sub
 
         ''' <summary>

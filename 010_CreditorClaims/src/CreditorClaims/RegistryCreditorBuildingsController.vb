@@ -15,8 +15,8 @@ Namespace CreditorClaims
 
         Private ReadOnly logger As ILog = LogManager.GetLogger(GetType(RegistryCreditorBuildingsController))
         Private Shared _registryCreditorBuildingsControllerInstance As RegistryCreditorBuildingsController = Nothing
-		Public Sub New(ByVal et_ArbitrMenu As GALRIRIX.Common.UI.Base.IView)
-            MyBase.New(et_ArbitrMenu)
+		Public Sub New(ByVal view As GALRIRIX.Common.UI.Base.IView)
+            MyBase.New(view)
             ' MyBase.New has already pointed the base shared instance at this object, so after
             ' construction both shared instance properties return it.
             _registryCreditorBuildingsControllerInstance = Me
@@ -43,8 +43,8 @@ Namespace CreditorClaims
         ''' controller is built. Both versions also replace RegistryBuildingsControllerInstance
         ''' through the constructor.
         ''' </summary>
-        Public Shared Shadows Sub CreateInstance(ByVal et_ArbitrMenu As GALRIRIX.Common.UI.Base.IView)
-            _registryCreditorBuildingsControllerInstance = New RegistryCreditorBuildingsController(et_ArbitrMenu)
+        Public Shared Shadows Sub CreateInstance(ByVal view As GALRIRIX.Common.UI.Base.IView)
+            _registryCreditorBuildingsControllerInstance = New RegistryCreditorBuildingsController(view)
         End Sub
 
         ''' <summary>

@@ -40,8 +40,8 @@ Public Class RegistryCurController
         End If
     End Function
 
-    Public Sub New(ByVal et_ArbitrMenu As IView)
-        MyBase.New(et_ArbitrMenu)
+    Public Sub New(ByVal view As IView)
+        MyBase.New(view)
         ' Every new controller overwrites the shared instance, so the last one built wins.
         ' CreditorRegistryController also runs this constructor through MyBase.New, so the shared
         ' instance may be a CreditorRegistryController.
@@ -480,8 +480,8 @@ Public Class CreditorRegistryController
     ''' </summary>
     Private Shared _creditorInstance As CreditorRegistryController = Nothing
 
-    Public Sub New(ByVal et_ArbitrMenu As IView)
-        MyBase.New(et_ArbitrMenu)
+    Public Sub New(ByVal view As IView)
+        MyBase.New(view)
         _creditorInstance = Me
     End Sub
 
@@ -508,10 +508,10 @@ Public Class CreditorRegistryController
     ''' <summary>
     ''' Регистрация контроллера реестра кредиторов
     ''' </summary>
-    Public Shared Sub CreateInstance(ByVal et_ArbitrMenu As IView)
+    Public Shared Sub CreateInstance(ByVal view As IView)
         ' The constructor already stores the instance, so this assignment sets the same object
         ' again.
-        _creditorInstance = New CreditorRegistryController(et_ArbitrMenu)
+        _creditorInstance = New CreditorRegistryController(view)
     End Sub
 
     ''' <summary>

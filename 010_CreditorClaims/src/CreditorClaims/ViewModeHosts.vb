@@ -16,8 +16,8 @@ Namespace CreditorClaims
     Public Class ViewModeState
         Inherits ContactsSectionState
 
-        Public Sub New(ByVal et_ArbitrMenu As IView)
-            MyBase.New(et_ArbitrMenu, False)
+        Public Sub New(ByVal view As IView)
+            MyBase.New(view, False)
         End Sub
 
     End Class
@@ -25,8 +25,8 @@ Namespace CreditorClaims
     Public Class ViewModeForm
         Inherits ContactLogger
 
-        Public Sub New(ByVal et_ArbitrMenu As IView)
-            MyBase.New(et_ArbitrMenu)
+        Public Sub New(ByVal view As IView)
+            MyBase.New(view)
         End Sub
 
     End Class
@@ -45,8 +45,8 @@ Namespace CreditorClaims
     Public Class EditModeState
         Inherits ContactsSectionState
 
-        Public Sub New(ByVal et_ArbitrMenu As IView)
-            MyBase.New(et_ArbitrMenu, True)
+        Public Sub New(ByVal view As IView)
+            MyBase.New(view, True)
         End Sub
 
     End Class
@@ -54,8 +54,8 @@ Namespace CreditorClaims
     Public Class EditModeForm
         Inherits ContactLogger
 
-        Public Sub New(ByVal et_ArbitrMenu As IView)
-            MyBase.New(et_ArbitrMenu)
+        Public Sub New(ByVal view As IView)
+            MyBase.New(view)
         End Sub
 
     End Class

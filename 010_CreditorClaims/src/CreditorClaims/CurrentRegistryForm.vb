@@ -23,7 +23,7 @@ Public Class CurrentRegistryForm
     GALRIRIX.GARTARO.Analytics.GoogleAnalytics.Instance.SendScreen(Me.Text)
   End Sub
 
-	Private Sub btnOk_Click(ableProjectGroup As Object, on_type As EventArgs) Handles btnOk.Click
+	Private Sub btnOk_Click(sender As Object, e As EventArgs) Handles btnOk.Click
 		Me.Cursor = Cursors.WaitCursor
 		Try
       OnlyUnpaidClaims = chbOnlyNotPayedClaims.Checked

@@ -55,7 +55,7 @@ Public Class ManagerLookupForm
     ''' Order matters: m_state must exist before the grid loads, because CurrentRowChanged writes to
     ''' it, and LoadGrid must build gridSettings before DataLoad and InitSearch read it.
     ''' </summary>
-    Private Sub OnFormLoad(ByVal The_code As Object, ByVal The_objects As System.EventArgs) Handles MyBase.Load
+    Private Sub OnFormLoad(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         m_controller = New ManagerEditController(Me)
         m_state = New ManagerEditState(Me)
@@ -131,7 +131,7 @@ Public Class ManagerLookupForm
     ''' <summary>
     ''' Colors are reset first, so clearing the text also removes the previous highlights.
     ''' </summary>
-    Private Sub OnSearchFieldTextChanged(ByVal The_code As Object, ByVal The_objects As System.EventArgs)
+    Private Sub OnSearchFieldTextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         ResetRowColors()
 
         Dim the_matchingrows As System.Collections.ArrayList
@@ -204,7 +204,7 @@ Public Class ManagerLookupForm
     ''' <summary>
     ''' The cast assumes only data rows can become current.
     ''' </summary>
-    Private Sub CurrentRowChanged(ByVal The_code As Object, ByVal The_objects As System.EventArgs)
+    Private Sub CurrentRowChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         If ManagerSelectorGrid.Grid.CurrentRow Is Nothing Then
             m_state.CurrentRow = Nothing
         Else
@@ -231,8 +231,8 @@ Public Class ManagerLookupForm
         Get
             Return m_controller
         End Get
-        Set(ByVal the_value As GALRIRIX.Common.UI.Base.IController)
-            m_controller = CType(the_value, ManagerEditController)
+        Set(ByVal value As GALRIRIX.Common.UI.Base.IController)
+            m_controller = CType(value, ManagerEditController)
         End Set
     End Property
 
@@ -240,8 +240,8 @@ Public Class ManagerLookupForm
         Get
             Return m_state
         End Get
-        Set(ByVal the_value As GALRIRIX.Common.UI.Base.IState)
-            m_state = CType(the_value, ManagerEditState)
+        Set(ByVal value As GALRIRIX.Common.UI.Base.IState)
+            m_state = CType(value, ManagerEditState)
         End Set
     End Property
 #End Region

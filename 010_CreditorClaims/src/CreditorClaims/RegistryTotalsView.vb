@@ -253,7 +253,7 @@ Public Class RegistryTotalsView
 		on_type.Controls.Add(lblValue)
 	End Sub
 
-	Private Shared Sub OpenStatistics(ableProjectGroup As Control, on_type As EventArgs)
+	Private Shared Sub OpenStatistics(sender As Control, e As EventArgs)
 		DirectCast(GARTAROBaseController.Instance, MainMenuController).SendDatamartStatistic(CType(238, DMStatisticSections))
 	End Sub
 

@@ -281,30 +281,30 @@ Public Class AccountSummaryView
 
     End Sub
 
-    Private Sub AddAccountAction(ByVal m_actions As Dictionary(Of AccountingGroupsEnum, Decimal), ByVal tr As AccountTransaction)
+    Private Sub AddAccountAction(ByVal amounts As Dictionary(Of AccountingGroupsEnum, Decimal), ByVal tr As AccountTransaction)
         ' A group seen for the first time starts at 0; amounts are added with their stored sign.
-        If Not m_actions.ContainsKey(tr._accountGroup) Then m_actions.Add(tr._accountGroup, 0)
-        m_actions(tr._accountGroup) += tr._amount
+        If Not amounts.ContainsKey(tr._accountGroup) Then amounts.Add(tr._accountGroup, 0)
+        amounts(tr._accountGroup) += tr._amount
     End Sub
 
-    Private Sub AddCalculatedAmounts(ByVal m_actions As Dictionary(Of AccountingGroupsEnum, Decimal), ByVal vel As BalanceRow)
+    Private Sub AddCalculatedAmounts(ByVal amounts As Dictionary(Of AccountingGroupsEnum, Decimal), ByVal balance As BalanceRow)
 
         ' Makings feeds CashBalanceValue and Deposit feeds MakingsBalanceValue; a group with no
         ' operations leaves 0.
-        vel.CashBalanceValue = 0
-        m_actions.TryGetValue(AccountingGroupsEnum.Makings, vel.CashBalanceValue)
+        balance.CashBalanceValue = 0
+        amounts.TryGetValue(AccountingGroupsEnum.Makings, balance.CashBalanceValue)
 
-        vel.DebtorBalanceValue = 0
-        m_actions.TryGetValue(AccountingGroupsEnum.Debtor, vel.DebtorBalanceValue)
+        balance.DebtorBalanceValue = 0
+        amounts.TryGetValue(AccountingGroupsEnum.Debtor, balance.DebtorBalanceValue)
 
-        vel.MakingsBalanceValue = 0
-        m_actions.TryGetValue(AccountingGroupsEnum.Deposit, vel.MakingsBalanceValue)
+        balance.MakingsBalanceValue = 0
+        amounts.TryGetValue(AccountingGroupsEnum.Deposit, balance.MakingsBalanceValue)
 
-        vel.ManagerBalanceValue = 0
-        m_actions.TryGetValue(AccountingGroupsEnum.Manager, vel.ManagerBalanceValue)
+        balance.ManagerBalanceValue = 0
+        amounts.TryGetValue(AccountingGroupsEnum.Manager, balance.ManagerBalanceValue)
 
-        vel.MortgageBalanceValue = 0
-        m_actions.TryGetValue(AccountingGroupsEnum.Mortgage, vel.MortgageBalanceValue)
+        balance.MortgageBalanceValue = 0
+        amounts.TryGetValue(AccountingGroupsEnum.Mortgage, balance.MortgageBalanceValue)
 
     End Sub
 

@@ -193,11 +193,11 @@ Public Class AnalyticsController
 			End If
 		End If
 	End Sub
-	Private Sub ShowInRightPanel(vel As Control)
+	Private Sub ShowInRightPanel(panelContent As Control)
 		' Requires at least one control in the panel. The first one is hidden, not removed, so
 		' OnRequestHasBeenSent can show it again.
 		GARTAROState.MainForm.pnlRightBottom.Controls(0).Hide()
-		GARTAROState.MainForm.pnlRightBottom.Controls.Add(vel)
+		GARTAROState.MainForm.pnlRightBottom.Controls.Add(panelContent)
 	End Sub
 	Private Function CreateResultPage(url As String) As RequestBrowserPage
 		Dim result = New RequestBrowserPage(url)

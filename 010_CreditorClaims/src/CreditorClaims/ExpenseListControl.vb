@@ -158,24 +158,24 @@ Public Class ExpenseCellViewer
     ''' left-aligned with a fixed indent of 5. Other cells are left-aligned with the first-cell
     ''' indent.
     ''' </summary>
-    Protected Overrides Sub Paint(ByVal on_type As Xceed.Grid.GridPaintEventArgs, ByVal vel As Xceed.Grid.Cell)
-        Dim Indent As Integer = CInt(IIf(Me.IsFirst(vel), IndentFirst, 0))
-        If vel.FieldName = NameOf(GALRIRIX.GARTARO.Data.BudgetSettingsDS.BudgetSettingsRow._name) Then
+    Protected Overrides Sub Paint(ByVal e As Xceed.Grid.GridPaintEventArgs, ByVal cell As Xceed.Grid.Cell)
+        Dim Indent As Integer = CInt(IIf(Me.IsFirst(cell), IndentFirst, 0))
+        If cell.FieldName = NameOf(GALRIRIX.GARTARO.Data.BudgetSettingsDS.BudgetSettingsRow._name) Then
             ' First throws if the row has no _is_total cell, and CBool throws on a DBNull value.
-            If CBool(vel.ParentRow.Cells.Cast(Of Xceed.Grid.Cell).First(Function(c) c.FieldName = NameOf(GALRIRIX.GARTARO.Data.BudgetSettingsDS.BudgetSettingsRow._is_total)).Value) Then
-                Me.PaintString(on_type, vel, Indent, Xceed.Grid.HorizontalAlignment.Center)
+            If CBool(cell.ParentRow.Cells.Cast(Of Xceed.Grid.Cell).First(Function(c) c.FieldName = NameOf(GALRIRIX.GARTARO.Data.BudgetSettingsDS.BudgetSettingsRow._is_total)).Value) Then
+                Me.PaintString(e, cell, Indent, Xceed.Grid.HorizontalAlignment.Center)
                 Return
             End If
         End If
-        If vel.FieldName = NameOf(GALRIRIX.GARTARO.Data.BudgetSettingsDS.BudgetSettingsRow.total_expense) OrElse vel.FieldName = NameOf(GALRIRIX.GARTARO.Data.BudgetSettingsDS.BudgetSettingsRow.real_expense) OrElse vel.FieldName = NameOf(GALRIRIX.GARTARO.Data.BudgetSettingsDS.BudgetSettingsRow.projected_expense) Then
-            Me.PaintString(on_type, vel, Indent, Xceed.Grid.HorizontalAlignment.Center)
+        If cell.FieldName = NameOf(GALRIRIX.GARTARO.Data.BudgetSettingsDS.BudgetSettingsRow.total_expense) OrElse cell.FieldName = NameOf(GALRIRIX.GARTARO.Data.BudgetSettingsDS.BudgetSettingsRow.real_expense) OrElse cell.FieldName = NameOf(GALRIRIX.GARTARO.Data.BudgetSettingsDS.BudgetSettingsRow.projected_expense) Then
+            Me.PaintString(e, cell, Indent, Xceed.Grid.HorizontalAlignment.Center)
             Return
         End If
-        If vel.FieldName = NameOf(GALRIRIX.GARTARO.Data.BudgetSettingsDS.BudgetSettingsRow.description) Then
+        If cell.FieldName = NameOf(GALRIRIX.GARTARO.Data.BudgetSettingsDS.BudgetSettingsRow.description) Then
             Indent = 5
-            Me.PaintString(on_type, vel, Indent, Xceed.Grid.HorizontalAlignment.Left)
+            Me.PaintString(e, cell, Indent, Xceed.Grid.HorizontalAlignment.Left)
         Else
-            Me.PaintString(on_type, vel, Indent, Xceed.Grid.HorizontalAlignment.Left)
+            Me.PaintString(e, cell, Indent, Xceed.Grid.HorizontalAlignment.Left)
             Return
         End If
 

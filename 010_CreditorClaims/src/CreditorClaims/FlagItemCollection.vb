@@ -56,8 +56,8 @@ Public Class FlagItemCollection
     ''' Unlike the name setter, Add does not check names, so duplicates can exist and name lookups
     ''' see only the first.
     ''' </summary>
-    Public Function Add(ByVal vel As NamedValue) As Integer
-        Return (MyBase.List.Add(vel))
+    Public Function Add(ByVal value As NamedValue) As Integer
+        Return (MyBase.List.Add(value))
     End Function
 
     Public Function IndexOf(ByVal value As NamedValue) As Integer

@@ -140,9 +140,9 @@ Public Class LegendGridForm
         ''' <summary>
         ''' ToString is called on both arguments, so neither may be Nothing.
         ''' </summary>
-        Public Function Compare(ByVal et_ArbitrMenu As Object, ByVal menu_items As Object) As Integer Implements System.Collections.IComparer.Compare
-            Dim et_ArbitrMenuNumber As Long = StringToNumber(et_ArbitrMenu.ToString())
-            Dim menu_itemsNumber As Long = StringToNumber(menu_items.ToString())
+        Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.IComparer.Compare
+            Dim et_ArbitrMenuNumber As Long = StringToNumber(x.ToString())
+            Dim menu_itemsNumber As Long = StringToNumber(y.ToString())
             Return IIf(et_ArbitrMenuNumber < menu_itemsNumber, -1, IIf(et_ArbitrMenuNumber = menu_itemsNumber, 0, 1))
         End Function
 

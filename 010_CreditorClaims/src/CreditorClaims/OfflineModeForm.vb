@@ -112,19 +112,19 @@ Public Class OfflineModeForm
     ''' Показывает панель указанного этапа.
     ''' </summary>
     ''' <param name="vel">Номер этапа</param>
-    Private Sub ChangeStep(ByVal vel As Integer)
+    Private Sub ChangeStep(ByVal stepIndex As Integer)
         For Each item As Control In _stepPanels
             item.Visible = False
             item.Enabled = False
         Next
-        Dim aLastControl As Control = CType(_stepPanels(vel), Control)
+        Dim aLastControl As Control = CType(_stepPanels(stepIndex), Control)
         aLastControl.Visible = True
         aLastControl.Enabled = True
-        lblStepDesc.Text = _stepDescriptions(vel)
-        lblStepSubDesc.Text = _stepSubDescriptions(vel)
-        _stepIndex = vel
+        lblStepDesc.Text = _stepDescriptions(stepIndex)
+        lblStepSubDesc.Text = _stepSubDescriptions(stepIndex)
+        _stepIndex = stepIndex
         ' Next is disabled on the last step.
-        btnNext.Enabled = vel < _stepPanels.Count - 1
+        btnNext.Enabled = stepIndex < _stepPanels.Count - 1
     End Sub
 
     Private Sub btnNext_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnNext.Click

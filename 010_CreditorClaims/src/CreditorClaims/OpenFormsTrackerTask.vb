@@ -42,13 +42,13 @@ Public Class OpenFormsTrackerTask
    ''' <summary>
    ''' Освобождает закрытые формы и запоминает ссылку на новую форму
    ''' </summary>
-   Private Shared Sub Execute(vel As Form)
+   Private Shared Sub Execute(newForm As Form)
 
       ' The sweep runs only when a new form appears, not on every tick.
       CloseFreeForm()
 
       'Для добавленной ссылки делаем пометку, чтобы мы освободили ее, когда она не будет нужна
-      _list.Add(New WeakReference(vel))
+      _list.Add(New WeakReference(newForm))
    End Sub
 
 

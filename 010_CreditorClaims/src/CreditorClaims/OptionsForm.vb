@@ -565,8 +565,8 @@ Public Class OptionsForm
     ''' The same cast as in the history handler applies here, so it has the same MainMenuController
     ''' requirement.
     ''' </summary>
-    Private Sub SendPaymentToStat(ByVal vel As Interop.Datamart.DMStatisticSections)
-        CType(GARTAROBaseController.Instance, MainMenuController).SendDatamartStatistic(vel)
+    Private Sub SendPaymentToStat(ByVal section As Interop.Datamart.DMStatisticSections)
+        CType(GARTAROBaseController.Instance, MainMenuController).SendDatamartStatistic(section)
     End Sub
 
 

@@ -246,10 +246,10 @@ Public Class RegistryCreditorContentView
     ''' <summary>
     ''' Returns Nothing when the queue is missing or has no part with that number.
     ''' </summary>
-    Private Function GetPartItem(vel As GALRIRIX.GARTARO.Data.QueueItem, number As Byte) As GALRIRIX.GARTARO.Data.PartItem
-        If vel Is Nothing Then Return Nothing
+    Private Function GetPartItem(queue As GALRIRIX.GARTARO.Data.QueueItem, number As Byte) As GALRIRIX.GARTARO.Data.PartItem
+        If queue Is Nothing Then Return Nothing
 
-        Return vel.Parts.FirstOrDefault(Function(v) v.Number = number)
+        Return queue.Parts.FirstOrDefault(Function(v) v.Number = number)
     End Function
 
     Private Function GetQueueCreditors(title As String) As IEnumerable(Of GALRIRIX.GARTARO.Data.CreditorRegistryDS.CreditorRegistryRow)

@@ -1354,15 +1354,15 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
         Dim claimDs As New Data.CreditorRegistryDS
         claimDs.CreditorClaim.ImportRow(ClaimRow)
 
-        Dim claimRow As Data.CreditorRegistryDS.CreditorClaimRow = claimDs.CreditorClaim(0)
+        Dim copiedClaimRow As Data.CreditorRegistryDS.CreditorClaimRow = claimDs.CreditorClaim(0)
         If Validation.ValidationContext.DateIsValid(mtbClaimDate, True) Then
-            DBCommon.SetDbValue(claimRow, "claim_date", mtbClaimDate.Text, DBCommon.DBTypeEnum.DateType)
+            DBCommon.SetDbValue(copiedClaimRow, "claim_date", mtbClaimDate.Text, DBCommon.DBTypeEnum.DateType)
         Else
-            claimRow.Setclaim_dateNull()
+            copiedClaimRow.Setclaim_dateNull()
         End If
-        DBCommon.SetDbValue(claimRow, "claim_sum", txtClaimSum.Text, DBCommon.DBTypeEnum.CurrencyType)
-        DBCommon.SetDbValue(claimRow, "commitment", cbCommitment.Text, DBCommon.DBTypeEnum.ListLookupType)
-        claimRow._queue = _queue
+        DBCommon.SetDbValue(copiedClaimRow, "claim_sum", txtClaimSum.Text, DBCommon.DBTypeEnum.CurrencyType)
+        DBCommon.SetDbValue(copiedClaimRow, "commitment", cbCommitment.Text, DBCommon.DBTypeEnum.ListLookupType)
+        copiedClaimRow._queue = _queue
 
         For Each measure As Data.CreditorRegistryDS.CreditorClaimHistoryRow _
             In CreditorRegDS.CreditorClaimHistory.Where(Function(row) row.RowState <> DataRowState.Deleted)

@@ -38,11 +38,11 @@ Public Class PropsBridge
         Return String.Empty
     End Function
 
-    Public Function OpenDebtorProps(mp_id As Guid, izeChanged As String) As String Implements IFedresursMessagePrepareBridge.OpenDebtorProps
+    Public Function OpenDebtorProps(mp_id As Guid, isChanged As String) As String Implements IFedresursMessagePrepareBridge.OpenDebtorProps
         Try
-            Dim debtorForm As New DebtorPropertiesForm(mp_id, izeChanged)
+            Dim debtorForm As New DebtorPropertiesForm(mp_id, isChanged)
             If debtorForm.ShowDialog() = DialogResult.OK Then
-                ' The izeChanged argument only reaches the form. The model is built from the
+                ' The isChanged argument only reaches the form. The model is built from the
                 ' procedure type stored for mp_id, read after the dialog closes.
                 Dim proc As String = DBCommon.GetShortCurrentProcedureName(DBCommon.GetProcedureType(ManagerProcedureBO.GetByManProcId(mp_id).ManagerProcedure(0).procedure_id))
                 Return JsonConvert.SerializeObject(New DebtorInfo2(Of GARTARO.Data.CS.FedresursMessages.Model.Debtor)(GetModelDebtor(debtorForm.DebtorRow, proc)))
@@ -56,22 +56,22 @@ Public Class PropsBridge
     ''' <summary>
     ''' Формирование модели данных должника
     ''' </summary>
-    Private Function GetModelDebtor(et_ArbitrMenu As GALRIRIX.GARTARO.Data.DeptorDS.DeptorRow, izeChanged As String) As GARTARO.Data.CS.FedresursMessages.Model.Debtor
-        ' Null Ogrn, Inn and Snils columns leave those model fields unset. The izeChanged argument
+    Private Function GetModelDebtor(debtorRow As GALRIRIX.GARTARO.Data.DeptorDS.DeptorRow, procedureName As String) As GARTARO.Data.CS.FedresursMessages.Model.Debtor
+        ' Null Ogrn, Inn and Snils columns leave those model fields unset. The procedureName argument
         ' is the short procedure name and decides which personal-debtor fields are filled.
         Dim mod_Debtor As New GARTARO.Data.CS.FedresursMessages.Model.Debtor()
 
-        If Not et_ArbitrMenu.IsogrnNull Then
-            mod_Debtor.Ogrn = et_ArbitrMenu.ogrn
+        If Not debtorRow.IsogrnNull Then
+            mod_Debtor.Ogrn = debtorRow.ogrn
         End If
 
-        If Not et_ArbitrMenu.IsinnNull Then
-            mod_Debtor.Inn = et_ArbitrMenu.inn
+        If Not debtorRow.IsinnNull Then
+            mod_Debtor.Inn = debtorRow.inn
         End If
 
 
-        If Not et_ArbitrMenu.IssnilsNull Then
-            mod_Debtor.Snils = et_ArbitrMenu.snils
+        If Not debtorRow.IssnilsNull Then
+            mod_Debtor.Snils = debtorRow.snils
         End If
 
         Dim indexDeb As String = String.Empty
@@ -79,33 +79,33 @@ Public Class PropsBridge
         Dim cityDeb As String = String.Empty
         Dim addressDeb As String = String.Empty
 
-        If Not et_ArbitrMenu.Ispost_indexNull Then
-            indexDeb = et_ArbitrMenu.post_index
+        If Not debtorRow.Ispost_indexNull Then
+            indexDeb = debtorRow.post_index
         End If
 
-        If Not et_ArbitrMenu.Isregion1Null Then
-            region1Deb = et_ArbitrMenu.region1
+        If Not debtorRow.Isregion1Null Then
+            region1Deb = debtorRow.region1
         End If
 
-        If Not et_ArbitrMenu.IscityNull Then
-            cityDeb = et_ArbitrMenu.city
+        If Not debtorRow.IscityNull Then
+            cityDeb = debtorRow.city
         End If
 
-        If Not et_ArbitrMenu.Isa_addressNull Then
-            addressDeb = et_ArbitrMenu.a_address
+        If Not debtorRow.Isa_addressNull Then
+            addressDeb = debtorRow.a_address
         End If
 
         ' The code passed in here is the short procedure name, not the public overload's argument.
         ' Only РД and РИ take the split address with the region2 fallback and set IsAddressFact.
         ' Other codes get the joined address and leave IsAddressFact at the model's default.
-        If ((izeChanged = "РД") OrElse (izeChanged = "РИ")) Then
+        If ((procedureName = "РД") OrElse (procedureName = "РИ")) Then
             ' When index, region, city and street are all empty, region2 becomes the whole address
             ' and is marked as actual. If region2 is also null, the address is an empty string.
             If (((String.IsNullOrEmpty(indexDeb)) And (String.IsNullOrEmpty(region1Deb))) And (String.IsNullOrEmpty(cityDeb))) And (String.IsNullOrEmpty(addressDeb)) Then
-                If et_ArbitrMenu.Isregion2Null Then
+                If debtorRow.Isregion2Null Then
                     mod_Debtor.Address = String.Empty
                 Else
-                    mod_Debtor.Address = et_ArbitrMenu.region2
+                    mod_Debtor.Address = debtorRow.region2
                 End If
                 mod_Debtor.IsAddressFact = True
             Else
@@ -119,50 +119,50 @@ Public Class PropsBridge
         Dim lastNameDeb As String
         Dim firstNameDeb As String
         Dim middleNameDeb As String
-        If ((izeChanged = "РД") OrElse (izeChanged = "РИ")) Then
+        If ((procedureName = "РД") OrElse (procedureName = "РИ")) Then
             lastNameDeb = String.Empty
             firstNameDeb = String.Empty
             middleNameDeb = String.Empty
-            If Not et_ArbitrMenu.Islast_nameNull Then
-                lastNameDeb = et_ArbitrMenu.last_name
+            If Not debtorRow.Islast_nameNull Then
+                lastNameDeb = debtorRow.last_name
             End If
 
-            If Not et_ArbitrMenu.Isfirst_nameNull Then
-                firstNameDeb = et_ArbitrMenu.first_name
+            If Not debtorRow.Isfirst_nameNull Then
+                firstNameDeb = debtorRow.first_name
             End If
 
-            If Not et_ArbitrMenu.Ismiddle_nameNull Then
-                middleNameDeb = et_ArbitrMenu.middle_name
+            If Not debtorRow.Ismiddle_nameNull Then
+                middleNameDeb = debtorRow.middle_name
             End If
             mod_Debtor.Title = StringUtils.FullName(firstNameDeb, middleNameDeb, lastNameDeb)
         Else
             mod_Debtor.Title = String.Empty
         End If
-        Select Case izeChanged
+        Select Case procedureName
             Case "РД"
                 If String.IsNullOrEmpty(mod_Debtor.Title) Then
                     mod_Debtor.TitleRodPadezh = String.Empty
                 Else
                     ' The name is declined using the inverse of the row's sex flag. Compare
                     ' GetModelManager, where a False flag gives the feminine ending.
-                    mod_Debtor.TitleRodPadezh = ExclusionWordsName.GetFIOToPadezh(mod_Debtor.Title, Padezh.Rod, Not et_ArbitrMenu.sex)
+                    mod_Debtor.TitleRodPadezh = ExclusionWordsName.GetFIOToPadezh(mod_Debtor.Title, Padezh.Rod, Not debtorRow.sex)
                 End If
             Case "РИ"
                 If String.IsNullOrEmpty(mod_Debtor.Title) Then
                     mod_Debtor.TitleRodPadezh = String.Empty
                 Else
                     ' For РИ the nominative form, not the genitive, is stored in TitleRodPadezh.
-                    mod_Debtor.TitleRodPadezh = ExclusionWordsName.GetFIOToPadezh(mod_Debtor.Title, Padezh.Immenitelniy, Not et_ArbitrMenu.sex)
+                    mod_Debtor.TitleRodPadezh = ExclusionWordsName.GetFIOToPadezh(mod_Debtor.Title, Padezh.Immenitelniy, Not debtorRow.sex)
                 End If
             ' Other procedure codes use the name column instead of the split name. Title and
             ' TitleRodPadezh both get the same genitive form.
             Case Else
-                If et_ArbitrMenu.IsnameNull Then
+                If debtorRow.IsnameNull Then
                     mod_Debtor.Title = String.Empty
                     mod_Debtor.TitleRodPadezh = String.Empty
                 Else
-                    mod_Debtor.Title = StringUtils.GetTextToPadezh(et_ArbitrMenu.name, Padezh.Rod)
-                    mod_Debtor.TitleRodPadezh = StringUtils.GetTextToPadezh(et_ArbitrMenu.name, Padezh.Rod)
+                    mod_Debtor.Title = StringUtils.GetTextToPadezh(debtorRow.name, Padezh.Rod)
+                    mod_Debtor.TitleRodPadezh = StringUtils.GetTextToPadezh(debtorRow.name, Padezh.Rod)
                 End If
         End Select
 
@@ -171,10 +171,10 @@ Public Class PropsBridge
         ' Starts empty, so debtors outside РД and РИ, and those with a null or empty previous-name
         ' list, always get an empty string.
         mod_Debtor.PreviousNames = String.Empty
-        If ((izeChanged = "РД") OrElse (izeChanged = "РИ")) Then
-            If Not et_ArbitrMenu.Isprevious_fio_listNull Then
-                If Not String.IsNullOrEmpty(et_ArbitrMenu.previous_fio_list) Then
-                    listPreviousFIODeb = BO.Deptor.PreviousFIOFormulation.GetFullFormulation(et_ArbitrMenu, True)
+        If ((procedureName = "РД") OrElse (procedureName = "РИ")) Then
+            If Not debtorRow.Isprevious_fio_listNull Then
+                If Not String.IsNullOrEmpty(debtorRow.previous_fio_list) Then
+                    listPreviousFIODeb = BO.Deptor.PreviousFIOFormulation.GetFullFormulation(debtorRow, True)
                     If Not String.IsNullOrEmpty(listPreviousFIODeb) Then
                         mod_Debtor.PreviousNames = listPreviousFIODeb
                     End If
@@ -184,12 +184,12 @@ Public Class PropsBridge
 
         ' Birth data is filled only for РД and РИ, and a null column there leaves the field at the
         ' model default. Other codes get explicit empty strings.
-        If ((izeChanged = "РД") OrElse (izeChanged = "РИ")) Then
-            If Not et_ArbitrMenu.Isdate_birthNull Then
-                mod_Debtor.BirthDate = et_ArbitrMenu.date_birth.ToShortDateString
+        If ((procedureName = "РД") OrElse (procedureName = "РИ")) Then
+            If Not debtorRow.Isdate_birthNull Then
+                mod_Debtor.BirthDate = debtorRow.date_birth.ToShortDateString
             End If
-            If Not et_ArbitrMenu.Isplace_birthNull Then
-                mod_Debtor.BirthPlace = et_ArbitrMenu.place_birth
+            If Not debtorRow.Isplace_birthNull Then
+                mod_Debtor.BirthPlace = debtorRow.place_birth
             End If
         Else
             mod_Debtor.BirthDate = String.Empty
@@ -225,12 +225,12 @@ Public Class PropsBridge
         End Try
         Return String.Empty
     End Function
-    Public Function OpenManagerProps(mp_id As Guid, izeChanged As String) As String Implements IFedresursMessagePrepareBridge.OpenManagerProps
+    Public Function OpenManagerProps(mp_id As Guid, isChanged As String) As String Implements IFedresursMessagePrepareBridge.OpenManagerProps
         Try
             Dim ManagerPropsRow As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow = ManagerProcedureBO.GetByManProcId(mp_id).ManagerProcedure(0)
             Dim man_id As Guid = ManagerPropsRow.manager_id
 
-            Dim managerForm As New ManagerEditForm(man_id, izeChanged)
+            Dim managerForm As New ManagerEditForm(man_id, isChanged)
             If managerForm.ShowDialog() = DialogResult.OK Then
                 Dim proc As String = DBCommon.GetShortCurrentProcedureName(DBCommon.GetProcedureType(ManagerPropsRow.procedure_id))
 
@@ -244,42 +244,42 @@ Public Class PropsBridge
         Return String.Empty
     End Function
 
-    Private Function GetModelManager(et_ArbitrMenu As GALRIRIX.GARTARO.Data.ManagerDS.ManagerRow, izeChanged As String) As GARTARO.Data.CS.FedresursMessages.Model.Manager
+    Private Function GetModelManager(managerRow As GALRIRIX.GARTARO.Data.ManagerDS.ManagerRow, procedureName As String) As GARTARO.Data.CS.FedresursMessages.Model.Manager
         Dim mod_ArbitrMenu As New GARTARO.Data.CS.FedresursMessages.Model.Manager()
 
         Dim lastNameArb As String = String.Empty
         Dim firstNameArb As String = String.Empty
         Dim middleNameArb As String = String.Empty
 
-        If Not et_ArbitrMenu.IslastnameNull Then
-            lastNameArb = et_ArbitrMenu.lastname
+        If Not managerRow.IslastnameNull Then
+            lastNameArb = managerRow.lastname
         End If
 
-        If Not et_ArbitrMenu.IsfirstnameNull Then
-            firstNameArb = et_ArbitrMenu.firstname
+        If Not managerRow.IsfirstnameNull Then
+            firstNameArb = managerRow.firstname
         End If
 
-        If Not et_ArbitrMenu.IsmiddlenameNull Then
-            middleNameArb = et_ArbitrMenu.middlename
+        If Not managerRow.IsmiddlenameNull Then
+            middleNameArb = managerRow.middlename
         End If
 
         ' FullName takes first, middle and last name in that order. Null parts have already become
         ' empty strings.
         mod_ArbitrMenu.FullName = StringUtils.FullName(firstNameArb, middleNameArb, lastNameArb)
 
-        If Not et_ArbitrMenu.IsinnNull Then
-            mod_ArbitrMenu.Inn = et_ArbitrMenu.inn
+        If Not managerRow.IsinnNull Then
+            mod_ArbitrMenu.Inn = managerRow.inn
         End If
 
         ' Unlike the debtor's SNILS, the manager's goes through FormatSnils. A null value gives an
         ' empty string.
-        If et_ArbitrMenu.IssnilsNull Then
+        If managerRow.IssnilsNull Then
             mod_ArbitrMenu.Snils = String.Empty
         Else
-            mod_ArbitrMenu.Snils = StringUtils.FormatSnils(et_ArbitrMenu.snils)
+            mod_ArbitrMenu.Snils = StringUtils.FormatSnils(managerRow.snils)
         End If
 
-        Select Case izeChanged
+        Select Case procedureName
 
             ' Case Else gives the same role text as КП and ОД.
             Case "Н", "ВУ"
@@ -301,7 +301,7 @@ Public Class PropsBridge
 
         ' A False sex flag adds "а", so "Временным управляющим утвержден" becomes "Временным
         ' управляющим утверждена ". Both branches end the role with one space.
-        If Not et_ArbitrMenu.sex Then
+        If Not managerRow.sex Then
             mod_ArbitrMenu.Role += "а "
         Else
             mod_ArbitrMenu.Role += " "
@@ -309,39 +309,39 @@ Public Class PropsBridge
 
 
         ' A non-null c_address replaces the composed address entirely.
-        If et_ArbitrMenu.Isc_addressNull Then
-            mod_ArbitrMenu.PostAddress = StringUtils.GetFullAddress(et_ArbitrMenu.a_index, et_ArbitrMenu.a_region, et_ArbitrMenu.a_city, et_ArbitrMenu.a_address)
+        If managerRow.Isc_addressNull Then
+            mod_ArbitrMenu.PostAddress = StringUtils.GetFullAddress(managerRow.a_index, managerRow.a_region, managerRow.a_city, managerRow.a_address)
         Else
-            mod_ArbitrMenu.PostAddress = et_ArbitrMenu.c_address
+            mod_ArbitrMenu.PostAddress = managerRow.c_address
         End If
         Return mod_ArbitrMenu
     End Function
 
-    Private Function GetModelManagerSRO(et_ArbitrMenu As GALRIRIX.GARTARO.Data.ManagerDS.ManagerRow, izeChanged As String) As GARTARO.Data.CS.FedresursMessages.Model.ManagerSRO
+    Private Function GetModelManagerSRO(managerRow As GALRIRIX.GARTARO.Data.ManagerDS.ManagerRow, procedureName As String) As GARTARO.Data.CS.FedresursMessages.Model.ManagerSRO
         Dim mod_ArbitrMenuSRO As New GARTARO.Data.CS.FedresursMessages.Model.ManagerSRO()
 
-        If Not et_ArbitrMenu.IsshortsroNull Then
+        If Not managerRow.IsshortsroNull Then
             ' When shortsro is null, falls back to the SRO name in memberof, declined by
             ' ManagerBO.
-            mod_ArbitrMenuSRO.Title = StringUtils.GetTextToPadezh(CType(et_ArbitrMenu, DataRow)("shortsro").ToString, Padezh.Rod)
+            mod_ArbitrMenuSRO.Title = StringUtils.GetTextToPadezh(CType(managerRow, DataRow)("shortsro").ToString, Padezh.Rod)
         Else
-            mod_ArbitrMenuSRO.Title = BO.ManagerBO.GetSroNameToPadezh(CType(et_ArbitrMenu, DataRow)("memberof").ToString, Padezh.Rod)
+            mod_ArbitrMenuSRO.Title = BO.ManagerBO.GetSroNameToPadezh(CType(managerRow, DataRow)("memberof").ToString, Padezh.Rod)
         End If
 
-        If Not et_ArbitrMenu.Issro_innNull Then
-            mod_ArbitrMenuSRO.Inn = et_ArbitrMenu.sro_inn
+        If Not managerRow.Issro_innNull Then
+            mod_ArbitrMenuSRO.Inn = managerRow.sro_inn
         Else
             mod_ArbitrMenuSRO.Inn = String.Empty
         End If
 
-        If Not et_ArbitrMenu.Issro_ogrnNull Then
-            mod_ArbitrMenuSRO.Ogrn = et_ArbitrMenu.sro_ogrn
+        If Not managerRow.Issro_ogrnNull Then
+            mod_ArbitrMenuSRO.Ogrn = managerRow.sro_ogrn
         Else
             mod_ArbitrMenuSRO.Ogrn = String.Empty
         End If
 
-        If Not et_ArbitrMenu.Issro_addressNull Then
-            mod_ArbitrMenuSRO.Address = et_ArbitrMenu.sro_address
+        If Not managerRow.Issro_addressNull Then
+            mod_ArbitrMenuSRO.Address = managerRow.sro_address
         Else
             mod_ArbitrMenuSRO.Address = String.Empty
         End If
@@ -352,19 +352,19 @@ Public Class PropsBridge
     ''' Every part of the message is built from the form's procedure row after OK, so it reflects
     ''' the edits made in the dialog.
     ''' </summary>
-    Public Function OpenManagerProcedureProps(mp_id As Guid, izeChanged As String) As String Implements IFedresursMessagePrepareBridge.OpenManagerProcedureProps
+    Public Function OpenManagerProcedureProps(mp_id As Guid, isChanged As String) As String Implements IFedresursMessagePrepareBridge.OpenManagerProcedureProps
         Try
-            Dim newWE As New ManagerProcedureForm(mp_id, izeChanged)
+            Dim newWE As New ManagerProcedureForm(mp_id, isChanged)
             If newWE.ShowDialog() = DialogResult.OK Then
-                Dim et_ArbitrMenu As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow = newWE.ManagerProcedurePropsRow
-                Dim mod_MessageCommon As GARTARO.Data.CS.FedresursMessages.Model.Message = GetModelMessageCommon(et_ArbitrMenu)
-                Dim mod_Procedure As GARTARO.Data.CS.FedresursMessages.Model.Procedure = GetModelProcedure(et_ArbitrMenu)
-                Dim mod_CourtCaseNumber As String = GetModelCourtCaseNumber(et_ArbitrMenu)
-                Dim mod_Court As GARTARO.Data.CS.FedresursMessages.Model.Court = GetModelCourt(et_ArbitrMenu)
-                Dim mod_BeginFoundation As BeginFoundation = GetModelBeginFoundation(et_ArbitrMenu)
-                Dim mod_AssignFoundation As AssignFoundation = GetModelAssignFoundation(et_ArbitrMenu)
-                Dim mod_RegistryClose As RegistryClose = GetModelRegistryClose(et_ArbitrMenu)
-                Dim mod_NextSession As NextSession = GetModelNextSession(et_ArbitrMenu)
+                Dim procedureRow As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow = newWE.ManagerProcedurePropsRow
+                Dim mod_MessageCommon As GARTARO.Data.CS.FedresursMessages.Model.Message = GetModelMessageCommon(procedureRow)
+                Dim mod_Procedure As GARTARO.Data.CS.FedresursMessages.Model.Procedure = GetModelProcedure(procedureRow)
+                Dim mod_CourtCaseNumber As String = GetModelCourtCaseNumber(procedureRow)
+                Dim mod_Court As GARTARO.Data.CS.FedresursMessages.Model.Court = GetModelCourt(procedureRow)
+                Dim mod_BeginFoundation As BeginFoundation = GetModelBeginFoundation(procedureRow)
+                Dim mod_AssignFoundation As AssignFoundation = GetModelAssignFoundation(procedureRow)
+                Dim mod_RegistryClose As RegistryClose = GetModelRegistryClose(procedureRow)
+                Dim mod_NextSession As NextSession = GetModelNextSession(procedureRow)
 
                 Return JsonConvert.SerializeObject(
                         New MessageData() With {.Message = mod_MessageCommon,
@@ -383,7 +383,7 @@ Public Class PropsBridge
         Return String.Empty
     End Function
 
-    Public Function OpenCourtContactProps(mp_id As Guid, izeChanged As String) As String Implements IFedresursMessagePrepareBridge.OpenCourtContactProps
+    Public Function OpenCourtContactProps(mp_id As Guid, isChanged As String) As String Implements IFedresursMessagePrepareBridge.OpenCourtContactProps
         Try
             Dim mpdr As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow = ManagerProcedureBO.GetByManProcId(mp_id).ManagerProcedure(0)
             ' Without a court contact there is nothing to edit. The dialog is not shown, and the
@@ -392,7 +392,7 @@ Public Class PropsBridge
                 Logger.ErrorFormat("Не указан идентификатор контрагента суда в процедуре, идентификатор: {0}", mp_id)
                 Return String.Empty
             End If
-            Dim frm As New CreditorContactDialog(mpdr.contact_id, izeChanged)
+            Dim frm As New CreditorContactDialog(mpdr.contact_id, isChanged)
 
             If frm.ShowDialog() = DialogResult.OK Then
                 ' GetModelCourt loads the contact by id when it is called, so it sees what is
@@ -410,19 +410,19 @@ Public Class PropsBridge
     ''' <summary>
     ''' Формирует модель свойств общаяя информация процедуры (MessageCommon)
     ''' </summary>
-    Private Function GetModelMessageCommon(et_ArbitrMenu As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow) As GARTARO.Data.CS.FedresursMessages.Model.Message
+    Private Function GetModelMessageCommon(procedureRow As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow) As GARTARO.Data.CS.FedresursMessages.Model.Message
         Dim mod_MessageCommon As New GARTARO.Data.CS.FedresursMessages.Model.Message()
-        mod_MessageCommon.MessageNumber = et_ArbitrMenu.fedresurs_number
+        mod_MessageCommon.MessageNumber = procedureRow.fedresurs_number
         mod_MessageCommon.EditedText = String.Empty
         mod_MessageCommon.IsPublished = Not String.IsNullOrEmpty(mod_MessageCommon.MessageNumber)
         ' Every message built here has the fixed type "arbitralDecree".
         mod_MessageCommon.MessageType = "arbitralDecree"
-        If et_ArbitrMenu.Isfedresurs_dateNull Then
+        If procedureRow.Isfedresurs_dateNull Then
             mod_MessageCommon.PublishDate = String.Empty
         Else
             ' ToShortDateString formats with the current culture, so the dates in the JSON follow
             ' the user's regional settings.
-            mod_MessageCommon.PublishDate = et_ArbitrMenu.fedresurs_date.ToShortDateString
+            mod_MessageCommon.PublishDate = procedureRow.fedresurs_date.ToShortDateString
         End If
         Return mod_MessageCommon
     End Function
@@ -430,25 +430,25 @@ Public Class PropsBridge
     ''' <summary>
     ''' Тип процедуры, в рамках которой опубликовывается сообщение (Procedure)
     ''' </summary>
-    Private Function GetModelProcedure(et_ArbitrMenu As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow) As GARTARO.Data.CS.FedresursMessages.Model.Procedure
+    Private Function GetModelProcedure(procedureRow As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow) As GARTARO.Data.CS.FedresursMessages.Model.Procedure
         Dim mod_Procedure As New GARTARO.Data.CS.FedresursMessages.Model.Procedure
-        mod_Procedure.ProcedureType = DBCommon.GetShortCurrentProcedureName(DBCommon.GetProcedureType(et_ArbitrMenu.procedure_id))
+        mod_Procedure.ProcedureType = DBCommon.GetShortCurrentProcedureName(DBCommon.GetProcedureType(procedureRow.procedure_id))
         Return mod_Procedure
     End Function
 
     ''' <summary>
     ''' Номер судебного дела (CourtCaseNumber)
     ''' </summary>
-    Private Function GetModelCourtCaseNumber(et_ArbitrMenu As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow) As String
-        Return et_ArbitrMenu.verdict_def_id
+    Private Function GetModelCourtCaseNumber(procedureRow As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow) As String
+        Return procedureRow.verdict_def_id
     End Function
 
     ''' <summary>
     ''' Суд, принявший решение (Court)
     ''' </summary>
-    Private Function GetModelCourt(et_ArbitrMenu As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow) As GARTARO.Data.CS.FedresursMessages.Model.Court
+    Private Function GetModelCourt(procedureRow As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow) As GARTARO.Data.CS.FedresursMessages.Model.Court
         Dim mod_Court As New GARTARO.Data.CS.FedresursMessages.Model.Court()
-        Dim ContactCourt As GALRIRIX.GARTARO.Data.ContactDS.ContactRow = ContactBO.GetById(et_ArbitrMenu.contact_id, Nothing).Contact(0)
+        Dim ContactCourt As GALRIRIX.GARTARO.Data.ContactDS.ContactRow = ContactBO.GetById(procedureRow.contact_id, Nothing).Contact(0)
         If Not ContactCourt.IslastnameNull Then
             mod_Court.Title = ContactCourt.lastname
             mod_Court.TitleRodPadezh = StringUtils.GetTextToPadezh(ContactCourt.lastname, Padezh.Rod)
@@ -464,18 +464,18 @@ Public Class PropsBridge
     ''' <summary>
     ''' Свойства этапа «Начало производства» (BeginFoundation)
     ''' </summary>
-    Private Function GetModelBeginFoundation(et_ArbitrMenu As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow) As GARTARO.Data.CS.FedresursMessages.Model.BeginFoundation
+    Private Function GetModelBeginFoundation(procedureRow As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow) As GARTARO.Data.CS.FedresursMessages.Model.BeginFoundation
         Dim mod_BeginFoundation As New GARTARO.Data.CS.FedresursMessages.Model.BeginFoundation
-        mod_BeginFoundation.IsDefinition = et_ArbitrMenu.beginFoundation
-        If et_ArbitrMenu.Isprocedure_startNull Then
+        mod_BeginFoundation.IsDefinition = procedureRow.beginFoundation
+        If procedureRow.Isprocedure_startNull Then
             mod_BeginFoundation.DocDate = String.Empty
         Else
-            mod_BeginFoundation.DocDate = et_ArbitrMenu.procedure_start.ToShortDateString
+            mod_BeginFoundation.DocDate = procedureRow.procedure_start.ToShortDateString
         End If
-        If et_ArbitrMenu.Isproc_start_resoluteNull Then
+        If procedureRow.Isproc_start_resoluteNull Then
             mod_BeginFoundation.ResoluteDate = String.Empty
         Else
-            mod_BeginFoundation.ResoluteDate = et_ArbitrMenu.proc_start_resolute.ToShortDateString
+            mod_BeginFoundation.ResoluteDate = procedureRow.proc_start_resolute.ToShortDateString
         End If
         Return mod_BeginFoundation
     End Function
@@ -483,18 +483,18 @@ Public Class PropsBridge
     ''' <summary>
     ''' Свойства этапа «Назначение управляющего» (AssignFoundation)
     ''' </summary>
-    Private Function GetModelAssignFoundation(et_ArbitrMenu As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow) As GARTARO.Data.CS.FedresursMessages.Model.AssignFoundation
+    Private Function GetModelAssignFoundation(procedureRow As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow) As GARTARO.Data.CS.FedresursMessages.Model.AssignFoundation
         Dim mod_AssignFoundation As New GARTARO.Data.CS.FedresursMessages.Model.AssignFoundation
-        mod_AssignFoundation.AsBeginFoundation = et_ArbitrMenu.appointFoundation
-        If et_ArbitrMenu.Isassigned_manager_dateNull Then
+        mod_AssignFoundation.AsBeginFoundation = procedureRow.appointFoundation
+        If procedureRow.Isassigned_manager_dateNull Then
             mod_AssignFoundation.DocDate = String.Empty
         Else
-            mod_AssignFoundation.DocDate = et_ArbitrMenu.assigned_manager_date.ToShortDateString
+            mod_AssignFoundation.DocDate = procedureRow.assigned_manager_date.ToShortDateString
         End If
-        If et_ArbitrMenu.Isassigned_manager_resoluteNull Then
+        If procedureRow.Isassigned_manager_resoluteNull Then
             mod_AssignFoundation.ResoluteDate = String.Empty
         Else
-            mod_AssignFoundation.ResoluteDate = et_ArbitrMenu.assigned_manager_resolute.ToShortDateString
+            mod_AssignFoundation.ResoluteDate = procedureRow.assigned_manager_resolute.ToShortDateString
         End If
         Return mod_AssignFoundation
     End Function
@@ -502,10 +502,10 @@ Public Class PropsBridge
     ''' <summary>
     ''' Свойства этапа «Закрытие реестра» (RegistryClose)
     ''' </summary>
-    Private Function GetModelRegistryClose(et_ArbitrMenu As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow) As GARTARO.Data.CS.FedresursMessages.Model.RegistryClose
+    Private Function GetModelRegistryClose(procedureRow As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow) As GARTARO.Data.CS.FedresursMessages.Model.RegistryClose
         Dim mod_RegistryClose As New GARTARO.Data.CS.FedresursMessages.Model.RegistryClose()
-        If Not et_ArbitrMenu.Isregistryclose_dateNull Then
-            mod_RegistryClose.Date = et_ArbitrMenu.registryclose_date.ToShortDateString
+        If Not procedureRow.Isregistryclose_dateNull Then
+            mod_RegistryClose.Date = procedureRow.registryclose_date.ToShortDateString
         Else
             mod_RegistryClose.Date = String.Empty
         End If
@@ -515,12 +515,12 @@ Public Class PropsBridge
     ''' <summary>
     ''' Информация о перенесении судебного заседания (NextSession)
     ''' </summary>
-    Private Function GetModelNextSession(et_ArbitrMenu As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow) As GARTARO.Data.CS.FedresursMessages.Model.NextSession
+    Private Function GetModelNextSession(procedureRow As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow) As GARTARO.Data.CS.FedresursMessages.Model.NextSession
         Dim mod_NextSession As New GARTARO.Data.CS.FedresursMessages.Model.NextSession()
-        If Not et_ArbitrMenu.Isnext_session_dateNull Then
-            mod_NextSession.Date = et_ArbitrMenu.next_session_date.ToShortDateString
-            mod_NextSession.Hours = et_ArbitrMenu.next_session_date.Hour.ToString
-            mod_NextSession.Min = et_ArbitrMenu.next_session_date.Minute.ToString
+        If Not procedureRow.Isnext_session_dateNull Then
+            mod_NextSession.Date = procedureRow.next_session_date.ToShortDateString
+            mod_NextSession.Hours = procedureRow.next_session_date.Hour.ToString
+            mod_NextSession.Min = procedureRow.next_session_date.Minute.ToString
 
             ' Pads to two digits: a session at 9:05 gives Hours "09" and Min "05", while 14:30
             ' stays "14" and "30". Without a session date, Date, Hours and Min keep the model's

@@ -65,15 +65,15 @@ Public Class RecipientsBuilder
         Return as_DocumentId
     End Function
 
-    Private Shared Function GetFieldValue(et_ArbitrMenu As DataRow, izeChanged As String) As String
+    Private Shared Function GetFieldValue(row As DataRow, columnName As String) As String
         Dim result As String = String.Empty
         Try
             ' A missing column, or a value that does not convert to String, ends in the catch and
             ' yields an empty string, so callers never get an exception from a single field.
-            If IsNothing(et_ArbitrMenu(izeChanged)) Then
+            If IsNothing(row(columnName)) Then
                 result = String.Empty
             Else
-                result = CType(et_ArbitrMenu(izeChanged), String)
+                result = CType(row(columnName), String)
             End If
         Catch ex As Exception
             result = String.Empty
@@ -139,16 +139,16 @@ Public Class RecipientsBuilder
         Return BO.DeptorBO.GetDebtorInfo(BO.ManagerProcedureBO.GetByManProcId(_manProcId).ManagerProcedure(0).deptor_id)
     End Function
 
-    Private Function GetCreditorAddress(et_ArbitrMenu As DataRow, Optional ableProjectGroup As Boolean = False) As String
+    Private Function GetCreditorAddress(row As DataRow, Optional ableProjectGroup As Boolean = False) As String
         Dim as_FullAddress As String = String.Empty
         Dim amp_FactAddress As String = String.Empty
         Try
             If ableProjectGroup Then
-                as_FullAddress = StringUtils.GetFullAddress(GetFieldValue(et_ArbitrMenu, "_post_index2"), GetFieldValue(et_ArbitrMenu, "_region2"), GetFieldValue(et_ArbitrMenu, "_city2"), GetFieldValue(et_ArbitrMenu, "_a_address2"))
-                amp_FactAddress = StringUtils.GetFullAddress(GetFieldValue(et_ArbitrMenu, "_post_index"), GetFieldValue(et_ArbitrMenu, "_region"), GetFieldValue(et_ArbitrMenu, "_city"), GetFieldValue(et_ArbitrMenu, "_a_address"))
+                as_FullAddress = StringUtils.GetFullAddress(GetFieldValue(row, "_post_index2"), GetFieldValue(row, "_region2"), GetFieldValue(row, "_city2"), GetFieldValue(row, "_a_address2"))
+                amp_FactAddress = StringUtils.GetFullAddress(GetFieldValue(row, "_post_index"), GetFieldValue(row, "_region"), GetFieldValue(row, "_city"), GetFieldValue(row, "_a_address"))
             Else
-                as_FullAddress = StringUtils.GetFullAddress(GetFieldValue(et_ArbitrMenu, "post_index2"), GetFieldValue(et_ArbitrMenu, "region2"), GetFieldValue(et_ArbitrMenu, "city2"), GetFieldValue(et_ArbitrMenu, "a_address2"))
-                amp_FactAddress = StringUtils.GetFullAddress(GetFieldValue(et_ArbitrMenu, "post_index"), GetFieldValue(et_ArbitrMenu, "region"), GetFieldValue(et_ArbitrMenu, "city"), GetFieldValue(et_ArbitrMenu, "a_address"))
+                as_FullAddress = StringUtils.GetFullAddress(GetFieldValue(row, "post_index2"), GetFieldValue(row, "region2"), GetFieldValue(row, "city2"), GetFieldValue(row, "a_address2"))
+                amp_FactAddress = StringUtils.GetFullAddress(GetFieldValue(row, "post_index"), GetFieldValue(row, "region"), GetFieldValue(row, "city"), GetFieldValue(row, "a_address"))
             End If
         Catch ex As Exception
             _log.Error("Произошла ошибка при получени адреса в Получателях", ex)
@@ -170,55 +170,55 @@ Public Class RecipientsBuilder
         ' The list is sent in this order: court, debtor, applicant, SRO, Rosreestr, tax office.
         ' Each Add step catches and logs its own errors, so a failing source only leaves its entry
         ' out.
-        Dim m_actions As New List(Of DefaultRecipientsModel)
+        Dim recipients As New List(Of DefaultRecipientsModel)
 
-        AddCourt(m_actions)
+        AddCourt(recipients)
 
-        AddDebtor(m_actions, _managerProcedure.deptor_id)
+        AddDebtor(recipients, _managerProcedure.deptor_id)
 
-        AddDeclarant(m_actions, _managerProcedure)
+        AddDeclarant(recipients, _managerProcedure)
 
-        AddSro(m_actions, _managerProcedure.manager_id)
+        AddSro(recipients, _managerProcedure.manager_id)
 
-        AddRosreestr(m_actions)
+        AddRosreestr(recipients)
 
-        AddIfns(m_actions)
+        AddIfns(recipients)
 
-        Return m_actions
+        Return recipients
     End Function
 
-    Private Sub AddCourt(ByRef m_actions As List(Of DefaultRecipientsModel))
+    Private Sub AddCourt(ByRef recipients As List(Of DefaultRecipientsModel))
         Try
-            Dim et_ArbitrMenu As ContactDS.ContactRow = ManagerProcedureBO.GetCourt(_manProcId)
-            If (Not IsNothing(et_ArbitrMenu)) Then
-                m_actions.Add(New DefaultRecipientsModel() With {.Title = et_ArbitrMenu.lastname, .Address = GetContactAddress(et_ArbitrMenu), .RecipientType = "recipient", .Value = "Суд", .ContactId = et_ArbitrMenu.contact_id.ToString()})
+            Dim court As ContactDS.ContactRow = ManagerProcedureBO.GetCourt(_manProcId)
+            If (Not IsNothing(court)) Then
+                recipients.Add(New DefaultRecipientsModel() With {.Title = court.lastname, .Address = GetContactAddress(court), .RecipientType = "recipient", .Value = "Суд", .ContactId = court.contact_id.ToString()})
             End If
         Catch ex As Exception
             _log.ErrorFormat("Ошибка при получении данных арбитражного суда: {0}", ex.Message)
         End Try
     End Sub
 
-    Private Sub AddDebtor(ByRef m_actions As List(Of DefaultRecipientsModel), as_DeptorId As Guid)
+    Private Sub AddDebtor(ByRef recipients As List(Of DefaultRecipientsModel), as_DeptorId As Guid)
         Try
             ' An empty result makes Deptor(0) throw, which lands in the catch. The debtor is not a
             ' contact row, so its ContactId is Guid.Empty.
-            Dim et_ArbitrMenu As DeptorDS.DeptorRow = DeptorBO.GetById(as_DeptorId).Deptor(0)
-            If (Not IsNothing(et_ArbitrMenu)) Then
-                m_actions.Add(New DefaultRecipientsModel() With {.Title = et_ArbitrMenu.name, .Address = GetContactAddress(et_ArbitrMenu), .RecipientType = "recipient", .Value = "Должник", .ContactId = System.Guid.Empty.ToString()})
+            Dim debtor As DeptorDS.DeptorRow = DeptorBO.GetById(as_DeptorId).Deptor(0)
+            If (Not IsNothing(debtor)) Then
+                recipients.Add(New DefaultRecipientsModel() With {.Title = debtor.name, .Address = GetContactAddress(debtor), .RecipientType = "recipient", .Value = "Должник", .ContactId = System.Guid.Empty.ToString()})
             End If
         Catch ex As Exception
             _log.ErrorFormat("Ошибка при получении данных должника: {0}", ex.Message)
         End Try
     End Sub
 
-    Private Sub AddDeclarant(ByRef m_actions As List(Of DefaultRecipientsModel), et_ArbitrMenu As ManagerProcedureDS.ManagerProcedureRow)
+    Private Sub AddDeclarant(ByRef recipients As List(Of DefaultRecipientsModel), procedureRow As ManagerProcedureDS.ManagerProcedureRow)
         Try
             ' An applicant is optional. Without declarant_id no entry is added and no error is
             ' logged.
-            If Not et_ArbitrMenu.Isdeclarant_idNull() Then
-                Dim as_Declar As ContactDS.ContactRow = ContactBO.GetById(et_ArbitrMenu.declarant_id, Nothing).Contact(0)
+            If Not procedureRow.Isdeclarant_idNull() Then
+                Dim as_Declar As ContactDS.ContactRow = ContactBO.GetById(procedureRow.declarant_id, Nothing).Contact(0)
                 If Not IsNothing(as_Declar) Then
-                    m_actions.Add(New DefaultRecipientsModel() With {.Title = as_Declar.lastname, .Address = GetContactAddress(as_Declar), .RecipientType = "recipient", .Value = "Заявитель", .ContactId = as_Declar.contact_id.ToString()})
+                    recipients.Add(New DefaultRecipientsModel() With {.Title = as_Declar.lastname, .Address = GetContactAddress(as_Declar), .RecipientType = "recipient", .Value = "Заявитель", .ContactId = as_Declar.contact_id.ToString()})
                 End If
             End If
         Catch ex As Exception
@@ -226,39 +226,39 @@ Public Class RecipientsBuilder
         End Try
     End Sub
 
-    Private Sub AddSro(ByRef m_actions As List(Of DefaultRecipientsModel), as_ManagerId As Guid)
+    Private Sub AddSro(ByRef recipients As List(Of DefaultRecipientsModel), as_ManagerId As Guid)
         Try
-            Dim et_ArbitrMenu As ManagerDS.ManagerRow = ManagerBO.GetById(as_ManagerId).Manager(0)
-            If (Not IsNothing(et_ArbitrMenu)) Then
+            Dim manager As ManagerDS.ManagerRow = ManagerBO.GetById(as_ManagerId).Manager(0)
+            If (Not IsNothing(manager)) Then
                 ' The SRO comes from the manager row and has no contact of its own, hence
                 ' Guid.Empty as ContactId.
-                m_actions.Add(New DefaultRecipientsModel() With {.Title = et_ArbitrMenu.memberof, .Address = et_ArbitrMenu.sro_address, .RecipientType = "recipient", .Value = "СРО", .ContactId = System.Guid.Empty.ToString()})
+                recipients.Add(New DefaultRecipientsModel() With {.Title = manager.memberof, .Address = manager.sro_address, .RecipientType = "recipient", .Value = "СРО", .ContactId = System.Guid.Empty.ToString()})
             End If
         Catch ex As Exception
             _log.ErrorFormat("Ошибка при получении данных СРО: {0}", ex.Message)
         End Try
     End Sub
 
-    Private Sub AddIfns(ByRef m_actions As List(Of DefaultRecipientsModel))
+    Private Sub AddIfns(ByRef recipients As List(Of DefaultRecipientsModel))
         Try
             ' The result is late-bound. A missing shortname, address or contact_id member throws
             ' at run time and is logged by the catch.
-            Dim et_ArbitrMenu As Object = ManagerProcedureBO.GetIFNSInfo(_manProcId)
-            If (Not IsNothing(et_ArbitrMenu)) Then
-                m_actions.Add(New DefaultRecipientsModel() With {.Title = CStr(et_ArbitrMenu.shortname), .Address = CStr(et_ArbitrMenu.address), .RecipientType = "recipient", .Value = "ФНС", .ContactId = et_ArbitrMenu.contact_id.ToString()})
+            Dim ifnsInfo As Object = ManagerProcedureBO.GetIFNSInfo(_manProcId)
+            If (Not IsNothing(ifnsInfo)) Then
+                recipients.Add(New DefaultRecipientsModel() With {.Title = CStr(ifnsInfo.shortname), .Address = CStr(ifnsInfo.address), .RecipientType = "recipient", .Value = "ФНС", .ContactId = ifnsInfo.contact_id.ToString()})
             End If
         Catch ex As Exception
             _log.ErrorFormat("Ошибка при получении данных ФНС: {0}", ex.Message)
         End Try
     End Sub
 
-    Private Sub AddRosreestr(ByRef m_actions As List(Of DefaultRecipientsModel))
+    Private Sub AddRosreestr(ByRef recipients As List(Of DefaultRecipientsModel))
         Try
             ' The same late binding as for the tax office applies, with the same handling of
             ' missing members.
-            Dim et_ArbitrMenu As Object = ManagerProcedureBO.GetRosreestInfo(_manProcId)
-            If (Not IsNothing(et_ArbitrMenu)) Then
-                m_actions.Add(New DefaultRecipientsModel() With {.Title = CStr(et_ArbitrMenu.shortname), .Address = CStr(et_ArbitrMenu.address), .RecipientType = "recipient", .Value = "Росреестр", .ContactId = et_ArbitrMenu.contact_id.ToString()})
+            Dim rosreestrInfo As Object = ManagerProcedureBO.GetRosreestInfo(_manProcId)
+            If (Not IsNothing(rosreestrInfo)) Then
+                recipients.Add(New DefaultRecipientsModel() With {.Title = CStr(rosreestrInfo.shortname), .Address = CStr(rosreestrInfo.address), .RecipientType = "recipient", .Value = "Росреестр", .ContactId = rosreestrInfo.contact_id.ToString()})
             End If
         Catch ex As Exception
             _log.ErrorFormat("Ошибка при получении данных Росреестра: {0}", ex.Message)
@@ -267,7 +267,7 @@ Public Class RecipientsBuilder
 
     Private Function GetAllCreditors() As List(Of DefaultRecipientsModel)
 
-        Dim m_actions As New List(Of DefaultRecipientsModel)
+        Dim recipients As New List(Of DefaultRecipientsModel)
         Try
 
 
@@ -291,7 +291,7 @@ Public Class RecipientsBuilder
                 If ((Not as_CreditorRowname.Contains(CreditorRegistryRow._name))) AndAlso (CreditorRegistryRow._registry_state <> 2 AndAlso CreditorRegistryRow._registry_state <> 3) Then
                     ' Creditor rows carry their address in the underscore-prefixed columns, so the
                     ' project-group flag is passed as True here.
-                    m_actions.Add(New DefaultRecipientsModel() With {.Title = CreditorRegistryRow._name, .Address = GetCreditorAddress(CreditorRegistryRow, True), .RecipientType = "category", .Value = If(CreditorRegistryRow._registry_state = 0, "includeCreditors", "excludeCreditors"), .ContactId = CreditorRegistryRow.contact_id.ToString()})
+                    recipients.Add(New DefaultRecipientsModel() With {.Title = CreditorRegistryRow._name, .Address = GetCreditorAddress(CreditorRegistryRow, True), .RecipientType = "category", .Value = If(CreditorRegistryRow._registry_state = 0, "includeCreditors", "excludeCreditors"), .ContactId = CreditorRegistryRow.contact_id.ToString()})
                     as_CreditorRowname.Add(CreditorRegistryRow._name)
                 End If
             Next
@@ -299,7 +299,7 @@ Public Class RecipientsBuilder
             _log.ErrorFormat("Ошибка при получении данных всех кредиторов: {0}", ex.Message)
         End Try
 
-        Return m_actions
+        Return recipients
     End Function
 
     ''' <summary>
@@ -308,9 +308,9 @@ Public Class RecipientsBuilder
     ''' </summary>
     Public Shared Function CreateCourtRecipient(as_ManProcId As Guid) As DefaultRecipientsModel
         Try
-            Dim et_ArbitrMenu As ContactDS.ContactRow = ManagerProcedureBO.GetCourt(as_ManProcId)
-            If (Not IsNothing(et_ArbitrMenu)) Then
-                Return New DefaultRecipientsModel() With {.Title = et_ArbitrMenu.lastname, .Address = GetContactAddress(et_ArbitrMenu), .RecipientType = "recipient", .Value = "Суд", .ContactId = et_ArbitrMenu.contact_id.ToString()}
+            Dim court As ContactDS.ContactRow = ManagerProcedureBO.GetCourt(as_ManProcId)
+            If (Not IsNothing(court)) Then
+                Return New DefaultRecipientsModel() With {.Title = court.lastname, .Address = GetContactAddress(court), .RecipientType = "recipient", .Value = "Суд", .ContactId = court.contact_id.ToString()}
             End If
         Catch ex As Exception
             _log.ErrorFormat("Ошибка при получении данных арбитражного суда: {0}", ex.Message)
@@ -325,9 +325,9 @@ Public Class RecipientsBuilder
     ''' </summary>
     Public Shared Function CreateCourtRecipientModel(as_ManProcId As Guid) As RecipientsModel
         Try
-            Dim et_ArbitrMenu As ContactDS.ContactRow = ManagerProcedureBO.GetCourt(as_ManProcId)
-            If (et_ArbitrMenu IsNot Nothing) Then
-                Return New RecipientsModel() With {.Address = GetContactAddress(et_ArbitrMenu), .Contact_id = et_ArbitrMenu.contact_id.ToString(), .SenderName = et_ArbitrMenu.lastname, .Title = "Суд"}
+            Dim court As ContactDS.ContactRow = ManagerProcedureBO.GetCourt(as_ManProcId)
+            If (court IsNot Nothing) Then
+                Return New RecipientsModel() With {.Address = GetContactAddress(court), .Contact_id = court.contact_id.ToString(), .SenderName = court.lastname, .Title = "Суд"}
             End If
         Catch ex As Exception
             _log.ErrorFormat("Ошибка при получении данных арбитражного суда: {0}", ex.Message)
@@ -340,9 +340,9 @@ Public Class RecipientsBuilder
     ''' </summary>
     Public Shared Function CreateDebtorRecipientModel(as_DeptorId As Guid) As RecipientsModel
         Try
-            Dim et_ArbitrMenu As DeptorDS.DeptorRow = DeptorBO.GetById(as_DeptorId).Deptor(0)
-            If (et_ArbitrMenu IsNot Nothing) Then
-                Return New RecipientsModel() With {.Address = GetContactAddress(et_ArbitrMenu), .Contact_id = System.Guid.Empty.ToString(), .SenderName = et_ArbitrMenu.name, .Title = "Должник"}
+            Dim debtor As DeptorDS.DeptorRow = DeptorBO.GetById(as_DeptorId).Deptor(0)
+            If (debtor IsNot Nothing) Then
+                Return New RecipientsModel() With {.Address = GetContactAddress(debtor), .Contact_id = System.Guid.Empty.ToString(), .SenderName = debtor.name, .Title = "Должник"}
             End If
         Catch ex As Exception
             _log.ErrorFormat("Ошибка при получении данных должника: {0}", ex.Message)
@@ -350,15 +350,15 @@ Public Class RecipientsBuilder
         Return Nothing
     End Function
 
-    Private Shared Function GetContactAddress(et_ArbitrMenu As DataRow) As String
+    Private Shared Function GetContactAddress(row As DataRow) As String
         Try
             ' The fallback order is the same as in GetCreditorAddress, read from the plain column
             ' names. Any error gives an empty string.
-            Dim as_FullAddress = StringUtils.GetFullAddress(GetFieldValue(et_ArbitrMenu, "post_index2"), GetFieldValue(et_ArbitrMenu, "region2"), GetFieldValue(et_ArbitrMenu, "city2"), GetFieldValue(et_ArbitrMenu, "a_address2"))
+            Dim as_FullAddress = StringUtils.GetFullAddress(GetFieldValue(row, "post_index2"), GetFieldValue(row, "region2"), GetFieldValue(row, "city2"), GetFieldValue(row, "a_address2"))
             If (Not String.IsNullOrEmpty(as_FullAddress)) Then
                 Return as_FullAddress
             End If
-            Return StringUtils.GetFullAddress(GetFieldValue(et_ArbitrMenu, "post_index"), GetFieldValue(et_ArbitrMenu, "region"), GetFieldValue(et_ArbitrMenu, "city"), GetFieldValue(et_ArbitrMenu, "a_address"))
+            Return StringUtils.GetFullAddress(GetFieldValue(row, "post_index"), GetFieldValue(row, "region"), GetFieldValue(row, "city"), GetFieldValue(row, "a_address"))
         Catch ex As Exception
             _log.Error("Произошла ошибка при получени адреса в Получателях", ex)
         End Try
@@ -367,22 +367,22 @@ Public Class RecipientsBuilder
 
 #Region "Recipients cards"
 
-    Public Shared Function DescribeRecipients(m_actions As IEnumerable(Of RecipientsModel)) As String
+    Public Shared Function DescribeRecipients(recipients As IEnumerable(Of RecipientsModel)) As String
         ' A null or empty list shows the "select" prompt. Otherwise the text is the agreeing form
         ' of "selected", a colon, the count, then the agreeing form of "recipient".
-        If m_actions IsNot Nothing AndAlso m_actions.Any() Then
-            Dim selectedCount = m_actions.Count
+        If recipients IsNot Nothing AndAlso recipients.Any() Then
+            Dim selectedCount = recipients.Count
             Return $"{StringUtils.GetNumEnding(selectedCount, SelectedWordForms)}: {selectedCount} {StringUtils.GetNumEnding(selectedCount, RecipientWordForms)}"
         End If
 
         Return SelectText
     End Function
 
-    Public Shared Function FormatRecipientField(as_GuidCardRec As Guid, as_GuidProcedure As Guid, izeChanged As String, m_actions As IEnumerable(Of RecipientsModel)) As String
+    Public Shared Function FormatRecipientField(as_GuidCardRec As Guid, as_GuidProcedure As Guid, type As String, recipients As IEnumerable(Of RecipientsModel)) As String
         ' A null list gives an empty string here, not the prompt that DescribeRecipients shows.
-        If m_actions IsNot Nothing Then
+        If recipients IsNot Nothing Then
             ' The same membership test feeds both flags, so they are always equal.
-            Return RecipientsTextBuilder.Create(as_GuidCardRec, izeChanged, m_actions, _exemptContactIds.Contains(as_GuidProcedure), _exemptContactIds.Contains(as_GuidProcedure))
+            Return RecipientsTextBuilder.Create(as_GuidCardRec, type, recipients, _exemptContactIds.Contains(as_GuidProcedure), _exemptContactIds.Contains(as_GuidProcedure))
         End If
 
         Return String.Empty

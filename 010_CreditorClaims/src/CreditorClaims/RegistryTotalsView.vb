@@ -142,115 +142,115 @@ Public Class RegistryTotalsView
 		End Function
 
 
-		Public Function Compare(et_ArbitrMenu As Object, mpc_Price As Object) As Integer Implements IComparer.Compare
+		Public Function Compare(x As Object, y As Object) As Integer Implements IComparer.Compare
 			Dim l As ArrayList = GetCreditorQueueNames(ableProjectGroup)
 			' When both names are known, list position decides the order.
-			If l.Contains(et_ArbitrMenu) AndAlso l.Contains(mpc_Price) Then
-				Return l.IndexOf(et_ArbitrMenu).CompareTo(l.IndexOf(mpc_Price))
-			ElseIf (et_ArbitrMenu.ToString.IndexOf(" – ") <> -1) And (mpc_Price.ToString.IndexOf(" – ") <> -1) Then
-				Dim et_ArbitrMenu_key As String = et_ArbitrMenu.ToString.Substring(0, et_ArbitrMenu.ToString.IndexOf(" – "))
-				Dim mpc_Price_key As String = mpc_Price.ToString.Substring(0, mpc_Price.ToString.IndexOf(" – "))
-				If l.Contains(et_ArbitrMenu_key) AndAlso l.Contains(mpc_Price_key) Then
-					Return l.IndexOf(et_ArbitrMenu_key).CompareTo(l.IndexOf(mpc_Price_key))
+			If l.Contains(x) AndAlso l.Contains(y) Then
+				Return l.IndexOf(x).CompareTo(l.IndexOf(y))
+			ElseIf (x.ToString.IndexOf(" – ") <> -1) And (y.ToString.IndexOf(" – ") <> -1) Then
+				Dim xKey As String = x.ToString.Substring(0, x.ToString.IndexOf(" – "))
+				Dim yKey As String = y.ToString.Substring(0, y.ToString.IndexOf(" – "))
+				If l.Contains(xKey) AndAlso l.Contains(yKey) Then
+					Return l.IndexOf(xKey).CompareTo(l.IndexOf(yKey))
 				End If
 			End If
 			' Unknown names, or a known name paired with an unknown one, fall back to
 			' culture-aware string comparison.
-			Return String.Compare(CStr(et_ArbitrMenu), CStr(mpc_Price))
+			Return String.Compare(CStr(x), CStr(y))
 		End Function
 
 	End Class
 
-	Public Shared Sub ShellOpen(m_actions As String)
+	Public Shared Sub ShellOpen(path As String)
 		Try
-			WinAPIWrapper.ShellExecute(m_actions)
+			WinAPIWrapper.ShellExecute(path)
 		Catch ex As Exception
 			Throw ex
 		End Try
 	End Sub
 
 
-	Public Shared Sub AddLegendItem(on_type As Panel, m As Image, m_actions As String)
-		Dim lHint As Label = New Label() With {.Text = m_actions, .Dock = DockStyle.Left, .Font = New Font("Segoe UI", 9), .ForeColor = System.Drawing.Color.FromArgb(109, 109, 138), .TextAlign = ContentAlignment.MiddleLeft, .Padding = New Padding(0, 0, 6, 0)}
+	Public Shared Sub AddLegendItem(targetPanel As Panel, icon As Image, text As String)
+		Dim lHint As Label = New Label() With {.Text = text, .Dock = DockStyle.Left, .Font = New Font("Segoe UI", 9), .ForeColor = System.Drawing.Color.FromArgb(109, 109, 138), .TextAlign = ContentAlignment.MiddleLeft, .Padding = New Padding(0, 0, 6, 0)}
 		lHint.Width = lHint.PreferredSize.Width
 		AddHandler lHint.Disposed, Sub(s, e) lHint.Font.Dispose()
-		on_type.Controls.Add(lHint)
-		If on_type.Height < lHint.PreferredSize.Height Then
-			on_type.Height = lHint.PreferredSize.Height
+		targetPanel.Controls.Add(lHint)
+		If targetPanel.Height < lHint.PreferredSize.Height Then
+			targetPanel.Height = lHint.PreferredSize.Height
 		End If
-		Dim lImage As New PictureBox() With {.Image = m, .Dock = DockStyle.Left, .SizeMode = PictureBoxSizeMode.CenterImage}
+		Dim lImage As New PictureBox() With {.Image = icon, .Dock = DockStyle.Left, .SizeMode = PictureBoxSizeMode.CenterImage}
 		lImage.Width = lImage.PreferredSize.Width
-		on_type.Controls.Add(lImage)
-		If on_type.Height < lImage.PreferredSize.Height Then
-			on_type.Height = lImage.PreferredSize.Height
+		targetPanel.Controls.Add(lImage)
+		If targetPanel.Height < lImage.PreferredSize.Height Then
+			targetPanel.Height = lImage.PreferredSize.Height
 		End If
 	End Sub
 
 	''' <summary>
-	''' vel is the total, m the repaid sum, m_actions its percent, by the outstanding sum, [do] its
-	''' percent. id is the group text that "Скопировать всё" copies. The totals line is appended to
+	''' total is the sum, repaid the repaid sum and repaidPercent its percent, outstanding the
+	''' outstanding sum and outstandingPercent its percent. groupText is the group text that "Скопировать всё" copies. The totals line is appended to
 	''' it after a line break.
 	''' </summary>
-	Public Shared Sub AddTotalsRow(on_type As Panel, vel As Decimal, m As Decimal, m_actions As Decimal, by As Decimal, [do] As Decimal, id As String)
+	Public Shared Sub AddTotalsRow(targetPanel As Panel, total As Decimal, repaid As Decimal, repaidPercent As Decimal, outstanding As Decimal, outstandingPercent As Decimal, groupText As String)
 		' Shared, so the last row built supplies the hover text for every row's labels.
-		tooltip_text = String.Format("Итого: {0} руб., погашено {1} руб. ({2}%)", vel.ToString("n"), m.ToString("n"), StringUtils.GetPercentString(m_actions))
-		id += vbCrLf & String.Format("Итого: {0} руб., погашено {1} руб. ({2}), не погашено {3} руб. ({4})", vel.ToString("n"), m.ToString("n"), StringUtils.GetPercentString(m_actions), by.ToString("n"), StringUtils.GetPercentString([do]))
+		tooltip_text = String.Format("Итого: {0} руб., погашено {1} руб. ({2}%)", total.ToString("n"), repaid.ToString("n"), StringUtils.GetPercentString(repaidPercent))
+		groupText += vbCrLf & String.Format("Итого: {0} руб., погашено {1} руб. ({2}), не погашено {3} руб. ({4})", total.ToString("n"), repaid.ToString("n"), StringUtils.GetPercentString(repaidPercent), outstanding.ToString("n"), StringUtils.GetPercentString(outstandingPercent))
 		Dim lblValue As Label
 		Dim pbImage As PictureBox
 		Dim lnkLabel As LinkLabel
 		Dim lblColor = System.Drawing.Color.FromArgb(199, 77, 76)
 
-		lnkLabel = ViewUtils.GetNewLinkLabel("Скопировать всё", DockStyle.Left, Nothing, lblColor, lblColor, lblColor, 0, ContentAlignment.MiddleLeft, id)
+		lnkLabel = ViewUtils.GetNewLinkLabel("Скопировать всё", DockStyle.Left, Nothing, lblColor, lblColor, lblColor, 0, ContentAlignment.MiddleLeft, groupText)
 		' Each click handler here both copies a value and sends the statistics event, so one click
 		' does both.
 		AddHandler lnkLabel.Click, AddressOf ViewUtils.CopySum_Click
 		AddHandler lnkLabel.DoubleClick, AddressOf ViewUtils.LinkLabel_DoubleClick
 		AddHandler lnkLabel.Click, AddressOf OpenStatistics
-		on_type.Controls.Add(lnkLabel)
+		targetPanel.Controls.Add(lnkLabel)
 
-		pbImage = ViewUtils.GetNewPictureBox(IconList.GetImage("copy_icon_red.png"), Cursors.Hand, DockStyle.Left, by.ToString("n"), 0, New Padding(2, 0, 2, 0))
+		pbImage = ViewUtils.GetNewPictureBox(IconList.GetImage("copy_icon_red.png"), Cursors.Hand, DockStyle.Left, outstanding.ToString("n"), 0, New Padding(2, 0, 2, 0))
 		AddHandler pbImage.Click, AddressOf ViewUtils.CopySum_Click
 		AddHandler pbImage.MouseHover, AddressOf ViewUtils.CopySum_MouseHover
 		AddHandler pbImage.Click, AddressOf OpenStatistics
-		on_type.Controls.Add(pbImage)
+		targetPanel.Controls.Add(pbImage)
 
 		lblValue = ViewUtils.GetNewLable(")", DockStyle.Left, Nothing, ContentAlignment.MiddleLeft)
-		on_type.Controls.Add(lblValue)
+		targetPanel.Controls.Add(lblValue)
 
-		lblValue = ViewUtils.GetNewLable(StringUtils.GetPercentString([do]), DockStyle.Left, Nothing, ContentAlignment.MiddleLeft, True)
-		on_type.Controls.Add(lblValue)
+		lblValue = ViewUtils.GetNewLable(StringUtils.GetPercentString(outstandingPercent), DockStyle.Left, Nothing, ContentAlignment.MiddleLeft, True)
+		targetPanel.Controls.Add(lblValue)
 
-		lblValue = ViewUtils.GetNewLable(String.Format(", не погашено {0} руб. (", by.ToString("n")), DockStyle.Left, Nothing, ContentAlignment.MiddleLeft)
-		on_type.Controls.Add(lblValue)
+		lblValue = ViewUtils.GetNewLable(String.Format(", не погашено {0} руб. (", outstanding.ToString("n")), DockStyle.Left, Nothing, ContentAlignment.MiddleLeft)
+		targetPanel.Controls.Add(lblValue)
 
-		pbImage = ViewUtils.GetNewPictureBox(IconList.GetImage("copy_icon_red.png"), Cursors.Hand, DockStyle.Left, m.ToString("n"), 0, New Padding(2, 0, 2, 0))
+		pbImage = ViewUtils.GetNewPictureBox(IconList.GetImage("copy_icon_red.png"), Cursors.Hand, DockStyle.Left, repaid.ToString("n"), 0, New Padding(2, 0, 2, 0))
 		AddHandler pbImage.Click, AddressOf ViewUtils.CopySum_Click
 		AddHandler pbImage.MouseHover, AddressOf ViewUtils.CopySum_MouseHover
 		AddHandler pbImage.Click, AddressOf OpenStatistics
-		on_type.Controls.Add(pbImage)
+		targetPanel.Controls.Add(pbImage)
 
 		lblValue = ViewUtils.GetNewLable(")", DockStyle.Left, Nothing, ContentAlignment.MiddleLeft)
-		on_type.Controls.Add(lblValue)
+		targetPanel.Controls.Add(lblValue)
 
-		lblValue = ViewUtils.GetNewLable(StringUtils.GetPercentString(m_actions), DockStyle.Left, Nothing, ContentAlignment.MiddleLeft, True)
+		lblValue = ViewUtils.GetNewLable(StringUtils.GetPercentString(repaidPercent), DockStyle.Left, Nothing, ContentAlignment.MiddleLeft, True)
 		AddHandler lblValue.MouseHover, AddressOf ShowTooltip
-		on_type.Controls.Add(lblValue)
+		targetPanel.Controls.Add(lblValue)
 
-		lblValue = ViewUtils.GetNewLable(String.Format(", погашено {0} руб. (", m.ToString("n")), DockStyle.Left, Nothing, ContentAlignment.MiddleLeft)
+		lblValue = ViewUtils.GetNewLable(String.Format(", погашено {0} руб. (", repaid.ToString("n")), DockStyle.Left, Nothing, ContentAlignment.MiddleLeft)
 		AddHandler lblValue.MouseHover, AddressOf ShowTooltip
-		on_type.Controls.Add(lblValue)
+		targetPanel.Controls.Add(lblValue)
 
-		pbImage = ViewUtils.GetNewPictureBox(IconList.GetImage("copy_icon_red.png"), Cursors.Hand, DockStyle.Left, vel.ToString("n"), 0, New Padding(2, 0, 2, 0))
+		pbImage = ViewUtils.GetNewPictureBox(IconList.GetImage("copy_icon_red.png"), Cursors.Hand, DockStyle.Left, total.ToString("n"), 0, New Padding(2, 0, 2, 0))
 		AddHandler pbImage.Click, AddressOf ViewUtils.CopySum_Click
 		AddHandler pbImage.MouseHover, AddressOf ViewUtils.CopySum_MouseHover
 		AddHandler pbImage.Click, AddressOf OpenStatistics
-		on_type.Controls.Add(pbImage)
+		targetPanel.Controls.Add(pbImage)
 
 		Dim totalFont As New Font("Segoe UI", 13.25F, FontStyle.Bold)
-		lblValue = ViewUtils.GetNewLable(String.Format("Итого: {0} руб.", vel.ToString("n")), DockStyle.Left, totalFont, ContentAlignment.MiddleLeft)
+		lblValue = ViewUtils.GetNewLable(String.Format("Итого: {0} руб.", total.ToString("n")), DockStyle.Left, totalFont, ContentAlignment.MiddleLeft)
 		AddHandler lblValue.Disposed, Sub(s, e) totalFont.Dispose()
 		AddHandler lblValue.MouseHover, AddressOf ShowTooltip
-		on_type.Controls.Add(lblValue)
+		targetPanel.Controls.Add(lblValue)
 	End Sub
 
 	Private Shared Sub OpenStatistics(sender As Control, e As EventArgs)
@@ -261,28 +261,28 @@ Public Class RegistryTotalsView
 	''' The legend panel starts at height 0 and grows to its tallest item. Items end up in reverse
 	''' order, with each icon left of its label.
 	''' </summary>
-	Public Sub BuildLegend(on_type As Panel)
-		Dim new_user_msages As Panel = New Panel With {.Dock = DockStyle.Bottom, .Height = 0, .Padding = New Padding(0, 0, 0, 3)}
-		AddLegendItem(new_user_msages, IconList.GetImage("moved.png"), " – перенесенное")
-		AddLegendItem(new_user_msages, IconList.GetImage("deleted.png"), " – исключенное")
-		AddLegendItem(new_user_msages, IconList.GetImage("stoped.png"), " – невключенное")
-		AddLegendItem(new_user_msages, IconList.GetImage("archive.png"), " – архивное")
-		AddLegendItem(new_user_msages, IconList.GetImage("linked.png"), " – совместное")
+	Public Sub BuildLegend(bottomPanel As Panel)
+		Dim legendPanel As Panel = New Panel With {.Dock = DockStyle.Bottom, .Height = 0, .Padding = New Padding(0, 0, 0, 3)}
+		AddLegendItem(legendPanel, IconList.GetImage("moved.png"), " – перенесенное")
+		AddLegendItem(legendPanel, IconList.GetImage("deleted.png"), " – исключенное")
+		AddLegendItem(legendPanel, IconList.GetImage("stoped.png"), " – невключенное")
+		AddLegendItem(legendPanel, IconList.GetImage("archive.png"), " – архивное")
+		AddLegendItem(legendPanel, IconList.GetImage("linked.png"), " – совместное")
 
 		' The flag is set by the view's constructor and cleared here. The bottom panel therefore grows by
 		' the legend height only once per view, not on every ShowTotals reload.
 		If initialization Then
-			on_type.Height += new_user_msages.Height
+			bottomPanel.Height += legendPanel.Height
 			initialization = False
 		End If
-		on_type.Controls.Add(new_user_msages)
+		bottomPanel.Controls.Add(legendPanel)
 	End Sub
 
-	Private Shared Sub ShowTooltip(on_type As Label, [as] As EventArgs)
+	Private Shared Sub ShowTooltip(sender As Label, e As EventArgs)
 		If m_tooltip Is Nothing Then
 			m_tooltip = New ToolTip()
 		End If
-		m_tooltip.SetToolTip(on_type, tooltip_text)
+		m_tooltip.SetToolTip(sender, tooltip_text)
 	End Sub
 
 End Class

@@ -5,12 +5,12 @@ Namespace CreditorClaims
 Public Class CommitmentGrid
     Inherits GridPageBase
 
-    Private fm_OnType As Boolean
+    Private _isCommitmentLoaded As Boolean
 
-    Public Sub New(Optional ByVal on_type As Boolean = False)
+    Public Sub New(Optional ByVal isCommitmentLoaded As Boolean = False)
         Title = "Виды обязательств"
         IsCreateNewObject = True
-        fm_OnType = on_type
+        _isCommitmentLoaded = isCommitmentLoaded
         Columns = {
                      New ColumnInfo("commitment_name", "Обязательство", 100, True, True, GridColumnTypes.Text, Xceed.Grid.SortDirection.Ascending, 0)
                  }
@@ -23,7 +23,7 @@ Public Class CommitmentGrid
 
 
     Public Overrides Function CreateDialogNewObject() As System.Windows.Forms.Form
-        Return New NewKindDialog("C", fm_OnType)
+        Return New NewKindDialog("C", _isCommitmentLoaded)
     End Function
 End Class
 End Namespace

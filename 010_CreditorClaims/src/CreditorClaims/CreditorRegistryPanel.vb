@@ -104,20 +104,20 @@ Partial Public Class CreditorRegistryPanel
 
 
     ''' <summary>
-    ''' Always looks in queue 4. For example, on_type 43 with m_actions 2 gives part 32, and on_type
-    ''' 50 with m_actions 2 gives part 42. First throws if queue 4 or the part is absent.
+    ''' Always looks in queue 4. For example, queue 43 with part 2 gives part 32, and queue
+    ''' 50 with part 2 gives part 42. First throws if queue 4 or the part is absent.
     ''' </summary>
-    Private Function GetPartDataByFSSP(ByVal on_type As Integer, ByVal m_actions As Integer) As GALRIRIX.GARTARO.Data.PartItem
+    Private Function GetPartDataByFSSP(ByVal queue As Integer, ByVal part As Integer) As GALRIRIX.GARTARO.Data.PartItem
 
-        Select Case on_type
+        Select Case queue
             Case 41
-                Return DataQueues.First(Function(ableProjectGroup) ableProjectGroup.Number = 4).Parts.First(Function(ableProjectGroup) ableProjectGroup.Number = 11)
+                Return DataQueues.First(Function(item) item.Number = 4).Parts.First(Function(item) item.Number = 11)
             Case 42
-                Return DataQueues.First(Function(ableProjectGroup) ableProjectGroup.Number = 4).Parts.First(Function(ableProjectGroup) ableProjectGroup.Number = 21)
+                Return DataQueues.First(Function(item) item.Number = 4).Parts.First(Function(item) item.Number = 21)
             Case 43
-                Return DataQueues.First(Function(ableProjectGroup) ableProjectGroup.Number = 4).Parts.First(Function(ableProjectGroup) ableProjectGroup.Number = 30 + m_actions)
+                Return DataQueues.First(Function(item) item.Number = 4).Parts.First(Function(item) item.Number = 30 + part)
             Case Else
-                Return DataQueues.First(Function(ableProjectGroup) ableProjectGroup.Number = 4).Parts.First(Function(ableProjectGroup) ableProjectGroup.Number = 40 + m_actions)
+                Return DataQueues.First(Function(item) item.Number = 4).Parts.First(Function(item) item.Number = 40 + part)
         End Select
     End Function
 

@@ -97,9 +97,9 @@ Namespace CreditorClaims
             Return ds.Contact
         End Function
 
-        Public Overrides Function CreateDialogNewObjectOfAnalytics(ByVal m_actions As ContactLite, ByVal vel As Boolean, Optional ByVal ableProjectGroup As Boolean = True) As DataRow
+        Public Overrides Function CreateDialogNewObjectOfAnalytics(ByVal contact As ContactLite, ByVal showForms As Boolean, Optional ByVal forcedShowForms As Boolean = True) As DataRow
 
-            Dim m_Contact As ContactFull = GetContactJuridical(m_actions)
+            Dim m_Contact As ContactFull = GetContactJuridical(contact)
             If Not IsNothing(m_Contact) Then
                 Dim isAllow As Boolean = False
                 Dim analiticContactDS As New ContactDS
@@ -125,7 +125,7 @@ Namespace CreditorClaims
                 m_ContactRow.lastname = lastName
                 m_ContactRow.ContactFullName = lastName
                 If String.IsNullOrEmpty(m_ContactRow.lastname) Then
-                    vel = True
+                    showForms = True
                 End If
                 SplitContactAddresses(m_Contact, _
                              m_ContactRow.post_index, _
@@ -140,11 +140,11 @@ Namespace CreditorClaims
                 analiticContactDS.Contact.AddContactRow(m_ContactRow)
                 ContactBO.Create(analiticContactDS, Nothing)
                 ContactLogger.LogContact(analiticContactDS, "Создана запись ", CType(GALRIRIX.GARTARO.UIBase.GARTAROBaseController.Instance, MainMenuController).GARTAROState.ManProcId)
-                If vel Then
-                    isAllow = vel
+                If showForms Then
+                    isAllow = showForms
                 End If
 
-                If ableProjectGroup AndAlso isAllow AndAlso New CreditorContactDialog(True, m_ContactRow.contact_id, ManProcId, False, False).ShowDialog <> System.Windows.Forms.DialogResult.OK Then
+                If forcedShowForms AndAlso isAllow AndAlso New CreditorContactDialog(True, m_ContactRow.contact_id, ManProcId, False, False).ShowDialog <> System.Windows.Forms.DialogResult.OK Then
                     ContactBO.Delete(m_ContactRow.contact_id)
                     ContactLogger.LogContact(analiticContactDS, "", ManProcId)
                     Return Nothing
@@ -164,9 +164,9 @@ Namespace CreditorClaims
         Private _creditorType As Byte
         Private _contactType As DBCommon.ContactType
 
-        Public Sub New(ByVal ableProjectGroup As Boolean, ByVal on_type As Byte, ByVal type As DBCommon.ContactType)
-            _isAccord = ableProjectGroup
-            _creditorType = on_type
+        Public Sub New(ByVal isAccord As Boolean, ByVal creditorType As Byte, ByVal type As DBCommon.ContactType)
+            _isAccord = isAccord
+            _creditorType = creditorType
             Title = "Кредиторы"
             _contactType = type
             Columns = New ColumnInfo() {New ColumnInfo("ContactFullName", "Наименование", 100, True, True, GridColumnTypes.Text, SortDirection.Ascending),
@@ -190,9 +190,9 @@ Namespace CreditorClaims
             Return AssemblyRepresentativeBO.GetCreditorsForRepresentatives(_isAccord, ManProcId, _creditorType).Contact
         End Function
 
-        Public Overrides Function CreateDialogNewObjectOfAnalytics(ByVal m_actions As ContactLite, ByVal vel As Boolean, Optional ByVal ableProjectGroup As Boolean = True) As DataRow
+        Public Overrides Function CreateDialogNewObjectOfAnalytics(ByVal contact As ContactLite, ByVal showForms As Boolean, Optional ByVal forcedShowForms As Boolean = True) As DataRow
 
-            Dim m_Contact As ContactFull = GetContactJuridical(m_actions)
+            Dim m_Contact As ContactFull = GetContactJuridical(contact)
             If Not IsNothing(m_Contact) Then
                 Dim isAllow As Boolean = False
                 Dim analiticContactDS As New ContactDS
@@ -229,22 +229,22 @@ Namespace CreditorClaims
                 m_ContactRow.ContactFullName = lastName
                 If m_ContactRow.type_id = DBCommon.GetGuid(DBCommon.ContactType.Heading) OrElse m_ContactRow.type_id = DBCommon.GetGuid(DBCommon.ContactType.Belief) OrElse m_ContactRow.type_id = DBCommon.GetGuid(DBCommon.ContactType.ResponsibleSynergy) Then
                     If String.IsNullOrEmpty(m_ContactRow.lastname) OrElse String.IsNullOrEmpty(m_ContactRow.firstname) Then
-                        vel = True
+                        showForms = True
                     End If
                 Else
                     If String.IsNullOrEmpty(m_ContactRow.lastname) Then
-                        vel = True
+                        showForms = True
                     End If
                 End If
                 analiticContactDS.Contact.AddContactRow(m_ContactRow)
                 ContactBO.Create(analiticContactDS, Nothing)
                 ContactLogger.LogContact(analiticContactDS, "Создана запись ", CType(GALRIRIX.GARTARO.UIBase.GARTAROBaseController.Instance, MainMenuController).GARTAROState.ManProcId)
 
-                If vel Then
-                    isAllow = vel
+                If showForms Then
+                    isAllow = showForms
                 End If
 
-                If ableProjectGroup AndAlso isAllow AndAlso New CreditorContactDialog(True, m_ContactRow.contact_id, ManProcId, False, False).ShowDialog <> System.Windows.Forms.DialogResult.OK Then
+                If forcedShowForms AndAlso isAllow AndAlso New CreditorContactDialog(True, m_ContactRow.contact_id, ManProcId, False, False).ShowDialog <> System.Windows.Forms.DialogResult.OK Then
                     ContactBO.Delete(m_ContactRow.contact_id)
                     ContactLogger.LogContact(analiticContactDS, "", ManProcId)
                     Return Nothing
@@ -322,9 +322,9 @@ Namespace CreditorClaims
 
         Private _type As String
 
-        Public Sub New(ByVal caption As String, ByVal on_type As String)
+        Public Sub New(ByVal caption As String, ByVal type As String)
             Me.IsCreateNewObject = True
-            _type = on_type
+            _type = type
             Me.Title = caption
             Me.Columns = New ColumnInfo() {New ColumnInfo("category_name", "Наименование", 100, True, True, GridColumnTypes.Text, SortDirection.Ascending)}
         End Sub

@@ -159,10 +159,10 @@ Partial Public Class ItemEditForm
     End Sub
 
     ''' <summary>
-    ''' The parameter named on_type plays the usual disposing role. True means an explicit Dispose
+    ''' The parameter named disposing plays the usual disposing role. True means an explicit Dispose
     ''' call, False means finalization.
     ''' </summary>
-    Protected Overrides Sub Dispose(ByVal on_type As Boolean)
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         ' This is called before the disposing check, so it runs on both the explicit Dispose path
         ' and the finalizer path. Whatever it does must therefore tolerate child controls that
         ' have already been torn down.
@@ -177,15 +177,15 @@ Partial Public Class ItemEditForm
             RemoveHandler biddingPreparationPage.StateChanged, AddressOf RecordPhotoStatistic
         Catch
         End Try
-        ' Designer components are released only on an explicit Dispose (on_type True), never from
+        ' Designer components are released only on an explicit Dispose (disposing True), never from
         ' the finalizer. _components may be Nothing when the designer created no components, hence
         ' the null check.
-        If on_type AndAlso _components IsNot Nothing Then
+        If disposing AndAlso _components IsNot Nothing Then
             _components.Dispose()
         End If
-        ' The base call comes last and runs regardless of on_type. The form's own handle and child
+        ' The base call comes last and runs regardless of disposing. The form's own handle and child
         ' controls therefore outlive the unsubscribe and detach steps above.
-        MyBase.Dispose(on_type)
+        MyBase.Dispose(disposing)
     End Sub
 
 #End Region

@@ -7,24 +7,24 @@ Public Class MoveClaimToOtherQueueForm
     Public ReasonText As String
     Public IncludeDateText As String
 
-    Public Sub New(ByVal vel As Byte, ByVal m_actions As Byte, ByVal ableProjectGroup As Boolean, Optional ByVal reason As String = "")
+    Public Sub New(ByVal queue As Byte, ByVal part As Byte, ByVal ableProjectGroup As Boolean, Optional ByVal reason As String = "")
         InitializeComponent()
 
         txtReasonIncludeDate.Text = Date.Now.ToShortDateString
-        lblQueue.Text = GetQueue(vel, m_actions, ableProjectGroup)
+        lblQueue.Text = GetQueue(queue, part, ableProjectGroup)
         ' OK starts disabled. Setting the reason below raises TextChanged only if it differs from
         ' the empty text, so an empty reason leaves OK disabled.
         btnOk.Enabled = False
         txtReasonMove.Text = reason
     End Sub
 
-    Private Function GetQueue(ByVal vel As Byte, ByVal m_actions As Byte, ByVal ableProjectGroup As Boolean) As String
+    Private Function GetQueue(ByVal queue As Byte, ByVal part As Byte, ByVal ableProjectGroup As Boolean) As String
         Dim output As String = String.Empty
 
         ' Returns early, so the " за реестром" suffix is never added for 50.
-        If vel = 50 Then
+        If queue = 50 Then
             output = "В очередь предшествующую выплате ликвидационной квоты, "
-            Select Case m_actions
+            Select Case part
                 Case 1
                     output &= "обеспеченное залогом"
                 Case 2
@@ -36,13 +36,13 @@ Public Class MoveClaimToOtherQueueForm
             Return output
         End If
 
-        Select Case vel
+        Select Case queue
             Case 1, 41
                 output = "В первую очередь"
             Case 2, 42
                 output = "Во вторую очередь"
             Case 3, 10, 43, 44
-                Select Case vel
+                Select Case queue
                     Case 3
                         output = String.Format("В {0} очередь, ", IIf(ableProjectGroup, "четвёртую", "третью"))
                     Case 10, 43
@@ -50,8 +50,8 @@ Public Class MoveClaimToOtherQueueForm
                     Case 44
                         output = "В четвёртую очередь, "
                 End Select
-                ' An m_actions value other than 1, 2 or 4 leaves the text ending in ", ".
-                Select Case m_actions
+                ' An part value other than 1, 2 or 4 leaves the text ending in ", ".
+                Select Case part
                     Case 1
                         output &= "обеспеченное залогом"
                     Case 2
@@ -61,9 +61,9 @@ Public Class MoveClaimToOtherQueueForm
                 End Select
         End Select
 
-        ' Codes 41–44 get a suffix. For example, 43 with m_actions 2 gives "В третью очередь, не
-        ' обеспеченное залогом за реестром". An unlisted vel returns an empty string.
-        If vel >= 41 AndAlso vel <= 44 Then output &= " за реестром"
+        ' Codes 41–44 get a suffix. For example, 43 with part 2 gives "В третью очередь, не
+        ' обеспеченное залогом за реестром". An unlisted queue returns an empty string.
+        If queue >= 41 AndAlso queue <= 44 Then output &= " за реестром"
         Return output
     End Function
 

@@ -101,20 +101,20 @@ Public Class RegistryCurController
     ''' <summary>
     ''' Пункты очередей с суффиксом "-я очередь"
     ''' </summary>
-    Public Shared Function CreateQueueActions(Optional ByVal on_type As Boolean = False) As Action()
-        ' Example with five names: without on_type there are five items, "1-я очередь" to "5-я
-        ' очередь". With on_type the array has length four and holds only the first four queues.
+    Public Shared Function CreateQueueActions(Optional ByVal isPhysicalProcedure As Boolean = False) As Action()
+        ' Example with five names: without isPhysicalProcedure there are five items, "1-я очередь" to "5-я
+        ' очередь". With isPhysicalProcedure the array has length four and holds only the first four queues.
         Dim count As Integer = RegistryMenuNames.DistributeClaimNames.Count()
 
         Dim actions As Action()
-        If on_type Then
+        If isPhysicalProcedure Then
             actions = New Action(count - 2) {}
         Else
             actions = New Action(count - 1) {}
         End If
 
         For i As Integer = 0 To count - 1
-            If (on_type AndAlso i < 4) OrElse Not on_type Then
+            If (isPhysicalProcedure AndAlso i < 4) OrElse Not isPhysicalProcedure Then
                 actions(i) = New Action(RegistryMenuNames.DistributeClaimNames(i), String.Format("{0}-я очередь", i + 1))
             End If
         Next
@@ -446,18 +446,18 @@ Public Class RegistryCurController
         ''' <summary>
         ''' Распределить сумму
         ''' </summary>
-        Public Shared Function CreateDistributeMoneyAction(ByVal on_type As Boolean) As Action
-            Return New ActionToolbar("DistrributeMoney", "Распределить сумму", String.Empty, ActionTypes._MENU_, RegistryCurController.CreateQueueActions(on_type))
+        Public Shared Function CreateDistributeMoneyAction(ByVal isPhysicalProcedure As Boolean) As Action
+            Return New ActionToolbar("DistrributeMoney", "Распределить сумму", String.Empty, ActionTypes._MENU_, RegistryCurController.CreateQueueActions(isPhysicalProcedure))
         End Function
 
         ''' <summary>
         ''' Перенести в другую очередь
         ''' </summary>
-        Public Shared Function CreateMoveToQueueMenu(ByVal on_type As Boolean) As Action
+        Public Shared Function CreateMoveToQueueMenu(ByVal isPhysicalProcedure As Boolean) As Action
 
-            ' When on_type is set the menu offers four queues, the same limit CreateQueueActions
+            ' When isPhysicalProcedure is set the menu offers four queues, the same limit CreateQueueActions
             ' applies.
-            If on_type Then
+            If isPhysicalProcedure Then
                 Return New ActionToolbar("MoveClaimToOtherQueueMenu", "Перенести в другую очередь", String.Empty, ActionTypes._MENU_, New Action() {FirstQueueAction, SecondQueueAction, ThirdQueueAction, FourthQueueAction}) With {.IsVisibleText = True}
             Else
                 Return New ActionToolbar("MoveClaimToOtherQueueMenu", "Перенести в другую очередь", String.Empty, ActionTypes._MENU_, New Action() {FirstQueueAction, SecondQueueAction, ThirdQueueAction, FourthQueueAction, FifthQueueAction}) With {.IsVisibleText = True}

@@ -459,12 +459,12 @@ Public Class ActionController
     ''' False becomes True with done_date set to the local DateTime.Now; True becomes False with
     ''' done_date set to null.
     ''' </summary>
-    Private Shared Sub ChangeActionStatus(m_actions As ActionStatusDS)
-        m_actions.ActionStatus(0).done_action = Not m_actions.ActionStatus(0).done_action
-        If (m_actions.ActionStatus(0).done_action = True) Then
-            m_actions.ActionStatus(0).done_date = DateTime.Now
+    Private Shared Sub ChangeActionStatus(statusDs As ActionStatusDS)
+        statusDs.ActionStatus(0).done_action = Not statusDs.ActionStatus(0).done_action
+        If (statusDs.ActionStatus(0).done_action = True) Then
+            statusDs.ActionStatus(0).done_date = DateTime.Now
         Else
-            m_actions.ActionStatus(0).Setdone_dateNull()
+            statusDs.ActionStatus(0).Setdone_dateNull()
         End If
     End Sub
 

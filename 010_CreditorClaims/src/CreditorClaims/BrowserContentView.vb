@@ -192,7 +192,7 @@ Partial Public MustInherit Class BrowserContentView
 
     Public MustOverride Function GetViewName() As String Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.IView.GetViewName
 
-    Public MustOverride Sub SaveToGARTARO(vel As String) Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.IView.SaveToGARTARO
+    Public MustOverride Sub SaveToGARTARO(json As String) Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.IView.SaveToGARTARO
 
     Public MustOverride Function GetViewContent() As String Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.IView.GetViewContent
 End Class

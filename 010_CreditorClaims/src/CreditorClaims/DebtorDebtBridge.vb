@@ -77,8 +77,8 @@ Public Class DebtorDebtBridge
         End If
     End Sub
 
-    Public Function GetContactFull(et_ArbitrMenu As Dictionary(Of String, Object)) As GALRIRIX.GARTARO.Analytics.Serialization.ContactFull Implements IDebtorDebtBridge.GetContactFull
-        Return CreditorContactMapper.BuildContactFull(et_ArbitrMenu)
+    Public Function GetContactFull(contact As Dictionary(Of String, Object)) As GALRIRIX.GARTARO.Analytics.Serialization.ContactFull Implements IDebtorDebtBridge.GetContactFull
+        Return CreditorContactMapper.BuildContactFull(contact)
     End Function
 
     Public Function SetInfoContact(row As GALRIRIX.GARTARO.Data.ContactDS.ContactRow, json As GALRIRIX.GARTARO.Analytics.Serialization.ContactFull, el_command As Dictionary(Of String, Object), ByVal klass As String) As GALRIRIX.GARTARO.Data.ContactDS.ContactRow Implements IDebtorDebtBridge.SetInfoContact

@@ -159,9 +159,9 @@ Public Class DeptorSelectorForm
     ''' Jumps to the first match in grid order, which is name-ascending. An empty list leaves the
     ''' current row alone.
     ''' </summary>
-    Private Sub RefreshSearch(ByVal m_actions As ArrayList)
-        If m_actions.Count <> 0 Then
-            Me.DeptorSelectorGrid.Grid.CurrentRow = CType(m_actions(0), DataRow)
+    Private Sub RefreshSearch(ByVal results As ArrayList)
+        If results.Count <> 0 Then
+            Me.DeptorSelectorGrid.Grid.CurrentRow = CType(results(0), DataRow)
             Me.DeptorSelectorGrid.Grid.SelectedRows.Clear()
             Me.DeptorSelectorGrid.Grid.SelectedRows.Add(Me.DeptorSelectorGrid.Grid.CurrentRow)
             Me.DeptorSelectorGrid.Grid.FirstVisibleRow = Me.DeptorSelectorGrid.Grid.CurrentRow

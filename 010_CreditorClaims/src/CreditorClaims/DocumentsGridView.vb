@@ -205,9 +205,9 @@ Friend Class NumericPrefixComparer
 
     End Function
 
-    Private Function GetNumberAction(ByVal m_actions As String) As Integer
+    Private Function GetNumberAction(ByVal text As String) As Integer
         Dim num As Integer
-        Integer.TryParse(System.Text.RegularExpressions.Regex.Match(m_actions, "\d+").Value, num)
+        Integer.TryParse(System.Text.RegularExpressions.Regex.Match(text, "\d+").Value, num)
         Return num
     End Function
 End Class

@@ -8,12 +8,12 @@ Namespace CreditorClaims
 Public Class FormBuildingImportFromClipboard : Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' vel is the default wording, shown on Load.
+    ''' defaultReason is the default wording, shown on Load.
     ''' </summary>
-    Public Sub New(vel As String)
+    Public Sub New(defaultReason As String)
         MyBase.New()
         InitializeComponent()
-        Me.claimReasonDefault = vel
+        Me.claimReasonDefault = defaultReason
     End Sub
 
     Private Sub Form_Load(sender As Object, e As EventArgs) Handles MyBase.Load

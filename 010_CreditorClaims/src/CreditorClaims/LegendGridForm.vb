@@ -92,7 +92,7 @@ Public Class LegendGridForm
 
     End Sub
 
-    Public Shared Sub AddLegendItem(container As System.Windows.Forms.Panel, icon As Image, m_actions As String)
+    Public Shared Sub AddLegendItem(container As System.Windows.Forms.Panel, icon As Image, text As String)
         Dim icons As New PictureBox
         icons.Image = icon
         icons.Dock = DockStyle.Right
@@ -102,7 +102,7 @@ Public Class LegendGridForm
 
         Dim lblLegend As New Label
 
-        lblLegend.Text = m_actions
+        lblLegend.Text = text
         lblLegend.Dock = DockStyle.Right
         lblLegend.Font = New Font("Segoe UI", 9)
         lblLegend.ForeColor = Color.FromArgb(109, 109, 138)

@@ -58,8 +58,8 @@ Namespace CreditorClaims
             Me.ContentViewGrid.Grid.Columns("mail_number").DataComparer = New CourtRecords.MailNumberComparer
         End Sub
 
-        Public Overrides Sub LoadInterface(ByVal m As Boolean)
-            MyBase.LoadInterface(m)
+        Public Overrides Sub LoadInterface(ByVal withSelect As Boolean)
+            MyBase.LoadInterface(withSelect)
             If Me.ContentViewGrid.Grid.Columns("has_pinned_file") IsNot Nothing Then
                 Me.ContentViewGrid.Grid.Columns("has_pinned_file").CellViewer = New LinkedImageCellViewer
             End If

@@ -69,20 +69,20 @@ Public Class ManagerEditController
     ''' <param name="m_actions">Строка, заданная разработчиком для идентификации команды. Должна совпадать в кнопках и меню, связанных с одним действием.</param>
     ''' <returns>True – кнопка/меню нажаты, False – кнопка/меню не нажаты.</returns>
     ''' <remarks></remarks>
-    Public Overrides Function CheckedCommand(ByVal m_actions As String) As Boolean
+    Public Overrides Function CheckedCommand(ByVal command As String) As Boolean
         ' Always False, because this form has no toggle buttons.
         Return False
     End Function
 #End Region
 
 #Region ": DoCommand :"
-    Public Overrides Sub DoCommand(ByVal m_actions As String)
-        If EnabledCommand(m_actions) Then
+    Public Overrides Sub DoCommand(ByVal command As String)
+        If EnabledCommand(command) Then
             ' The wait cursor is restored in Finally, even when a command throws.
             ParentControl.Cursor = Cursors.WaitCursor
 
             Try
-                Dim actions As String = m_actions
+                Dim actions As String = command
 
                 Select Case actions
                     ' Double click and Enter both confirm the selection.
@@ -94,7 +94,7 @@ Public Class ManagerEditController
                     Case "RClick", "BDelete", "BInsert", "ResizeCtrl"
 
                     Case Else
-                        MyBase.DoCommand(m_actions)
+                        MyBase.DoCommand(command)
                 End Select
             Catch ex As Exception
                 ' Errors are shown to the user and not rethrown to the caller.

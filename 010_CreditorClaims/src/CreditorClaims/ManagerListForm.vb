@@ -40,7 +40,7 @@ Public Class ManagerListForm
 #Region "Dispose"
 
 
-    Public Sub New(Optional ByVal et_ArbitrMenu As Boolean = False)
+    Public Sub New(Optional ByVal startWithNewManager As Boolean = False)
 
         MyBase.New()
 
@@ -48,7 +48,7 @@ Public Class ManagerListForm
         InitializeComponent()
 
         'Add any initialization after the InitializeComponent() call
-        m_et_ArbitrMenu = et_ArbitrMenu
+        m_startWithNewManager = startWithNewManager
 
         ' This runs after InitializeComponent so that Me.Text already holds the form title.
         GoogleAnalytics.Instance.SendScreen(Me.Text)
@@ -76,7 +76,7 @@ Public Class ManagerListForm
     Public _managerGridSettings As GridSettings
     Dim m_Managers As ManagerDS
 
-    Dim m_et_ArbitrMenu As Boolean = False
+    Dim m_startWithNewManager As Boolean = False
 
 #Region "Load"
     '-----------------------------------------------------------------------------------
@@ -94,7 +94,7 @@ Public Class ManagerListForm
 
         ' The new-manager command runs after loading has ended, so the list is filled before it
         ' starts.
-        If m_et_ArbitrMenu Then
+        If m_startWithNewManager Then
             Controller.DoCommand("NewManager")
         End If
 

@@ -216,9 +216,9 @@ Public Class ManagerLookupForm
     ''' The first match becomes the current row and the only selected row, and is scrolled to the
     ''' top. An empty list changes nothing.
     ''' </summary>
-    Private Sub CommonSearchCallback(ByVal m_actions As System.Collections.ArrayList)
-        If m_actions.Count <> 0 Then
-            ManagerSelectorGrid.Grid.CurrentRow = DirectCast(m_actions(0), Xceed.Grid.DataRow)
+    Private Sub CommonSearchCallback(ByVal results As System.Collections.ArrayList)
+        If results.Count <> 0 Then
+            ManagerSelectorGrid.Grid.CurrentRow = DirectCast(results(0), Xceed.Grid.DataRow)
             ManagerSelectorGrid.Grid.SelectedRows.Clear()
             ManagerSelectorGrid.Grid.SelectedRows.Add(ManagerSelectorGrid.Grid.CurrentRow)
             ManagerSelectorGrid.Grid.FirstVisibleRow = ManagerSelectorGrid.Grid.CurrentRow

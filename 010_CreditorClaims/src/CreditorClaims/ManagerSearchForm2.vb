@@ -12,17 +12,17 @@ Partial Public Class ManagerSearchForm2
     Private Const WindowWidthManager As Integer = 510
 
 
-    Public Sub New(Optional ByVal et_ArbitrMenu As SearchPage = SearchPage.Full, Optional ByVal Invoked As Boolean = False)
+    Public Sub New(Optional ByVal page As SearchPage = SearchPage.Full, Optional ByVal Invoked As Boolean = False)
 
         InitializeComponent()
 
         Dim windowHeightScale = WindowHeight
         Dim windowWidthScale = WindowWidth
-        If et_ArbitrMenu = SearchPage.Full Then
+        If page = SearchPage.Full Then
             Me.Text = "Регистрация программы"
             windowHeightScale = WindowHeightManager
             windowWidthScale = WindowWidthManager
-        ElseIf et_ArbitrMenu = SearchPage.BlockingWorkplace Then
+        ElseIf page = SearchPage.BlockingWorkplace Then
             Me.Text = "Перенос рабочего места"
         Else
             Me.Text = "Добавление управляющего"
@@ -43,7 +43,7 @@ Partial Public Class ManagerSearchForm2
         PictureBox1.Left = ClientSize.Width / 2 - PictureBox1.Width / 2
         PictureBox1.Top = ClientSize.Height / 2 - PictureBox1.Height / 2
 
-        Me.Mode = et_ArbitrMenu
+        Me.Mode = page
         IsAutomatic = Invoked
 
         Me.MaximizeBox = False

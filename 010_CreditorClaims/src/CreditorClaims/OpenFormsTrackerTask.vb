@@ -28,12 +28,12 @@ Public Class OpenFormsTrackerTask
    ''' Выполняет работу задачи
    ''' </summary>
    Protected Overrides Sub DoWork()
-      For Each vel As Form In Application.OpenForms
+      For Each openForm As Form In Application.OpenForms
          If CancellationPending Then Exit Sub
          ' Each form is handled only once, the first time it is seen open.
-         If Not WeakReferences.Instance.Contains(vel) Then
-            WeakReferences.Instance.Add(vel)
-            Execute(vel)
+         If Not WeakReferences.Instance.Contains(openForm) Then
+            WeakReferences.Instance.Add(openForm)
+            Execute(openForm)
          End If
       Next
    End Sub

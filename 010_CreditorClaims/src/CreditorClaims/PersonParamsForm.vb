@@ -174,9 +174,9 @@ Public Class PersonParamsForm
     ''' </summary>
     ''' <param name="m_actions"></param>
     ''' <remarks></remarks>
-    Public Sub SaveFAPersonParamsExternal(ByVal m_actions As String) Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.FA.IExternalPersonParamsFinanaliz.SaveFAPersonParamsExternal
+    Public Sub SaveFAPersonParamsExternal(ByVal json As String) Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.FA.IExternalPersonParamsFinanaliz.SaveFAPersonParamsExternal
         ' Stored before parsing, so the raw JSON is kept even if parsing or the update throws.
-        Me._savedParamsJson = m_actions
+        Me._savedParamsJson = json
 
         Dim dict_parse As Dictionary(Of String, Object)
         Dim jsonSerializer As New JavaScriptSerializer
@@ -209,7 +209,7 @@ Public Class PersonParamsForm
     ''' <param name="et_ArbitrMenu"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function GetLivingWageAfterChangeWorkerCategory(ByVal et_ArbitrMenu As String) As String Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.FA.IExternalPersonParamsFinanaliz.GetLivingWageAfterChangeWorkerCategory
+    Public Function GetLivingWageAfterChangeWorkerCategory(ByVal workerCategory As String) As String Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.FA.IExternalPersonParamsFinanaliz.GetLivingWageAfterChangeWorkerCategory
         Dim deptorLivingWage As String = String.Empty
         If Not Me.json_living_wage = String.Empty Then
             Dim jsonSerializer As New JavaScriptSerializer
@@ -219,7 +219,7 @@ Public Class PersonParamsForm
                 If dict_living_wage.ContainsKey("employable_sum") Then
                     If Not dict_living_wage("employable_sum") Is Nothing Then
                         ' Any numeric value other than 1 or 2 returns an empty string.
-                        If et_ArbitrMenu = 2 Then
+                        If workerCategory = 2 Then
                             deptorLivingWage = dict_living_wage("employable_sum").ToString()
                         End If
                     End If
@@ -227,7 +227,7 @@ Public Class PersonParamsForm
 
                 If dict_living_wage.ContainsKey("pensioner_sum") Then
                     If Not dict_living_wage("pensioner_sum") Is Nothing Then
-                        If et_ArbitrMenu = 1 Then
+                        If workerCategory = 1 Then
                             deptorLivingWage = dict_living_wage("pensioner_sum").ToString()
                         End If
                     End If

@@ -233,9 +233,9 @@ Partial Public Class ProcedureListLookupForm : Implements IView
     ''' <summary>
     ''' Only the first match becomes current and scrolls to the top. An empty list changes nothing.
     ''' </summary>
-    Private Sub MoveToResultRow(ByVal m_actions As ArrayList)
-        If m_actions.Count <> 0 Then
-            Me.ProcedureSelectorGrid.Grid.CurrentRow = CType(m_actions(0), Xceed.Grid.DataRow)
+    Private Sub MoveToResultRow(ByVal results As ArrayList)
+        If results.Count <> 0 Then
+            Me.ProcedureSelectorGrid.Grid.CurrentRow = CType(results(0), Xceed.Grid.DataRow)
             Me.ProcedureSelectorGrid.Grid.SelectedRows.Clear()
             Me.ProcedureSelectorGrid.Grid.SelectedRows.Add(Me.ProcedureSelectorGrid.Grid.CurrentRow)
             Me.ProcedureSelectorGrid.Grid.FirstVisibleRow = Me.ProcedureSelectorGrid.Grid.CurrentRow

@@ -131,13 +131,13 @@ Public Class RegistryClipboardImporter
                 Next
                 ' The returned list holds building ids. It is matched against building_id when the
                 ' sums are recalculated.
-                Dim m_actions = Cases.RegistryImporter.ImportRegistryItems(buildingRows, AppState.ManProcId, caption, bShortFormat)
+                Dim buildingIds = Cases.RegistryImporter.ImportRegistryItems(buildingRows, AppState.ManProcId, caption, bShortFormat)
                 log.Info("Импорт РЖП из буфера обмена закончен. Обновление грида")
 
                 ' Sums and the grid are touched only when the import reports at least one
                 ' building.
-                If m_actions.Count > 0 Then
-                    UpdateBuildingSums(m_actions)
+                If buildingIds.Count > 0 Then
+                    UpdateBuildingSums(buildingIds)
                     log.Info("Обновлены суммы по объектам строительства")
                     GARTAROBaseController.Instance.DoCommand("Refresh")
                     log.Info("Грид обновлён")
@@ -156,15 +156,15 @@ Public Class RegistryClipboardImporter
     ''' <summary>
     ''' Update sums by building
     ''' </summary>
-    Private Sub UpdateBuildingSums(ByVal m_actions As List(Of Guid))
-        ' Recomputes building_sum and building_rest for each building in m_actions. Ungrouped root
+    Private Sub UpdateBuildingSums(ByVal buildingIds As List(Of Guid))
+        ' Recomputes building_sum and building_rest for each building in buildingIds. Ungrouped root
         ' claims are summed in full. Each claim group adds only one row, because co-owners in a
         ' group carry the same sum. Example: group G with two rows of 3 000 000 each, plus one
         ' single claim of 2 000 000, gives 5 000 000, not 8 000 000.
         Try
             Dim bds As GALRIRIX.GARTARO.Data.BuildingDS = BuildingBO.GetByManProc(AppState.ManProcId)
             For Each brow As BuildingDS.BuildingRow In bds.Building
-                If m_actions.Contains(brow.building_id) Then
+                If buildingIds.Contains(brow.building_id) Then
                     Dim Creditor As New CreditorRegistryDS()
                     ' DateTime.MaxValue sets no upper date limit on the included claims.
                     CreditorClaimBO.GetByBuildingIncluded(brow.building_id, DateTime.MaxValue, Creditor, Nothing)

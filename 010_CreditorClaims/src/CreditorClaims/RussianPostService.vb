@@ -125,10 +125,10 @@ Public Class RussianPostService
     ''' All rows go in a single request. Any failure is logged with its message and rethrown as a
     ''' generic exception without the inner one, so details appear only in the log.
     ''' </summary>
-    Public Shared Function CleanAddresses(m_actions As List(Of GALRIRIX.GARTARO.Data.MailOutDS.MailOutRow)) As List(Of CleanAddressResponse)
+    Public Shared Function CleanAddresses(mailOutRows As List(Of GALRIRIX.GARTARO.Data.MailOutDS.MailOutRow)) As List(Of CleanAddressResponse)
         Dim cleanAddressList As List(Of CleanAddressResponse) = New List(Of CleanAddressResponse)
         Try
-            Dim addresses As String = Models.JsonFunctions.WriteToString(BuildCleanAddressRequests(m_actions))
+            Dim addresses As String = Models.JsonFunctions.WriteToString(BuildCleanAddressRequests(mailOutRows))
             Dim api As RussianPostAPI = New RussianPostAPI
             cleanAddressList = api.CleanAddress(addresses)
         Catch ex As Exception
@@ -235,9 +235,9 @@ Public Class RussianPostService
     ''' Each request id is the row's mail_id, which ShipmentCreator uses to match responses back to
     ''' rows.
     ''' </summary>
-    Private Shared Function BuildCleanAddressRequests(m_actions As List(Of GALRIRIX.GARTARO.Data.MailOutDS.MailOutRow)) As List(Of CleanAddressRequest)
+    Private Shared Function BuildCleanAddressRequests(mailOutRows As List(Of GALRIRIX.GARTARO.Data.MailOutDS.MailOutRow)) As List(Of CleanAddressRequest)
         Dim m_addresCleanReqList As List(Of CleanAddressRequest) = New List(Of CleanAddressRequest)
-        For Each action As GALRIRIX.GARTARO.Data.MailOutDS.MailOutRow In m_actions
+        For Each action As GALRIRIX.GARTARO.Data.MailOutDS.MailOutRow In mailOutRows
             Dim r_sender_address As String = action.sender_address
             'Trim all supporting elements from comment
             If Not action.IscommentNull AndAlso Not String.IsNullOrEmpty(action.comment) Then
@@ -369,16 +369,16 @@ Public Class RussianPostService
         Return batchName
     End Function
 
-    Public Shared Function BuildRegistryFileName(mailNumber As String, batchName As String, on_type As String) As String
+    Public Shared Function BuildRegistryFileName(mailNumber As String, batchName As String, sendDate As String) As String
         ' Every dot becomes a dash, e.g. mail number "12.1" gives "Реестр_Исх_12-1_партия_...". No
         ' extension is added.
-        Return $"Реестр_Исх_{mailNumber}_партия_{batchName}_{on_type}".Replace(".", "-")
+        Return $"Реестр_Исх_{mailNumber}_партия_{batchName}_{sendDate}".Replace(".", "-")
     End Function
 
-    Public Shared Function GetSenderNameErrors(m_actions As List(Of GALRIRIX.GARTARO.Data.MailOutDS.MailOutRow)) As String
+    Public Shared Function GetSenderNameErrors(mailOutRows As List(Of GALRIRIX.GARTARO.Data.MailOutDS.MailOutRow)) As String
         Dim re As New Text.StringBuilder()
 
-        For Each action As GALRIRIX.GARTARO.Data.MailOutDS.MailOutRow In m_actions
+        For Each action As GALRIRIX.GARTARO.Data.MailOutDS.MailOutRow In mailOutRows
             Dim fullName As String = action.sender
             ' Rows over the 147-character limit each add one line. The result is an empty string
             ' when all names fit.

@@ -31,10 +31,10 @@ Public Class ShipmentCreator
     ''' Order numbers are "&lt;mail_number&gt;@&lt;orderSuffix&gt;", e.g. 15 and "abc" give
     ''' "15@abc". All rows go in one request.
     ''' </summary>
-    Public Shared Function CreateShipments(m_actions As List(Of MailOutDS.MailOutRow), cleanAddresses As List(Of CleanAddressResponse), noticeType As String, orderSuffix As String, postOfficeCode As String, paymentMethod As String, returnKind As Global.Correspondence.PostTracking.ReturnKind) As Models.ShipmentResponse
+    Public Shared Function CreateShipments(mailOutRows As List(Of MailOutDS.MailOutRow), cleanAddresses As List(Of CleanAddressResponse), noticeType As String, orderSuffix As String, postOfficeCode As String, paymentMethod As String, returnKind As Global.Correspondence.PostTracking.ReturnKind) As Models.ShipmentResponse
         Try
             Dim shipmentRequestList As List(Of ShipmentRequest) = New List(Of ShipmentRequest)
-            For Each action As MailOutDS.MailOutRow In m_actions
+            For Each action As MailOutDS.MailOutRow In mailOutRows
                 Dim index As String = String.Format("{0}@{1}", action.mail_number, orderSuffix)
                 shipmentRequestList.Add(BuildShipmentRequest(action, cleanAddresses, noticeType, index, postOfficeCode, paymentMethod, returnKind))
             Next

@@ -86,7 +86,7 @@ Public Class SummaryPanel
     Public Sub BuildTotalsSummary(ByVal PanelBottom As Panel,
                               ByVal totalSum As Decimal,
                               ByVal summ_actions As Decimal,
-                              ByVal m_actions As Decimal,
+                              ByVal repaidPercent As Decimal,
                               ByVal summ_raceds As Decimal,
                               ByVal summ_raceds_no As Decimal,
                               ByVal summ_plans As Decimal,
@@ -98,7 +98,7 @@ Public Class SummaryPanel
             String.Format("Итого: {0} руб., погашено {1} руб. ({2}), не погашено {3} руб. ({4})",
                           totalSum.ToString("n"),
                           summ_actions.ToString("n"),
-                          StringUtils.GetPercentString(m_actions),
+                          StringUtils.GetPercentString(repaidPercent),
                           summ_raceds.ToString("n"),
                           StringUtils.GetPercentString(summ_raceds_no))
 
@@ -151,7 +151,7 @@ Public Class SummaryPanel
         PanelBottom.Controls.Add(datQuery_act)
 
 
-        datQuery_act = ViewUtils.GetNewLable(StringUtils.GetPercentString(m_actions), Color.Black, DockStyle.Left, Nothing, ContentAlignment.MiddleLeft, True, 0, Nothing)
+        datQuery_act = ViewUtils.GetNewLable(StringUtils.GetPercentString(repaidPercent), Color.Black, DockStyle.Left, Nothing, ContentAlignment.MiddleLeft, True, 0, Nothing)
         PanelBottom.Controls.Add(datQuery_act)
 
         datQuery_act = ViewUtils.GetNewLable(String.Format(", погашено {0} руб. (", summ_actions.ToString("n")), Color.Black, DockStyle.Left, Nothing, ContentAlignment.MiddleLeft, False, 0, Nothing)

@@ -283,13 +283,13 @@ Partial Public Class ManagerTaskPropsPanel
     ''' </summary>
     ''' <param name="vel">передаем в качестве данных json строку</param>
     ''' <remarks></remarks>
-    Public Sub AddBankToMailOut(ByVal vel As String) Implements IManagerTaskPropsExternal.AddBankToMailOut
+    Public Sub AddBankToMailOut(ByVal jsonText As String) Implements IManagerTaskPropsExternal.AddBankToMailOut
         Try
             Dim manprocId = mProcedureIDForEFRSB
 
             Dim serializer As New JavaScriptSerializer()
 
-            Dim json As Object() = serializer.DeserializeObject(vel)
+            Dim json As Object() = serializer.DeserializeObject(jsonText)
 
             Dim selectedMailOutNumbers As String() = New String() {}
             For Each item As IDictionary(Of String, Object) In json
@@ -407,7 +407,7 @@ Partial Public Class ManagerTaskPropsPanel
     ''' 1. создаем пакет исходящих
     ''' </summary>
     ''' <remarks></remarks>
-    Public Sub PrintBank(ByVal vel As String) Implements IManagerTaskPropsExternal.PrintBank
+    Public Sub PrintBank(ByVal html As String) Implements IManagerTaskPropsExternal.PrintBank
         ' UTC ticks make each temporary file name distinct, and invalid file-name characters in
         ' the debtor name are replaced by "_".
         Dim docTitleBody = "Пакет_запросов_в_банк_для_" & FolderPathHelper.ReplaceInvalidChars(mDeptorName, "_"c) & "_" & DateTime.UtcNow.Ticks.ToString()
@@ -415,7 +415,7 @@ Partial Public Class ManagerTaskPropsPanel
 
         ' 2. создаем и открываем html документ
         Using outputFile As New StreamWriter(tempFile, False, Encoding.UTF8)
-            outputFile.Write(vel)
+            outputFile.Write(html)
         End Using
         ' 3. конвертируем в Word
 
@@ -429,9 +429,9 @@ Partial Public Class ManagerTaskPropsPanel
         End Try
     End Sub
 
-    Public Sub PrintRequestArgs(ByVal vel As String, ByVal selectedNumbersJson As String) Implements IManagerTaskPropsExternal.PrintRequestArgs
+    Public Sub PrintRequestArgs(ByVal jsonText As String, ByVal selectedNumbersJson As String) Implements IManagerTaskPropsExternal.PrintRequestArgs
         Try
-            Dim data = New JavaScriptSerializer().Deserialize(Of String())(vel)
+            Dim data = New JavaScriptSerializer().Deserialize(Of String())(jsonText)
 
             If data IsNot Nothing And data.Length > 0 Then
 
@@ -449,7 +449,7 @@ Partial Public Class ManagerTaskPropsPanel
             End If
         Catch ex As Exception
         Finally
-            ' Because this runs in Finally, the package is printed even when vel is not a JSON
+            ' Because this runs in Finally, the package is printed even when jsonText is not a JSON
             ' string array or the analytics call throws.
             PrintRequest(selectedNumbersJson)
         End Try
@@ -516,13 +516,13 @@ Partial Public Class ManagerTaskPropsPanel
     ''' </summary>
     ''' <param name="vel">передаем в качестве данных json строку</param>
     ''' <remarks></remarks>
-    Public Sub AddToMailOut(ByVal vel As String) Implements IManagerTaskPropsExternal.AddToMailOut
+    Public Sub AddToMailOut(ByVal jsonText As String) Implements IManagerTaskPropsExternal.AddToMailOut
         Try
             Dim manprocId = mProcedureIDForEFRSB
 
             Me.Cursor = Cursors.WaitCursor
 
-            Dim json As Object() = New JavaScriptSerializer().DeserializeObject(vel)
+            Dim json As Object() = New JavaScriptSerializer().DeserializeObject(jsonText)
 
             Dim selectedMailOutNumbers As String() = New String() {}
             For Each item As IDictionary(Of String, Object) In json
@@ -1028,14 +1028,14 @@ Partial Public Class ManagerTaskPropsPanel
     End Function
 
 
-    Public Function UpdateManagerParametrs(ByVal vel As String) As String Implements IManagerTaskPropsExternal.UpdateManagerParametrs
+    Public Function UpdateManagerParametrs(ByVal jsonText As String) As String Implements IManagerTaskPropsExternal.UpdateManagerParametrs
         Dim ser As System.Web.Script.Serialization.JavaScriptSerializer = New System.Web.Script.Serialization.JavaScriptSerializer()
 
         Dim _sError As String = String.Empty
         Dim json = New Object
         Try
 
-            json = ser.Deserialize(Of Object)(vel)
+            json = ser.Deserialize(Of Object)(jsonText)
 
             Dim managerDs As ManagerDS = BO.ManagerBO.GetById(mManagerIDForEFRSB)
             Dim manager As ManagerDS.ManagerRow = managerDs.Manager(0)
@@ -1304,9 +1304,9 @@ Partial Public Class ManagerTaskPropsPanel
         End Try
     End Sub
 
-    Public Sub OpenRequestWordArgs(ByVal vel As String, ByVal selectedNumbersJson As String) Implements IManagerTaskPropsExternal.OpenRequestWordArgs
+    Public Sub OpenRequestWordArgs(ByVal jsonText As String, ByVal selectedNumbersJson As String) Implements IManagerTaskPropsExternal.OpenRequestWordArgs
         Try
-            Dim data = New JavaScriptSerializer().Deserialize(Of String())(vel)
+            Dim data = New JavaScriptSerializer().Deserialize(Of String())(jsonText)
 
             If data IsNot Nothing And data.Length > 0 Then
 
@@ -1324,7 +1324,7 @@ Partial Public Class ManagerTaskPropsPanel
             End If
         Catch ex As Exception
         Finally
-            ' Because this runs in Finally, the Word package opens even when vel cannot be parsed
+            ' Because this runs in Finally, the Word package opens even when jsonText cannot be parsed
             ' or the analytics call fails.
             OpenRequrestWord(selectedNumbersJson)
         End Try
@@ -1387,10 +1387,10 @@ Partial Public Class ManagerTaskPropsPanel
         Return sb.ToString()
     End Function
 
-    Public Sub PrintEnvelopes(ByVal vel As String) Implements IManagerTaskPropsExternal.PrintEnvelopes
+    Public Sub PrintEnvelopes(ByVal jsonText As String) Implements IManagerTaskPropsExternal.PrintEnvelopes
         Try
             Dim js As Web.Script.Serialization.JavaScriptSerializer = New Web.Script.Serialization.JavaScriptSerializer()
-            Dim str = js.Deserialize(Of List(Of Dictionary(Of String, String)))(vel)
+            Dim str = js.Deserialize(Of List(Of Dictionary(Of String, String)))(jsonText)
 
             ' An empty list prints nothing and sends no statistics.
             If str.Count > 0 Then

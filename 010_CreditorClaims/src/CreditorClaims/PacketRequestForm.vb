@@ -997,7 +997,7 @@ Namespace CreditorClaims
 #End Region
 
 #Region "Print Envelope"
-        Public Sub PrintEnvelopes(vel As String, Optional returnUserAction As Integer = -1) Implements IExternalPacketRequest.PrintEnvelopes
+        Public Sub PrintEnvelopes(jsonText As String, Optional returnUserAction As Integer = -1) Implements IExternalPacketRequest.PrintEnvelopes
             Try
                 Dim mailType As AddressKind = CType(returnUserAction, AddressKind)
                 Me.Cursor = Cursors.WaitCursor
@@ -1007,7 +1007,7 @@ Namespace CreditorClaims
                 Dim deptorFullName As String = IIf(Settings.Instance.EnvelopeFrom = Settings.EnvelopeFromEnum.EnvelopeFrom_2013_wo_chief OrElse Settings.Instance.EnvelopeFrom = Settings.EnvelopeFromEnum.EnvelopeFrom_2014, CurrentState.DebtorShortName, CurrentState.DebtorName).ToString
 
                 Dim deptor = DeptorBO.GetById(deptor_id).Deptor(0)
-                Dim recipients As List(Of Dictionary(Of String, String)) = jss.Deserialize(Of List(Of Dictionary(Of String, String)))(vel)
+                Dim recipients As List(Of Dictionary(Of String, String)) = jss.Deserialize(Of List(Of Dictionary(Of String, String)))(jsonText)
                 ' An empty list prints nothing and shows no preview.
                 If recipients.Count > 0 Then
                     Dim envelopDatas(recipients.Count - 1) As GALRIRIX.PrintEnvelope.Data
@@ -1117,7 +1117,7 @@ Namespace CreditorClaims
             End If
         End Sub
 
-        Public Function UpdateManagerParametrs(vel As String) As String Implements IExternalPacketRequest.UpdateManagerParametrs
+        Public Function UpdateManagerParametrs(jsonText As String) As String Implements IExternalPacketRequest.UpdateManagerParametrs
             Dim strJSON As String
             Dim js As JavaScriptSerializer = Me.jss
             Dim error_ As String = String.Empty
@@ -1128,7 +1128,7 @@ Namespace CreditorClaims
                 ' JavaScriptSerializer turns JSON objects into Dictionary(Of String, Object) and
                 ' arrays into Object(). The ContainsKey and indexer calls below are resolved at
                 ' run time on those dictionaries.
-                args = js.Deserialize(Of Object)(vel)
+                args = js.Deserialize(Of Object)(jsonText)
                 Dim managerData = ManagerBO.GetById(Me.manager_id)
                 Dim manager_row = managerData.Manager(0)
                 ' Only non-empty values overwrite a field. An empty string keeps the stored value.
@@ -1388,7 +1388,7 @@ Namespace CreditorClaims
             Return CreditorContactMapper.SearchContactsJson(actions, gridSearch)
         End Function
 
-        Public Function UpdateDebtorParameters(vel As String) As String Implements IRegulationContactExternal.UpdateDebtorParameters
+        Public Function UpdateDebtorParameters(jsonText As String) As String Implements IRegulationContactExternal.UpdateDebtorParameters
             Dim strJSON As String
             Dim js As JavaScriptSerializer = Me.jss
             Dim error_ As String = String.Empty
@@ -1404,7 +1404,7 @@ Namespace CreditorClaims
             Dim args As Object = New Object()
             Try
 
-                args = js.Deserialize(Of Object)(vel)
+                args = js.Deserialize(Of Object)(jsonText)
 
                 If (args.ContainsKey("lastName") AndAlso Not args("lastName").Equals(String.Empty)) Then
                     deptor_row.last_name = args("lastName")

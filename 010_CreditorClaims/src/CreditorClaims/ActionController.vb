@@ -357,7 +357,7 @@ Public Class ActionController
         Dim viewdoc As ViewDocumentsDS.ViewDocumentsRow
         Dim mp_id As Guid
         Dim archive As DocumentArchiveDS
-        Dim m_actions As ActionStatusDS
+        Dim statusDs As ActionStatusDS
         ' One confirmation removes archive rows, then status rows, then the action itself. Nothing
         ' groups these deletes together, so if a later step throws, the earlier deletions stay in
         ' place.
@@ -368,8 +368,8 @@ Public Class ActionController
             For Each archiveRow As DocumentArchiveDS.DocumentArchiveRow In archive.DocumentArchive
                 DocumentArchiveBO.Delete(archiveRow.row_id)
             Next
-            m_actions = ActionStatusBO.GetByID(mp_id, viewdoc.action_id)
-            For Each statusRow As ActionStatusDS.ActionStatusRow In m_actions.ActionStatus
+            statusDs = ActionStatusBO.GetByID(mp_id, viewdoc.action_id)
+            For Each statusRow As ActionStatusDS.ActionStatusRow In statusDs.ActionStatus
                 ActionStatusBO.Delete(mp_id, viewdoc.action_id)
             Next
             ActionBO.Delete(viewdoc.action_id)
@@ -425,9 +425,9 @@ Public Class ActionController
         ' Resolves the manager-procedure id from the row's manager, procedure and debtor ids. The
         ' status dataset is then toggled and saved before the grid is refreshed.
         Dim mp_id As Guid = ManagerProcedureBO.GetById(viewdoc.manager_id, viewdoc.procedure_id, viewdoc.deptor_id).ManagerProcedure(0).manproc_id
-        Dim m_actions As ActionStatusDS = ActionStatusBO.GetByID(mp_id, ActionViewState.CurrentDocumentRow.action_id)
-        ChangeActionStatus(m_actions)
-        ActionStatusBO.Update(m_actions)
+        Dim statusDs As ActionStatusDS = ActionStatusBO.GetByID(mp_id, ActionViewState.CurrentDocumentRow.action_id)
+        ChangeActionStatus(statusDs)
+        ActionStatusBO.Update(statusDs)
         Call DoCommand("Refresh")
     End Sub
 
@@ -449,9 +449,9 @@ Public Class ActionController
             Return
         End Try
 
-        Dim m_actions As ActionStatusDS = ActionStatusBO.GetByID(manProcId, row.action_id)
-        ChangeActionStatus(m_actions)
-        ActionStatusBO.Update(m_actions)
+        Dim statusDs As ActionStatusDS = ActionStatusBO.GetByID(manProcId, row.action_id)
+        ChangeActionStatus(statusDs)
+        ActionStatusBO.Update(statusDs)
     End Sub
 
     ''' <summary>

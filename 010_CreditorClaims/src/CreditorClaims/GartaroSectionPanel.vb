@@ -141,7 +141,7 @@ Partial Public Class GartaroSectionPanel
         End If
     End Sub
 
-    Private Sub LoadGroups(ByVal m_actions() As GALRIRIX.GARTARO.UI.GARTAROSection)
+    Private Sub LoadGroups(ByVal sections() As GALRIRIX.GARTARO.UI.GARTAROSection)
         ' Initialization and layout are suspended while items are added and are resumed in reverse
         ' order.
         CType(Me, ComponentModel.ISupportInitialize).BeginInit()
@@ -153,7 +153,7 @@ Partial Public Class GartaroSectionPanel
 
         m_Groups = New ArrayList
 
-        For Each sec As GALRIRIX.GARTARO.UI.GARTAROSection In m_actions
+        For Each sec As GALRIRIX.GARTARO.UI.GARTAROSection In sections
             Dim ag = New GartaroSectionGroup(sec, UIBase.GARTAROBaseController.Instance)
             ' The active group is chosen the same way as in SelectCurrentGroup.
             If CurrentSection = sec.Command Then

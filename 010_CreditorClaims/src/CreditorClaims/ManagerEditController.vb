@@ -66,7 +66,7 @@ Public Class ManagerEditController
     ''' <summary>
     ''' Делегатный метод, возвращающий признак нажатости запрошенной кнопки.
     ''' </summary>
-    ''' <param name="m_actions">Строка, заданная разработчиком для идентификации команды. Должна совпадать в кнопках и меню, связанных с одним действием.</param>
+    ''' <param name="command">Строка, заданная разработчиком для идентификации команды. Должна совпадать в кнопках и меню, связанных с одним действием.</param>
     ''' <returns>True – кнопка/меню нажаты, False – кнопка/меню не нажаты.</returns>
     ''' <remarks></remarks>
     Public Overrides Function CheckedCommand(ByVal command As String) As Boolean

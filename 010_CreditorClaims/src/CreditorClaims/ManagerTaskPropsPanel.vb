@@ -281,7 +281,7 @@ Partial Public Class ManagerTaskPropsPanel
     ''' <summary>
     ''' Добавить запросы в банк
     ''' </summary>
-    ''' <param name="vel">передаем в качестве данных json строку</param>
+    ''' <param name="jsonText">передаем в качестве данных json строку</param>
     ''' <remarks></remarks>
     Public Sub AddBankToMailOut(ByVal jsonText As String) Implements IManagerTaskPropsExternal.AddBankToMailOut
         Try
@@ -514,7 +514,7 @@ Partial Public Class ManagerTaskPropsPanel
     ''' <summary>
     ''' Добавить исходящие при пакетной генерации запросов
     ''' </summary>
-    ''' <param name="vel">передаем в качестве данных json строку</param>
+    ''' <param name="jsonText">передаем в качестве данных json строку</param>
     ''' <remarks></remarks>
     Public Sub AddToMailOut(ByVal jsonText As String) Implements IManagerTaskPropsExternal.AddToMailOut
         Try

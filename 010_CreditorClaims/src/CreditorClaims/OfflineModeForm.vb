@@ -59,11 +59,11 @@ Public Class OfflineModeForm
     End Sub
 
 
-    Private Sub CreateReplica(ByVal m_actions() As String)
+    Private Sub CreateReplica(ByVal procedureFolders() As String)
         'Обновляем ID автономной базы
         RefreshReplicaBase()
 
-        _replica = New GARTAROReplica(Settings.Instance.AConnectedDBPath, DB.g_Connection.ConnectionString, Settings.Instance.AConnectedFMRoot, m_actions)
+        _replica = New GARTAROReplica(Settings.Instance.AConnectedDBPath, DB.g_Connection.ConnectionString, Settings.Instance.AConnectedFMRoot, procedureFolders)
         _logBinder.InitialzeBackgroundWorker(_replica.WorkerCreateReplica, _replica.LoggerMerge)
         ' Both handlers are attached before btnNext_Click starts the worker, so no completion or
         ' log event is missed.
@@ -111,7 +111,7 @@ Public Class OfflineModeForm
     ''' <summary>
     ''' Показывает панель указанного этапа.
     ''' </summary>
-    ''' <param name="vel">Номер этапа</param>
+    ''' <param name="stepIndex">Номер этапа</param>
     Private Sub ChangeStep(ByVal stepIndex As Integer)
         For Each item As Control In _stepPanels
             item.Visible = False

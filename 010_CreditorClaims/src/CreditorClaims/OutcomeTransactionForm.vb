@@ -384,18 +384,18 @@ Namespace CreditorClaims
             Return s.Serialize(json)
         End Function
 
-        Private Sub manageClaimFromCurrent(ByVal bcurriprcur As String, ders_num_int As Guid, transaction_id As System.Guid,
-                                           m_actions As IDictionary(Of String, Object))
+        Private Sub manageClaimFromCurrent(ByVal bcurriprcur As String, claimId As Guid, transaction_id As System.Guid,
+                                           model As IDictionary(Of String, Object))
             If m_arbitrMenu Is Nothing Then m_arbitrMenu = New CreditorRegistryDS
 
             Dim arbitrRow = CreditorClaimBO.NewCreditorClaimRow(m_arbitrMenu)
-            arbitrRow.claim_id = ders_num_int
+            arbitrRow.claim_id = claimId
             arbitrRow.transaction_id = transaction_id
             Dim reason As String = String.Empty
-            Dim outcome As IDictionary(Of String, Object) = m_actions("outcome")
+            Dim outcome As IDictionary(Of String, Object) = model("outcome")
             Dim accountGroup As IDictionary(Of String, Object) = outcome("accountGroup")
             Dim bankAccount As IDictionary(Of String, Object) = outcome("bankAccount")
-            Dim payment As IDictionary(Of String, Object) = m_actions("payment")
+            Dim payment As IDictionary(Of String, Object) = model("payment")
             If outcome.ContainsKey("reason") Then
                 reason = outcome("reason")
             End If

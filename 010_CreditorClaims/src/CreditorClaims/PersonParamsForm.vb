@@ -94,7 +94,7 @@ Public Class PersonParamsForm
         End If
 
         ' Category codes: 2 working age, 1 pensioner. The page sends the same codes back as
-        ' workerCategory and et_ArbitrMenu.
+        ' workerCategory.
         Dim is_employable_string As Integer = 2
         If drRow.is_pensioner Then
             is_employable_string = 1
@@ -172,7 +172,7 @@ Public Class PersonParamsForm
     ''' <summary>
     ''' Сохранение выбранного параметра трудоспособен / нетрудоспособен
     ''' </summary>
-    ''' <param name="m_actions"></param>
+    ''' <param name="json"></param>
     ''' <remarks></remarks>
     Public Sub SaveFAPersonParamsExternal(ByVal json As String) Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.FA.IExternalPersonParamsFinanaliz.SaveFAPersonParamsExternal
         ' Stored before parsing, so the raw JSON is kept even if parsing or the update throws.
@@ -206,7 +206,7 @@ Public Class PersonParamsForm
     ''' <summary>
     ''' Получение ПМ в зависимости от категории работоспособности
     ''' </summary>
-    ''' <param name="et_ArbitrMenu"></param>
+    ''' <param name="workerCategory"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function GetLivingWageAfterChangeWorkerCategory(ByVal workerCategory As String) As String Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.FA.IExternalPersonParamsFinanaliz.GetLivingWageAfterChangeWorkerCategory

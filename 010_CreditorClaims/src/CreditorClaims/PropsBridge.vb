@@ -216,9 +216,9 @@ Public Class PropsBridge
 
                 ' Both the manager and SRO models receive the short procedure name, but only
                 ' GetModelManager uses it.
-                Dim mod_ArbitrMenu As GARTARO.Data.CS.FedresursMessages.Model.Manager = GetModelManager(managerForm.ManagerPropsRow, proc)
-                Dim sroMod_ArbitrMenu As ManagerSRO = GetModelManagerSRO(managerForm.ManagerPropsRow, proc)
-                Return JsonConvert.SerializeObject(New ManagerInfo(Of GARTARO.Data.CS.FedresursMessages.Model.Manager, ManagerSRO)(mod_ArbitrMenu, sroMod_ArbitrMenu))
+                Dim mod_Manager As GARTARO.Data.CS.FedresursMessages.Model.Manager = GetModelManager(managerForm.ManagerPropsRow, proc)
+                Dim mod_ManagerSRO As ManagerSRO = GetModelManagerSRO(managerForm.ManagerPropsRow, proc)
+                Return JsonConvert.SerializeObject(New ManagerInfo(Of GARTARO.Data.CS.FedresursMessages.Model.Manager, ManagerSRO)(mod_Manager, mod_ManagerSRO))
             End If
         Catch ex As Exception
             Logger.ErrorFormat("Ошибка при открытии формы свойств арбитражного управляющего: {0}", ex)
@@ -234,9 +234,9 @@ Public Class PropsBridge
             If managerForm.ShowDialog() = DialogResult.OK Then
                 Dim proc As String = DBCommon.GetShortCurrentProcedureName(DBCommon.GetProcedureType(ManagerPropsRow.procedure_id))
 
-                Dim mod_ArbitrMenu As GARTARO.Data.CS.FedresursMessages.Model.Manager = GetModelManager(managerForm.ManagerPropsRow, proc)
-                Dim sroMod_ArbitrMenu As ManagerSRO = GetModelManagerSRO(managerForm.ManagerPropsRow, proc)
-                Return JsonConvert.SerializeObject(New ManagerInfo(Of GARTARO.Data.CS.FedresursMessages.Model.Manager, ManagerSRO)(mod_ArbitrMenu, sroMod_ArbitrMenu))
+                Dim mod_Manager As GARTARO.Data.CS.FedresursMessages.Model.Manager = GetModelManager(managerForm.ManagerPropsRow, proc)
+                Dim mod_ManagerSRO As ManagerSRO = GetModelManagerSRO(managerForm.ManagerPropsRow, proc)
+                Return JsonConvert.SerializeObject(New ManagerInfo(Of GARTARO.Data.CS.FedresursMessages.Model.Manager, ManagerSRO)(mod_Manager, mod_ManagerSRO))
             End If
         Catch ex As Exception
             Logger.ErrorFormat("Ошибка при открытии формы свойств арбитражного управляющего: {0}", ex)
@@ -245,7 +245,7 @@ Public Class PropsBridge
     End Function
 
     Private Function GetModelManager(managerRow As GALRIRIX.GARTARO.Data.ManagerDS.ManagerRow, procedureName As String) As GARTARO.Data.CS.FedresursMessages.Model.Manager
-        Dim mod_ArbitrMenu As New GARTARO.Data.CS.FedresursMessages.Model.Manager()
+        Dim mod_Manager As New GARTARO.Data.CS.FedresursMessages.Model.Manager()
 
         Dim lastNameArb As String = String.Empty
         Dim firstNameArb As String = String.Empty
@@ -265,18 +265,18 @@ Public Class PropsBridge
 
         ' FullName takes first, middle and last name in that order. Null parts have already become
         ' empty strings.
-        mod_ArbitrMenu.FullName = StringUtils.FullName(firstNameArb, middleNameArb, lastNameArb)
+        mod_Manager.FullName = StringUtils.FullName(firstNameArb, middleNameArb, lastNameArb)
 
         If Not managerRow.IsinnNull Then
-            mod_ArbitrMenu.Inn = managerRow.inn
+            mod_Manager.Inn = managerRow.inn
         End If
 
         ' Unlike the debtor's SNILS, the manager's goes through FormatSnils. A null value gives an
         ' empty string.
         If managerRow.IssnilsNull Then
-            mod_ArbitrMenu.Snils = String.Empty
+            mod_Manager.Snils = String.Empty
         Else
-            mod_ArbitrMenu.Snils = StringUtils.FormatSnils(managerRow.snils)
+            mod_Manager.Snils = StringUtils.FormatSnils(managerRow.snils)
         End If
 
         Select Case procedureName
@@ -284,68 +284,68 @@ Public Class PropsBridge
             ' Case Else gives the same role text as КП and ОД.
             Case "Н", "ВУ"
 
-                mod_ArbitrMenu.Role = "Временным управляющим утвержден"
+                mod_Manager.Role = "Временным управляющим утвержден"
 
             Case "КП", "ОД"
 
-                mod_ArbitrMenu.Role = "Конкурсным управляющим утвержден"
+                mod_Manager.Role = "Конкурсным управляющим утвержден"
 
             Case "РД", "РИ"
 
-                mod_ArbitrMenu.Role = "Финансовым управляющим утвержден"
+                mod_Manager.Role = "Финансовым управляющим утвержден"
 
             Case Else
 
-                mod_ArbitrMenu.Role = "Конкурсным управляющим утвержден"
+                mod_Manager.Role = "Конкурсным управляющим утвержден"
         End Select
 
         ' A False sex flag adds "а", so "Временным управляющим утвержден" becomes "Временным
         ' управляющим утверждена ". Both branches end the role with one space.
         If Not managerRow.sex Then
-            mod_ArbitrMenu.Role += "а "
+            mod_Manager.Role += "а "
         Else
-            mod_ArbitrMenu.Role += " "
+            mod_Manager.Role += " "
         End If
 
 
         ' A non-null c_address replaces the composed address entirely.
         If managerRow.Isc_addressNull Then
-            mod_ArbitrMenu.PostAddress = StringUtils.GetFullAddress(managerRow.a_index, managerRow.a_region, managerRow.a_city, managerRow.a_address)
+            mod_Manager.PostAddress = StringUtils.GetFullAddress(managerRow.a_index, managerRow.a_region, managerRow.a_city, managerRow.a_address)
         Else
-            mod_ArbitrMenu.PostAddress = managerRow.c_address
+            mod_Manager.PostAddress = managerRow.c_address
         End If
-        Return mod_ArbitrMenu
+        Return mod_Manager
     End Function
 
     Private Function GetModelManagerSRO(managerRow As GALRIRIX.GARTARO.Data.ManagerDS.ManagerRow, procedureName As String) As GARTARO.Data.CS.FedresursMessages.Model.ManagerSRO
-        Dim mod_ArbitrMenuSRO As New GARTARO.Data.CS.FedresursMessages.Model.ManagerSRO()
+        Dim mod_ManagerSRO As New GARTARO.Data.CS.FedresursMessages.Model.ManagerSRO()
 
         If Not managerRow.IsshortsroNull Then
             ' When shortsro is null, falls back to the SRO name in memberof, declined by
             ' ManagerBO.
-            mod_ArbitrMenuSRO.Title = StringUtils.GetTextToPadezh(CType(managerRow, DataRow)("shortsro").ToString, Padezh.Rod)
+            mod_ManagerSRO.Title = StringUtils.GetTextToPadezh(CType(managerRow, DataRow)("shortsro").ToString, Padezh.Rod)
         Else
-            mod_ArbitrMenuSRO.Title = BO.ManagerBO.GetSroNameToPadezh(CType(managerRow, DataRow)("memberof").ToString, Padezh.Rod)
+            mod_ManagerSRO.Title = BO.ManagerBO.GetSroNameToPadezh(CType(managerRow, DataRow)("memberof").ToString, Padezh.Rod)
         End If
 
         If Not managerRow.Issro_innNull Then
-            mod_ArbitrMenuSRO.Inn = managerRow.sro_inn
+            mod_ManagerSRO.Inn = managerRow.sro_inn
         Else
-            mod_ArbitrMenuSRO.Inn = String.Empty
+            mod_ManagerSRO.Inn = String.Empty
         End If
 
         If Not managerRow.Issro_ogrnNull Then
-            mod_ArbitrMenuSRO.Ogrn = managerRow.sro_ogrn
+            mod_ManagerSRO.Ogrn = managerRow.sro_ogrn
         Else
-            mod_ArbitrMenuSRO.Ogrn = String.Empty
+            mod_ManagerSRO.Ogrn = String.Empty
         End If
 
         If Not managerRow.Issro_addressNull Then
-            mod_ArbitrMenuSRO.Address = managerRow.sro_address
+            mod_ManagerSRO.Address = managerRow.sro_address
         Else
-            mod_ArbitrMenuSRO.Address = String.Empty
+            mod_ManagerSRO.Address = String.Empty
         End If
-        Return mod_ArbitrMenuSRO
+        Return mod_ManagerSRO
     End Function
 
     ''' <summary>

@@ -19,7 +19,7 @@ Namespace CreditorClaims
     Partial Public Class OutcomeTransactionForm
         Implements IAccountTransactionOutcome
         Private ReadOnly m_manProcId As System.Guid
-        Private m_arbitrMenu As CreditorRegistryDS = New CreditorRegistryDS
+        Private m_registryDs As CreditorRegistryDS = New CreditorRegistryDS
         Private m_defaultContractorId As System.Guid
         Private m_deptorId As System.Guid
         Private m_acts As AccountDS
@@ -36,7 +36,7 @@ Namespace CreditorClaims
         Public Queue1Note, Queue2Note, Queue3Note, Queue4Note, Queue5Note As String
         Public Queue1PhysicalNote, Queue2PhysicalNote, Queue3PhysicalNote, Queue4PhysicalNote As String
         Public Sub New(ByVal manProcId As System.Guid, ByVal claimCurChanged As System.Guid,
-                       ByVal arbitrMenu As CreditorRegistryDS)
+                       ByVal registryDs As CreditorRegistryDS)
             Queue1ShortLabel = "в 1-ю очередь (судебные расходы; вознаграждение АУ; иные обязательные расходы на процедуру)"
             Queue2ShortLabel = "в 2-ю очередь (заработная плата)"
             Queue3ShortLabel = "в 3-ю очередь (оплата деятельности лиц, привлеченных АУ)"
@@ -58,7 +58,7 @@ Namespace CreditorClaims
             m_manProcId = manProcId
             _transactionId = claimCurChanged
             InitializeComponent()
-            m_arbitrMenu = arbitrMenu
+            m_registryDs = registryDs
 
         End Sub
 
@@ -306,12 +306,12 @@ Namespace CreditorClaims
             Dim claimCur As String = "не добавлять"
             Dim selectedValue As Integer = 1
 
-            Dim arbitrRow As CreditorRegistryDS.CreditorClaimRow
+            Dim claimRow As CreditorRegistryDS.CreditorClaimRow
             If Not row.Iscur_claim_idNull() Then
 
-                arbitrRow = CreditorClaimBO.GetById(row.cur_claim_id, Nothing).CreditorClaim.FindByclaim_id(row.cur_claim_id)
-                If arbitrRow IsNot Nothing Then
-                    Select Case arbitrRow._queue
+                claimRow = CreditorClaimBO.GetById(row.cur_claim_id, Nothing).CreditorClaim.FindByclaim_id(row.cur_claim_id)
+                If claimRow IsNot Nothing Then
+                    Select Case claimRow._queue
                         Case 11
                             If Me.CurrentState.IsPhysicalDeptor Then
                                 claimCur = Queue1PhysicalNote
@@ -384,13 +384,13 @@ Namespace CreditorClaims
             Return s.Serialize(json)
         End Function
 
-        Private Sub manageClaimFromCurrent(ByVal bcurriprcur As String, claimId As Guid, transaction_id As System.Guid,
+        Private Sub manageClaimFromCurrent(ByVal queueNumber As String, claimId As Guid, transaction_id As System.Guid,
                                            model As IDictionary(Of String, Object))
-            If m_arbitrMenu Is Nothing Then m_arbitrMenu = New CreditorRegistryDS
+            If m_registryDs Is Nothing Then m_registryDs = New CreditorRegistryDS
 
-            Dim arbitrRow = CreditorClaimBO.NewCreditorClaimRow(m_arbitrMenu)
-            arbitrRow.claim_id = claimId
-            arbitrRow.transaction_id = transaction_id
+            Dim claimRow = CreditorClaimBO.NewCreditorClaimRow(m_registryDs)
+            claimRow.claim_id = claimId
+            claimRow.transaction_id = transaction_id
             Dim reason As String = String.Empty
             Dim outcome As IDictionary(Of String, Object) = model("outcome")
             Dim accountGroup As IDictionary(Of String, Object) = outcome("accountGroup")
@@ -409,9 +409,9 @@ Namespace CreditorClaims
                     Me.m_defaultContractorId = mgr.Contact.Item(0).contact_id
                     ContactLogger.LogContact(mgr, "", Me.m_manProcId)
                 End If
-                DBCommon.SetDbValue(arbitrRow, "claim", reason & ", оплата за счет средств АУ", DBCommon.DBTypeEnum.[String])
+                DBCommon.SetDbValue(claimRow, "claim", reason & ", оплата за счет средств АУ", DBCommon.DBTypeEnum.[String])
             Else
-                DBCommon.SetDbValue(arbitrRow, "claim", reason, DBCommon.DBTypeEnum.[String])
+                DBCommon.SetDbValue(claimRow, "claim", reason, DBCommon.DBTypeEnum.[String])
             End If
             If m_defaultContractorId.Equals(Guid.Empty) Then
                 Dim cont = ContactBO.ExistsByName(payment("name"), Guid.Empty)
@@ -425,44 +425,44 @@ Namespace CreditorClaims
                 Dim doc As IDictionary(Of String, Object) = payment("doc")
                 If doc.ContainsKey("date") Then _claimdate = doc("date")
             End If
-            AddCreditorRegistry(arbitrRow, m_defaultContractorId, CInt(bcurriprcur), _claimdate)
+            AddCreditorRegistry(claimRow, m_defaultContractorId, CInt(queueNumber), _claimdate)
             UserProcedureBO.CheckUserProcedure(GartaroState.CurrentUser2.Id, Me.m_manProcId)
-            arbitrRow.include = True
-            arbitrRow.number_line = CreditorClaimBO.GetNextNumberLine(Me.m_manProcId, CByte(bcurriprcur), 0, Guid.Empty, Nothing)
-            DBCommon.SetDbValue(arbitrRow, "claim_date", _claimdate, DBCommon.DBTypeEnum.[Date])
-            DBCommon.SetDbValue(arbitrRow, "claim_sum", payment("sum"), DBCommon.DBTypeEnum.Decimal)
+            claimRow.include = True
+            claimRow.number_line = CreditorClaimBO.GetNextNumberLine(Me.m_manProcId, CByte(queueNumber), 0, Guid.Empty, Nothing)
+            DBCommon.SetDbValue(claimRow, "claim_date", _claimdate, DBCommon.DBTypeEnum.[Date])
+            DBCommon.SetDbValue(claimRow, "claim_sum", payment("sum"), DBCommon.DBTypeEnum.Decimal)
             If outcome.ContainsKey("type") Then
-                DBCommon.SetDbValue(arbitrRow, "commitment", outcome("type"), DBCommon.DBTypeEnum.[String])
+                DBCommon.SetDbValue(claimRow, "commitment", outcome("type"), DBCommon.DBTypeEnum.[String])
             End If
-            arbitrRow.Setperc_rateNull()
-            arbitrRow.Setperc_periodNull()
-            arbitrRow.datetime_added = System.DateTime.Now.ToString()
-            arbitrRow.Setexclude_dateNull()
-            arbitrRow.Setexclude_reasonNull()
-            arbitrRow.canvote = False
-            m_arbitrMenu.CreditorClaim.AddCreditorClaimRow(arbitrRow)
-            CreditorClaimBO.Create(m_arbitrMenu, "", Nothing)
+            claimRow.Setperc_rateNull()
+            claimRow.Setperc_periodNull()
+            claimRow.datetime_added = System.DateTime.Now.ToString()
+            claimRow.Setexclude_dateNull()
+            claimRow.Setexclude_reasonNull()
+            claimRow.canvote = False
+            m_registryDs.CreditorClaim.AddCreditorClaimRow(claimRow)
+            CreditorClaimBO.Create(m_registryDs, "", Nothing)
             If accountGroup("name").Equals("Собственные средства АУ") Then Exit Sub
 
-            Dim histRow = CreditorClaimHistoryBO.NewCreditorClaimHistoryRow(m_arbitrMenu)
+            Dim histRow = CreditorClaimHistoryBO.NewCreditorClaimHistoryRow(m_registryDs)
             histRow.hist_id = System.Guid.NewGuid
-            histRow.claim_id = arbitrRow.claim_id
+            histRow.claim_id = claimRow.claim_id
             DBCommon.SetDbValue(histRow, "sum_paid", payment("sum"), DBCommon.DBTypeEnum.Decimal)
             DBCommon.SetDbValue(histRow, "date_paid", _claimdate, DBCommon.DBTypeEnum.[Date])
             DBCommon.SetDbValue(histRow, "date_in", _claimdate, DBCommon.DBTypeEnum.[Date])
-            histRow.number_line = CreditorClaimHistoryBO.GetNextNumberLineAndExclude(Date.Now.Date, arbitrRow.claim_id, Nothing)
-            m_arbitrMenu.CreditorClaimHistory.AddCreditorClaimHistoryRow(histRow)
-            CreditorClaimHistoryBO.Create(m_arbitrMenu)
+            histRow.number_line = CreditorClaimHistoryBO.GetNextNumberLineAndExclude(Date.Now.Date, claimRow.claim_id, Nothing)
+            m_registryDs.CreditorClaimHistory.AddCreditorClaimHistoryRow(histRow)
+            CreditorClaimHistoryBO.Create(m_registryDs)
         End Sub
 
-        Private Sub AddCreditorRegistry(arbitrate As CreditorRegistryDS.CreditorClaimRow, contractorId As System.Guid,
+        Private Sub AddCreditorRegistry(claimRow As CreditorRegistryDS.CreditorClaimRow, contractorId As System.Guid,
                                         bcurriprcur As Integer, _claimdate As String)
-            Dim dr = CreditorRegistryBO.GetByCreditor(m_manProcId, CByte(bcurriprcur), 0, contractorId, m_arbitrMenu, False, Nothing)
+            Dim dr = CreditorRegistryBO.GetByCreditor(m_manProcId, CByte(bcurriprcur), 0, contractorId, m_registryDs, False, Nothing)
 
-            If m_arbitrMenu.CreditorRegistry.Count = 0 Then
+            If m_registryDs.CreditorRegistry.Count = 0 Then
 
                 'Вставка записи в таблицу CREDITOR_REGISTER
-                Dim newrow = CreditorRegistryBO.NewCreditorRegistryRow(m_arbitrMenu)
+                Dim newrow = CreditorRegistryBO.NewCreditorRegistryRow(m_registryDs)
                 newrow.number_line = CreditorRegistryBO.GetNextNumberLine(m_manProcId, CByte(bcurriprcur), CByte(0), Guid.Empty, Nothing)
                 DBCommon.SetDbValue(newrow, "date_in", _claimdate, DBCommon.DBTypeEnum.[Date])
                 newrow.contact_id = contractorId
@@ -470,12 +470,12 @@ Namespace CreditorClaims
                 newrow.part = CByte(0)
                 newrow.creditor_no = CreditorRegistryBO.GetNextCreditorNumber(m_manProcId, Nothing)
                 newrow.manproc_id = m_manProcId
-                m_arbitrMenu.CreditorRegistry.AddCreditorRegistryRow(newrow)
+                m_registryDs.CreditorRegistry.AddCreditorRegistryRow(newrow)
 
-                arbitrate.registry_id = newrow.registry_id
+                claimRow.registry_id = newrow.registry_id
             Else
-                arbitrate.registry_id = m_arbitrMenu.CreditorRegistry(0).registry_id
-                Dim reg = m_arbitrMenu.CreditorRegistry(0)
+                claimRow.registry_id = m_registryDs.CreditorRegistry(0).registry_id
+                Dim reg = m_registryDs.CreditorRegistry(0)
                 If reg.Isdate_inNull Then
                     DBCommon.SetDbValue(reg, "date_in", _claimdate, DBCommon.DBTypeEnum.[Date])
                 Else
@@ -492,8 +492,8 @@ Namespace CreditorClaims
                 End If
             End If
 
-            arbitrate._queue = m_arbitrMenu.CreditorRegistry(0).queue
-            arbitrate.Setclaim_ref_idNull()
+            claimRow._queue = m_registryDs.CreditorRegistry(0).queue
+            claimRow.Setclaim_ref_idNull()
 
         End Sub
 

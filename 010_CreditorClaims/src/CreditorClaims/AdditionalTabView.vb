@@ -246,16 +246,16 @@ E_R_R_O_R:
                 ' UTF8Encoding(False) writes the XML without a byte order mark.
                 Dim ss As New Xml.XmlWriterSettings() With {.Indent = True, .NewLineChars = Environment.NewLine, .OmitXmlDeclaration = False, .Encoding = New Text.UTF8Encoding(False)}
                 Dim serializer As New Xml.Serialization.XmlSerializer(reportData.GetType())
-                Dim atmem As New MemoryStream
+                Dim xmlBuffer As New MemoryStream
                 ' The writer must be disposed before WriteTo so its buffered output is flushed
                 ' into the memory stream.
-                Using writer As Xml.XmlWriter = Xml.XmlWriter.Create(atmem, ss)
+                Using writer As Xml.XmlWriter = Xml.XmlWriter.Create(xmlBuffer, ss)
                     serializer.Serialize(writer, reportData)
                 End Using
 
                 'сохраняем созданный в Memory Xml на диск
                 Dim actualJsonXml = New IO.FileStream(IO.Path.Combine(xmlSubFolderName, String.Concat(Me.GetReportFileName(procedureType), ".xml")), IO.FileMode.Create, IO.FileAccess.Write)
-                atmem.WriteTo(actualJsonXml)
+                xmlBuffer.WriteTo(actualJsonXml)
                 actualJsonXml.Close()
 
                 'сохраняем  сгенерированные отчетные данные в формат json

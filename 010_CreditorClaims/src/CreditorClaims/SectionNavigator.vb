@@ -78,14 +78,14 @@ Namespace CreditorClaims
                     ' applies when the procedure itself or its parent is one of those types. Every
                     ' other procedure falls through to the general item view.
                     Case "MassaSection"
-                        Dim eres As ManagerProcedureDS = BO.ManagerProcedureBO.GetByManProcId(am.ManProcId)
+                        Dim manProcDs As ManagerProcedureDS = BO.ManagerProcedureBO.GetByManProcId(am.ManProcId)
                         ' An empty result skips the type check and opens the general item view.
                         ' When there are several rows, only the first is examined.
-                        If eres.ManagerProcedure.Count > 0 Then
-                            If eres.ManagerProcedure(0).procedure_id.Equals(DBCommon.GetGuid(DBCommon.ManagerProcedureType.Stages)) OrElse
-                                eres.ManagerProcedure(0).p_parent_id.Equals(DBCommon.GetGuid(DBCommon.ManagerProcedureType.Stages)) OrElse
-                                eres.ManagerProcedure(0).procedure_id.Equals(DBCommon.GetGuid(DBCommon.ManagerProcedureType.PublicPropertySale)) OrElse
-                                eres.ManagerProcedure(0).p_parent_id.Equals(DBCommon.GetGuid(DBCommon.ManagerProcedureType.PublicPropertySale)) Then
+                        If manProcDs.ManagerProcedure.Count > 0 Then
+                            If manProcDs.ManagerProcedure(0).procedure_id.Equals(DBCommon.GetGuid(DBCommon.ManagerProcedureType.Stages)) OrElse
+                                manProcDs.ManagerProcedure(0).p_parent_id.Equals(DBCommon.GetGuid(DBCommon.ManagerProcedureType.Stages)) OrElse
+                                manProcDs.ManagerProcedure(0).procedure_id.Equals(DBCommon.GetGuid(DBCommon.ManagerProcedureType.PublicPropertySale)) OrElse
+                                manProcDs.ManagerProcedure(0).p_parent_id.Equals(DBCommon.GetGuid(DBCommon.ManagerProcedureType.PublicPropertySale)) Then
                                 PersonalItemController.Create(Me._currentController.View)
                                 ' Returning here stops the ItemController below from also being
                                 ' created for the same view.

@@ -18,7 +18,7 @@ Public Class AccountingAllController
     ''' <summary>
     ''' This shared menu view owns the filter dialog and is overwritten by every new controller.
     ''' </summary>
-    Private Shared s_arbitrMenu As IView
+    Private Shared s_menuView As IView
     Private Shared Logger As log4net.ILog = log4net.LogManager.GetLogger(GetType(AccountingAllController))
 #Region "Singleton"
     Private Shared s_instance As AccountingAllController = Nothing
@@ -29,7 +29,7 @@ Public Class AccountingAllController
     ''' </summary>
     Public Sub New(menuView As IView)
         MyBase.New(menuView)
-        s_arbitrMenu = menuView
+        s_menuView = menuView
         s_instance = Me
         Me.SectionName = "Движение средств"
     End Sub
@@ -147,7 +147,7 @@ Public Class AccountingAllController
             settings.DateEnd = If(controllerState IsNot Nothing, controllerState.LastOperationDate, listState.LastOperationDate)
         End If
         Dim formSettings As New AccountSummaryFilterForm(settings)
-        If formSettings.ShowDialog(s_arbitrMenu) = DialogResult.OK Then
+        If formSettings.ShowDialog(s_menuView) = DialogResult.OK Then
             settings = formSettings.FilterSettings
             Dim ds As UserDS = UserBO.GetById(Global.CreditorClaims.GartaroState.CurrentUser2.Id)
             ' The filter is saved as JSON on the user's record so it survives a restart. The view

@@ -49,7 +49,7 @@ Public Class ManagerReportPreviewForm
     ''' <summary>
     ''' Формирует исходящие письма
     ''' </summary>
-    Private ReadOnly mailOutGenerator As MailOutGenerator
+    Private ReadOnly _mailOutGenerator As MailOutGenerator
 
     ''' <summary>
     ''' ID типовой процедуры
@@ -101,7 +101,7 @@ Public Class ManagerReportPreviewForm
 
         ' The recipients model and the mail generator are bound to procId here and never rebound.
         Me.SearchModel = New RecipientsBuilder(procId)
-        Me.mailOutGenerator = New MailOutGenerator(Me, procId)
+        Me._mailOutGenerator = New MailOutGenerator(Me, procId)
         Me.procedureId = procId
 
         Dim licenseId As String = LicenseService.License.license_id
@@ -299,7 +299,7 @@ Public Class ManagerReportPreviewForm
             ' CreateMailOuts.
             Dim doc As DocumentDS.DocumentRow = BO.DocumentBO.GetById(folderId).Document(0)
 
-            Me.mailOutGenerator.CreateMailOuts(recipients,
+            Me._mailOutGenerator.CreateMailOuts(recipients,
                                                         False,
                                                         True,
                                                         doc.name,

@@ -228,7 +228,7 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
     End Sub
 
     Public Sub New(ByVal manProcId As Guid, ByVal newDS As Data.CreditorRegistryDS, _
-                   Optional ByVal oid As Guid = Nothing, Optional ByVal isChanged As Boolean = False, _
+                   Optional ByVal claimId As Guid = Nothing, Optional ByVal isChanged As Boolean = False, _
                    Optional ByVal ableProjectGroup As Boolean = False, _
                    Optional ByVal id As Guid = Nothing)
 
@@ -239,7 +239,7 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
         End If
         _creditorRegDs = newDS
         _isChanged = isChanged
-        _claimId = oid
+        _claimId = claimId
         _manProcId = manProcId
         _isProjectGroup = ableProjectGroup
 
@@ -1354,15 +1354,15 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
         Dim claimDs As New Data.CreditorRegistryDS
         claimDs.CreditorClaim.ImportRow(ClaimRow)
 
-        Dim ocs As Data.CreditorRegistryDS.CreditorClaimRow = claimDs.CreditorClaim(0)
+        Dim copiedClaimRow As Data.CreditorRegistryDS.CreditorClaimRow = claimDs.CreditorClaim(0)
         If Validation.ValidationContext.DateIsValid(mtbClaimDate, True) Then
-            DBCommon.SetDbValue(ocs, "claim_date", mtbClaimDate.Text, DBCommon.DBTypeEnum.DateType)
+            DBCommon.SetDbValue(copiedClaimRow, "claim_date", mtbClaimDate.Text, DBCommon.DBTypeEnum.DateType)
         Else
-            ocs.Setclaim_dateNull()
+            copiedClaimRow.Setclaim_dateNull()
         End If
-        DBCommon.SetDbValue(ocs, "claim_sum", txtClaimSum.Text, DBCommon.DBTypeEnum.CurrencyType)
-        DBCommon.SetDbValue(ocs, "commitment", cbCommitment.Text, DBCommon.DBTypeEnum.ListLookupType)
-        ocs._queue = _queue
+        DBCommon.SetDbValue(copiedClaimRow, "claim_sum", txtClaimSum.Text, DBCommon.DBTypeEnum.CurrencyType)
+        DBCommon.SetDbValue(copiedClaimRow, "commitment", cbCommitment.Text, DBCommon.DBTypeEnum.ListLookupType)
+        copiedClaimRow._queue = _queue
 
         For Each measure As Data.CreditorRegistryDS.CreditorClaimHistoryRow _
             In CreditorRegDS.CreditorClaimHistory.Where(Function(row) row.RowState <> DataRowState.Deleted)

@@ -699,10 +699,10 @@ Namespace CreditorClaims
 #Region "JS Callbacks That Return Data"
 
         Public Function OpenFolderDialog(initialPath As String) As String Implements IExternalPacketCreditorsNotification.OpenFolderDialog
-            Dim fbd As New BackgroundWorker()
+            Dim worker As New BackgroundWorker()
             Dim id = Guid.NewGuid()
             Dim rArgs = New BwFormArgs(id, "OpenFolderDialog", String.Empty, initialPath)
-            AddHandler fbd.DoWork, Sub(sender, e)
+            AddHandler worker.DoWork, Sub(sender, e)
                                        Dim rArgs2 = New BwFormArgs(rArgs.CallbackId, rArgs.FormName, rArgs.FormOperation, String.Empty)
 
                                        Dim selectedFolder As String = String.Empty
@@ -739,9 +739,9 @@ Namespace CreditorClaims
                                        End Try
                                    End Sub
 
-            AddHandler fbd.RunWorkerCompleted, AddressOf WorkerCompleted
+            AddHandler worker.RunWorkerCompleted, AddressOf WorkerCompleted
 
-            fbd.RunWorkerAsync(rArgs)
+            worker.RunWorkerAsync(rArgs)
 
             ' Returns at once with a callback id; the chosen folder reaches the page later through
             ' WorkerCompleted.
@@ -839,8 +839,7 @@ Namespace CreditorClaims
                 fileName = Path.ChangeExtension(fileName, ".html")
             End If
 
-            Dim doc = (New PrintHtmlDocument()).WriteDocument(html, tempDir, fileName, If(withImages, ImageDictionary, Nothing))
-            Return doc
+            Return (New PrintHtmlDocument()).WriteDocument(html, tempDir, fileName, If(withImages, ImageDictionary, Nothing))
         End Function
 
         Private Function GetFileName() As String
@@ -853,21 +852,21 @@ Namespace CreditorClaims
         ''' </summary>
         Private Function GetUniqueFileName(fileName As String) As String
             Dim counter = 0
-            Dim imV = fileName
-            Dim rs As String = Path.GetExtension(fileName)
+            Dim candidate = fileName
+            Dim extension As String = Path.GetExtension(fileName)
             ' Matches an underscore and digits just before the extension, so the counter replaces
             ' an earlier suffix instead of stacking. With "a.pdf" and "a_1.pdf" present, "a.pdf"
             ' gives "a_1.pdf", then "a_2.pdf".
             Dim reg As New Regex("_\d+(?=.\w+$)")
-            While IO.File.Exists(imV)
+            While IO.File.Exists(candidate)
                 counter += 1
-                If reg.IsMatch(imV) Then
-                    imV = reg.Replace(imV, $"_{counter}")
+                If reg.IsMatch(candidate) Then
+                    candidate = reg.Replace(candidate, $"_{counter}")
                 Else
-                    imV = imV.Replace(rs, $"_{counter}{rs}")
+                    candidate = candidate.Replace(extension, $"_{counter}{extension}")
                 End If
             End While
-            Return imV
+            Return candidate
         End Function
 
         Public Sub OpenProcedureDocCopy() Implements IExternalPacketCreditorsNotification.OpenProcedureDocCopy

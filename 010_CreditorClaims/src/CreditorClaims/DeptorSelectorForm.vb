@@ -159,9 +159,9 @@ Public Class DeptorSelectorForm
     ''' Jumps to the first match in grid order, which is name-ascending. An empty list leaves the
     ''' current row alone.
     ''' </summary>
-    Private Sub RefreshSearch(ByVal m_actions As ArrayList)
-        If m_actions.Count <> 0 Then
-            Me.DeptorSelectorGrid.Grid.CurrentRow = CType(m_actions(0), DataRow)
+    Private Sub RefreshSearch(ByVal results As ArrayList)
+        If results.Count <> 0 Then
+            Me.DeptorSelectorGrid.Grid.CurrentRow = CType(results(0), DataRow)
             Me.DeptorSelectorGrid.Grid.SelectedRows.Clear()
             Me.DeptorSelectorGrid.Grid.SelectedRows.Add(Me.DeptorSelectorGrid.Grid.CurrentRow)
             Me.DeptorSelectorGrid.Grid.FirstVisibleRow = Me.DeptorSelectorGrid.Grid.CurrentRow
@@ -176,13 +176,13 @@ Public Class DeptorSelectorForm
     End Sub
 
     ''' <summary>
-    ''' Keeps the state's gle on the grid's current row, or Nothing when there is none.
+    ''' Keeps the state's CurrentRow on the grid's current row, or Nothing when there is none.
     ''' </summary>
     Private Sub CurrentRowChanged(ByVal sender As Object, ByVal e As EventArgs)
         If (Me.DeptorSelectorGrid.Grid.CurrentRow Is Nothing) Then
-            _state.gle = Nothing
+            _state.CurrentRow = Nothing
         Else
-            _state.gle = CType(Me.DeptorSelectorGrid.Grid.CurrentRow, DataRow)
+            _state.CurrentRow = CType(Me.DeptorSelectorGrid.Grid.CurrentRow, DataRow)
         End If
     End Sub
 
@@ -209,7 +209,7 @@ Public Class DeptorSelectorForm
     End Sub
 
     Private Sub SetUpToolBars()
-        ToolBarHelper.SetUpToolBar(Me.DeptorSelectorToolbar, Me._controller.gld, Me, New GALRIRIX.GARTARO.UIBase.IconList().GetType())
+        ToolBarHelper.SetUpToolBar(Me.DeptorSelectorToolbar, Me._controller.ToolbarActions, Me, New GALRIRIX.GARTARO.UIBase.IconList().GetType())
         ' SetUpToolBar must have created an item keyed "Search". Otherwise the cast gets Nothing.
         _searchTextBox = CType(Me.DeptorSelectorToolbar.Items.Item("Search"), TextBoxTool)
         _searchTextBox.Width = Me.DeptorSelectorToolbar.Width - 4
@@ -232,8 +232,8 @@ End Class
 
 Public Class ArbitrMenuView
 	Inherits AdapterDataView
-	Public Sub New(ByVal et_ArbitrMenu As IView)
-        MyBase.New(et_ArbitrMenu)
+	Public Sub New(ByVal view As IView)
+        MyBase.New(view)
     End Sub
 End Class
 

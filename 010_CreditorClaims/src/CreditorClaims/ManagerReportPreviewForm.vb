@@ -49,7 +49,7 @@ Public Class ManagerReportPreviewForm
     ''' <summary>
     ''' Формирует исходящие письма
     ''' </summary>
-    Private ReadOnly cFormManagerReportPreview As MailOutGenerator
+    Private ReadOnly _mailOutGenerator As MailOutGenerator
 
     ''' <summary>
     ''' ID типовой процедуры
@@ -101,7 +101,7 @@ Public Class ManagerReportPreviewForm
 
         ' The recipients model and the mail generator are bound to procId here and never rebound.
         Me.SearchModel = New RecipientsBuilder(procId)
-        Me.cFormManagerReportPreview = New MailOutGenerator(Me, procId)
+        Me._mailOutGenerator = New MailOutGenerator(Me, procId)
         Me.procedureId = procId
 
         Dim licenseId As String = LicenseService.License.license_id
@@ -264,14 +264,14 @@ Public Class ManagerReportPreviewForm
     ''' <param name="mailNumber">Номер письма</param>
     ''' <returns>Результат сохранения писем</returns>
     Function AddMailOut(ByVal recipientsJson As String, Optional mailNumber As String = Nothing) As Boolean Implements IManagerReportPreviewExternal.AddMailOut
-        Dim est As ManagerProcedureDS.ManagerProcedureRow = BO.ManagerProcedureBO.GetByManProcId(Me.procedureId).ManagerProcedure(0)
+        Dim procedureRow As ManagerProcedureDS.ManagerProcedureRow = BO.ManagerProcedureBO.GetByManProcId(Me.procedureId).ManagerProcedure(0)
         Dim recipients As RecipientsModel() = JsonConvert.DeserializeObject(Of RecipientsModel())(recipientsJson)
         Dim folderId As Guid = Guid.Empty
         Dim docId As Guid = Guid.Empty
         Dim managerType As String = String.Empty
         ' procedure_id is passed in parentheses, so VB hands SetAnalyticsData a copy and the row
         ' itself is never changed; managerType, folderId and docId are filled through ByRef.
-        SetAnalyticsData((est.procedure_id), managerType, folderId, docId)
+        SetAnalyticsData((procedureRow.procedure_id), managerType, folderId, docId)
         ' Word forms for one, few and many, in that order, as Russian plural rules need;
         ' nameForCount follows the same order.
         Dim names As String() = New String() {"запись", "записи", "записей"}
@@ -299,7 +299,7 @@ Public Class ManagerReportPreviewForm
             ' CreateMailOuts.
             Dim doc As DocumentDS.DocumentRow = BO.DocumentBO.GetById(folderId).Document(0)
 
-            Me.cFormManagerReportPreview.CreateMailOuts(recipients,
+            Me._mailOutGenerator.CreateMailOuts(recipients,
                                                         False,
                                                         True,
                                                         doc.name,
@@ -760,7 +760,7 @@ Public Class ManagerReportPreviewForm
 
                               Case "OpenRegistryDataForm"
                                   Dim registryForm As New RegistryReportForm(Me.procedureId, managerProcedure.registry_report_data, managerProcedure.p_shortname, managerProcedure)
-                                  If CType(registryForm, Form).ShowDialog(Me) = DialogResult.OK Then
+                                  If registryForm.ShowDialog(Me) = DialogResult.OK Then
                                       ' Only the in-memory row is updated so that
                                       ' RegistryInfoDataCollect sees the new JSON; nothing here
                                       ' writes the row back.

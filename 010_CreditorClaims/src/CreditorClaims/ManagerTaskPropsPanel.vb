@@ -281,15 +281,15 @@ Partial Public Class ManagerTaskPropsPanel
     ''' <summary>
     ''' Добавить запросы в банк
     ''' </summary>
-    ''' <param name="vel">передаем в качестве данных json строку</param>
+    ''' <param name="jsonText">передаем в качестве данных json строку</param>
     ''' <remarks></remarks>
-    Public Sub AddBankToMailOut(ByVal vel As String) Implements IManagerTaskPropsExternal.AddBankToMailOut
+    Public Sub AddBankToMailOut(ByVal jsonText As String) Implements IManagerTaskPropsExternal.AddBankToMailOut
         Try
             Dim manprocId = mProcedureIDForEFRSB
 
             Dim serializer As New JavaScriptSerializer()
 
-            Dim json As Object() = serializer.DeserializeObject(vel)
+            Dim json As Object() = serializer.DeserializeObject(jsonText)
 
             Dim selectedMailOutNumbers As String() = New String() {}
             For Each item As IDictionary(Of String, Object) In json
@@ -407,7 +407,7 @@ Partial Public Class ManagerTaskPropsPanel
     ''' 1. создаем пакет исходящих
     ''' </summary>
     ''' <remarks></remarks>
-    Public Sub PrintBank(ByVal vel As String) Implements IManagerTaskPropsExternal.PrintBank
+    Public Sub PrintBank(ByVal html As String) Implements IManagerTaskPropsExternal.PrintBank
         ' UTC ticks make each temporary file name distinct, and invalid file-name characters in
         ' the debtor name are replaced by "_".
         Dim docTitleBody = "Пакет_запросов_в_банк_для_" & FolderPathHelper.ReplaceInvalidChars(mDeptorName, "_"c) & "_" & DateTime.UtcNow.Ticks.ToString()
@@ -415,7 +415,7 @@ Partial Public Class ManagerTaskPropsPanel
 
         ' 2. создаем и открываем html документ
         Using outputFile As New StreamWriter(tempFile, False, Encoding.UTF8)
-            outputFile.Write(vel)
+            outputFile.Write(html)
         End Using
         ' 3. конвертируем в Word
 
@@ -429,9 +429,9 @@ Partial Public Class ManagerTaskPropsPanel
         End Try
     End Sub
 
-    Public Sub PrintRequestArgs(ByVal vel As String, ByVal selectedNumbersJson As String) Implements IManagerTaskPropsExternal.PrintRequestArgs
+    Public Sub PrintRequestArgs(ByVal jsonText As String, ByVal selectedNumbersJson As String) Implements IManagerTaskPropsExternal.PrintRequestArgs
         Try
-            Dim data = New JavaScriptSerializer().Deserialize(Of String())(vel)
+            Dim data = New JavaScriptSerializer().Deserialize(Of String())(jsonText)
 
             If data IsNot Nothing And data.Length > 0 Then
 
@@ -449,7 +449,7 @@ Partial Public Class ManagerTaskPropsPanel
             End If
         Catch ex As Exception
         Finally
-            ' Because this runs in Finally, the package is printed even when vel is not a JSON
+            ' Because this runs in Finally, the package is printed even when jsonText is not a JSON
             ' string array or the analytics call throws.
             PrintRequest(selectedNumbersJson)
         End Try
@@ -514,15 +514,15 @@ Partial Public Class ManagerTaskPropsPanel
     ''' <summary>
     ''' Добавить исходящие при пакетной генерации запросов
     ''' </summary>
-    ''' <param name="vel">передаем в качестве данных json строку</param>
+    ''' <param name="jsonText">передаем в качестве данных json строку</param>
     ''' <remarks></remarks>
-    Public Sub AddToMailOut(ByVal vel As String) Implements IManagerTaskPropsExternal.AddToMailOut
+    Public Sub AddToMailOut(ByVal jsonText As String) Implements IManagerTaskPropsExternal.AddToMailOut
         Try
             Dim manprocId = mProcedureIDForEFRSB
 
             Me.Cursor = Cursors.WaitCursor
 
-            Dim json As Object() = New JavaScriptSerializer().DeserializeObject(vel)
+            Dim json As Object() = New JavaScriptSerializer().DeserializeObject(jsonText)
 
             Dim selectedMailOutNumbers As String() = New String() {}
             For Each item As IDictionary(Of String, Object) In json
@@ -803,8 +803,7 @@ Partial Public Class ManagerTaskPropsPanel
         Return ManagerProcedureBO.GetManagerProcedureInfo(mProcedureIDForEFRSB)
     End Function
     Private Function BuildBankContent() As Object
-        Dim bankContent = New Global.CourtRecords.DebtorOperation(Of Object, Object, Object, List(Of Object), Integer)(BuildDeptorInfo(), BuildManagerInfo(), BuildManagerProcedureInfo(), CType(DeptorAccountBO.GetDebtorAccountsInfo(mDeptorIDForEFRSB), List(Of Object)), mIndex)
-        Return bankContent
+        Return New Global.CourtRecords.DebtorOperation(Of Object, Object, Object, List(Of Object), Integer)(BuildDeptorInfo(), BuildManagerInfo(), BuildManagerProcedureInfo(), CType(DeptorAccountBO.GetDebtorAccountsInfo(mDeptorIDForEFRSB), List(Of Object)), mIndex)
     End Function
 
     ''' <summary>
@@ -1029,14 +1028,14 @@ Partial Public Class ManagerTaskPropsPanel
     End Function
 
 
-    Public Function UpdateManagerParametrs(ByVal vel As String) As String Implements IManagerTaskPropsExternal.UpdateManagerParametrs
+    Public Function UpdateManagerParametrs(ByVal jsonText As String) As String Implements IManagerTaskPropsExternal.UpdateManagerParametrs
         Dim ser As System.Web.Script.Serialization.JavaScriptSerializer = New System.Web.Script.Serialization.JavaScriptSerializer()
 
         Dim _sError As String = String.Empty
         Dim json = New Object
         Try
 
-            json = ser.Deserialize(Of Object)(vel)
+            json = ser.Deserialize(Of Object)(jsonText)
 
             Dim managerDs As ManagerDS = BO.ManagerBO.GetById(mManagerIDForEFRSB)
             Dim manager As ManagerDS.ManagerRow = managerDs.Manager(0)
@@ -1305,9 +1304,9 @@ Partial Public Class ManagerTaskPropsPanel
         End Try
     End Sub
 
-    Public Sub OpenRequestWordArgs(ByVal vel As String, ByVal selectedNumbersJson As String) Implements IManagerTaskPropsExternal.OpenRequestWordArgs
+    Public Sub OpenRequestWordArgs(ByVal jsonText As String, ByVal selectedNumbersJson As String) Implements IManagerTaskPropsExternal.OpenRequestWordArgs
         Try
-            Dim data = New JavaScriptSerializer().Deserialize(Of String())(vel)
+            Dim data = New JavaScriptSerializer().Deserialize(Of String())(jsonText)
 
             If data IsNot Nothing And data.Length > 0 Then
 
@@ -1325,7 +1324,7 @@ Partial Public Class ManagerTaskPropsPanel
             End If
         Catch ex As Exception
         Finally
-            ' Because this runs in Finally, the Word package opens even when vel cannot be parsed
+            ' Because this runs in Finally, the Word package opens even when jsonText cannot be parsed
             ' or the analytics call fails.
             OpenRequrestWord(selectedNumbersJson)
         End Try
@@ -1388,10 +1387,10 @@ Partial Public Class ManagerTaskPropsPanel
         Return sb.ToString()
     End Function
 
-    Public Sub PrintEnvelopes(ByVal vel As String) Implements IManagerTaskPropsExternal.PrintEnvelopes
+    Public Sub PrintEnvelopes(ByVal jsonText As String) Implements IManagerTaskPropsExternal.PrintEnvelopes
         Try
             Dim js As Web.Script.Serialization.JavaScriptSerializer = New Web.Script.Serialization.JavaScriptSerializer()
-            Dim str = js.Deserialize(Of List(Of Dictionary(Of String, String)))(vel)
+            Dim str = js.Deserialize(Of List(Of Dictionary(Of String, String)))(jsonText)
 
             ' An empty list prints nothing and sends no statistics.
             If str.Count > 0 Then
@@ -1582,23 +1581,23 @@ Partial Public Class ManagerTaskPropsPanel
 
             ' Declaring the v: and o: namespaces on the html tag lets Word render the v:shape tags
             ' from BuildImageTag; without them only the <img> fallback is used.
-            Dim foo = Regex.Replace(body, "<html", "<html xmlns:v=""urn:schemas-microsoft-com:vml"" xmlns:o=""urn:schemas-microsoft-com:office:office""")
+            Dim wordHtml = Regex.Replace(body, "<html", "<html xmlns:v=""urn:schemas-microsoft-com:vml"" xmlns:o=""urn:schemas-microsoft-com:office:office""")
 
             ' добавляем стили, если их нет
-            If Not foo.Contains("filelist.xml") Then
-                If foo.Contains("<style>") Then
+            If Not wordHtml.Contains("filelist.xml") Then
+                If wordHtml.Contains("<style>") Then
                     Dim head As String = "<link rel=""File-List"" href=""" & docTitleBody & "_files\filelist.xml"">"
                     head += "<link rel=""Edit-Time-Data"" href=""" & docTitleBody & "_files\editdata.mso"">"
                     head += "<!--[if !mso]><style>v\:* {behavior:url(#default#VML);}</style><![endif]-->"
 
-                    foo = Regex.Replace(foo, "<style>", head & "<style>")
+                    wordHtml = Regex.Replace(wordHtml, "<style>", head & "<style>")
                 End If
 
             End If
 
             Progress.ShowMessage("Формируем HTML файл..")
             Using outputFile As New StreamWriter(tempFile, False, System.Text.Encoding.UTF8)
-                outputFile.Write(foo)
+                outputFile.Write(wordHtml)
             End Using
             Progress.ShowMessage("..Сформировали HTML файл.")
 

@@ -762,10 +762,10 @@ Namespace CreditorClaims
 
                         ' ".*?" stops at the first "</div>", so the signature container must not
                         ' hold nested divs. Otherwise the replacement ends inside it.
-                        Dim rrr = New Regex("(<div class=""manager-sign-img-container"")(.*?)(</div>)", (RegexOptions.IgnoreCase Or RegexOptions.Multiline))
+                        Dim signContainerRegex = New Regex("(<div class=""manager-sign-img-container"")(.*?)(</div>)", (RegexOptions.IgnoreCase Or RegexOptions.Multiline))
 
-                        If (rrr.IsMatch(documentPath)) Then
-                            Dim matches As MatchCollection = rrr.Matches(documentPath)
+                        If (signContainerRegex.IsMatch(documentPath)) Then
+                            Dim matches As MatchCollection = signContainerRegex.Matches(documentPath)
 
                             For Each m As Match In matches
                                 Dim searchdivStyle As Regex = New Regex("(?<=(<div\sclass=)(.*?)(left:\s))(.*?)(?=;)", (RegexOptions.IgnoreCase Or RegexOptions.Multiline))
@@ -997,7 +997,7 @@ Namespace CreditorClaims
 #End Region
 
 #Region "Print Envelope"
-        Public Sub PrintEnvelopes(vel As String, Optional returnUserAction As Integer = -1) Implements IExternalPacketRequest.PrintEnvelopes
+        Public Sub PrintEnvelopes(jsonText As String, Optional returnUserAction As Integer = -1) Implements IExternalPacketRequest.PrintEnvelopes
             Try
                 Dim mailType As AddressKind = CType(returnUserAction, AddressKind)
                 Me.Cursor = Cursors.WaitCursor
@@ -1007,7 +1007,7 @@ Namespace CreditorClaims
                 Dim deptorFullName As String = IIf(Settings.Instance.EnvelopeFrom = Settings.EnvelopeFromEnum.EnvelopeFrom_2013_wo_chief OrElse Settings.Instance.EnvelopeFrom = Settings.EnvelopeFromEnum.EnvelopeFrom_2014, CurrentState.DebtorShortName, CurrentState.DebtorName).ToString
 
                 Dim deptor = DeptorBO.GetById(deptor_id).Deptor(0)
-                Dim recipients As List(Of Dictionary(Of String, String)) = jss.Deserialize(Of List(Of Dictionary(Of String, String)))(vel)
+                Dim recipients As List(Of Dictionary(Of String, String)) = jss.Deserialize(Of List(Of Dictionary(Of String, String)))(jsonText)
                 ' An empty list prints nothing and shows no preview.
                 If recipients.Count > 0 Then
                     Dim envelopDatas(recipients.Count - 1) As GALRIRIX.PrintEnvelope.Data
@@ -1117,7 +1117,7 @@ Namespace CreditorClaims
             End If
         End Sub
 
-        Public Function UpdateManagerParametrs(vel As String) As String Implements IExternalPacketRequest.UpdateManagerParametrs
+        Public Function UpdateManagerParametrs(jsonText As String) As String Implements IExternalPacketRequest.UpdateManagerParametrs
             Dim strJSON As String
             Dim js As JavaScriptSerializer = Me.jss
             Dim error_ As String = String.Empty
@@ -1128,7 +1128,7 @@ Namespace CreditorClaims
                 ' JavaScriptSerializer turns JSON objects into Dictionary(Of String, Object) and
                 ' arrays into Object(). The ContainsKey and indexer calls below are resolved at
                 ' run time on those dictionaries.
-                args = js.Deserialize(Of Object)(vel)
+                args = js.Deserialize(Of Object)(jsonText)
                 Dim managerData = ManagerBO.GetById(Me.manager_id)
                 Dim manager_row = managerData.Manager(0)
                 ' Only non-empty values overwrite a field. An empty string keeps the stored value.
@@ -1342,8 +1342,7 @@ Namespace CreditorClaims
                 Dim item As IDictionary(Of String, Object) = sro
                 item("stitle") = Replace(Replace(CType(item("stitle"), String), "Некоммерческое партнерство", "НП"), "Некоммерческое Партнёрство", "НП")
             Next
-            Dim sroJSON As String = jss.Serialize(sroList)
-            Return sroJSON
+            Return jss.Serialize(sroList)
         End Function
 
         'склонение наименование СРО в зависимости от наличия кавычках или только наименование без кавычек
@@ -1382,15 +1381,14 @@ Namespace CreditorClaims
 #Region "regulation contact"
 
         Public Function LoadContacts() As String Implements IRegulationContactExternal.LoadContacts
-            Dim notPhysical = CreditorContactMapper.SerializeContacts(ContactBO.GetNotPhysical(Guid.Empty))
-            Return notPhysical
+            Return CreditorContactMapper.SerializeContacts(ContactBO.GetNotPhysical(Guid.Empty))
         End Function
 
         Public Function SearchContacts(actions As String, Optional gridSearch As Boolean = False) As String Implements IRegulationContactExternal.SearchContacts
             Return CreditorContactMapper.SearchContactsJson(actions, gridSearch)
         End Function
 
-        Public Function UpdateDebtorParameters(vel As String) As String Implements IRegulationContactExternal.UpdateDebtorParameters
+        Public Function UpdateDebtorParameters(jsonText As String) As String Implements IRegulationContactExternal.UpdateDebtorParameters
             Dim strJSON As String
             Dim js As JavaScriptSerializer = Me.jss
             Dim error_ As String = String.Empty
@@ -1406,7 +1404,7 @@ Namespace CreditorClaims
             Dim args As Object = New Object()
             Try
 
-                args = js.Deserialize(Of Object)(vel)
+                args = js.Deserialize(Of Object)(jsonText)
 
                 If (args.ContainsKey("lastName") AndAlso Not args("lastName").Equals(String.Empty)) Then
                     deptor_row.last_name = args("lastName")
@@ -1875,13 +1873,11 @@ Namespace CreditorClaims
         End Function
 
         Public Function GetKO(vel As String) As String Implements IRegulationContactExternal.GetKO
-            Dim res = regulationContactBO.GetRegulationContactFromProbili(vel)
-            Return res
+            Return regulationContactBO.GetRegulationContactFromProbili(vel)
         End Function
 
         Public Function GetKOByType(vel As String, contactType As String) As String Implements IRegulationContactExternal.GetKOByType
-            Dim res = regulationContactBO.GetRegulationContactByTypeFromProbili(vel, contactType)
-            Return res
+            Return regulationContactBO.GetRegulationContactByTypeFromProbili(vel, contactType)
         End Function
 
         Public Function MorphSpouseName(spouseName As String) As String

@@ -58,7 +58,7 @@ Namespace GALRIRIX.GARTARO.UI
             End If
         End Sub
 
-        Private Sub NewProc_Click(ableProjectGroup As Object, on_type As System.Windows.RoutedEventArgs)
+        Private Sub NewProc_Click(sender As Object, e As System.Windows.RoutedEventArgs)
             Dim managerId As Guid
 
 #Region "Проверка прав на создание процедуры `Manager_Procedure`"
@@ -68,7 +68,7 @@ Namespace GALRIRIX.GARTARO.UI
                 managerId = Guid.Empty
                 If PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, Global.GARTARO.Common.CS.AppCommands.ManagerProcedure.Create) = False Then
                     Common.Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel)
-                    on_type.Handled = True
+                    e.Handled = True
                     Return
                 End If
             Else
@@ -77,7 +77,7 @@ Namespace GALRIRIX.GARTARO.UI
             End If
 
             RegisterNewProcedure(managerId)
-            on_type.Handled = True
+            e.Handled = True
         End Sub
 
         ''' <summary>
@@ -99,54 +99,54 @@ Namespace GALRIRIX.GARTARO.UI
                 ' is set.
                 If managerId = Guid.Empty AndAlso GartaroState.CurrentUser2.ManagerId <> Guid.Empty Then managerId = GartaroState.CurrentUser2.ManagerId
 
-                Dim pm As New ProcedureRegistrar(managerId, GartaroState.CurrentUser2.Id)
-                Dim tatx As TempRecordsContainer = pm.RunRegistration()
+                Dim registrar As New ProcedureRegistrar(managerId, GartaroState.CurrentUser2.Id)
+                Dim tempRecords As TempRecordsContainer = registrar.RunRegistration()
                 ' Three outcomes: finished, fall back to the old form, or neither, in which case
                 ' only the list is refreshed.
-                If tatx.IsRegisterFinished Then
+                If tempRecords.IsRegisterFinished Then
                     DirectCast(GARTAROBaseController.Instance, MainMenuController).OpenActionSection()
                     DirectCast(GARTAROBaseController.Instance, MainMenuController).DoCommand("RefreshProcedureList")
 
-                    Dim dp As DeptorDS = DeptorBO.GetById(tatx.DebtorId)
-                    Dim wfa As ManagerProcedureDS = ManagerProcedureBO.GetByManProcId(tatx.ManProcId)
+                    Dim debtor As DeptorDS = DeptorBO.GetById(tempRecords.DebtorId)
+                    Dim managerProcedure As ManagerProcedureDS = ManagerProcedureBO.GetByManProcId(tempRecords.ManProcId)
 
-                    Dim jsq As New ProcedureFinishForm(dp.Deptor(0).name, wfa.ManagerProcedure(0).manproc_id, wfa.ManagerProcedure(0).procedure_id)
-                    jsq.ShowDialog()
+                    Dim finishForm As New ProcedureFinishForm(debtor.Deptor(0).name, managerProcedure.ManagerProcedure(0).manproc_id, managerProcedure.ManagerProcedure(0).procedure_id)
+                    finishForm.ShowDialog()
                     ' Both branches switch to the new procedure; only OK runs the pending action
                     ' chosen in the finish form.
-                    If jsq.DialogResult <> System.Windows.Forms.DialogResult.OK Then
-                        DirectCast(GARTAROBaseController.Instance, MainMenuController).SwitchToProcedure(wfa.ManagerProcedure(0).manproc_id)
+                    If finishForm.DialogResult <> System.Windows.Forms.DialogResult.OK Then
+                        DirectCast(GARTAROBaseController.Instance, MainMenuController).SwitchToProcedure(managerProcedure.ManagerProcedure(0).manproc_id)
                     Else
-                        DirectCast(GARTAROBaseController.Instance, MainMenuController).SwitchToProcedure(wfa.ManagerProcedure(0).manproc_id)
+                        DirectCast(GARTAROBaseController.Instance, MainMenuController).SwitchToProcedure(managerProcedure.ManagerProcedure(0).manproc_id)
 
-                        Select Case jsq.PendingAction
+                        Select Case finishForm.PendingAction
                             Case "ShowDebtorProperty"
-                                Dim ft As New DebtorPropertiesForm(wfa.ManagerProcedure(0).manproc_id)
-                                ft.ShowDialog()
+                                Dim debtorPropertiesForm As New DebtorPropertiesForm(managerProcedure.ManagerProcedure(0).manproc_id)
+                                debtorPropertiesForm.ShowDialog()
                             Case "ShowPacketGenerate"
-                                Dim k As String() = Nothing
-                                Dim ePresent As New PacketRequestForm(wfa.ManagerProcedure(0).manproc_id, PartyRole.Debtor, Nothing)
-                                Dim pkvf = TryCast(GARTAROBaseController.Instance.View, System.Windows.Forms.Form)
-                                If ePresent.ShowDialog(pkvf) = Windows.Forms.DialogResult.OK Then
-                                    k = ePresent.ExtraFileNames
+                                Dim extraFileNames As String() = Nothing
+                                Dim packetForm As New PacketRequestForm(managerProcedure.ManagerProcedure(0).manproc_id, PartyRole.Debtor, Nothing)
+                                Dim owner = TryCast(GARTAROBaseController.Instance.View, System.Windows.Forms.Form)
+                                If packetForm.ShowDialog(owner) = Windows.Forms.DialogResult.OK Then
+                                    extraFileNames = packetForm.ExtraFileNames
                                     ' The returned names are matched against the grid's "_mail_no"
                                     ' cells in SelectMailOut.
-                                    If k IsNot Nothing AndAlso k.Length > 0 Then
-                                        SelectMailOut(k)
+                                    If extraFileNames IsNot Nothing AndAlso extraFileNames.Length > 0 Then
+                                        SelectMailOut(extraFileNames)
                                     End If
                                 End If
                             Case "ShowProcedureProperty"
-                                Dim ows As New ManagerProcedureForm(wfa.ManagerProcedure(0).manproc_id)
-                                ows.ShowDialog()
+                                Dim procedureForm As New ManagerProcedureForm(managerProcedure.ManagerProcedure(0).manproc_id)
+                                procedureForm.ShowDialog()
                             Case "PrepareFedresursMessage"
-                                Dim mc = DirectCast(GARTAROBaseController.Instance, MainMenuController)
-                                mc.SendFedresursMessage("Завершение регистрации процедуры")
-                                mc.SendDatamartStatistic(DMStatisticSections.dsPetitionEnoughForReg)
+                                Dim controller = DirectCast(GARTAROBaseController.Instance, MainMenuController)
+                                controller.SendFedresursMessage("Завершение регистрации процедуры")
+                                controller.SendDatamartStatistic(DMStatisticSections.dsPetitionEnoughForReg)
                         End Select
                     End If
-                ElseIf tatx.IsUseOldForm Then
-                    Dim drd As New ManagerProcedureForm(GartaroState.Manager_ID, Guid.Empty, Guid.Empty)
-                    drd.ShowDialog()
+                ElseIf tempRecords.IsUseOldForm Then
+                    Dim procedureForm As New ManagerProcedureForm(GartaroState.Manager_ID, Guid.Empty, Guid.Empty)
+                    procedureForm.ShowDialog()
                 End If
             End If
             DirectCast(GARTAROBaseController.Instance, MainMenuController).DoCommand("RefreshProcedureList")
@@ -156,34 +156,34 @@ Namespace GALRIRIX.GARTARO.UI
         ''' Replaces the grid selection with the first row whose "_mail_no" text equals each given
         ''' value; values with no row are skipped.
         ''' </summary>
-        Private Sub SelectMailOut(m_actions As Object())
-            Dim caj = DirectCast(GARTAROBaseController.Instance, MainMenuController).GARTAROState.ContentView.ContentViewState.GridControl.Grid
-            caj.SelectedRows.Clear()
+        Private Sub SelectMailOut(mailNumbers As Object())
+            Dim grid = DirectCast(GARTAROBaseController.Instance, MainMenuController).GARTAROState.ContentView.ContentViewState.GridControl.Grid
+            grid.SelectedRows.Clear()
 
-            For Each _ative In m_actions
-                Dim hwp As String = CStr(_ative)
-                Dim lgf = caj.DataRows.Cast(Of Xceed.Grid.DataRow).FirstOrDefault(Function(et_ArbitrMenu) DirectCast(et_ArbitrMenu, Xceed.Grid.CellRow).Cells("_mail_no").Value.ToString = hwp)
-                If lgf IsNot Nothing Then
-                    caj.SelectedRows.Add(lgf)
+            For Each mailNumber In mailNumbers
+                Dim mailNumberText As String = CStr(mailNumber)
+                Dim row = grid.DataRows.Cast(Of Xceed.Grid.DataRow).FirstOrDefault(Function(dataRow) DirectCast(dataRow, Xceed.Grid.CellRow).Cells("_mail_no").Value.ToString = mailNumberText)
+                If row IsNot Nothing Then
+                    grid.SelectedRows.Add(row)
                 End If
             Next
         End Sub
 
-        Private Sub ShowClosed_Click(ableProjectGroup As Object, on_type As System.Windows.RoutedEventArgs)
+        Private Sub ShowClosed_Click(sender As Object, e As System.Windows.RoutedEventArgs)
             ' The setting is flipped first because InitProcedures reloads the list according to
             ' it.
             Common.Settings.Instance.AManagerProcedureShowClosed = Not Common.Settings.Instance.AManagerProcedureShowClosed
             State.InitProcedures()
-            on_type.Handled = True
+            e.Handled = True
         End Sub
 
-        Private Sub svContent_ScrollChanged(ableProjectGroup As Object, on_type As System.Windows.Controls.ScrollChangedEventArgs)
-            Dim ovw = CType(ableProjectGroup, ScrollViewer)
+        Private Sub svContent_ScrollChanged(sender As Object, e As System.Windows.Controls.ScrollChangedEventArgs)
+            Dim scrollViewer = CType(sender, ScrollViewer)
             ' The search box is shown only while the list's vertical scrollbar is visible.
-            State.UpdateSearchVisible(ovw.ComputedVerticalScrollBarVisibility = Windows.Visibility.Visible)
+            State.UpdateSearchVisible(scrollViewer.ComputedVerticalScrollBarVisibility = Windows.Visibility.Visible)
         End Sub
 
-        Private Sub Print_Click(ableProjectGroup As Object, on_type As System.Windows.RoutedEventArgs)
+        Private Sub Print_Click(sender As Object, e As System.Windows.RoutedEventArgs)
             Dim controller = DirectCast(GARTAROBaseController.Instance, MainMenuController)
             ' The report takes the procedures' own rows (with the procedure's name and dates), not the list's view rows.
             Reports.BO.ReportBO.PrintManagerProcedureList(controller.GARTAROState.MainForm._mainToolbar.ProceduresList.Where(Function(row) row IsNot Nothing).
@@ -192,7 +192,7 @@ Namespace GALRIRIX.GARTARO.UI
             controller.SendDatamartStatistic(DMStatisticSections.dsProcListPrintedToExcel)
         End Sub
 
-        Private Sub PrintDebtor_Click(ableProjectGroup As Object, on_type As System.Windows.RoutedEventArgs)
+        Private Sub PrintDebtor_Click(sender As Object, e As System.Windows.RoutedEventArgs)
             ' The debtor list follows the same show-closed setting as the procedure list.
             If Common.Settings.Instance.AManagerProcedureShowClosed Then
                 Reports.BO.ReportBO.PrintDeptorList(DeptorBO.GetAll(True, Nothing))
@@ -213,10 +213,10 @@ Namespace GALRIRIX.GARTARO.UI
         Private Function GetSearchControl() As TextBox
             ' The search box lives in the menu item's template, so it is found only after the
             ' template has been applied; otherwise Nothing is returned.
-            Dim vjd As Object = _menuMainItem.Template.FindName("txtSearch", _menuMainItem)
+            Dim searchMenu As Object = _menuMainItem.Template.FindName("txtSearch", _menuMainItem)
 
-            If vjd IsNot Nothing Then
-                Return TryCast(vjd, UCProcMenuSearch).txtSearch
+            If searchMenu IsNot Nothing Then
+                Return TryCast(searchMenu, UCProcMenuSearch).txtSearch
             End If
             Return Nothing
 
@@ -226,7 +226,7 @@ Namespace GALRIRIX.GARTARO.UI
             Return TryCast(_menuMainItem.Template.FindName("ProcedureList", _menuMainItem), System.Windows.Controls.VirtualizingStackPanel)
         End Function
 
-        Private Sub ProceduresPopup_Opened(ableProjectGroup As Object, on_type As EventArgs)
+        Private Sub ProceduresPopup_Opened(sender As Object, e As EventArgs)
             SetProcedureListHeightByScale()
             FocusAndSelectTextSearch()
         End Sub
@@ -238,92 +238,92 @@ Namespace GALRIRIX.GARTARO.UI
         ''' ever lowered.
         ''' </summary>
         Private Sub SetProcedureListHeightByScale()
-            Dim kew As Integer = System.Windows.Forms.Screen.FromPoint(System.Windows.Forms.Cursor.Position).Bounds.Height
-            Dim fna As System.Windows.PresentationSource = System.Windows.PresentationSource.FromVisual(Me)
-            Dim vmm As Double, ihg As ScrollViewer
+            Dim screenHeight As Integer = System.Windows.Forms.Screen.FromPoint(System.Windows.Forms.Cursor.Position).Bounds.Height
+            Dim source As System.Windows.PresentationSource = System.Windows.PresentationSource.FromVisual(Me)
+            Dim scale As Double, scrollViewer As ScrollViewer
 
-            If fna IsNot Nothing Then
-                vmm = fna.CompositionTarget.TransformToDevice.M11
-                ihg = TryCast(_menuMainItem.Template.FindName("svContent", _menuMainItem), ScrollViewer)
-                If ihg IsNot Nothing AndAlso ihg.MaxHeight * vmm > kew * 0.6 Then
-                    ihg.MaxHeight = kew * 0.6 / vmm
+            If source IsNot Nothing Then
+                scale = source.CompositionTarget.TransformToDevice.M11
+                scrollViewer = TryCast(_menuMainItem.Template.FindName("svContent", _menuMainItem), ScrollViewer)
+                If scrollViewer IsNot Nothing AndAlso scrollViewer.MaxHeight * scale > screenHeight * 0.6 Then
+                    scrollViewer.MaxHeight = screenHeight * 0.6 / scale
                 End If
             End If
         End Sub
 
         Private Sub FocusAndSelectTextSearch()
-            Dim rhj = GetSearchControl()
-            If rhj IsNot Nothing AndAlso rhj.Visibility = Windows.Visibility.Visible Then
+            Dim searchBox = GetSearchControl()
+            If searchBox IsNot Nothing AndAlso searchBox.Visibility = Windows.Visibility.Visible Then
                 ' Selecting everything makes new typing replace the previous query.
-                rhj.SelectAll()
-                rhj.Focus()
+                searchBox.SelectAll()
+                searchBox.Focus()
             End If
         End Sub
 
         Private Sub ClearTextSearchFocus()
-            Dim dto = GetSearchControl()
-            If dto IsNot Nothing AndAlso dto.Visibility = Windows.Visibility.Visible Then
+            Dim searchBox = GetSearchControl()
+            If searchBox IsNot Nothing AndAlso searchBox.Visibility = Windows.Visibility.Visible Then
                 ' Briefly disabling the box drops its keyboard focus; both original settings are
                 ' restored afterwards, so after a click in the list the keys go to the menu items.
-                Dim nhp = dto.IsEnabled
-                Dim ae = dto.IsTabStop
-                dto.IsEnabled = False
-                dto.IsTabStop = False
-                dto.IsEnabled = nhp
-                dto.IsTabStop = ae
+                Dim wasEnabled = searchBox.IsEnabled
+                Dim wasTabStop = searchBox.IsTabStop
+                searchBox.IsEnabled = False
+                searchBox.IsTabStop = False
+                searchBox.IsEnabled = wasEnabled
+                searchBox.IsTabStop = wasTabStop
             End If
         End Sub
 
-        Private Sub VirtualizingStackPanel_PreviewMouseUp(ableProjectGroup As Object, on_type As System.Windows.Input.MouseButtonEventArgs)
+        Private Sub VirtualizingStackPanel_PreviewMouseUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs)
             ClearTextSearchFocus()
         End Sub
 
-        Private Sub _menuMainItem_PreviewKeyDown(ableProjectGroup As Object, on_type As System.Windows.Input.KeyEventArgs)
+        Private Sub _menuMainItem_PreviewKeyDown(sender As Object, e As System.Windows.Input.KeyEventArgs)
             ' Alt combinations are swallowed while the search box has focus.
-            If on_type.KeyboardDevice.Modifiers = ModifierKeys.Alt Then
-                Dim nsw = GetSearchControl()
-                If nsw IsNot Nothing AndAlso nsw.IsFocused Then
-                    on_type.Handled = True
+            If e.KeyboardDevice.Modifiers = ModifierKeys.Alt Then
+                Dim searchBox = GetSearchControl()
+                If searchBox IsNot Nothing AndAlso searchBox.IsFocused Then
+                    e.Handled = True
                     Return
                 End If
             End If
-            Select Case on_type.Key
+            Select Case e.Key
                 Case Key.Back
-                    Dim xhe = GetSearchControl()
-                    If xhe IsNot Nothing AndAlso xhe.IsFocused = False Then
-                        xhe.Focus()
+                    Dim searchBox = GetSearchControl()
+                    If searchBox IsNot Nothing AndAlso searchBox.IsFocused = False Then
+                        searchBox.Focus()
                     End If
                 Case Key.Enter
-                    Dim mvb = GetSearchControl()
+                    Dim searchBox = GetSearchControl()
                     ' Enter in the search box is left to it; elsewhere Enter selects the
                     ' highlighted procedure.
-                    If mvb Is Nothing OrElse mvb.IsFocused = False Then
+                    If searchBox Is Nothing OrElse searchBox.IsFocused = False Then
                         SelectProcedureByKeyboard()
-                        on_type.Handled = True
+                        e.Handled = True
                     End If
                 Case Key.Down
-                    Dim xes = GetSearchControl()
+                    Dim searchBox = GetSearchControl()
                     ' Down from the search box moves focus into the list.
-                    If xes IsNot Nothing AndAlso xes.IsFocused Then
+                    If searchBox IsNot Nothing AndAlso searchBox.IsFocused Then
                         FocusFirstProcedureItem()
-                        on_type.Handled = True
+                        e.Handled = True
                     End If
                 Case Else
                     ' Letters and digits, on the main row or the numpad, move focus to the search
                     ' box, so typing anywhere in the menu starts a search.
-                    If (on_type.Key >= Key.A AndAlso on_type.Key <= Key.Z) OrElse ((on_type.Key >= Key.D0 AndAlso on_type.Key <= Key.D9) OrElse (on_type.Key >= Key.NumPad0 AndAlso on_type.Key <= Key.NumPad9)) Then
-                        Dim awn = GetSearchControl()
-                        If awn IsNot Nothing AndAlso awn.IsFocused = False Then
-                            awn.Focus()
+                    If (e.Key >= Key.A AndAlso e.Key <= Key.Z) OrElse ((e.Key >= Key.D0 AndAlso e.Key <= Key.D9) OrElse (e.Key >= Key.NumPad0 AndAlso e.Key <= Key.NumPad9)) Then
+                        Dim searchBox = GetSearchControl()
+                        If searchBox IsNot Nothing AndAlso searchBox.IsFocused = False Then
+                            searchBox.Focus()
                         End If
                     End If
             End Select
         End Sub
 
         Private Sub FocusFirstProcedureItem()
-            Dim cycu = GetProcedureListControl()
-            If cycu IsNot Nothing AndAlso cycu.Children IsNot Nothing AndAlso cycu.Children.Count > 0 Then
-                cycu.Children(0).Focus()
+            Dim procedureList = GetProcedureListControl()
+            If procedureList IsNot Nothing AndAlso procedureList.Children IsNot Nothing AndAlso procedureList.Children.Count > 0 Then
+                procedureList.Children(0).Focus()
             End If
         End Sub
 
@@ -343,26 +343,26 @@ Namespace GALRIRIX.GARTARO.UI
                 Return
             End If
 
-            Dim mrx = GetProcedureListControl()
-            If mrx Is Nothing OrElse mrx.Children Is Nothing Then
+            Dim procedureList = GetProcedureListControl()
+            If procedureList Is Nothing OrElse procedureList.Children Is Nothing Then
                 Return
             End If
 
-            For Each row In mrx.Children
+            For Each row In procedureList.Children
                 If TypeOf row Is MenuItem Then
-                    Dim cbf = DirectCast(row, MenuItem)
-                    If cbf.IsHighlighted Then
-                        Dim nzr = TryCast(cbf.DataContext, ProcedureItem)
-                        If nzr IsNot Nothing AndAlso Not nzr.IsCurrent Then
-                            Dim yke = DirectCast(GARTAROBaseController.Instance, MainMenuController)
-                            Dim tnu = ManagerProcedureBO.GetByManProcId(nzr.Id)
-                            If tnu.ManagerProcedure.Count > 0 Then
-                                Dim iin = tnu.ManagerProcedure(0)
-                                yke.SwitchManagerProcedure(iin.manager_id, iin.deptor_id, iin.procedure_id)
+                    Dim menuItem = DirectCast(row, MenuItem)
+                    If menuItem.IsHighlighted Then
+                        Dim item = TryCast(menuItem.DataContext, ProcedureItem)
+                        If item IsNot Nothing AndAlso Not item.IsCurrent Then
+                            Dim controller = DirectCast(GARTAROBaseController.Instance, MainMenuController)
+                            Dim managerProcedure = ManagerProcedureBO.GetByManProcId(item.Id)
+                            If managerProcedure.ManagerProcedure.Count > 0 Then
+                                Dim procedureRow = managerProcedure.ManagerProcedure(0)
+                                controller.SwitchManagerProcedure(procedureRow.manager_id, procedureRow.deptor_id, procedureRow.procedure_id)
                                 _menuMainItem.IsSubmenuOpen = False
                             Else
                                 ' With no record for the item, the switch goes to empty ids.
-                                yke.SwitchManagerProcedure(Guid.Empty, Guid.Empty, Guid.Empty)
+                                controller.SwitchManagerProcedure(Guid.Empty, Guid.Empty, Guid.Empty)
                                 _menuMainItem.IsSubmenuOpen = False
                             End If
                             Exit For
@@ -372,25 +372,25 @@ Namespace GALRIRIX.GARTARO.UI
             Next
         End Sub
 
-        Private Sub btnRegPetition_Click(ableProjectGroup As Object, on_type As System.Windows.RoutedEventArgs)
+        Private Sub btnRegPetition_Click(sender As Object, e As System.Windows.RoutedEventArgs)
             GARTAROBaseController.Instance.DoCommand("OpenDatamartRegPetition")
             SendStatisticToGoogleAnalytics("Зарегистрировать согласие на назначение АУ")
         End Sub
 
 
-        Private Sub btnOpenConsents_Click(ableProjectGroup As Object, on_type As System.Windows.RoutedEventArgs)
+        Private Sub btnOpenConsents_Click(sender As Object, e As System.Windows.RoutedEventArgs)
             GARTAROBaseController.Instance.DoCommand("OpenDatamartConsents")
             SendStatisticToGoogleAnalytics("Согласия на Витрине данных")
         End Sub
 
-        Private Sub SendStatisticToGoogleAnalytics(vel As String)
+        Private Sub SendStatisticToGoogleAnalytics(action As String)
             ' The same text is sent as both action and label under a fixed category.
-            Analytics.GoogleAnalytics.Instance.SendAction("Модуль назначения", vel, vel)
+            Analytics.GoogleAnalytics.Instance.SendAction("Модуль назначения", action, action)
         End Sub
 
-        Private Sub VirtualizingStackPanel_RequestBringIntoView(ableProjectGroup As Object, on_type As Windows.RequestBringIntoViewEventArgs)
+        Private Sub VirtualizingStackPanel_RequestBringIntoView(sender As Object, e As Windows.RequestBringIntoViewEventArgs)
             ' Handling this stops the scroll viewer from jumping to items as they get focus.
-            on_type.Handled = True
+            e.Handled = True
         End Sub
     End Class
 

@@ -85,7 +85,7 @@ Namespace GALRIRIX.GARTARO.UI
         ''' manager must exist. The early returns skip the list refresh at the end.
         ''' </summary>
         Private Sub RegisterNewProcedure(managerId As Guid)
-            'Не дать создать процедуру в автономном режиме - PHOENIX-175
+            'Не дать создать процедуру в автономном режиме
             If Common.Settings.Instance.IsLocalDB Then
                 Common.Alert.Warning(Nothing, "Регистрация процедуры недоступна в автономном режиме. Для регистрации процедуры перейдите в основной режим.")
                 Return

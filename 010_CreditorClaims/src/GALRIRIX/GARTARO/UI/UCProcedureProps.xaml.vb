@@ -15,50 +15,50 @@ Namespace GALRIRIX.GARTARO.UI
 
         ''' <summary>
         ''' The row's DataContext picks the procedure: a ProcedureItem uses its own Id, a
-        ''' MainToolbarState uses the current procedure. Any other DataContext leaves chav empty, so
+        ''' MainToolbarState uses the current procedure. Any other DataContext leaves manProcId empty, so
         ''' no dialog opens but the analytics action is still sent.
         ''' </summary>
-        Private Sub Me_MouseUp(ableProjectGroup As Object, on_type As System.Windows.Input.MouseButtonEventArgs) Handles Me.MouseUp
-            If TypeOf ableProjectGroup Is UCProcedureProps Then
-                Dim rowData As Object = DirectCast(ableProjectGroup, UCProcedureProps).DataContext
-                Dim m_controller As MainMenuController = DirectCast(GARTAROBaseController.Instance, MainMenuController)
+        Private Sub Me_MouseUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles Me.MouseUp
+            If TypeOf sender Is UCProcedureProps Then
+                Dim rowData As Object = DirectCast(sender, UCProcedureProps).DataContext
+                Dim controller As MainMenuController = DirectCast(GARTAROBaseController.Instance, MainMenuController)
 
-                Dim chav = Guid.Empty
+                Dim manProcId = Guid.Empty
                 If TypeOf rowData Is ProcedureItem Then
-                    chav = DirectCast(rowData, ProcedureItem).Id
+                    manProcId = DirectCast(rowData, ProcedureItem).Id
                 ElseIf TypeOf rowData Is MainToolbarState Then
-                    chav = m_controller.GARTAROState.ManProcId
+                    manProcId = controller.GARTAROState.ManProcId
                 End If
 
                 ' Read before the dialog opens, so the check below compares against the current
                 ' procedure as it was before any edit in the dialog.
-                Dim mpp As Guid = m_controller.GARTAROState.ManProcId
+                Dim currentManProcId As Guid = controller.GARTAROState.ManProcId
 
-                If chav <> Guid.Empty Then
-                    Dim wrv = ManagerProcedureBO.GetByManProcId(chav).ManagerProcedure(0)
+                If manProcId <> Guid.Empty Then
+                    Dim procedureRow = ManagerProcedureBO.GetByManProcId(manProcId).ManagerProcedure(0)
 
-                    Using m_alt As New ManagerProcedureForm(wrv.manager_id, wrv.procedure_id, wrv.deptor_id)
+                    Using procedureForm As New ManagerProcedureForm(procedureRow.manager_id, procedureRow.procedure_id, procedureRow.deptor_id)
                     ' A debtor change or a delete is acted on even when the dialog was not closed
                     ' with OK.
-                    If m_alt.ShowDialog(m_controller.GARTAROState.MainForm) = System.Windows.Forms.DialogResult.OK _
-                        OrElse m_alt.LastCommand = ProcedureEvent.DeptorChanged _
-                        OrElse m_alt.LastCommand = ProcedureEvent.ProcedureDelete Then
+                    If procedureForm.ShowDialog(controller.GARTAROState.MainForm) = System.Windows.Forms.DialogResult.OK _
+                        OrElse procedureForm.LastCommand = ProcedureEvent.DeptorChanged _
+                        OrElse procedureForm.LastCommand = ProcedureEvent.ProcedureDelete Then
 
-                        If chav = mpp Then
+                        If manProcId = currentManProcId Then
                             ' The manager id is reread from the database only when the procedure
                             ' was neither deleted nor moved.
-                            If m_alt.LastCommand <> ProcedureEvent.ProcedureDelete _
-                                AndAlso m_alt.LastCommand <> ProcedureEvent.MoveProcedure Then
-                                GartaroState.Manager_ID = ManagerProcedureBO.GetByManProcId(chav).ManagerProcedure(0).manager_id
+                            If procedureForm.LastCommand <> ProcedureEvent.ProcedureDelete _
+                                AndAlso procedureForm.LastCommand <> ProcedureEvent.MoveProcedure Then
+                                GartaroState.Manager_ID = ManagerProcedureBO.GetByManProcId(manProcId).ManagerProcedure(0).manager_id
                             End If
 
-                            If m_alt.LastCommand = ProcedureEvent.MoveProcedure OrElse m_alt.LastCommand = ProcedureEvent.ActionReplacement Then
-                                m_controller.GARTAROState.ProcedureID = m_alt.ProcedureId
+                            If procedureForm.LastCommand = ProcedureEvent.MoveProcedure OrElse procedureForm.LastCommand = ProcedureEvent.ActionReplacement Then
+                                controller.GARTAROState.ProcedureID = procedureForm.ProcedureId
                             End If
                         End If
 
                         ' Every accepted outcome except a packet request refreshes the list.
-                        If m_alt.LastCommand <> ProcedureEvent.PacketRequest Then m_controller.DoCommand("RefreshProcedureList")
+                        If procedureForm.LastCommand <> ProcedureEvent.PacketRequest Then controller.DoCommand("RefreshProcedureList")
                     End If
                     End Using
                 End If
@@ -67,7 +67,7 @@ Namespace GALRIRIX.GARTARO.UI
             End If
             ' Set even when the sender is not a UCProcedureProps, so the click never reaches
             ' parent elements.
-            on_type.Handled = True
+            e.Handled = True
         End Sub
 
     End Class

@@ -215,13 +215,13 @@ Namespace GALRIRIX.GARTARO.UI
             AddHandler _searchQueue.SearchCompleted, AddressOf SearchProcedure_Completed
         End Sub
 
-        Private Sub FillProceduresList(ableProjectGroup As IList(Of ProcedureItem))
+        Private Sub FillProceduresList(foundProcedures As IList(Of ProcedureItem))
             ' The same ObservableCollection is emptied in place rather than replaced, so existing
             ' bindings stay attached.
             For i As Integer = _procedures.Count - 1 To 0 Step -1
                 _procedures.RemoveAt(i)
             Next
-            For Each item In ableProjectGroup
+            For Each item In foundProcedures
                 _procedures.Add(item)
             Next
             If _procedures.Count = 0 Then
@@ -235,8 +235,8 @@ Namespace GALRIRIX.GARTARO.UI
             OnPropertyChanged("Procedures")
         End Sub
 
-        Private Sub SearchProcedure_Completed(ableProjectGroup As IList(Of ProcedureItem))
-            FillProceduresList(ableProjectGroup)
+        Private Sub SearchProcedure_Completed(foundProcedures As IList(Of ProcedureItem))
+            FillProceduresList(foundProcedures)
         End Sub
 
         ''' <summary>

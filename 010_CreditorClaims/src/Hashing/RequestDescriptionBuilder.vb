@@ -54,8 +54,8 @@ Namespace Hashing
         ''' <param name="request_type">Тип действия из GARTARO.Data.DBCommon.RequestTypeEnum</param>
         Public Function BuildRequestDescription(request_type As GALRIRIX.GARTARO.Data.DBCommon.RequestTypeEnum,
                 action_participant_label As String, action_string As String,
-                Optional inject_option As DebtorRelation = DebtorRelation.None,
-                Optional is_arbitr As Boolean = False, Optional on_type As Boolean = False) As String
+                Optional relation As DebtorRelation = DebtorRelation.None,
+                Optional isMale As Boolean = False, Optional isPhysical As Boolean = False) As String
 
             ' Every branch assigns Out_Message. Branches that call action_participant_label.Trim
             ' need a non-Nothing label; a blank label only drops the " в ..." part.
@@ -102,8 +102,8 @@ Namespace Hashing
                 Case GALRIRIX.GARTARO.Data.DBCommon.RequestTypeEnum.Request_LeaseAgrement
                     ' Former and Spouse switch to the joint-property wording. None keeps the lease
                     ' wording.
-                    If inject_option = DebtorRelation.Former OrElse inject_option = DebtorRelation.Spouse Then
-                        Out_Message = GetSpouseRequestString(action_participant_label, is_arbitr, inject_option)
+                    If relation = DebtorRelation.Former OrElse relation = DebtorRelation.Spouse Then
+                        Out_Message = GetSpouseRequestString(action_participant_label, isMale, relation)
                     Else
                         Out_Message = "Направлен запрос о заключенных в отношении должника договорах аренды имущества " +
                         $"в {GALRIRIX.GARTARO.Common.StringUtils.GetTextToPadezh(action_participant_label, GALRIRIX.GARTARO.Common.Padezh.Predlojanyi)}."
@@ -123,7 +123,7 @@ Namespace Hashing
                 Case GALRIRIX.GARTARO.Data.DBCommon.RequestTypeEnum.Unknown
                     ' The sentence is built from the free-text action string, not from fixed
                     ' wording.
-                    Out_Message = GetActionReportString(action_participant_label, action_string, on_type)
+                    Out_Message = GetActionReportString(action_participant_label, action_string, isPhysical)
 
                 Case GALRIRIX.GARTARO.Data.DBCommon.RequestTypeEnum.Inquiry
                     ' The label is inserted as typed, with no inflection.
@@ -138,8 +138,8 @@ Namespace Hashing
                     GALRIRIX.GARTARO.Data.DBCommon.RequestTypeEnum.FGIS_Request
 
                     'Дополнительные действия для опций "Бывший" и "Супруг(а)"
-                    If inject_option = DebtorRelation.Former OrElse inject_option = DebtorRelation.Spouse Then
-                        Out_Message = GetSpouseRequestString(action_participant_label, is_arbitr, inject_option)
+                    If relation = DebtorRelation.Former OrElse relation = DebtorRelation.Spouse Then
+                        Out_Message = GetSpouseRequestString(action_participant_label, isMale, relation)
                     Else
 
                         Out_Message = "Направлен запрос"
@@ -161,16 +161,16 @@ Namespace Hashing
                     End If
 
                 Case GALRIRIX.GARTARO.Data.DBCommon.RequestTypeEnum.References
-                    ' When inject_option is not None, the genitive spouse phrase goes before
-                    ' "должника". For example, Former with is_arbitr False gives "...имуществе
+                    ' When relation is not None, the genitive spouse phrase goes before
+                    ' "должника". For example, Former with isMale False gives "...имуществе
                     ' бывшего супруга должника".
-                    Out_Message = $"Направлен запрос об имеющемся имуществе {If(inject_option = DebtorRelation.None, String.Empty, GetBySpouseOptions(is_arbitr, inject_option) & " ")}должника"
+                    Out_Message = $"Направлен запрос об имеющемся имуществе {If(relation = DebtorRelation.None, String.Empty, GetBySpouseOptions(isMale, relation) & " ")}должника"
                     If Not String.IsNullOrEmpty(action_participant_label.Trim) Then
                         Out_Message &= $" в {GALRIRIX.GARTARO.Common.StringUtils.GetTextToPadezh(action_participant_label, GALRIRIX.GARTARO.Common.Padezh.Predlojanyi)}"
                     End If
 
                 Case GALRIRIX.GARTARO.Data.DBCommon.RequestTypeEnum.Notification
-                    Out_Message = $"Направлено уведомление об имеющемся имуществе {If(inject_option = DebtorRelation.None, String.Empty, GetBySpouseOptions(is_arbitr, inject_option) & " ")}должника"
+                    Out_Message = $"Направлено уведомление об имеющемся имуществе {If(relation = DebtorRelation.None, String.Empty, GetBySpouseOptions(isMale, relation) & " ")}должника"
                     If Not String.IsNullOrEmpty(action_participant_label.Trim) Then
                         Out_Message &= $" в {GALRIRIX.GARTARO.Common.StringUtils.GetTextToPadezh(action_participant_label, GALRIRIX.GARTARO.Common.Padezh.Predlojanyi)}"
                     End If
@@ -178,9 +178,9 @@ Namespace Hashing
                 Case GALRIRIX.GARTARO.Data.DBCommon.RequestTypeEnum.Request_Ukm
                     ' With None, this is the generic property request. Otherwise the recipient is
                     ' required, so a blank label becomes an underscore blank line. For example,
-                    ' Spouse with is_arbitr True and an empty label gives "Направлен запрос в
+                    ' Spouse with isMale True and an empty label gives "Направлен запрос в
                     ' ______________ по супруге должника".
-                    If inject_option = DebtorRelation.None Then
+                    If relation = DebtorRelation.None Then
                         Out_Message = "Направлен запрос об имеющемся имуществе должника"
                         If Not String.IsNullOrEmpty(action_participant_label.Trim) Then
                             Out_Message &= $" в {GALRIRIX.GARTARO.Common.StringUtils.GetTextToPadezh(action_participant_label, GALRIRIX.GARTARO.Common.Padezh.Predlojanyi)}"
@@ -192,7 +192,7 @@ Namespace Hashing
                         Else
                             Out_Message &= $" в {GALRIRIX.GARTARO.Common.StringUtils.GetTextToPadezh(action_participant_label, GALRIRIX.GARTARO.Common.Padezh.Predlojanyi)}"
                         End If
-                        Out_Message &= $" по {GetDirectSpouseOptions(is_arbitr, inject_option)} должника"
+                        Out_Message &= $" по {GetDirectSpouseOptions(isMale, relation)} должника"
                     End If
 
                 Case GALRIRIX.GARTARO.Data.DBCommon.RequestTypeEnum.Objections_on_Request
@@ -204,8 +204,8 @@ Namespace Hashing
 
                     ' Same spouse handling as the grouped request types above. Every other type
                     ' gets the generic property request.
-                    If inject_option = DebtorRelation.Former OrElse inject_option = DebtorRelation.Spouse Then
-                        Out_Message = GetSpouseRequestString(action_participant_label, is_arbitr, inject_option)
+                    If relation = DebtorRelation.Former OrElse relation = DebtorRelation.Spouse Then
+                        Out_Message = GetSpouseRequestString(action_participant_label, isMale, relation)
                     Else
 
                         Out_Message = "Направлен запрос об имеющемся имуществе должника"
@@ -230,7 +230,7 @@ Namespace Hashing
         ''' <summary>
         ''' Функция формирует стандартную строку по Действию на основании Поля "Строка Действия"
         ''' </summary>
-        Private Function GetActionReportString(action_participant_label As String, action_string As String, Optional on_type As Boolean = False) As String
+        Private Function GetActionReportString(action_participant_label As String, action_string As String, Optional isPhysical As Boolean = False) As String
 
             Dim returnString As String
 
@@ -275,8 +275,8 @@ Namespace Hashing
 
                     Else
 
-                        ' on_type puts the dative participant first, followed by the participle.
-                        If on_type Then
+                        ' isPhysical puts the dative participant first, followed by the participle.
+                        If isPhysical Then
                             returnString = $"{Action_participant_label_DATIVE} {occurrence_text} {action_string_updated}"
 
                         Else
@@ -312,24 +312,24 @@ Namespace Hashing
 
         ''' <summary>
         ''' The spouse is named twice: in the genitive after "имуществе" and in the instrumental
-        ''' after "с". et_ArbitrMenu True selects the feminine forms. For example, Former with False
+        ''' after "с". isMale True (the debtor is a man) selects the feminine forms. For example, Former with False
         ''' gives "...имуществе бывшего супруга должника ... с бывшим супругом".
         ''' </summary>
-        Private Function GetSpouseRequestString(action_participant_label As String, et_ArbitrMenu As Boolean, inject_option As DebtorRelation) As String
+        Private Function GetSpouseRequestString(action_participant_label As String, isMale As Boolean, relation As DebtorRelation) As String
             Return "Направлен запрос в " & GALRIRIX.GARTARO.Common.StringUtils.GetTextToPadezh(action_participant_label, GALRIRIX.GARTARO.Common.Padezh.Predlojanyi) &
-                            $" об имеющемся имуществе {GetBySpouseOptions(et_ArbitrMenu, inject_option)} должника с целью выявления имущества должника, " &
-                            $"находящегося в совместной собственности с {GetSpouseOptions(et_ArbitrMenu, inject_option)}"
+                            $" об имеющемся имуществе {GetBySpouseOptions(isMale, relation)} должника с целью выявления имущества должника, " &
+                            $"находящегося в совместной собственности с {GetSpouseOptions(isMale, relation)}"
         End Function
 
         ''' <summary>
         ''' Genitive spouse phrase. Spouse and None both give the form without "бывш-".
         ''' </summary>
-        Private Shared Function GetBySpouseOptions(et_ArbitrMenu As Boolean, inject_option As DebtorRelation) As String
+        Private Shared Function GetBySpouseOptions(isMale As Boolean, relation As DebtorRelation) As String
 
-            If et_ArbitrMenu Then
-                Return $"{If(inject_option = DebtorRelation.Former, "бывшей ", String.Empty)}{"супруги"}"
+            If isMale Then
+                Return $"{If(relation = DebtorRelation.Former, "бывшей ", String.Empty)}{"супруги"}"
             Else
-                Return $"{If(inject_option = DebtorRelation.Former, "бывшего ", String.Empty)}{"супруга"}"
+                Return $"{If(relation = DebtorRelation.Former, "бывшего ", String.Empty)}{"супруга"}"
             End If
 
         End Function
@@ -337,12 +337,12 @@ Namespace Hashing
         ''' <summary>
         ''' Dative spouse phrase, used after "по".
         ''' </summary>
-        Private Shared Function GetDirectSpouseOptions(et_ArbitrMenu As Boolean, inject_option As DebtorRelation) As String
+        Private Shared Function GetDirectSpouseOptions(isMale As Boolean, relation As DebtorRelation) As String
 
-            If et_ArbitrMenu Then
-                Return $"{If(inject_option = DebtorRelation.Former, "бывшей ", String.Empty)}{"супруге"}"
+            If isMale Then
+                Return $"{If(relation = DebtorRelation.Former, "бывшей ", String.Empty)}{"супруге"}"
             Else
-                Return $"{If(inject_option = DebtorRelation.Former, "бывшему ", String.Empty)}{"супругу"}"
+                Return $"{If(relation = DebtorRelation.Former, "бывшему ", String.Empty)}{"супругу"}"
             End If
 
         End Function
@@ -350,12 +350,12 @@ Namespace Hashing
         ''' <summary>
         ''' Instrumental spouse phrase, used after "с".
         ''' </summary>
-        Private Function GetSpouseOptions(et_ArbitrMenu As Boolean, inject_option As DebtorRelation) As String
+        Private Function GetSpouseOptions(isMale As Boolean, relation As DebtorRelation) As String
 
-            If et_ArbitrMenu Then
-                Return $"{If(inject_option = DebtorRelation.Former, "бывшей ", String.Empty)}{"супругой"}"
+            If isMale Then
+                Return $"{If(relation = DebtorRelation.Former, "бывшей ", String.Empty)}{"супругой"}"
             Else
-                Return $"{If(inject_option = DebtorRelation.Former, "бывшим ", String.Empty)}{"супругом"}"
+                Return $"{If(relation = DebtorRelation.Former, "бывшим ", String.Empty)}{"супругом"}"
             End If
 
         End Function

@@ -26,14 +26,14 @@ Public NotInheritable Class ClipboardImportInfo
     ''' <summary>
     ''' ClipboardImportInfo constructor
     ''' </summary>
-    Public Sub New(ByVal m_actions As String, ByVal bShortFormat As Boolean)
+    Public Sub New(ByVal rowText As String, ByVal bShortFormat As Boolean)
         ' One clipboard row is read by fixed cell position. Cells 0–36 are required, 37 (damage
         ' amount) and 38 (co-owner mark) are optional. An empty row only sets HasError.
-        If String.IsNullOrEmpty(m_actions) Then
+        If String.IsNullOrEmpty(rowText) Then
             HasError = True
             Me.SourceText = String.Empty
         Else
-            Me.SourceText = m_actions
+            Me.SourceText = rowText
             Me._isImportLiveBuilding = bShortFormat
             Dim mcells() As String = Me.SourceText.Split(Chr(9))
             If mcells.Length = 0 Then
@@ -119,16 +119,16 @@ Public NotInheritable Class ClipboardImportInfo
     ''' <summary>
     ''' ClipboardImportInfo factory
     ''' </summary>
-    Public Shared Function Parse(ByVal m_actions As String, ByVal bShortFormat As Boolean) As ClipboardImportInfo
+    Public Shared Function Parse(ByVal rowText As String, ByVal bShortFormat As Boolean) As ClipboardImportInfo
         ' Returns Nothing for rows that should be skipped silently. Any other row becomes an
         ' instance, including ones that then carry HasError.
-        If String.IsNullOrEmpty(m_actions) Then
+        If String.IsNullOrEmpty(rowText) Then
             Return Nothing
         End If
 
-        m_actions = m_actions.Replace(vbLf, String.Empty)
+        rowText = rowText.Replace(vbLf, String.Empty)
 
-        Dim mcells() As String = m_actions.Split(Chr(9))
+        Dim mcells() As String = rowText.Split(Chr(9))
         If mcells.Length = 0 Then
             Return Nothing
         ElseIf (mcells.Length < 2) Then
@@ -140,7 +140,7 @@ Public NotInheritable Class ClipboardImportInfo
         ElseIf (mcells(1) = "2") OrElse (mcells.Length > 3 AndAlso mcells(3) = "4") Then
             Return Nothing
         Else
-            Return New ClipboardImportInfo(m_actions, bShortFormat)
+            Return New ClipboardImportInfo(rowText, bShortFormat)
         End If
 
 
@@ -154,14 +154,14 @@ Public NotInheritable Class ClipboardImportInfo
     ''' An empty cell leaves the target unchanged. An unparseable date sets HasError and stores
     ''' Date.MinValue.
     ''' </summary>
-    Private Sub TryGetValue_Date(ByVal m_actions As String, ByRef an_assets As Nullable(Of DateTime))
-        If Not String.IsNullOrEmpty(m_actions) Then
+    Private Sub TryGetValue_Date(ByVal cellText As String, ByRef target As Nullable(Of DateTime))
+        If Not String.IsNullOrEmpty(cellText) Then
             Dim d As Date
-            If Date.TryParse(m_actions, d) Then
-                an_assets = d
+            If Date.TryParse(cellText, d) Then
+                target = d
             Else
                 Me.HasError = True
-                an_assets = Date.MinValue
+                target = Date.MinValue
 
             End If
         End If
@@ -170,37 +170,37 @@ Public NotInheritable Class ClipboardImportInfo
     ''' <summary>
     ''' Try get info about passport
     ''' </summary>
-    Private Sub TryGetPasport(ByVal on_type As String, ByVal m_actions As String)
+    Private Sub TryGetPasport(ByVal seriesText As String, ByVal numberText As String)
 
         ' The series must be four digits with at most one space in the middle ("45 01" becomes
         ' "4501"). Otherwise the whole first cell goes to PassportGiven.
-        If ((String.IsNullOrEmpty(on_type)) AndAlso (String.IsNullOrEmpty(m_actions))) Then
+        If ((String.IsNullOrEmpty(seriesText)) AndAlso (String.IsNullOrEmpty(numberText))) Then
             Exit Sub
         End If
 
-        If Not String.IsNullOrEmpty(on_type) Then
-            on_type = on_type.Trim()
+        If Not String.IsNullOrEmpty(seriesText) Then
+            seriesText = seriesText.Trim()
             'Parse passportSeries
-            Dim exvalo As New System.Text.RegularExpressions.Regex("^\d{2}\s?\d{2}$")
-            Me.PassportSeries = exvalo.Match(on_type).Value.ToString.Replace(" ", "")
+            Dim pattern As New System.Text.RegularExpressions.Regex("^\d{2}\s?\d{2}$")
+            Me.PassportSeries = pattern.Match(seriesText).Value.ToString.Replace(" ", "")
             If String.IsNullOrEmpty(Me.PassportSeries) Then
-                Me.PassportGiven = on_type
+                Me.PassportGiven = seriesText
             End If
         End If
 
         ' The number must be exactly six digits. Otherwise PassportGiven takes the number cell, or
         ' both cells joined when the series was also invalid. The joined value replaces the one
         ' set above.
-        If Not String.IsNullOrEmpty(m_actions) Then
-            m_actions = m_actions.Trim()
+        If Not String.IsNullOrEmpty(numberText) Then
+            numberText = numberText.Trim()
             'Parse passportNumber
-            Dim exvalo As New System.Text.RegularExpressions.Regex("^\d{6}$")
-            Me.PassportNumber = exvalo.Match(m_actions).Value.ToString()
+            Dim pattern As New System.Text.RegularExpressions.Regex("^\d{6}$")
+            Me.PassportNumber = pattern.Match(numberText).Value.ToString()
             If String.IsNullOrEmpty(Me.PassportNumber) Then
                 If String.IsNullOrEmpty(Me.PassportSeries) Then
-                    Me.PassportGiven = on_type & m_actions
+                    Me.PassportGiven = seriesText & numberText
                 Else
-                    Me.PassportGiven = m_actions
+                    Me.PassportGiven = numberText
                 End If
             End If
         End If
@@ -209,11 +209,11 @@ Public NotInheritable Class ClipboardImportInfo
     ''' <summary>
     ''' Get values decimal value
     ''' </summary>
-    Private Function GetDecimalValue(ByVal on_type As String) As Decimal
+    Private Function GetDecimalValue(ByVal cellText As String) As Decimal
         ' Parsing uses the current culture. Anything unparseable, including an empty cell, yields
         ' 0.
         Dim dbl As Decimal
-        If Decimal.TryParse(on_type, dbl) Then
+        If Decimal.TryParse(cellText, dbl) Then
             Return dbl
         Else
             Return 0

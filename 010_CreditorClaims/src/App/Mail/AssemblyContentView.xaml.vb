@@ -173,11 +173,11 @@ Public Class AssemblyContentView
     '''     Обновление эдентовой повестки последнего собрания
     ''' </summary>
     ''' <returns></returns>
-    Function GetListAgendaFromLastAssemblyJson(et_ArbitrMenu As String) As String Implements IAssembly.GetListAgendaFromLastAssemblyJson
+    Function GetListAgendaFromLastAssemblyJson(assemblyKind As String) As String Implements IAssembly.GetListAgendaFromLastAssemblyJson
 
         OptLog.Warn("AssemblyContentView - начали IAssembly.GetListAgendaFromLastAssemblyJson")
 
-        Return AssemblyController.GetAgendaFromLastAssemblies(et_ArbitrMenu)
+        Return AssemblyController.GetAgendaFromLastAssemblies(assemblyKind)
     End Function
 
 
@@ -246,20 +246,20 @@ Public Class AssemblyContentView
     '''     Кредиторы для комитета
     ''' </summary>
     ''' <returns></returns>
-    Function GetCommCreditors(et_ArbitrMenu As String) As String Implements IAssembly.GetCommCreditors
+    Function GetCommCreditors(meetingJson As String) As String Implements IAssembly.GetCommCreditors
 
         OptLog.Warn("AssemblyContentView - начали IAssembly.GetCommCreditors")
-        Return AssemblyController.GetCommitteeMembersJson(GARTAROState.ManProcId, et_ArbitrMenu)
+        Return AssemblyController.GetCommitteeMembersJson(GARTAROState.ManProcId, meetingJson)
     End Function
 
     ''' <summary>
     '''     Список кредиторов формирования групп
     ''' </summary>
     ''' <returns></returns>
-    Function GetCreditorsForMembers(on_type As String) As String Implements IAssembly.GetCreditorsForMembers
+    Function GetCreditorsForMembers(assemblyDate As String) As String Implements IAssembly.GetCreditorsForMembers
         OptLog.Warn("AssemblyContentView - начали IAssembly.GetCreditorsForMembers")
 
-        Return AssemblyController.GetCreditorsForMembers(on_type)
+        Return AssemblyController.GetCreditorsForMembers(assemblyDate)
 
     End Function
 
@@ -268,27 +268,27 @@ Public Class AssemblyContentView
     '''     Список требований формирования групп
     ''' </summary>
     ''' <returns></returns>
-    Function GetGroupClaimsForMembers(on_type As String) As String Implements IAssembly.GetGroupClaimsForMembers
+    Function GetGroupClaimsForMembers(assemblyDate As String) As String Implements IAssembly.GetGroupClaimsForMembers
         OptLog.Warn("AssemblyContentView - начали IAssembly.GetGroupClaimsForMembers")
-        Return AssemblyController.GetGroupClaimsForMembers(on_type)
+        Return AssemblyController.GetGroupClaimsForMembers(assemblyDate)
     End Function
 
     ''' <summary>
     '''     Список кредиторов участников формирования групп по застройщику
     ''' </summary>
-    ''' <param name="on_type"></param>
+    ''' <param name="assemblyDate"></param>
     ''' <param name="json">can_be_builder:Guid</param>
     ''' <returns></returns>
-    Function GetGroupClaimsBuildersCreditorsForMembers(on_type As String, json As String) As String _
+    Function GetGroupClaimsBuildersCreditorsForMembers(assemblyDate As String, json As String) As String _
         Implements IAssembly.GetGroupClaimsBuildersCreditorsForMembers
 
         OptLog.Warn("AssemblyContentView - начали IAssembly.GetGroupClaimsBuildersCreditorsForMembers")
         If json.Equals(String.Empty) Then
             OptLog.Warn("AssemblyContentView - начали IAssembly.GetGroupClaimsBuildersCreditorsForMembers")
-            Return AssemblyController.GetBuilderGroupCreditorsForMembers(on_type, Guid.Empty)
+            Return AssemblyController.GetBuilderGroupCreditorsForMembers(assemblyDate, Guid.Empty)
         Else
             OptLog.Warn("AssemblyContentView - начали IAssembly.GetGroupClaimsBuildersCreditorsForMembers")
-            Return AssemblyController.GetBuilderGroupCreditorsForMembers(on_type, New Guid(json))
+            Return AssemblyController.GetBuilderGroupCreditorsForMembers(assemblyDate, New Guid(json))
         End If
 
     End Function
@@ -296,7 +296,7 @@ Public Class AssemblyContentView
     ''' <summary>
     ''' Список кредиторов участников формирования групп
     ''' </summary>
-    ''' <param name="on_type">
+    ''' <param name="assemblyDate">
     ''' <param json-type="string">
     ''' Тип собрания:
     ''' 1 - комитет кредиторов,
@@ -305,23 +305,23 @@ Public Class AssemblyContentView
     ''' </param>
     ''' </param>
     ''' <returns></returns>
-    Overridable Function GetCreditorsForNotification(on_type As String) As String Implements IAssembly.GetCreditorsForNotification
+    Overridable Function GetCreditorsForNotification(assemblyDate As String) As String Implements IAssembly.GetCreditorsForNotification
         OptLog.Warn("AssemblyContentView - начали IAssembly.GetCreditorsForNotification")
-        Return AssemblyController.GetCreditorsForNotification(on_type)
+        Return AssemblyController.GetCreditorsForNotification(assemblyDate)
     End Function
 
-    Overridable Function GetWorkersForNotification(on_type As String) As String Implements IAssembly.GetWorkersForNotification
+    Overridable Function GetWorkersForNotification(assemblyDate As String) As String Implements IAssembly.GetWorkersForNotification
         OptLog.Warn("AssemblyContentView - начали IAssembly.GetWorkersForNotification")
-        Return AssemblyController.GetWorkersForNotification(on_type)
+        Return AssemblyController.GetWorkersForNotification(assemblyDate)
     End Function
 
     ''' <summary>
     '''     Список работники формирования групп
     ''' </summary>
     ''' <returns></returns>
-    Function GetWorkersForMembers(on_type As String) As String Implements IAssembly.GetWorkersForMembers
+    Function GetWorkersForMembers(assemblyDate As String) As String Implements IAssembly.GetWorkersForMembers
         OptLog.Warn("AssemblyContentView - начали IAssembly.GetWorkersForMembers")
-        Return AssemblyController.GetWorkersForMembers(on_type)
+        Return AssemblyController.GetWorkersForMembers(assemblyDate)
     End Function
 
     ''' <summary>
@@ -376,18 +376,18 @@ Public Class AssemblyContentView
         AssemblyController.OpenDocumentForAssembly(json, False)
     End Sub
 
-    Sub GenerateNotifyPackage(json As String, on_type As Boolean) Implements IAssembly.GenerateNotifyPackage
+    Sub GenerateNotifyPackage(json As String, someContactInPackage As Boolean) Implements IAssembly.GenerateNotifyPackage
         OptLog.Warn("AssemblyContentView - начали IAssembly.GenerateNotifyPackage")
-        AssemblyController.OpenDocumentForAssembly(json, on_type)
+        AssemblyController.OpenDocumentForAssembly(json, someContactInPackage)
     End Sub
 
-    Sub CommandNotImplemented(on_type As Boolean, i As Boolean) _
+    Sub CommandNotImplemented(isWorkersAssembly As Boolean, isBuildersAssembly As Boolean) _
         Implements IExternalDocuments.CommandNotImplemented
         OptLog.Warn("AssemblyContentView - начали IExternalDocuments.CommandNotImplemented")
 
         Dim assemblyName As String = "комитета кредиторов"
-        If on_type Then assemblyName = "собрания работников"
-        If i Then assemblyName = "собрания дольщиков"
+        If isWorkersAssembly Then assemblyName = "собрания работников"
+        If isBuildersAssembly Then assemblyName = "собрания дольщиков"
 
         Alert.Info(Nothing,
                    $"Для {assemblyName} формирование Уведомления о собрании в формате PDF находится в процессе разработки")
@@ -556,50 +556,50 @@ Public Class AssemblyContentView
         Return AssemblyController.GetTemplatesByGroup()
     End Function
 
-    Function OpenFolderDialog(on_type As String) As String Implements IPdfForm.OpenFolderDialog
+    Function OpenFolderDialog(startPath As String) As String Implements IPdfForm.OpenFolderDialog
         OptLog.Warn("AssemblyContentView - начали IPdfForm.OpenFolderDialog")
-        Return AssemblyController.SelectFolder(on_type)
+        Return AssemblyController.SelectFolder(startPath)
     End Function
 
-    Function ValidatePath(on_type As String) As Boolean Implements IPdfForm.ValidatePath
+    Function ValidatePath(filesPath As String) As Boolean Implements IPdfForm.ValidatePath
         OptLog.Warn("AssemblyContentView - начали IPdfForm.ValidatePath")
-        Return AssemblyController.IsValidFolder(on_type)
+        Return AssemblyController.IsValidFolder(filesPath)
     End Function
 
-    Function OpenFolder(on_type As String) As String Implements IPdfForm.OpenFolder
+    Function OpenFolder(initialDirectory As String) As String Implements IPdfForm.OpenFolder
         OptLog.Warn("AssemblyContentView - начали IPdfForm.OpenFolder")
-        Return AssemblyController.SelectFile(on_type)
+        Return AssemblyController.SelectFile(initialDirectory)
     End Function
 
-    Function AskAndCreateDirectory(on_type As String) As String Implements IPdfForm.AskAndCreateDirectory
+    Function AskAndCreateDirectory(pathToFolder As String) As String Implements IPdfForm.AskAndCreateDirectory
         OptLog.Warn("AssemblyContentView - начали IPdfForm.AskAndCreateDirectory")
-        Return AssemblyController.CreateFolderIfConfirmed(on_type)
+        Return AssemblyController.CreateFolderIfConfirmed(pathToFolder)
     End Function
 
-    Function GetCountBuildersCreditors(json As String, on_type As String) As String Implements IAssembly.GetCountBuildersCreditors
+    Function GetCountBuildersCreditors(json As String, assemblyDate As String) As String Implements IAssembly.GetCountBuildersCreditors
         OptLog.Warn("AssemblyContentView - начали IAssembly.GetCountBuildersCreditors")
         If json.Equals(String.Empty) Then
             Return "0"
         Else
-            Return AssemblyController.GetCountBuildersCreditors(New Guid(json), on_type)
+            Return AssemblyController.GetCountBuildersCreditors(New Guid(json), assemblyDate)
         End If
     End Function
 
-    Function GetBuildersCreditorsMembers(json As String, on_type As String) As String Implements IAssembly.GetBuildersCreditorsMembers
+    Function GetBuildersCreditorsMembers(json As String, assemblyDate As String) As String Implements IAssembly.GetBuildersCreditorsMembers
         OptLog.Warn("AssemblyContentView - начали IAssembly.GetBuildersCreditorsMembers")
         If json.Equals(String.Empty) Then
-            Return AssemblyController.GetBuilderCreditorsForMembers(Guid.Empty, on_type)
+            Return AssemblyController.GetBuilderCreditorsForMembers(Guid.Empty, assemblyDate)
         Else
-            Return AssemblyController.GetBuilderCreditorsForMembers(New Guid(json), on_type)
+            Return AssemblyController.GetBuilderCreditorsForMembers(New Guid(json), assemblyDate)
         End If
     End Function
 
-    Function GetBuilderCreditorsForNotification(json As String, on_type As String) As String Implements IAssembly.GetBuilderCreditorsForNotification
+    Function GetBuilderCreditorsForNotification(json As String, assemblyDate As String) As String Implements IAssembly.GetBuilderCreditorsForNotification
         OptLog.Warn("AssemblyContentView - начали IAssembly.GetBuilderCreditorsForNotification")
         If json.Equals(String.Empty) Then
-            Return AssemblyController.GetBuilderCreditorsForNotification(Guid.Empty, on_type)
+            Return AssemblyController.GetBuilderCreditorsForNotification(Guid.Empty, assemblyDate)
         Else
-            Return AssemblyController.GetBuilderCreditorsForNotification(New Guid(json), on_type)
+            Return AssemblyController.GetBuilderCreditorsForNotification(New Guid(json), assemblyDate)
         End If
     End Function
 
@@ -664,9 +664,9 @@ Public Class AssemblyContentView
         Return AssemblyController.GetActionId(json)
     End Function
 
-    Function GetCustomAddress(on_type As String, et_ArbitrMenu As Boolean) As String Implements IAssembly.GetCustomAddress
+    Function GetCustomAddress(useWorkedDebtorAddress As String, useManagementDebtorAddress As Boolean) As String Implements IAssembly.GetCustomAddress
         OptLog.Warn("AssemblyContentView - начали IAssembly.GetCustomAddress")
-        Return AssemblyController.GetDefaultAddressesForAssembly(on_type, et_ArbitrMenu)
+        Return AssemblyController.GetDefaultAddressesForAssembly(useWorkedDebtorAddress, useManagementDebtorAddress)
     End Function
 
     ''' <summary>
@@ -679,11 +679,11 @@ Public Class AssemblyContentView
     '''     claim_amount:decimal
     '''     claim_type_id:int
     ''' </param>
-    Sub GenerateBulletinPackage(json As String, et_ArbitrMenu As Boolean) _
+    Sub GenerateBulletinPackage(json As String, openProcedureDocuments As Boolean) _
         Implements IAssembly.GenerateBulletinPackage
 
         OptLog.Warn("AssemblyContentView - начали IAssembly.GenerateBulletinPackage")
-        AssemblyController.PrintBallotPackage(json, et_ArbitrMenu)
+        AssemblyController.PrintBallotPackage(json, openProcedureDocuments)
     End Sub
 
 

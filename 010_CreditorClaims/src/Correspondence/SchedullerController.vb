@@ -21,13 +21,13 @@ Namespace Cases
 
         Private Shared SchedullerControllerInstanceValue As SchedullerController = Nothing
 
-        Public Shared Sub CreateInstance(ByVal et_ArbitrMenu As IView)
-            SchedullerControllerInstanceValue = New SchedullerController(et_ArbitrMenu)
+        Public Shared Sub CreateInstance(ByVal view As IView)
+            SchedullerControllerInstanceValue = New SchedullerController(view)
         End Sub
 
         ''' <summary>Initializes a new instance of the SchedullerController class.</summary>
-        Public Sub New(ByVal et_ArbitrMenu As IView)
-            MyBase.New(et_ArbitrMenu)
+        Public Sub New(ByVal view As IView)
+            MyBase.New(view)
             Log = LogManager.GetLogger(GetType(SchedullerController))
             SchedullerControllerInstanceValue = Me
         End Sub

@@ -16,8 +16,8 @@ Namespace Hashing
         Inherits GridViewState
 
         Dim _MailAgreement As MailAgreementDS
-        Public Sub New(ByVal et_ArbitrMenu As IView)
-            MyBase.New(et_ArbitrMenu)
+        Public Sub New(ByVal view As IView)
+            MyBase.New(view)
         End Sub
 
         Public Overrides ReadOnly Property DataSource() As DataTable

@@ -17,8 +17,8 @@ Namespace Hashing
         Private ReadOnly _documentType As MailOtherDS.document_enum
         Dim _MailOther As MailOtherDS
 
-        Public Sub New(ByVal et_ArbitrMenu As IView, ByVal documentType As MailOtherDS.document_enum)
-            MyBase.New(et_ArbitrMenu)
+        Public Sub New(ByVal view As IView, ByVal documentType As MailOtherDS.document_enum)
+            MyBase.New(view)
             _documentType = documentType
         End Sub
 

@@ -19,8 +19,8 @@ Namespace App.ClipboardParsing
 
         Dim _MailOut As MailOutDS
 
-        Public Sub New(ByVal et_ArbitrMenu As IView)
-            MyBase.New(et_ArbitrMenu)
+        Public Sub New(ByVal view As IView)
+            MyBase.New(view)
         End Sub
 
         Public Overrides ReadOnly Property DataSource() As DataTable
@@ -94,8 +94,8 @@ Namespace App.ClipboardParsing
 
         Dim _MailRegistry As MailRegistryDS
 
-        Public Sub New(ByVal et_ArbitrMenu As IView)
-            MyBase.New(et_ArbitrMenu)
+        Public Sub New(ByVal view As IView)
+            MyBase.New(view)
         End Sub
 
         Public Overrides ReadOnly Property DataSource() As DataTable

@@ -17,8 +17,8 @@ Namespace App.Mail
 
         Dim _Mail As MailDS
 
-        Public Sub New(ByVal et_ArbitrMenu As IView)
-            MyBase.New(et_ArbitrMenu)
+        Public Sub New(ByVal view As IView)
+            MyBase.New(view)
         End Sub
 
         Public Overrides ReadOnly Property DataSource() As DataTable

@@ -4,8 +4,8 @@ Namespace App.Mail
     Public Class SchedullerState
         Inherits CreditorClaims.AdapterDataView
 
-        Public Sub New(ByVal et_ArbitrMenu As IView)
-            MyBase.New(et_ArbitrMenu)
+        Public Sub New(ByVal view As IView)
+            MyBase.New(view)
         End Sub
 
     End Class

@@ -27,10 +27,10 @@ Namespace Correspondence
 
         ''' <summary>
         ''' Returns the folder named after docOutId inside the mail-type folder. When it is missing,
-        ''' the folder (and the mail-type folder above it) is created only if m_actions is True; otherwise an
+        ''' the folder (and the mail-type folder above it) is created only if createMissing is True; otherwise an
         ''' empty string is returned.
         ''' </summary>
-        Public Shared Function GetOrCreateMailFolder(case_id As Guid, docOutId As Guid, docInTypeID As GALRIRIX.GARTARO.Data.DBCommon.MailTypeEnum, m_actions As Boolean) As String
+        Public Shared Function GetOrCreateMailFolder(case_id As Guid, docOutId As Guid, docInTypeID As GALRIRIX.GARTARO.Data.DBCommon.MailTypeEnum, createMissing As Boolean) As String
             Dim docInPath As String = GetMailFolderPath(case_id, docInTypeID)
             Dim documentsDI As New DirectoryInfo(docInPath)
             Dim docOutPath As String = String.Empty
@@ -39,7 +39,7 @@ Namespace Correspondence
             ' match.
             Dim docOutDI = If(documentsDI.Exists, documentsDI.GetDirectories(docOutId.ToString).FirstOrDefault(Function(di) di.Name = docOutId.ToString), Nothing)
             If docOutDI Is Nothing Then
-                If m_actions Then
+                If createMissing Then
                     documentsDI.CreateSubdirectory(docOutId.ToString)
                     docOutPath = Path.Combine(docInPath, docOutId.ToString)
                 Else

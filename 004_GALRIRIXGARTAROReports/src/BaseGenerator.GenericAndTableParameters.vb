@@ -6,7 +6,9 @@ Imports GALRIRIX.GARTARO.Common
 Partial Public MustInherit Class BaseGenerator
 
 #Region "Variables"
-  Private cz As log4net.ILog
+  ' Never assigned: the Catch in PrepareTableParameter that logs through it throws
+  ' NullReferenceException instead of raising ParameterNotFound.
+  Private tableParameterLog As log4net.ILog
 
 #End Region
 
@@ -280,7 +282,7 @@ Partial Public MustInherit Class BaseGenerator
       PreparedParameters.AddPropsRow(ADocumentID, row.datasource, row.dataname, row.name, row.type, _
                                      value, row.param_id, True, row.visible)
     Catch ex As Exception
-      cz.Error("Error", ex)
+      tableParameterLog.Error("Error", ex)
       RaiseEvent ParameterNotFound(Me, New ParameterNotFoundEventArgs(row.datasource & "." & row.dataname))
     End Try
   End Sub

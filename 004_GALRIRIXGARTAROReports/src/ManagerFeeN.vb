@@ -74,7 +74,7 @@ Public Class ManagerFeeN
 
         Public _Date As DateTime
         ''' <summary>
-        ''' This constructor leaves _Percent at 0, so Calc_2 without a row always applies the
+        ''' This constructor leaves _Percent at 0, so CalcBaseProcedure without a row always applies the
         ''' lowest claims rate.
         ''' </summary>
         Public Sub New(ByVal summ As Double, ByVal procedureId As Guid)
@@ -91,7 +91,7 @@ Public Class ManagerFeeN
         End Sub
 
         ''' <summary>
-        ''' The percentage is summ as a share of summIncl. This is the value Calc_2 uses when no
+        ''' The percentage is summ as a share of summIncl. This is the value CalcBaseProcedure uses when no
         ''' ManagerProcedureRow is given.
         ''' </summary>
         Public Sub New(ByVal summ As Double, ByVal procedureId As Guid, ByVal summIncl As Double)
@@ -143,11 +143,11 @@ Public Class ManagerFeeN
         ' An unrecognised procedure id returns an Output with A = 0 and no formula.
         Select Case params._ProcedureId
             Case GetGuid(ManagerProcedureType.BankruptcyExpertise)
-                Calc_1(params, output)
+                CalcBankruptcyExpertise(params, output)
             Case GetGuid(ManagerProcedureType.BaseProcedure)
-                Calc_2(params, output)
+                CalcBaseProcedure(params, output)
             Case GetGuid(ManagerProcedureType.ProcedureStop)
-                Calc_3(params, output)
+                CalcProcedureStop(params, output)
         End Select
         Calculate = output
 
@@ -174,13 +174,13 @@ Public Class ManagerFeeN
         If params._ProcedureId = GetGuid(ManagerProcedureType.ProcedureStop) Then
             FormulaXml.AppendChild(xmldoc.CreateElement("SumForPercent")).AppendChild(xmldoc.CreateCDataSection(FeeOutput.SumForPercent.ToString()))
             ' Nothing here is the default DateTime. DateCalc stays at that value when
-            ' params._Date was never set, or when Calc_3 did not assign a date, and then the
+            ' params._Date was never set, or when CalcProcedureStop did not assign a date, and then the
             ' element is omitted.
             If FeeOutput.DateCalc <> Nothing Then
                 FormulaXml.AppendChild(xmldoc.CreateElement("DateCalc")).AppendChild(xmldoc.CreateCDataSection(StringUtil.FormatDateLong(FeeOutput.DateCalc)))
             End If
             ' Only DeclarationBankrupt gets "bankrupt". Every other result gets "procstop",
-            ' including results that Calc_3 prices at the 0.03 rate.
+            ' including results that CalcProcedureStop prices at the 0.03 rate.
             If params._ProcedureResult = VUProcedureResult.DeclarationBankrupt Then
                 FormulaXml.AppendChild(xmldoc.CreateElement("bankrupt"))
             Else
@@ -201,7 +201,7 @@ Public Class ManagerFeeN
         GetManagerFeeFormulaXml = xmldoc.OuterXml()
     End Function
 
-    Private Sub Calc_1(ByVal params As Input, ByVal output As Output)
+    Private Sub CalcBankruptcyExpertise(ByVal params As Input, ByVal output As Output)
         output.DateCalc = params._Date
 
         Dim summ As Double = params._Summ
@@ -251,10 +251,10 @@ Public Class ManagerFeeN
     End Sub
 
     ''' <summary>
-    ''' Without a row, Calc_2 prices from the values passed in Input. With a row, the sums are
+    ''' Without a row, CalcBaseProcedure prices from the values passed in Input. With a row, the sums are
     ''' rebuilt from the creditor registry as of params._Date.
     ''' </summary>
-    Private Sub Calc_2(ByVal params As Input, ByVal output As Output)
+    Private Sub CalcBaseProcedure(ByVal params As Input, ByVal output As Output)
         output.DateCalc = params._Date
 
         If IsNothing(params._ManProcedure) = True Then
@@ -337,7 +337,7 @@ Public Class ManagerFeeN
         Next
     End Sub
 
-    Private Sub Calc_3(ByVal params As Input, ByVal output As Output)
+    Private Sub CalcProcedureStop(ByVal params As Input, ByVal output As Output)
         ' ProcedureStopping charges 0.08 on the owner claims paid, so 500000 paid gives 40000.
         ' Any other result charges 0.03 on params._Summ.
         If params._ProcedureResult = VUProcedureResult.ProcedureStopping Then

@@ -50,7 +50,7 @@ Public Class OutsourceVolumeCalculator
             If (Not row.Iscategory_idNull) AndAlso hashtable.ContainsKey(row.category_id) Then
 
                 ' обрезаем доходимость по дате
-                Dim dateUpTo As Date = PlannedManagerFeeCalculator.AMIN1(toDate, procEnding)
+                Dim dateUpTo As Date = PlannedManagerFeeCalculator.EarlierDate(toDate, procEnding)
                 If Not row.Isstarting_dateNull AndAlso row.starting_date <= dateUpTo Then
                     If row.regularity = 0 Then
                         ' единовременный расход
@@ -61,7 +61,7 @@ Public Class OutsourceVolumeCalculator
                         ' Есть месячная регулярность, Ясно, что сюда попадают расходы только, выпадающие на отчетный период
                         ' определяем дату начала действия
                         ' берем максимум чтобы обрезать начало начисления месячных процедур - они не начисляются до начала следующего месяца
-                        Dim startDate = PlannedManagerFeeCalculator.AMAX1(row.starting_date, _starting)
+                        Dim startDate = PlannedManagerFeeCalculator.LaterDate(row.starting_date, _starting)
                         ' Monthly costs accrue only when the cutoff is later than the procedure
                         ' start.
                         If dateUpTo > _starting Then
@@ -111,7 +111,7 @@ Public Class OutsourceVolumeCalculator
             If (Not row.Iscategory_idNull) AndAlso hashtable.ContainsKey(row.category_id) Then
 
                 ' обрезаем доходимость по дате
-                Dim dateUpTo As Date = PlannedManagerFeeCalculator.AMIN1(toDate, procEnding)
+                Dim dateUpTo As Date = PlannedManagerFeeCalculator.EarlierDate(toDate, procEnding)
                 If Not row.Isstarting_dateNull AndAlso row.starting_date <= dateUpTo Then
                     If row.regularity = 0 Then
                         ' единовременный расход
@@ -122,7 +122,7 @@ Public Class OutsourceVolumeCalculator
                         ' Есть месячная регулярность, Ясно, что сюда попадают расходы только, выпадающие на отчетный период
                         ' определяем дату начала действия
                         ' берем максимум чтобы обрезать начало начисления месячных процедур - они не начисляются до начала следующего месяца
-                        Dim startDate = PlannedManagerFeeCalculator.AMAX1(row.starting_date, _starting)
+                        Dim startDate = PlannedManagerFeeCalculator.LaterDate(row.starting_date, _starting)
                         If dateUpTo > _starting Then
                             If row.expiration_type = 0 AndAlso (Not row.Isexpiration_dateNull) Then
                                 ' если они закончились до отчетного месяца расходы не учитываем
@@ -155,7 +155,7 @@ Public Class OutsourceVolumeCalculator
                                 ByVal expiration_date As Date, _
                                 ByVal amount As Decimal) As Decimal
         If expiration_date >= _starting Then
-            Return CDec(Math.Round((PlannedManagerFeeCalculator.AMIN1(expiration_date, _toDate) - _fromDate).TotalDays * Convert.ToDouble(amount) / 30, 2))
+            Return CDec(Math.Round((PlannedManagerFeeCalculator.EarlierDate(expiration_date, _toDate) - _fromDate).TotalDays * Convert.ToDouble(amount) / 30, 2))
         End If
         Return 0D
     End Function

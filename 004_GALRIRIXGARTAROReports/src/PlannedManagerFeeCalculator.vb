@@ -3,11 +3,11 @@
 ''' </summary>
 Public NotInheritable Class PlannedManagerFeeCalculator
 
-    Public Shared Function AMIN1(ByVal date1 As Date, ByVal date2 As Date) As Date
+    Public Shared Function EarlierDate(ByVal date1 As Date, ByVal date2 As Date) As Date
         Return If(date1 < date2, date1, date2)
     End Function
 
-    Public Shared Function AMAX1(ByVal date1 As Date, ByVal date2 As Date) As Date
+    Public Shared Function LaterDate(ByVal date1 As Date, ByVal date2 As Date) As Date
         Return If(date1 > date2, date1, date2)
     End Function
 

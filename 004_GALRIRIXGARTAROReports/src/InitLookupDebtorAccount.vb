@@ -36,7 +36,7 @@ End Class
 ''' Inherits Type and Create unchanged, so the "debtoraccountany" key gets the same caption,
 ''' filter and mode as "debtoraccount".
 ''' </summary>
-Public Class InitLookupDebtorAccount2
+Public Class InitLookupDebtorAccountAny
     Inherits InitLookupDebtorAccount
     Public Overrides ReadOnly Property Name() As String
         Get

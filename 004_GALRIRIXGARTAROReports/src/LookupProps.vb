@@ -59,7 +59,7 @@ Public Class LookupProps
         New InitLookupUchSobr, _
         New InitLookupCreditor, _
         New InitLookupDebtorAccount, _
-        New InitLookupDebtorAccount2
+        New InitLookupDebtorAccountAny
     }
 
     ''' <summary>

@@ -6,17 +6,17 @@ Imports GALRIRIX.WBI.Arbitr
 Imports GALRIRIX.WBI.Base
 Namespace GALRIRIX.GARTARO.Interop
 Public Module Arbitr
-    Private _bi As ArbitrActionController
+    Private _arbitrController As ArbitrActionController
 
     ''' <summary>
     ''' This controller loads its actions from ActionConfigArbitr.xml and owns the single browser
     ''' form used by every method in this module. It is made at its first use, so the case-card
     ''' link (OpenPageOfActOnArbitr) needs no robot.
     ''' </summary>
-    Private ReadOnly Property bi As ArbitrActionController
+    Private ReadOnly Property ArbitrController As ArbitrActionController
         Get
-            If _bi Is Nothing Then _bi = New ArbitrActionController("ActionConfigArbitr.xml")
-            Return _bi
+            If _arbitrController Is Nothing Then _arbitrController = New ArbitrActionController("ActionConfigArbitr.xml")
+            Return _arbitrController
         End Get
     End Property
     Private Logger As ILog = LogManager.GetLogger(GetType(Arbitr))
@@ -49,16 +49,16 @@ Public Module Arbitr
             System.Windows.Forms.MessageBox.Show("Вы используете устаревшую версию браузера. Для того, чтобы использовать сервис, необходима версия не ранее IE10", "Помощник арбитражного управляющего", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
             Exit Sub
         End If
-        ' One browser form is kept in bi and reused. A new form, which runs actionName, is opened
+        ' One browser form is kept in ArbitrController and reused. A new form, which runs actionName, is opened
         ' only when none exists or the old one was disposed. Otherwise the open form is just shown
         ' again.
-        If IsNothing(bi.brwsrForm) Then
-            bi.OpenFormWithAction(actionName)
+        If IsNothing(ArbitrController.brwsrForm) Then
+            ArbitrController.OpenFormWithAction(actionName)
         Else
-            If bi.brwsrForm.IsDisposed Then
-                bi.OpenFormWithAction(actionName)
+            If ArbitrController.brwsrForm.IsDisposed Then
+                ArbitrController.OpenFormWithAction(actionName)
             Else
-                bi.brwsrForm.Show()
+                ArbitrController.brwsrForm.Show()
             End If
         End If
     End Sub

@@ -618,9 +618,9 @@ Public Class ImportCreditor
                 'органа), которые  приведены в Таблице 2, или сведений о  погашении требований по процентам, начисленным на требования,
                 'обеспеченные обеспечительным  залогом имущества (за исключением требований уполномоченного органа), которые приведены
                 'в Таблице 4
-                'для 1,2 и 4 очередей в таблице "Таблица 4" (это AnalyzeClaimHistory3 метод) не приходит столбец "Дата погашения" Таблица №4
+                'для 1,2 и 4 очередей в таблице "Таблица 4" (это AnalyzeInterestClaimHistory метод) не приходит столбец "Дата погашения" Таблица №4
                 If (isThird And partNo = 3) Then
-                    AnalyzeClaimHistory3(q)
+                    AnalyzeInterestClaimHistory(q)
                 Else
 
 
@@ -1270,7 +1270,7 @@ Public Class ImportCreditor
     ''' Обработка таблицы Сведения о погашении требований по процентам, начисленным на сумму требований
     '''</summary>
     '''<remarks></remarks>
-    Private Sub AnalyzeClaimHistory3(ByVal queuedata As CreditorTables)
+    Private Sub AnalyzeInterestClaimHistory(ByVal queuedata As CreditorTables)
 
         With queuedata
             mWriteLog.WriteLogText("Анализ таблицы сведений о погашении требований по процентам: " + .EntitySecondaryTable.KeyWord)

@@ -29,13 +29,13 @@ Namespace GALRIRIX.GARTARO.Interop
     ''' </summary>
     Public Function StartTransaction() As GALRIRIX.BLL.ITransaction Implements GALRIRIX.Economic.Subjects.IHome.StartTransaction
       _contactData = New ContactDS()
-      ' The transaction begins on cl as soon as it is constructed.
-      Return New AccountTransactionCommit.ContactTransaction(Me, cl)
+      ' The transaction begins on _connection as soon as it is constructed.
+      Return New AccountTransactionCommit.ContactTransaction(Me, _connection)
     End Function
 
     Public ReadOnly Property TimeProvider() As ITimeProvider Implements GALRIRIX.Economic.Subjects.IHome.TimeProvider
       Get
-        Return cm
+        Return _timeProvider
       End Get
     End Property
 
@@ -154,15 +154,15 @@ Namespace GALRIRIX.GARTARO.Interop
 
 #Region " Members "
 
-    Private cl As DbConnection
-    Private cm As SimpleTimeProvider = New SimpleTimeProvider
+    Private _connection As DbConnection
+    Private _timeProvider As SimpleTimeProvider = New SimpleTimeProvider
 
 #End Region
 
 #Region " Constructors "
 
     Public Sub New(ByVal connection As DbConnection)
-      cl = connection
+      _connection = connection
     End Sub
 
 #End Region

@@ -12,7 +12,7 @@ Namespace GALRIRIX.GARTARO.Interop
 Public Class ContactImportFrom1C
     Inherits GALRIRIX.Common.Sys.ThreadProc
 
-    Private bl As IServer1C
+    Private _server As IServer1C
     Private Logger As log4net.ILog = _
                log4net.LogManager.GetLogger(GetType(ContactImportFrom1C))
     Private log As New WriteLog
@@ -42,12 +42,12 @@ Public Class ContactImportFrom1C
     ''' then returns without starting the worker.
     ''' </summary>
     Private Function Initialize1C() As Boolean
-        bl = New Server1C
-        If bl.Initialize(False) = False Then
+        _server = New Server1C
+        If _server.Initialize(False) = False Then
             Logger.Info("Не удалось инициализировать объект 1С.Предприятие")
             log.WriteLogText("Не удалось инициализировать объект 1С.Предприятие")
-            bl.Dispose()
-            bl = Nothing
+            _server.Dispose()
+            _server = Nothing
             log.WriteLogText("")
             log.WriteLogText("Импорт из 1С закончен.")
             Return False
@@ -61,7 +61,7 @@ Public Class ContactImportFrom1C
     ''' logged on that thread and never reach the caller.
     ''' </summary>
     Public Sub Close1C()
-        If bl Is Nothing Then
+        If _server Is Nothing Then
             Exit Sub
         End If
 
@@ -72,8 +72,8 @@ Public Class ContactImportFrom1C
 
     Private Sub Close1CThread()
         Try
-            bl.Dispose()
-            bl = Nothing
+            _server.Dispose()
+            _server = Nothing
         Catch ex As Exception
             Logger.Error(ex.Message, ex)
         End Try
@@ -117,7 +117,7 @@ Public Class ContactImportFrom1C
     ''' line.
     ''' </summary>
     Private Sub ImportBank()
-        Dim b As IReference = bl.CreateReference("Справочник.Банки")
+        Dim b As IReference = _server.CreateReference("Справочник.Банки")
 
         b.SelectItems(False)
 
@@ -226,8 +226,8 @@ Public Class ContactImportFrom1C
         '------------------------------------------------------------------------
         ' открываем справочник контрагентов
         '------------------------------------------------------------------------
-        Dim ch As IReference = bl.CreateReference("Справочник.Контрагенты")
-        Dim bk As IReference = bl.CreateReference("Справочник.РасчетныеСчета")
+        Dim ch As IReference = _server.CreateReference("Справочник.Контрагенты")
+        Dim bk As IReference = _server.CreateReference("Справочник.РасчетныеСчета")
 
         ch.SelectItems(False)
 
@@ -252,11 +252,11 @@ Public Class ContactImportFrom1C
 
                 ' acc and vk1c are created for each item and disposed at the end of the iteration,
                 ' whether or not the item was imported.
-                Dim acc As IReference = New Reference(bl)
+                Dim acc As IReference = New Reference(_server)
                 CType(acc, IUpdate).Update(ch.GetAttrib("ОсновнойСчет"))
 
                 'вид контрагента
-                Dim vk1c As IEnum = New GALRIRIX.Interop.Application1C.Objects.Enum(bl)
+                Dim vk1c As IEnum = New GALRIRIX.Interop.Application1C.Objects.Enum(_server)
                 CType(vk1c, IUpdate).Update(ch.GetAttrib("ВидКонтрагента"))
 
                 ' The legal address falls back to the postal address when it is empty.
@@ -410,7 +410,7 @@ Public Class ContactImportFrom1C
                     ' item, and the bank fields only when that account's bank also resolves.
                     If acc.Selected = 1 Then
                         drc.bank_schet = CStr(acc.GetAttrib("Номер").Trim())
-                        Dim bArr As IReference = New Reference(bl)
+                        Dim bArr As IReference = New Reference(_server)
                         CType(bArr, IUpdate).Update(acc.GetAttrib("БанкОрганизации"))
 
                         If bArr.Selected = 1 Then

@@ -29,7 +29,7 @@ Public Class Km_Import_1c
     '''<summary>Флаг прерывания основного потока импорта по событию от окна импорта</summary>
     Private ThrStop As Boolean = False
     '''<summary>Ожидание событий</summary>
-    Private Shared ee As EventWaitHandle = New AutoResetEvent(False)
+    Private Shared resumeEvent As EventWaitHandle = New AutoResetEvent(False)
     '''<summary>Ошибка, возникшая в потоке импорта</summary>
     Private workerError As Exception
 
@@ -452,7 +452,7 @@ Public Class Km_Import_1c
                 ' here so no item is read meanwhile.
                 If ThrStop Then
                     ' ожидаем сигнал на продолжения процесса
-                    ee.WaitOne()
+                    resumeEvent.WaitOne()
                 End If
 
                 If Me.ProcArgs.State = Sys.State.Canceled Then Exit While
@@ -464,7 +464,7 @@ Public Class Km_Import_1c
                 ' confirmed cancel is not added.
                 If ThrStop Then
                     ' ожидаем сигнал на продолжения процесса
-                    ee.WaitOne()
+                    resumeEvent.WaitOne()
                 End If
 
                 If Me.ProcArgs.State = Sys.State.Canceled Then Exit While
@@ -490,12 +490,12 @@ Public Class Km_Import_1c
 #Region "Cancel"
     ''' <summary>
     ''' ThrStop is raised before the question so the worker pauses while the user decides. It is
-    ''' cleared before ee.Set, so the released worker does not wait again. If the worker was not
+    ''' cleared before resumeEvent.Set, so the released worker does not wait again. If the worker was not
     ''' waiting, the AutoResetEvent stays signalled until the next Cancel resets it.
     ''' </summary>
     Public Overrides Sub Cancel(ByVal form As System.Windows.Forms.Form)
 
-        ee.Reset()
+        resumeEvent.Reset()
         ThrStop = True
         ThreadCanceled = GALRIRIX.Common.Alert.YesNo(form, "Вы действительно хотите прервать процесс?")
         If ThreadCanceled Then
@@ -504,7 +504,7 @@ Public Class Km_Import_1c
         End If
 
         ThrStop = False
-        ee.Set()
+        resumeEvent.Set()
 
     End Sub
 #End Region

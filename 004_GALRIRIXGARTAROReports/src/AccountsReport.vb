@@ -497,14 +497,14 @@ End Class
 
 
 ''' <summary>
-''' ei carries the deal number, and _tab is the expense table paged by EExpenseInventory.
+''' _dealNumber carries the deal number, and _tab is the expense table paged by EExpenseInventory.
 ''' </summary>
 Public Class ExpenseInventoryContext
     Friend _tab As AccountingOutcomeDataTable
-    Friend ei As String
+    Friend _dealNumber As String
     Public Sub New(ByVal dealnumber As String, ByVal outcome As AccountingOutcomeDataTable)
         _tab = outcome
-        ei = dealnumber
+        _dealNumber = dealnumber
     End Sub
 End Class
 
@@ -714,7 +714,7 @@ Public Class EExpenseInventory
             Me.AppendChild(New EExpenseInventoryPage(rows_col, start_ind, start_ind + curr_page_rows - 1, page_index))
         End If
 
-        Me.deal_number.Value = ctx.ei
+        Me.deal_number.Value = ctx._dealNumber
         Dim add_em_page As Boolean = False
         If rows_col > 0 Then
             ' Every row is at least one line high, so page_col = 0 only when the last row

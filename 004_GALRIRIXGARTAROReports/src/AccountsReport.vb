@@ -597,7 +597,7 @@ Public Class EExpenseInventoryPage
     ''' start and end are inclusive 1-based row indexes. empty_rows is non-zero only for the
     ''' trailing page that was not filled.
     ''' </summary>
-    Private _n As Integer
+    Private _number As Integer
     Private _start_ind As Integer
     Private _end_ind As Integer
     Private _empty_rows As Integer
@@ -613,14 +613,14 @@ Public Class EExpenseInventoryPage
     Public Sub New(ByVal number As Integer, ByVal start_ind As Integer, _
                     ByVal end_ind As Integer, Optional ByVal emp_rows As Integer = 0)
         MyBase.New("expense_inventory_page")
-        Me._n = number
+        Me._number = number
         Me._start_ind = start_ind
         Me._end_ind = end_ind
         Me._empty_rows = emp_rows
     End Sub
 
     Protected Overrides Sub _Eval(ByVal context As Object)
-        Me.number.Value = Me._n
+        Me.number.Value = Me._number
         Me.start_index.Value = Me._start_ind
         Me.end_index.Value = Me._end_ind
         Me.empty_rows.Value = Me._empty_rows

@@ -155,7 +155,7 @@ Public Class GARTARODocument
             Dim fieldResult As String
 
             For Each elem As GARTAROElement In GetElements()
-                elem.eh = Me._fields
+                elem._documentFields = Me._fields
                 elem._engine = Me._engine
                 Dim attrList As Hashtable = GetHashtableForGetAgendaKey(elem)
 

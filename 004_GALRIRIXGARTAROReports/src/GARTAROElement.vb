@@ -17,8 +17,8 @@ End Class
 
 Public MustInherit Class GARTAROElement
     Inherits Element
-    Friend eh As ArrayList
-    ''' <summary>The engine of the document that scanned this element (set with eh).</summary>
+    Friend _documentFields As ArrayList
+    ''' <summary>The engine of the document that scanned this element (set with _documentFields).</summary>
     Friend _engine As String
     ''' <summary>
     ''' Returns Nothing unless a subclass overrides it.
@@ -47,15 +47,15 @@ Public MustInherit Class GARTAROElement
         End If
     End Sub
     ''' <summary>
-    ''' Case-insensitive substring match against the eh strings; returns False when eh is
+    ''' Case-insensitive substring match against the _documentFields strings; returns False when _documentFields is
     ''' Nothing.
     ''' </summary>
     Protected Function Contains(ByVal str As String) As Boolean
 
-        If Me.eh Is Nothing Then
+        If Me._documentFields Is Nothing Then
             Return False
         End If
-        For Each s As String In Me.eh
+        For Each s As String In Me._documentFields
             If s.ToUpper.IndexOf(str.ToUpper) >= 0 Then
                 Return True
             End If

@@ -25,7 +25,7 @@ Public Class EPhysical : Inherits GARTAROElement
     ''' These are the identities from the GARTAROAttribute declarations above (20, 552, 553, 554, 561,
     ''' 559, 580, 615). Add a new attribute's identity here too.
     ''' </summary>
-    Private ReadOnly es As Long() = { _
+    Private ReadOnly _ownParamIdentities As Long() = { _
                                       20L, _
                                       552L, _
                                       553L, _
@@ -42,7 +42,7 @@ Public Class EPhysical : Inherits GARTAROElement
     Public Overrides ReadOnly Property ParamIdentities() As Long()
         Get
             Dim lst As New List(Of Long)
-            lst.AddRange(es)
+            lst.AddRange(_ownParamIdentities)
             ' VB names are case-insensitive, so this reads EPhysicalPassport._ParamIdentities.
             lst.AddRange(EPhysicalPassport._paramIdentities)
             ' The registration address has no parameter numbers (its tags are 0); the actual
@@ -50,7 +50,7 @@ Public Class EPhysical : Inherits GARTAROElement
             lst.AddRange(New Long() {305L, 306L, 307L})
             lst.AddRange(EPhysicalPrimaryAccount._ParamIdentities)
             lst.AddRange(EPhysicalBankAccount._ParamIdentities)
-            ' Each call builds a fresh array, so a caller that changes it does not alter es.
+            ' Each call builds a fresh array, so a caller that changes it does not alter _ownParamIdentities.
             Dim lstArray() As Long = lst.ToArray
             Return lstArray
         End Get

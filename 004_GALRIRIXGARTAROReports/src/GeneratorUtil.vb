@@ -8,7 +8,7 @@ Public Module GeneratorUtil
 
 #Region "Class Members"
 
-    Private dw As log4net.ILog = log4net.LogManager.GetLogger(GetType(GeneratorUtil))
+    Private _log As log4net.ILog = log4net.LogManager.GetLogger(GetType(GeneratorUtil))
 
 #End Region
 
@@ -185,7 +185,7 @@ Public Module GeneratorUtil
 
     Public Sub OpenWordDocument(ByVal manager_id As Guid, ByVal document_id As Guid, ByVal file_name As String, ByVal content As Byte(), ByVal zipped_data As Boolean, Optional ByVal dstFilename As String = "", Optional ByVal AddSuffix As Boolean = True)
 
-        dw.Debug("Начато открытие word документа")
+        _log.Debug("Начато открытие word документа")
         Dim SaveFilename As String = IIf(dstFilename = String.Empty, GenerateTmpFileName(file_name, AddSuffix), dstFilename)
         Dim ImagesFilename As String = SaveDataDocumentToFolder(manager_id, document_id, SaveFilename, content, zipped_data)
         ComBO.OpenWordDocument(ImagesFilename)

@@ -22,7 +22,7 @@ Public Class MasterDialogs
   Protected _DeptorID As Guid
   Protected SepChar() As Char = New Char() {"."c}
 
-  Private cw As GenerationContext
+  Private _context As GenerationContext
   Protected _log As log4net.ILog = log4net.LogManager.GetLogger(GetType(MasterDialogs))
 
   Public IsUnderTesting As Boolean
@@ -64,7 +64,7 @@ Public Class MasterDialogs
     _ManagerID = ManagerID
     _ProcedureID = ProcedureID
     _DeptorID = DeptorID
-    cw = Context
+    _context = Context
     _gen = gen
     Me.IsUnderTesting = IsUnderTesting
     m_RowNumber = RowNumber
@@ -197,7 +197,7 @@ Public Class MasterDialogs
 
           ' A changed report date refreshes the date-dependent item list and queue tables.
           If DataName.ToLower = "reportdate" Then
-            SetItemListRelatedDates(cw.paramCache.Props)
+            SetItemListRelatedDates(_context.paramCache.Props)
           End If
 
         Case "int"
@@ -260,31 +260,31 @@ Public Class MasterDialogs
 
       Select Case type
         Case "contact"
-          SetContacts(select_item, select_items, cw.paramCache.Props, m_RowNumber, type)
+          SetContacts(select_item, select_items, _context.paramCache.Props, m_RowNumber, type)
 
         Case "account"
           SetAccount(select_item)
 
         Case "creditor", "allcreditor", "deptorcreditor", "debitor"
-          SetContacts(select_item, select_items, cw.paramCache.Props, m_RowNumber, type)
+          SetContacts(select_item, select_items, _context.paramCache.Props, m_RowNumber, type)
 
         Case "worker"
-          SetWorkers(select_item, select_items, cw.paramCache.Props, m_RowNumber, type)
+          SetWorkers(select_item, select_items, _context.paramCache.Props, m_RowNumber, type)
 
         Case "itemgroup"
-          SetItemGroups(select_item, select_items, cw.paramCache.Props, m_RowNumber, type)
+          SetItemGroups(select_item, select_items, _context.paramCache.Props, m_RowNumber, type)
 
         Case "deptorbank"
           SetDeptorBankProps(select_item)
 
         Case "uchsobr"
-          SetUchSobr(select_item, select_items, cw.paramCache.Props, m_RowNumber, type)
+          SetUchSobr(select_item, select_items, _context.paramCache.Props, m_RowNumber, type)
 
         Case "agenda"
-          SetAgenda(select_item, select_items, cw.paramCache.Props, m_RowNumber, type)
+          SetAgenda(select_item, select_items, _context.paramCache.Props, m_RowNumber, type)
 
         Case "addressee"
-          SetAddressees(select_item, select_items, cw.paramCache.Props, m_RowNumber, type)
+          SetAddressees(select_item, select_items, _context.paramCache.Props, m_RowNumber, type)
 
         Case "procedureresult"
           SetProcedureResult(select_item)
@@ -356,7 +356,7 @@ Public Class MasterDialogs
           Catch exp As Exception
             Log(exp)
             ' Leaving here ends the whole row loop. Later rows keep their old values, and the id
-            ' lists such as cw.arCIds and cw.arDIds are not refreshed.
+            ' lists such as _context.arCIds and _context.arDIds are not refreshed.
             Exit Sub
           End Try
         End If
@@ -475,18 +475,18 @@ Public Class MasterDialogs
     End If
 
     If type = "debitor" AndAlso select_items.Count > 0 Then
-      cw.arDIds.Clear()
-      cw.deptorRowNumber = -1
+      _context.arDIds.Clear()
+      _context.deptorRowNumber = -1
       ' Same pattern as SetCreditorRows: the ids are replaced, and the row number stays -1 if
       ' there are none.
       For Each id As Object In select_items
-        cw.arDIds.Add(id)
-        cw.deptorRowNumber = RowNumber
+        _context.arDIds.Add(id)
+        _context.deptorRowNumber = RowNumber
       Next
     End If
 
     ' Only the single selected item is recorded here, even when several items were chosen.
-    cw.arClericalWork.Add(CType(select_item, Guid))
+    _context.arClericalWork.Add(CType(select_item, Guid))
   End Sub
 
   Private Sub SetAccount(ByVal id As System.Object)
@@ -502,7 +502,7 @@ Public Class MasterDialogs
       Case "debtoraccount.account", "debtoraccount.bank", "debtoraccount.address", "debtoraccount.bik", "debtoraccount.closedate", _
       "debtoraccount.bankinn", "debtoraccount.bankkpp", "debtoraccount.ks", "debtoraccount.ogrn", "debtoraccount.reg_index", "debtoraccount.reg_region", _
       "debtoraccount.reg_city", "debtoraccount.reg_address", "debtoraccount.full_address", "debtoraccount.full_address_new"
-        For Each row As System.Data.DataRow In cw.paramCache.Props.Rows
+        For Each row As System.Data.DataRow In _context.paramCache.Props.Rows
           Dim dst As String = GetRowDataSource(row)
           Select Case dst
             Case "debtoraccount.bank"
@@ -689,7 +689,7 @@ Public Class MasterDialogs
       "debtoraccountany.kpp", "debtoraccountany.ogrn", "debtoraccountany.closedate", _
       "debtoraccountany.reg_index", "debtoraccountany.reg_region", _
       "debtoraccountany.reg_city", "debtoraccountany.reg_address", "debtoraccountany.full_address", "debtoraccountany.full_address_new"
-        For Each row As System.Data.DataRow In cw.paramCache.Props.Rows
+        For Each row As System.Data.DataRow In _context.paramCache.Props.Rows
           Dim dst As String = GetRowDataSource(row)
           Select Case dst
             Case "debtoraccountany.bank"
@@ -891,9 +891,9 @@ Public Class MasterDialogs
       End If
     Next
 
-    cw.arWIds.Clear()
+    _context.arWIds.Clear()
     For Each obj As Object In select_items
-      cw.arWIds.Add(CType(obj, Guid))
+      _context.arWIds.Add(CType(obj, Guid))
     Next
 
   End Sub
@@ -975,11 +975,11 @@ Public Class MasterDialogs
 
     End If
 
-    cw.arUSIds.Clear()
+    _context.arUSIds.Clear()
     ' The row number and the id list are reset even when no props row was found.
-    cw.uchsobrRowNumber = RowNumber
+    _context.uchsobrRowNumber = RowNumber
     For Each id As Object In select_items
-      cw.arUSIds.Add(id)
+      _context.arUSIds.Add(id)
     Next
   End Sub
 
@@ -1006,7 +1006,7 @@ Public Class MasterDialogs
     Dim arAgenda = DBCommon.GetListAgendaByDocID(assmAgenda, docID)
 
     ' select_item is an index into the filtered agenda list here, not an id. An index past the
-    ' end leaves every row and cw.arAIIds untouched.
+    ' end leaves every row and _context.arAIIds untouched.
     If select_item >= arAgenda.Count Then
       Exit Sub
     End If
@@ -1032,9 +1032,9 @@ Public Class MasterDialogs
       End If
     Next
 
-    cw.arAIIds.Clear()
+    _context.arAIIds.Clear()
     For Each id As Object In select_items
-      cw.arAIIds.Add(id)
+      _context.arAIIds.Add(id)
     Next
 
   End Sub
@@ -1082,9 +1082,9 @@ Public Class MasterDialogs
 
     Next
 
-    cw.arAIds.Clear()
+    _context.arAIds.Clear()
     For Each id As Object In select_items
-      cw.arAIds.Add(id)
+      _context.arAIds.Add(id)
     Next
 
   End Sub
@@ -1106,9 +1106,9 @@ Public Class MasterDialogs
       End If
     Next
 
-    cw.arIGIds.Clear()
+    _context.arIGIds.Clear()
     For Each id As Object In select_items
-      cw.arIGIds.Add(CType(id, Guid))
+      _context.arIGIds.Add(CType(id, Guid))
     Next
   End Sub
 
@@ -1132,12 +1132,12 @@ Public Class MasterDialogs
   End Sub
 
   Private Sub SetCreditorRows(ByVal select_items As ICollection, ByVal RowNumber As Integer)
-    cw.arCIds.Clear()
-    cw.creditorRowNumber = -1
+    _context.arCIds.Clear()
+    _context.creditorRowNumber = -1
     ' The row number is set inside the loop, so it stays -1 when the collection is empty.
     For Each id As Object In select_items
-      cw.arCIds.Add(id)
-      cw.creditorRowNumber = RowNumber
+      _context.arCIds.Add(id)
+      _context.creditorRowNumber = RowNumber
     Next
   End Sub
 
@@ -1166,7 +1166,7 @@ Public Class MasterDialogs
     End If
   End Sub
   Private Sub SetManagerFeeFormulaText()
-    Dim ip1 As InternalDS.PropsRow = PropsBO.FindPropsRow(cw.paramCache.Props, "sumcontentdemand")
+    Dim ip1 As InternalDS.PropsRow = PropsBO.FindPropsRow(_context.paramCache.Props, "sumcontentdemand")
 
     ' A missing or unparsable sum counts as 0. For example, "abc" in sumcontentdemand gives a
     ' fee input of 0.
@@ -1179,7 +1179,7 @@ Public Class MasterDialogs
       End Try
     End If
 
-    Dim ip2 As InternalDS.PropsRow = PropsBO.FindPropsRow(cw.paramCache.Props, "sumincldemand")
+    Dim ip2 As InternalDS.PropsRow = PropsBO.FindPropsRow(_context.paramCache.Props, "sumincldemand")
     Dim sumIncl As Double = 0
     If Not ip2 Is Nothing Then
       Try
@@ -1189,7 +1189,7 @@ Public Class MasterDialogs
       End Try
     End If
 
-    Dim ip3 As InternalDS.PropsRow = PropsBO.FindPropsRow(cw.paramCache.Props, "feeformula")
+    Dim ip3 As InternalDS.PropsRow = PropsBO.FindPropsRow(_context.paramCache.Props, "feeformula")
 
     ' Expects a "feeformula" prop row to exist.
     ip3.value = ManagerFeeN.Instance.GetManagerFeeFormulaXml(New ManagerFeeN.Input(sumContent, _
@@ -1207,7 +1207,7 @@ Public Class MasterDialogs
 
     ' The base price comes from "deptorbalanceprice" for the inventory-and-valuation procedure
     ' and from "increaseasset" for any other.
-    irowPrice = PropsBO.FindPropsRow(cw.paramCache.Props, IIf(manProcRow.procedure_id = DBCommon.GetGuid(DBCommon.ManagerProcedureType.ИнвентаризацияИОценкаИмущества), _
+    irowPrice = PropsBO.FindPropsRow(_context.paramCache.Props, IIf(manProcRow.procedure_id = DBCommon.GetGuid(DBCommon.ManagerProcedureType.ИнвентаризацияИОценкаИмущества), _
                                                                "deptorbalanceprice", _
                                                                "increaseasset"))
 
@@ -1226,14 +1226,14 @@ Public Class MasterDialogs
     ' enum.
     If manProcRow.procedure_id = DBCommon.GetGuid(DBCommon.ManagerProcedureType.ЗакрытиеРеестраТребованийКредиторов) Then
 
-      Dim irow As InternalDS.PropsRow = PropsBO.FindPropsRow(cw.paramCache.Props, "procedureresult")
+      Dim irow As InternalDS.PropsRow = PropsBO.FindPropsRow(_context.paramCache.Props, "procedureresult")
 
       If Not irow Is Nothing Then
         nP = CType(DataMap.CodeAndDescriptionAttribute.GetValueByDescription(GetType(VUProcedureResult), irow.value), VUProcedureResult)
       End If
     End If
 
-    irowPrice = PropsBO.FindPropsRow(cw.paramCache.Props, "feeformula")
+    irowPrice = PropsBO.FindPropsRow(_context.paramCache.Props, "feeformula")
 
     irowPrice.value = ManagerFeeN.Instance.GetManagerFeeFormulaXml(New ManagerFeeN.Input(reportOrReportPref, manProcRow.procedure_id, nP, manProcRow))
   End Sub

@@ -144,8 +144,7 @@ Namespace GALRIRIX.GARTARO.Interop
         Public Property DeptorAccount() As Object Implements GALRIRIX.Economic.Objects.IAccountTransaction.DeptorAccount
             Get
                 ' The getter always returns Nothing, whatever the row holds.
-                Dim deptoracc As Object = Nothing
-                Return deptoracc
+                Return Nothing
             End Get
             Set(ByVal value As Object)
                 ' Only a value of exactly type UIParameter is accepted. Anything else, including
@@ -160,8 +159,7 @@ Namespace GALRIRIX.GARTARO.Interop
         Public Property Account() As Economic.Import.UIParameter Implements GALRIRIX.Economic.Objects.IAccountTransaction.Account
             Get
                 ' The getter always returns Nothing. The value can only be written.
-                Dim acc As Economic.Import.UIParameter = Nothing
-                Return acc
+                Return Nothing
             End Get
             Set(ByVal value As Economic.Import.UIParameter)
                 If Not value Is Nothing Then

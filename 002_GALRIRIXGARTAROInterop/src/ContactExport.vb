@@ -163,8 +163,7 @@ Public Class ContactExport
         ''' </summary>
         Public ReadOnly Property CustomFields() As System.Collections.IList Implements Import.ICustomFields.CustomFields
             Get
-                Dim ret As System.Collections.IList = Nothing
-                Return ret
+                Return Nothing
             End Get
         End Property
     End Class
@@ -258,8 +257,7 @@ Public Class ContactExport
 
         Public ReadOnly Property CustomFields() As System.Collections.IList Implements Import.ICustomFields.CustomFields
             Get
-                Dim ret As System.Collections.IList = Nothing
-                Return ret
+                Return Nothing
             End Get
         End Property
     End Class
@@ -310,8 +308,7 @@ Public Class ContactExport
         ''' Always returns Nothing, so no item is ever reported as a duplicate.
         ''' </summary>
         Public Function FindDuplicate(ByVal em As Import.IEconomicItem) As Import.IEconomicItem Implements Subjects.IHome.FindDuplicate
-            Dim dupl As Import.IEconomicItem = Nothing
-            Return dupl
+            Return Nothing
         End Function
 
         ''' <summary>
@@ -347,8 +344,7 @@ Public Class ContactExport
 
         Public ReadOnly Property CustomFields() As System.Collections.IList Implements Subjects.IHome.CustomFields
             Get
-                Dim ret As System.Collections.IList = Nothing
-                Return ret
+                Return Nothing
             End Get
         End Property
 
@@ -357,8 +353,7 @@ Public Class ContactExport
         ''' </summary>
         Public ReadOnly Property AddedItems() As System.Collections.IList Implements Subjects.IHome.AddedItems
             Get
-                Dim ret As System.Collections.IList = Nothing
-                Return ret
+                Return Nothing
             End Get
         End Property
 
@@ -366,8 +361,7 @@ Public Class ContactExport
         ''' Always returns Nothing and stores nothing.
         ''' </summary>
         Public Function AddCustomField(ByVal em As Import.IEconomicItem, ByVal name As String, ByVal value As String) As Import.ICustomField Implements Subjects.IHome.AddCustomField
-            Dim ret As Import.ICustomField = Nothing
-            Return ret
+            Return Nothing
         End Function
 
         Public Sub PreviewRow(ByVal row As Import.PreviewRowBase) Implements Subjects.IHome.PreviewRow

@@ -67,8 +67,7 @@ Public Class ContactPerson
     Public ReadOnly Property CustomFields() As IList Implements Economic.Import.ICustomFields.CustomFields
         Get
             ' A new empty list is returned on every read, so items added to it are never kept.
-            Dim retval As IList = New ArrayList
-            Return retval
+            Return New ArrayList
         End Get
     End Property
 
@@ -151,8 +150,7 @@ Public Class ContactPerson
     Public ReadOnly Property Chief() As GALRIRIX.Economic.Subjects.IChiefInfo Implements Economic.Subjects.IRussianTaxInfo.Chief
         Get
             ' A fresh object is returned on every read, so changes made to it are not kept.
-            Dim retval As GALRIRIX.Economic.Subjects.IChiefInfo = New Economic.Subjects.Mock.ChiefInfo
-            Return retval
+            Return New Economic.Subjects.Mock.ChiefInfo
         End Get
     End Property
 End Class

@@ -142,8 +142,7 @@ Namespace GALRIRIX.GARTARO.Interop
     End Property
 
     Public Function AddCustomField(ByVal em As GALRIRIX.Economic.Import.IEconomicItem, ByVal name As String, ByVal value As String) As GALRIRIX.Economic.Import.ICustomField Implements GALRIRIX.Economic.Subjects.IHome.AddCustomField
-      Dim row As GALRIRIX.Economic.Import.ICustomField = Nothing
-      Return row
+      Return Nothing
     End Function
 
 #End Region

@@ -64,8 +64,7 @@ Public Class LegalPerson : Inherits ContactPerson
     Private _ba As IList
 
     Public Function AddBankAccount(ByVal b As GALRIRIX.Economic.Subjects.IBank) As GALRIRIX.Economic.Subjects.IBankAccount Implements GALRIRIX.Economic.Subjects.IBankAccounted.AddBankAccount
-        Dim retval As GALRIRIX.Economic.Subjects.IBankAccount = Nothing
-        Return retval
+        Return Nothing
     End Function
     ''' <summary>
     ''' The Bank* properties belong to no interface and write directly into the row's bank columns.
@@ -130,8 +129,7 @@ Public Class LegalPerson : Inherits ContactPerson
 
     Public Property MainBankAccount() As GALRIRIX.Economic.Subjects.IBankAccount Implements GALRIRIX.Economic.Subjects.IBankAccounted.MainBankAccount
         Get
-            Dim retval As GALRIRIX.Economic.Subjects.IBankAccount = Nothing
-            Return retval
+            Return Nothing
         End Get
         Set(ByVal value As GALRIRIX.Economic.Subjects.IBankAccount)
 

@@ -41,8 +41,7 @@ Public Class MassaCash : Inherits MassaBase : Implements Economic.Objects.IMassa
 
     Public Property Bank() As Object Implements Economic.Objects.IMassaCash.Bank
         Get
-            Dim retval As Object = Nothing
-            Return retval
+            Return Nothing
         End Get
         Set(ByVal value As Object)
             ' Only an exact UIParameter is accepted, since a subclass fails the GetType check. Its

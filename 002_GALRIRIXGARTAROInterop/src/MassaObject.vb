@@ -167,8 +167,7 @@ Public Class MassaObject : Inherits MassaBase : Implements Economic.Objects.IMas
     End Property
     Public Property Claim() As Object Implements Economic.Objects.IMassaObject.Claim
         Get
-            Dim retval As Object = Nothing
-            Return retval
+            Return Nothing
         End Get
         Set(ByVal value As Object)
 
@@ -177,8 +176,7 @@ Public Class MassaObject : Inherits MassaBase : Implements Economic.Objects.IMas
 
     Public Property Group() As Object Implements Economic.Objects.IMassaObject.Group
         Get
-            Dim retval As Object = Nothing
-            Return retval
+            Return Nothing
         End Get
         Set(ByVal value As Object)
             ' Only an exact UIParameter is accepted. Its Id replaces the group_id that the

@@ -25,8 +25,7 @@ Public MustInherit Class GARTAROElement
     ''' </summary>
     Public Overridable ReadOnly Property ParamIdentities() As Long()
         Get
-            Dim res As Long() = Nothing
-            Return res
+            Return Nothing
         End Get
     End Property
 

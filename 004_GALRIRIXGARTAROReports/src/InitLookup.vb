@@ -37,8 +37,7 @@ Public MustInherit Class InitLookup
     ''' </summary>
     Public Overridable Function Create(ByVal dataname As String) As LookupSettings
         _dataname = dataname
-        Dim settings As LookupSettings = Nothing
-        Return settings
+        Return Nothing
     End Function
 
     Public Overridable ReadOnly Property Type() As String

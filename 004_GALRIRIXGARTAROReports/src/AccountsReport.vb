@@ -118,8 +118,7 @@ Public Class EDeptorCurrentAccount
             Dim list As New ArrayList
             list.AddRange(_depCurrAccountParams)
             list.AddRange(EBankRegAddress._ParamIdentities)
-            Dim param As Long() = DirectCast(list.ToArray(GetType(Long)), Long())
-            Return param
+            Return DirectCast(list.ToArray(GetType(Long)), Long())
         End Get
     End Property
 
@@ -470,8 +469,7 @@ Public Class EDeptor
             End If
             ' ToArray(GetType(Long)) needs every element in the list to be a Long. Adding
             ' anything else here makes the conversion throw.
-            Dim param As Long() = DirectCast(list.ToArray(GetType(Long)), Long())
-            Return param
+            Return DirectCast(list.ToArray(GetType(Long)), Long())
 
 
         End Get

@@ -77,8 +77,7 @@ Partial Public MustInherit Class BaseGenerator
         Next
         ' InnerXml carries no XML declaration. With no matching rows the result is "<creditors
         ' />".
-        Dim result As String = xmlDocument.InnerXml
-        Return result
+        Return xmlDocument.InnerXml
 
     End Function
 
@@ -109,8 +108,7 @@ Partial Public MustInherit Class BaseGenerator
                 list.Add(item.contact_id)
             End If
         Next
-        Dim result As String = xmlDocument.InnerXml
-        Return result
+        Return xmlDocument.InnerXml
 
     End Function
 

@@ -78,8 +78,7 @@ Partial Public MustInherit Class BaseGenerator
         ' All three creditor figures use the same cut-off date, so they stay consistent for one
         ' dataset.
         Dim time As Date = GetDateBySudeBispiene(ds)
-        Dim result = CreditorRegistryBO.GetClaimSummByDateForReport(manproc_id, time)
-        Return result
+        Return CreditorRegistryBO.GetClaimSummByDateForReport(manproc_id, time)
     End Function
 
     ''' <summary>
@@ -88,8 +87,7 @@ Partial Public MustInherit Class BaseGenerator
     ''' <param name="ds">Манагер Имущественный комплекс</param>
     Public Shared Function PrepareCreditorTotalSumWithPenalty(ByVal ds As ManagerProcedureDS, ByVal manproc_id As Guid) As Decimal
         Dim time As Date = GetDateBySudeBispiene(ds)
-        Dim result = CreditorRegistryBO.GetClaimSummByDateForReportNandRD(manproc_id, time)
-        Return result
+        Return CreditorRegistryBO.GetClaimSummByDateForReportNandRD(manproc_id, time)
     End Function
 
     ''' <summary>
@@ -98,8 +96,7 @@ Partial Public MustInherit Class BaseGenerator
     ''' <param name="ds">Манагер Имущественный комплекс</param>
     Public Shared Function PrepareCreditorCount(ByVal ds As ManagerProcedureDS, ByVal manproc_id As Guid) As Long
         Dim time As Date = GetDateBySudeBispiene(ds)
-        Dim result = CreditorRegistryBO.GetIncludedCreditorCountByDate(manproc_id, time)
-        Return result
+        Return CreditorRegistryBO.GetIncludedCreditorCountByDate(manproc_id, time)
     End Function
 
     ''' <summary>
@@ -145,8 +142,7 @@ Partial Public MustInherit Class BaseGenerator
         Dim cashbalnode As XmlNode = xmldom.CreateElement("cash")
         cashbalnode.InnerText = Util.FormatCurrency(balance)
         data.AppendChild(cashbalnode)
-        Dim result = xmldom.InnerXml
-        Return result
+        Return xmldom.InnerXml
     End Function
 
     Protected Function GetProcedureNameType() As String
@@ -167,8 +163,7 @@ Partial Public MustInherit Class BaseGenerator
 
         procnode.AppendChild(typenode)
 
-        Dim result = xmldom.InnerXml
-        Return result
+        Return xmldom.InnerXml
     End Function
 
     Protected Function GetCountObject() As String
@@ -246,8 +241,7 @@ Partial Public MustInherit Class BaseGenerator
         summnode.InnerText = Util.FormatCurrency(Summa)
         rootnode.AppendChild(summnode)
 
-        Dim v = xmldom.InnerXml
-        Return v
+        Return xmldom.InnerXml
     End Function
 
     Private Function PrepareSudeBisp() As String
@@ -263,8 +257,7 @@ Partial Public MustInherit Class BaseGenerator
         Dim datePlannednode As XmlNode = xmldom.CreateElement("date_planned")
         datePlannednode.InnerText = datePlanned
         data.AppendChild(datePlannednode)
-        Dim result As String = xmldom.InnerXml
-        Return result
+        Return xmldom.InnerXml
     End Function
 
 
@@ -444,8 +437,7 @@ Partial Public MustInherit Class BaseGenerator
             End If
         Next
         exsub.AppendChild(gr)
-        Dim result = xmldom.InnerXml
-        Return result
+        Return xmldom.InnerXml
     End Function
 
     Private Function GetGroupNode(ByVal xmldom As XmlDocument, ByVal totals As AssetsTotals) As XmlElement
@@ -517,8 +509,7 @@ Partial Public MustInherit Class BaseGenerator
     End Function
 
     Protected Function GetBalancePrice(ByVal manproc As ManagerProcedureDS.ManagerProcedureRow) As String
-        Dim result As String = ItemListBO.GetBalancePrice(manproc.manproc_id).ToString()
-        Return result
+        Return ItemListBO.GetBalancePrice(manproc.manproc_id).ToString()
     End Function
 
     ''' <summary>

@@ -276,8 +276,7 @@ Public Class EManager
             list.AddRange(EManagerInsurance._ParamIdentities)
             list.AddRange(EManagerRegAddress._ParamIdentities)
             list.AddRange(EManagerHomeAddress._ParamIdentities)
-            Dim result As Long() = list.ToArray(GetType(Long))
-            Return result
+            Return list.ToArray(GetType(Long))
         End Get
     End Property
 

@@ -72,8 +72,7 @@ Public Class EAssembly
             ids.AddRange(_ParamIdentities)
             ids.AddRange(EAgenda._ParamIdentities)
             ids.AddRange(ERepresentative._ParamIdentities)
-            Dim resIds As Long() = DirectCast(ids.ToArray(GetType(Long)), Long())
-            Return resIds
+            Return DirectCast(ids.ToArray(GetType(Long)), Long())
         End Get
     End Property
     ''' <summary>

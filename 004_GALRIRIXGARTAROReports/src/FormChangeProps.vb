@@ -67,14 +67,12 @@ Public Class FormChangeProps
         Get
             ' The cell must hold a string; a null or DBNull value fails here rather than falling
             ' through to the "no type" path.
-            Dim dsd As String = CType(_grid.DataRows(Me.m_RowNumber).Cells("datasource").Value, String).ToUpper
-            Return dsd
+            Return CType(_grid.DataRows(Me.m_RowNumber).Cells("datasource").Value, String).ToUpper
         End Get
     End Property
     Private ReadOnly Property DataName() As String
         Get
-            Dim tmp As String = CType(_grid.DataRows(Me.m_RowNumber).Cells("dataname").Value, String).ToUpper
-            Return tmp
+            Return CType(_grid.DataRows(Me.m_RowNumber).Cells("dataname").Value, String).ToUpper
         End Get
     End Property
 

@@ -121,13 +121,11 @@ Public Module GeneratorUtil
             file_name = file_name & FileExt
         End If
 
-        Dim dest_file_name = System.IO.Path.Combine(Settings.Instance.TempFolder, file_name)
-        Return dest_file_name
+        Return System.IO.Path.Combine(Settings.Instance.TempFolder, file_name)
     End Function
 
     Public Function SetHtmlExtension(ByVal file_name As String) As String
-        Dim NewFilename As String = file_name & ".html"
-        Return NewFilename
+        Return file_name & ".html"
     End Function
 
     Public Function WriteContentToFile(ByVal file_name As String, ByVal content As Byte(), ByVal zipped_data As Boolean) As String

@@ -8,8 +8,7 @@ Imports GALRIRIX.GARTARO.Common
 Public Class TemplatesFM
 
     Shared Function TemplateFileNames() As String()
-        Dim files As String() = Directory.GetFiles(Settings.Instance.UserTemplateFolder)
-        Return files
+        Return Directory.GetFiles(Settings.Instance.UserTemplateFolder)
     End Function
 
     Shared Function UserTemplateFileName(ByVal name As String) As String

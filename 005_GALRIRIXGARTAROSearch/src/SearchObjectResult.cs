@@ -92,8 +92,7 @@ namespace GALRIRIX.GARTARO.Search
             {
                 try
                 {
-                    Guid id = new Guid(this._id);
-                    return id;
+                    return new Guid(this._id);
                 }
                 catch
                 {

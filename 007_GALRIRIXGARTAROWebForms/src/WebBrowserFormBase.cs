@@ -124,8 +124,7 @@ namespace GALRIRIX.GARTARO.WebForms
 
         private WebProxy CreateProxy(Settings settings)
         {
-            WebProxy webProxy = new WebProxy(settings.AProxyServer, settings.AProxyPort);
-            return webProxy;
+            return new WebProxy(settings.AProxyServer, settings.AProxyPort);
         }
 
         private string ReadContent(HttpStatusCode status, StreamReader readStream)

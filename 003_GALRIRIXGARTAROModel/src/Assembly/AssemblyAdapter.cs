@@ -607,14 +607,12 @@ namespace GALRIRIX.GARTARO.Model.Assembly
 
         public decimal GetClaimSumAssemblyParticipantWithVote()
         {
-            decimal claimSum = 0;
-            return claimSum;
+            return 0;
         }
 
         public decimal GetClaimSumAssemblyParticipantWithoutVote()
         {
-            decimal claimSum = 0;
-            return claimSum;
+            return 0;
         }
 
         #endregion

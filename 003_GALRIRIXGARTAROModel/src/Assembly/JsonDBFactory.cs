@@ -563,8 +563,7 @@ namespace GALRIRIX.GARTARO.Model.Assembly
             {
                 templates.Add(new { actionID = Common.Util.ConvertLongToGuid(1169), typeId = Common.Util.ConvertLongToGuid(37), label = "Реестр кредиторов" });
             }
-            string json = new JavaScriptSerializer().Serialize(templates);
-            return json;
+            return new JavaScriptSerializer().Serialize(templates);
         }
 
         /// <summary>
@@ -924,8 +923,7 @@ namespace GALRIRIX.GARTARO.Model.Assembly
             lastAssemb.Add("typeName", "Адрес предыдущего собрания");
             lastAssemb.Add("address", LastAssemblyAddress(manProcId));
             var serializer = new JavaScriptSerializer();
-            var json = serializer.Serialize(new Dictionary<string, object>[] { managerAddress, deptorAddress, lastAssemb });
-            return json;
+            return serializer.Serialize(new Dictionary<string, object>[] { managerAddress, deptorAddress, lastAssemb });
         }
 
         /// <summary>

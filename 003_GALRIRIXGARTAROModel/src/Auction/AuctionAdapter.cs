@@ -492,8 +492,7 @@ namespace GALRIRIX.GARTARO.Model.Auction
 
         private WebProxy SetProxy(Settings settings)
         {
-            WebProxy proxy = new WebProxy(settings.AProxyServer, settings.AProxyPort);
-            return proxy;
+            return new WebProxy(settings.AProxyServer, settings.AProxyPort);
         }
 
         /// <summary>

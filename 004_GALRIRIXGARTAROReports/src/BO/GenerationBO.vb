@@ -147,8 +147,7 @@ Namespace BO
 
                         content = ZippedData.Compress(content)
 
-                        Dim newArchId As Guid = DocumentArchiveBO.Insert(manproc_id, action_id, document_id, date_created, date_created, doc_name, doc_type, content, System.Text.Encoding.UTF8.GetBytes(xml_param), True)
-                        Return newArchId
+                        Return DocumentArchiveBO.Insert(manproc_id, action_id, document_id, date_created, date_created, doc_name, doc_type, content, System.Text.Encoding.UTF8.GetBytes(xml_param), True)
                     End If
                 ElseIf document_row.extend.EndsWith("excel") Then
                     Dim fileName As String = String.Empty
@@ -178,8 +177,7 @@ Namespace BO
                         ' Excel content is archived without compression, and the last argument
                         ' False records that. The Word and HTML branches compress the content and
                         ' pass True.
-                        Dim newArchId As Guid = DocumentArchiveBO.Insert(manproc_id, action_id, document_id, date_created, date_created, doc_name, doc_type, content, System.Text.Encoding.UTF8.GetBytes(xml_param), False)
-                        Return newArchId
+                        Return DocumentArchiveBO.Insert(manproc_id, action_id, document_id, date_created, date_created, doc_name, doc_type, content, System.Text.Encoding.UTF8.GetBytes(xml_param), False)
                     End If
                 Else
                     Dim xml_param As String = String.Empty
@@ -192,8 +190,7 @@ Namespace BO
                     If BaseGenerator.IsDocWithNumbering(document_id) Then 'Формирование запасного колонтитула
                         GenerateFooter(ConvertLongToGuid(341), manproc_id, manager_id, procedure_id, deptor_id, gen.SupportFolderName, False, Date.Now)
 
-                        Dim documentId As Guid = generateDoc(manproc_id, content, gen, copy_flag, manager_id, procedure_id, action_id, document_id, deptor_id, author_id, date_created, doc_name, doc_type, xml_param)
-                        Return documentId
+                        Return generateDoc(manproc_id, content, gen, copy_flag, manager_id, procedure_id, action_id, document_id, deptor_id, author_id, date_created, doc_name, doc_type, xml_param)
 
                     ElseIf copy_flag Then
 
@@ -203,8 +200,7 @@ Namespace BO
 
                     content = ZippedData.Compress(content)
 
-                    Dim newArchId As Guid = DocumentArchiveBO.Insert(manproc_id, action_id, document_id, date_created, date_created, doc_name, doc_type, content, System.Text.Encoding.UTF8.GetBytes(xml_param), True)
-                    Return newArchId
+                    Return DocumentArchiveBO.Insert(manproc_id, action_id, document_id, date_created, date_created, doc_name, doc_type, content, System.Text.Encoding.UTF8.GetBytes(xml_param), True)
 
                 End If
             Catch ex As System.IO.IOException
@@ -714,8 +710,7 @@ Namespace BO
 
                         html_content = ZippedData.Compress(html_content)
 
-                        Dim newArchId As Guid = DocumentArchiveBO.Insert(manproc_id, action_id, document_id, date_created, date_created, document_name, document_type, html_content, System.Text.Encoding.UTF8.GetBytes(xml_param), True)
-                        Return newArchId
+                        Return DocumentArchiveBO.Insert(manproc_id, action_id, document_id, date_created, date_created, document_name, document_type, html_content, System.Text.Encoding.UTF8.GetBytes(xml_param), True)
                     End If
                 End If
             Finally

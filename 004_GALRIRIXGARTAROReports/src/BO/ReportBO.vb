@@ -1174,8 +1174,7 @@ Public Class ReportBO
         Implements IComparer(Of DeptorDS.DeptorRow)
 
         Public Function Compare(ByVal x As DeptorDS.DeptorRow, ByVal y As DeptorDS.DeptorRow) As Integer Implements System.Collections.Generic.IComparer(Of DeptorDS.DeptorRow).Compare
-            Dim comp As Integer = [String].Compare(x.name, y.name)
-            Return comp
+            Return [String].Compare(x.name, y.name)
         End Function
     End Class
 

@@ -439,8 +439,7 @@ namespace GALRIRIX.GARTARO.WebForms.PdfParser {
 			// Any run of 15 or 13 digits counts, with no label required, so another long number
 			// earlier in the text can be taken instead.
 			String regex = @"([0-9]{15})|([0-9]{13})";
-			String parsedValue = GetByRegex(sourceText , regex);
-			return parsedValue;
+			return GetByRegex(sourceText , regex);
 		}
 
 		/// <summary>
@@ -522,8 +521,7 @@ namespace GALRIRIX.GARTARO.WebForms.PdfParser {
 		public static String ParseJudgeName(String sourceText) {
 			// Two name orders are allowed: initials before the surname, or the surname before the
 			// initials, the latter only at the very end of the text.
-			String resultFormat = GetByRegex(sourceText , @"(?<=Судья\s+)(([а-яА-Я]{1}\.\s?[а-яА-Я]{1}\.\s?[а-яА-Я\-]+)|([а-яА-Я\-\–]+\s+[а-яА-Я]{1}\.\s?[а-яА-Я]{1}\.\s?)$)");
-			return resultFormat;
+			return GetByRegex(sourceText , @"(?<=Судья\s+)(([а-яА-Я]{1}\.\s?[а-яА-Я]{1}\.\s?[а-яА-Я\-]+)|([а-яА-Я\-\–]+\s+[а-яА-Я]{1}\.\s?[а-яА-Я]{1}\.\s?)$)");
 		}
 
 		/// <summary>

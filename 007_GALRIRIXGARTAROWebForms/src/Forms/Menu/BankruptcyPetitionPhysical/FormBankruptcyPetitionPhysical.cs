@@ -162,8 +162,7 @@ namespace GALRIRIX.GARTARO.WebForms.Forms.Menu.BankruptcyPetitionPhysical
                     try
                     {
                         String docContentFileName = selectFileDialog.FileName;
-                        var strJson = System.IO.File.ReadAllText(docContentFileName);
-                        return strJson;
+                        return System.IO.File.ReadAllText(docContentFileName);
                     }
                     catch (IOException ex)
                     {

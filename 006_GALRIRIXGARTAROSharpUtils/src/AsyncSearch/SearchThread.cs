@@ -101,21 +101,21 @@ namespace GALRIRIX.GARTARO.SharpUtils.AsyncSearch
         }
         void Worker()
         {
-            using (MyEnumerator myenumerator = new MyEnumerator())
+            using (DisposingEnumerator resultEnumerator = new DisposingEnumerator())
             {
                 while (!finish_work)
                 {
                     if (BeginSearch())
                     {
-                        myenumerator.Dispose();
+                        resultEnumerator.Dispose();
                         IEnumerable enumerable = Searcher.Find(Conditions);
                         State = State.GotResult;
-                        myenumerator.SetCollection(enumerable);
+                        resultEnumerator.SetCollection(enumerable);
                     }
-                    else if (!myenumerator.IsEnumeratorFinished)
+                    else if (!resultEnumerator.IsEnumeratorFinished)
                     {
                         State = State.NextPortion;
-                        object obj = myenumerator.GetNextInCollection();
+                        object obj = resultEnumerator.GetNextInCollection();
                         if (obj == null)
                         {
                             State = State.Done;

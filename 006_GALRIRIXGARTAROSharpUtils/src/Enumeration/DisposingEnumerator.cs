@@ -4,7 +4,7 @@ using System.Collections;
 
 namespace GALRIRIX.GARTARO.SharpUtils.Enumeration
 {
-    class MyEnumerator : IDisposable
+    class DisposingEnumerator : IDisposable
     {
         IEnumerable _collection;
         IEnumerator _enumerator;

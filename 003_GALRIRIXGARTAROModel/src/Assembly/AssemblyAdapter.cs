@@ -730,7 +730,7 @@ namespace GALRIRIX.GARTARO.Model.Assembly
             // Minutes are padded to two digits while hours are not. For 9:05 this gives "9 часов
             // 05 минут".
             result.Append("Собрание кредиторов состоится " + AssemblyDate.ToShortDateString() + "г. в " + AssemblyDate.Hour + " часов "
-                + AssemblyDate.Minute.ToString().ToString().PadLeft(2, '0') + " минут по местному времени"
+                + AssemblyDate.Minute.ToString().PadLeft(2, '0') + " минут по местному времени"
                 + " по адресу: " + GetPostAddress(АдресСобрания.полныйАдрес) + ", со следующей повесткой дня: " + Environment.NewLine);
             
             var phone = "________";
@@ -745,14 +745,14 @@ namespace GALRIRIX.GARTARO.Model.Assembly
                 + AssemblyRegBegin.Minute.ToString().PadLeft(2, '0') + " минут по местному времени."
                 + " Окончание регистрации участников собрания кредиторов: "
                 + AssemblyRegEnd.ToShortDateString() + "г. в " + AssemblyRegEnd.Hour + " часов "
-                + AssemblyRegEnd.Minute.ToString().ToString().PadLeft(2, '0') + " минут по местному времени. "
+                + AssemblyRegEnd.Minute.ToString().PadLeft(2, '0') + " минут по местному времени. "
                 + "Для участия в собрании необходимо иметь при себе паспорт или иной документ, удостоверяющий личность, надлежаще оформленную доверенность либо иной документ, подтверждающий полномочия на участие в собрании кредиторов. "
                 + "С документами, представляемыми к собранию кредиторов, можно ознакомиться, начиная c "
                 + AssemblyDocBegin.ToShortDateString() + "г. и до даты проведения собрания кредиторов включительно, по адресу: "
                 + GetPostAddress(АдресОзнакомленияСМатериалами.полныйАдрес) + ", с " + AssemblyDocBegin.Hour + " часов "
-                + AssemblyDocBegin.Minute.ToString().ToString().PadLeft(2, '0') + " минут до "
+                + AssemblyDocBegin.Minute.ToString().PadLeft(2, '0') + " минут до "
                 + AssemblyDocEnd.Hour + " часов "
-                + AssemblyDocEnd.Minute.ToString().ToString().PadLeft(2, '0')
+                + AssemblyDocEnd.Minute.ToString().PadLeft(2, '0')
                 + " минут по местному времени (кроме субботы, воскресенья и нерабочих праздничных дней), предварительно согласовав дату и время ознакомления по телефону: "
                 + phone + ". ");
 

@@ -85,7 +85,7 @@ Namespace GALRIRIX.GARTARO.Interop
     ''' MiddleName "C" give " B C", then "B C" after the final Trim.
     ''' </summary>
     Private Sub GetNameAndINN(ByVal em As ISubject, ByRef name As String, ByRef inn As String)
-      Dim is_nat As Boolean = GetType(INaturalPerson).IsAssignableFrom(DirectCast(em, IEconomicItem).Type)
+      Dim is_nat As Boolean = GetType(INaturalPerson).IsAssignableFrom(em.Type)
       If is_nat = False Then
         Dim lem As ILegalPerson = DirectCast(em, ILegalPerson)
         name = lem.ShortName

@@ -25,7 +25,7 @@ Namespace GALRIRIX.GARTARO.Interop
         Public Sub New(ByVal keyWord As String, ByVal description As String, ByVal hand As Array, ByVal creditor As Boolean)
             Me.KeyWord = keyWord
             Me.Description = description
-            Me.Hand = CType(hand, Array)
+            Me.Hand = hand
             Me.Creditor = creditor
         End Sub
     End Class

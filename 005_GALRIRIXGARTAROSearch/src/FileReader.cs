@@ -169,7 +169,7 @@ namespace GALRIRIX.GARTARO.Search
                     {
                         // Take off beginning of remainder
                         char[] temp = new char[ remainder.Length - numberToCopy ];
-                        System.Array.Copy( remainder, (int)numberToCopy, temp, 0, temp.Length );
+                        System.Array.Copy( remainder, numberToCopy, temp, 0, temp.Length );
                         remainder = temp;
                     }
                     else
@@ -219,7 +219,7 @@ namespace GALRIRIX.GARTARO.Search
                         {
                             // For example, with count 100, totalRead 40 and 8192 chars read, 8132
                             // are kept and 60 are copied out.
-                            int numberLeft = read_chars + totalRead - (int)count;
+                            int numberLeft = read_chars + totalRead - count;
                             remainder = new char[numberLeft];
 
                             System.Array.Copy( local_buffer, read_chars - numberLeft, remainder, 0, numberLeft );

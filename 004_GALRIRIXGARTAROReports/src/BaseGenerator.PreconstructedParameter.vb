@@ -600,8 +600,8 @@ Partial Public MustInherit Class BaseGenerator
                         ' The logo is scaled down, keeping its aspect ratio, to fit a box of 662
                         ' by 935 times ScreenScale. Example with ScreenScale 1: a 1324x500 logo
                         ' gives koef = max(2, 0.53) = 2, so it becomes 662x250.
-                        Dim pageWidth As Long = 662 * ScreenScale
-                        Dim pageHeight As Long = 935 * ScreenScale
+                        Dim pageWidth As Long = A4WEBWIDTH * ScreenScale
+                        Dim pageHeight As Long = A4WEBHEIGHT * ScreenScale
                         If logoWidth > pageWidth Or logoHeight > pageHeight Then
                             Dim koef As Single = 1
                             koef = Math.Max(logoWidth / pageWidth, logoHeight / pageHeight)

@@ -330,14 +330,14 @@ namespace GALRIRIX.GARTARO.Analytics.Forms
         {
 
             // Remove-then-add keeps a single subscription across repeated errors.
-            this.Navigated -= OnNavigateErrorTwo;
-            this.Navigated += OnNavigateErrorTwo;
+            this.Navigated -= OnDisconnectPageNavigated;
+            this.Navigated += OnDisconnectPageNavigated;
         }
 
         /// <summary>
         /// Событие ошибки браузера (Доп событие, когда отсутствует подключение к сети)
         /// </summary>
-        private void OnNavigateErrorTwo(Object sender, WebBrowserNavigatedEventArgs e)
+        private void OnDisconnectPageNavigated(Object sender, WebBrowserNavigatedEventArgs e)
         {
             // Runs after every later navigation too, because this handler is never removed; it
             // only finds the button when the page has one.

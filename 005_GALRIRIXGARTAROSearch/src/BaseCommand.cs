@@ -68,7 +68,7 @@ namespace GALRIRIX.GARTARO.Search
         }
 
         /// <summary>
-        /// CanExecuteChanged2 receives the same event args after the override has set CanExecute,
+        /// CanExecuteEvaluated receives the same event args after the override has set CanExecute,
         /// so subscribers see the final decision and can change it.
         /// </summary>
         void CanExecuteRoutedEventHandler(object sender, CanExecuteRoutedEventArgs e)
@@ -86,7 +86,7 @@ namespace GALRIRIX.GARTARO.Search
         }
 
         public event EventHandler ExecuteChanged;
-        public event CanExecuteRoutedEventHandler CanExecuteChanged2;
+        public event CanExecuteRoutedEventHandler CanExecuteEvaluated;
 
         private void OnExecuteChanged()
         {
@@ -96,8 +96,8 @@ namespace GALRIRIX.GARTARO.Search
 
         private void OnCanExecuteChanged(CanExecuteRoutedEventArgs e)
         {
-            if (CanExecuteChanged2 != null)
-                CanExecuteChanged2(this, e);
+            if (CanExecuteEvaluated != null)
+                CanExecuteEvaluated(this, e);
         }
 
         protected void OnPropertyChanged(string name)

@@ -29,13 +29,13 @@ Namespace GALRIRIX.GARTARO.Interop
     ''' </summary>
     Public Function StartTransaction() As GALRIRIX.BLL.ITransaction Implements GALRIRIX.Economic.Subjects.IHome.StartTransaction
       _contactData = New ContactDS()
-      ' The transaction begins on cl as soon as it is constructed.
-      Return New AccountTransactionCommit.ContactTransaction(Me, cl)
+      ' The transaction begins on _connection as soon as it is constructed.
+      Return New AccountTransactionCommit.ContactTransaction(Me, _connection)
     End Function
 
     Public ReadOnly Property TimeProvider() As ITimeProvider Implements GALRIRIX.Economic.Subjects.IHome.TimeProvider
       Get
-        Return cm
+        Return _timeProvider
       End Get
     End Property
 
@@ -85,7 +85,7 @@ Namespace GALRIRIX.GARTARO.Interop
     ''' MiddleName "C" give " B C", then "B C" after the final Trim.
     ''' </summary>
     Private Sub GetNameAndINN(ByVal em As ISubject, ByRef name As String, ByRef inn As String)
-      Dim is_nat As Boolean = GetType(INaturalPerson).IsAssignableFrom(DirectCast(em, IEconomicItem).Type)
+      Dim is_nat As Boolean = GetType(INaturalPerson).IsAssignableFrom(em.Type)
       If is_nat = False Then
         Dim lem As ILegalPerson = DirectCast(em, ILegalPerson)
         name = lem.ShortName
@@ -142,8 +142,7 @@ Namespace GALRIRIX.GARTARO.Interop
     End Property
 
     Public Function AddCustomField(ByVal em As GALRIRIX.Economic.Import.IEconomicItem, ByVal name As String, ByVal value As String) As GALRIRIX.Economic.Import.ICustomField Implements GALRIRIX.Economic.Subjects.IHome.AddCustomField
-      Dim row As GALRIRIX.Economic.Import.ICustomField = Nothing
-      Return row
+      Return Nothing
     End Function
 
 #End Region
@@ -154,15 +153,15 @@ Namespace GALRIRIX.GARTARO.Interop
 
 #Region " Members "
 
-    Private cl As DbConnection
-    Private cm As SimpleTimeProvider = New SimpleTimeProvider
+    Private _connection As DbConnection
+    Private _timeProvider As SimpleTimeProvider = New SimpleTimeProvider
 
 #End Region
 
 #Region " Constructors "
 
     Public Sub New(ByVal connection As DbConnection)
-      cl = connection
+      _connection = connection
     End Sub
 
 #End Region

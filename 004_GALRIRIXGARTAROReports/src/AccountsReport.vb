@@ -118,8 +118,7 @@ Public Class EDeptorCurrentAccount
             Dim list As New ArrayList
             list.AddRange(_depCurrAccountParams)
             list.AddRange(EBankRegAddress._ParamIdentities)
-            Dim param As Long() = DirectCast(list.ToArray(GetType(Long)), Long())
-            Return param
+            Return DirectCast(list.ToArray(GetType(Long)), Long())
         End Get
     End Property
 
@@ -470,8 +469,7 @@ Public Class EDeptor
             End If
             ' ToArray(GetType(Long)) needs every element in the list to be a Long. Adding
             ' anything else here makes the conversion throw.
-            Dim param As Long() = DirectCast(list.ToArray(GetType(Long)), Long())
-            Return param
+            Return DirectCast(list.ToArray(GetType(Long)), Long())
 
 
         End Get
@@ -497,14 +495,14 @@ End Class
 
 
 ''' <summary>
-''' ei carries the deal number, and _tab is the expense table paged by EExpenseInventory.
+''' _dealNumber carries the deal number, and _tab is the expense table paged by EExpenseInventory.
 ''' </summary>
 Public Class ExpenseInventoryContext
     Friend _tab As AccountingOutcomeDataTable
-    Friend ei As String
+    Friend _dealNumber As String
     Public Sub New(ByVal dealnumber As String, ByVal outcome As AccountingOutcomeDataTable)
         _tab = outcome
-        ei = dealnumber
+        _dealNumber = dealnumber
     End Sub
 End Class
 
@@ -597,7 +595,7 @@ Public Class EExpenseInventoryPage
     ''' start and end are inclusive 1-based row indexes. empty_rows is non-zero only for the
     ''' trailing page that was not filled.
     ''' </summary>
-    Private _n As Integer
+    Private _number As Integer
     Private _start_ind As Integer
     Private _end_ind As Integer
     Private _empty_rows As Integer
@@ -613,14 +611,14 @@ Public Class EExpenseInventoryPage
     Public Sub New(ByVal number As Integer, ByVal start_ind As Integer, _
                     ByVal end_ind As Integer, Optional ByVal emp_rows As Integer = 0)
         MyBase.New("expense_inventory_page")
-        Me._n = number
+        Me._number = number
         Me._start_ind = start_ind
         Me._end_ind = end_ind
         Me._empty_rows = emp_rows
     End Sub
 
     Protected Overrides Sub _Eval(ByVal context As Object)
-        Me.number.Value = Me._n
+        Me.number.Value = Me._number
         Me.start_index.Value = Me._start_ind
         Me.end_index.Value = Me._end_ind
         Me.empty_rows.Value = Me._empty_rows
@@ -714,7 +712,7 @@ Public Class EExpenseInventory
             Me.AppendChild(New EExpenseInventoryPage(rows_col, start_ind, start_ind + curr_page_rows - 1, page_index))
         End If
 
-        Me.deal_number.Value = ctx.ei
+        Me.deal_number.Value = ctx._dealNumber
         Dim add_em_page As Boolean = False
         If rows_col > 0 Then
             ' Every row is at least one line high, so page_col = 0 only when the last row

@@ -347,14 +347,14 @@ namespace GALRIRIX.GARTARO.DBUpdate.DebtorFamily
         /// <param name="data">Данные о супругах и иждивенцах.</param>
         /// <param name="jsonModel">Модель конвертированных данных json из таблицы Debtor.</param>
         /// <returns>Модели, сохраняемые в таблице DebtorFamily.</returns>
-        internal List<DebtorProfile2> ConvertToDebtorFamilyFromSpouse(DebtorProfile data, DebtorData2 jsonModel)
+        internal List<DebtorFamilyModel> ConvertToDebtorFamilyFromSpouse(DebtorProfile data, DebtorData2 jsonModel)
         {
             // Если модель конвертированных данных json из таблицы Debtor пуста, возвращем пустой лист.
             if (jsonModel == null) 
-                return new List<DebtorProfile2>();
+                return new List<DebtorFamilyModel>();
 
             // One DebtorFamily row is produced per spouse entry, in json order.
-            var debtorFamilies = new List<DebtorProfile2>();
+            var debtorFamilies = new List<DebtorFamilyModel>();
 
             // Конвертирование данных о супругах.
             foreach (var spouse in jsonModel.spouses)
@@ -380,9 +380,9 @@ namespace GALRIRIX.GARTARO.DBUpdate.DebtorFamily
         /// <param name="data">Данные о супругах и иждивенцах.</param>
         /// <param name="spouse">Данные о супругах.</param>
         /// <returns>Модели, сохраняемые в таблице DebtorFamily.</returns>
-        private DebtorProfile2 ConvertToDebtorFamilyFromSpouse(DebtorProfile data, Spouse spouse)
+        private DebtorFamilyModel ConvertToDebtorFamilyFromSpouse(DebtorProfile data, Spouse spouse)
         {
-            var model = new DebtorProfile2();
+            var model = new DebtorFamilyModel();
 
             // New id for every run. GenerateGuid is virtual so the id source can be replaced.
             model.Id = GenerateGuid();
@@ -565,7 +565,7 @@ namespace GALRIRIX.GARTARO.DBUpdate.DebtorFamily
         /// </summary>
         /// <param name="debtorFamilies">Модели таблицы DebtorFamily.</param>
         /// <returns>Модели для сохранения в БД.</returns> 
-        private List<Addresses3.Applicant> ConvertToDebtorFamilyDbModel(List<DebtorProfile2> debtorFamilies)
+        private List<Addresses3.Applicant> ConvertToDebtorFamilyDbModel(List<DebtorFamilyModel> debtorFamilies)
         {
             var debtorFamilyDbModels = new List<Addresses3.Applicant>();
             foreach (var item in debtorFamilies)

@@ -18,13 +18,13 @@ namespace Debtor
     /// <summary>
     /// Информация о должнике
     /// </summary>
-    internal class DebtorProfile2
+    internal class DebtorFamilyModel
     {
         /// <summary>
         /// Nested objects and collections are created up front so callers can read or add to them
         /// without null checks, even when the JSON leaves those fields out.
         /// </summary>
-        public DebtorProfile2()
+        public DebtorFamilyModel()
         {
             Passport = new PassportDetails();
             // One certificate per kind; adding a second certificate of the same kind with Add

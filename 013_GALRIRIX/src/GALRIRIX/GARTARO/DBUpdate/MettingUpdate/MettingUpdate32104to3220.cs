@@ -55,7 +55,7 @@ namespace GALRIRIX.GARTARO.DBUpdate.MettingUpdate
                 var assemblyDS = new AssemblyDS();
                 // Only creditor committee meetings (type 2) are loaded and then updated. Other
                 // assembly types are left unchanged.
-                __GetMeetingPartData(assemblyDS);
+                GetMeetingPartData(assemblyDS);
                 AddVideType(assemblyDS);
             }
             catch (Exception ex)
@@ -89,14 +89,14 @@ namespace GALRIRIX.GARTARO.DBUpdate.MettingUpdate
             // The write-back happens only if at least one row changed. The adapter then sends only
             // rows whose state is modified.
             if (isUpdate)
-                __UpdateMeetingData(avtoTypeDS);
+                UpdateMeetingData(avtoTypeDS);
         }
 
         /// <summary>
         /// обновляем данные собраний
         /// </summary>
         /// <param name="updateDS"></param>
-        private void __UpdateMeetingData(AssemblyDS updateDS)
+        private void UpdateMeetingData(AssemblyDS updateDS)
         {
             try
             {
@@ -104,7 +104,7 @@ namespace GALRIRIX.GARTARO.DBUpdate.MettingUpdate
                 adapter.TableMappings.Add("Table", "Assembly");
                 // The update command is built without the transaction set, so it does not take
                 // part in updateTrans unless the adapter assigns one.
-                adapter.UpdateCommand = __GetMeetingUpdateCommand();
+                adapter.UpdateCommand = GetMeetingUpdateCommand();
                 adapter.Update(updateDS);
             }
             catch (Exception ex)
@@ -117,7 +117,7 @@ namespace GALRIRIX.GARTARO.DBUpdate.MettingUpdate
         /// загружаем данные собраний
         /// </summary>
         /// <param name="assemblyDS"></param>
-        private void __GetMeetingPartData(AssemblyDS assemblyDS)
+        private void GetMeetingPartData(AssemblyDS assemblyDS)
         {
             try
             {
@@ -142,7 +142,7 @@ namespace GALRIRIX.GARTARO.DBUpdate.MettingUpdate
         /// получение команды обновления собраний
         /// </summary>
         /// <returns></returns>
-        private IDbCommand __GetMeetingUpdateCommand()
+        private IDbCommand GetMeetingUpdateCommand()
         {
             IDbCommand cur = connection.CreateCommand();
             cur.CommandText = "UPDATE Assembly SET json = @json WHERE assembly_id = @assembly_id";

@@ -7,7 +7,7 @@ namespace Addresses3
     /// Debtor or heir record serialised with Newtonsoft.Json; the JsonProperty names are the wire
     /// keys, so renaming a C# property is safe but changing a key breaks existing JSON.
     /// </summary>
-    class Debtor2
+    class HeirRecord
     {
         [JsonProperty("id")]
         public string Id { get; set; }

@@ -34,7 +34,7 @@ namespace Dependents
         public string MiddleName { get; set; }
 
         /// <summary>
-        /// Defaults to false when "sex" is absent, whereas Debtor2.IsMale defaults to true.
+        /// Defaults to false when "sex" is absent, whereas HeirRecord.IsMale defaults to true.
         /// </summary>
         [JsonProperty("sex")]
         public bool Sex { get; set; } = false;

@@ -84,7 +84,7 @@ namespace Statements
         /// and certificate fields.
         /// </summary>
         [System.ComponentModel.Description("Наследники должника")]
-        public IList<Debtor2> heirs { get; set; } = new List<Debtor2>();
+        public IList<HeirRecord> heirs { get; set; } = new List<HeirRecord>();
         [System.ComponentModel.Description("Название процедуры, откуда открываем свойства должника")]
         public string pName { get; set; }
 

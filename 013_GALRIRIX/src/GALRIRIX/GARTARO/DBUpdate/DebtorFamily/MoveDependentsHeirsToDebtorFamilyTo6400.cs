@@ -509,7 +509,7 @@ VALUES (
         }
 
         // Преобразовать данные наследника в 'Debtor2'.
-        private Debtor2 ConvertHeirJsonToDebtorFamily(Guid debtorId, Addresses3.Debtor2 hJson)
+        private Debtor2 ConvertHeirJsonToDebtorFamily(Guid debtorId, Addresses3.HeirRecord hJson)
         {
             var dependentData = new Debtor2();
             dependentData.Id = GenerateGuid();

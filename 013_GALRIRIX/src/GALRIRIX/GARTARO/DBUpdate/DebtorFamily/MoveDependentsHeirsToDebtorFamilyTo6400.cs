@@ -12,7 +12,6 @@ using Dependents;
 using Statements;
 using Address = Addresses2.Address;
 using Certificate = Addresses.Certificate;
-using Debtor2 = DebtorPassport.Debtor2;
 using Dependent = Dependents.Dependent;
 using FoundationInfo = DebtorPassport.FoundationInfo;
 using IdentityDocument = DebtorPassport.IdentityDocument;
@@ -143,7 +142,7 @@ namespace GALRIRIX.GARTARO.DBUpdate.DebtorFamily
             if (serializer == null) return;
 
             // Получить данные о иждивенцах и наследниках.
-            List<Debtor2> familyMembers = BuildFamilyMembers(debtorData.DebtorId, serializer);
+            List<DebtorFamilyMember> familyMembers = BuildFamilyMembers(debtorData.DebtorId, serializer);
 
             // Сохранить запись с данными иждивенца или наследника.
             foreach (var member in familyMembers)
@@ -166,13 +165,13 @@ namespace GALRIRIX.GARTARO.DBUpdate.DebtorFamily
         }
 
         // Получить список данных о супругах в БД 6.3.
-        internal List<Debtor2> ReadFamilyMembers(Guid debtorId)
+        internal List<DebtorFamilyMember> ReadFamilyMembers(Guid debtorId)
         {
             string sqlSelect = $@"
 SELECT id, inn, snils, lastname, firstname, middlename, is_heir, certificates_json FROM DebtorFamily
 WHERE debtor_id = @debtor_id";
 
-            var spouses = new List<Debtor2>();
+            var spouses = new List<DebtorFamilyMember>();
             try
             {
                 using (var cmd = CreateCommand(sqlSelect))
@@ -183,7 +182,7 @@ WHERE debtor_id = @debtor_id";
                     {
                         while (reader.Read())
                         {
-                            var spouse = new Debtor2();
+                            var spouse = new DebtorFamilyMember();
                             spouse.Id = ReadOrDefault(reader, "id", Guid.Empty);
                             spouse.INN = ReadOrDefault<string>(reader, "inn", null);
                             spouse.SNILS = ReadOrDefault<string>(reader, "snils", null);
@@ -236,10 +235,10 @@ WHERE debtor_id = @debtor_id";
         }
 
         // Получить список данных об иждивенцах и наследниках из json должника.
-        internal List<Debtor2> BuildFamilyMembers(Guid debtorId, DebtStatement debtorJson)
+        internal List<DebtorFamilyMember> BuildFamilyMembers(Guid debtorId, DebtStatement debtorJson)
         {
-            if (debtorJson == null) return new List<Debtor2>();
-            var familyData = new List<Debtor2>();
+            if (debtorJson == null) return new List<DebtorFamilyMember>();
+            var familyData = new List<DebtorFamilyMember>();
 
             foreach (var dJson in debtorJson.dependents)
             {
@@ -327,7 +326,7 @@ WHERE type_id = @type_id AND inn = @inn";
         }
 
         // Сохранить данные иждивенца (наследника).
-        private void UpdateDebtorFamilyMember(Debtor2 member)
+        private void UpdateDebtorFamilyMember(DebtorFamilyMember member)
         {
             string sql = $@"
 INSERT INTO DebtorFamily (
@@ -407,10 +406,10 @@ VALUES (
             }
         }
 
-        // Преобразовать 'Dependent' в 'Debtor2'.
-        private Debtor2 ConvertDependentJsonToDebtorFamily(Guid debtorId, Dependent dJson)
+        // Преобразовать 'Dependent' в 'DebtorFamilyMember'.
+        private DebtorFamilyMember ConvertDependentJsonToDebtorFamily(Guid debtorId, Dependent dJson)
         {
-            var dependentData = new Debtor2();
+            var dependentData = new DebtorFamilyMember();
             dependentData.Id = GenerateGuid();
             dependentData.DebtorId = debtorId;
             dependentData.Lastname = dJson.LastName;
@@ -508,10 +507,10 @@ VALUES (
             return dependentData;
         }
 
-        // Преобразовать данные наследника в 'Debtor2'.
-        private Debtor2 ConvertHeirJsonToDebtorFamily(Guid debtorId, Addresses3.HeirRecord hJson)
+        // Преобразовать данные наследника в 'DebtorFamilyMember'.
+        private DebtorFamilyMember ConvertHeirJsonToDebtorFamily(Guid debtorId, Addresses3.HeirRecord hJson)
         {
-            var dependentData = new Debtor2();
+            var dependentData = new DebtorFamilyMember();
             dependentData.Id = GenerateGuid();
             dependentData.DebtorId = debtorId;
             dependentData.Lastname = hJson.LastName;

@@ -9,7 +9,7 @@ namespace DebtorPassport
 	/// A relative of the debtor stored in the case file, with personal details, documents, flags
 	/// and the living-wage category.
 	/// </summary>
-	internal class Debtor2
+	internal class DebtorFamilyMember
 	{
 		[JsonProperty("id")]
 		public Guid Id

@@ -129,7 +129,7 @@ Public Class IconList
 	''' <summary>
 	''' These search-button images belong to the lookup search control.
 	''' </summary>
-	Public Const ButtonSearchHover As String = "button_search_in_lookup_hover.png" ' Mantis 887
+	Public Const ButtonSearchHover As String = "button_search_in_lookup_hover.png"
 	Public Const ButtonSearchOn As String = "button_search_in_lookup_on.png"
 
 	Public Const Clone As String = "clone.png"
@@ -286,5 +286,5 @@ Public Class IconList
 	Public Const Analytics As String = "analytics.png"
 
 
-	Public Const RealExpense As String = "RealExpense.png" 'Mantis. Issue 0001386
+	Public Const RealExpense As String = "RealExpense.png"
 End Class

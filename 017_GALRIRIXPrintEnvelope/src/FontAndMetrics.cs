@@ -125,7 +125,7 @@ namespace GALRIRIX.PrintEnvelope
 								break;
 							case "key.Length":
 								if(key!="")
-									data[key] = (ValueType)new SizeF(width, height);
+									data[key] = new SizeF(width, height);
 								width = 0;
 								height = 0;
 								int l = int.Parse(value);
@@ -147,7 +147,7 @@ namespace GALRIRIX.PrintEnvelope
 				// Saves the last key read, since a key is only stored when the next key.Length
 				// line starts.
 				if(key!="")
-					data[key] = (ValueType)new SizeF(width, height);
+					data[key] = new SizeF(width, height);
 			}
 			return data;
 		}

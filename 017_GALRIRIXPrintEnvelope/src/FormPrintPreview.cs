@@ -546,7 +546,7 @@ namespace GALRIRIX.PrintEnvelope
                 ctlStatusbarPrinter.Text = (m_Document == null) ? String.Empty : this.printer_name;
 
                 EnvelopeSize envelopeSize = s.AEnvelopeSize;
-                ctlStatusbarStatus.Text = UCCommons.BuildEnvelopeString(envelopeSize, (IEnumerable)printer_paper_sizes);
+                ctlStatusbarStatus.Text = UCCommons.BuildEnvelopeString(envelopeSize, printer_paper_sizes);
 
                 this.FillEnvelopeList();
 
@@ -1216,7 +1216,7 @@ namespace GALRIRIX.PrintEnvelope
 
                 EnvelopeSize envelope_size = s.AEnvelopeSize;
                 EnvelopeMetrics envelope_metrics = Factory.Metrics(envelope_size);
-                PaperSize new_paper = FormPrintPreview.FixPaperSize(envelope_metrics,(IEnumerable)printer_paper_sizes);
+                PaperSize new_paper = FormPrintPreview.FixPaperSize(envelope_metrics,printer_paper_sizes);
   
  
                 // Landscape is written only when it differs from the wanted value, avoiding a
@@ -1242,7 +1242,7 @@ namespace GALRIRIX.PrintEnvelope
                 int rows = GetPageRows(envelope_size);
 				ctlPreview.StartPage = m_CurrentEnvelope * rows;
 				ctlPreview.Rows = rows;
-				ctlStatusbarStatus.Text = UCCommons.BuildEnvelopeString(envelope_size, (IEnumerable)printer_paper_sizes);
+				ctlStatusbarStatus.Text = UCCommons.BuildEnvelopeString(envelope_size, printer_paper_sizes);
 			}
 
             log.Debug($"ctlPreview.InvalidatePreview for Rows={ctlPreview.Rows}, StartPage={ctlPreview.StartPage}");

@@ -2797,7 +2797,7 @@ namespace GALRIRIX.PrintEnvelope {
       g.DrawString("(Оттиск календарного", fntGalririxTextBold, prnBrush, origin.X - metrics.l2 + metrics.l1 + 7F - (25F / 2F), origin.Y - metrics.h1 - 9F + 25F + 0.5F, sfmtCenterTop);
       g.DrawString("штемпеля)", fntGalririxTextBold, prnBrush, origin.X - metrics.l2 + metrics.l1 + 7F - (25F / 2F), origin.Y - metrics.h1 - 9F + 25F + 0.5F + m_Printer.GetHeight(fntGalririxTextBold), sfmtCenterTop);
 
-      Font font = new Font("Times New Roman", (float)14, FontStyle.Regular, GraphicsUnit.Point);
+      Font font = new Font("Times New Roman", 14, FontStyle.Regular, GraphicsUnit.Point);
       g.DrawString("ПОСЫЛКА", font, prnBrush, origin.X + metrics.l3 + 10f, origin.Y - metrics.h2 - 35F - 11f, sfmtCenterTop);
       font.Dispose();
       font = null;
@@ -3488,7 +3488,7 @@ namespace GALRIRIX.PrintEnvelope {
       {
 
         //  Место наклеивания
-        using (Font font = new Font("Times New Roman", (float)(3), FontStyle.Regular, GraphicsUnit.Millimeter, this.fntGalririxText.GdiCharSet, true)) {
+        using (Font font = new Font("Times New Roman", 3, FontStyle.Regular, GraphicsUnit.Millimeter, this.fntGalririxText.GdiCharSet, true)) {
           float x = origin.X + 142f;
           float y = origin.Y - 24f;
           object oo = g.SaveGraphicState();

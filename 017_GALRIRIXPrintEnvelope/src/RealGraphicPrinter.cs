@@ -295,7 +295,7 @@ namespace GALRIRIX.PrintEnvelope
 				iheight = b*2;
 			}
 			// The result is in pixels rather than millimetres, and is truncated to whole pixels.
-			iwidth = (int)(iwidth*(double)PixelOnMillimetr);
+			iwidth = (int)(iwidth*PixelOnMillimetr);
 			iheight = (int)(iheight*PixelOnMillimetr);
 		}
 

@@ -36,7 +36,7 @@ namespace GALRIRIX.PrintEnvelope
 	/// </summary>
 	/// <returns></returns>
 	public  int Value
-	{get{return (int)CodeAndDescriptionAttribute.GetValueByCode(typeof(ETypeBlank), this.Code);}}
+	{get{return CodeAndDescriptionAttribute.GetValueByCode(typeof(ETypeBlank), this.Code);}}
 
 
 	/// <summary>

@@ -667,7 +667,7 @@ namespace GALRIRIX.PrintEnvelope.CustomBlank.UI
 					if (customBlank.TypeBlank == ETypeBlank.Letter)
 						cbp = Templates.GetEnvelopePage();
 					else
-					if ((int)customBlank.TypeBlank == (int)ETypeBlank.Notify)
+					if (customBlank.TypeBlank == ETypeBlank.Notify)
 						cbp = 	Templates.GetNotifyPage();
 				}
 				// For a type other than Letter or Notify a null page is added here.

@@ -415,7 +415,7 @@ namespace GALRIRIX.PrintEnvelope.CustomBlank.UI
             if (spec != null)
             {
                 //клонируем
-                IFieldSpecification result = spec.Clone() as IFieldSpecification;
+                IFieldSpecification result = spec.Clone();
                 // Without a Fielder nothing is cloned or added.
                 if (result != null && mFielder != null)
                 {

@@ -300,12 +300,12 @@ namespace GALRIRIX.PrintEnvelope.CustomBlank.UI
         public void ZoomAdapt()
         {
             // Blank size in pixels at scale 1, used to fit the page into the parent.
-            Size pPTC = TextLineShape.TransformPointToPixel(this, new SizeF((float)m_Blank.Width, (float)m_Blank.Height), new PointF(1.0F, 1.0F));
+            Size pPTC = TextLineShape.TransformPointToPixel(this, new SizeF(m_Blank.Width, m_Blank.Height), new PointF(1.0F, 1.0F));
 
             // The 20-pixel margin keeps scrollbars from appearing; the smaller factor wins so the
             // whole page fits.
-            float factorX = (float)(Parent.Width - 20f) / (float)pPTC.Width;
-            float factorY = (float)(Parent.Height - 20f) / (float)pPTC.Height;
+            float factorX = (Parent.Width - 20f) / pPTC.Width;
+            float factorY = (Parent.Height - 20f) / pPTC.Height;
             float zoom = factorX;
             if (factorX > factorY)
                 zoom = factorY;
@@ -351,7 +351,7 @@ namespace GALRIRIX.PrintEnvelope.CustomBlank.UI
         {
             if (m_Blank != null)
             {
-                SizeF sizeF = new SizeF((float)m_Blank.Width, (float)m_Blank.Height);
+                SizeF sizeF = new SizeF(m_Blank.Width, m_Blank.Height);
                 // Control size follows blank size times zoom, so the parent can scroll the whole
                 // page.
                 this.Size = TextLineShape.TransformPointToPixel(this, sizeF, ViewScale);

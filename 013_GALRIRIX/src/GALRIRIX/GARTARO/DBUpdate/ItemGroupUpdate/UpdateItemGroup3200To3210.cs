@@ -163,12 +163,12 @@ namespace GALRIRIX.GARTARO.DBUpdate.ItemGroupUpdate
                 {
                     dbCommand.CommandText = _cmd;
                     dbCommand.Transaction = trans;
-                    dbCommand.AddWithValue("@category_type", (object)categoryType);
+                    dbCommand.AddWithValue("@category_type", categoryType);
                     AccountDS accountDs = new AccountDS();
                     IDbDataAdapter adapter = conn.GetAdapter();
-                    adapter.SelectCommand = (IDbCommand)dbCommand;
+                    adapter.SelectCommand = dbCommand;
                     adapter.TableMappings.Add("Table", "AccountCategory");
-                    adapter.Fill((System.Data.DataSet)accountDs);
+                    adapter.Fill(accountDs);
                     return accountDs;
                 }
             }
@@ -207,9 +207,9 @@ namespace GALRIRIX.GARTARO.DBUpdate.ItemGroupUpdate
                     dbCommand.AddParameterWithoutValue("@report_order_by", System.Data.DbType.Int32, 0, "report_order_by");
                     dbCommand.AddParameterWithoutValue("@is_personal_property_group", System.Data.DbType.Boolean, 2, "is_personal_property_group");
                     IDbDataAdapter adapter = conn.GetAdapter();
-                    adapter.InsertCommand = (IDbCommand)dbCommand;
+                    adapter.InsertCommand = dbCommand;
                     adapter.TableMappings.Add("Table", "ItemGroup");
-                    adapter.Update((System.Data.DataSet)itemGroupDs);
+                    adapter.Update(itemGroupDs);
                 }
             }
             catch (Exception ex)

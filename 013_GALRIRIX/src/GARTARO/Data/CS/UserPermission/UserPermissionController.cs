@@ -166,7 +166,7 @@ namespace GARTARO.Data.CS.UserPermission
 
         private DataTable Query(string sql, params object[] args)
         {
-            return DataAccess.Fill((IDbConnection)_conn, new DataTable(), sql, args);
+            return DataAccess.Fill(_conn, new DataTable(), sql, args);
         }
 
         private static List<User> ToUsers(DataTable table)

@@ -135,21 +135,21 @@ namespace GALRIRIX.Common.UI.Helpers
 			#region Execute command
 			// The view comes from the Tag set in SetUpToolBar. A control without an IView tag
 			// makes the click do nothing.
-			IView view =((SmartItemEventArgs)e).Item.ParentSmartControl.Tag as IView;
+			IView view =e.Item.ParentSmartControl.Tag as IView;
 			if(view==null)
 				return;
 
 			// The item's Tag must hold an Action, because the cast throws otherwise.
-			view.Controller.DoCommand(((Action)((SmartItemEventArgs)e).Item.Tag).Command);
+			view.Controller.DoCommand(((Action)e.Item.Tag).Command);
 			#endregion
 
 			#region Change Enabled And Checked Property
 			// This refreshes the items under the clicked item's parent; an item placed directly
 			// on the toolbar refreshes the whole toolbar.
-			if(((SmartItemEventArgs)e).Item!=null && ((SmartItemEventArgs)e).Item.ParentItem==null)
-				ChangeEnabledAndChecket(((SmartItemEventArgs)e).Item.ParentSmartControl as SmartToolBar,view);
-			else if(((SmartItemEventArgs)e).Item!=null)
-				ChangeEnabledAndChecket(((SmartItemEventArgs)e).Item.ParentItem,view);			
+			if(e.Item!=null && e.Item.ParentItem==null)
+				ChangeEnabledAndChecket(e.Item.ParentSmartControl as SmartToolBar,view);
+			else if(e.Item!=null)
+				ChangeEnabledAndChecket(e.Item.ParentItem,view);			
 			#endregion						
 		}
 

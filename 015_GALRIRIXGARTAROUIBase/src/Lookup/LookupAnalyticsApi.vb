@@ -37,7 +37,7 @@ Namespace Lookup
             ' immediately on a timer thread.
             SendChangeState()
             AddHandler ContactAPI.Instance.OnError, AddressOf DSHome_OnError
-            Me._threadTimer = New System.Threading.Timer(AddressOf TimerCallback1, Nothing, 0, 5000)
+            Me._threadTimer = New System.Threading.Timer(AddressOf PollConnectionState, Nothing, 0, 5000)
 
         End Sub
 
@@ -45,7 +45,7 @@ Namespace Lookup
         ''' Runs on a thread-pool thread, so handlers of the events it raises are not on the UI
         ''' thread. Polling is skipped while a search is running.
         ''' </summary>
-        Private Sub TimerCallback1(ByVal state As Object)
+        Private Sub PollConnectionState(ByVal state As Object)
             If Me._runningStateSearchTask = True Then
                 Return
             End If

@@ -227,9 +227,9 @@ Namespace Lookup.LightLookup
                                                                 MyState.ArrRows = CType(dataSource.Value.Clone(), ArrayList)
                                                                 FillContentViewGrid()
                                                             ElseIf Not IsNothing(MyState.Source) Then
-                                                                Dim result123 = TryCast(result, ICollection(Of KeyValuePair(Of DataRow, DataRow)))
-                                                                If Not IsNothing(result123) Then
-                                                                    For Each item In result123
+                                                                Dim portion = TryCast(result, ICollection(Of KeyValuePair(Of DataRow, DataRow)))
+                                                                If Not IsNothing(portion) Then
+                                                                    For Each item In portion
                                                                         ' The grid row and its source row are added at the
                                                                         ' same index, which keeps the FindRow mapping valid.
                                                                         Me.MyState.Source.Rows.Add(item.Key.ItemArray)

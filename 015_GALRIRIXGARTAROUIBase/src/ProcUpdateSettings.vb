@@ -190,20 +190,20 @@ Public Class ProcUpdateSettings
     ''' Обновляем файлы
     ''' </summary>
     Private Function UpdateFiles() As Boolean
-        Dim fn1 As String = UserSettings.Instance.FullPath() & "$"
+        Dim backupPath As String = UserSettings.Instance.FullPath() & "$"
         Dim fn As String = UserSettings.Instance.FullPath
         Dim tmp = TempFileName
         ' Any earlier backup is deleted first, because File.Move fails when the destination
         ' exists.
-        If File.Exists(fn1) Then File.Delete(fn1)
+        If File.Exists(backupPath) Then File.Delete(backupPath)
 
         Try
-            File.Move(fn, fn1)
+            File.Move(fn, backupPath)
             File.Move(tmp, fn)
             Return True
         Catch ex As Exception
             ' Puts the original file back if the temp file could not be moved into place.
-            If File.Exists(fn1) Then File.Move(fn1, fn)
+            If File.Exists(backupPath) Then File.Move(backupPath, fn)
             Throw
         End Try
     End Function

@@ -17,7 +17,7 @@ Public Class FormFindSettlement
                                         ByVal SettlementName As String) As Int64
         Dim Count As Int64 = SettlementData.SettlementLookup.CountByName(SettlementName)
         If Count > 500 Then
-            Return CType(-2, Int64)
+            Return -2
         ElseIf Count > 0 Then
             Dim DS As SettlementDS = SettlementData.SettlementLookup.FindByName(SettlementName)
             Using FormFind As New FormFindSettlement(DS)
@@ -31,7 +31,7 @@ Public Class FormFindSettlement
                 Return FormFind.SelectedID
             End Using
         Else
-            Return CType(0, Int64)
+            Return 0
         End If
     End Function
     Private Sub New()

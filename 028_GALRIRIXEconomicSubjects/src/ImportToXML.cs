@@ -180,7 +180,7 @@ namespace GALRIRIX.Economic.Subjects
 					txt.Append("\r\n---\r\n");
 				}
 
-				txt.Append(((GALRIRIX.BLL.IHome)ImporterResolve.Home).TimeProvider.Now);
+				txt.Append(ImporterResolve.Home.TimeProvider.Now);
 				txt.Append(" Импортировано из ");
 				
 				txt.Append(line_pos); txt.Append("-й позиции ");
@@ -205,7 +205,7 @@ namespace GALRIRIX.Economic.Subjects
 		
 		public bool ProcessLegalPerson_DoStop(XmlTextReader xmlReader, ref int read_count, ref int add_count)
 		{
-			ITransaction t = ((GALRIRIX.BLL.IHome)this.ImporterResolve.Home).StartTransaction();
+			ITransaction t = this.ImporterResolve.Home.StartTransaction();
 			ILegalPerson lp = ((IHome)this.ImporterResolve.Home).AddLegalPerson(t);
 			LegalPersonUtil.ReadFromXml(xmlReader,lp);
 
@@ -218,7 +218,7 @@ namespace GALRIRIX.Economic.Subjects
 
 		public bool ProcessNaturalPerson_DoStop(XmlTextReader xmlReader, ref int read_count, ref int add_count)
 		{
-			ITransaction t = ((GALRIRIX.BLL.IHome)this.ImporterResolve.Home).StartTransaction();
+			ITransaction t = this.ImporterResolve.Home.StartTransaction();
 			INaturalPerson nat = ((IHome)this.ImporterResolve.Home).AddNaturalPerson(t);
 			NaturalPersonUtil.ReadFromXml(xmlReader,nat);
 

@@ -160,7 +160,7 @@ namespace GALRIRIX.Economic.Subjects
 			{
 				// Each line gets its own transaction, so one duplicate is rolled back without
 				// affecting lines already committed.
-				ITransaction t = ((GALRIRIX.BLL.IHome)ImporterResolve.Home).StartTransaction();
+				ITransaction t = ImporterResolve.Home.StartTransaction();
 				ILegalPerson lp = ((IHome)ImporterResolve.Home).AddLegalPerson(t);
 
 				// Краткое наименование
@@ -188,7 +188,7 @@ namespace GALRIRIX.Economic.Subjects
 
 				// The note overwrites any existing note rather than appending to it.
 				if (WriteImportSourceToNote)
-					lp.Note = string.Format("{0} Импортировано из {1} строки файла\r\n \"{2}\"",((GALRIRIX.BLL.IHome)ImporterResolve.Home).TimeProvider.Now, line_num, fname); 
+					lp.Note = string.Format("{0} Импортировано из {1} строки файла\r\n \"{2}\"",ImporterResolve.Home.TimeProvider.Now, line_num, fname); 
 
 				// Чтение строки
 				read_count ++;

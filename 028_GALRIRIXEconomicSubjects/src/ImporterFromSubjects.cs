@@ -30,7 +30,7 @@ namespace GALRIRIX.Economic.Subjects
 			if (typeof(ILegalPerson).IsAssignableFrom(item.Type))
                         {
 				ILegalPerson lp_src = (ILegalPerson)item;
-				transaction = ((GALRIRIX.BLL.IHome)this.ImporterResolve.Home).StartTransaction();
+				transaction = this.ImporterResolve.Home.StartTransaction();
 				ILegalPerson r_value_t = ((IHome)this.ImporterResolve.Home).AddLegalPerson(transaction);
 				
 				LegalPersonUtil.CopyFromTo(lp_src,r_value_t);
@@ -43,7 +43,7 @@ namespace GALRIRIX.Economic.Subjects
 			else
 			{
 				INaturalPerson nat_src = (INaturalPerson)item;
-				transaction = ((GALRIRIX.BLL.IHome)this.ImporterResolve.Home).StartTransaction();
+				transaction = this.ImporterResolve.Home.StartTransaction();
 				INaturalPerson r_value_t = ((IHome)this.ImporterResolve.Home).AddNaturalPerson(transaction);
 				
 				NaturalPersonUtil.CopyFromTo(nat_src,r_value_t);

@@ -60,9 +60,9 @@ namespace GALRIRIX.Economic.Subjects.Merger
 			// merged subject without one first takes the imported subject's note.
 			get
 			{
-				GALRIRIX.Economic.Import.INoteable merged = (GALRIRIX.Economic.Import.INoteable)((ISubject)base.m_Merged);
+				GALRIRIX.Economic.Import.INoteable merged = (ISubject)base.m_Merged;
 				if (merged.Note == null)
-					merged.Note = ((GALRIRIX.Economic.Import.INoteable)m_New).Note;
+					merged.Note = m_New.Note;
 				if (merged.Note != null)
 					merged.Note = merged.Note.Replace("Импортировано", "Обновлено");
 				return (ISubject)base.m_Merged;
@@ -121,7 +121,7 @@ namespace GALRIRIX.Economic.Subjects.Merger
 		{
 			((GALRIRIX.BLL.IEditable)old).StartEdit(t);
 			SubjectUtil.CopyFromTo(merged, old);
-			return (ISubject)old;
+			return old;
 		}
 		public static void MergeBasedOnNew(IEnumerable<Conflict> conflicts)
 		{
@@ -185,7 +185,7 @@ namespace GALRIRIX.Economic.Subjects.Merger
 						}
 						break;
 					case ConflictDecision.TakeThis:
-						added_subj = (ISubject)(cresolver ?? DefaultResover.Instance).ResolveMerge(t, (IEconomicItem)conflict.m_Old, (IEconomicItem)conflict.m_Merged);
+						added_subj = (ISubject)(cresolver ?? DefaultResover.Instance).ResolveMerge(t, conflict.m_Old, conflict.m_Merged);
 						break;
 				}
 				if (added_subj != null)

@@ -50,7 +50,7 @@ namespace GALRIRIX.Economic.Subjects.UI
 			// A legal subject is shown in the same boxes: the full name goes in the surname box,
 			// the short name in the first-name box, and the patronymic box is blanked. The else
 			// branch assumes the subject is an ILegalPerson.
-			if (typeof (INaturalPerson).IsAssignableFrom(((IEconomicItem)em).Type) == true)
+			if (typeof (INaturalPerson).IsAssignableFrom(em.Type) == true)
 			{
 				INaturalPerson e = em as INaturalPerson;
 				FirstName.Text = e.FirstName;

@@ -93,7 +93,7 @@ namespace GALRIRIX.Economic.Subjects.UI
 			// A natural person is shown as surname, first name and patronymic in the name,
 			// short-name and addressee boxes. The else branch assumes the subject is an
 			// ILegalPerson.
-			if (typeof (INaturalPerson).IsAssignableFrom(((IEconomicItem)em).Type) == true)
+			if (typeof (INaturalPerson).IsAssignableFrom(em.Type) == true)
 			{
 				INaturalPerson e = em as INaturalPerson;
 				this.txtNameLegal.Text = e.LastName;

@@ -52,9 +52,8 @@ namespace GALRIRIX.Economic.Subjects.UI
 
 		#region Manipulation
 		public void DataLoad(IBank bank){
-			// The bank is loaded as a legal person for the name picker, so any IBank passed in
-			// must also be an ILegalPerson or this cast throws.
-			legalNamePicker.DataLoad((ILegalPerson)bank);
+			// The bank is loaded as a legal person for the name picker.
+			legalNamePicker.DataLoad(bank);
 			bankInfoPicker.DataLoad(bank.BankInfo);
 		}
 		/// <summary>

@@ -100,9 +100,7 @@ namespace GALRIRIX.Economic.Subjects.UI
             
 
 			IPerformer ip;
-			// This assumes every ISubject passed in is also an IEconomicItem; the cast throws
-			// otherwise.
-			if (typeof(INaturalPerson).IsAssignableFrom(((IEconomicItem)s).Type))
+			if (typeof(INaturalPerson).IsAssignableFrom(s.Type))
 			{
 				this.cbPerformer.Visible = true;
 				ip = s as IPerformer;
@@ -124,8 +122,7 @@ namespace GALRIRIX.Economic.Subjects.UI
 			IFullAddressed sad = s as IFullAddressed;
 			if (sad != null)
 				ctlDefaultAddress.DataLoad(sad);
-			// The cast assumes every subject implements INoteable.
-			this.txtNote.Text = ((INoteable)s).Note;
+			this.txtNote.Text = s.Note;
 			this.txtEmail.Text = s.Email;
 			IPhoned sp = s as IPhoned;
 			// Disabling the phone box for subjects without IPhoned is what stops DataSave from
@@ -152,7 +149,7 @@ namespace GALRIRIX.Economic.Subjects.UI
 			IFullAddressed sad = s as IFullAddressed;
 			if (sad != null)
 				ctlDefaultAddress.DataSave(sad);
-			((INoteable)s).Note = txtNote.Text;
+			s.Note = txtNote.Text;
 			s.Email = txtEmail.Text;
 			IPhoned sp = s as IPhoned;
 			if ((sp != null) && (txtPhone.Enabled))

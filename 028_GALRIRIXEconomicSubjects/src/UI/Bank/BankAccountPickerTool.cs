@@ -17,11 +17,10 @@ namespace GALRIRIX.Economic.Subjects.UI.Bank
 
 		public void DataLoad( IBankAccount ba )
 		{
-			// ba.Bank must not be null and must implement ILegalPersonName, otherwise the cast
-			// throws.
+			// ba.Bank must not be null.
 			binfoTool.DataLoad( ba.Bank.BankInfo );
 
-			NameBank.Text = ((ILegalPersonName)ba.Bank).Name;
+			NameBank.Text = ba.Bank.Name;
 			RS.Text = ba.RS;
 		}
 
@@ -29,7 +28,7 @@ namespace GALRIRIX.Economic.Subjects.UI.Bank
 		{
 			binfoTool.DataSave( ba.Bank.BankInfo );
 
-			((ILegalPersonName)ba.Bank).Name = NameBank.Text;
+			ba.Bank.Name = NameBank.Text;
 			ba.RS = RS.Text;
 		}
 

@@ -599,7 +599,7 @@ namespace GALRIRIX.Filters.Controls
 			// The clone gets a fresh unique name and a shallow copy of the condition list. The
 			// condition objects themselves are shared with the source filter.
 			filter = new NamedCustomDBFilter(this.FilterSpecifications, CreateUniqueFilterName());
-			((CustomDBFilter)filter).FieldFilters = (ArrayList)(((CustomDBFilter)this.CurrentFilter).FieldFilters.Clone());
+			filter.FieldFilters = (ArrayList)(this.CurrentFilter.FieldFilters.Clone());
 
 			this.Enabled = false;
 			this.FilterListEditEvent( this, new FilterListEditEventArgs(filter, FilterAction.CloneFilter, userFilterState) );

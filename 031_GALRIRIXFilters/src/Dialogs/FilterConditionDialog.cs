@@ -28,12 +28,12 @@ namespace GALRIRIX.Filters.Dialogs
 		{
 			get
 			{
-				return ( m_Filter == null) ? null : (( CustomDBFilter)( m_Filter)).FieldFilters;
+				return ( m_Filter == null) ? null : m_Filter.FieldFilters;
 			}
 			set
 			{
 				if ( m_Filter != null)
-					(( CustomDBFilter)( m_Filter)).FieldFilters = value;
+					m_Filter.FieldFilters = value;
 			}
 		}
 
@@ -135,14 +135,14 @@ namespace GALRIRIX.Filters.Dialogs
 			cmbConditionSpecificator.Items.Clear();
 			if ( m_Filter != null)
 			{
-				FilterItemsSpecs specificators = (( GALRIRIX.Filters.Interface.CustomDBFilter)( m_Filter)).FieldSpecificators;
+				FilterItemsSpecs specificators = m_Filter.FieldSpecificators;
 				if ( specificators != null)
 				{
 					specificators.Fill( this);
 				}
 				else
 				{
-					string filtername = (( GALRIRIX.Filters.Interface.NamedCustomDBFilter)( m_Filter)).Name;
+					string filtername = m_Filter.Name;
 					string errormsg = $@"Пустой спецификатор фильтра ""{ filtername}""";
 					throw new Exception( errormsg);
 				}
@@ -154,7 +154,7 @@ namespace GALRIRIX.Filters.Dialogs
 			m_IncludedIDList.Clear();
 			// An empty id means no item is being edited, so no id is exempted.
 			string originalID = ( m_ModifiedFilterItem == null) ? String.Empty : m_ModifiedFilterItem.id;
-			foreach ( CustomFilterItem customItem in (( CustomDBFilter)( m_Filter)).FieldFilters)
+			foreach ( CustomFilterItem customItem in m_Filter.FieldFilters)
 			{
 				if ( ( originalID != String.Empty) && ( customItem.id == originalID))
 					continue;

@@ -61,11 +61,11 @@ namespace GALRIRIX.Filters.Dialogs
 			this.Text = CurrentFilter.Name;
 			int start_top = 10;
 			
-			( ( CustomDBFilter)( CurrentFilter)).FieldSpecificators.Fill( this);
+			CurrentFilter.FieldSpecificators.Fill( this);
 			
 			int tabindex1 = 0;
 			int i = 0;
-			foreach ( CustomFilterItem citem in ((CustomDBFilter)( CurrentFilter)).FieldFilters)
+			foreach ( CustomFilterItem citem in CurrentFilter.FieldFilters)
 			{
 				if ( !citem.IsFilled)
 				{
@@ -214,7 +214,7 @@ namespace GALRIRIX.Filters.Dialogs
 			int i = 0;
 			foreach ( FilterConditionControl editor in m_FilterEditors)
 			{
-				( ( CustomDBFilter) ( this.CurrentFilter)).FieldFilters[(int)filter_to_editors_map[editor.TabIndex]] = editor.GetModifiedFilterItem();
+				this.CurrentFilter.FieldFilters[(int)filter_to_editors_map[editor.TabIndex]] = editor.GetModifiedFilterItem();
 				i++;
 			}
 		}

@@ -54,7 +54,7 @@ namespace GALRIRIX.Economic.Subjects.Import
                     {
                         ba.Bank = new Bank();
                     }
-                    ((ILegalPersonName)ba.Bank).Name = txt;
+                    ba.Bank.Name = txt;
                     lp.BankAccounts.Add(ba);
                 }
                 else
@@ -65,7 +65,7 @@ namespace GALRIRIX.Economic.Subjects.Import
                     {
                         ((IBankAccount)lp.BankAccounts[0]).Bank = new Bank();
                     }
-                    ((ILegalPersonName)((IBankAccount)lp.BankAccounts[0]).Bank).Name = txt;
+                    ((IBankAccount)lp.BankAccounts[0]).Bank.Name = txt;
                 }
             }
         }

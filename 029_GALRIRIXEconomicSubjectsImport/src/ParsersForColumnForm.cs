@@ -376,9 +376,7 @@ namespace GALRIRIX.Economic.Subjects.Import
             // With no address types recorded, only the legal address is returned.
             if (typeAddress.Count == 0)
             {
-                // The casts throw InvalidCastException if address does not implement the matching
-                // interface.
-                ilist.Add(((ILegalAddressed)(address)).LegalAddress);
+                ilist.Add(address.LegalAddress);
                 return ilist;
             }
             foreach (string val in typeAddress)
@@ -386,18 +384,18 @@ namespace GALRIRIX.Economic.Subjects.Import
                 switch (val)
                 {
                     case "Юридический адрес":
-                        ilist.Add(((ILegalAddressed)(address)).LegalAddress);
+                        ilist.Add(address.LegalAddress);
                         break;
                     case "Фактический адрес":
-                        ilist.Add(((IRealAddressed)(address)).RealAddress);
+                        ilist.Add(address.RealAddress);
                         break;
                     case "Почтовый адрес":
-                        ilist.Add(((IPostAddressed)(address)).Address);
+                        ilist.Add(address.Address);
                         break;
                     // An unrecognised type name falls back to the legal address, so the result
                     // always holds one entry per recorded type.
                     default:
-                        ilist.Add(((ILegalAddressed)(address)).LegalAddress);
+                        ilist.Add(address.LegalAddress);
                         break;
                 }
             }

@@ -56,7 +56,7 @@ namespace GALRIRIX.Economic.Subjects.Import
             stepImportRun.ucImportProcess.m_StopEvent += new GALRIRIX.Common.UCProgress.StopHandler(ucImportProcess_m_StopEvent);
             ConfigureWizard();
             // Must come after the settings are assigned and before StartWizard, because
-            // Next_FromStart casts m_Home to HomeWriter.
+            // Next_FromStart uses m_Home.
             SetHome(Home, checker);
             m_ButtonCancel.Click += new EventHandler(m_ButtonCancel_Click);
             m_ButtonBack.Visible = false;
@@ -113,7 +113,7 @@ namespace GALRIRIX.Economic.Subjects.Import
             m_ButtonBack.Visible = false;
             m_ButtonNext.Text = NextButtonText;
 
-             ((HomeWriter)m_Home).CheckForDuplicates = !m_Settings.options.OptDoNotCheckDuplicates.Checked;
+             m_Home.CheckForDuplicates = !m_Settings.options.OptDoNotCheckDuplicates.Checked;
             OrigHome.UseInitialForDuplicates = (m_Settings.options as Options).OptUseInitialForDuplicates.Checked;
             stepImportRun.ucImportProcess.SetProcess(m_ImportProcess);
             stepImportRun.ucImportProcess.ShowInfoMessages = m_Settings.options.OptVerboseOutput.Checked;
@@ -205,7 +205,7 @@ namespace GALRIRIX.Economic.Subjects.Import
         {
             // Applies resolutions to the original home. The items added during import are passed
             // so they are taken into account.
-            Conflict.Apply(m_OrigHome, m_ImportProcess.m_Conflicts, null, ((HomeWriter)m_Home).AddedItems);
+            Conflict.Apply(m_OrigHome, m_ImportProcess.m_Conflicts, null, m_Home.AddedItems);
             return Step.Close;
         }
 

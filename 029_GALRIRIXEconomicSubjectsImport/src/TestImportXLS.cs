@@ -21,14 +21,14 @@ namespace GALRIRIX.Economic.Subjects.Import
             // It returns silently when either input file is missing, leaving InputFile null.
             if (!File.Exists(XLS_FileName_input) || !File.Exists(XML_SettingsFilename_input))
                 return;
-            this.InputFile = (ISourceBatch)new TableConnection(XLS_FileName_input);
+            this.InputFile = new TableConnection(XLS_FileName_input);
             Step_ParseRows stepParseRows = new Step_ParseRows();
             // The time provider is static, so setting it here affects every parse-rows step.
             Step_ParseRowsBase.m_TimeProvider = m_TimeProvider;
             stepParseRows.ApproveAll();
             ArrayList outPutList = new ArrayList();
             // The exporter is given a new, empty list, so the output XML holds no parsed rows.
-            new ExporterToXMLFile((IList)outPutList, XML_ResultFilename_output).Do();
+            new ExporterToXMLFile(outPutList, XML_ResultFilename_output).Do();
             this.InputFile.Dispose();
         }
         private DataTable CreatePreviewTable(int number)

@@ -98,7 +98,7 @@ namespace GALRIRIX.Filters.Controls
 		{
 			// Returns a clone of the editor's item, so later edits in the editor do not change the
 			// returned condition.
-			FilterItem = (IFilterItem) ((ICloneable) m_ValueControl.FilterItem).Clone();
+			FilterItem = (IFilterItem) m_ValueControl.FilterItem.Clone();
 			if(m_NodeTag.wrapper != null)
 			{
 				// The wrapper result is cast to CustomFilterItem, so a wrapper must return that

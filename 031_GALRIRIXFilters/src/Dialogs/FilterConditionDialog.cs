@@ -390,7 +390,7 @@ namespace GALRIRIX.Filters.Dialogs
                         return;
                     }
 
-					CustomFilterItem itemToReturn = ( CustomFilterItem)(( ICloneable)vEditor.FilterItem).Clone();
+					CustomFilterItem itemToReturn = ( CustomFilterItem)vEditor.FilterItem.Clone();
 					
 					if ( this.CurrentWrapper != null)
 						itemToReturn = ( GALRIRIX.Filters.Interface.CustomFilterItem) this.CurrentWrapper.Wrap(itemToReturn);

@@ -539,7 +539,7 @@ namespace GALRIRIX.Economic.Subjects.UI
 		/// </summary>
 		private void MinimumEditorPePro_Load(object sender, System.EventArgs e)
 		{
-			minimumPEPro.SetFocumsOnName1();
+			minimumPEPro.SetFocusOnName1();
 		}
 
 		private void minimumPEPro_OnChangedType (object sender, System.EventArgs e)

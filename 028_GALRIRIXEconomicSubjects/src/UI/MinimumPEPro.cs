@@ -437,7 +437,7 @@ namespace GALRIRIX.Economic.Subjects.UI
 				this.cbSenderCheckedChangeEvent(sender, e);
 		}
 		//--------------
-		public void SetFocumsOnName1()
+		public void SetFocusOnName1()
 		{
 			// Select is called after Focus so the caret is placed in the surname box when the
 			// control is loaded and each time it is entered.
@@ -452,13 +452,13 @@ namespace GALRIRIX.Economic.Subjects.UI
 			// first Select returns; that nested Enter is skipped.
 			if (m_Entering) return;
 			m_Entering = true;
-			try { this.SetFocumsOnName1(); }
+			try { this.SetFocusOnName1(); }
 			finally { m_Entering = false; }
 		}
 		//------------
 		private void MinimumPEPro_Load(object sender, System.EventArgs e)
 		{
-			this.SetFocumsOnName1();
+			this.SetFocusOnName1();
 		}
 
 

@@ -128,14 +128,14 @@ namespace GALRIRIX.Economic.Import
 				
 		void AddImport(WizardBase ucImportWizard)
 		{
-			((Control)this.ucImportWizard).Dock = DockStyle.Fill;
-			((Control)this.ucImportWizard).Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F,
+			this.ucImportWizard.Dock = DockStyle.Fill;
+			this.ucImportWizard.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F,
 																			FontStyle.Regular,
 																			GraphicsUnit.Point,
 																			((System.Byte)(204)));
-			((Control)this.ucImportWizard).Name = "ucImportWizard";
-			((Control)this.ucImportWizard).Size = new System.Drawing.Size(750, 650);
-			((Control)this.ucImportWizard).TabIndex = 0;
+			this.ucImportWizard.Name = "ucImportWizard";
+			this.ucImportWizard.Size = new System.Drawing.Size(750, 650);
+			this.ucImportWizard.TabIndex = 0;
 
 			// The form cannot shrink below the size the steps need, and it opens at that size.
 			MinimumSize = Size = (this.ucImportWizard as StepAssemblyBase).CalculateMaxSize();

@@ -90,7 +90,7 @@ namespace GALRIRIX.EfirLib
             }
             
             browser.Show();
-            browser.ScritProcessCompleteEvent();
+            browser.ScriptProcessCompleteEvent();
             browser.browser.ObjectForScripting = this;
             return browser;
         }

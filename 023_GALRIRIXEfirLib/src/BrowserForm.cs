@@ -35,7 +35,7 @@ namespace GALRIRIX.EfirLib
         /// выводить контростную подсказку
         /// </summary>
         /// <param name="text">текст подсказки</param>
-        public void PrntTextOnInfoBx(string text)
+        public void PrintTextOnInfoBox(string text)
         {
             infoBox.Text = text;
         }
@@ -43,7 +43,7 @@ namespace GALRIRIX.EfirLib
         /// <summary>
         /// Метод для запуска цепочки  на этом методе завершается цепоочка, если исполняем действие без условий или загружается страница куда то
         /// </summary>
-        public void ScritProcessCompleteEvent()
+        public void ScriptProcessCompleteEvent()
         {
             Action curAction = Controller.CurrentActionChain.CurrentAction;
             
@@ -254,7 +254,7 @@ namespace GALRIRIX.EfirLib
                     {
                         infoBox.Text = Controller.GetMsgTextToShow();
                         Controller.CurrentActionChain.SetNextAction();
-                        ScritProcessCompleteEvent();
+                        ScriptProcessCompleteEvent();
                     } else
                     {
 
@@ -271,7 +271,7 @@ namespace GALRIRIX.EfirLib
                             Controller.CurrentActionChain[Controller.CurrentActionChain.CurrentActionIndexInChain + 1].Status = ActionStatus.ActionExecuted;
                             Controller.CurrentActionChain.SetNextAction();
                             Controller.CurrentActionChain.SetNextAction();
-                            ScritProcessCompleteEvent();
+                            ScriptProcessCompleteEvent();
                         }
                         
                         

@@ -147,7 +147,7 @@ namespace GALRIRIX.PostRegisters
 	/// <summary>
 	/// Дополнительные сведения реестра: заголовок и данные отправителя
 	/// </summary>
-	public interface IPostRefisterExtraInfo
+	public interface IPostRegisterExtraInfo
 	{
 		string Title { get; set; }
 		string SenderInfo { get; set; }

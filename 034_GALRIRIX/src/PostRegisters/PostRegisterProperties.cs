@@ -516,7 +516,7 @@ namespace GALRIRIX.PostRegisters
                 bSentDate.Visible = m_PostRegister.CanBeSent;
 
                 // заголовок
-                var extraInfo = m_PostRegister as IPostRefisterExtraInfo;
+                var extraInfo = m_PostRegister as IPostRegisterExtraInfo;
                 if (extraInfo != null)
                 {
                     txtTitle.Text = extraInfo.Title;

@@ -309,7 +309,7 @@ namespace GALRIRIX.PostRegisters
 				if ( register.SumAmountOfInsuredValueInWords != null ) 
 					InsertDatas(sw,"SumAmountOfInsuredValueInWords",register.SumAmountOfInsuredValueInWords,false);   
 
-				IPostRefisterExtraInfo info = register as IPostRefisterExtraInfo;
+				IPostRegisterExtraInfo info = register as IPostRegisterExtraInfo;
 				if ( info!=null)
 				{
 					if ( info.Title != null ) 

@@ -9,7 +9,7 @@ namespace GALRIRIX.PostRegisters.Mock
 	/// Editable copy of a register: LoadFrom copies an original in, IsNotEqual compares against it,
 	/// SaveTo writes edits back; the same instance serves as its own sender (From returns this).
 	/// </summary>
-	public class PostRegister : IPostRegister, ISendable, IObjectOfPostalCommunication, IPostRefisterExtraInfo
+	public class PostRegister : IPostRegister, ISendable, IObjectOfPostalCommunication, IPostRegisterExtraInfo
 	{
 		public string m_Number;
 		public bool m_CanChangeNumber;
@@ -129,7 +129,7 @@ namespace GALRIRIX.PostRegisters.Mock
 
 		#endregion
 
-		#region IPostRefisterExtraInfo Members
+		#region IPostRegisterExtraInfo Members
 
 
 		public string Title { get { return _Title; } set { _Title = value; } }
@@ -190,9 +190,9 @@ namespace GALRIRIX.PostRegisters.Mock
 				m_Items.Add(new PostRegisterItem(this, item));
 			}
 
-			// Extra info is optional: originals that don't implement IPostRefisterExtraInfo leave
+			// Extra info is optional: originals that don't implement IPostRegisterExtraInfo leave
 			// Title, SenderInfo and SenderNaturalPersonName at null.
-			IPostRefisterExtraInfo info_container = original as IPostRefisterExtraInfo;
+			IPostRegisterExtraInfo info_container = original as IPostRegisterExtraInfo;
 			if (info_container != null)
 			{
 				Title = info_container.Title;
@@ -225,7 +225,7 @@ namespace GALRIRIX.PostRegisters.Mock
 			{
 				Item.SaveToOriginal();
 			}
-			IPostRefisterExtraInfo info_container = original as IPostRefisterExtraInfo;
+			IPostRegisterExtraInfo info_container = original as IPostRegisterExtraInfo;
 			if (info_container != null)
 			{
 				info_container.Title = Title;
@@ -241,7 +241,7 @@ namespace GALRIRIX.PostRegisters.Mock
 		/// </summary>
 		public bool IsNotEqual(IPostRegister original)
 		{
-			IPostRefisterExtraInfo info_container = original as IPostRefisterExtraInfo;
+			IPostRegisterExtraInfo info_container = original as IPostRegisterExtraInfo;
 			if (original.Number != m_Number ||
 				original.DateCreated != m_DateCreated ||
 				original.IsPrinted != m_IsPrinted ||

@@ -100,9 +100,7 @@ namespace GALRIRIX.Economic.Subjects.UI
             
 
 			IPerformer ip;
-			// This assumes every ISubject passed in is also an IEconomicItem; the cast throws
-			// otherwise.
-			if (typeof(INaturalPerson).IsAssignableFrom(((IEconomicItem)s).Type))
+			if (typeof(INaturalPerson).IsAssignableFrom(s.Type))
 			{
 				this.cbPerformer.Visible = true;
 				ip = s as IPerformer;
@@ -124,8 +122,7 @@ namespace GALRIRIX.Economic.Subjects.UI
 			IFullAddressed sad = s as IFullAddressed;
 			if (sad != null)
 				ctlDefaultAddress.DataLoad(sad);
-			// The cast assumes every subject implements INoteable.
-			this.txtNote.Text = ((INoteable)s).Note;
+			this.txtNote.Text = s.Note;
 			this.txtEmail.Text = s.Email;
 			IPhoned sp = s as IPhoned;
 			// Disabling the phone box for subjects without IPhoned is what stops DataSave from
@@ -152,7 +149,7 @@ namespace GALRIRIX.Economic.Subjects.UI
 			IFullAddressed sad = s as IFullAddressed;
 			if (sad != null)
 				ctlDefaultAddress.DataSave(sad);
-			((INoteable)s).Note = txtNote.Text;
+			s.Note = txtNote.Text;
 			s.Email = txtEmail.Text;
 			IPhoned sp = s as IPhoned;
 			if ((sp != null) && (txtPhone.Enabled))
@@ -440,7 +437,7 @@ namespace GALRIRIX.Economic.Subjects.UI
 				this.cbSenderCheckedChangeEvent(sender, e);
 		}
 		//--------------
-		public void SetFocumsOnName1()
+		public void SetFocusOnName1()
 		{
 			// Select is called after Focus so the caret is placed in the surname box when the
 			// control is loaded and each time it is entered.
@@ -455,13 +452,13 @@ namespace GALRIRIX.Economic.Subjects.UI
 			// first Select returns; that nested Enter is skipped.
 			if (m_Entering) return;
 			m_Entering = true;
-			try { this.SetFocumsOnName1(); }
+			try { this.SetFocusOnName1(); }
 			finally { m_Entering = false; }
 		}
 		//------------
 		private void MinimumPEPro_Load(object sender, System.EventArgs e)
 		{
-			this.SetFocumsOnName1();
+			this.SetFocusOnName1();
 		}
 
 

@@ -1,6 +1,6 @@
 Namespace GALRIRIX.GARTARO.Data.BO
 
-    ''' <summary>Which managers see which debtors (ManagerDeptor, filled by 013's step 3.24 to 3.25).</summary>
+    ''' <summary>Which managers see which debtors (ManagerDeptor, filled by 013's database update from 3.24 to 3.25, ManagerDeptorUpdate3240__3250).</summary>
     Public NotInheritable Class ManagerDeptorBO
 
         Private Sub New()

@@ -1,6 +1,6 @@
 Namespace GALRIRIX.GARTARO.Data
 
-    ' Typed DataSet of the mail, document, action and schedule group (pattern: ManagerDS.vb).
+    ' The actions each procedure type plans (ActionList). Pattern: ManagerDS.vb.
     Partial Public Class ActionDS
         Inherits DataSet
 

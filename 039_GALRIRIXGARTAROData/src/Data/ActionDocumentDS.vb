@@ -1,6 +1,6 @@
 Namespace GALRIRIX.GARTARO.Data
 
-    ' Typed DataSet of the mail, document, action and schedule group (pattern: ManagerDS.vb).
+    ' Which templates serve which action of a procedure type (ActionDocument). Pattern: ManagerDS.vb.
     Partial Public Class ActionDocumentDS
         Inherits DataSet
 

@@ -1,6 +1,6 @@
 Namespace GALRIRIX.GARTARO.Data
 
-    ' Typed DataSet of the mail, document, action and schedule group (pattern: ManagerDS.vb).
+    ' How far each planned action of a procedure has come (ActionStatus). Pattern: ManagerDS.vb.
     Partial Public Class ActionStatusDS
         Inherits DataSet
 

@@ -1,6 +1,6 @@
 Namespace GALRIRIX.GARTARO.Data
 
-    ' Typed DataSet of the mail, document, action and schedule group (pattern: ManagerDS.vb).
+    ' The requests a user sent to the analytics service and their cached results (AnalyticsQuery). Pattern: ManagerDS.vb.
     Partial Public Class AnalyticsQueryDS
         Inherits DataSet
 

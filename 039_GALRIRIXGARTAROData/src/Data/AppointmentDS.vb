@@ -1,6 +1,6 @@
 Namespace GALRIRIX.GARTARO.Data
 
-    ' Typed DataSet of the mail, document, action and schedule group (pattern: ManagerDS.vb).
+    ' The scheduler's appointments and tasks (Appointments). Pattern: ManagerDS.vb.
     Partial Public Class AppointmentDS
         Inherits DataSet
 

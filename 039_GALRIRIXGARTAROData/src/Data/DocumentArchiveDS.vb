@@ -1,6 +1,6 @@
 Namespace GALRIRIX.GARTARO.Data
 
-    ' Typed DataSet of the mail, document, action and schedule group (pattern: ManagerDS.vb).
+    ' The documents generated for a procedure and kept in the database (DocumentArchive). Pattern: ManagerDS.vb.
     Partial Public Class DocumentArchiveDS
         Inherits DataSet
 

@@ -1,6 +1,6 @@
 Namespace GALRIRIX.GARTARO.Data
 
-    ' Typed DataSet of the mail, document, action and schedule group (pattern: ManagerDS.vb).
+    ' The document templates (Document). Pattern: ManagerDS.vb.
     Partial Public Class DocumentDS
         Inherits DataSet
 

@@ -1,6 +1,6 @@
 Namespace GALRIRIX.GARTARO.Data
 
-    ' Typed DataSet of the mail, document, action and schedule group (pattern: ManagerDS.vb).
+    ' The groups of the templates (DocumentGroupValues). Pattern: ManagerDS.vb.
     Partial Public Class DocumentGroupValuesDS
         Inherits DataSet
 

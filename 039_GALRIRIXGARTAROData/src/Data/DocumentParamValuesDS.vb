@@ -1,6 +1,6 @@
 Namespace GALRIRIX.GARTARO.Data
 
-    ' Typed DataSet of the mail, document, action and schedule group (pattern: ManagerDS.vb).
+    ' The values the parameters of a generated document last had (DocumentParamValues). Pattern: ManagerDS.vb.
     Partial Public Class DocumentParamValuesDS
         Inherits DataSet
 

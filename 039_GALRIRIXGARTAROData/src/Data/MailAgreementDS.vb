@@ -1,6 +1,6 @@
 Namespace GALRIRIX.GARTARO.Data
 
-    ' Typed DataSet of the mail, document, action and schedule group (pattern: ManagerDS.vb).
+    ' The agreements of a procedure (MailOther rows of document_type 3). Pattern: ManagerDS.vb.
     Partial Public Class MailAgreementDS
         Inherits DataSet
 

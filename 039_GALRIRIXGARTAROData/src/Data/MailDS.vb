@@ -1,6 +1,6 @@
 Namespace GALRIRIX.GARTARO.Data
 
-    ' Typed DataSet of the mail, document, action and schedule group (pattern: ManagerDS.vb).
+    ' The incoming letters of a procedure (MailIn). Pattern: ManagerDS.vb.
     Partial Public Class MailDS
         Inherits DataSet
 

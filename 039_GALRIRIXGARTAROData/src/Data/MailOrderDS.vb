@@ -1,6 +1,6 @@
 Namespace GALRIRIX.GARTARO.Data
 
-    ' Typed DataSet of the mail, document, action and schedule group (pattern: ManagerDS.vb).
+    ' The orders of a procedure (MailOther rows of document_type 4). Pattern: ManagerDS.vb.
     Partial Public Class MailOrderDS
         Inherits DataSet
 

@@ -1,6 +1,6 @@
 Namespace GALRIRIX.GARTARO.Data
 
-    ' Typed DataSet of the mail, document, action and schedule group (pattern: ManagerDS.vb).
+    ' The other letters, orders and agreements of a procedure (MailOther). Pattern: ManagerDS.vb.
     Partial Public Class MailOtherDS
         Inherits DataSet
 

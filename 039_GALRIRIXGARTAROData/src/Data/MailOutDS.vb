@@ -1,6 +1,6 @@
 Namespace GALRIRIX.GARTARO.Data
 
-    ' Typed DataSet of the mail, document, action and schedule group (pattern: ManagerDS.vb).
+    ' The outgoing letters of a procedure and their registries (MailOut). Pattern: ManagerDS.vb.
     Partial Public Class MailOutDS
         Inherits DataSet
 

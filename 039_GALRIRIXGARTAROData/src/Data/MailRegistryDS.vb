@@ -1,6 +1,6 @@
 Namespace GALRIRIX.GARTARO.Data
 
-    ' Typed DataSet of the mail, document, action and schedule group (pattern: ManagerDS.vb).
+    ' The registries of outgoing letters handed to the post (MailRegistry). Pattern: ManagerDS.vb.
     Partial Public Class MailRegistryDS
         Inherits DataSet
 

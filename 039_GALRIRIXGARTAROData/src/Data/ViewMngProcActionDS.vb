@@ -1,6 +1,6 @@
 Namespace GALRIRIX.GARTARO.Data
 
-    ' Typed DataSet of the mail, document, action and schedule group (pattern: ManagerDS.vb).
+    ' The actions of each manager's procedure with their state (the view ViewMngProcAction). Pattern: ManagerDS.vb.
     Partial Public Class ViewMngProcActionDS
         Inherits DataSet
 

@@ -8,7 +8,7 @@
 '  - each row (XxxRow) inherits TypedRow: per column a typed property over GetValue/SetValue
 '    (NULL reads as the column's default or '', see TypedTable.vb) with IsxxxNull/SetxxxNull;
 '  - the database table is declared in 039's sql/ with the same column names;
-'  - the business object (Data/BO/XxxBO.vb, see ManagerBO.vb) reads and writes through DataAccess.
+'  - the business object (BO/XxxBO.vb, see ManagerBO.vb) reads and writes through DataAccess.
 ' The columns come from the callers and from the update steps of the database (013).
 Namespace GALRIRIX.GARTARO.Data
 

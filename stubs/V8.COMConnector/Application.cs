@@ -1,6 +1,6 @@
 // Stand-in for 1C:Enterprise 7.7 automation (v1centerprise.application): Initialize opens the
 // infobase folder named by /d, or else by the setting V1CENTERPRISE_INFOBASE in the environment
-// (see V8/InfoBase.cs); CreateObject makes catalogs, enumerations, accounting totals and operations; it runs
+// (see InfoBase.cs); CreateObject makes catalogs, enumerations, accounting totals and operations; it runs
 // no 1C language.
 using System;
 using System.Data;

@@ -83,7 +83,7 @@ namespace Xceed.Chart.Core
     /// <summary>How an area is filled: a solid colour, a gradient or a hatch, with a transparency.</summary>
     public class FillEffect
     {
-        private Color m_c1 = Color.White, m_c2 = Color.White;
+        private Color m_firstColor = Color.White, m_secondColor = Color.White;
         private int m_kind; // 0 solid, 1 gradient, 2 hatch
         private HatchStyle m_hatch;
         private int m_alpha = 255;
@@ -91,16 +91,16 @@ namespace Xceed.Chart.Core
         public FillEffect() { }
         public FillEffect(Color color) { SetSolidColor(color); }
 
-        public void SetSolidColor(Color color) { m_kind = 0; m_c1 = color; }
-        public void SetGradient(GradientStyle style, GradientVariant variant, Color begin, Color end) { m_kind = 1; m_c1 = begin; m_c2 = end; }
-        public void SetPattern(HatchStyle style, Color foreColor, Color backColor) { m_kind = 2; m_hatch = style; m_c1 = foreColor; m_c2 = backColor; }
+        public void SetSolidColor(Color color) { m_kind = 0; m_firstColor = color; }
+        public void SetGradient(GradientStyle style, GradientVariant variant, Color begin, Color end) { m_kind = 1; m_firstColor = begin; m_secondColor = end; }
+        public void SetPattern(HatchStyle style, Color foreColor, Color backColor) { m_kind = 2; m_hatch = style; m_firstColor = foreColor; m_secondColor = backColor; }
         public void SetTransparencyPercent(double percent) { m_alpha = (int)Math.Round(255 * (1 - Math.Max(0, Math.Min(100, percent)) / 100)); }
 
-        internal Color Color { get { return Color.FromArgb(m_alpha * m_c1.A / 255, m_c1); } }
+        internal Color Color { get { return Color.FromArgb(m_alpha * m_firstColor.A / 255, m_firstColor); } }
 
         internal Brush CreateBrush(RectangleF r)
         {
-            Color a = Color.FromArgb(m_alpha * m_c1.A / 255, m_c1), b = Color.FromArgb(m_alpha * m_c2.A / 255, m_c2);
+            Color a = Color.FromArgb(m_alpha * m_firstColor.A / 255, m_firstColor), b = Color.FromArgb(m_alpha * m_secondColor.A / 255, m_secondColor);
             if (m_kind == 1 && r.Width > 0 && r.Height > 0) return new LinearGradientBrush(r, a, b, LinearGradientMode.Vertical);
             if (m_kind == 2) return new HatchBrush(m_hatch, a, b);
             return new SolidBrush(a);

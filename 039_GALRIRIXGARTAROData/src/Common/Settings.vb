@@ -368,17 +368,17 @@ Namespace GALRIRIX.GARTARO.Common
 
         Public ReadOnly Property PRODUCT_VERSION As String
             Get
-                Dim v = Assembly.GetEntryAssembly()?.GetName().Version
-                If v Is Nothing Then v = GetType(Settings).Assembly.GetName().Version
-                Return String.Format("{0}.{1}", v.Major, v.Minor)
+                Dim version = Assembly.GetEntryAssembly()?.GetName().Version
+                If version Is Nothing Then version = GetType(Settings).Assembly.GetName().Version
+                Return String.Format("{0}.{1}", version.Major, version.Minor)
             End Get
         End Property
 
         Public ReadOnly Property PRODUCT_VERSION_FULL As String
             Get
-                Dim v = Assembly.GetEntryAssembly()?.GetName().Version
-                If v Is Nothing Then v = GetType(Settings).Assembly.GetName().Version
-                Return v.ToString()
+                Dim version = Assembly.GetEntryAssembly()?.GetName().Version
+                If version Is Nothing Then version = GetType(Settings).Assembly.GetName().Version
+                Return version.ToString()
             End Get
         End Property
 

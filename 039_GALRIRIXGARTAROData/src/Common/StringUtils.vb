@@ -69,10 +69,10 @@ Namespace GALRIRIX.GARTARO.Common
             Dim adjectives As New List(Of Integer)
             Dim head As Integer = -1
             For i = 0 To words.Length - 1
-                Dim w = words(i)
-                If w = "" Then Continue For
-                If Not Char.IsLetter(w(0)) OrElse (w.Length > 1 AndAlso w = w.ToUpper()) OrElse Not Regex.IsMatch(w, "^[А-ЯЁа-яё-]+$") Then Exit For
-                If AdjectiveEnding.IsMatch(w.ToLower()) Then
+                Dim word = words(i)
+                If word = "" Then Continue For
+                If Not Char.IsLetter(word(0)) OrElse (word.Length > 1 AndAlso word = word.ToUpper()) OrElse Not Regex.IsMatch(word, "^[А-ЯЁа-яё-]+$") Then Exit For
+                If AdjectiveEnding.IsMatch(word.ToLower()) Then
                     adjectives.Add(i)
                 Else
                     head = i

@@ -120,10 +120,10 @@ Public Class ClaimJobTests
         CreditorClaimHistoryBO.Update(ds)
 
         Dim queues = New GALRIRIX.GARTARO.CaseBook.DatamartExport.Xml.ReportPreviewService.CurrentClaimsService(Guid.Empty, _manProcId).GetRegistryCurrentTable()
-        Assert.Equal({1, 2, 3, 4, 5}, queues.Select(Function(q) CInt(q.Очередь)))
+        Assert.Equal({1, 2, 3, 4, 5}, queues.Select(Function(q) q.Очередь))
         Assert.Equal({2D, 1500D, 400D}, {CDec(queues(0).Количество_требований), queues(0).Сумма_требований, queues(0).Погашено})
         Assert.Equal({1D, 300D, 0D}, {CDec(queues(2).Количество_требований), queues(2).Сумма_требований, queues(2).Погашено})
-        Assert.Equal(0, CInt(queues(1).Количество_требований))
+        Assert.Equal(0, queues(1).Количество_требований)
     End Sub
 
     Private Sub NewAccountGroup(ByVal group As GARTARO.Domain.AccountingGroupsEnum, ByVal balance As Decimal)
@@ -163,7 +163,7 @@ Public Class ClaimJobTests
             Dim rest = JArray.Parse(page.GetClaims()).Single()
             Assert.Equal({second.ToString(), "500"}, {rest("ClaimId").ToString(), rest("RestSum").ToString()})
             Dim line = CreditorClaimHistoryBO.GetListByClaimID(second, Date.MaxValue).CreditorClaimHistory.Single()
-            Assert.Equal(1L, CLng(line.number_line))
+            Assert.Equal(1L, line.number_line)
             Assert.Equal(-300D, AccountTransactionBO.GetById(line.outcome_id).AccountTransaction.Single().amount)
 
             ProcedureJobTests.ClosingWindows(Sub() page.SaveClaimPayments(Decision(second, 100.01D)))

@@ -132,7 +132,7 @@ Public Class ManagerAddressJobTests
         Efir.AssemblyMessage(New AssemblyAdapter(meeting.AssemblyID), _managerId, _bankruptcy, info.Debtor.Id, Nothing, Nothing)
         Dim form = Application.OpenForms.OfType(Of GALRIRIX.EfirLib.BrowserForm)().Single()
         Try
-            Dim text = CStr(form.Controller.ParamsVault.GetDataByParamName("Annotation"))
+            Dim text = form.Controller.ParamsVault.GetDataByParamName("Annotation")
             Assert.Contains("по адресу: г. Тверь, ул. Мира, д. 1, со следующей повесткой дня", text)
             Assert.Contains("по адресу: г. Тверь, ул. Мира, д. 2, с ", text)
         Finally

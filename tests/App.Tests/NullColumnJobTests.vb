@@ -33,7 +33,7 @@ Partial Public Class NullDefaultJobTests
         Dim info = Register("ООО Торги " & _mark)
         Assert.Empty(SaveDebtorCard(info.ManProcId, Sub(card) card.txtINN.Text = "6901000007"))
         Dim trade = Posted(Sub() Efir.PostTradeMessage(_managerId, _procedureId, info.Debtor.Id, GAppContext.Instance.MainForm, ""))
-        Assert.Equal("Сообщение о проведении торгов", CStr(trade.GetDataByParamName("MessageType")))
+        Assert.Equal("Сообщение о проведении торгов", trade.GetDataByParamName("MessageType"))
 
         CardJobTests.AsLoggedIn(Sub()
                                     Using card As New ManagerEditForm(_managerId, False)
@@ -52,7 +52,7 @@ Partial Public Class NullDefaultJobTests
                    """статусСобрания"":{""собраниеПроведено"":false,""собраниеНеСостоялось"":false},""адресСобрания"":{""полныйАдрес"":""г. Тверь, ул. Мира, 1""}," &
                    """адресОзнакомленияСМатериалами"":{""полныйАдрес"":""г. Тверь, ул. Мира, 1""},""вопросы"":{""основныеВопросы"":[]}}")
         Dim meeting = Posted(Sub() Efir.AssemblyMessage(New AssemblyAdapter(id), _managerId, _procedureId, info.Debtor.Id, GAppContext.Instance.MainForm, Nothing))
-        Assert.EndsWith("по телефону: 8 (4822) 11-22-33. ", CStr(meeting.GetDataByParamName("Annotation")))
+        Assert.EndsWith("по телефону: 8 (4822) 11-22-33. ", meeting.GetDataByParamName("Annotation"))
     End Sub
 
     ' The notice of the meeting (the meetings' page's members chosen for notices) names a company

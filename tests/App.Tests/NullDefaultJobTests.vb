@@ -125,8 +125,8 @@ Public Class NullDefaultJobTests
         Dim form = Application.OpenForms.OfType(Of GALRIRIX.EfirLib.BrowserForm)().Single()
         Try
             Dim vault = form.Controller.ParamsVault
-            Assert.Equal("Сообщение о введении процедуры", CStr(vault.GetDataByParamName("MessageType")))
-            Assert.Equal({"ООО Эфир " & _mark, "", "", ""}, {"ShortName", "okpo", "OrganizationCategory", "login"}.Select(Function(key) CStr(vault.GetDataByParamName(key))))
+            Assert.Equal("Сообщение о введении процедуры", vault.GetDataByParamName("MessageType"))
+            Assert.Equal({"ООО Эфир " & _mark, "", "", ""}, {"ShortName", "okpo", "OrganizationCategory", "login"}.Select(Function(key) vault.GetDataByParamName(key)))
         Finally
             form.Close()
         End Try

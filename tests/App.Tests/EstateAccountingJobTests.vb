@@ -10,12 +10,11 @@ Public Class EstateAccountingJobTests
     Implements IClassFixture(Of DatabaseFixture)
 
     Private ReadOnly _view As New GALRIRIX.Common.UI.Base.BaseView()
-    Private ReadOnly _state As GartaroState
     Private ReadOnly _manProcId As Guid = Guid.NewGuid()
     Private ReadOnly _deptorId As Guid = Guid.NewGuid()
 
     Public Sub New(ByVal fixture As DatabaseFixture)
-        _state = ChosenProcedure(_view, _manProcId, _deptorId)
+        ChosenProcedure(_view, _manProcId, _deptorId)
     End Sub
 
     ' A company's procedure chosen in the program's view (the state the sections read), its state.

@@ -1,5 +1,5 @@
 Namespace CreditorClaims
-' The controls InitializeComponent (DebtorPropertiesForm.3.Designer.vb) makes that the form's other
+' The controls InitializeComponent (DebtorPropertiesForm.InitializeComponent.Designer.vb) makes that the form's other
 ' declarations don't name.
 Partial Class DebtorPropertiesForm
     Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox

@@ -10,7 +10,7 @@ Namespace GALRIRIX.GARTARO.Data
             [Any] = 2
             [Assets] = 3
             [BOOLEAN] = 4
-            [DB_STRING] = 5 ' the text code the screens pass by number (CType(5, DBTypeEnum))
+            [DB_STRING] = 5 ' the text code
             [Bool] = 6
             [BooleanType] = 7
             [C] = 8

@@ -54,9 +54,9 @@ Public Class ManagerEditController
     ''' <param name="m_action">Строка, заданная разработчиком для идентификации команды. Должна совпадать в кнопках и меню, связанных с одним действием.</param>
     ''' <returns>True – кнопка/меню доступно, False – кнопка/меню недоступно.</returns>
     ''' <remarks></remarks>
-    Public Overrides Function EnabledCommand(ByVal m_action As String) As Boolean
+    Public Overrides Function EnabledCommand(ByVal command As String) As Boolean
         ' Adds no rules of its own. Availability is decided entirely by the base controller.
-        EnabledCommand = MyBase.EnabledCommand(m_action)
+        EnabledCommand = MyBase.EnabledCommand(command)
 
     End Function
 #End Region

@@ -97,8 +97,8 @@ Public Class RegistryBuildingParamsForm
         linkCreditors.Enabled = cbIsSingleCreditor.Checked
     End Sub
 
-    Private Sub linkCreditors_Selected(ByVal sender As UCObjectPicker, ByVal et As DataRow) Handles linkCreditors.Selected
-        Dim creditor_row = CType(et, GALRIRIX.GARTARO.Data.ContactDS.ContactRow)
+    Private Sub linkCreditors_Selected(ByVal sender As UCObjectPicker, ByVal selectedRow As DataRow) Handles linkCreditors.Selected
+        Dim creditor_row = CType(selectedRow, GALRIRIX.GARTARO.Data.ContactDS.ContactRow)
 
         linkCreditors.SetValue(creditor_row.ContactFullName, creditor_row.contact_id)
     End Sub

@@ -51,7 +51,7 @@ Public Class ManagerEditController
     ''' <summary>
     ''' Делегатный метод, возвращающий признак доступности запрошенной команды.
     ''' </summary>
-    ''' <param name="m_action">Строка, заданная разработчиком для идентификации команды. Должна совпадать в кнопках и меню, связанных с одним действием.</param>
+    ''' <param name="command">Строка, заданная разработчиком для идентификации команды. Должна совпадать в кнопках и меню, связанных с одним действием.</param>
     ''' <returns>True – кнопка/меню доступно, False – кнопка/меню недоступно.</returns>
     ''' <remarks></remarks>
     Public Overrides Function EnabledCommand(ByVal command As String) As Boolean

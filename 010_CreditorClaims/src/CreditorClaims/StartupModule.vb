@@ -464,7 +464,7 @@ Module StartupModule
         Try
             ' The assignment replaces the whole protocol set, so any protocol not listed here is
             ' no longer offered.
-            ServicePointManager.SecurityProtocol = CType(768, SecurityProtocolType) Or
+            ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls11 Or
                                                    SecurityProtocolType.Tls12
         Catch ex As NotSupportedException
             _logger.Error("Произошла ошибка при установке протокола шифрования TLS 1.1 и TLS 1.2")

@@ -320,7 +320,7 @@ Partial Public Class DocumentGenerationForm
 #Region "Метод переноса с вкладки Архив в реестр"
 
     'Перенесение выделенных документов:
-    Private Function CreateRegistryRecords(ParentId As Guid, Optional DocumentId As Guid = Nothing, Optional ableProjectGroup As Boolean = False, Optional likeOld As Boolean = False, Optional m_actions As Boolean = False, Optional Expression As String = "", Optional AddressTo As String = "") As ContactRef
+    Private Function CreateRegistryRecords(ParentId As Guid, Optional DocumentId As Guid = Nothing, Optional useDebtorIds As Boolean = False, Optional likeOld As Boolean = False, Optional isMeetingMember As Boolean = False, Optional Expression As String = "", Optional AddressTo As String = "") As ContactRef
 
         Dim drMailType As Integer
 
@@ -339,7 +339,7 @@ Partial Public Class DocumentGenerationForm
             ' overwrite the name and address, but the mail type always comes from here.
             GetRecipientData(item, drMailType, RecipientName, RecipientAddress, True)
 
-            If ableProjectGroup Then
+            If useDebtorIds Then
                 Dim dsDept As DeptorsDebtDS = DeptorDebtsBO.GetByID(ParentId)
                 If dsDept.DeptorsDebt.Count > 0 Then
                     Dim dr As DeptorsDebtDS.DeptorsDebtRow = dsDept.DeptorsDebt(0)
@@ -376,7 +376,7 @@ Partial Public Class DocumentGenerationForm
                         If String.IsNullOrEmpty(RecipientAddress) Then
                             RecipientAddress = StringUtils.Address(rContact.post_index, rContact.region1, rContact.city, rContact.a_address, StringUtils.AddressForm.Simple)
                         End If
-                    ElseIf m_actions Then
+                    ElseIf isMeetingMember Then
                         RecipientName = Expression
                         RecipientAddress = AddressTo
                     Else

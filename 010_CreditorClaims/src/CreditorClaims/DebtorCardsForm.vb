@@ -21,7 +21,7 @@ Public Class DebtorCardsForm
     Private m_Controller As CardController = Nothing
     Private m_State As CardState = Nothing
     Private DebtorBankCardDS As DebtorBankCardDS
-    Private ReadOnly ableProjectGroup As ProjectGroup = Nothing
+    Private ReadOnly _projectGroup As ProjectGroup = Nothing
 
 
 #Region " Ctor "
@@ -41,7 +41,7 @@ Public Class DebtorCardsForm
         If GALRIRIX.GARTARO.Common.g_IsEnterprise Then
             ' The project group is looked up only in enterprise mode, so it stays Nothing
             ' otherwise.
-            ableProjectGroup = ProjectGroupController.Instance.GetByManProcId(m_State.ManProcID)
+            _projectGroup = ProjectGroupController.Instance.GetByManProcId(m_State.ManProcID)
         End If
     End Sub
 
@@ -175,13 +175,13 @@ Public Class DebtorCardsForm
             ' only when a project group was resolved; with no group the exception is ignored and
             ' the command still runs. Add and the certificate need Create, while edit, block and
             ' delete need Update.
-            If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, ableProjectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
+            If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
                 Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
         Catch ex As Exception
-            'Nothing (if ableProjectGroup = nothing then просто не проверяем свойства)
-            If ableProjectGroup IsNot Nothing Then
+            'Nothing (if _projectGroup = nothing then просто не проверяем свойства)
+            If _projectGroup IsNot Nothing Then
                 Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
@@ -191,13 +191,13 @@ Public Class DebtorCardsForm
 
     Private Sub btnChangeCardData_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnChangeCardData.Click
         Try
-            If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, ableProjectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update) Then
+            If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update) Then
                 Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
         Catch ex As Exception
-            'Nothing (if ableProjectGroup = nothing then просто не проверяем свойства)
-            If ableProjectGroup IsNot Nothing Then
+            'Nothing (if _projectGroup = nothing then просто не проверяем свойства)
+            If _projectGroup IsNot Nothing Then
                 Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
@@ -208,13 +208,13 @@ Public Class DebtorCardsForm
     Private Sub btnBlockCard_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnBlockCard.Click
         Dim s As String
         Try
-            If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, ableProjectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update) Then
+            If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update) Then
                 Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
         Catch ex As Exception
-            'Nothing (if ableProjectGroup = nothing then просто не проверяем свойства)
-            If ableProjectGroup IsNot Nothing Then
+            'Nothing (if _projectGroup = nothing then просто не проверяем свойства)
+            If _projectGroup IsNot Nothing Then
                 Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
@@ -228,13 +228,13 @@ Public Class DebtorCardsForm
 
     Private Sub btnDeleteCard_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDeleteCard.Click
         Try
-            If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, ableProjectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update) Then
+            If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update) Then
                 Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
         Catch ex As Exception
-            'Nothing (if ableProjectGroup = nothing then просто не проверяем свойства)
-            If ableProjectGroup IsNot Nothing Then
+            'Nothing (if _projectGroup = nothing then просто не проверяем свойства)
+            If _projectGroup IsNot Nothing Then
                 Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
@@ -245,13 +245,13 @@ Public Class DebtorCardsForm
     Private Sub btnBankTransferCertificate_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnBankTransferCertificate.Click
 
         Try
-            If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, ableProjectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
+            If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
                 Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
         Catch ex As Exception
-            'Nothing (if ableProjectGroup = nothing then просто не проверяем свойства)
-            If ableProjectGroup IsNot Nothing Then
+            'Nothing (if _projectGroup = nothing then просто не проверяем свойства)
+            If _projectGroup IsNot Nothing Then
                 Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If

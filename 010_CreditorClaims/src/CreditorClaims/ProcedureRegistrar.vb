@@ -276,13 +276,13 @@ Namespace CreditorClaims
         ''' BackToSelectProcedure - возврат к выбору процедуры из списка;
         ''' None - форма настройки обмена данных была закрыта.
         ''' </returns>
-        Private Function ShowDataExchangeSettings(info As CourtProcedureInfo, ByRef ableProjectGroup As DataExchangeSettingsExtended) As ProcedureStep
+        Private Function ShowDataExchangeSettings(info As CourtProcedureInfo, ByRef settings As DataExchangeSettingsExtended) As ProcedureStep
             Dim settingsResult As ProcedureStep = Nothing
             Using procRegister As New ProcedureExchangeForm(info.ManagerId, info.OrderNumber)
                 If procRegister.ShowDialog(GARTAROState.MainForm) = Windows.Forms.DialogResult.OK Then
                     Dim res = procRegister._action
                     If res = ProcedureStep.StartProcedureRegister Then
-                        ableProjectGroup = procRegister._exchangeSettings
+                        settings = procRegister._exchangeSettings
                     End If
                     settingsResult = res
                 Else
@@ -390,25 +390,25 @@ Namespace CreditorClaims
         ''' <summary>
         ''' Сохранение настроек обмена данных.
         ''' </summary>
-        Private Sub SaveDataExchangeSettings(ableProjectGroup As DataExchangeSettingsExtended, info As CourtProcedureInfo)
+        Private Sub SaveDataExchangeSettings(settings As DataExchangeSettingsExtended, info As CourtProcedureInfo)
             Dim procRegistorBO As New GARTARO.Data.CS.ProcedureRegister.ProcedureRegisterBO(DB.g_Connection, _managerId)
             Dim tempRegisterInfo As New GARTARO.Data.CS.ProcedureRegister.Model.TempRecordsContainer()
             tempRegisterInfo.DebtorId = info.Debtor.Id
             tempRegisterInfo.ManagerId = info.ManagerId
             tempRegisterInfo.ManProcId = info.ManProcId
-            procRegistorBO.UpdateDataExchangeSettings(ableProjectGroup, GARTAROState.CurrentUser2.Id, tempRegisterInfo)
+            procRegistorBO.UpdateDataExchangeSettings(settings, GARTAROState.CurrentUser2.Id, tempRegisterInfo)
         End Sub
 
         ''' <summary>
         ''' Обмен данных
         ''' </summary>
-        Private Function DataTransfer(ByRef info As CourtProcedureInfo, ableProjectGroup As DataExchangeSettingsExtended) As Boolean
+        Private Function DataTransfer(ByRef info As CourtProcedureInfo, settings As DataExchangeSettingsExtended) As Boolean
             Dim settingsDb = New GALRIRIX.GARTARO.CaseBook.DataTransferSettings()
-            settingsDb.GetCourtDates = ableProjectGroup.GetCourtDates
-            settingsDb.DownloadEfrsbMessage = ableProjectGroup.DownloadEfrsbMessage
-            settingsDb.ShouldSaveClaims = ableProjectGroup.ShouldSaveClaims
-            settingsDb.SkipClaimsWithoutContactData = ableProjectGroup.SkipClaimsWithoutContactData
-            settingsDb.SaveCourtDocs = ableProjectGroup.SaveCourtDocs
+            settingsDb.GetCourtDates = settings.GetCourtDates
+            settingsDb.DownloadEfrsbMessage = settings.DownloadEfrsbMessage
+            settingsDb.ShouldSaveClaims = settings.ShouldSaveClaims
+            settingsDb.SkipClaimsWithoutContactData = settings.SkipClaimsWithoutContactData
+            settingsDb.SaveCourtDocs = settings.SaveCourtDocs
             settingsDb.ManagerId = info.ManagerId
             settingsDb.UserId = GARTAROState.CurrentUser2.Id
             settingsDb.ProductEdition = GARTAROState.ProductEdition
@@ -427,10 +427,10 @@ Namespace CreditorClaims
             ' For example, BankroTechAccept True with only DownloadEfrsbMessage selected gives
             ' AllowCTB False. At least one of court dates, claims or court documents must also be
             ' requested.
-            newProcInfo.AllowCTB = ableProjectGroup.BankroTechAccept AndAlso
-                                   (ableProjectGroup.GetCourtDates OrElse ableProjectGroup.ShouldSaveClaims OrElse
-                                    ableProjectGroup.SaveCourtDocs)
-            newProcInfo.AllowSendRegistryToDatamart = ableProjectGroup.DatamartAccept
+            newProcInfo.AllowCTB = settings.BankroTechAccept AndAlso
+                                   (settings.GetCourtDates OrElse settings.ShouldSaveClaims OrElse
+                                    settings.SaveCourtDocs)
+            newProcInfo.AllowSendRegistryToDatamart = settings.DatamartAccept
             newProcInfo.ManProcID = info.ManProcId
             Dim procInfoArray = New List(Of GALRIRIX.GARTARO.CaseBook.DataTransferProcedureInfoShort)
             procInfoArray.Add(newProcInfo)

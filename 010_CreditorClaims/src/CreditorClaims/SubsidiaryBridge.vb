@@ -7,7 +7,7 @@ Public Class SubsidiaryBridge
     Implements ISubsidiaryBridge
     Private ReadOnly _minDateTime As New Date(1900, 1, 1)
 
-    Public Sub OpenDocumentForm(ByVal manProcId As Guid, ByVal ableProjectGroup As System.Windows.Forms.Form) Implements ISubsidiaryBridge.OpenDocumentForm
+    Public Sub OpenDocumentForm(ByVal manProcId As Guid, ByVal owner As System.Windows.Forms.Form) Implements ISubsidiaryBridge.OpenDocumentForm
         Dim selectedDocTempId As Guid
         Dim category_name As String = "Исковое заявление КДЛ"
         Dim action_name As String = "Click"
@@ -33,15 +33,15 @@ Public Class SubsidiaryBridge
         ElseIf procedure_id.Equals(DBCommon.GetGuid(DBCommon.ManagerProcedureType.BankrotBankPredzayavitel)) OrElse parent_procedure_id.Equals(DBCommon.GetGuid(DBCommon.ManagerProcedureType.BankrotBankPredzayavitel)) Then
             selectedDocTempId = New Guid("{000004C0-0000-0000-0000-000000000000}")
         End If
-        Dim dialogWindow = New DocumentGenerationForm(manProcId, selectedDocTempId, iskDocTemplateId, ableProjectGroup, True, Guid.Empty, Nothing, "")
+        Dim dialogWindow = New DocumentGenerationForm(manProcId, selectedDocTempId, iskDocTemplateId, owner, True, Guid.Empty, Nothing, "")
         ' The analytics event is sent before the dialog opens, so a cancelled dialog is still
         ' counted.
         ga.SendAction(category_name, action_name, label)
-        dialogWindow.ShowDialog(ableProjectGroup)
+        dialogWindow.ShowDialog(owner)
         dialogWindow.Dispose()
     End Sub
 
-    Public Function OpenOldSubsidiaryForm(ByVal manProcId As Guid, ByVal subsidiary As GALRIRIX.GARTARO.Model.Procedures.SubsidiaryInfo, ByVal ableProjectGroup As System.Windows.Forms.Form) As GALRIRIX.GARTARO.Model.Procedures.SubsidiaryInfo Implements ISubsidiaryBridge.OpenOldSubsidiaryForm
+    Public Function OpenOldSubsidiaryForm(ByVal manProcId As Guid, ByVal subsidiary As GALRIRIX.GARTARO.Model.Procedures.SubsidiaryInfo, ByVal owner As System.Windows.Forms.Form) As GALRIRIX.GARTARO.Model.Procedures.SubsidiaryInfo Implements ISubsidiaryBridge.OpenOldSubsidiaryForm
         ' An empty id or a missing subsidiary returns Nothing without opening a dialog.
         If manProcId = Guid.Empty Then Return Nothing
         If subsidiary Is Nothing Then Return Nothing
@@ -62,7 +62,7 @@ Public Class SubsidiaryBridge
                 If Not dRow.Ismanager_middlenameNull Then managerMiddle = dRow.manager_middlename
                 Dim mName As String = GALRIRIX.GARTARO.Common.StringUtils.FullName(managerFirst, managerMiddle, managerLast)
                 Using frm As New SubsidiaryInfoDialog(False, mName, False, subsidiary)
-                    If frm.ShowDialog(ableProjectGroup) = Windows.Forms.DialogResult.OK Then
+                    If frm.ShowDialog(owner) = Windows.Forms.DialogResult.OK Then
                         ' OK returns the same instance that was passed in. Any other result leaves
                         ' the return value Nothing.
                         updSubs = subsidiary
@@ -96,16 +96,16 @@ Public Class SubsidiaryBridge
         Return StartupModule.PendingConfig.IsTrial
     End Function
 
-    Public Sub OpenPacketRequest(ByVal manProcId As System.Guid, ByVal ableProjectGroup As System.Windows.Forms.Form) Implements ISubsidiaryBridge.OpenPacketRequest
+    Public Sub OpenPacketRequest(ByVal manProcId As System.Guid, ByVal owner As System.Windows.Forms.Form) Implements ISubsidiaryBridge.OpenPacketRequest
         Dim gartaroBase = DirectCast(GALRIRIX.GARTARO.UIBase.GARTAROBaseController.Instance, MainMenuController)
         gartaroBase.SendDatamartStatistic(Interop.Datamart.DMStatisticSections.PacketRequest)
 
         Dim f As New PacketRequestForm(manProcId, PartyRole.Subsidiary, Nothing)
-        f.ShowDialog(ableProjectGroup)
+        f.ShowDialog(owner)
         f.Dispose()
     End Sub
 
-    Public Sub SetProcedureDeclarationDateByDialog(ByVal manProcId As System.Guid, ByVal ableProjectGroup As System.Windows.Forms.Form) Implements ISubsidiaryBridge.SetProcedureDeclarationDateByDialog
+    Public Sub SetProcedureDeclarationDateByDialog(ByVal manProcId As System.Guid, ByVal owner As System.Windows.Forms.Form) Implements ISubsidiaryBridge.SetProcedureDeclarationDateByDialog
         Dim mp_ds As ManagerProcedureDS = ManagerProcedureBO.GetByManProcId(manProcId)
         If mp_ds.ManagerProcedure.Count > 0 Then
             Dim row As ManagerProcedureDS.ManagerProcedureRow = mp_ds.ManagerProcedure(0)
@@ -122,7 +122,7 @@ Public Class SubsidiaryBridge
                 Dim verdictDef As String = row.verdict_def_id
 
                 Using wnd = New DeclarationDateDialog(verdictDef, procStartDateStr, String.Empty, True)
-                    If wnd.ShowDialog(ableProjectGroup) = Windows.Forms.DialogResult.OK Then
+                    If wnd.ShowDialog(owner) = Windows.Forms.DialogResult.OK Then
                         ' The permission check runs only in the enterprise edition and only after
                         ' the user confirms, so a denied user's input is dropped.
                         If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then

@@ -40,8 +40,8 @@ Public Class CreditOrganizationGrid
         Return New CreditorContactDialog(DBCommon.ContactType.Kreditor)
     End Function
 
-    Public Overrides Function CreateDialogNewObjectOfAnalytics(ByVal foundContact As ContactLite, ByVal ableProjectGroup As Boolean, Optional ByVal pro As Boolean = True) As DataRow
-        Dim full_info As ContactFull = GetContactJuridical(foundContact)
+    Public Overrides Function CreateDialogNewObjectOfAnalytics(ByVal contact As ContactLite, ByVal showForms As Boolean, Optional ByVal forcedShowForms As Boolean = True) As DataRow
+        Dim full_info As ContactFull = GetContactJuridical(contact)
 
         If Not IsNothing(full_info) Then
             Dim noEditContact As Boolean = False, dataSet As New GALRIRIX.GARTARO.Data.ContactDS(), newContact As GALRIRIX.GARTARO.Data.ContactDS.ContactRow = ContactBO.NewContactRow(dataSet) 'создаём кантакт и записываем в него аттрибуты из анализатора
@@ -86,8 +86,8 @@ Public Class CreditOrganizationGrid
             ContactBO.Create(dataSet, Nothing)
             ContactLogger.LogContact(dataSet, "Создана запись ", CType(GARTAROBaseController.Instance, MainMenuController).GARTAROState.ManProcId)
 
-            If noEditContact Then pro = noEditContact 'Делаем isNew фейковым, т.к. поля банка заполнены не все
-            If ableProjectGroup AndAlso pro AndAlso (New CreditorContactDialog(True, newContact.contact_id, ManProcId, False, False).ShowDialog() <> DialogResult.OK) Then
+            If noEditContact Then forcedShowForms = noEditContact 'Делаем isNew фейковым, т.к. поля банка заполнены не все
+            If showForms AndAlso forcedShowForms AndAlso (New CreditorContactDialog(True, newContact.contact_id, ManProcId, False, False).ShowDialog() <> DialogResult.OK) Then
                 ContactBO.Delete(newContact.contact_id)
                 ContactLogger.LogContact(dataSet, "", ManProcId)
                 Return Nothing

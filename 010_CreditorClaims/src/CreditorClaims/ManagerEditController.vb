@@ -51,12 +51,12 @@ Public Class ManagerEditController
     ''' <summary>
     ''' Делегатный метод, возвращающий признак доступности запрошенной команды.
     ''' </summary>
-    ''' <param name="m_action">Строка, заданная разработчиком для идентификации команды. Должна совпадать в кнопках и меню, связанных с одним действием.</param>
+    ''' <param name="command">Строка, заданная разработчиком для идентификации команды. Должна совпадать в кнопках и меню, связанных с одним действием.</param>
     ''' <returns>True – кнопка/меню доступно, False – кнопка/меню недоступно.</returns>
     ''' <remarks></remarks>
-    Public Overrides Function EnabledCommand(ByVal m_action As String) As Boolean
+    Public Overrides Function EnabledCommand(ByVal command As String) As Boolean
         ' Adds no rules of its own. Availability is decided entirely by the base controller.
-        EnabledCommand = MyBase.EnabledCommand(m_action)
+        EnabledCommand = MyBase.EnabledCommand(command)
 
     End Function
 #End Region

@@ -94,7 +94,7 @@ Namespace App.Mail
             End If
         End Sub
 
-        Public Sub GenerateMailFile(ByVal j_id As Guid, ByVal reg_id As Guid)
+        Public Sub GenerateMailFile(ByVal manProcId As Guid, ByVal registryId As Guid)
             Try
                 ' The permission check applies only in enterprise mode. If the check itself
                 ' throws, the error is logged and the action is abandoned.
@@ -111,7 +111,7 @@ Namespace App.Mail
                 Return
             End Try
             Dim sqlData As List(Of String()) = New List(Of String())()
-            Dim mailOutDS As MailOutDS = BO.MailOutBO.GetMailByMailRegistryID(j_id, reg_id)
+            Dim mailOutDS As MailOutDS = BO.MailOutBO.GetMailByMailRegistryID(manProcId, registryId)
 
             If mailOutDS Is Nothing OrElse mailOutDS.MailOut.Count = 0 Then
                 MessageBox.Show(GAppContext.Instance.MainForm, "Для формирования файла для Почты России необходимо выбрать почтовый реестр")
@@ -120,14 +120,14 @@ Namespace App.Mail
 
             ' Index 0 is read without a count check, so the procedure and the registry are
             ' expected to exist.
-            Dim mk As ManagerProcedureDS.ManagerProcedureRow = BO.ManagerProcedureBO.GetByManProcId(j_id).ManagerProcedure(0)
-            Dim cat As String = String.Empty
-            ' With no verdict_def_id, cat stays empty. The comment then ends with "@", and an
+            Dim procedureRow As ManagerProcedureDS.ManagerProcedureRow = BO.ManagerProcedureBO.GetByManProcId(manProcId).ManagerProcedure(0)
+            Dim category As String = String.Empty
+            ' With no verdict_def_id, category stays empty. The comment then ends with "@", and an
             ' empty category is passed on for the file.
-            If Not mk.Isverdict_def_idNull() Then
-                cat = mk.verdict_def_id
+            If Not procedureRow.Isverdict_def_idNull() Then
+                category = procedureRow.verdict_def_id
             End If
-            Dim mailRegistryRow As MailRegistryDS.MailRegistryRow = BO.Mail.MailRegistryBO.GetById(j_id, reg_id).MailRegistry(0)
+            Dim mailRegistryRow As MailRegistryDS.MailRegistryRow = BO.Mail.MailRegistryBO.GetById(manProcId, registryId).MailRegistry(0)
 
             ' There are 20 columns, and "VLENGTH, VWIDTH, VHEIGHT" counts as one. Every data row
             ' added below must have 20 values in this order.
@@ -135,68 +135,68 @@ Namespace App.Mail
             sqlData.Add(headerNames)
 
             For Each r As MailOutDS.MailOutRow In mailOutDS.MailOut
-                Dim shr As String = r.sender
+                Dim recipientName As String = r.sender
                 ' A recipient name over 147 characters is replaced by the contact's short name,
                 ' when one exists.
-                If shr.Length > 147 AndAlso Not r.Iscontact_idNull() Then
+                If recipientName.Length > 147 AndAlso Not r.Iscontact_idNull() Then
                     Dim contactDS = BO.ContactBO.GetById(r.contact_id, Nothing)
                     If contactDS.Contact.Count > 0 AndAlso Not contactDS.Contact(0).IsshortnameNull() Then
-                        shr = contactDS.Contact(0).shortname
+                        recipientName = contactDS.Contact(0).shortname
                     End If
                 End If
 
                 ' Anything still over 147 characters is cut to 146: a 147-character name is kept,
                 ' while a 148-character one becomes 146.
-                If shr.Length > 147 Then
-                    shr = shr.Substring(0, 146)
+                If recipientName.Length > 147 Then
+                    recipientName = recipientName.Substring(0, 146)
                 End If
 
-                Dim paym As String = String.Empty
+                Dim paymentMethod As String = String.Empty
                 ' An unrecognised payment type leaves PAYMENTMETHOD empty. The value is the same
                 ' for every row of the registry.
                 Select Case mailRegistryRow.type_payment
                     Case "franking"
-                        paym = "F" ' Франкировка
+                        paymentMethod = "F" ' Франкировка
                     Case "stamp"
-                        paym = "S" ' Марка
+                        paymentMethod = "S" ' Марка
                     Case "online_payment_mark"
-                        paym = "O" ' Онлайн марка
+                        paymentMethod = "O" ' Онлайн марка
                     Case "cashless"
-                        paym = "C" ' Безнал
+                        paymentMethod = "C" ' Безнал
                 End Select
 
                 ' Weight is divided by 1000 and written with a dot and 2 to 4 decimals: 1234
                 ' becomes "1.234", and 250 becomes "0.25".
                 Dim massa As Decimal = New Decimal(r.weight / 1000)
-                Dim typen As String = String.Empty
+                Dim envelopeType As String = String.Empty
                 If Not r.Istype_envelopeNull() Then
-                    typen = r.type_envelope
+                    envelopeType = r.type_envelope
                 End If
 
                 ''нужно избавиться гст в адресе
-                Dim re As String = "[ ,](([гГ]|[гГ][сС][пП]|[нН][гГ][сС])(-\d+))"
+                Dim tokenPattern As String = "[ ,](([гГ]|[гГ][сС][пП]|[нН][гГ][сС])(-\d+))"
                 ' Strips tokens such as " ГСП-4" or ",г-12" from the address and appends them to
                 ' the COMMENT field. The leading space or comma of each match is kept there: with
-                ' mail number 15, the comment becomes "15@cat  ГСП-4". The address on the
+                ' mail number 15, the comment becomes "15@category  ГСП-4". The address on the
                 ' in-memory row is changed too.
-                Dim KGmatchColl As MatchCollection = Regex.Matches(r.sender_address, re)
-                Dim kpps As String() = KGmatchColl.Cast(Of Match)().Select(Function(m As Match) m.Value).ToArray()
-                Dim re2 As String = String.Format("{0}@{1}", r.mail_number, cat)
-                For Each kpp As String In kpps
+                Dim tokenMatches As MatchCollection = Regex.Matches(r.sender_address, tokenPattern)
+                Dim tokens As String() = tokenMatches.Cast(Of Match)().Select(Function(m As Match) m.Value).ToArray()
+                Dim comment As String = String.Format("{0}@{1}", r.mail_number, category)
+                For Each token As String In tokens
                     ' Replace removes every occurrence of the token, not just the matched one, and
                     ' then drops every " ," left anywhere in the address.
-                    r.sender_address = r.sender_address.Replace(kpp.Substring(1), "").Replace(" ,", "")
-                    re2 += String.Format(" {0}", kpp)
+                    r.sender_address = r.sender_address.Replace(token.Substring(1), "").Replace(" ,", "")
+                    comment += String.Format(" {0}", token)
                 Next
 
                 ' Invariant culture keeps a dot as the decimal separator whatever the Windows
                 ' locale is.
-                sqlData.Add(New String() {r.sender_address, shr, massa.ToString("0.00##", System.Globalization.CultureInfo.InvariantCulture), r.declared_amount.ToString("0.00", System.Globalization.CultureInfo.InvariantCulture), "", re2, "", "2", "", "", "", "", typen, "", "", "", "", paym, "", ""})
+                sqlData.Add(New String() {r.sender_address, recipientName, massa.ToString("0.00##", System.Globalization.CultureInfo.InvariantCulture), r.declared_amount.ToString("0.00", System.Globalization.CultureInfo.InvariantCulture), "", comment, "", "2", "", "", "", "", envelopeType, "", "", "", "", paymentMethod, "", ""})
             Next
 
             ' The file goes to the procedure folder under Корреспонденция\Реестры, and missing
             ' folders are created first.
-            Dim folder As String = BO.FileStorageBO.GetProcedureFolderPath(j_id)
+            Dim folder As String = BO.FileStorageBO.GetProcedureFolderPath(manProcId)
             folder = System.IO.Path.Combine(folder, "Корреспонденция")
             If Not System.IO.Directory.Exists(folder) Then
                 System.IO.Directory.CreateDirectory(folder)
@@ -205,7 +205,7 @@ Namespace App.Mail
             If Not System.IO.Directory.Exists(folder) Then
                 System.IO.Directory.CreateDirectory(folder)
             End If
-            GenerationPrFile.GenerationFile(GARTAROState.MainForm, sqlData, mailRegistryRow.registry_number, cat, folder)
+            GenerationPrFile.GenerationFile(GARTAROState.MainForm, sqlData, mailRegistryRow.registry_number, category, folder)
         End Sub
 
         Private Sub GenerateFileForPost()
@@ -225,9 +225,9 @@ Namespace App.Mail
             ' Only the first selected registry is exported, even when several are selected.
             If GARTAROState.SelectedRows IsNot Nothing And GARTAROState.SelectedRows.Count > 0 Then
 
-                Dim curR As MailRegistryDS.MailRegistryRow = CType(GARTAROState.SelectedRows(0), MailRegistryDS.MailRegistryRow)
+                Dim registryRow As MailRegistryDS.MailRegistryRow = CType(GARTAROState.SelectedRows(0), MailRegistryDS.MailRegistryRow)
 
-                GenerateMailFile(GARTAROState.ManProcId, curR.registry_id)
+                GenerateMailFile(GARTAROState.ManProcId, registryRow.registry_id)
             Else
                 MessageBox.Show(GAppContext.Instance.MainForm, "Для формирования файла для Почты России необходимо выбрать почтовый реестр")
             End If

@@ -762,13 +762,13 @@ Public Class AssemblyContentView
     End Function
 
     Function DeleteRepresentative(json As String) As Boolean Implements IAssembly.DeleteRepresentative
-        Dim u As Guid, p As Boolean
-        If Guid.TryParse(json, u) Then
-            p = AssemblyController.DeleteRepresentativeById2(u)
+        Dim representativeId As Guid, deleted As Boolean
+        If Guid.TryParse(json, representativeId) Then
+            deleted = AssemblyController.DeleteRepresentativeById2(representativeId)
         Else
-            p = False
+            deleted = False
         End If
-        Return p
+        Return deleted
     End Function
 
     Sub OnSaveAndGoToAgenda(save_only As Boolean) Implements IAssembly.OnSaveAndGoToAgenda
@@ -1103,8 +1103,8 @@ err:
 
         Progress.ShowMessage("Сохраняем документы одним файлом")
         If _пришлаМодельОтпотока Then
-            Dim otmechy = JsonConvert.DeserializeObject(Of List(Of ModelMeetingParticipantForMeetingNotification))(json3)
-            AssemblyController.GenerateNotificationDocument(json2, json1, _modelWord, otmechy, True)
+            Dim markedParticipants = JsonConvert.DeserializeObject(Of List(Of ModelMeetingParticipantForMeetingNotification))(json3)
+            AssemblyController.GenerateNotificationDocument(json2, json1, _modelWord, markedParticipants, True)
         Else
             AssemblyController.GenerateNotificationPdf(json2, json1, _modelPDF, _selectedCreditors, True, True)
         End If
@@ -1116,8 +1116,8 @@ err:
         Implements IExternalMeetingNotification.GenerateReportForIndividualDocuments
         OptLog.WarnFormat("AssemblyContentView - начали  IExternalMeetingNotification.GenerateReportForIndividualDocuments")
         If _пришлаМодельОтпотока Then
-            Dim otmechy = JsonConvert.DeserializeObject(Of List(Of ModelMeetingParticipantForMeetingNotification))(json3)
-            AssemblyController.SaveNotificationsAsWordFiles(json1, json2, _modelWord, otmechy)
+            Dim markedParticipants = JsonConvert.DeserializeObject(Of List(Of ModelMeetingParticipantForMeetingNotification))(json3)
+            AssemblyController.SaveNotificationsAsWordFiles(json1, json2, _modelWord, markedParticipants)
         Else
             AssemblyController.SaveNotificationsAsPdfFiles(json1, json2, _modelPDF, _selectedCreditors)
         End If

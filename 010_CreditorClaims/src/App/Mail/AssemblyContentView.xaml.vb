@@ -753,8 +753,7 @@ Public Class AssemblyContentView
 
     Function UpdateRepresentative(json As String) As Boolean Implements IAssembly.UpdateRepresentative
         OptLog.Warn("AssemblyContentView - начали IAssembly.UpdateMemberInfo")
-        Dim u = AssemblyController.UpdateCreditorRepresentative(json)
-        Return u
+        Return AssemblyController.UpdateCreditorRepresentative(json)
     End Function
 
     Function CreateNewRepresentative(json As String) As String Implements IAssembly.CreateNewRepresentative
@@ -980,9 +979,8 @@ Public Class AssemblyContentView
     ''' </summary>
     Public Function IsOperationAvailable(action_id As String) As Boolean Implements IUserPermissionChecker.IsOperationAvailable
         If Not GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then Return True
-        Dim v1 As String = CommonEmployer.Create
         Return GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup,
-                                                                         v1)
+                                                                         CommonEmployer.Create)
     End Function
 
     Public Function GetSupportIsActive() As Boolean

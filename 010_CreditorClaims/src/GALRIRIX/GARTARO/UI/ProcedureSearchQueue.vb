@@ -80,7 +80,7 @@ Public Class ProcedureSearchQueue
     ''' <summary>
     ''' The handlers are removed before disposal so a late DoWork or completion does not run.
     ''' </summary>
-    Protected Overridable Sub Dispose2(ByVal disposing As Boolean)
+    Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         If Not Me.disposedValue Then
             RemoveHandler _searchBgw.DoWork, AddressOf SearchProcedures_Work
             RemoveHandler _searchBgw.RunWorkerCompleted, AddressOf SearchProcedures_Completed
@@ -89,7 +89,7 @@ Public Class ProcedureSearchQueue
         Me.disposedValue = True
     End Sub
     Public Sub Dispose() Implements IDisposable.Dispose
-        Me.Dispose2(True)
+        Me.Dispose(True)
         GC.SuppressFinalize(Me)
     End Sub
 

@@ -98,10 +98,10 @@ Public Class ProcedureSearchQueue
     ''' change during a search.
     ''' </summary>
     Private Sub SearchProcedures_Work(sender As Object, e As DoWorkEventArgs)
-        Dim str = Dequeue()
+        Dim searchText = Dequeue()
         Dim result As List(Of ProcedureItem)
-        Dim method = GetSearchMethod(str)
-        If String.IsNullOrEmpty(str) Then
+        Dim method = GetSearchMethod(searchText)
+        If String.IsNullOrEmpty(searchText) Then
             ' The source list itself is returned, not a copy.
             result = _allProcedures
         Else
@@ -116,7 +116,7 @@ Public Class ProcedureSearchQueue
                 End If
                 ' A null field on a procedure throws here. The handler then logs it and raises
                 ' nothing.
-                If method(str, procedure) Then
+                If method(searchText, procedure) Then
                     result.Add(procedure)
                 End If
             Next

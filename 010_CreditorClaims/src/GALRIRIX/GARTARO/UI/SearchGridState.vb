@@ -149,20 +149,20 @@ Public Class SearchGridState : Inherits NotifyPropertyChanged
     Private ReadOnly Property StatusCount(count As Integer) As String
         Get
             Dim return_value As String
-            Dim str As String = count.ToString
-            Dim str2 As String = String.Format("{0} элемент", count)
-            If ((str.Length >= 2) AndAlso (str(str.Length - 2) = "1")) Then
-                return_value = (str2 & "ов")
+            Dim digits As String = count.ToString
+            Dim countText As String = String.Format("{0} элемент", count)
+            If ((digits.Length >= 2) AndAlso (digits(digits.Length - 2) = "1")) Then
+                return_value = (countText & "ов")
             Else
-                Select Case str(str.Length - 1)
+                Select Case digits(digits.Length - 1)
                     Case "1"c
-                        return_value = str2
+                        return_value = countText
                         Exit Select
                     Case "2"c, "3"c, "4"c
-                        return_value = (str2 & "a")
+                        return_value = (countText & "a")
                         Exit Select
                     Case Else
-                        return_value = (str2 & "ов")
+                        return_value = (countText & "ов")
                         Exit Select
                 End Select
             End If

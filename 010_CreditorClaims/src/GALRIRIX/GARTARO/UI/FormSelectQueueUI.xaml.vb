@@ -93,10 +93,10 @@ Partial Public Class FormSelectQueueUI
         If Not IsNothing(LastSelectedRadioButton) Then
             SetBoldOrNormalWeight(LastSelectedRadioButton.Tag.ToString(), FontWeights.Normal)
         End If
-        Dim lastC As RadioButton = CType(sender, RadioButton)
-        SetBoldOrNormalWeight(lastC.Tag.ToString(), FontWeights.Bold)
-        SetQueueAndPart(lastC.Tag.ToString())
-        LastSelectedRadioButton = lastC
+        Dim selectedButton As RadioButton = CType(sender, RadioButton)
+        SetBoldOrNormalWeight(selectedButton.Tag.ToString(), FontWeights.Bold)
+        SetQueueAndPart(selectedButton.Tag.ToString())
+        LastSelectedRadioButton = selectedButton
         LastSelectedRadioButton.IsChecked = True
     End Sub
 
@@ -147,21 +147,21 @@ Partial Public Class FormSelectQueueUI
     ''' </summary>
     Private Sub SetQueueAndPart(ByVal tag As String)
         SelectedPart = GetPartByTag(tag)
-        Dim uiQ As Integer = GetUIQueueByTag(tag)
+        Dim uiQueue As Integer = GetUIQueueByTag(tag)
         Select Case SelectedQueueType
             Case QueueTypes.RegisterClaims
-                If uiQ = 3 Then
+                If uiQueue = 3 Then
                     SelectedQueue = IIf(IsBuilder, 10, 3)
                 Else
-                    If uiQ = 4 AndAlso IsBuilder Then
+                    If uiQueue = 4 AndAlso IsBuilder Then
                         SelectedQueue = 3
                     Else
-                        SelectedQueue = uiQ
+                        SelectedQueue = uiQueue
                     End If
                 End If
 
             Case QueueTypes.OutOfRegister
-                SelectedQueue = 40 + uiQ
+                SelectedQueue = 40 + uiQueue
 
             Case QueueTypes.PriorLiquidationQuota
                 SelectedQueue = 50
@@ -199,8 +199,8 @@ Partial Public Class FormSelectQueueUI
     ''' </summary>
     Private Function CheckRegisterClaimIsEnabledByTag(ByVal tag As String) As Boolean
         If SelectedQueueType = QueueTypes.PriorLiquidationQuota Then
-            Dim uiQ As Integer = GetUIQueueByTag(tag)
-            If uiQ = 1 OrElse uiQ = 2 OrElse (IsBuilder AndAlso uiQ = 3) Then
+            Dim uiQueue As Integer = GetUIQueueByTag(tag)
+            If uiQueue = 1 OrElse uiQueue = 2 OrElse (IsBuilder AndAlso uiQueue = 3) Then
                 Return False
             End If
         End If

@@ -250,14 +250,14 @@ Partial Public Class UCManagerReportMenu
             If jsonObjectValue.ContainsKey("notIncludedInReport") Then
                 notIncluded = CBool(jsonObjectValue("notIncludedInReport"))
             End If
-            Dim p As New FinancialAnalysisReporter(AppState.ManProcId, GartaroState.Manager_ID, AppState.DebtorID, True, f._savedParamsJson)
-            Dim fp As New Common.FormProgress("Генерация документа", p)
-            fp.StartPosition = FormStartPosition.CenterParent
+            Dim reporter As New FinancialAnalysisReporter(AppState.ManProcId, GartaroState.Manager_ID, AppState.DebtorID, True, f._savedParamsJson)
+            Dim progressForm As New Common.FormProgress("Генерация документа", reporter)
+            progressForm.StartPosition = FormStartPosition.CenterParent
             ' Generation is started before ShowDialog, because ShowDialog blocks this thread until
             ' the progress form closes.
-            p.StartGeneration(notIncluded)
+            reporter.StartGeneration(notIncluded)
             _log.DebugFormat("Начинаю процесс сбора данных для документа Анализ финансового состояния")
-            fp.ShowDialog(AppState.MainForm)
+            progressForm.ShowDialog(AppState.MainForm)
         End If
     End Sub
 
@@ -284,9 +284,9 @@ Partial Public Class UCManagerReportMenu
     ''' Maps section names requested by the report preview to controller calls. Unknown names do
     ''' nothing. OpenBankruptEstateSection and OpenDebtorDebtsSection both open the same section.
     ''' </summary>
-    Private Sub DoExternalCommand(ByVal s As String)
+    Private Sub DoExternalCommand(ByVal sectionName As String)
         With CType(GALRIRIX.GARTARO.UIBase.GARTAROBaseController.Instance, MainMenuController)
-            Select Case s
+            Select Case sectionName
                 Case "OpenManagerProps"
                     .ConfirmProcedureSelection()
                 Case "OpenCreditorRegistrySection"

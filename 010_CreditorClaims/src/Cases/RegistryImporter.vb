@@ -296,7 +296,7 @@ Namespace Cases
                     passportNumberRegex = New Regex("[A-Za-zА-ЯЁа-яё]+\s*[A-Za-zА-ЯЁа-яё]*\s*[A-Za-zА-ЯЁа-яё]*") ' иностранный 
                 End If
 
-                importInfo.PassportSeries = passportNumberRegex.Match(prassportGiven).Value.ToString()
+                importInfo.PassportSeries = passportNumberRegex.Match(prassportGiven).Value
                 importInfo.PassportNumber = passportNumberRegex.Replace(prassportGiven, "").ToString
                 CheckNullValues(importInfo.PassportNumber)
                 Return passportId

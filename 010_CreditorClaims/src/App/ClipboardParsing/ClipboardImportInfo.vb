@@ -182,7 +182,7 @@ Public NotInheritable Class ClipboardImportInfo
             seriesText = seriesText.Trim()
             'Parse passportSeries
             Dim pattern As New System.Text.RegularExpressions.Regex("^\d{2}\s?\d{2}$")
-            Me.PassportSeries = pattern.Match(seriesText).Value.ToString.Replace(" ", "")
+            Me.PassportSeries = pattern.Match(seriesText).Value.Replace(" ", "")
             If String.IsNullOrEmpty(Me.PassportSeries) Then
                 Me.PassportGiven = seriesText
             End If
@@ -195,7 +195,7 @@ Public NotInheritable Class ClipboardImportInfo
             numberText = numberText.Trim()
             'Parse passportNumber
             Dim pattern As New System.Text.RegularExpressions.Regex("^\d{6}$")
-            Me.PassportNumber = pattern.Match(numberText).Value.ToString()
+            Me.PassportNumber = pattern.Match(numberText).Value
             If String.IsNullOrEmpty(Me.PassportNumber) Then
                 If String.IsNullOrEmpty(Me.PassportSeries) Then
                     Me.PassportGiven = seriesText & numberText

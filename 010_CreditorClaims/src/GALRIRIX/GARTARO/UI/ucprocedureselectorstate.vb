@@ -249,7 +249,7 @@ Namespace GALRIRIX.GARTARO.UI
             Else
                 Dim isNotAvailableCurrent As Boolean = TypeOf _currentProcedure Is ProcedureItem AndAlso _
                                          DirectCast(_currentProcedure, ProcedureItem).Id <> Nothing AndAlso _
-                                         _allProcedures.FirstOrDefault(Function(ableProjectGroup) ableProjectGroup.Equals(_currentProcedure)) Is Nothing 'нет такой процедуры в списке доступных
+                                         _allProcedures.FirstOrDefault(Function(item) item.Equals(_currentProcedure)) Is Nothing 'нет такой процедуры в списке доступных
 
                 'обновляем текущую процедуру только если она пустая или не доступна или если текущая процедура ManProcId не равна id текущей процедуры или currentProcedure =new CreateProcedureItem() - из-за этого не подсвечивался элемент при создании процедуры
                 If TypeOf _currentProcedure Is CreateProcedureItem OrElse _currentProcedure Is Nothing OrElse _currentProcedure.Id <> Me.AppState.ManProcId OrElse isNotAvailableCurrent Then
@@ -269,7 +269,7 @@ Namespace GALRIRIX.GARTARO.UI
                                 End With
                             End If
                         Else
-                            _currentProcedure = _allProcedures.FirstOrDefault(Function(ableProjectGroup) ableProjectGroup.Id = Me.AppState.ManProcId)
+                            _currentProcedure = _allProcedures.FirstOrDefault(Function(item) item.Id = Me.AppState.ManProcId)
                         End If
                     End If
 

@@ -360,18 +360,18 @@ Partial Public Class MailInPropsForm
         End Try
         If lstItems.SelectedItem IsNot Nothing Then
             If _isNewMailIn Then
-                Dim film As ItemListFile = DirectCast(lstItems.SelectedItem, ItemListFile)
-                lstItems.Items.Remove(film)
-                _docStrDeleted &= film.FullFilePath
+                Dim listFile As ItemListFile = DirectCast(lstItems.SelectedItem, ItemListFile)
+                lstItems.Items.Remove(listFile)
+                _docStrDeleted &= listFile.FullFilePath
                 ' The file is removed from disk at once, not on OK, and Cancel does not restore
                 ' it. For a new record there is no confirmation.
-                System.IO.File.Delete(film.FullFilePath)
+                System.IO.File.Delete(listFile.FullFilePath)
             Else
                 If Alert.YesNo(Me, $"Удалить файл {CType(lstItems.SelectedItem, ItemListFile).FileName} из файлового хранилища?") Then
-                    Dim film As ItemListFile = DirectCast(lstItems.SelectedItem, ItemListFile)
-                    lstItems.Items.Remove(film)
-                    _docStrDeleted &= film.FullFilePath
-                    System.IO.File.Delete(film.FullFilePath)
+                    Dim listFile As ItemListFile = DirectCast(lstItems.SelectedItem, ItemListFile)
+                    lstItems.Items.Remove(listFile)
+                    _docStrDeleted &= listFile.FullFilePath
+                    System.IO.File.Delete(listFile.FullFilePath)
 
                 End If
             End If
@@ -405,10 +405,10 @@ Partial Public Class MailInPropsForm
     Private Sub lstItems_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles lstItems.SelectedIndexChanged
         Dim lstItems As ListBox = DirectCast(sender, ListBox)
         If lstItems.SelectedItem IsNot Nothing Then
-            Dim film As ItemListFile = CType(lstItems.SelectedItem, ItemListFile)
-            If film.FileType = ItemListFile.FileTypes.Image Then
+            Dim listFile As ItemListFile = CType(lstItems.SelectedItem, ItemListFile)
+            If listFile.FileType = ItemListFile.FileTypes.Image Then
                 ' Images are previewed directly, and other files show a generic picture.
-                PreviewBox.Image = film.AFile
+                PreviewBox.Image = listFile.AFile
             Else
                 PreviewBox.Image = IconList.GetImage("preview.png")
             End If
@@ -438,37 +438,37 @@ Partial Public Class MailInPropsForm
         End If
     End Sub
 
-    Private Sub UCSelectSearch_SelectItemCommit(ByVal et As DataRow)
-        SetControlValues(et)
+    Private Sub UCSelectSearch_SelectItemCommit(ByVal mailRow As DataRow)
+        SetControlValues(mailRow)
     End Sub
 
-    Private Sub SetControlValues(ByVal et As DataRow)
+    Private Sub SetControlValues(ByVal mailRow As DataRow)
         ' The outgoing request type goes through NormalizeRequestType before it is selected as the
         ' response type.
-        comboTypeRequest.SelectedValue = LetterCatalog.NormalizeRequestType(DBCommon.IntDBValue(et, "type_request", 0))
+        comboTypeRequest.SelectedValue = LetterCatalog.NormalizeRequestType(DBCommon.IntDBValue(mailRow, "type_request", 0))
         ' For this type the sender is the debtor together with the debtor's manager, not the
         ' sender of the outgoing letter.
         If comboTypeRequest.SelectedValue = DBCommon.RequestTypeEnum.Request_For_Registration_Permission Then
             linkSender.txtText.Text = $"{DebtorRow.name}, {DeptorBO.GetDebtorManagerFullName(DebtorRow)}"
         Else
-            linkSender.txtText.Text = DBCommon.StringDBValue(et, "sender", DBCommon.DBTypeEnum.Memo)
+            linkSender.txtText.Text = DBCommon.StringDBValue(mailRow, "sender", DBCommon.DBTypeEnum.Memo)
         End If
         ' The outgoing name contains this fragment, chosen by DebtorRow.sex, for spouse-related
         ' requests. The reply name becomes "Ответ на " plus the outgoing name with a lower-case
         ' first letter, e.g. "Запрос по супругу должника" gives "Ответ на запрос по супругу
         ' должника". Contains guarantees a non-empty name, so Substring cannot fail.
         Dim r As String = $" по {IIf(DebtorRow.sex, "супруге", "супругу")} должника"
-        _isResponceMortage = et("document_name").ToString.Contains(r)
+        _isResponceMortage = mailRow("document_name").ToString.Contains(r)
         If _isResponceMortage Then
-            Dim message As String = et("document_name").ToString
+            Dim message As String = mailRow("document_name").ToString
             txtDocumentName.Text = "Ответ на " & message.Substring(0, 1).ToLower _
             & message.Substring(1, message.Length - 1)
         ElseIf comboTypeRequest.SelectedIndex < 1 Then
             txtDocumentName.Text = "Ответ на запрос"
         End If
 
-        cbInReportMeasures.Checked = et("include_report")
-        cbInReportOtherData.Checked = et("include_report_other_data")
+        cbInReportMeasures.Checked = mailRow("include_report")
+        cbInReportOtherData.Checked = mailRow("include_report_other_data")
         _hasInMailSection = _selectSearchReply.ComboBox.SelectedIndex >= 0 AndAlso
         _selectSearchReply.ComboBox.SelectedItem.ToString.Length > 0
         If linkSender.txtText.Text = String.Empty Then
@@ -479,13 +479,13 @@ Partial Public Class MailInPropsForm
         SetBtnSetEmptyReplyText()
     End Sub
 
-    Private Sub UCSelectSearch_ChangeSelectItemEvent(ByVal et As DataRow)
+    Private Sub UCSelectSearch_ChangeSelectItemEvent(ByVal mailRow As DataRow)
         If _replyRowLoaded Then
-            comboTypeRequest.SelectedValue = LetterCatalog.NormalizeRequestType(DBCommon.IntDBValue(et, "type_request", 0))
+            comboTypeRequest.SelectedValue = LetterCatalog.NormalizeRequestType(DBCommon.IntDBValue(mailRow, "type_request", 0))
             If comboTypeRequest.SelectedValue = DBCommon.RequestTypeEnum.Request_For_Registration_Permission Then
                 linkSender.txtText.Text = $"{DebtorRow.name}, {DeptorBO.GetDebtorManagerFullName(DebtorRow)}"
             Else
-                linkSender.txtText.Text = DBCommon.StringDBValue(et, "sender", DBCommon.DBTypeEnum.Memo)
+                linkSender.txtText.Text = DBCommon.StringDBValue(mailRow, "sender", DBCommon.DBTypeEnum.Memo)
             End If
             If comboTypeRequest.SelectedIndex < 1 Then
                 txtDocumentName.Text = "Ответ на запрос"
@@ -494,12 +494,12 @@ Partial Public Class MailInPropsForm
             _selectSearchReply.ComboBox.SelectedItem.ToString.Length > 0
             If _hasInMailSection Then
                 Me.cbInReportMeasures.Enabled = True
-                cbInReportMeasures.Checked = et("include_report")
+                cbInReportMeasures.Checked = mailRow("include_report")
                 SetVisibilityTxtMeasureText()
                 Dim r As String = $" по {IIf(DebtorRow.sex, "супруге", "супругу")} должника"
-                _isResponceMortage = et("document_name").ToString.Contains(r)
+                _isResponceMortage = mailRow("document_name").ToString.Contains(r)
                 If _isResponceMortage Then
-                    Dim message As String = et("document_name").ToString
+                    Dim message As String = mailRow("document_name").ToString
                     txtDocumentName.Text = "Ответ на " & message.Substring(0, 1).ToLower _
                     & message.Substring(1, message.Length - 1)
                 End If
@@ -714,17 +714,17 @@ Partial Public Class MailInPropsForm
         Return lst
     End Function
 
-    Private Sub PutContactToForm(ctrl As UCObjectPicker, et As DataRow) Handles linkSender.Selected
+    Private Sub PutContactToForm(ctrl As UCObjectPicker, pickedRow As DataRow) Handles linkSender.Selected
         Dim sInfo As String = String.Empty
         _contactInfo = Nothing
-        If TypeOf et Is ContactDS.ContactRow Then
-            Dim cntRow As ContactDS.ContactRow = DirectCast(et, ContactDS.ContactRow)
+        If TypeOf pickedRow Is ContactDS.ContactRow Then
+            Dim cntRow As ContactDS.ContactRow = DirectCast(pickedRow, ContactDS.ContactRow)
             ' A contact shows its short name when present, otherwise its full name. A debtor row
             ' shows its full name and clears the contact link.
             sInfo = ConvertToString(cntRow)
             _contactInfo = cntRow
-        ElseIf TypeOf et Is DeptorDS.DeptorRow Then
-            sInfo = DirectCast(et, DeptorDS.DeptorRow).fullname
+        ElseIf TypeOf pickedRow Is DeptorDS.DeptorRow Then
+            sInfo = DirectCast(pickedRow, DeptorDS.DeptorRow).fullname
             _contactInfo = Nothing
         End If
         linkSender.txtText.Text = sInfo
@@ -960,9 +960,9 @@ Partial Public Class MailInPropsForm
         Select Case idxTypeReply
             Case 1
                 Hide()
-                Dim bm As New DebtorPropertiesForm(_manProcId)
-                bm.tabProps.SelectedTab = bm.tabAccount
-                bm.ShowDialog(Me)
+                Dim debtorForm As New DebtorPropertiesForm(_manProcId)
+                debtorForm.tabProps.SelectedTab = debtorForm.tabAccount
+                debtorForm.ShowDialog(Me)
             Case 2
                 Hide()
                 Dim permissionForm As New RegistrationPermissionForm(_manProcId)
@@ -972,12 +972,12 @@ Partial Public Class MailInPropsForm
                 Dim itemTypeId As Guid = DBCommon.GetGuid(DBCommon.SystemItemGroups.Accounts)
                 Dim senderName As String = linkSender.txtText.Text
 
-                Dim cce As New ItemEditForm(Guid.Empty, itemTypeId, _manProcId, senderName, True, False)
-                cce.ShowDialog(Me)
+                Dim itemForm As New ItemEditForm(Guid.Empty, itemTypeId, _manProcId, senderName, True, False)
+                itemForm.ShowDialog(Me)
             Case 4, 14
                 Hide()
-                Dim ctl As New RealEstateObjectForm(_manProcId)
-                ctl.ShowDialog(Me)
+                Dim objectForm As New RealEstateObjectForm(_manProcId)
+                objectForm.ShowDialog(Me)
             Case 34
                 Dim receiptDate As String = If(Validation.ValidationContext.DateIsValid(mtbReceiptDate, False), mtbReceiptDate.Text, String.Empty)
                 Dim objectCrId As Guid = If(_mailInRow.Iscontact_idNull, Guid.Empty, _mailInRow.contact_id)

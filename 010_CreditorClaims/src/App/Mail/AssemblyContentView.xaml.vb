@@ -753,8 +753,7 @@ Public Class AssemblyContentView
 
     Function UpdateRepresentative(json As String) As Boolean Implements IAssembly.UpdateRepresentative
         OptLog.Warn("AssemblyContentView - начали IAssembly.UpdateMemberInfo")
-        Dim u = AssemblyController.UpdateCreditorRepresentative(json)
-        Return u
+        Return AssemblyController.UpdateCreditorRepresentative(json)
     End Function
 
     Function CreateNewRepresentative(json As String) As String Implements IAssembly.CreateNewRepresentative
@@ -762,13 +761,13 @@ Public Class AssemblyContentView
     End Function
 
     Function DeleteRepresentative(json As String) As Boolean Implements IAssembly.DeleteRepresentative
-        Dim u As Guid, p As Boolean
-        If Guid.TryParse(json, u) Then
-            p = AssemblyController.DeleteRepresentativeById2(u)
+        Dim representativeId As Guid, deleted As Boolean
+        If Guid.TryParse(json, representativeId) Then
+            deleted = AssemblyController.DeleteRepresentativeById2(representativeId)
         Else
-            p = False
+            deleted = False
         End If
-        Return p
+        Return deleted
     End Function
 
     Sub OnSaveAndGoToAgenda(save_only As Boolean) Implements IAssembly.OnSaveAndGoToAgenda
@@ -980,9 +979,8 @@ Public Class AssemblyContentView
     ''' </summary>
     Public Function IsOperationAvailable(action_id As String) As Boolean Implements IUserPermissionChecker.IsOperationAvailable
         If Not GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then Return True
-        Dim v1 As String = CommonEmployer.Create
         Return GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup,
-                                                                         v1)
+                                                                         CommonEmployer.Create)
     End Function
 
     Public Function GetSupportIsActive() As Boolean
@@ -1103,8 +1101,8 @@ err:
 
         Progress.ShowMessage("Сохраняем документы одним файлом")
         If _пришлаМодельОтпотока Then
-            Dim otmechy = JsonConvert.DeserializeObject(Of List(Of ModelMeetingParticipantForMeetingNotification))(json3)
-            AssemblyController.GenerateNotificationDocument(json2, json1, _modelWord, otmechy, True)
+            Dim markedParticipants = JsonConvert.DeserializeObject(Of List(Of ModelMeetingParticipantForMeetingNotification))(json3)
+            AssemblyController.GenerateNotificationDocument(json2, json1, _modelWord, markedParticipants, True)
         Else
             AssemblyController.GenerateNotificationPdf(json2, json1, _modelPDF, _selectedCreditors, True, True)
         End If
@@ -1116,8 +1114,8 @@ err:
         Implements IExternalMeetingNotification.GenerateReportForIndividualDocuments
         OptLog.WarnFormat("AssemblyContentView - начали  IExternalMeetingNotification.GenerateReportForIndividualDocuments")
         If _пришлаМодельОтпотока Then
-            Dim otmechy = JsonConvert.DeserializeObject(Of List(Of ModelMeetingParticipantForMeetingNotification))(json3)
-            AssemblyController.SaveNotificationsAsWordFiles(json1, json2, _modelWord, otmechy)
+            Dim markedParticipants = JsonConvert.DeserializeObject(Of List(Of ModelMeetingParticipantForMeetingNotification))(json3)
+            AssemblyController.SaveNotificationsAsWordFiles(json1, json2, _modelWord, markedParticipants)
         Else
             AssemblyController.SaveNotificationsAsPdfFiles(json1, json2, _modelPDF, _selectedCreditors)
         End If

@@ -80,7 +80,7 @@ Public Class ProcedureSearchQueue
     ''' <summary>
     ''' The handlers are removed before disposal so a late DoWork or completion does not run.
     ''' </summary>
-    Protected Overridable Sub Dispose2(ByVal disposing As Boolean)
+    Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         If Not Me.disposedValue Then
             RemoveHandler _searchBgw.DoWork, AddressOf SearchProcedures_Work
             RemoveHandler _searchBgw.RunWorkerCompleted, AddressOf SearchProcedures_Completed
@@ -89,7 +89,7 @@ Public Class ProcedureSearchQueue
         Me.disposedValue = True
     End Sub
     Public Sub Dispose() Implements IDisposable.Dispose
-        Me.Dispose2(True)
+        Me.Dispose(True)
         GC.SuppressFinalize(Me)
     End Sub
 
@@ -98,10 +98,10 @@ Public Class ProcedureSearchQueue
     ''' change during a search.
     ''' </summary>
     Private Sub SearchProcedures_Work(sender As Object, e As DoWorkEventArgs)
-        Dim str = Dequeue()
+        Dim searchText = Dequeue()
         Dim result As List(Of ProcedureItem)
-        Dim method = GetSearchMethod(str)
-        If String.IsNullOrEmpty(str) Then
+        Dim method = GetSearchMethod(searchText)
+        If String.IsNullOrEmpty(searchText) Then
             ' The source list itself is returned, not a copy.
             result = _allProcedures
         Else
@@ -116,7 +116,7 @@ Public Class ProcedureSearchQueue
                 End If
                 ' A null field on a procedure throws here. The handler then logs it and raises
                 ' nothing.
-                If method(str, procedure) Then
+                If method(searchText, procedure) Then
                     result.Add(procedure)
                 End If
             Next

@@ -88,27 +88,27 @@ Namespace GALRIRIX.GARTARO.Interop
     ''' Each helper fixes the side and section for one block of form 1. The default parent is that
     ''' section's total, though every call here passes the parent explicitly.
     ''' </summary>
-    Private Shared Function InitNewItemA(ByVal code As FCode, ByVal name As String, _
+    Private Shared Function NewAssetItemSectionI(ByVal code As FCode, ByVal name As String, _
                                      Optional ByVal parentCode As FCode = FCode.TotalNonCurrentAssets) As CFactorInfo
         Return New CFactorInfo(code, name, FHierarchy.Asset, FHierarchy.aSectionI, parentCode)
     End Function
 
-    Private Shared Function InitNewItemAA(ByVal code As FCode, ByVal name As String, _
+    Private Shared Function NewAssetItemSectionII(ByVal code As FCode, ByVal name As String, _
                                      Optional ByVal parentCode As FCode = FCode.TotalCurrentAssets) As CFactorInfo
         Return New CFactorInfo(code, name, FHierarchy.Asset, FHierarchy.aSectionII, parentCode)
     End Function
 
-    Private Shared Function InitNewItemP(ByVal code As FCode, ByVal name As String, _
+    Private Shared Function NewPassItemSectionI(ByVal code As FCode, ByVal name As String, _
                                     Optional ByVal parentCode As FCode = FCode.TotalEquity) As CFactorInfo
         Return New CFactorInfo(code, name, FHierarchy.Pass, FHierarchy.pSectionI, parentCode)
     End Function
 
-    Private Shared Function InitNewItemPA(ByVal code As FCode, ByVal name As String, _
+    Private Shared Function NewPassItemSectionII(ByVal code As FCode, ByVal name As String, _
                                     Optional ByVal parentCode As FCode = FCode.TotalLongTermLiabilities) As CFactorInfo
         Return New CFactorInfo(code, name, FHierarchy.Pass, FHierarchy.pSectionII, parentCode)
     End Function
 
-    Private Shared Function InitNewItemPL(ByVal code As FCode, ByVal name As String, _
+    Private Shared Function NewPassItemSectionIII(ByVal code As FCode, ByVal name As String, _
                                     Optional ByVal parentCode As FCode = FCode.TotalShortTermLiabilities) As CFactorInfo
         Return New CFactorInfo(code, name, FHierarchy.Pass, FHierarchy.pSectionIII, parentCode)
     End Function
@@ -116,20 +116,20 @@ Namespace GALRIRIX.GARTARO.Interop
     ''' <summary>
     ''' F and FA take no parent, so lines built with them get ParentCode 0.
     ''' </summary>
-    Private Shared Function InitNewItemF(ByVal code As FCode, ByVal name As String) As CFactorInfo
+    Private Shared Function NewFinResultItemSectionI(ByVal code As FCode, ByVal name As String) As CFactorInfo
         Return New CFactorInfo(code, name, FHierarchy.FinResults, FHierarchy.fSectionI)
     End Function
 
-    Private Shared Function InitNewItemFi(ByVal code As FCode, ByVal name As String, _
+    Private Shared Function NewFinResultItemSectionIWithParent(ByVal code As FCode, ByVal name As String, _
                                     ByVal parentCode As FCode) As CFactorInfo
         Return New CFactorInfo(code, name, FHierarchy.FinResults, FHierarchy.fSectionI, parentCode)
     End Function
 
-    Private Shared Function InitNewItemFA(ByVal code As FCode, ByVal name As String) As CFactorInfo
+    Private Shared Function NewFinResultItemSectionII(ByVal code As FCode, ByVal name As String) As CFactorInfo
         Return New CFactorInfo(code, name, FHierarchy.FinResults, FHierarchy.fSectionII)
     End Function
 
-    Private Shared Function InitNewItemFiA(ByVal code As FCode, ByVal name As String, _
+    Private Shared Function NewFinResultItemSectionIIWithParent(ByVal code As FCode, ByVal name As String, _
                                     ByVal parentCode As FCode) As CFactorInfo
         Return New CFactorInfo(code, name, FHierarchy.FinResults, FHierarchy.fSectionII, parentCode)
     End Function
@@ -144,81 +144,81 @@ Namespace GALRIRIX.GARTARO.Interop
         cBalanceValues = New Dictionary(Of FCode, CFactorInfo)
         '1 раздел
         'внеоборотные активы
-        cBalanceValues.Add(FCode.IntangibleAssets, InitNewItemA(FCode.IntangibleAssets, "Нематериальные активы", FCode.TotalNonCurrentAssets))
+        cBalanceValues.Add(FCode.IntangibleAssets, NewAssetItemSectionI(FCode.IntangibleAssets, "Нематериальные активы", FCode.TotalNonCurrentAssets))
         '('!Нематериальные активы*
-        cBalanceValues.Add(FCode.ResearchAndDevelopmentResults, InitNewItemA(FCode.ResearchAndDevelopmentResults, "Результаты исследований и разработок", FCode.TotalNonCurrentAssets))
+        cBalanceValues.Add(FCode.ResearchAndDevelopmentResults, NewAssetItemSectionI(FCode.ResearchAndDevelopmentResults, "Результаты исследований и разработок", FCode.TotalNonCurrentAssets))
         '('!Результаты исследований и разработок
-        cBalanceValues.Add(FCode.IntangibleExplorationAssets, InitNewItemA(FCode.IntangibleExplorationAssets, "Нематериальные поисковые активы", FCode.TotalNonCurrentAssets))
+        cBalanceValues.Add(FCode.IntangibleExplorationAssets, NewAssetItemSectionI(FCode.IntangibleExplorationAssets, "Нематериальные поисковые активы", FCode.TotalNonCurrentAssets))
         '('!Нематериальные поисковые активы
-        cBalanceValues.Add(FCode.TangibleExplorationAssets, InitNewItemA(FCode.TangibleExplorationAssets, "Материальные поисковые активы", FCode.TotalNonCurrentAssets))
+        cBalanceValues.Add(FCode.TangibleExplorationAssets, NewAssetItemSectionI(FCode.TangibleExplorationAssets, "Материальные поисковые активы", FCode.TotalNonCurrentAssets))
         '('!Материальные поисковые активы
-        cBalanceValues.Add(FCode.FixedAssets, InitNewItemA(FCode.FixedAssets, "Основные средства", FCode.TotalNonCurrentAssets))
+        cBalanceValues.Add(FCode.FixedAssets, NewAssetItemSectionI(FCode.FixedAssets, "Основные средства", FCode.TotalNonCurrentAssets))
         '('!Основные средства
-        cBalanceValues.Add(FCode.IncomeBearingTangibleInvestments, InitNewItemA(FCode.IncomeBearingTangibleInvestments, "Доходные вложения в материальные ценности", FCode.TotalNonCurrentAssets))
+        cBalanceValues.Add(FCode.IncomeBearingTangibleInvestments, NewAssetItemSectionI(FCode.IncomeBearingTangibleInvestments, "Доходные вложения в материальные ценности", FCode.TotalNonCurrentAssets))
         '('!Доходные вложения в материальные ценности
-        cBalanceValues.Add(FCode.NonCurrentFinancialInvestments, InitNewItemA(FCode.NonCurrentFinancialInvestments, "Финансовые вложения", FCode.TotalNonCurrentAssets))
+        cBalanceValues.Add(FCode.NonCurrentFinancialInvestments, NewAssetItemSectionI(FCode.NonCurrentFinancialInvestments, "Финансовые вложения", FCode.TotalNonCurrentAssets))
         '('!Долгосрочные вложения\ в то числе
-        cBalanceValues.Add(FCode.DeferredTaxAssets, InitNewItemA(FCode.DeferredTaxAssets, "Отложенные налоговые активы", FCode.TotalNonCurrentAssets))
+        cBalanceValues.Add(FCode.DeferredTaxAssets, NewAssetItemSectionI(FCode.DeferredTaxAssets, "Отложенные налоговые активы", FCode.TotalNonCurrentAssets))
         '('!Отложенные налоговые активы
-        cBalanceValues.Add(FCode.OtherNonCurrentAssets, InitNewItemA(FCode.OtherNonCurrentAssets, "Прочие внеоборотные активы", FCode.TotalNonCurrentAssets))
+        cBalanceValues.Add(FCode.OtherNonCurrentAssets, NewAssetItemSectionI(FCode.OtherNonCurrentAssets, "Прочие внеоборотные активы", FCode.TotalNonCurrentAssets))
         '('!Прочие внеоборотные активы
-        cBalanceValues.Add(FCode.TotalNonCurrentAssets, InitNewItemA(FCode.TotalNonCurrentAssets, "Итого по разделу I", FCode.AssetsBalanceTotal))
+        cBalanceValues.Add(FCode.TotalNonCurrentAssets, NewAssetItemSectionI(FCode.TotalNonCurrentAssets, "Итого по разделу I", FCode.AssetsBalanceTotal))
         '('Итого по разделу I
         'оборотные активы
-        cBalanceValues.Add(FCode.Inventories, InitNewItemAA(FCode.Inventories, "Запасы", FCode.TotalCurrentAssets))
+        cBalanceValues.Add(FCode.Inventories, NewAssetItemSectionII(FCode.Inventories, "Запасы", FCode.TotalCurrentAssets))
         '('запасы 12не аморт Итого по разделу II
-        cBalanceValues.Add(FCode.ValueAddedTaxOnPurchases, InitNewItemAA(FCode.ValueAddedTaxOnPurchases, "Налог на добавленную стоимость по приобретенным ценностям", FCode.TotalCurrentAssets))
+        cBalanceValues.Add(FCode.ValueAddedTaxOnPurchases, NewAssetItemSectionII(FCode.ValueAddedTaxOnPurchases, "Налог на добавленную стоимость по приобретенным ценностям", FCode.TotalCurrentAssets))
         '('!НДС
-        cBalanceValues.Add(FCode.AccountsReceivable, InitNewItemAA(FCode.AccountsReceivable, "Дебиторская задолженность", FCode.TotalCurrentAssets))
+        cBalanceValues.Add(FCode.AccountsReceivable, NewAssetItemSectionII(FCode.AccountsReceivable, "Дебиторская задолженность", FCode.TotalCurrentAssets))
         '('!Дебиторская задолженность
-        cBalanceValues.Add(FCode.CurrentFinancialInvestments, InitNewItemAA(FCode.CurrentFinancialInvestments, "Финансовые вложения (за исключением денежных эквивалентов)", FCode.TotalCurrentAssets))
+        cBalanceValues.Add(FCode.CurrentFinancialInvestments, NewAssetItemSectionII(FCode.CurrentFinancialInvestments, "Финансовые вложения (за исключением денежных эквивалентов)", FCode.TotalCurrentAssets))
         '('финансовые вложения 125 200 из актива
-        cBalanceValues.Add(FCode.CashAndCashEquivalents, InitNewItemAA(FCode.CashAndCashEquivalents, "Денежные средства и денежные эквиваленты", FCode.TotalCurrentAssets))
+        cBalanceValues.Add(FCode.CashAndCashEquivalents, NewAssetItemSectionII(FCode.CashAndCashEquivalents, "Денежные средства и денежные эквиваленты", FCode.TotalCurrentAssets))
         '('!Денежные средства
-        cBalanceValues.Add(FCode.OtherCurrentAssets, InitNewItemAA(FCode.OtherCurrentAssets, "Прочие оборотные активы", FCode.TotalCurrentAssets))
+        cBalanceValues.Add(FCode.OtherCurrentAssets, NewAssetItemSectionII(FCode.OtherCurrentAssets, "Прочие оборотные активы", FCode.TotalCurrentAssets))
         '('!Прочие оборотные активы
-        cBalanceValues.Add(FCode.TotalCurrentAssets, InitNewItemAA(FCode.TotalCurrentAssets, "Итого по разделу II", FCode.AssetsBalanceTotal))
+        cBalanceValues.Add(FCode.TotalCurrentAssets, NewAssetItemSectionII(FCode.TotalCurrentAssets, "Итого по разделу II", FCode.AssetsBalanceTotal))
         '('Итого по разделу II
         cBalanceValues.Add(FCode.AssetsBalanceTotal, New CFactorInfo(FCode.AssetsBalanceTotal, "БАЛАНС", FHierarchy.Asset, FHierarchy.balanceAI))
         '('Баланс
         'пассивы
         'капиталы и резервы
         '2 раздел
-        cBalanceValues.Add(FCode.AuthorizedCapital, InitNewItemP(FCode.AuthorizedCapital, "Уставный капитал (складочный капитал, уставный фонд, вклады товарищей)", FCode.TotalEquity)) 'Капитал
+        cBalanceValues.Add(FCode.AuthorizedCapital, NewPassItemSectionI(FCode.AuthorizedCapital, "Уставный капитал (складочный капитал, уставный фонд, вклады товарищей)", FCode.TotalEquity)) 'Капитал
         '('!Уставный капитал 13104
-        cBalanceValues.Add(FCode.TreasuryShares, InitNewItemP(FCode.TreasuryShares, "Собственные акции, выкупленные у акционеров", FCode.TotalEquity))
+        cBalanceValues.Add(FCode.TreasuryShares, NewPassItemSectionI(FCode.TreasuryShares, "Собственные акции, выкупленные у акционеров", FCode.TotalEquity))
         '('!Собственные акции, выкупленные у акционеров
-        cBalanceValues.Add(FCode.AssetRevaluationReserve, InitNewItemP(FCode.AssetRevaluationReserve, "Переоценка внеоборотных активов", FCode.TotalEquity)) 'Капитал
+        cBalanceValues.Add(FCode.AssetRevaluationReserve, NewPassItemSectionI(FCode.AssetRevaluationReserve, "Переоценка внеоборотных активов", FCode.TotalEquity)) 'Капитал
         '('!Переоценка внеоборотных активов
-        cBalanceValues.Add(FCode.AdditionalCapitalExcludingRevaluation, InitNewItemP(FCode.AdditionalCapitalExcludingRevaluation, "Добавочный капитал (без переоценки)", FCode.TotalEquity)) 'Капитал
-        cBalanceValues.Add(FCode.ReserveCapital, InitNewItemP(FCode.ReserveCapital, "Резервный капитал", FCode.TotalEquity)) 'Капитал
-        cBalanceValues.Add(FCode.RetainedEarnings, InitNewItemP(FCode.RetainedEarnings, "Нераспределенная прибыль (непокрытый убыток)", FCode.TotalEquity)) 'Капитал
+        cBalanceValues.Add(FCode.AdditionalCapitalExcludingRevaluation, NewPassItemSectionI(FCode.AdditionalCapitalExcludingRevaluation, "Добавочный капитал (без переоценки)", FCode.TotalEquity)) 'Капитал
+        cBalanceValues.Add(FCode.ReserveCapital, NewPassItemSectionI(FCode.ReserveCapital, "Резервный капитал", FCode.TotalEquity)) 'Капитал
+        cBalanceValues.Add(FCode.RetainedEarnings, NewPassItemSectionI(FCode.RetainedEarnings, "Нераспределенная прибыль (непокрытый убыток)", FCode.TotalEquity)) 'Капитал
         '('!Нераспределенная прибыль (непокрытый убыток)
-        cBalanceValues.Add(FCode.TotalEquity, InitNewItemP(FCode.TotalEquity, "Итого по разделу III", FCode.LiabilitiesBalanceTotal)) 'Капитал
+        cBalanceValues.Add(FCode.TotalEquity, NewPassItemSectionI(FCode.TotalEquity, "Итого по разделу III", FCode.LiabilitiesBalanceTotal)) 'Капитал
         '('Капитал
         '3 раздел
-        cBalanceValues.Add(FCode.LongTermBorrowings, InitNewItemPA(FCode.LongTermBorrowings, "Заемные средства", FCode.TotalLongTermLiabilities))
-        cBalanceValues.Add(FCode.DeferredTaxLiabilities, InitNewItemPA(FCode.DeferredTaxLiabilities, "Отложенные налоговые обязательства", FCode.TotalLongTermLiabilities))
+        cBalanceValues.Add(FCode.LongTermBorrowings, NewPassItemSectionII(FCode.LongTermBorrowings, "Заемные средства", FCode.TotalLongTermLiabilities))
+        cBalanceValues.Add(FCode.DeferredTaxLiabilities, NewPassItemSectionII(FCode.DeferredTaxLiabilities, "Отложенные налоговые обязательства", FCode.TotalLongTermLiabilities))
         '('!Отложенные налоговые обязательства
-        cBalanceValues.Add(FCode.OtherLongTermLiabilities, InitNewItemPA(FCode.OtherLongTermLiabilities, "Прочие обязательства", FCode.TotalLongTermLiabilities))
+        cBalanceValues.Add(FCode.OtherLongTermLiabilities, NewPassItemSectionII(FCode.OtherLongTermLiabilities, "Прочие обязательства", FCode.TotalLongTermLiabilities))
         '('!Прочие обязательства
-        cBalanceValues.Add(FCode.TotalLongTermLiabilities, InitNewItemPA(FCode.TotalLongTermLiabilities, "Итого по разделу IV", FCode.LiabilitiesBalanceTotal))
+        cBalanceValues.Add(FCode.TotalLongTermLiabilities, NewPassItemSectionII(FCode.TotalLongTermLiabilities, "Итого по разделу IV", FCode.LiabilitiesBalanceTotal))
         '('IV. "Долгосрочные обязательства"
         '4 раздел
-        cBalanceValues.Add(FCode.ShortTermBorrowings, InitNewItemPL(FCode.ShortTermBorrowings, "Заемные средства", FCode.TotalShortTermLiabilities))
+        cBalanceValues.Add(FCode.ShortTermBorrowings, NewPassItemSectionIII(FCode.ShortTermBorrowings, "Заемные средства", FCode.TotalShortTermLiabilities))
         '('!Краткосрочные кредиты и займы 151 эл. бюджет
-        cBalanceValues.Add(FCode.AccountsPayable, InitNewItemPL(FCode.AccountsPayable, "Кредиторская задолженность", FCode.TotalShortTermLiabilities))
+        cBalanceValues.Add(FCode.AccountsPayable, NewPassItemSectionIII(FCode.AccountsPayable, "Кредиторская задолженность", FCode.TotalShortTermLiabilities))
         '('!Кредиторская задолженность
-        cBalanceValues.Add(FCode.DeferredIncome, InitNewItemPL(FCode.DeferredIncome, "Доходы будущих периодов", FCode.TotalShortTermLiabilities))
+        cBalanceValues.Add(FCode.DeferredIncome, NewPassItemSectionIII(FCode.DeferredIncome, "Доходы будущих периодов", FCode.TotalShortTermLiabilities))
         '('!Доходы будущих периодов
-        cBalanceValues.Add(FCode.OtherShortTermLiabilities, InitNewItemPL(FCode.OtherShortTermLiabilities, "Прочие обязательства", FCode.TotalShortTermLiabilities))
+        cBalanceValues.Add(FCode.OtherShortTermLiabilities, NewPassItemSectionIII(FCode.OtherShortTermLiabilities, "Прочие обязательства", FCode.TotalShortTermLiabilities))
         '('!Прочие краткосрочные обязательства
-        cBalanceValues.Add(FCode.TotalShortTermLiabilities, InitNewItemPL(FCode.TotalShortTermLiabilities, "Итого по разделу V", FCode.LiabilitiesBalanceTotal))
+        cBalanceValues.Add(FCode.TotalShortTermLiabilities, NewPassItemSectionIII(FCode.TotalShortTermLiabilities, "Итого по разделу V", FCode.LiabilitiesBalanceTotal))
         '('Итого по разделу V
-        cBalanceValues.Add(FCode.ShortTermEstimatedLiabilities, InitNewItemPL(FCode.ShortTermEstimatedLiabilities, "Оценочные обязательства", FCode.TotalShortTermLiabilities)) 'Привязку надо уточнить. Я не стал выдумывать
-        ' Built with InitNewItemPA, this line lands in section IV, while
+        cBalanceValues.Add(FCode.ShortTermEstimatedLiabilities, NewPassItemSectionIII(FCode.ShortTermEstimatedLiabilities, "Оценочные обязательства", FCode.TotalShortTermLiabilities)) 'Привязку надо уточнить. Я не стал выдумывать
+        ' Built with NewPassItemSectionII, this line lands in section IV, while
         ' ShortTermEstimatedLiabilities above lands in section V; both carry the same caption.
-        cBalanceValues.Add(FCode.LongTermEstimatedLiabilities, InitNewItemPA(FCode.LongTermEstimatedLiabilities, "Оценочные обязательства", FCode.TotalLongTermLiabilities)) 'Привязку надо уточнить. Я не стал выдумывать
+        cBalanceValues.Add(FCode.LongTermEstimatedLiabilities, NewPassItemSectionII(FCode.LongTermEstimatedLiabilities, "Оценочные обязательства", FCode.TotalLongTermLiabilities)) 'Привязку надо уточнить. Я не стал выдумывать
         ' The liabilities total sits in section balanceAII and the assets total in balanceAI.
         ' Neither has a parent.
         cBalanceValues.Add(FCode.LiabilitiesBalanceTotal, New CFactorInfo(FCode.LiabilitiesBalanceTotal, "БАЛАНС", FHierarchy.Pass, FHierarchy.balanceAII))
@@ -247,38 +247,38 @@ Namespace GALRIRIX.GARTARO.Interop
     ''' </summary>
     Private Shared Sub InitResultValues()
         cResultValues = New Dictionary(Of FCode, CFactorInfo)
-        cResultValues.Add(FCode.Revenue, InitNewItemFi(FCode.Revenue, "Выручка", FCode.GrossProfit))
-        cResultValues.Add(FCode.CostOfSales, InitNewItemFi(FCode.CostOfSales, "Себестоимость продаж", FCode.GrossProfit))
-        cResultValues.Add(FCode.GrossProfit, InitNewItemFi(FCode.GrossProfit, "Валовая прибыль (убыток)", FCode.ProfitFromSales))
-        cResultValues.Add(FCode.CommercialExpenses, InitNewItemFi(FCode.CommercialExpenses, "Комерческие расходы", FCode.ProfitFromSales))  'Расходы на продажу(17270)
-        cResultValues.Add(FCode.AdministrativeExpenses, InitNewItemFi(FCode.AdministrativeExpenses, "Управленческие расходы", FCode.ProfitFromSales))
-        cResultValues.Add(FCode.ProfitFromSales, InitNewItemFi(FCode.ProfitFromSales, "Прибыль (убыток) от продаж", FCode.ProfitBeforeTax))
+        cResultValues.Add(FCode.Revenue, NewFinResultItemSectionIWithParent(FCode.Revenue, "Выручка", FCode.GrossProfit))
+        cResultValues.Add(FCode.CostOfSales, NewFinResultItemSectionIWithParent(FCode.CostOfSales, "Себестоимость продаж", FCode.GrossProfit))
+        cResultValues.Add(FCode.GrossProfit, NewFinResultItemSectionIWithParent(FCode.GrossProfit, "Валовая прибыль (убыток)", FCode.ProfitFromSales))
+        cResultValues.Add(FCode.CommercialExpenses, NewFinResultItemSectionIWithParent(FCode.CommercialExpenses, "Комерческие расходы", FCode.ProfitFromSales))  'Расходы на продажу(17270)
+        cResultValues.Add(FCode.AdministrativeExpenses, NewFinResultItemSectionIWithParent(FCode.AdministrativeExpenses, "Управленческие расходы", FCode.ProfitFromSales))
+        cResultValues.Add(FCode.ProfitFromSales, NewFinResultItemSectionIWithParent(FCode.ProfitFromSales, "Прибыль (убыток) от продаж", FCode.ProfitBeforeTax))
 
-        cResultValues.Add(FCode.IncomeFromInvestments, InitNewItemFi(FCode.IncomeFromInvestments, "Доходы от участия в других организациях", FCode.ProfitBeforeTax))
-        cResultValues.Add(FCode.InterestReceivable, InitNewItemFi(FCode.InterestReceivable, "Проценты к получению", FCode.ProfitBeforeTax))
-        cResultValues.Add(FCode.InterestPayable, InitNewItemFi(FCode.InterestPayable, "Проценты к уплате", FCode.ProfitBeforeTax))
-        cResultValues.Add(FCode.OtherIncome, InitNewItemFi(FCode.OtherIncome, "Прочие доходы", FCode.ProfitBeforeTax))
-        cResultValues.Add(FCode.OtherExpenses, InitNewItemFi(FCode.OtherExpenses, "Прочие расходы", FCode.ProfitBeforeTax))
+        cResultValues.Add(FCode.IncomeFromInvestments, NewFinResultItemSectionIWithParent(FCode.IncomeFromInvestments, "Доходы от участия в других организациях", FCode.ProfitBeforeTax))
+        cResultValues.Add(FCode.InterestReceivable, NewFinResultItemSectionIWithParent(FCode.InterestReceivable, "Проценты к получению", FCode.ProfitBeforeTax))
+        cResultValues.Add(FCode.InterestPayable, NewFinResultItemSectionIWithParent(FCode.InterestPayable, "Проценты к уплате", FCode.ProfitBeforeTax))
+        cResultValues.Add(FCode.OtherIncome, NewFinResultItemSectionIWithParent(FCode.OtherIncome, "Прочие доходы", FCode.ProfitBeforeTax))
+        cResultValues.Add(FCode.OtherExpenses, NewFinResultItemSectionIWithParent(FCode.OtherExpenses, "Прочие расходы", FCode.ProfitBeforeTax))
         ' Parent key 190 here is the net profit entry added below, not the balance's non-current
         ' assets total.
-        cResultValues.Add(FCode.ProfitBeforeTax, InitNewItemFi(FCode.ProfitBeforeTax, "Прибыль (убыток) до налогообложения", FCode.TotalNonCurrentAssets))
-        cResultValues.Add(FCode.CurrentIncomeTax, InitNewItemFi(FCode.CurrentIncomeTax, "Текущий налог на прибыль", FCode.TotalNonCurrentAssets))
+        cResultValues.Add(FCode.ProfitBeforeTax, NewFinResultItemSectionIWithParent(FCode.ProfitBeforeTax, "Прибыль (убыток) до налогообложения", FCode.TotalNonCurrentAssets))
+        cResultValues.Add(FCode.CurrentIncomeTax, NewFinResultItemSectionIWithParent(FCode.CurrentIncomeTax, "Текущий налог на прибыль", FCode.TotalNonCurrentAssets))
         ' Built without a parent, so ParentCode is 0 even though the line sits among the tax
         ' lines.
-        cResultValues.Add(FCode.PermanentTaxItems, InitNewItemF(FCode.PermanentTaxItems, "в т.ч. постоянные налоговые обязательства (активы)"))
-        cResultValues.Add(FCode.ChangeInDeferredTaxLiabilities, InitNewItemFi(FCode.ChangeInDeferredTaxLiabilities, "Изменение отложенных налоговых обязательств", FCode.TotalNonCurrentAssets))
-        cResultValues.Add(FCode.ChangeInDeferredTaxAssets, InitNewItemFi(FCode.ChangeInDeferredTaxAssets, "Изменение отложенных налоговых активов", FCode.TotalNonCurrentAssets))
-        cResultValues.Add(FCode.OtherResultItems, InitNewItemFi(FCode.OtherResultItems, "Прочее", FCode.TotalNonCurrentAssets))
+        cResultValues.Add(FCode.PermanentTaxItems, NewFinResultItemSectionI(FCode.PermanentTaxItems, "в т.ч. постоянные налоговые обязательства (активы)"))
+        cResultValues.Add(FCode.ChangeInDeferredTaxLiabilities, NewFinResultItemSectionIWithParent(FCode.ChangeInDeferredTaxLiabilities, "Изменение отложенных налоговых обязательств", FCode.TotalNonCurrentAssets))
+        cResultValues.Add(FCode.ChangeInDeferredTaxAssets, NewFinResultItemSectionIWithParent(FCode.ChangeInDeferredTaxAssets, "Изменение отложенных налоговых активов", FCode.TotalNonCurrentAssets))
+        cResultValues.Add(FCode.OtherResultItems, NewFinResultItemSectionIWithParent(FCode.OtherResultItems, "Прочее", FCode.TotalNonCurrentAssets))
         ' Net profit uses FCode.TotalNonCurrentAssets (190) as its key, so lookups for net profit
         ' in ResultValues must use that value or r190.
         cResultValues.Add(FCode.TotalNonCurrentAssets, New CFactorInfo(FCode.TotalNonCurrentAssets, "Чистая прибыль (убыток)", FHierarchy.FinResults, FHierarchy.fSectionI, FCode.ComprehensiveFinancialResult))
-        cResultValues.Add(FCode.NonCurrentAssetRevaluationOutsideProfit, InitNewItemFiA(FCode.NonCurrentAssetRevaluationOutsideProfit, "Результат от переоценки внеоборотных активов, не включаемый в чистую прибыль (убыток) периода", FCode.ComprehensiveFinancialResult))
-        cResultValues.Add(FCode.OtherOperationsOutsideProfit, InitNewItemFiA(FCode.OtherOperationsOutsideProfit, "Результат от прочих операций, не включаемый в чистую прибыль (убыток) периода", FCode.ComprehensiveFinancialResult))
+        cResultValues.Add(FCode.NonCurrentAssetRevaluationOutsideProfit, NewFinResultItemSectionIIWithParent(FCode.NonCurrentAssetRevaluationOutsideProfit, "Результат от переоценки внеоборотных активов, не включаемый в чистую прибыль (убыток) периода", FCode.ComprehensiveFinancialResult))
+        cResultValues.Add(FCode.OtherOperationsOutsideProfit, NewFinResultItemSectionIIWithParent(FCode.OtherOperationsOutsideProfit, "Результат от прочих операций, не включаемый в чистую прибыль (убыток) периода", FCode.ComprehensiveFinancialResult))
         ' The section II total has no parent. The two earnings-per-share lines below also stand
         ' alone.
-        cResultValues.Add(FCode.ComprehensiveFinancialResult, InitNewItemFA(FCode.ComprehensiveFinancialResult, "Совокупный финансовый результат периода"))
-        cResultValues.Add(FCode.BasicEarningsPerShare, InitNewItemFA(FCode.BasicEarningsPerShare, "Базовая прибыль (убыток) на акцию"))
-        cResultValues.Add(FCode.DilutedEarningsPerShare, InitNewItemFA(FCode.DilutedEarningsPerShare, "Разводненная прибыль (убыток) на акцию"))
+        cResultValues.Add(FCode.ComprehensiveFinancialResult, NewFinResultItemSectionII(FCode.ComprehensiveFinancialResult, "Совокупный финансовый результат периода"))
+        cResultValues.Add(FCode.BasicEarningsPerShare, NewFinResultItemSectionII(FCode.BasicEarningsPerShare, "Базовая прибыль (убыток) на акцию"))
+        cResultValues.Add(FCode.DilutedEarningsPerShare, NewFinResultItemSectionII(FCode.DilutedEarningsPerShare, "Разводненная прибыль (убыток) на акцию"))
         '2015.01.07 Упрощенная форма
         cResultValues.Add(FCode.RevenueSummary, New CFactorInfo(FCode.RevenueSummary, "Выручка", FHierarchy.FinResults, FHierarchy.fSectionU, FCode.NetProfitSummary)) '2110h	Выручка
         ' Every simplified-form result line rolls into NetProfitSummary (2409), which itself has

@@ -24,7 +24,7 @@ Public Class FormExportToAuction
 
         ' This needs the ids set above and the labels created. lProcedure keeps its designer text
         ' when no procedure row is found.
-        p_PopulateLable()
+        PopulateLabels()
     End Sub
 
 #End Region
@@ -71,7 +71,7 @@ Public Class FormExportToAuction
     End Sub
 
 #End Region
-    Private Sub p_PopulateLable()
+    Private Sub PopulateLabels()
         'При открытий формы выходит
         ManagerLabel.Text = String.Format("Арбитражный управляющий: {0}", ManagerBO.GetManagerName(m_ManagerId, False, Nothing))
         lDeptor.Text = String.Format("Предприятие: {0}", DeptorBO.GetDeptorName(m_DeptorId, Nothing, Nothing))
@@ -87,10 +87,10 @@ Public Class FormExportToAuction
 
         If _ex IsNot Nothing Then
             _ex.Cancel(Me)
-            ' Re-checked because p_ChangeState clears _ex on Complete, Ok and Err.
+            ' Re-checked because OnExportStateChanged clears _ex on Complete, Ok and Err.
             If _ex IsNot Nothing Then
                 ' Closing is refused while an export exists and has not reached Ok. On Complete,
-                ' Ok or Err, p_ChangeState clears _ex before calling Close, so that close gets
+                ' Ok or Err, OnExportStateChanged clears _ex before calling Close, so that close gets
                 ' through.
                 If _ex.ProcArgs.State <> State.Ok Then
                     e.Cancel = True
@@ -98,7 +98,7 @@ Public Class FormExportToAuction
             End If
         End If
 
-        ' On the last step the result is OK only if p_ChangeState set _IsOk; otherwise closing
+        ' On the last step the result is OK only if OnExportStateChanged set _IsOk; otherwise closing
         ' from that page reports Cancel.
         If Me._CurrentStep = Me._StepPanels.Count - 1 Then
 
@@ -182,7 +182,7 @@ Public Class FormExportToAuction
                     _ex = New ExportToAuction(Me.TextBoxPathExcel.Text, m_ManagerId, m_DeptorId, m_ProcedureId)
                     ' The handler is attached before Export so the first state change is not
                     ' missed.
-                    AddHandler _ex.ProcArgs.Change, AddressOf p_ChangeState
+                    AddHandler _ex.ProcArgs.Change, AddressOf OnExportStateChanged
                     _ex.Export()
             End Select
         Catch ex As Exception
@@ -246,7 +246,7 @@ Public Class FormExportToAuction
 
     End Sub
 
-    Private Sub p_ChangeState(ByVal sender As Object, ByVal e As ThreadProcEventArgs)
+    Private Sub OnExportStateChanged(ByVal sender As Object, ByVal e As ThreadProcEventArgs)
         If _ex IsNot Nothing Then
             Me._LogFileName = _ex.LogReportFile
 

@@ -374,7 +374,7 @@ Public Class Km_Import_1c
         Try
             ' A new thread on every call, so the cash import's two passes each get their own
             ' worker.
-            CurrentThread = New Thread(AddressOf WorkThreadFunk)
+            CurrentThread = New Thread(AddressOf RunImportThread)
             Start()
 
 
@@ -434,12 +434,12 @@ Public Class Km_Import_1c
 
 #End Region
 
-#Region "WorkThreadFunk"
+#Region "RunImportThread"
     ''' <summary>
     ''' Runs on the worker thread. DoQuery runs once, then items are pulled until GetNextKmItem
     ''' returns Nothing or the state becomes Canceled.
     ''' </summary>
-    Private Sub WorkThreadFunk()
+    Private Sub RunImportThread()
         Dim ItemKm As IKmItem
 
         Try

@@ -102,11 +102,11 @@ Public Class ERegistryCurrent
         AndAlso c.commitment <> "Вознаграждение финансового управляющего"
             curr_debt_total += claim_row.claim_sum
 
-            Dim h As CreditorRegistryDS = New CreditorRegistryDS
-            CreditorClaimHistoryBO.GetListByClaimID(claim_row.claim_id, registry_context.DateFinish, h, Nothing)
-            rows.Add(New ERegistryCurrentRow(claim_row, h.CreditorClaimHistory.ToArray))
+            Dim claimHistory As CreditorRegistryDS = New CreditorRegistryDS
+            CreditorClaimHistoryBO.GetListByClaimID(claim_row.claim_id, registry_context.DateFinish, claimHistory, Nothing)
+            rows.Add(New ERegistryCurrentRow(claim_row, claimHistory.CreditorClaimHistory.ToArray))
 
-            For Each claim_history_row As CreditorRegistryDS.CreditorClaimHistoryRow In h.CreditorClaimHistory
+            For Each claim_history_row As CreditorRegistryDS.CreditorClaimHistoryRow In claimHistory.CreditorClaimHistory
                 payment_total += claim_history_row.sum_paid
             Next
         Next
@@ -116,11 +116,11 @@ Public Class ERegistryCurrent
         Where c.include AndAlso c._queue >= 12 AndAlso c._queue <= 15
             curr_debt_total += c_row.claim_sum
 
-            Dim hh As CreditorRegistryDS = New CreditorRegistryDS
-            CreditorClaimHistoryBO.GetListByClaimID(c_row.claim_id, registry_context.DateFinish, hh, Nothing)
-            rows.Add(New ERegistryCurrentRow(c_row, hh.CreditorClaimHistory.ToArray))
+            Dim claimHistory As CreditorRegistryDS = New CreditorRegistryDS
+            CreditorClaimHistoryBO.GetListByClaimID(c_row.claim_id, registry_context.DateFinish, claimHistory, Nothing)
+            rows.Add(New ERegistryCurrentRow(c_row, claimHistory.CreditorClaimHistory.ToArray))
 
-            For Each h_row As CreditorRegistryDS.CreditorClaimHistoryRow In hh.CreditorClaimHistory
+            For Each h_row As CreditorRegistryDS.CreditorClaimHistoryRow In claimHistory.CreditorClaimHistory
                 payment_total += h_row.sum_paid
             Next
         Next
@@ -152,11 +152,11 @@ Public Class ERegistryCurrent
         Dim claim_history_row As CreditorRegistryDS.CreditorClaimHistoryRow = Nothing
         Dim subtotal As Decimal
         For Each c_row As CreditorRegistryDS.CreditorClaimRow In group
-            Dim h As CreditorRegistryDS = New CreditorRegistryDS
-            CreditorClaimHistoryBO.GetListByClaimID(c_row.claim_id, registry_context.DateFinish, h, Nothing)
+            Dim claimHistory As CreditorRegistryDS = New CreditorRegistryDS
+            CreditorClaimHistoryBO.GetListByClaimID(c_row.claim_id, registry_context.DateFinish, claimHistory, Nothing)
             ' Payments are taken in date order, so each overwritten sum_paid is cumulative.
             ' subtotal is not reset between claims, so it runs across the whole group.
-            For Each hrow As CreditorRegistryDS.CreditorClaimHistoryRow In (From hr In h.CreditorClaimHistory Order By hr.date_paid)
+            For Each hrow As CreditorRegistryDS.CreditorClaimHistoryRow In (From hr In claimHistory.CreditorClaimHistory Order By hr.date_paid)
                 claim_history_row = hrow
                 subtotal += hrow.sum_paid
                 paymentTotal += hrow.sum_paid

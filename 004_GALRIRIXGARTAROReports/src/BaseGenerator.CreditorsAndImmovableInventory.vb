@@ -202,7 +202,6 @@ Partial Public MustInherit Class BaseGenerator
 
 #Region " Äóíęöčč "
     Private Sub FillQueueRegistryCurrent(ByVal queue As QueueRegistryCur, ByVal htmltable As StringBuilder, ByRef sum As Decimal, ByRef sumHis As Decimal)
-        Dim fm As QueueRegistryCur = queue
 
         Dim Registry As New CreditorRegistryDS
         CreditorClaimBO.GetListCurrent(ManProcID, Registry, 0, False)
@@ -223,7 +222,7 @@ Partial Public MustInherit Class BaseGenerator
         Dim totalSum As Decimal = 0, totalHisSumTable As Decimal = 0
         Dim index As Integer = 0
         ' Only claims whose state bits match the given queue are listed.
-        For Each claim As CreditorRegistryDS.CreditorClaimRow In Registry.CreditorClaim.Where(Function(i) StringUtils.GetItemBitState(CInt(i.state), fm) = True)
+        For Each claim As CreditorRegistryDS.CreditorClaimRow In Registry.CreditorClaim.Where(Function(i) StringUtils.GetItemBitState(CInt(i.state), queue) = True)
             htmltable.Append("<tr>")
             index = index + 1
             ' Numbering restarts at 1 on every call, so each queue section is numbered on its own.

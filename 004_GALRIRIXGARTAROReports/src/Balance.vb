@@ -8,11 +8,11 @@ Imports GALRIRIX.ReportLib
 ''' </summary>
 Public Class ESection
     Inherits Element
-    Dim A As Section
+    Dim _section As Section
     Public Sub New(ByVal section As Section)
         MyBase.New(section.CodeName, ElementKind.Unknown, "Статья")
         Me.Value = section.CodeName
-        A = section
+        _section = section
     End Sub
     <ElementAttribute("name", "")> _
     Protected title As Attribute
@@ -27,10 +27,10 @@ Public Class ESection
     ''' already-formatted strings.
     ''' </summary>
     Protected Overrides Sub _Eval(ByVal context As Object)
-        title.Eval(A.Title)
-        code.Eval(A.Code)
-        valuestart.Eval(A.ValueStart)
-        valuefinish.Eval(A.ValueFinish)
+        title.Eval(_section.Title)
+        code.Eval(_section.Code)
+        valuestart.Eval(_section.ValueStart)
+        valuefinish.Eval(_section.ValueFinish)
     End Sub
 End Class
 ''' <summary>

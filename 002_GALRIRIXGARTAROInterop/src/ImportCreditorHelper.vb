@@ -73,7 +73,7 @@ Namespace GALRIRIX.GARTARO.Interop
         End Function
 
         Public Shared Function GetTables(ByVal _QueueNo As Integer, ByVal _Part As Integer, Optional ByVal _All As Boolean = False) As ArrayList
-            Dim t4 As Boolean = _QueueNo = 3 OrElse _QueueNo = 10
+            Dim isThirdQueue As Boolean = _QueueNo = 3 OrElse _QueueNo = 10
             Dim tables As New ArrayList
             If _QueueNo = -1 AndAlso (Not _All) Then
                 ' парметры по умолчанию
@@ -93,22 +93,22 @@ Namespace GALRIRIX.GARTARO.Interop
                 tables.Add(New ImportCreditorTable(CreditorTableSchems.KeywordTable5, CreditorTableSchems.TitleTable5, CreditorTableSchems.HandTable5, False))
                 tables.Add(New ImportCreditorTable(CreditorTableSchems.KeywordTable6, CreditorTableSchems.TitleTable6, CreditorTableSchems.HandTable6, False))
             End If
-            If t4 And _Part = 1 OrElse _All Then
+            If isThirdQueue And _Part = 1 OrElse _All Then
                 tables.Add(New ImportCreditorTable(CreditorTableSchems.KeywordTable7, CreditorTableSchems.TitleTable7, CreditorTableSchems.HandTable7, True))
                 tables.Add(New ImportCreditorTable(CreditorTableSchems.KeywordTable8, CreditorTableSchems.TitleTable8, CreditorTableSchems.HandTable8, False))
                 tables.Add(New ImportCreditorTable(CreditorTableSchems.KeywordTable9, CreditorTableSchems.TitleTable9, CreditorTableSchems.HandTable9, False))
                 tables.Add(New ImportCreditorTable(CreditorTableSchems.KeywordTable10, CreditorTableSchems.TitleTable10, CreditorTableSchems.HandTable10, False))
             End If
-            If t4 And _Part = 2 OrElse (_QueueNo = 4 And _Part = 1) OrElse _All Then
+            If isThirdQueue And _Part = 2 OrElse (_QueueNo = 4 And _Part = 1) OrElse _All Then
                 tables.Add(New ImportCreditorTable(CreditorTableSchems.KeywordTable11, CreditorTableSchems.TitleTable11, CreditorTableSchems.HandTable11, True))
                 tables.Add(New ImportCreditorTable(CreditorTableSchems.KeywordTable12, CreditorTableSchems.TitleTable12, CreditorTableSchems.HandTable12, False))
                 tables.Add(New ImportCreditorTable(CreditorTableSchems.KeywordTable13, CreditorTableSchems.TitleTable13, CreditorTableSchems.HandTable13, False))
             End If
-            If t4 And _Part = 3 OrElse _All Then
+            If isThirdQueue And _Part = 3 OrElse _All Then
                 tables.Add(New ImportCreditorTable(CreditorTableSchems.KeywordTable15, CreditorTableSchems.TitleTable15, CreditorTableSchems.HandTable15, False))
                 tables.Add(New ImportCreditorTable(CreditorTableSchems.KeywordTable16, CreditorTableSchems.TitleTable16, CreditorTableSchems.HandTable16, False))
             End If
-            If t4 And _Part = 4 OrElse (_QueueNo = 4 And _Part = 2) OrElse _All Then
+            If isThirdQueue And _Part = 4 OrElse (_QueueNo = 4 And _Part = 2) OrElse _All Then
                 tables.Add(New ImportCreditorTable(CreditorTableSchems.KeywordTable17, CreditorTableSchems.TitleTable17, CreditorTableSchems.HandTable17, True))
                 tables.Add(New ImportCreditorTable(CreditorTableSchems.KeywordTable18, CreditorTableSchems.TitleTable18, CreditorTableSchems.HandTable18, False))
                 tables.Add(New ImportCreditorTable(CreditorTableSchems.KeywordTable19, CreditorTableSchems.TitleTable19, CreditorTableSchems.HandTable19, False))

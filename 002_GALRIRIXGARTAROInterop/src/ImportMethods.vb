@@ -522,8 +522,8 @@ Namespace GALRIRIX.GARTARO.Interop
     ''' the cast. The returned entries carry the tag in Obj and have no Id.
     ''' </summary>
     Protected Overrides Function GetSubGroups(ByVal selected_group As Object) As Object()
-      Dim my As Economic.Import.UIParameter = CType(selected_group, Economic.Import.UIParameter)
-      Dim mytags As DBCommon.AssetsTag() = ItemGroupBO.GetContainsTag(CType(my.Obj, ItemGroupDS.ItemGroupRow))
+      Dim groupParameter As Economic.Import.UIParameter = CType(selected_group, Economic.Import.UIParameter)
+      Dim mytags As DBCommon.AssetsTag() = ItemGroupBO.GetContainsTag(CType(groupParameter.Obj, ItemGroupDS.ItemGroupRow))
       Dim mylist As New List(Of Economic.Import.UIParameter)
 
       For Each tag As DBCommon.AssetsTag In mytags

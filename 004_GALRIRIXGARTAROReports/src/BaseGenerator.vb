@@ -499,8 +499,8 @@ End Function
             ' In skeleton mode, the parameter XML is also saved beside a temporary HTML name
             ' with ".xml" appended, so the input to the transform can be inspected.
             If Config.TheInstance.SkeletonMode Then
-                Dim F As String = GeneratorUtil.GenerateTmpFileName(Me.DocName, True, GeneratorUtil.FileExtension.HTML) & ".xml"
-                Using FStream As IO.StreamWriter = New IO.StreamWriter(F, False, System.Text.Encoding.Default)
+                Dim paramXmlFileName As String = GeneratorUtil.GenerateTmpFileName(Me.DocName, True, GeneratorUtil.FileExtension.HTML) & ".xml"
+                Using FStream As IO.StreamWriter = New IO.StreamWriter(paramXmlFileName, False, System.Text.Encoding.Default)
                     xmldom.Save(FStream)
                 End Using
             End If

@@ -99,16 +99,16 @@ namespace GALRIRIX.GARTARO.SharpUtils
         {
             while (true)
             {
-                var o = options;
-                if (o == null)
+                var pendingOptions = options;
+                if (pendingOptions == null)
                 {
                     Thread.Sleep(10);
                     continue;
                 }
                 options = null;
-                var url = ((string)Get(o, "url"));
+                var url = ((string)Get(pendingOptions, "url"));
                 if (!url.StartsWith("http")) url = "http://api-host.example" + url;
-                var method = ((string)Get(o, "type"));
+                var method = ((string)Get(pendingOptions, "type"));
                 HttpStatusCode status = HttpStatusCode.InternalServerError;
                 string text = string.Empty;
 
@@ -120,10 +120,10 @@ namespace GALRIRIX.GARTARO.SharpUtils
                     }
                     else
                     {
-                        var data = Get(o, "data");
-                        var d = data as string;
-                        if (d != null)
-                            text = PostResponse(url, d, out status);
+                        var data = Get(pendingOptions, "data");
+                        var postData = data as string;
+                        if (postData != null)
+                            text = PostResponse(url, postData, out status);
                     }
                 }
                 catch (WebException)
@@ -133,8 +133,8 @@ namespace GALRIRIX.GARTARO.SharpUtils
                 }
                 browser.Invoke(new MethodInvoker(delegate
                 {
-                    var h = browser.Document;
-                    h.InvokeScript("ajax_callback", new object[] { (int)status, text });
+                    var document = browser.Document;
+                    document.InvokeScript("ajax_callback", new object[] { (int)status, text });
                 }));
             }
         }

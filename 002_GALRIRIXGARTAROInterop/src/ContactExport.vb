@@ -263,20 +263,20 @@ Public Class ContactExport
     End Class
 
     ''' <summary>
-    ''' Keeps every created wrapper in itemList and every row in the one in-memory ContactDS cd.
+    ''' Keeps every created wrapper in itemList and every row in the one in-memory ContactDS _contacts.
     ''' </summary>
     Public Class Home
         Implements Subjects.IHome
 
         Private itemList As New ArrayList
-        Private cd As New Data.ContactDS
+        Private _contacts As New Data.ContactDS
 
         Public Function AddLegalPerson(ByVal t As BLL.ITransaction) As Subjects.ILegalPerson Implements Subjects.IHome.AddLegalPerson
 
-            ' The row is added to cd.Contact before it is wrapped, so edits made through the
+            ' The row is added to _contacts.Contact before it is wrapped, so edits made through the
             ' wrapper go to a row that is already in the table.
-            Dim Contact As Data.ContactDS.ContactRow = Data.BO.ContactBO.NewContactRow(cd)
-            cd.Contact.AddContactRow(Contact)
+            Dim Contact As Data.ContactDS.ContactRow = Data.BO.ContactBO.NewContactRow(_contacts)
+            _contacts.Contact.AddContactRow(Contact)
 
             Dim addperson As New Organization(Contact)
             Me.itemList.Add(addperson)
@@ -285,8 +285,8 @@ Public Class ContactExport
 
         Public Function AddNaturalPerson(ByVal t As BLL.ITransaction) As Subjects.INaturalPerson Implements Subjects.IHome.AddNaturalPerson
 
-            Dim Contact As Data.ContactDS.ContactRow = Data.BO.ContactBO.NewContactRow(cd)
-            cd.Contact.AddContactRow(Contact)
+            Dim Contact As Data.ContactDS.ContactRow = Data.BO.ContactBO.NewContactRow(_contacts)
+            _contacts.Contact.AddContactRow(Contact)
 
             Dim addperson As New Person(Contact)
             Me.itemList.Add(addperson)

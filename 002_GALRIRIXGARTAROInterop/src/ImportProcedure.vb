@@ -46,7 +46,7 @@ Namespace GALRIRIX.GARTARO.Interop
         ''' Replaced in Import and handed to the worker thread, which closes it after a successful
         ''' run.
         ''' </summary>
-        Private are As ManualResetEvent = New ManualResetEvent(False)
+        Private importEvent As ManualResetEvent = New ManualResetEvent(False)
         Private listNewContact As New List(Of Guid)
         Private currentContact As New ContactDS()
         ''' <summary>
@@ -93,13 +93,13 @@ Namespace GALRIRIX.GARTARO.Interop
         Public Sub [Import]()
             CurrentThread = New System.Threading.Thread( _
                 New System.Threading.ParameterizedThreadStart(AddressOf StartImport))
-            Me.are = New System.Threading.ManualResetEvent(False)
-            CurrentThread.Start(Me.are)
+            Me.importEvent = New System.Threading.ManualResetEvent(False)
+            CurrentThread.Start(Me.importEvent)
             System.Threading.Thread.Sleep(1000)
         End Sub
 
         Public Sub ImportCancel()
-            Me.are.Reset()
+            Me.importEvent.Reset()
             Me.importBool = True
             ProcArgs.State = State.Canceled
             ProcArgs.CanCanceled = True
@@ -181,7 +181,7 @@ Namespace GALRIRIX.GARTARO.Interop
         ''' </summary>
         Public Sub StartImport(ByVal objectToEvent As Object)
             Try
-                Dim are As Threading.ManualResetEvent = CType(objectToEvent, Threading.ManualResetEvent)
+                Dim importEvent As Threading.ManualResetEvent = CType(objectToEvent, Threading.ManualResetEvent)
                 write.WriteLogText("Импорт процедуры")
                 write.WriteLogText("")
                 If Not IO.File.Exists(fileName) Then
@@ -217,7 +217,7 @@ Namespace GALRIRIX.GARTARO.Interop
                 End If
                 ProcArgs.Count = 18
                 ' The event is closed only when every section completes without an exception.
-                are.Close()
+                importEvent.Close()
             Catch ex As Exception
                 ProcArgs.State = State.Error
                 write.WriteLogText("Произошла ошибка:")

@@ -60,7 +60,7 @@ Public Class StyleHelper : Inherits GALRIRIX.Common.UI.Helpers.StyleHelper
         ' Clearing first keeps repeated calls from stacking extra grouping levels.
         grid.GroupTemplates.Clear()
 
-        Static FooterFont As Font = New Font("Segoe UI", CSng(12), FontStyle.Bold)
+        Static FooterFont As Font = New Font("Segoe UI", 12, FontStyle.Bold)
         ' One template is added per grouped column, in the order GetGroupedColumns returns.
         ' That order sets the nesting.
         For Each setting As ColumnSettings In gridSettings.GetGroupedColumns()

@@ -31,7 +31,7 @@ Namespace FromExcel.Inventory
                 Dim isParser As Boolean
                 ' The header row must also carry "4" in column E; otherwise no line parser is
                 ' created.
-                isParser = CBool(m_reader.ReadCell(m_StartRange.Worksheet, m_StartRange.Row, 5) = "4")
+                isParser = m_reader.ReadCell(m_StartRange.Worksheet, m_StartRange.Row, 5) = "4"
                 m_log.Info(m_reader.ReadCell(m_StartRange.Worksheet, m_StartRange.Row, 5))
                 '*** дебиторы и кредиторы ***
                 If (isParser) Then

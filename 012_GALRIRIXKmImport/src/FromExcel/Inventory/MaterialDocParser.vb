@@ -77,7 +77,7 @@ Namespace FromExcel.Inventory
                 Dim isParser As Boolean
                 ' FindStartPosition already required "1" in column A of this row, so this is True
                 ' whenever a start was found.
-                isParser = CBool(m_reader.ReadCell(m_StartRange.Worksheet, m_StartRange.Row, 1) = "1")
+                isParser = m_reader.ReadCell(m_StartRange.Worksheet, m_StartRange.Row, 1) = "1"
                 m_log.Info(m_reader.ReadCell(m_StartRange.Worksheet, m_StartRange.Row, 1))
                 '*** material ***
                 If (isParser) Then

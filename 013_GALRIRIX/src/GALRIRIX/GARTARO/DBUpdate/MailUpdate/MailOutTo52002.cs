@@ -20,13 +20,13 @@ public class MailOutTo52002
     {
         get { return connection is NpgsqlConnection; }
     }
-    private IDbTransaction ut;
+    private IDbTransaction _updateTrans;
     private readonly ILog logger = LogManager.GetLogger(typeof(DebtorDebtUpdateAnalyse3150to31501));
 
     private MailOutTo52002(IDbConnection connection, IDbTransaction updateTrans)
     {
         this.connection = connection;
-        this.ut = updateTrans;
+        this._updateTrans = updateTrans;
     }
 
     /// <summary>
@@ -49,11 +49,11 @@ public class MailOutTo52002
         // With no caller transaction, this step opens and commits its own. With a caller
         // transaction, committing is left to the caller.
         bool registerTransaction = false;
-        if (ut == null)
+        if (_updateTrans == null)
         {
             //вызов без транзакции: открываем и фиксируем свою
             registerTransaction = true;
-            ut = connection.BeginTransaction(IsolationLevel.ReadCommitted);
+            _updateTrans = connection.BeginTransaction(IsolationLevel.ReadCommitted);
         }
 
         // All new values are collected and the reader is closed before any update, because a
@@ -64,9 +64,9 @@ public class MailOutTo52002
 
         if (registerTransaction)
         {
-            ut.Commit();
-            ut.Dispose();
-            ut = null;
+            _updateTrans.Commit();
+            _updateTrans.Dispose();
+            _updateTrans = null;
         }
     }
 
@@ -83,7 +83,7 @@ public class MailOutTo52002
         {
             using var command = connection.CreateCommand();
             command.CommandText = commandText;
-            command.Transaction = ut;
+            command.Transaction = _updateTrans;
             using var reader = command.ExecuteReader();
 
             while (reader.Read())
@@ -106,7 +106,7 @@ public class MailOutTo52002
 
         using var command = connection.CreateCommand();
         command.CommandText = commandText;
-        command.Transaction = ut;
+        command.Transaction = _updateTrans;
         AddParameter(command, "@personList_json", DbType.String, personListJson);
         AddParameter(command, "@mail_id", DbType.Guid, mail_id);
         command.ExecuteNonQuery();

@@ -16,7 +16,7 @@ using static GALRIRIX.GARTARO.Data.DBCommon;
 public class MailTo3260
 {
     private IDbConnection connection;
-    private IDbTransaction ut;
+    private IDbTransaction _updateTrans;
     /// <summary>
     /// Filled once before any update, so it reflects the data as it stood when this step started.
     /// </summary>
@@ -37,7 +37,7 @@ public class MailTo3260
     {
         logger.Info("Начало обновления данных делопроизводства 3.250.1--3.260");
         this.connection = connection;
-        ut = updateTrans;
+        _updateTrans = updateTrans;
         // Order matters here. Dangling contact_id values must be nulled before the foreign key is
         // added, or ALTER TABLE fails on the existing rows.
         outgoingLetterIdsWithIncorrectReference = GetOutgoingLetterIdsWithInvalidLink();
@@ -90,7 +90,7 @@ public class MailTo3260
         {
             using var command = connection.CreateCommand();
             command.CommandText = commandText;
-            command.Transaction = ut;
+            command.Transaction = _updateTrans;
             using var reader = command.ExecuteReader();
             while (reader.Read())
             {
@@ -111,7 +111,7 @@ public class MailTo3260
         try
         {
             using var command = connection.CreateCommand();
-            command.Transaction = ut;
+            command.Transaction = _updateTrans;
             // The two statements differ only in the DEFERRABLE clause, which the PostgreSQL
             // version adds.
             if (connection is OleDbConnection)
@@ -140,7 +140,7 @@ public class MailTo3260
         command.CommandText = commandText;
         AddParameter(command, "@mail_id", DbType.Guid, id);
 
-        command.Transaction = ut;
+        command.Transaction = _updateTrans;
         return command;
     }
 

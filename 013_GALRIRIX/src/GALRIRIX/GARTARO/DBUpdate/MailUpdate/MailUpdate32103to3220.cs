@@ -20,7 +20,7 @@ public class MailUpdate32103to3220
     /// so all of them run inside the caller's transaction.
     /// </summary>
     private IDbConnection connection;
-    private IDbTransaction ut;
+    private IDbTransaction _updateTrans;
     /// <summary>
     /// This is the folder inside each client folder that holds the per-type letter folders.
     /// </summary>
@@ -50,7 +50,7 @@ public class MailUpdate32103to3220
     {
         logger.InfoFormat("Начало обновления делопроизводства версии {0}", "3.210.3 -- 3.220");
         this.connection = connection;
-        ut = updateTrans;
+        _updateTrans = updateTrans;
         Run();
     }
 
@@ -220,7 +220,7 @@ public class MailUpdate32103to3220
         {
             using IDbCommand command = connection.CreateCommand();
             command.CommandText = "SELECT * FROM Manager";
-            command.Transaction = ut;
+            command.Transaction = _updateTrans;
             var adapter = connection.GetAdapter();
             // Maps the default "Table" result to the typed table, so Fill loads ManagerDS.Manager.
             adapter.TableMappings.Add("Table", "Manager");
@@ -242,7 +242,7 @@ public class MailUpdate32103to3220
         {
             using IDbCommand command = connection.CreateCommand();
             command.CommandText = "SELECT * FROM MailIn";
-            command.Transaction = ut;
+            command.Transaction = _updateTrans;
             var adapter = connection.GetAdapter();
             adapter.SelectCommand = command;
             adapter.TableMappings.Add("Table", "MailIn");
@@ -262,7 +262,7 @@ public class MailUpdate32103to3220
         {
             using IDbCommand command = connection.CreateCommand();
             command.CommandText = "SELECT * FROM MailOut";
-            command.Transaction = ut;
+            command.Transaction = _updateTrans;
             var adapter = connection.GetAdapter();
             adapter.SelectCommand = command;
             adapter.TableMappings.Add("Table", "MailOut");
@@ -282,7 +282,7 @@ public class MailUpdate32103to3220
         {
             using IDbCommand command = connection.CreateCommand();
             command.CommandText = "SELECT * FROM MailOther";
-            command.Transaction = ut;
+            command.Transaction = _updateTrans;
             var adapter = connection.GetAdapter();
             adapter.SelectCommand = command;
             adapter.TableMappings.Add("Table", "MailOther");
@@ -308,7 +308,7 @@ public class MailUpdate32103to3220
             adapter.UpdateCommand = GetUpdateIncomingMailCommand();
             // The update command joins the caller's transaction so the flags commit or roll back
             // together with the rest of the upgrade.
-            adapter.UpdateCommand.Transaction = ut;
+            adapter.UpdateCommand.Transaction = _updateTrans;
             adapter.Update(mailDs);
         }
         catch (Exception ex)
@@ -325,7 +325,7 @@ public class MailUpdate32103to3220
             var adapter = connection.GetAdapter();
             adapter.TableMappings.Add("Table", "MailOut");
             adapter.UpdateCommand = GetUpdateOutgoingMailCommand();
-            adapter.UpdateCommand.Transaction = ut;
+            adapter.UpdateCommand.Transaction = _updateTrans;
             adapter.Update(mailOutDs);
         }
         catch (Exception ex)
@@ -342,7 +342,7 @@ public class MailUpdate32103to3220
             var adapter = connection.GetAdapter();
             adapter.TableMappings.Add("Table", "MailOther");
             adapter.UpdateCommand = GetUpdateOtherMailCommand();
-            adapter.UpdateCommand.Transaction = ut;
+            adapter.UpdateCommand.Transaction = _updateTrans;
             adapter.Update(mailOtherDs);
         }
         catch (Exception ex)

@@ -887,11 +887,11 @@ namespace GALRIRIX.Commons.Grid
 
 			LoadDataList();
 
-			LoadDataG();
+			LoadDataGrouping();
 			LoadDataSort();
 		}
 
-		private void LoadDataG()
+		private void LoadDataGrouping()
 		{
 			comboBoxG1.Items.Clear();
 			comboBoxG1.Items.AddRange( mColumnsP.ToArray() );

@@ -17,15 +17,15 @@ namespace GALRIRIX.Common.Reports
 		public bool isLandscapePage;
 		public CGridContext(Xceed.Grid.GridControl _grid)
 		{
-			this.GridContext_(_grid);
+			this.Initialize(_grid);
 		}
 		public CGridContext(Xceed.Grid.GridControl _grid, bool landscapepage)
 		{
-			this.GridContext_(_grid);
+			this.Initialize(_grid);
 			this.isLandscapePage = landscapepage;
 		}
 		
-		private void GridContext_(Xceed.Grid.GridControl _grid)
+		private void Initialize(Xceed.Grid.GridControl _grid)
 		{
 			grid = _grid;
 			if (grid != null)

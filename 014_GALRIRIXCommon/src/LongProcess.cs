@@ -210,7 +210,7 @@ namespace GALRIRIX.Common
 			this.m_InfoProgressEventArgs_.m_MessageBuilder  = msgb ;
 			this.OnProgress(m_InfoProgressEventArgs_);
 			// Returns true when the process must stop; the call blocks while it is paused.
-			return ProcessStopPau(m_InfoProgressEventArgs_);
+			return HandleStopAndPause(m_InfoProgressEventArgs_);
 		}
 		public void ProcessProgress_Finish(long count, long current, IMessageBuilder msgb)
 		{
@@ -232,7 +232,7 @@ namespace GALRIRIX.Common
 			this.m_WarningProgressEventArgs_.m_CurrentItem = current > count ? count: current;
 			this.m_WarningProgressEventArgs_.m_MessageBuilder  = msgb ;
 			this.OnProgress(m_WarningProgressEventArgs_);
-			return ProcessStopPau(m_WarningProgressEventArgs_);
+			return HandleStopAndPause(m_WarningProgressEventArgs_);
 		}
 		/// <summary>
 		/// Start does not check for stop or pause and does not advance the step counter.
@@ -248,7 +248,7 @@ namespace GALRIRIX.Common
 		/// Дополнительные действия, которые можно возложить на вызываемый
 		/// метод для того чтобы не увеличивать объём кода эаниматься этим.
 		/// </summary>
-		private void ProcessStopPauGC(ProgressEventArgs pea)
+		private void CollectGarbageWithNotice(ProgressEventArgs pea)
 		{
 			// Copies the position so the GC notices show the same percent as the step that
 			// triggered them.
@@ -266,7 +266,7 @@ namespace GALRIRIX.Common
 		/// Returns true to stop. A pause is noticed only from the flags that the handler set on
 		/// this event.
 		/// </summary>
-		private bool ProcessStopPau(ProgressStopPauseEventArgs ea)
+		private bool HandleStopAndPause(ProgressStopPauseEventArgs ea)
 		{
 			ProgressEventArgs pea = ea as	ProgressEventArgs;
 			if (pea != null)
@@ -274,7 +274,7 @@ namespace GALRIRIX.Common
 				this.m_CurrentStepNumber++;
 				if (this.m_CurrentStepNumber % m_CollectGarbageOnEachStepNumber ==0)
 				{
-					this.ProcessStopPauGC(pea);
+					this.CollectGarbageWithNotice(pea);
 				}
 			}
 			// Stop is checked before pause, so a stop request wins even while paused.

@@ -11,10 +11,10 @@ namespace GALRIRIX.PrintEnvelope.CustomBlank
 	{
 		public void Dispose()
 		{
-			Dispose_();
+			FreeFont();
 		}
 
-		private void Dispose_()
+		private void FreeFont()
 		{
 			// Free font
 			if( font != null )
@@ -97,7 +97,7 @@ namespace GALRIRIX.PrintEnvelope.CustomBlank
 
 				// The font from the previous pass is freed before a smaller one replaces it, so
 				// only the last font stays alive and Dispose frees that one.
-				Dispose_();
+				FreeFont();
 
 				// Создаем шрифт
                 font = GetFont(field.FontName, fontSize, field.Bold, field.Italic);

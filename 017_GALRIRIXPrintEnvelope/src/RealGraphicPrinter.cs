@@ -183,7 +183,7 @@ namespace GALRIRIX.PrintEnvelope
 		/// </summary>
 		/// <param name="millimeters">Миллиметры</param>
 		/// <returns>1 дюйм = 25.4 мм</returns>
-		static double p2ul(double millimeters)
+		static double MillimetersToHundredthsOfAnInch(double millimeters)
 		{
 			return millimeters/0.254;
 		}
@@ -266,8 +266,8 @@ namespace GALRIRIX.PrintEnvelope
 			GetSizeOfPageForPrintableArea(h, w, out bw, out bh);
 			double w1 = bw / PixelOnMillimetr; // миллиметры
 			double h1 = bh / PixelOnMillimetr; // миллиметры
-			int x = (int)p2ul(w1);
-			int y = (int)p2ul(h1);
+			int x = (int)MillimetersToHundredthsOfAnInch(w1);
+			int y = (int)MillimetersToHundredthsOfAnInch(h1);
 			return new PaperSize("AX", x, y);
 		}
 

@@ -69,14 +69,14 @@ namespace GALRIRIX.PrintEnvelope {
 		public static bool ComparePaperSize(PaperSize ps1, PaperSize ps2) {
 			return (ps1.Width == ps2.Width && ps1.Height == ps2.Height);
 		}
-		public static PaperSize FindPaperSize2(PaperSize paper, IEnumerable papers) {
+		public static PaperSize FindPaperSizeWithTolerance(PaperSize paper, IEnumerable papers) {
 			if (papers != null)
 				foreach (PaperSize ps in papers)
-					if (ComparePaperSize2(ps, paper))
+					if (ComparePaperSizeWithTolerance(ps, paper))
 						return ps;
 			return null;
 		}
-		public static bool ComparePaperSize2(PaperSize ps1, PaperSize ps2) {
+		public static bool ComparePaperSizeWithTolerance(PaperSize ps1, PaperSize ps2) {
 			// Allows a difference of up to 1 unit per side, to absorb rounding between drivers.
 			return (Math.Abs(ps1.Width - ps2.Width) <= 1 && Math.Abs(ps1.Height - ps2.Height) <= 1);
 		}

@@ -507,7 +507,7 @@ namespace GALRIRIX.PrintEnvelope {
     /// Draws axes, diagonals and coordinate labels out to ±200 mm, to show where the current
     /// transform puts the origin. prnBrush must already exist, so call it only after Begin_Print.
     /// </summary>
-    private void DebugStuff() {
+    private void DrawCoordinateAxes() {
 
       using (Pen pen = new Pen(Color.FromArgb(0, 255, 0), 0.1F)) {
         m_Printer.DrawLine(pen, 0.0F, 0.0F, 0.0F, 200.0F);
@@ -546,7 +546,7 @@ namespace GALRIRIX.PrintEnvelope {
         m_Printer.DrawString("-200,-200", font, prnBrush, -200.0F, -200.0F, sfmtCenterCenter);
       }
 
-    }//DebugStuff
+    }//DrawCoordinateAxes
 
 
     #endregion

@@ -67,10 +67,10 @@ Public Class LookupController
         Dim threadAnalytics As New SearchThread(_analyticsSearcher)
         _dispatcher = New AsynchronousDispatcher(threadBase, threadAnalytics)
         subscribeRepeatDispatcher(New SearchSpec("параллельный", _dispatcher).RequestDispatcher)
-        ' The EndSearchEvent handler overload of feeding is bound here. The result-portion
-        ' overload is bound in subscribeRepeatDispatcher.
-        AddHandler threadBase.EndSearchEvent, AddressOf feed
-        AddHandler threadAnalytics.EndSearchEvent, AddressOf feeding
+        ' The EndSearchEvent handlers are bound here. OnPortionFound is bound in
+        ' subscribeRepeatDispatcher.
+        AddHandler threadBase.EndSearchEvent, AddressOf OnDatabaseSearchEnded
+        AddHandler threadAnalytics.EndSearchEvent, AddressOf OnAnalyticsSearchEnded
     End Sub
 
 
@@ -220,7 +220,7 @@ Public Class LookupController
             Lookup.ge.StartLoading()
             Lookup.ge.Cursor = Cursors.WaitCursor
         End If
-        ' Clearing Source makes feeding drop portions until the new full load arrives.
+        ' Clearing Source makes OnPortionFound drop portions until the new full load arrives.
         MyState.Source = Nothing
         Me._dbSearcher.LoadDataSearch(MyState.FilterCurrent)
         Me._analyticsSearcher.LoadDataSearch(LookupAPI, MyState.FilterCurrent)
@@ -334,7 +334,7 @@ Public Class LookupController
         ' The previous dispatcher is unhooked so that its portions no longer reach the grid.
         If Not _repeateRequest Is Nothing Then _repeateRequest.OnFindPortion = Nothing
         _repeateRequest = searcher
-        _repeateRequest.OnFindPortion = AddressOf feeding
+        _repeateRequest.OnFindPortion = AddressOf OnPortionFound
     End Sub
 
     ''' <summary>
@@ -342,7 +342,7 @@ Public Class LookupController
     ''' ArrayList) is a full load that replaces the grid data. Any other result is a portion that is
     ''' appended to it.
     ''' </summary>
-    Private Sub feeding(ByVal revision As Integer, ByVal result As Object)
+    Private Sub OnPortionFound(ByVal revision As Integer, ByVal result As Object)
         Try
             ' Invoke fails while the form has no window handle, so messages are pumped here until
             ' the form has loaded.
@@ -456,7 +456,7 @@ Public Class LookupController
 
 #Region "Lookup Searcher Status "
 
-    Private Sub feed(sender As Object, args As EventArgs)
+    Private Sub OnDatabaseSearchEnded(sender As Object, args As EventArgs)
         Dim searcher = CType(sender, SearchThread)
         ' The database thread checks for an empty result only when registry search is off.
         ' Otherwise the registry thread's end performs the check.
@@ -472,7 +472,7 @@ Public Class LookupController
 
     Public Property IsFoundInAnalytics As Boolean = False
 
-    Private Sub feeding(sender As Object, e As EventArgs)
+    Private Sub OnAnalyticsSearchEnded(sender As Object, e As EventArgs)
         Dim searcher = CType(sender, SearchThread)
         If searcher.Revision = _repeateRequest.Revision AndAlso Not MyState.Settings.IsUnderTesting Then
             CheckNullResultSearch()

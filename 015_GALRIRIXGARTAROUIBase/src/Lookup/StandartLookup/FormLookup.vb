@@ -270,7 +270,7 @@ Namespace Lookup.StandartLookup
                     End If
                 Next
             End If
-            listBoxFilters.DataSource = changer(data)
+            listBoxFilters.DataSource = MoveFirstFilterToTop(data)
             ' showMenuFilters reads SelectedItem, so a selection must exist before it runs.
             listBoxFilters.SelectedItem = MyState.FilterCurrent
             showMenuFilters()
@@ -278,7 +278,7 @@ Namespace Lookup.StandartLookup
         End Sub
 
         'Ставим первым в выпадающем списке фильтр, отмеченный как первый
-        Private Function changer(ByVal data As List(Of LookupFilter)) As List(Of LookupFilter)
+        Private Function MoveFirstFilterToTop(ByVal data As List(Of LookupFilter)) As List(Of LookupFilter)
             ' Only the first flagged filter moves, and the others keep their order. For example,
             ' [A, B, C] with C flagged becomes [C, A, B]. The passed list is changed in place.
             Dim selected As LookupFilter = data.FirstOrDefault(Function(filter As LookupFilter) filter.IsFirstFilterInList)

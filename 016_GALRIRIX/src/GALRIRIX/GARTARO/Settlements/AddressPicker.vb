@@ -164,7 +164,7 @@ Public Class AddressPicker
         lblAddress.Location = New Point(txtAddress.Location.X - lblAddress.Size.Width, lblAddress.Location.Y)
     End Sub
 
-    Private Sub UserControl1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub AddressPicker_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
 
     End Sub
 End Class

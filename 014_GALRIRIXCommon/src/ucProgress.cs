@@ -361,7 +361,7 @@ namespace GALRIRIX.Common
 			this.Controls.Add(this.progressBar);
 			this.Name = "UCProgress";
 			this.Size = new System.Drawing.Size(502, 192);
-			this.Load += new System.EventHandler(this.Form1_Load);
+			this.Load += new System.EventHandler(this.UCProgress_Load);
 			this.ResumeLayout(false);
 
 		}
@@ -557,7 +557,7 @@ namespace GALRIRIX.Common
 			this.m_Thread.Start();
 		}
 
-		private void Form1_Load(object sender, System.EventArgs e)
+		private void UCProgress_Load(object sender, System.EventArgs e)
 		{
 			cBoxShowInfo.Checked = this.ShowInfoMessages ;
             if (!this.m_isLazyProcess)		

@@ -22,7 +22,7 @@ namespace Statements
             }
             // Every sum setter normalises commas to dots, e.g. "1234,56" is stored as "1234.56";
             // the getter returns the stored value unchanged.
-            set { _incomeSum = fDecimalSeparator(value); }
+            set { _incomeSum = NormalizeDecimalSeparator(value); }
         }
         [System.ComponentModel.Description("Основание дохода")]
         public string reasonIncomesExpenses { get; set; } = "";
@@ -36,7 +36,7 @@ namespace Statements
             {
                 return _medicationSum;
             }
-            set { _medicationSum = fDecimalSeparator(value); }
+            set { _medicationSum = NormalizeDecimalSeparator(value); }
         }
         [System.ComponentModel.Description("Основание затрат на лечение")]
         public string reasonMedicationExpenses { get; set; } = "";
@@ -47,7 +47,7 @@ namespace Statements
             {
                 return _alimonySum;
             }
-            set { _alimonySum = fDecimalSeparator(value); }
+            set { _alimonySum = NormalizeDecimalSeparator(value); }
         }
         [System.ComponentModel.Description("Основание затрат на алименты")]
         public string reasonAlimonyExpenses { get; set; } = "";
@@ -58,7 +58,7 @@ namespace Statements
             {
                 return _otherSum;
             }
-            set { _otherSum = fDecimalSeparator(value); }
+            set { _otherSum = NormalizeDecimalSeparator(value); }
         }
         /// <summary>
         /// The description repeats the alimony text although this property belongs to other
@@ -92,7 +92,7 @@ namespace Statements
         /// Null and empty strings pass through unchanged; every comma is replaced, so "1,234,5"
         /// becomes "1.234.5" and grouping commas are not told apart from the decimal one.
         /// </summary>
-        private string fDecimalSeparator(string incomingData)
+        private string NormalizeDecimalSeparator(string incomingData)
         {
             if (string.IsNullOrEmpty(incomingData)) return incomingData;
             else 

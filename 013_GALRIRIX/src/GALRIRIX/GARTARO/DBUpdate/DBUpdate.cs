@@ -277,8 +277,8 @@ namespace GALRIRIX.GARTARO.DBUpdate
 					reg = @"\{[0-9a-fA-F]{8}-([0-9a-fA-F]{4}-){3}[0-9a-fA-F]{12}\}";
 
 				Regex regex1 = new Regex(reg);
-				Regex regex2 = new Regex(fStringForUpdateRegex(reg));
-				Regex regex3 = new Regex(fStringForInsertRegex(reg));
+				Regex regex2 = new Regex(UpdateActionDocumentPattern(reg));
+				Regex regex3 = new Regex(InsertActionDocumentPattern(reg));
 
 				// For an UPDATE that sets document_id to a GUID, the first GUID in the text is the
 				// document; only rows flagged custom for it are deleted.
@@ -320,14 +320,14 @@ namespace GALRIRIX.GARTARO.DBUpdate
 			}
 		}
 
-		private static string fStringForUpdateRegex(string guidRegex)
+		private static string UpdateActionDocumentPattern(string guidRegex)
 		{
 			// Matches only this exact text, single whitespace characters between keywords and
 			// optional spaces around "=", and a trailing ";" with nothing after it.
 			return string.Format(@"UPDATE\sActionDocument\sSET\sdocument_id\s?=\s?{0}\sWHERE\sdocument_id\s?=\s?{0}\;", guidRegex);
 		}
 
-		private static string fStringForInsertRegex(string guidRegex)
+		private static string InsertActionDocumentPattern(string guidRegex)
 		{
 			return string.Format(@"INSERT\sINTO\sActionDocument\s?\(procedure_id\,\s?action_id\,\s?document_id\)\sVALUES\s\({0}\,\s?{0}\,\s?{0}\)\;", guidRegex);
 		}

@@ -79,7 +79,7 @@ namespace GALRIRIX.GARTARO.DBUpdate.DebtorUpdate
                 if (HasNewLine(nameRow))
                 {
                     ClearNewLineInName(nameRow);
-                    SetDotorName(nameRow);
+                    SetDebtorName(nameRow);
                 }   
             }
         }
@@ -215,7 +215,7 @@ namespace GALRIRIX.GARTARO.DBUpdate.DebtorUpdate
         /// Назначить новое наименование на должника
         /// </summary>
         /// <param name="debtorName">Наименование должника</param>
-        private void SetDotorName(DebtorName debtorName)
+        private void SetDebtorName(DebtorName debtorName)
         {
             StringBuilder update = new StringBuilder();
             update.Append("UPDATE Deptor SET last_name = @last_name, ");

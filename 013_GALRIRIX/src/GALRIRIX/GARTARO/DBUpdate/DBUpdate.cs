@@ -276,15 +276,15 @@ namespace GALRIRIX.GARTARO.DBUpdate
 				else
 					reg = @"\{[0-9a-fA-F]{8}-([0-9a-fA-F]{4}-){3}[0-9a-fA-F]{12}\}";
 
-				Regex regex1 = new Regex(reg);
-				Regex regex2 = new Regex(UpdateActionDocumentPattern(reg));
-				Regex regex3 = new Regex(InsertActionDocumentPattern(reg));
+				Regex guidRegex = new Regex(reg);
+				Regex updateRegex = new Regex(UpdateActionDocumentPattern(reg));
+				Regex insertRegex = new Regex(InsertActionDocumentPattern(reg));
 
 				// For an UPDATE that sets document_id to a GUID, the first GUID in the text is the
 				// document; only rows flagged custom for it are deleted.
-				if (regex2.IsMatch(v))
+				if (updateRegex.IsMatch(v))
 				{
-					MatchCollection r = regex1.Matches(v);
+					MatchCollection r = guidRegex.Matches(v);
 					Guid docid = new Guid(TrimGuidString(r[0].ToString()));
 
 					ActionDocumentDS adDS = ActionDocumentBO.GetByDocumentId(docid, transaction);
@@ -299,9 +299,9 @@ namespace GALRIRIX.GARTARO.DBUpdate
 						}
 					}
 				}
-				else if (regex3.IsMatch(v))
+				else if (insertRegex.IsMatch(v))
 				{
-					MatchCollection r = regex1.Matches(v);
+					MatchCollection r = guidRegex.Matches(v);
 					Guid procid = new Guid(TrimGuidString(r[0].ToString()));
 					Guid actionid = new Guid(TrimGuidString(r[1].ToString()));
 					Guid docid = new Guid(TrimGuidString(r[2].ToString()));

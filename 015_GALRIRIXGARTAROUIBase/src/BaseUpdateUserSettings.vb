@@ -143,8 +143,7 @@ Public MustInherit Class BaseUpdateUserSettings
         ' inside single quotes, so it must not contain an apostrophe.
         xpath = String.Format("{1}:DSSettings/{1}:DColumnSettings[starts-with(child::{1}:key_grid,'{0}')]", GridName, CONST_PREFIX)
 
-        Dim ColumnSettings As System.Xml.XmlNodeList = docUserSettings.SelectNodes(xpath, nsmgr)
-        Return ColumnSettings
+        Return docUserSettings.SelectNodes(xpath, nsmgr)
     End Function
 
     ReadOnly Property RootNode() As System.Xml.XmlNode

@@ -17,8 +17,7 @@ Public Class CustomMixedTool
     End Sub
 
     Protected Overrides Function CalculateSize(ByVal graphics As System.Drawing.Graphics, ByVal font As System.Drawing.Font, ByVal format As System.Drawing.StringFormat) As System.Drawing.Size
-        Dim size As Size = Settings.CalculateSize(graphics)
-        Return size
+        Return Settings.CalculateSize(graphics)
     End Function
 
     Protected Overrides Sub PaintForeground(ByVal e As Xceed.SmartUI.SmartItemPaintEventArgs)

@@ -28,8 +28,7 @@ Public Class CustomToolAdd
     End Sub
 
     Protected Overrides Function CalculateSize(ByVal graphics As System.Drawing.Graphics, ByVal font As System.Drawing.Font, ByVal format As System.Drawing.StringFormat) As System.Drawing.Size
-        Dim size As Size = _settings.CalculateSize(graphics)
-        Return size
+        Return _settings.CalculateSize(graphics)
     End Function
 
     Protected Overrides Sub PaintForeground(ByVal e As Xceed.SmartUI.SmartItemPaintEventArgs)
@@ -71,8 +70,7 @@ Public Class CustomMenuAdd
     End Sub
 
     Protected Overrides Function CalculateSize(ByVal graphics As System.Drawing.Graphics, ByVal font As System.Drawing.Font, ByVal format As System.Drawing.StringFormat) As System.Drawing.Size
-        Dim size As Size = _settings.CalculateSize(graphics)
-        Return size
+        Return _settings.CalculateSize(graphics)
     End Function
 
     Protected Overrides Sub PaintForeground(ByVal e As Xceed.SmartUI.SmartItemPaintEventArgs)
@@ -111,8 +109,7 @@ Public Class CustomMixedAdd
     End Sub
 
     Protected Overrides Function CalculateSize(ByVal graphics As System.Drawing.Graphics, ByVal font As System.Drawing.Font, ByVal format As System.Drawing.StringFormat) As System.Drawing.Size
-        Dim size As Size = _settings.CalculateSize(graphics)
-        Return size
+        Return _settings.CalculateSize(graphics)
     End Function
 
     Protected Overrides Sub PaintForeground(ByVal e As Xceed.SmartUI.SmartItemPaintEventArgs)

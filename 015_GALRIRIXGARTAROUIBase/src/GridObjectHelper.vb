@@ -10,8 +10,7 @@ Public MustInherit Class GridObjectHelper
 
     End Sub
     Public Overridable Function FindRow(grid As Xceed.Grid.GridControl) As Row
-        Dim row As Row = Nothing
-        Return row
+        Return Nothing
 
     End Function
 

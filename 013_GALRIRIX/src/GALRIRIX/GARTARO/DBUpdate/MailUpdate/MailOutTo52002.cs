@@ -116,8 +116,7 @@ public class MailOutTo52002
     {
         // Replaces every occurrence of the exact type name after a dot, e.g. "X.CertificateModel" becomes
         // "X.MarriageCertificateModel".
-        string json = Regex.Replace(oldJson, @"\.CertificateModel\b", ".MarriageCertificateModel");
-        return json;
+        return Regex.Replace(oldJson, @"\.CertificateModel\b", ".MarriageCertificateModel");
     }
 
     private void AddParameter(IDbCommand cmd, string parameterName, DbType type, object value)

@@ -245,8 +245,7 @@ namespace GALRIRIX.PrintEnvelope
 					Число.Пропись( uah, new ЕдиницаИзмерения( РодЧисло.Женский, "гривна", "гривны", "гривен" ) );
 				string kopString = 
 					Число.Пропись( kop, new ЕдиницаИзмерения( РодЧисло.Женский, "копейка", "копейки", "копеек" ) );
-                string res = String.Format("Цінність {0}({1} {2}) грн.", Price, uahString, kopString);
-				return res;
+                return String.Format("Цінність {0}({1} {2}) грн.", Price, uahString, kopString);
 			}
 		}
 

@@ -1165,8 +1165,7 @@ namespace GALRIRIX.PrintEnvelope
 					return addressContact;
 				}
 			}
-			AddressContact result = new AddressContact();
-			return result;
+			return new AddressContact();
 		}
 
 		/// <summary>

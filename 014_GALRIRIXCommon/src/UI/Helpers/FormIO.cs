@@ -16,7 +16,7 @@ namespace GALRIRIX.Common.UI.Helpers
 		/// Cuts text down to the box's MaxLength, for example 40 characters into a 32 limit keeps
 		/// the first 32; null becomes empty.
 		/// </summary>
-		protected static void SafeAssing(TextBox ctl, string s)
+		protected static void SafeAssign(TextBox ctl, string s)
 		{
 			if (s != null)
 				ctl.Text = s.Length <= ctl.MaxLength ? s : s.Substring(0, ctl.MaxLength);
@@ -31,7 +31,7 @@ namespace GALRIRIX.Common.UI.Helpers
 		{
 			if (input)
 			{
-				SafeAssing(ctl,str);
+				SafeAssign(ctl,str);
 			}
 			else 
 			{
@@ -44,7 +44,7 @@ namespace GALRIRIX.Common.UI.Helpers
 		{
 			if (input)
 			{
-				SafeAssing(ctl,StringUtil.FormatCurrency(val));
+				SafeAssign(ctl,StringUtil.FormatCurrency(val));
 			}
 			else 
 			{
@@ -56,7 +56,7 @@ namespace GALRIRIX.Common.UI.Helpers
 		{
 			if (input)
 			{
-				SafeAssing(ctl, StringUtil.FormatDate(val));
+				SafeAssign(ctl, StringUtil.FormatDate(val));
 			}
 			else 
 			{
@@ -70,7 +70,7 @@ namespace GALRIRIX.Common.UI.Helpers
 			if (input)
 			{
 				// Uses the current culture, while reading goes through StringUtil.ParseInt.
-				SafeAssing(ctl, val.ToString());
+				SafeAssign(ctl, val.ToString());
 			}
 			else 
 			{

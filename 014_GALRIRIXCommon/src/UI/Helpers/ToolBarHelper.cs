@@ -147,9 +147,9 @@ namespace GALRIRIX.Common.UI.Helpers
 			// This refreshes the items under the clicked item's parent; an item placed directly
 			// on the toolbar refreshes the whole toolbar.
 			if(e.Item!=null && e.Item.ParentItem==null)
-				ChangeEnabledAndChecket(e.Item.ParentSmartControl as SmartToolBar,view);
+				ChangeEnabledAndChecked(e.Item.ParentSmartControl as SmartToolBar,view);
 			else if(e.Item!=null)
-				ChangeEnabledAndChecket(e.Item.ParentItem,view);			
+				ChangeEnabledAndChecked(e.Item.ParentItem,view);			
 			#endregion						
 		}
 
@@ -170,14 +170,14 @@ namespace GALRIRIX.Common.UI.Helpers
 			IState state = sender as IState;
 			SmartToolBar toolBar =e.Args as SmartToolBar;
 
-			ChangeEnabledAndChecket(toolBar,state.View);
+			ChangeEnabledAndChecked(toolBar,state.View);
 		}	
 		
 		/// <summary>
 		/// Поставить активность кнопкам в ToolBar-е.
 		/// </summary>
 		/// <param name="toolBar">Панель кнопок.</param>
-		public static void ChangeEnabledAndChecket(SmartToolBar toolBar,IView view)
+		public static void ChangeEnabledAndChecked(SmartToolBar toolBar,IView view)
 		{
 			#region Verify params
 			if(toolBar==null)
@@ -199,7 +199,7 @@ namespace GALRIRIX.Common.UI.Helpers
 				#region Work with subitems
 				// Drop-down and combo children are refreshed recursively at any depth.
 				if(item.Items.Count>0)
-					ChangeEnabledAndChecket(item,view);
+					ChangeEnabledAndChecked(item,view);
 				#endregion
 			}
 		}
@@ -208,7 +208,7 @@ namespace GALRIRIX.Common.UI.Helpers
 		/// Поставить активность кнопкам в ToolBar-e который задан в виде подменю.
 		/// </summary>
 		/// <param name="toolBar">Панель кнопок.</param>
-		public static void ChangeEnabledAndChecket(SmartItem item,IView view)
+		public static void ChangeEnabledAndChecked(SmartItem item,IView view)
 		{
 			#region Verify params
 			if(item==null)
@@ -228,7 +228,7 @@ namespace GALRIRIX.Common.UI.Helpers
 
 				#region Work with subitems
 				if(itm.Items.Count>0)
-					ChangeEnabledAndChecket(itm,view);
+					ChangeEnabledAndChecked(itm,view);
 				#endregion
 			}			
 		}

@@ -125,7 +125,7 @@ Public Class ToolBarHelperGARTARO
     Private Shared Function CreationToolAdd(ByVal smartItem As SmartItem, ByVal action As Action, ByVal imageResurces As Type) As SmartItem
 
         ' Tag must hold the Action. ToolBar_Click casts it back to run the command, and
-        ' ChangeEnabledAndChecket treats items without an Action as disabled.
+        ' ChangeEnabledAndChecked treats items without an Action as disabled.
         smartItem.Tag = action
 
         smartItem.Key = action.Command
@@ -310,7 +310,7 @@ Public Class ToolBarHelperGARTARO
 
             ' Only the clicked item's parent and its children are refreshed. For an item with
             ' no ParentItem the overload returns at once and nothing is updated.
-            ChangeEnabledAndChecket(e.Item.ParentItem, view)
+            ChangeEnabledAndChecked(e.Item.ParentItem, view)
 
         End If
 
@@ -338,7 +338,7 @@ Public Class ToolBarHelperGARTARO
 
         ' sender must implement IState, otherwise state is Nothing and reading View fails. A
         ' missing toolbar is tolerated by the overload.
-        ChangeEnabledAndChecket(toolBar, state.View)
+        ChangeEnabledAndChecked(toolBar, state.View)
 
     End Sub
 
@@ -348,7 +348,7 @@ Public Class ToolBarHelperGARTARO
     ''' </summary>
     ''' <param name="toolBar">Тулбар</param>
     ''' <param name="view">Представление, которое парвит или отображает тулбар</param>
-    Public Shared Sub ChangeEnabledAndChecket(ByVal toolBar As Xceed.SmartUI.Controls.ToolBar.SmartToolBar, _
+    Public Shared Sub ChangeEnabledAndChecked(ByVal toolBar As Xceed.SmartUI.Controls.ToolBar.SmartToolBar, _
                                               ByVal view As IView)
 
         If toolBar Is Nothing Then
@@ -357,7 +357,7 @@ Public Class ToolBarHelperGARTARO
 
         End If
 
-        ChangeEnabledAndChecket(toolBar.Items, view)
+        ChangeEnabledAndChecked(toolBar.Items, view)
 
         ' Refresh after all items are updated, so the new checked states are drawn together.
         toolBar.Refresh()
@@ -369,7 +369,7 @@ Public Class ToolBarHelperGARTARO
     ''' </summary>
     ''' <param name="items">Список кнопок в тулбаре</param>
     ''' <param name="view">Текущее представление</param>
-    Public Shared Sub ChangeEnabledAndChecket(ByVal items As System.Collections.IEnumerable, _
+    Public Shared Sub ChangeEnabledAndChecked(ByVal items As System.Collections.IEnumerable, _
                                               ByVal view As IView)
 
         Dim isEnable As Boolean
@@ -380,11 +380,11 @@ Public Class ToolBarHelperGARTARO
             ' Every element must be a SmartItem, because For Each casts each one. The returned
             ' flag is not written to item.Enabled; it only decides whether the children are
             ' visited.
-            isEnable = ChangeEnabledAndChecket(item, view)
+            isEnable = ChangeEnabledAndChecked(item, view)
 
             If isEnable Then
 
-                ChangeEnabledAndChecket(item.Items, view)
+                ChangeEnabledAndChecked(item.Items, view)
 
             End If
 
@@ -399,7 +399,7 @@ Public Class ToolBarHelperGARTARO
     ''' <param name="item">Элемент из тулбара(кнопка или ее подкнопка)</param>
     ''' <param name="view">текущее представления</param>
     ''' <returns>Видимость кнопки</returns>
-    Public Shared Function ChangeEnabledAndChecket(ByVal item As SmartItem, 
+    Public Shared Function ChangeEnabledAndChecked(ByVal item As SmartItem, 
                                                     ByVal view As IView) As Boolean
 
         ' An item without an Action in Tag counts as disabled, and its children are not
@@ -450,7 +450,7 @@ Public Class ToolBarHelperGARTARO
 
         For Each itm As SmartItem In item.Items
 
-            Dim isCheck As Boolean = ChangeEnabledAndChecket(itm, view)
+            Dim isCheck As Boolean = ChangeEnabledAndChecked(itm, view)
 
             If isCheck Then
 

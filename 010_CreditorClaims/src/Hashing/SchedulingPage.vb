@@ -884,14 +884,14 @@ Namespace Hashing
         ''' </summary>
         Public Function AppendProcedureAppointments(ByVal arData As ManagerProcedureDS, exportData As List(Of String()), startDate As Date, endDate As Date) As List(Of String())
 
-            Dim upc = New UserPermissionController(DB.g_Connection)
+            Dim permissionController = New UserPermissionController(DB.g_Connection)
             Dim usersList As List(Of User)
             ' Assignee names come from all users in the enterprise edition, otherwise from the
             ' current manager's users. Assignees not found in the list export as an empty cell.
             If Common.g_IsEnterprise Then
-                usersList = upc.GetUserList()
+                usersList = permissionController.GetUserList()
             Else
-                usersList = upc.GetUserList(GartaroState.Manager_ID)
+                usersList = permissionController.GetUserList(GartaroState.Manager_ID)
             End If
 
             For Each ManagerProcedure As ManagerProcedureDS.ManagerProcedureRow In arData.ManagerProcedure
@@ -929,13 +929,13 @@ Namespace Hashing
 
                     Dim assignee As String = String.Empty
                     If Not appointment.Isassignee_idNull Then
-                        Dim us = usersList.FirstOrDefault(Function(u) u.Id = appointment.assignee_id)
-                        If Not us Is Nothing Then
+                        Dim assigneeUser = usersList.FirstOrDefault(Function(u) u.Id = appointment.assignee_id)
+                        If Not assigneeUser Is Nothing Then
                             ' Users without a full name are shown by login.
-                            If Not us.FullName = String.Empty Then
-                                assignee = us.FullName
+                            If Not assigneeUser.FullName = String.Empty Then
+                                assignee = assigneeUser.FullName
                             Else
-                                assignee = us.Login
+                                assignee = assigneeUser.Login
                             End If
                         End If
                     End If
@@ -955,12 +955,12 @@ Namespace Hashing
 
             Dim appointmentsDS = AppointmentBO.GetAppointmentForExport(startDate, endDate, Nothing, Nothing)
 
-            Dim upc = New UserPermissionController(DB.g_Connection)
+            Dim permissionController = New UserPermissionController(DB.g_Connection)
             Dim usersList As List(Of User)
             If Common.g_IsEnterprise Then
-                usersList = upc.GetUserList()
+                usersList = permissionController.GetUserList()
             Else
-                usersList = upc.GetUserList(GartaroState.Manager_ID)
+                usersList = permissionController.GetUserList(GartaroState.Manager_ID)
             End If
 
             ' Cache keyed by manproc_id holding {procedure name, debtor name}, so each procedure
@@ -981,13 +981,13 @@ Namespace Hashing
                         Dim ManagerProcedure As ManagerProcedureDS = ManagerProcedureBO.GetByManProcId(appointment.manproc_id)
 
                         If ManagerProcedure.ManagerProcedure.Count > 0 Then
-                            Dim pR = ManagerProcedure.ManagerProcedure.Item(0)
+                            Dim procedureRow = ManagerProcedure.ManagerProcedure.Item(0)
 
                             'Название процедуры
-                            procedure_name = ProcedureBO.GetById(pR.procedure_id, Nothing).Procedure.Item(0).name
+                            procedure_name = ProcedureBO.GetById(procedureRow.procedure_id, Nothing).Procedure.Item(0).name
 
                             'Название Должника
-                            debtor_name = DeptorBO.GetDeptorName(pR.deptor_id, Nothing, Nothing)
+                            debtor_name = DeptorBO.GetDeptorName(procedureRow.deptor_id, Nothing, Nothing)
                             procedureCash.Add(appointment.manproc_id, New String() {procedure_name, debtor_name})
                         End If
 
@@ -1012,12 +1012,12 @@ Namespace Hashing
 
                 Dim assignee As String = String.Empty
                 If Not appointment.Isassignee_idNull Then
-                    Dim us = usersList.FirstOrDefault(Function(u) u.Id = appointment.assignee_id)
-                    If Not us Is Nothing Then
-                        If Not us.FullName = String.Empty Then
-                            assignee = us.FullName
+                    Dim assigneeUser = usersList.FirstOrDefault(Function(u) u.Id = appointment.assignee_id)
+                    If Not assigneeUser Is Nothing Then
+                        If Not assigneeUser.FullName = String.Empty Then
+                            assignee = assigneeUser.FullName
                         Else
-                            assignee = us.Login
+                            assignee = assigneeUser.Login
                         End If
                     End If
                 End If

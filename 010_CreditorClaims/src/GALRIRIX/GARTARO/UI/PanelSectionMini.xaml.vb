@@ -25,11 +25,11 @@ Public Class PanelSectionMini
         ' MenuItem, and the parent's DataContext is the GARTAROSection, not a UIActionBase, so only
         ' the clicked item's command runs.
         If e IsNot Nothing AndAlso e.OriginalSource IsNot Nothing Then
-            Dim obj = TryCast(e.OriginalSource, System.Windows.Controls.Control)
-            If obj IsNot Nothing AndAlso obj.DataContext IsNot Nothing Then
-                Dim cc = TryCast(obj.DataContext, UIActionBase)
-                If cc IsNot Nothing Then
-                    GARTAROBaseController.Instance.DoCommand(cc.Command)
+            Dim clickedControl = TryCast(e.OriginalSource, System.Windows.Controls.Control)
+            If clickedControl IsNot Nothing AndAlso clickedControl.DataContext IsNot Nothing Then
+                Dim action = TryCast(clickedControl.DataContext, UIActionBase)
+                If action IsNot Nothing Then
+                    GARTAROBaseController.Instance.DoCommand(action.Command)
                 End If
             End If
         End If

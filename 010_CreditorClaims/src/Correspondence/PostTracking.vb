@@ -24,9 +24,9 @@ Namespace Correspondence
         ''' </summary>
         Public Shared Function IsSingleAccountTransaction(ByVal id As Guid) As Boolean
             If id = Guid.Empty Then Return False
-            Dim m_Accnt As GALRIRIX.GARTARO.Data.AccountDS = GALRIRIX.GARTARO.Data.BO.AccountTransactionBO.GetById(id, Nothing)
-            If m_Accnt Is Nothing Then Return False
-            If m_Accnt.AccountTransaction.Count = 0 OrElse m_Accnt.AccountTransaction.Count > 1 Then Return False
+            Dim transactions As GALRIRIX.GARTARO.Data.AccountDS = GALRIRIX.GARTARO.Data.BO.AccountTransactionBO.GetById(id, Nothing)
+            If transactions Is Nothing Then Return False
+            If transactions.AccountTransaction.Count = 0 OrElse transactions.AccountTransaction.Count > 1 Then Return False
             Return True
         End Function
 

@@ -512,8 +512,7 @@ Namespace Hashing
             ' An empty result serializes to "[]" rather than "null", so the page always gets an
             ' array.
             If Not appointments Is Nothing AndAlso appointments.Count > 0 Then
-                Dim js = (New JavaScriptSerializer()).Serialize(appointments)
-                Return js
+                Return (New JavaScriptSerializer()).Serialize(appointments)
             End If
 
             Return "[]"
@@ -638,9 +637,7 @@ Namespace Hashing
         End Sub
 
         Public Function GetManagerList() As String
-            Dim managerJson As String = "[]"
-
-            Return managerJson
+            Return "[]"
         End Function
 
         Public Sub DeleteTask(json As String) Implements ISchedullerExternal.DeleteTask
@@ -1084,9 +1081,7 @@ Namespace Hashing
             If Not Common.g_IsEnterprise Then
                 Return True
             End If
-            Dim readOperationName As String = GARTARO.Common.CS.AppCommands.CommonEmployer.Create
-            Dim hasAccess = GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, AppState.ProjectGroup, readOperationName)
-            Return hasAccess
+            Return GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, AppState.ProjectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create)
         End Function
 
 #End Region

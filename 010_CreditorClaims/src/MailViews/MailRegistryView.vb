@@ -96,14 +96,14 @@ Namespace MailViews
                 Me.ContentViewGrid.Grid.Columns("russian_post_batch_amount").HorizontalAlignment = Xceed.Grid.HorizontalAlignment.Right
             End If
 
-            Me.A(Me.DataSource.Rows.Count = 0)
+            Me.ShowEmptyListHint(Me.DataSource.Rows.Count = 0)
 
         End Sub
 
         ''' <summary>
         ''' The hint towards the outgoing mail shows only while the registry list is empty.
         ''' </summary>
-        Private Sub A(ByVal isEmpty As Boolean)
+        Private Sub ShowEmptyListHint(ByVal isEmpty As Boolean)
             Me.linkMailOut.Visible = isEmpty
             Me.txtMailOut.Visible = isEmpty
         End Sub

@@ -32,11 +32,11 @@ Public Class RequestFormBrowser
         ' The close element is looked up only once progress reaches its maximum, after the
         ' document has loaded.
         If e.CurrentProgress = e.MaximumProgress Then
-            m_shadowalertCheck_rise()
+            AttachCloseElementHandler()
         End If
     End Sub
 
-    Private Sub m_shadowalertCheck_rise()
+    Private Sub AttachCloseElementHandler()
         If Not Browser.Document Is Nothing Then
             _shadowClickElement = Browser.Document.GetElementById("pau-request-close")
 

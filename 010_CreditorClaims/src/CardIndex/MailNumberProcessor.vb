@@ -50,8 +50,8 @@ Namespace CardIndex
             ' The fallback joins every digit of the number, e.g. "12-3/22" gives 12322, so
             ' separators and the year are not kept apart.
             For Each row In table.Rows
-                Dim m As String = row("mail_number").ToString
-                Dim digits As String = New String(m.Where(Function(c_Char) Char.IsDigit(c_Char)).ToArray)
+                Dim mailNumber As String = row("mail_number").ToString
+                Dim digits As String = New String(mailNumber.Where(Function(ch) Char.IsDigit(ch)).ToArray)
                 row("_mail_no") = StringUtil.CastStrToLong(digits)
             Next row
         End Sub
@@ -74,118 +74,118 @@ Namespace CardIndex
         Private Function ApplyNumberMask(ByRef table As DataTable) As Boolean
             ' The limit of 2 leaves any later tokens in parts(1) for ToPattern. For mask
             ' "%ng%/%y%" the parts are "" and "/%y%".
-            Dim m_Split() As String = Split(Me.m_Mask, Me.m_NumberMask, 2)
-            If m_Split.Length > 0 Then
+            Dim maskParts() As String = Split(Me.m_Mask, Me.m_NumberMask, 2)
+            If maskParts.Length > 0 Then
                 Dim regex_begin As Regex = Nothing
                 Dim regex_end As Regex = Nothing
-                Me.BuildRegexes(regex_begin, regex_end, m_Split)
+                Me.BuildRegexes(regex_begin, regex_end, maskParts)
                 Dim row As DataRow
                 For Each row In table.Rows
                     ' With that mask the prefix regex is "^" and the suffix regex is "/\d{2}$", so
                     ' "15/22" leaves "15".
-                    Dim m As String = Me.StripMask(regex_begin, regex_end, row("mail_number").ToString)
-                    row("_mail_no") = StringUtil.CastStrToLong(m)
+                    Dim numberText As String = Me.StripMask(regex_begin, regex_end, row("mail_number").ToString)
+                    row("_mail_no") = StringUtil.CastStrToLong(numberText)
                 Next row
                 Return True
             End If
             Return False
         End Function
         Private Function ApplyNumberMask(ByRef numbers() As String) As Boolean
-            Dim m_Split() As String = Split(Me.m_Mask, Me.m_NumberMask, 2)
-            If m_Split.Length > 0 Then
+            Dim maskParts() As String = Split(Me.m_Mask, Me.m_NumberMask, 2)
+            If maskParts.Length > 0 Then
                 Dim regex_begin As Regex = Nothing
                 Dim regex_end As Regex = Nothing
-                Me.BuildRegexes(regex_begin, regex_end, m_Split)
+                Me.BuildRegexes(regex_begin, regex_end, maskParts)
                 Dim lastIndex As Integer = numbers.Length - 1
                 For i As Integer = 0 To lastIndex
-                    Dim m As String = Me.StripMask(regex_begin, regex_end, numbers(i))
-                    numbers(i) = StringUtil.CastStrToLong(m)
+                    Dim numberText As String = Me.StripMask(regex_begin, regex_end, numbers(i))
+                    numbers(i) = StringUtil.CastStrToLong(numberText)
                 Next
                 Return True
             End If
             Return False
         End Function
         Private Function ApplyYearNumberMask(ByRef table As DataTable) As Boolean
-            Dim m_Split() As String = Split(Me.m_Mask, Me.m_YearNumberMask, 2)
-            If m_Split.Length > 0 Then
+            Dim maskParts() As String = Split(Me.m_Mask, Me.m_YearNumberMask, 2)
+            If maskParts.Length > 0 Then
                 Dim regex_begin As Regex = Nothing
                 Dim regex_end As Regex = Nothing
-                Me.BuildRegexes(regex_begin, regex_end, m_Split)
+                Me.BuildRegexes(regex_begin, regex_end, maskParts)
                 ' The year is read from the number itself when the mask has a year token. %y% is
                 ' checked first, so a mask holding both uses the short year.
                 Dim hasYear As Boolean = False
-                Dim m_Temp() As String = Nothing 'массив неизвестных значений
+                Dim yearParts() As String = Nothing 'массив неизвестных значений
                 If Me.m_Mask.Contains(Me.m_YearShortMask) Then 'гг
-                    m_Temp = Split(Me.m_Mask, Me.m_YearShortMask, 2)
+                    yearParts = Split(Me.m_Mask, Me.m_YearShortMask, 2)
                     hasYear = True
                 ElseIf Me.m_Mask.Contains(Me.m_YearLongMask) Then 'гггг
-                    m_Temp = Split(Me.m_Mask, Me.m_YearLongMask, 2)
+                    yearParts = Split(Me.m_Mask, Me.m_YearLongMask, 2)
                     hasYear = True
                 End If
-                Dim New_begin As Regex = Nothing
-                Dim New_end As Regex = Nothing
+                Dim yearBeginRegex As Regex = Nothing
+                Dim yearEndRegex As Regex = Nothing
                 If hasYear Then
                     ' Splitting on the year token gives regexes that strip everything around the
                     ' year. For mask "%ny%/%y%" they are "^\d+/" and "$", so "15/22" leaves "22".
-                    Me.BuildRegexes(New_begin, New_end, m_Temp)
+                    Me.BuildRegexes(yearBeginRegex, yearEndRegex, yearParts)
                 End If
 
                 Dim row As DataRow
                 For Each row In table.Rows
-                    Dim m As String
+                    Dim yearText As String
                     If hasYear Then 'год в номере
-                        m = Me.StripMask(New_begin, New_end, row("mail_number").ToString)
+                        yearText = Me.StripMask(yearBeginRegex, yearEndRegex, row("mail_number").ToString)
                     Else 'год из даты
                         ' Without a year token the year comes from the row dates. Incoming letters
                         ' prefer receipt_date, others prefer send_date, and the other date is the
                         ' fallback.
                         If row.Table.TableName = "MailIn" Then
-                            m = Me.GetYear(row, "receipt_date", "send_date")
+                            yearText = Me.GetYear(row, "receipt_date", "send_date")
                         Else
-                            m = Me.GetYear(row, "send_date", "receipt_date")
+                            yearText = Me.GetYear(row, "send_date", "receipt_date")
                         End If
                     End If
-                    Dim m_No As String = Me.StripMask(regex_begin, regex_end, row("mail_number").ToString)
+                    Dim numberText As String = Me.StripMask(regex_begin, regex_end, row("mail_number").ToString)
                     ' Key = year * 1,000,000,000 + number, e.g. year 22 and number 15 give
                     ' 22000000015. Numbers of 1,000,000,000 or more spill into the year part. A
                     ' %y% mask gives two-digit years, while the date path gives four digits.
-                    row("_mail_no") = StringUtil.CastStrToLong(m) * 1000000000L + StringUtil.CastStrToLong(m_No)
+                    row("_mail_no") = StringUtil.CastStrToLong(yearText) * 1000000000L + StringUtil.CastStrToLong(numberText)
                 Next row
                 Return True
             End If
             Return False
         End Function
         Private Function ApplyYearNumberMask(ByRef numbers() As String) As Boolean
-            Dim m_Split() As String = Split(Me.m_Mask, Me.m_YearNumberMask, 2)
-            If m_Split.Length > 0 Then
+            Dim maskParts() As String = Split(Me.m_Mask, Me.m_YearNumberMask, 2)
+            If maskParts.Length > 0 Then
                 Dim regex_begin As Regex = Nothing
                 Dim regex_end As Regex = Nothing
-                Me.BuildRegexes(regex_begin, regex_end, m_Split)
+                Me.BuildRegexes(regex_begin, regex_end, maskParts)
                 Dim hasYear As Boolean = False
-                Dim m_Temp() As String = Nothing 'массив неизвестных значений
+                Dim yearParts() As String = Nothing 'массив неизвестных значений
                 If Me.m_Mask.Contains(Me.m_YearShortMask) Then 'гг
-                    m_Temp = Split(Me.m_Mask, Me.m_YearShortMask, 2)
+                    yearParts = Split(Me.m_Mask, Me.m_YearShortMask, 2)
                     hasYear = True
                 ElseIf Me.m_Mask.Contains(Me.m_YearLongMask) Then 'гггг
-                    m_Temp = Split(Me.m_Mask, Me.m_YearLongMask, 2)
+                    yearParts = Split(Me.m_Mask, Me.m_YearLongMask, 2)
                     hasYear = True
                 End If
-                Dim New_begin As Regex = Nothing
-                Dim New_end As Regex = Nothing
+                Dim yearBeginRegex As Regex = Nothing
+                Dim yearEndRegex As Regex = Nothing
                 If hasYear Then
-                    Me.BuildRegexes(New_begin, New_end, m_Temp)
+                    Me.BuildRegexes(yearBeginRegex, yearEndRegex, yearParts)
                 End If
 
                 Dim lastIndex As Integer = numbers.Length - 1
                 For i As Integer = 0 To lastIndex
-                    Dim m As String = String.Empty
+                    Dim yearText As String = String.Empty
                     If hasYear Then 'год в номере
-                        m = Me.StripMask(New_begin, New_end, numbers(i))
+                        yearText = Me.StripMask(yearBeginRegex, yearEndRegex, numbers(i))
                     Else 'текущий год
-                        m = DateTime.Now.Year
+                        yearText = DateTime.Now.Year
                     End If
-                    Dim m_No As String = Me.StripMask(regex_begin, regex_end, numbers(i))
-                    numbers(i) = StringUtil.CastStrToLong(m) * 1000000000L + StringUtil.CastStrToLong(m_No)
+                    Dim numberText As String = Me.StripMask(regex_begin, regex_end, numbers(i))
+                    numbers(i) = StringUtil.CastStrToLong(yearText) * 1000000000L + StringUtil.CastStrToLong(numberText)
                 Next
                 Return True
             End If
@@ -197,13 +197,13 @@ Namespace CardIndex
         ''' DBNull.
         ''' </summary>
         Private Function GetYear(ByVal row As DataRow, ByVal firstField As String, ByVal secondField As String) As String
-            Dim l_Year As String = DateTime.Now.Year
+            Dim year As String = DateTime.Now.Year
             If row(firstField) Is DBNull.Value Then
-                If row(secondField) IsNot DBNull.Value Then l_Year = CDate(row(secondField)).Year
+                If row(secondField) IsNot DBNull.Value Then year = CDate(row(secondField)).Year
             Else
-                l_Year = CDate(row(firstField)).Year
+                year = CDate(row(firstField)).Year
             End If
-            Return l_Year
+            Return year
         End Function
 
         ''' <summary>
@@ -212,22 +212,22 @@ Namespace CardIndex
         ''' unescaped, so regex metacharacters in a mask keep their regex meaning.
         ''' </summary>
         Private Sub BuildRegexes(ByRef beginRegex As Regex, ByRef endRegex As Regex, ByVal parts() As String)
-            Dim m_Pattern As String = Me.ToPattern(parts(0))
-            Dim m_Blanc As New Regex("^")
+            Dim beginPattern As String = Me.ToPattern(parts(0))
+            Dim startAnchor As New Regex("^")
             If parts.Length = 1 Then
-                If m_Blanc.Match(m_Pattern).Length > 0 Then
-                    beginRegex = New Regex("^" & m_Pattern)
+                If startAnchor.Match(beginPattern).Length > 0 Then
+                    beginRegex = New Regex("^" & beginPattern)
                     endRegex = New Regex("$")
                 Else
-                    beginRegex = m_Blanc
-                    endRegex = New Regex(m_Pattern & "$")
+                    beginRegex = startAnchor
+                    endRegex = New Regex(beginPattern & "$")
                 End If
             Else 'полная маска 1-22/22
                 ' For mask "1-%ng%/%y%" the regexes are "^1-" and "/\d{2}$", so "1-15/22" leaves
                 ' "15".
-                Dim m_End As String = Me.ToPattern(parts(1))
-                beginRegex = New Regex("^" & m_Pattern)
-                endRegex = New Regex(m_End & "$")
+                Dim endPattern As String = Me.ToPattern(parts(1))
+                beginRegex = New Regex("^" & beginPattern)
+                endRegex = New Regex(endPattern & "$")
             End If
         End Sub
         Private Function ToPattern(ByVal part As String) As String

@@ -243,10 +243,10 @@ Namespace CardIndex
         ''' of the value is left as it is.
         ''' </summary>
         Private Function StripMask(ByVal beginRegex As Regex, ByVal endRegex As Regex, ByVal value As String) As String
-            Dim m_New_Value As String = value
-            m_New_Value = beginRegex.Replace(m_New_Value, String.Empty)
-            m_New_Value = endRegex.Replace(m_New_Value, String.Empty)
-            Return m_New_Value
+            Dim stripped As String = value
+            stripped = beginRegex.Replace(stripped, String.Empty)
+            stripped = endRegex.Replace(stripped, String.Empty)
+            Return stripped
         End Function
     End Class
 

@@ -83,22 +83,22 @@ Namespace Cases
                 End If
 
                 Dim type As Byte = CByte(IIf(isClaimMoney, 100, 10))
-                Dim partc As Byte = CByte(IIf(isClaimMoney, 0, 2))
+                Dim part As Byte = CByte(IIf(isClaimMoney, 0, 2))
 
-                Dim keyRegistry As String = String.Format("{0}-{1}_{2}_{3}", type.ToString, partc.ToString, elem.BuildingNumberLine, elem.CreditorPassportId)
+                Dim keyRegistry As String = String.Format("{0}-{1}_{2}_{3}", type.ToString, part.ToString, elem.BuildingNumberLine, elem.CreditorPassportId)
 
                 If isClaimMoney Then
-                    CreateClaimImport(elem, dct_BuildId, dct_RegNumbers, dct_ClaimNumbers, isApartmentType, keyRegistry, type, partc, manProcId)
+                    CreateClaimImport(elem, dct_BuildId, dct_RegNumbers, dct_ClaimNumbers, isApartmentType, keyRegistry, type, part, manProcId)
                 Else
-                    CreateClaimImport(elem, dct_BuildId, dct_RegNumbers, dct_ClaimNumbers, isApartmentType, keyRegistry, type, partc)
+                    CreateClaimImport(elem, dct_BuildId, dct_RegNumbers, dct_ClaimNumbers, isApartmentType, keyRegistry, type, part)
                 End If
 
                 If isClaimWithDamage Then
                     ' если у нас еще и Ущерб заявлен, то отдельно добавляем ущерб. 
                     type = 10
-                    partc = 4
-                    keyRegistry = String.Format("{0}-{1}_{2}_{3}", type.ToString, partc.ToString, elem.BuildingNumberLine, elem.CreditorPassportId)
-                    CreateClaimImport(elem, dct_BuildId, dct_RegNumbers, dct_ClaimNumbersOther, isApartmentType, keyRegistry, type, partc)
+                    part = 4
+                    keyRegistry = String.Format("{0}-{1}_{2}_{3}", type.ToString, part.ToString, elem.BuildingNumberLine, elem.CreditorPassportId)
+                    CreateClaimImport(elem, dct_BuildId, dct_RegNumbers, dct_ClaimNumbersOther, isApartmentType, keyRegistry, type, part)
                 End If
 
             Next
@@ -365,7 +365,7 @@ Namespace Cases
                                             ByVal isApartmentType As Boolean, _
                                             ByVal keyRegistry As String, _
                                             ByVal type As Byte, _
-                                            ByVal partc As Byte, _
+                                            ByVal part As Byte, _
                                             ByVal manProcId As Guid)
 
             Try
@@ -375,12 +375,12 @@ Namespace Cases
                     CreditorRegistryBO.GetById(dct_BuildId(keyRegistry), dsRegistry, Nothing)
                     importInfo.CreditorId = dct_BuildId(keyRegistry)
                 Else
-                    dsRegistry = CreditorRegistryBO.GetRegistryByBuildingAndContactId(manProcId, importInfo.BuildingId, importInfo.ContactId, type, partc)
+                    dsRegistry = CreditorRegistryBO.GetRegistryByBuildingAndContactId(manProcId, importInfo.BuildingId, importInfo.ContactId, type, part)
                     If dsRegistry.CreditorRegistry.Count > 0 Then
                         importInfo.CreditorId = dsRegistry.CreditorRegistry(0).registry_id
                     Else
                         importInfo.CreditorId = Guid.NewGuid()
-                        CreateRegistryImport(dsRegistry, importInfo, type, partc, dct_RegNumbers)
+                        CreateRegistryImport(dsRegistry, importInfo, type, part, dct_RegNumbers)
                     End If
                     dct_BuildId.Add(keyRegistry, importInfo.CreditorId)
                 End If
@@ -405,7 +405,7 @@ Namespace Cases
 
                 If Not hasClaimNumbers Then
                     claimNums.Number = CreditorClaimBO.GetNextNumber(_manProcId, importInfo.BuildingId, type, Nothing)
-                    claimNums.NumberLine = CreditorClaimBO.GetNextNumberLine(_manProcId, type, partc, importInfo.BuildingId, Nothing)
+                    claimNums.NumberLine = CreditorClaimBO.GetNextNumberLine(_manProcId, type, part, importInfo.BuildingId, Nothing)
                     If importInfo.IsCoOwner Then
                         dct_ClaimNumbers.Add(rowClaim.claim_group_id, claimNums)
                     End If
@@ -511,7 +511,7 @@ Namespace Cases
                                             ByVal isApartmentType As Boolean, _
                                             ByVal keyRegistry As String,
                                             ByVal type As Byte, _
-                                            ByVal partc As Byte)
+                                            ByVal part As Byte)
 
             Try
                 Dim dsRegistry As New CreditorRegistryDS
@@ -521,7 +521,7 @@ Namespace Cases
                     importInfo.CreditorId = dct_BuildId(keyRegistry)
                 Else
                     Dim dsRegistryTemp = New CreditorRegistryDS
-                    CreditorRegistryBO.GetByCreditor(_manProcId, type, partc, importInfo.ContactId, dsRegistryTemp, True, Nothing)
+                    CreditorRegistryBO.GetByCreditor(_manProcId, type, part, importInfo.ContactId, dsRegistryTemp, True, Nothing)
                     If dsRegistryTemp.CreditorRegistry.Count > 0 Then
                         importInfo.CreditorId = dsRegistryTemp.CreditorRegistry(0).registry_id
                         dct_BuildId.Add(keyRegistry, importInfo.CreditorId)
@@ -529,7 +529,7 @@ Namespace Cases
                     Else
                         importInfo.CreditorId = Guid.NewGuid()
                         dct_BuildId.Add(keyRegistry, importInfo.CreditorId)
-                        CreateRegistryImport(dsRegistry, importInfo, type, partc, dct_RegNumbers)
+                        CreateRegistryImport(dsRegistry, importInfo, type, part, dct_RegNumbers)
                     End If
 
                 End If
@@ -544,7 +544,7 @@ Namespace Cases
                 Dim claimNums As ClaimNumbers = New ClaimNumbers
                 Dim hasClaimNumbers As Boolean = False
                 If importInfo.IsCoOwner Then
-                    If partc = 4 AndAlso importInfo.DamageClaimGroupId.HasValue Then
+                    If part = 4 AndAlso importInfo.DamageClaimGroupId.HasValue Then
                         rowClaim.claim_group_id = CType(importInfo.DamageClaimGroupId, Guid)
                     Else
                         rowClaim.claim_group_id = CType(importInfo.ClaimGroupId, Guid)
@@ -556,8 +556,8 @@ Namespace Cases
                 End If
 
                 If Not hasClaimNumbers Then
-                    claimNums.Number = CreditorClaimBO.GetNextNumber(_manProcId, IIf(partc = 4, Guid.Empty, importInfo.BuildingId), type, Nothing)
-                    claimNums.NumberLine = CreditorClaimBO.GetNextNumberLine(_manProcId, type, partc, IIf(partc = 4, Guid.Empty, importInfo.BuildingId), Nothing)
+                    claimNums.Number = CreditorClaimBO.GetNextNumber(_manProcId, IIf(part = 4, Guid.Empty, importInfo.BuildingId), type, Nothing)
+                    claimNums.NumberLine = CreditorClaimBO.GetNextNumberLine(_manProcId, type, part, IIf(part = 4, Guid.Empty, importInfo.BuildingId), Nothing)
                     If importInfo.IsCoOwner Then
                         dct_ClaimNumbers.Add(rowClaim.claim_group_id, claimNums)
                     End If
@@ -581,14 +581,14 @@ Namespace Cases
                 End If
                 rowClaim.claim_no = claimNums.Number
                 rowClaim.number_line = claimNums.NumberLine
-                If partc = 4 Then
+                If part = 4 Then
                     rowClaim.claim_sum = importInfo.AmountOfDamage
                 Else
                     rowClaim.claim_sum = importInfo.ClaimSum
                 End If
                 rowClaim.canvote = True
                 rowClaim.datetime_added = DateTime.Now
-                If partc = 4 Then
+                If part = 4 Then
                     rowClaim.commitment = "Убытки"
                 Else
                     rowClaim.commitment = "Договор"
@@ -614,25 +614,25 @@ Namespace Cases
 
                 If sbCommentClaim.Length > 0 Then sbCommentClaim.Append(vbNewLine)
                 If isApartmentType Then
-                    Dim strPpm As String
-                    strPpm = String.Format("{0}-комнатная квартира в секции {1} на {2} этаже, общей площадью {3} кв.м. с проектным номером {4}",
+                    Dim premisesText As String
+                    premisesText = String.Format("{0}-комнатная квартира в секции {1} на {2} этаже, общей площадью {3} кв.м. с проектным номером {4}",
                                                             IIf(String.IsNullOrEmpty(importInfo.RoomsCount), "_", importInfo.RoomsCount),
                                                             IIf(String.IsNullOrEmpty(importInfo.BuildingSection), "_", importInfo.BuildingSection),
                                                             IIf(String.IsNullOrEmpty(importInfo.BuildingLevel), "_", importInfo.BuildingLevel),
                                                             IIf(String.IsNullOrEmpty(importInfo.BuildingSquare), "_", importInfo.BuildingSquare),
                                                             IIf(String.IsNullOrEmpty(importInfo.BuildingNumber), "_", importInfo.BuildingNumber)
                                                             )
-                    sbCommentClaim.AppendFormat("Сведения о жилом помещении: {0}", strPpm)
+                    sbCommentClaim.AppendFormat("Сведения о жилом помещении: {0}", premisesText)
                 Else
-                    Dim strPpm As String
-                    strPpm = String.Format("секция {1} на {2} этаже, общей площадью {3} кв.м. с проектным номером {4}",
+                    Dim premisesText As String
+                    premisesText = String.Format("секция {1} на {2} этаже, общей площадью {3} кв.м. с проектным номером {4}",
                                                             IIf(String.IsNullOrEmpty(importInfo.RoomsCount), "_", importInfo.RoomsCount),
                                                             IIf(String.IsNullOrEmpty(importInfo.BuildingSection), "_", importInfo.BuildingSection),
                                                             IIf(String.IsNullOrEmpty(importInfo.BuildingLevel), "_", importInfo.BuildingLevel),
                                                             IIf(String.IsNullOrEmpty(importInfo.BuildingSquare), "_", importInfo.BuildingSquare),
                                                             IIf(String.IsNullOrEmpty(importInfo.BuildingNumber), "_", importInfo.BuildingNumber)
                                                             )
-                    sbCommentClaim.AppendFormat("Сведения о нежилом помещении: {0}", strPpm)
+                    sbCommentClaim.AppendFormat("Сведения о нежилом помещении: {0}", premisesText)
                 End If
 
 
@@ -667,7 +667,7 @@ Namespace Cases
 
             Catch ex As Exception
 
-                Throw New Exception(String.Format("Ошибка при создании записи о денежном требовании, часть очереди: {0}, ФИО: {1}", partc.ToString(), importInfo.CreditorName), ex)
+                Throw New Exception(String.Format("Ошибка при создании записи о денежном требовании, часть очереди: {0}, ФИО: {1}", part.ToString(), importInfo.CreditorName), ex)
 
             End Try
         End Sub

@@ -289,7 +289,7 @@ Partial Public Class MainToolbar
     Public ReadOnly Property ProceduresList As List(Of viewManagerProcedureListDS.ViewManagerProcedureListRow)
         Get
             ' Builds a new list on every read.
-            Return Procedures.State.Procedures.Select(Function(et) et.Row).ToList()
+            Return Procedures.State.Procedures.Select(Function(item) item.Row).ToList()
         End Get
     End Property
 

@@ -46,7 +46,7 @@ Public Class GARTAROSection
         Get
             ' Falls back to a placeholder titled "–" so the menu header always has a Title.
             ' Through the one-argument constructor its command is "Filter.–".
-            Return If(Filters.FirstOrDefault(Function(et) et.IsCurrent), New FilterSimple("–"))
+            Return If(Filters.FirstOrDefault(Function(filter) filter.IsCurrent), New FilterSimple("–"))
         End Get
     End Property
 
@@ -66,7 +66,7 @@ Public Class GARTAROSection
     End Property
     Public ReadOnly Property CurrentSecondFilter As UIActionBase
         Get
-            Return If(SecondFilters.FirstOrDefault(Function(et) et.IsCurrent), New FilterSimple("–"))
+            Return If(SecondFilters.FirstOrDefault(Function(filter) filter.IsCurrent), New FilterSimple("–"))
         End Get
     End Property
 

@@ -121,11 +121,11 @@ Namespace App.Mail
             ' Index 0 is read without a count check, so the procedure and the registry are
             ' expected to exist.
             Dim procedureRow As ManagerProcedureDS.ManagerProcedureRow = BO.ManagerProcedureBO.GetByManProcId(manProcId).ManagerProcedure(0)
-            Dim category As String = String.Empty
-            ' With no verdict_def_id, category stays empty. The comment then ends with "@", and an
-            ' empty category is passed on for the file.
+            Dim caseNumber As String = String.Empty
+            ' With no verdict_def_id, caseNumber stays empty. The comment then ends with "@", and an
+            ' empty case number is passed on for the file.
             If Not procedureRow.Isverdict_def_idNull() Then
-                category = procedureRow.verdict_def_id
+                caseNumber = procedureRow.verdict_def_id
             End If
             Dim mailRegistryRow As MailRegistryDS.MailRegistryRow = BO.Mail.MailRegistryBO.GetById(manProcId, registryId).MailRegistry(0)
 
@@ -177,11 +177,11 @@ Namespace App.Mail
                 Dim tokenPattern As String = "[ ,](([гГ]|[гГ][сС][пП]|[нН][гГ][сС])(-\d+))"
                 ' Strips tokens such as " ГСП-4" or ",г-12" from the address and appends them to
                 ' the COMMENT field. The leading space or comma of each match is kept there: with
-                ' mail number 15, the comment becomes "15@category  ГСП-4". The address on the
+                ' mail number 15, the comment becomes "15@caseNumber  ГСП-4". The address on the
                 ' in-memory row is changed too.
                 Dim tokenMatches As MatchCollection = Regex.Matches(r.sender_address, tokenPattern)
                 Dim tokens As String() = tokenMatches.Cast(Of Match)().Select(Function(m As Match) m.Value).ToArray()
-                Dim comment As String = String.Format("{0}@{1}", r.mail_number, category)
+                Dim comment As String = String.Format("{0}@{1}", r.mail_number, caseNumber)
                 For Each token As String In tokens
                     ' Replace removes every occurrence of the token, not just the matched one, and
                     ' then drops every " ," left anywhere in the address.
@@ -205,7 +205,7 @@ Namespace App.Mail
             If Not System.IO.Directory.Exists(folder) Then
                 System.IO.Directory.CreateDirectory(folder)
             End If
-            GenerationPrFile.GenerationFile(GARTAROState.MainForm, sqlData, mailRegistryRow.registry_number, category, folder)
+            GenerationPrFile.GenerationFile(GARTAROState.MainForm, sqlData, mailRegistryRow.registry_number, caseNumber, folder)
         End Sub
 
         Private Sub GenerateFileForPost()

@@ -162,7 +162,7 @@ Namespace GALRIRIX.GARTARO.UI
 
             For Each mailNumber In mailNumbers
                 Dim mailNumberText As String = CStr(mailNumber)
-                Dim row = grid.DataRows.Cast(Of Xceed.Grid.DataRow).FirstOrDefault(Function(dataRow) DirectCast(dataRow, Xceed.Grid.CellRow).Cells("_mail_no").Value.ToString = mailNumberText)
+                Dim row = grid.DataRows.Cast(Of Xceed.Grid.DataRow).FirstOrDefault(Function(dataRow) dataRow.Cells("_mail_no").Value.ToString = mailNumberText)
                 If row IsNot Nothing Then
                     grid.SelectedRows.Add(row)
                 End If

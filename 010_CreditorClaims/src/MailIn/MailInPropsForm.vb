@@ -1261,13 +1261,13 @@ Partial Public Class MailInPropsForm
         End Select
     End Sub
 
-    Private Sub SetTextInReportOnClick(et As String)
-        ' Empty text is replaced, and text equal to the target, ignoring case and surrounding
+    Private Sub SetTextInReportOnClick(standardText As String)
+        ' Empty text is replaced, and text equal to standardText, ignoring case and surrounding
         ' spaces, is left alone. The placeholder and the bare header are replaced without asking.
         ' Any other text needs confirmation.
-        If Not String.IsNullOrEmpty(txtMeasureText.Text.Trim) AndAlso txtMeasureText.Text.Trim.ToLower <> et.ToLower Then
+        If Not String.IsNullOrEmpty(txtMeasureText.Text.Trim) AndAlso txtMeasureText.Text.Trim.ToLower <> standardText.ToLower Then
             If txtMeasureText.Text = FillMeasureText Then
-                txtMeasureText.Text = et
+                txtMeasureText.Text = standardText
                 txtMeasureText.ForeColor = Control.DefaultForeColor
                 SelecttextBoxMeasureInReport()
                 Exit Sub
@@ -1277,8 +1277,8 @@ Partial Public Class MailInPropsForm
                 End If
             End If
         End If
-        If txtMeasureText.Text.Trim.ToLower <> et.ToLower Then
-            txtMeasureText.Text = et
+        If txtMeasureText.Text.Trim.ToLower <> standardText.ToLower Then
+            txtMeasureText.Text = standardText
             SelecttextBoxMeasureInReport()
         End If
     End Sub

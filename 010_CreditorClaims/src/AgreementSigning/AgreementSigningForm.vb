@@ -274,7 +274,7 @@ Public Class AgreementSigningForm
 
         ' отправляем на приемный сервер архив с данными
         ' формируем архив
-        Dim memSt As MemoryStream = New MemoryStream()
+        Dim archiveStream As MemoryStream = New MemoryStream()
 
         Try
             Dim entriesContent As System.Collections.Generic.List(Of Byte()) = New List(Of Byte())
@@ -294,7 +294,7 @@ Public Class AgreementSigningForm
                 zipArchive.AddEntry("app.json.sig", _signedAUCommunityAgreementXML)
                 zipArchive.AddEntry("terms_of_use.txt", System.Text.Encoding.UTF8.GetBytes(txtAgreement.Text))
                 zipArchive.AddEntry("terms_of_use.txt.sig", _signedAgreementText)
-                zipArchive.Save(memSt)
+                zipArchive.Save(archiveStream)
             End Using
         Catch ex As Exception
             Log.ErrorFormat("Ошибка при создании архива {0}", ex.Message)
@@ -308,7 +308,7 @@ Public Class AgreementSigningForm
         Dim defaultPageURL As String = $"{Settings.Instance.AUCommunityLink}{APIClubAU.SITE_REG_DEFAULT_PATH}"
 
         Try
-            Dim res As String = APIClubAU.UploadFilesToRemoteUrl(pageUrl, _AUInfo.reg_num & ".zip", memSt.ToArray, Nothing)
+            Dim res As String = APIClubAU.UploadFilesToRemoteUrl(pageUrl, _AUInfo.reg_num & ".zip", archiveStream.ToArray, Nothing)
             Dim postInfo = serializer.Deserialize(Of GALRIRIX.GARTARO.Analytics.AUCommunity.Model.ArchivePostInfo)(res)
 
             Log.InfoFormat("Cтатус отправки данных: {0}", postInfo.success)

@@ -18,9 +18,9 @@ Namespace FromExcel.Inventory
                 'ошибочная ячейка
                 Return Nothing
             Else
-                Dim sbCommnet As New Text.StringBuilder()
+                Dim sbComment As New Text.StringBuilder()
                 'основная информация
-                sbCommnet.AppendFormat("Импортировано из акта инвентаризации расчетов с дебиторами и кредиторами, файл {0}. ", System.IO.Path.GetFileName(DocReader.FileName))
+                sbComment.AppendFormat("Импортировано из акта инвентаризации расчетов с дебиторами и кредиторами, файл {0}. ", System.IO.Path.GetFileName(DocReader.FileName))
 
                 Dim item As KmItemDebtorDebt = New KmItemDebtorDebt()
 
@@ -39,7 +39,7 @@ Namespace FromExcel.Inventory
                 account = DocReader.ReadCell(CurIndex, 4)       'D - сумма
                 bag = DocReader.ReadCell(CurIndex, 2)       'B - на счете
                 If (bag.Length > 0) Then
-                    sbCommnet.AppendFormat("Дебиторская задолженность на счете {0}. ", bag)
+                    sbComment.AppendFormat("Дебиторская задолженность на счете {0}. ", bag)
                 End If
                 If (item.Name.Length = 0) Then
                     'EVENT: пустое обязательное поле
@@ -56,7 +56,7 @@ Namespace FromExcel.Inventory
                 End If
 
                 ' Replaces the comment assigned above, so only the builder text reaches the item.
-                item.Comment = sbCommnet.ToString
+                item.Comment = sbComment.ToString
 
                 Parse = item
             End If

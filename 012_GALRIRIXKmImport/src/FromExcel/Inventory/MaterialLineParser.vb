@@ -19,9 +19,9 @@ Namespace FromExcel.Inventory
                 'ошибочная ячейка
                 Return Nothing
             Else
-                Dim sbCommnet As New Text.StringBuilder()
+                Dim sbComment As New Text.StringBuilder()
                 'основная информация
-                sbCommnet.AppendFormat("Импортировано из акта инвентаризации расчетов с дебиторами и кредиторами, файл {0}. ", System.IO.Path.GetFileName(DocReader.FileName))
+                sbComment.AppendFormat("Импортировано из акта инвентаризации расчетов с дебиторами и кредиторами, файл {0}. ", System.IO.Path.GetFileName(DocReader.FileName))
 
                 Dim item As KmItemMaterial = New KmItemMaterial()
 
@@ -76,7 +76,7 @@ Namespace FromExcel.Inventory
                     Throw New EmptyRequiredFieldException("Не заполнено обязательное поле", Nothing, "Всего")
                 End If
 
-                item.Comment = sbCommnet.ToString
+                item.Comment = sbComment.ToString
 
                 Return item
             End If

@@ -23,7 +23,7 @@ Public Class FormUserLookup
     Private _state As UserLookupState = Nothing
     Private _caller As Control
     Private _ds As UserDS = Nothing
-    Private _gs As GridSettings
+    Private _gridSettings As GridSettings
     Private _searchbox As TextBoxTool
     Public ReadOnly Property UserId() As Guid
         Get
@@ -42,7 +42,7 @@ Public Class FormUserLookup
 
         ConfigureToolbar()
         FillGrid()
-        UserSelectorGrid.DataLoad(_gs, Me.Controller, _ds.User, False)
+        UserSelectorGrid.DataLoad(_gridSettings, Me.Controller, _ds.User, False)
 
         UserSelectorGrid.RefreshView()
 
@@ -142,15 +142,15 @@ Public Class FormUserLookup
 #Region "Grid Configuration"
 
     Private Sub SetUpGridSettings()
-        _gs = New GridSettings("EnterpriseUserList", "", "", True)
+        _gridSettings = New GridSettings("EnterpriseUserList", "", "", True)
 
-        GridHelper.MakeColumn(_gs, "login", "Логин", 100, True, True)
-        _gs.GetColumnSettings("login").SortIndex = 0
-        _gs.GetColumnSettings("login").SortDirection = SortDirection.Ascending
+        GridHelper.MakeColumn(_gridSettings, "login", "Логин", 100, True, True)
+        _gridSettings.GetColumnSettings("login").SortIndex = 0
+        _gridSettings.GetColumnSettings("login").SortDirection = SortDirection.Ascending
 
-        GridHelper.MakeColumn(_gs, "fullname", "Имя пользователя", 300, True, True)
+        GridHelper.MakeColumn(_gridSettings, "fullname", "Имя пользователя", 300, True, True)
         ' Width 0 hides the id but keeps the column, which AdjustPosition reads.
-        GridHelper.MakeColumn(_gs, "user_id", "Индекс пользователя", 0, True, False)
+        GridHelper.MakeColumn(_gridSettings, "user_id", "Индекс пользователя", 0, True, False)
     End Sub
 
 

@@ -47,9 +47,9 @@ Public Class PopupMenuHelper
             Else
                 If action.SubActions.Count = 0 Then
                     If _controller.CheckedCommand(action.Command) Then
-                        Dim pim As CheckMenuItem = New CheckMenuItem(action.Title)
-                        pim.Checked = True
-                        item = pim
+                        Dim checkItem As CheckMenuItem = New CheckMenuItem(action.Title)
+                        checkItem.Checked = True
+                        item = checkItem
                     Else
                         item = New Xceed.SmartUI.Controls.MenuBar.MenuItem(action.Title)
                     End If

@@ -222,10 +222,10 @@ Public Class MyColumnManagerCell
     Protected Function GetImgPoint(ByVal e As GridPaintEventArgs, ByVal rect_text As Rectangle, ByVal rect As Rectangle) As Point
         Dim x As Integer
 
-        Dim gx1 As SizeF = e.Graphics.MeasureString(GetTextToPaint(), Font)
+        Dim textSize As SizeF = e.Graphics.MeasureString(GetTextToPaint(), Font)
 
         ' The measured width is capped at the image rectangle's X minus the icon width.
-        Dim textWidth As Integer = CInt(Math.Min(gx1.Width, rect.X - ImgAsc.Width))
+        Dim textWidth As Integer = CInt(Math.Min(textSize.Width, rect.X - ImgAsc.Width))
 
         ' The icon bottom sits 8 pixels above the bottom of the text rectangle. Example: Y 0,
         ' height 30 and a 16-pixel icon give y 6.

@@ -118,18 +118,18 @@ public class MailUpdate32103to3220
                             // Folder names are compared with the default Guid text, lowercase with
                             // hyphens, e.g. 3f2504e0-4f89-11d3-9a0c-0305e82c3301. A folder with
                             // any other name matches no row and is ignored.
-                            var row1 = mailDs.MailIn.FirstOrDefault(p => p.mail_id.ToString() == folder.Name);
-                            if (row1 != null) row1.has_pinned_file = true;
+                            var mailInRow = mailDs.MailIn.FirstOrDefault(p => p.mail_id.ToString() == folder.Name);
+                            if (mailInRow != null) mailInRow.has_pinned_file = true;
                             break;
                         case MailTypeEnum.OutgoingMail:
-                            var row2 = mailOutDs.MailOut.FirstOrDefault(p => p.mail_id.ToString() == folder.Name);
-                            if (row2 != null) row2.has_pinned_file = true;
+                            var mailOutRow = mailOutDs.MailOut.FirstOrDefault(p => p.mail_id.ToString() == folder.Name);
+                            if (mailOutRow != null) mailOutRow.has_pinned_file = true;
                             break;
                         case MailTypeEnum.Protocol:
                         case MailTypeEnum.Agreement:
                         case MailTypeEnum.Other:
-                            var row3 = mailOtherDs.MailOther.FirstOrDefault(p => p.mail_id.ToString() == folder.Name);
-                            if (row3 != null) row3.has_pinned_file = true;
+                            var mailOtherRow = mailOtherDs.MailOther.FirstOrDefault(p => p.mail_id.ToString() == folder.Name);
+                            if (mailOtherRow != null) mailOtherRow.has_pinned_file = true;
                             break;
                     }
                 }

@@ -207,9 +207,9 @@ WHERE debtor_id = @debtor_id";
         // Сериализовать коллекцию словаря с данными о свидетельствах для таблицы DebtorFamily.
         private string SerializeSpouceCertificates(Dictionary<CertificateKind, Certificate> certificates)
         {
-            var dic1 = new Dictionary<byte, Certificate>();
-            foreach (var key in certificates.Keys) dic1.Add((byte)key, certificates[key]);
-            return JsonConvert.SerializeObject(dic1);
+            var byteKeyed = new Dictionary<byte, Certificate>();
+            foreach (var key in certificates.Keys) byteKeyed.Add((byte)key, certificates[key]);
+            return JsonConvert.SerializeObject(byteKeyed);
         }
 
         // Десериализовать коллекцию словаря с данными о свидетельствах для таблицы DebtorFamily.
@@ -219,15 +219,15 @@ WHERE debtor_id = @debtor_id";
             if (string.IsNullOrWhiteSpace(certifsJson)) return dic;
             // Keys that are not defined members of CertificateKind are dropped, as are duplicates,
             // so unknown certificate kinds read from the database are lost silently.
-            var dic1 = JsonConvert.DeserializeObject<Dictionary<byte, Certificate>>(certifsJson);
-            foreach (var key in dic1.Keys)
+            var byteKeyed = JsonConvert.DeserializeObject<Dictionary<byte, Certificate>>(certifsJson);
+            foreach (var key in byteKeyed.Keys)
             {
                 if (Enum.IsDefined(typeof(CertificateKind), key))
                 {
-                    CertificateKind key1 = (CertificateKind)key;
-                    if (!dic.ContainsKey(key1))
+                    CertificateKind kind = (CertificateKind)key;
+                    if (!dic.ContainsKey(kind))
                     {
-                        dic.Add(key1, dic1[key]);
+                        dic.Add(kind, byteKeyed[key]);
                     }
                 }
             }

@@ -194,8 +194,8 @@ namespace GALRIRIX.PrintEnvelope
 
 			// Two rows: the recipient in bold at the top and the sender from mid-height, both to
 			// the right of the icon and its 8 pixel gap.
-			Rectangle r = new Rectangle(item.DisplayRectangle.Left + sizeImage, 2, this.btnEdit.Rectangle.Width, item.Font.Height);
-			Rectangle r1 = new Rectangle(item.DisplayRectangle.Left + sizeImage, item.IdealSize.Height / 2, this.btnEdit.Rectangle.Width, item.Font.Height);
+			Rectangle toRect = new Rectangle(item.DisplayRectangle.Left + sizeImage, 2, this.btnEdit.Rectangle.Width, item.Font.Height);
+			Rectangle fromRect = new Rectangle(item.DisplayRectangle.Left + sizeImage, item.IdealSize.Height / 2, this.btnEdit.Rectangle.Width, item.Font.Height);
 
 			string toName = string.Format("Кому: {0}", (data != null) ? data.ToName : string.Empty);
 			string fromName = string.Format("От кого: {0}", (data != null) ? data.FromName : string.Empty);
@@ -204,8 +204,8 @@ namespace GALRIRIX.PrintEnvelope
 			fromName = getSuccinctText(g, fromName, item.Font, this.btnEdit.Rectangle.Width - sizeImage);
 
 			g.DrawImage(img, new Point(4, 0));
-			g.DrawString(toName, new Font(item.Font, FontStyle.Bold), new SolidBrush(item.ForeColor), r);
-			g.DrawString(fromName, item.Font, new SolidBrush(item.ForeColor), r1);
+			g.DrawString(toName, new Font(item.Font, FontStyle.Bold), new SolidBrush(item.ForeColor), toRect);
+			g.DrawString(fromName, item.Font, new SolidBrush(item.ForeColor), fromRect);
 		}
 
 		// под строку -- показываем ...
@@ -224,18 +224,18 @@ namespace GALRIRIX.PrintEnvelope
 		// в цикле -- показываем под стоку ...
 		private string GetSecondSuccinctText(Graphics g, string line, Font font, int cellWidth)
 		{
-			string temp = "…";
-			if (line.Length > 0 && g.MeasureString(line + temp, font).Width > cellWidth - 3)
+			string ellipsis = "…";
+			if (line.Length > 0 && g.MeasureString(line + ellipsis, font).Width > cellWidth - 3)
 			{
-				string temp1 = line.Substring(0, System.Math.Max(0, line.Length - 3));
+				string shorter = line.Substring(0, System.Math.Max(0, line.Length - 3));
 				// Drops three characters each round until the text plus the ellipsis fits or no text is left; a
 				// 12-character line tried at 9 then 6 ends as, say, the first 6 characters and
 				// "…".
-				return this.GetSecondSuccinctText(g, temp1, font, cellWidth);
+				return this.GetSecondSuccinctText(g, shorter, font, cellWidth);
 			}
 			else
 			{
-				return string.Format("{0}{1}", line, temp);
+				return string.Format("{0}{1}", line, ellipsis);
 			}
 		}
 

@@ -1615,7 +1615,7 @@ Partial Public Class MainForm2
     End Sub
 
     ''' <summary>After the options dialog opened by the proxy check.</summary>
-    Public Sub h()
+    Public Sub RefreshAfterOptionsDialog()
         Me.Refresh()
     End Sub
 

@@ -90,7 +90,7 @@ Partial Public Class MainMenuController
                     optionsForm.ShowDialog(GARTAROState.MainForm)
                     optionsForm.Dispose()
                 End If
-                GARTAROState.MainForm.h()
+                GARTAROState.MainForm.RefreshAfterOptionsDialog()
             End If
         End If
 

@@ -306,7 +306,7 @@ Partial Public Class DebtorPropertiesForm
             If HasChanges Then
                 UcPhysicalProps1.afo.ObjectForScripting = Me
                 UcPhysicalProps1.PathToIndex = PathHelper.DebtorIndex
-                UcPhysicalProps1.kth()
+                UcPhysicalProps1.LoadBrowser()
 
                 btnExtractFromEGRUL.Visible = False
 

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The debtor page (spouses, dependents, incomes) in a browser on the citizen's tab of
-''' DebtorPropertiesForm: kth() opens PathToIndex; Content is the page's data (its getContent()),
+''' DebtorPropertiesForm: LoadBrowser() opens PathToIndex; Content is the page's data (its getContent()),
 ''' or, without a page, the stored data that the form's LoadDebtor gives.
 ''' </summary>
 Public Class PhysicalPropsControl
@@ -23,7 +23,7 @@ Public Class PhysicalPropsControl
     End Property
 
     ''' <summary>Opens the page, when it is installed.</summary>
-    Public Sub kth()
+    Public Sub LoadBrowser()
         If Not String.IsNullOrEmpty(PathToIndex) AndAlso IO.File.Exists(PathToIndex) Then afo.Navigate(New Uri(PathToIndex))
     End Sub
 

@@ -304,7 +304,7 @@ Partial Public Class DebtorPropertiesForm
                 OrElse PhysicalId = DBCommon.GetGuid(DBCommon.ManagerProcedureType.Protection))
 
             If HasChanges Then
-                UcPhysicalProps1.afo.ObjectForScripting = Me
+                UcPhysicalProps1.webBrowser.ObjectForScripting = Me
                 UcPhysicalProps1.PathToIndex = PathHelper.DebtorIndex
                 UcPhysicalProps1.LoadBrowser()
 

@@ -6,11 +6,11 @@
 Public Class PhysicalPropsControl
     Inherits UserControl
 
-    Friend WithEvents afo As New WebBrowser With {.Dock = DockStyle.Fill, .IsWebBrowserContextMenuEnabled = False}
+    Friend WithEvents webBrowser As New WebBrowser With {.Dock = DockStyle.Fill, .IsWebBrowserContextMenuEnabled = False}
     Private _content As String
 
     Public Sub New()
-        Controls.Add(afo)
+        Controls.Add(webBrowser)
     End Sub
 
     Public Property PathToIndex As String
@@ -18,22 +18,22 @@ Public Class PhysicalPropsControl
     ''' <summary>The browser that shows the page (the page's ajax calls answer into it).</summary>
     Public ReadOnly Property GARTAROState As WebBrowser
         Get
-            Return afo
+            Return webBrowser
         End Get
     End Property
 
     ''' <summary>Opens the page, when it is installed.</summary>
     Public Sub LoadBrowser()
-        If Not String.IsNullOrEmpty(PathToIndex) AndAlso IO.File.Exists(PathToIndex) Then afo.Navigate(New Uri(PathToIndex))
+        If Not String.IsNullOrEmpty(PathToIndex) AndAlso IO.File.Exists(PathToIndex) Then webBrowser.Navigate(New Uri(PathToIndex))
     End Sub
 
     Public Property Content As String
         Get
-            If afo.Document IsNot Nothing AndAlso afo.ReadyState = WebBrowserReadyState.Complete Then
-                Dim pageContent = afo.Document.InvokeScript("getContent")
+            If webBrowser.Document IsNot Nothing AndAlso webBrowser.ReadyState = WebBrowserReadyState.Complete Then
+                Dim pageContent = webBrowser.Document.InvokeScript("getContent")
                 If pageContent IsNot Nothing Then Return CStr(pageContent)
             End If
-            Dim debtor = TryCast(afo.ObjectForScripting, GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Debtors.IExternalDebtor)
+            Dim debtor = TryCast(webBrowser.ObjectForScripting, GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Debtors.IExternalDebtor)
             If _content Is Nothing AndAlso debtor IsNot Nothing Then Return debtor.LoadDebtor()
             Return _content
         End Get

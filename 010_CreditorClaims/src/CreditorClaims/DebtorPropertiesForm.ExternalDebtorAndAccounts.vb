@@ -148,7 +148,7 @@ Partial Public Class DebtorPropertiesForm
     Public Sub RunAjaxActions(ByVal callback As Object) Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Debtors.IExternalDebtor.ajax
         ' Only the constructor runs and the helper instance is not kept, so all handling of the
         ' callback happens during construction.
-        Dim ajax As New GALRIRIX.GARTARO.SharpUtils.DebtorAjaxHelper(Me.UcPhysicalProps1.GARTAROState, callback)
+        Dim ajax As New GALRIRIX.GARTARO.SharpUtils.DebtorAjaxHelper(Me.UcPhysicalProps1.Browser, callback)
     End Sub
 
     Public Function GetDebtorSex() As String Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Debtors.IExternalDebtor.GetDebtorSex

@@ -16,7 +16,7 @@ Public Class PhysicalPropsControl
     Public Property PathToIndex As String
 
     ''' <summary>The browser that shows the page (the page's ajax calls answer into it).</summary>
-    Public ReadOnly Property GARTAROState As WebBrowser
+    Public ReadOnly Property Browser As WebBrowser
         Get
             Return webBrowser
         End Get

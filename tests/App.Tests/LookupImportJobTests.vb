@@ -335,7 +335,7 @@ Public Class LookupImportJobTests
         End Property
     End Class
 
-    ' A queue preset picked in the navigation panel (ControllerBase2's "Filter.<name>") is applied
+    ' A queue preset picked in the navigation panel (SectionController's "Filter.<name>") is applied
     ' at once: its conditions are all filled, so no dialog asks for them.
     <Fact>
     Public Sub QueuePresetIsAppliedWithoutADialog()

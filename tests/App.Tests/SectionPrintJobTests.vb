@@ -46,7 +46,7 @@ Public Class SectionPrintJobTests
 
     ' The section opened: its controller joined to the main window, and the toolbar ArbitratorMenu
     ' builds for it (on the state of the section's list, when it has one: its rows).
-    Private Function Open(Of T As ControllerBase2)(ByVal section As String, Optional ByVal listState As Func(Of ArbitratorMenu, GridViewState) = Nothing) As SectionToolbar
+    Private Function Open(Of T As SectionController)(ByVal section As String, Optional ByVal listState As Func(Of ArbitratorMenu, GridViewState) = Nothing) As SectionToolbar
         RegistryJobTests.Joined(Of T)(_view)
         _state.CurrentSection = section
         Dim host As New ArbitratorMenu()

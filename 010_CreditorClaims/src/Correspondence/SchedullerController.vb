@@ -14,7 +14,7 @@ End Namespace
 
 Namespace Cases
 
-    Public Class SchedullerController : Inherits CreditorClaims.ControllerBase2
+    Public Class SchedullerController : Inherits CreditorClaims.SectionController
 
 
         Private ReadOnly Log As ILog

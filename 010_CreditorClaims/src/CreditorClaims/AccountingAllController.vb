@@ -47,7 +47,7 @@ Public Class AccountingAllController
 
     Public Overrides ReadOnly Property PrintActions As GALRIRIX.Common.UI.Base.Action()
         Get
-            Return New GALRIRIX.Common.UI.Base.Action() {ControllerBase2.PrintActionSet.ReportParams}
+            Return New GALRIRIX.Common.UI.Base.Action() {SectionController.PrintActionSet.ReportParams}
         End Get
     End Property
 

@@ -4,7 +4,7 @@ Namespace CreditorClaims
 ''' it: the controller built last stands in AccountingControllerInstance.
 ''' </summary>
 Public Class AccountingSectionHost
-    Inherits ControllerBase2
+    Inherits SectionController
 
     Private Shared s_controller As AccountingSectionHost
 

@@ -14,7 +14,7 @@ Imports GALRIRIX.Common.UI.Base
 
 Namespace CreditorClaims
 Public Class ActionController
-    Inherits ControllerBase2
+    Inherits SectionController
 
     Private Shared _instance As ActionController = Nothing
 
@@ -228,7 +228,7 @@ Public Class ActionController
     ''' <summary>"Печать": the list of the selected actions (EnabledCommand enables it for a selection).</summary>
     Public Overrides ReadOnly Property PrintActions() As Action()
         Get
-            Return {ControllerBase2.PrintActionSet.Print}
+            Return {SectionController.PrintActionSet.Print}
         End Get
     End Property
 

@@ -18,7 +18,7 @@ Public NotInheritable Class ActionRegistry
 
     ''' <summary>The print of the registry; every kind of debtor (mode) prints it through the section's Print.</summary>
     Public Shared Function GetPreviewAction(ByVal mode As BuilderMode) As Action
-        Return ControllerBase2.PrintActionSet.Print
+        Return SectionController.PrintActionSet.Print
     End Function
 
     ''' <summary>

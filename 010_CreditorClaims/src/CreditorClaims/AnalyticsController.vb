@@ -16,7 +16,7 @@ Imports GALRIRIX.GARTARO.UIBase
 
 Namespace CreditorClaims
 Public Class AnalyticsController
-	Inherits ControllerBase2
+	Inherits SectionController
 	Implements IDisposable
 	Private ReadOnly _log As ILog = LogManager.GetLogger(GetType(AnalyticsController))
 	Private Shared _instance As AnalyticsController = Nothing
@@ -38,7 +38,7 @@ Public Class AnalyticsController
 	End Class
 	Public Overrides ReadOnly Property PrintActions As GALRIRIX.Common.UI.Base.Action()
 		Get
-			Return New GALRIRIX.Common.UI.Base.Action() {ControllerBase2.PrintActionSet.PrintList}
+			Return New GALRIRIX.Common.UI.Base.Action() {SectionController.PrintActionSet.PrintList}
 		End Get
 	End Property
 	''' <summary>

@@ -43,9 +43,9 @@ Public Class ArbitratorMenu
     End Property
 
     ''' <summary>The section's controller, as the main window's menus take it (Nothing for another kind).</summary>
-    Public ReadOnly Property ContentController As ControllerBase2
+    Public ReadOnly Property ContentController As SectionController
         Get
-            Return TryCast(Controller, ControllerBase2)
+            Return TryCast(Controller, SectionController)
         End Get
     End Property
 
@@ -94,7 +94,7 @@ Public Class ArbitratorMenu
     ''' that the toolbar doesn't hold yet.
     ''' </summary>
     Public Overridable Sub InitToolbar()
-        Dim sectionController = TryCast(Controller, ControllerBase2)
+        Dim sectionController = TryCast(Controller, SectionController)
         If sectionController Is Nothing Then Return
         ContentViewToolbar.Items.Clear()
         Dim actions = sectionController.ToolbarActions

@@ -30,7 +30,7 @@ Imports GARTARO.Data.CS.AttachedFile
 
 Namespace CreditorClaims
     Public Class AssemblyController
-        Inherits ControllerBase2
+        Inherits SectionController
 
         Private Shared Log As ILog = OptimizationLog.Log
         Private Shared LogForm As ILog = LogManager.GetLogger(GetType(AssemblyController))

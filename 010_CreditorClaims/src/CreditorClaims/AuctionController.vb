@@ -21,7 +21,7 @@ Namespace CreditorClaims
     ''' constructed replaces it.
     ''' </summary>
     Public Class AuctionController
-        Inherits ControllerBase2
+        Inherits SectionController
         Private _log As log4net.ILog = log4net.LogManager.GetLogger(GetType(AuctionController))
         Private Shared mAuctionControllerInstance As AuctionController = Nothing
 

@@ -6,7 +6,7 @@ Namespace CreditorClaims
 ''' it also writes what is done with contacts to the log of the users' changes.
 ''' </summary>
 Public Class ContactLogger
-    Inherits ControllerBase2
+    Inherits SectionController
 
     Private Shared s_instance As ContactLogger
 

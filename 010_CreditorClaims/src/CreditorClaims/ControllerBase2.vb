@@ -8,7 +8,7 @@ Namespace CreditorClaims
 ''' while the section is open it is GARTAROBaseController.Instance, which the forms take for the
 ''' MainMenuController, and the commands it doesn't handle go on to the main menu's.
 ''' </summary>
-Public Class ControllerBase2
+Public Class SectionController
     Inherits MainMenuController
 
     ''' <summary>The print actions every section may offer.</summary>

@@ -10,7 +10,7 @@ Namespace CreditorClaims
 ''' reached through FinancialAnalysisHostInstance.
 ''' </summary>
 Public Class FinancialAnalysisHost
-    Inherits ControllerBase2
+    Inherits SectionController
 
     Private Const NewCommand As String = "FinanalizNew"
     Private Const PropsCommand As String = "FinanalizProps"

@@ -7,7 +7,7 @@ Namespace CreditorClaims
 ''' MassaAllControllerInstance.
 ''' </summary>
 Public Class ItemController
-    Inherits ControllerBase2
+    Inherits SectionController
 
     Private Const NewItemCommand As String = "NewItem"
     Private Const ItemPropsCommand As String = "ItemProps"

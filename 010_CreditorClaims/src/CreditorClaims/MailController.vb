@@ -7,7 +7,7 @@ Imports GALRIRIX.GARTARO.UIBase.UIFilters
 
 Namespace CreditorClaims
 Public Class MailController
-    Inherits ControllerBase2
+    Inherits SectionController
 
     ''' <summary>
     ''' Shared across the class. Every constructor call and CreateInstance overwrite it, so the most
@@ -132,7 +132,7 @@ Public Class MailController
     ''' <summary>"Печать": the journal of the selected records (EnabledCommand enables it for a selection).</summary>
     Public Overrides ReadOnly Property PrintActions As Action()
         Get
-            Return New Action() {ControllerBase2.PrintActionSet.Print}
+            Return New Action() {SectionController.PrintActionSet.Print}
         End Get
     End Property
 

@@ -9,7 +9,7 @@ Namespace CreditorClaims
 ''' recently made controller is reached through DebtorsPropertyControllerInstance.
 ''' </summary>
 Public Class MassaDeptorsPropertyController
-    Inherits ControllerBase2
+    Inherits SectionController
 
     Private Shared ReadOnly NewAction As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar(DebtorsPropertyCommands.NewDebtorsProperty, "Добавить имущество", "TAddButton.png") With {.IsVisibleText = True}
     Private Shared ReadOnly PropsAction As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar(DebtorsPropertyCommands.ShowDebtorsPropertyProps, "Свойства", "TOpenInfo.png") With {.IsVisibleText = True}

@@ -19,7 +19,7 @@ Namespace CreditorClaims
     ''' PersonalItemControllerInstance.
     ''' </summary>
     Public Class PersonalItemController
-        Inherits ControllerBase2
+        Inherits SectionController
 
         ''' <summary>
         ''' Compared to the documentId argument as exact strings, so casing and braces must match

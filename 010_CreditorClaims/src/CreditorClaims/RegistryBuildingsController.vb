@@ -46,10 +46,10 @@ Namespace CreditorClaims
 
 	''' <summary>
 	''' Base controller for the construction-object registry views. It handles printing and the
-	''' archive toggle and passes every other command to ControllerBase2.
+	''' archive toggle and passes every other command to SectionController.
 	''' </summary>
 	Public Class RegistryBuildingsController
-        Inherits ControllerBase2
+        Inherits SectionController
         Private logger As ILog = LogManager.GetLogger("RegistryBuildingsController")
         Private Shared _registryBuildingsControllerInstance As RegistryBuildingsController = Nothing
 		Public Sub New(ByVal view As GALRIRIX.Common.UI.Base.IView)
@@ -145,7 +145,7 @@ Namespace CreditorClaims
 
         Public Overrides ReadOnly Property PrintActions() As GALRIRIX.Common.UI.Base.Action()
             Get
-                Return New GALRIRIX.Common.UI.Base.Action() {ControllerBase2.PrintActionSet.Print}
+                Return New GALRIRIX.Common.UI.Base.Action() {SectionController.PrintActionSet.Print}
             End Get
         End Property
 

@@ -9,7 +9,7 @@ Namespace CreditorClaims
 ''' The last instance created is the one the view uses.
 ''' </summary>
 Public Class RegistryClaimController
-    Inherits ControllerBase2
+    Inherits SectionController
 
     Private Shared _instance As RegistryClaimController = Nothing
 

@@ -9,7 +9,7 @@ Namespace CreditorClaims
 ''' uses.
 ''' </summary>
 Public Class RegistryCreditorController
-    Inherits ControllerBase2
+    Inherits SectionController
     Private ReadOnly log As ILog = LogManager.GetLogger(GetType(RegistryCreditorController))
 
     Public Sub New(ByVal broker As GALRIRIX.Common.UI.Base.IView)

@@ -11,7 +11,7 @@ Imports log4net
 
 Namespace CreditorClaims
 Public Class RegistryCurController
-    Inherits ControllerBase2
+    Inherits SectionController
 
     Private Shared _currentInstance As RegistryCurController = Nothing
 
@@ -174,7 +174,7 @@ Public Class RegistryCurController
 
     Public Overrides ReadOnly Property PrintActions() As Action()
         Get
-            Return New Action() {ControllerBase2.PrintActionSet.PrintRegistryCurrentAction}
+            Return New Action() {SectionController.PrintActionSet.PrintRegistryCurrentAction}
         End Get
     End Property
 

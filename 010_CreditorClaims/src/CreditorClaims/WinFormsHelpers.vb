@@ -83,7 +83,7 @@ Namespace CreditorClaims
 		''' <summary>
 		''' Настраивает контекстное меню
 		''' </summary>
-		Public Shared Sub PopulateMenu(ctx As ToolStripMenuItem, ctrl As ControllerBase2)
+		Public Shared Sub PopulateMenu(ctx As ToolStripMenuItem, ctrl As SectionController)
 			PopulateMenuItems(ctx, ctrl.PopupActions, ctrl)
 
 		End Sub
@@ -91,7 +91,7 @@ Namespace CreditorClaims
 		''' <summary>
 		''' Настраивает контекстное меню
 		''' </summary>
-		Public Shared Sub PopulateMenuItems(ctx As ToolStripMenuItem, actions As IList, ctrl As ControllerBase2)
+		Public Shared Sub PopulateMenuItems(ctx As ToolStripMenuItem, actions As IList, ctrl As SectionController)
 			' Clears old items so that repeated calls don't duplicate entries.
 			ctx.DropDownItems.Clear()
 			Dim converter As New KeysConverter()
@@ -130,7 +130,7 @@ Namespace CreditorClaims
 		''' <summary>
 		''' Проходится по элементам меню и включает\выключает их
 		''' </summary>
-		Public Shared Sub UpdateMenuState(ctx As ToolStripMenuItem, ctrl As ControllerBase2)
+		Public Shared Sub UpdateMenuState(ctx As ToolStripMenuItem, ctrl As SectionController)
 			For Each menu As ToolStripMenuItem In ctx.DropDownItems.OfType(Of ToolStripMenuItem)()
 
 

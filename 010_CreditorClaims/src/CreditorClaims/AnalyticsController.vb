@@ -24,10 +24,10 @@ Public Class AnalyticsController
 	Private _autoInputLink As HtmlElement = Nothing
 	Public Overrides ReadOnly Property PopupActions As GALRIRIX.Common.UI.Base.Action()
 		Get
-			Return New GALRIRIX.Common.UI.Base.Action() {Actions2.RefreshAction}
+			Return New GALRIRIX.Common.UI.Base.Action() {AnalyticsActions.RefreshAction}
 		End Get
 	End Property
-	Public Class Actions2
+	Public Class AnalyticsActions
 		Public Shared ReadOnly RefreshAction As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.Common.UI.Base.Action("RefreshWebBrowser", "Обновить", "TExportExcel.png")
 		Public Shared ReadOnly NewQueryAction As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("NewAnalyticsQuery", "Новый запрос", "TAddButton.png") With {.IsAdd = True, .IsVisibleText = True}
 		Public Shared ReadOnly OpenFileStoreAction As GALRIRIX.Common.UI.Base.Action = New GALRIRIX.GARTARO.UIBase.ActionToolbar("OpenAnalyticsFM", "Файловое хранилище Аналитикс", String.Empty) With {.IsVisibleText = True}

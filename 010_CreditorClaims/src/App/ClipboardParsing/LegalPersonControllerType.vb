@@ -28,7 +28,7 @@ Public Class LegalPersonControllerType
     Public Overrides ReadOnly Property ToolbarActions As Action()
         Get
             ' The toolbar offers only the new query and open file store actions.
-            Return New GALRIRIX.Common.UI.Base.Action() {CreditorClaims.AnalyticsController.Actions2.NewQueryAction, CreditorClaims.AnalyticsController.Actions2.OpenFileStoreAction}
+            Return New GALRIRIX.Common.UI.Base.Action() {CreditorClaims.AnalyticsController.AnalyticsActions.NewQueryAction, CreditorClaims.AnalyticsController.AnalyticsActions.OpenFileStoreAction}
         End Get
     End Property
 

@@ -335,7 +335,7 @@ Public Class RegistryJobTests
     Public Sub BuildingImportTemplateOpens()
         Dim controller = Joined(Of RegistryCreditorBuildingsController)(ChooseProcedure(True))
         Dim warnings As New List(Of String)
-        ProcedureJobTests.ClosingWindows(Sub() controller.DoCommand(CommandNames2.OpenTemplateCommand), Sub(f) warnings.Add(AdminJobTests.Shown(f)))
+        ProcedureJobTests.ClosingWindows(Sub() controller.DoCommand(RegistryBuildingCommands.OpenTemplateCommand), Sub(f) warnings.Add(AdminJobTests.Shown(f)))
         Assert.DoesNotContain(warnings, Function(w) w.Contains("Отсутствует файл"))
         Dim book = New Global.Excel.ApplicationClass().Workbooks.Open(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Docs", "BuildingImportFromClipboard.xls"))
         Dim cells = book.Worksheets(1).UsedRange.Cast(Of Global.Excel.Range)().Select(Function(cell) CStr(cell.Text)).ToList()

@@ -14,7 +14,7 @@ Namespace CreditorClaims
     ''' literals rather than using the constants. Renaming one therefore means changing both places,
     ''' or the action no longer reaches its handler.
     ''' </summary>
-    Public NotInheritable Class CommandNames2
+    Public NotInheritable Class RegistryBuildingCommands
         Public Const AddBuildingCommand As String = "NewRegistryBuilding"
         Public Const ShowBuildingPropsCommand As String = "ShowRegistryBuildingProps"
         Public Const DeleteBuildingCommand As String = "DeleteRegistryBuilding"
@@ -81,14 +81,14 @@ Namespace CreditorClaims
             Dim isBuilderDeptor As Boolean = MyBase.GARTAROState.IsBuilderDeptor
 
             Select Case Command
-                Case CommandNames2.ShowArchiveCommand
+                Case RegistryBuildingCommands.ShowArchiveCommand
                     Return isBuilderDeptor AndAlso Not Settings.Instance.ARegistryBShowArch
-                Case CommandNames2.HideArchiveCommand
+                Case RegistryBuildingCommands.HideArchiveCommand
                     Return isBuilderDeptor AndAlso Settings.Instance.ARegistryBShowArch
-                Case CommandNames2.PrintBuildingsCommand, _
+                Case RegistryBuildingCommands.PrintBuildingsCommand, _
                     "GridSettingsMenu", _
-                    CommandNames2.ImportClipboardCommand, _
-                    CommandNames2.OpenTemplateCommand
+                    RegistryBuildingCommands.ImportClipboardCommand, _
+                    RegistryBuildingCommands.OpenTemplateCommand
                     Return isBuilderDeptor
 
             End Select
@@ -106,9 +106,9 @@ Namespace CreditorClaims
                     Return (GARTAROState.CurrentSection = "RegistryClaimBuildingsSection")
                 Case "RegistryCreditorBuildingsSection"
                     Return (GARTAROState.CurrentSection = "RegistryCreditorBuildingsSection")
-                Case CommandNames2.ShowArchiveCommand
+                Case RegistryBuildingCommands.ShowArchiveCommand
                     Return Settings.Instance.ARegistryBShowArch
-                Case CommandNames2.HideArchiveCommand
+                Case RegistryBuildingCommands.HideArchiveCommand
                     Return Not Settings.Instance.ARegistryBShowArch
                 Case Else
                     Return MyBase.CheckedCommand(Command)
@@ -121,7 +121,7 @@ Namespace CreditorClaims
             GAppContext.Instance.MainForm.Cursor = Cursors.WaitCursor
             Try
                 Select Case Command
-                    Case CommandNames2.PrintBuildingsCommand
+                    Case RegistryBuildingCommands.PrintBuildingsCommand
                         Me.PrintRegistryBuildings()
                     Case Else
                         MyBase.DoCommand(Command)

@@ -39,11 +39,11 @@ Namespace CreditorClaims
         Public Overrides Function EnabledCommand(ByVal Command As String) As Boolean
             Dim isBuilderDeptor As Boolean = GARTAROState.IsBuilderDeptor
             Select Case Command
-                Case CommandNames2.AddClaimCommand, "BInsert"
+                Case RegistryBuildingCommands.AddClaimCommand, "BInsert"
                     Return isBuilderDeptor
-                Case CommandNames2.ShowClaimPropsCommand, CommandNames2.CloneClaimCommand, CommandNames2.MoveClaimCommand, "BEnter", "DClick"
+                Case RegistryBuildingCommands.ShowClaimPropsCommand, RegistryBuildingCommands.CloneClaimCommand, RegistryBuildingCommands.MoveClaimCommand, "BEnter", "DClick"
                     Return isBuilderDeptor AndAlso GARTAROState.IsSingle AndAlso ClaimRow IsNot Nothing
-                Case CommandNames2.DeleteClaimCommand, "BDelete"
+                Case RegistryBuildingCommands.DeleteClaimCommand, "BDelete"
                     Return isBuilderDeptor AndAlso GARTAROState.IsHasSelection
             End Select
             Return MyBase.EnabledCommand(Command)
@@ -53,26 +53,26 @@ Namespace CreditorClaims
             If Not EnabledCommand(Command) Then Return
             Try
                 Select Case Command
-                    Case CommandNames2.ShowArchiveCommand
+                    Case RegistryBuildingCommands.ShowArchiveCommand
                         MyBase.EnableArchive()
-                    Case CommandNames2.HideArchiveCommand
+                    Case RegistryBuildingCommands.HideArchiveCommand
                         MyBase.DisableArchive()
-                    Case CommandNames2.AddClaimCommand, "BInsert"
+                    Case RegistryBuildingCommands.AddClaimCommand, "BInsert"
                         If IsAllowed(GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then ShowClaim(New CreditorClaimForm(GARTAROState.ManProcId, Guid.Empty))
-                    Case CommandNames2.ShowClaimPropsCommand, "BEnter", "DClick"
+                    Case RegistryBuildingCommands.ShowClaimPropsCommand, "BEnter", "DClick"
                         ShowClaim(New CreditorClaimForm(ClaimRow.claim_id, GARTAROState.ManProcId, False, False))
-                    Case CommandNames2.CloneClaimCommand
+                    Case RegistryBuildingCommands.CloneClaimCommand
                         If IsAllowed(GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then ShowClaim(New CreditorClaimForm(ClaimRow.claim_id, GARTAROState.ManProcId, True, False))
-                    Case CommandNames2.DeleteClaimCommand, "BDelete"
+                    Case RegistryBuildingCommands.DeleteClaimCommand, "BDelete"
                         DeleteClaims()
-                    Case CommandNames2.MoveClaimCommand
+                    Case RegistryBuildingCommands.MoveClaimCommand
                         MoveClaim(ClaimRow.claim_id)
-                    Case "BImport", CommandNames2.ImportClipboardCommand
+                    Case "BImport", RegistryBuildingCommands.ImportClipboardCommand
                         If IsAllowed(GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
                             Dim importer As New RegistryClipboardImporter()
                             importer.ImportFromClipboard()
                         End If
-                    Case CommandNames2.OpenTemplateCommand
+                    Case RegistryBuildingCommands.OpenTemplateCommand
                         Dim importer As New RegistryClipboardImporter()
                         importer.OpenSampleFile()
                     Case Else

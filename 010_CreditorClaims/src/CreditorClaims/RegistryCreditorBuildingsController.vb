@@ -56,17 +56,17 @@ Namespace CreditorClaims
             Dim isBuilderDeptor As Boolean = MyBase.GARTAROState.IsBuilderDeptor
 
             Select Case Command
-                Case CommandNames2.ShowCreditorPropsCommand, CommandNames2.ShowCreditorCardCommand, "BEnter"
+                Case RegistryBuildingCommands.ShowCreditorPropsCommand, RegistryBuildingCommands.ShowCreditorCardCommand, "BEnter"
                     Return isBuilderDeptor AndAlso MyBase.GARTAROState.IsSingle
                 ' Delete acts on all selected rows, but the warning text comes from the current
                 ' row only. Requiring IsSingle keeps both on the same record.
-                Case CommandNames2.DeleteCreditorCommand, "BDelete"
+                Case RegistryBuildingCommands.DeleteCreditorCommand, "BDelete"
                     Return isBuilderDeptor AndAlso MyBase.GARTAROState.IsSingle
-                Case CommandNames2.ShowArchiveCommand
+                Case RegistryBuildingCommands.ShowArchiveCommand
                     Return isBuilderDeptor AndAlso Not Settings.Instance.ARegistryBShowArch
-                Case CommandNames2.HideArchiveCommand
+                Case RegistryBuildingCommands.HideArchiveCommand
                     Return isBuilderDeptor AndAlso Settings.Instance.ARegistryBShowArch
-                Case CommandNames2.AddClaimCommand, "BInsert"
+                Case RegistryBuildingCommands.AddClaimCommand, "BInsert"
                     Return isBuilderDeptor
             End Select
             Return MyBase.EnabledCommand(Command)
@@ -79,19 +79,19 @@ Namespace CreditorClaims
             GAppContext.Instance.MainForm.Cursor = Cursors.WaitCursor
             Try
                 Select Case Command
-                    Case CommandNames2.ShowArchiveCommand
+                    Case RegistryBuildingCommands.ShowArchiveCommand
                         MyBase.EnableArchive()
-                    Case CommandNames2.HideArchiveCommand
+                    Case RegistryBuildingCommands.HideArchiveCommand
                         MyBase.DisableArchive()
-                    Case CommandNames2.ShowCreditorPropsCommand, "DClick", "BEnter"
+                    Case RegistryBuildingCommands.ShowCreditorPropsCommand, "DClick", "BEnter"
                         ShowCreditorProps()
-                    Case CommandNames2.DeleteCreditorCommand, "BDelete"
+                    Case RegistryBuildingCommands.DeleteCreditorCommand, "BDelete"
                         Me.DeleteCreditor()
-                    Case CommandNames2.ShowCreditorCardCommand
+                    Case RegistryBuildingCommands.ShowCreditorCardCommand
                         Me.CreditorCard()
-                    Case "BImport", CommandNames2.ImportClipboardCommand
+                    Case "BImport", RegistryBuildingCommands.ImportClipboardCommand
                         Me.ImportFromClipboard()
-                    Case CommandNames2.OpenTemplateCommand
+                    Case RegistryBuildingCommands.OpenTemplateCommand
                         Me.OpenImportTemplate()
                     ' An empty case, so "BInsert" stops here instead of reaching the base
                     ' DoCommand.

@@ -36,9 +36,9 @@ Namespace CreditorClaims
 
         Public Overrides Function EnabledCommand(ByVal Command As String) As Boolean
             Select Case Command
-                Case CommandNames2.AddBuildingCommand, "BInsert"
+                Case RegistryBuildingCommands.AddBuildingCommand, "BInsert"
                     Return GARTAROState.IsBuilderDeptor
-                Case CommandNames2.ShowBuildingPropsCommand, CommandNames2.DeleteBuildingCommand, "BEnter", "DClick", "BDelete"
+                Case RegistryBuildingCommands.ShowBuildingPropsCommand, RegistryBuildingCommands.DeleteBuildingCommand, "BEnter", "DClick", "BDelete"
                     Return GARTAROState.IsBuilderDeptor AndAlso GARTAROState.IsSingle AndAlso BuildingRow IsNot Nothing
             End Select
             Return MyBase.EnabledCommand(Command)
@@ -48,11 +48,11 @@ Namespace CreditorClaims
             If Not EnabledCommand(Command) Then Return
             Try
                 Select Case Command
-                    Case CommandNames2.AddBuildingCommand, "BInsert"
+                    Case RegistryBuildingCommands.AddBuildingCommand, "BInsert"
                         ShowBuilding(Guid.Empty)
-                    Case CommandNames2.ShowBuildingPropsCommand, "BEnter", "DClick"
+                    Case RegistryBuildingCommands.ShowBuildingPropsCommand, "BEnter", "DClick"
                         ShowBuilding(BuildingRow.building_id)
-                    Case CommandNames2.DeleteBuildingCommand, "BDelete"
+                    Case RegistryBuildingCommands.DeleteBuildingCommand, "BDelete"
                         DeleteBuilding()
                     Case Else
                         MyBase.DoCommand(Command)

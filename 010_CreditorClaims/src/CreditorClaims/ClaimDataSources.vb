@@ -31,7 +31,7 @@ Public Class ClaimDialogs
     ''' <summary>
     ''' Returns Nothing when either the queue dialog or the claim editor is cancelled.
     ''' </summary>
-    Public Shared Function PickClaimFromQueue(ByVal AccountId As Guid, Optional ByVal showFormSelectQueuePart As Boolean = False, Optional ByVal g4Decision As Guid = Nothing, Optional ByVal g4DecisionParagraph As Guid = Nothing, Optional ByVal g4DecisionDate As String = "", Optional ByVal g4PartyNumber As String = "", Optional ByVal id As String = "", Optional ByVal claimIsFromPart As Boolean = False, Optional ByVal party As String = "", Optional ByVal m_court As String = "", Optional ByVal m_actions As String = "", Optional ByVal claimDirection As CreditorClaimForm2.FormSettings2 = Nothing, Optional ByVal owner As Windows.Forms.IWin32Window = Nothing) As CreditorRegistryDS.CreditorClaimRow
+    Public Shared Function PickClaimFromQueue(ByVal AccountId As Guid, Optional ByVal showFormSelectQueuePart As Boolean = False, Optional ByVal g4Decision As Guid = Nothing, Optional ByVal g4DecisionParagraph As Guid = Nothing, Optional ByVal g4DecisionDate As String = "", Optional ByVal g4PartyNumber As String = "", Optional ByVal id As String = "", Optional ByVal claimIsFromPart As Boolean = False, Optional ByVal party As String = "", Optional ByVal m_court As String = "", Optional ByVal m_actions As String = "", Optional ByVal claimDirection As CreditorClaimForm2.SettingFlagsHolder = Nothing, Optional ByVal owner As Windows.Forms.IWin32Window = Nothing) As CreditorRegistryDS.CreditorClaimRow
         Using x As New ClaimRegistrationForm(showFormSelectQueuePart)
             If x.ShowDialog(owner) = DialogResult.OK Then
                 ' The queue form is read before it is disposed. It stays undisposed, though
@@ -44,7 +44,7 @@ Public Class ClaimDialogs
     Public Shared Function ShowClaimEditor(ByVal AccountId As Guid, ByVal QueueAddTo As Byte, ByVal PartAddTo As Byte, _
                                     Optional ByVal g4Decision As Guid = Nothing, _
                                     Optional ByVal g4DecisionParagraph As Guid = Nothing, _
-                                    Optional ByVal g4PartyNumber As String = "", Optional ByVal id As String = "", Optional ByVal g4DecisionDate As String = "", Optional ByVal claimIsFromPart As Boolean = False, Optional ByVal party As String = "", Optional ByVal m_court As String = "", Optional ByVal m_actions As String = "", Optional ByVal claimDirection As CreditorClaimForm2.FormSettings2 = Nothing, Optional ByVal owner As Windows.Forms.IWin32Window = Nothing) As CreditorRegistryDS.CreditorClaimRow
+                                    Optional ByVal g4PartyNumber As String = "", Optional ByVal id As String = "", Optional ByVal g4DecisionDate As String = "", Optional ByVal claimIsFromPart As Boolean = False, Optional ByVal party As String = "", Optional ByVal m_court As String = "", Optional ByVal m_actions As String = "", Optional ByVal claimDirection As CreditorClaimForm2.SettingFlagsHolder = Nothing, Optional ByVal owner As Windows.Forms.IWin32Window = Nothing) As CreditorRegistryDS.CreditorClaimRow
         ' The fourth argument is True only when the chosen part is 3.
         Using f As New CreditorClaimForm2(AccountId, QueueAddTo, PartAddTo, PartAddTo = 3, g4Decision, g4DecisionParagraph, claimIsFromPart, m_court, party, g4PartyNumber, id, g4DecisionDate, "", m_actions)
             ' When no settings are passed, FormSettings is left as the form sets it.
@@ -58,7 +58,7 @@ Public Class ClaimDialogs
         End Using
         Return Nothing
     End Function
-    Public Shared Function ShowClaimDialog(ByVal AccountId As Guid, ByVal AccountGuid As Guid, Optional ByVal claimDirection As CreditorClaimForm2.FormSettings2 = Nothing, Optional ByVal owner As Windows.Forms.IWin32Window = Nothing) As CreditorRegistryDS.CreditorClaimRow
+    Public Shared Function ShowClaimDialog(ByVal AccountId As Guid, ByVal AccountGuid As Guid, Optional ByVal claimDirection As CreditorClaimForm2.SettingFlagsHolder = Nothing, Optional ByVal owner As Windows.Forms.IWin32Window = Nothing) As CreditorRegistryDS.CreditorClaimRow
         Dim f As New CreditorClaimForm2(AccountGuid, AccountId, False, False, False, Nothing)
         Dim r As CreditorRegistryDS.CreditorClaimRow
         Try

@@ -43,7 +43,7 @@ Namespace CreditorClaims
             HideEfrsbMsgLink = 4
         End Enum
 
-        Public Class FormSettings2
+        Public Class SettingFlagsHolder
             Public Property FormSettingFlags As FormHideFlags
             Public ReadOnly Property IsEmptySettingFlags As Boolean
                 Get

@@ -79,7 +79,7 @@ Partial Public Class CreditorClaimForm2
     Private _isExcluded As Boolean = False
     Private _isIncluded As Boolean = False
     Private _isArchived As Boolean = False
-    Public FormSettings As FormSettings2 = New FormSettings2()
+    Public FormSettings As SettingFlagsHolder = New SettingFlagsHolder()
     ''' <summary>
     ''' This set and RegistryDataSet are separate instances, so filling one leaves the other empty.
     ''' </summary>

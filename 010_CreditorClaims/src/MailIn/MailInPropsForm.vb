@@ -920,8 +920,8 @@ Partial Public Class MailInPropsForm
     ''' <summary>
     ''' This hides the three controls named by these flags in the claim form.
     ''' </summary>
-    Private Shared Function GetContextMenuActions() As CreditorClaimForm2.FormSettings2
-        Dim hide As New CreditorClaimForm2.FormSettings2
+    Private Shared Function GetContextMenuActions() As CreditorClaimForm2.SettingFlagsHolder
+        Dim hide As New CreditorClaimForm2.SettingFlagsHolder
         hide.AddFlag(CreditorClaimForm2.FormHideFlags.HideMultiplyAddButton)
         hide.AddFlag(CreditorClaimForm2.FormHideFlags.HidePenaltiesButton)
         hide.AddFlag(CreditorClaimForm2.FormHideFlags.HideEfrsbMsgLink)

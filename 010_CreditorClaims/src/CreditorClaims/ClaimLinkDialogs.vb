@@ -14,7 +14,7 @@ Public NotInheritable Class ClaimLinkDialogs
     ''' the form's claim and transaction data, Nothing when cancelled.
     ''' </summary>
     Public Shared Function OpenClaim(ByVal manProcId As Guid, ByVal registry As CreditorRegistryDS, ByVal claimId As Guid, ByVal transactionId As Guid,
-                                     ByVal settings As CreditorClaimForm3.FormSettings2, ByVal owner As IWin32Window) As ClaimDataSources
+                                     ByVal settings As CreditorClaimForm3.SettingFlagsHolder, ByVal owner As IWin32Window) As ClaimDataSources
         Using form As New CreditorClaimForm3(manProcId, registry, claimId, False, False, transactionId)
             form.Settings = settings
             If form.ShowDialog(owner) <> DialogResult.OK Then Return Nothing

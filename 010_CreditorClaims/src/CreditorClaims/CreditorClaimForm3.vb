@@ -38,7 +38,7 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
     'входящие данные для создания требований по действиям
     Private _actions As String = String.Empty
     'объект, хранящий настройки формы
-    Public Settings As FormSettings2 = New FormSettings2
+    Public Settings As SettingFlagsHolder = New SettingFlagsHolder
 
     'DS ДМС
     Private ReadOnly _creditorRegDs As Data.CreditorRegistryDS = New Data.CreditorRegistryDS
@@ -1701,7 +1701,7 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
 
 #Region "Вложенные типы"
 
-    Public Class FormSettings2
+    Public Class SettingFlagsHolder
         Public Property FormSettingFlags As FormSettingOptions
 
         Public ReadOnly Property IsEmptySettingFlags As Boolean

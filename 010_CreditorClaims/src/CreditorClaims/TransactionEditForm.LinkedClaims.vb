@@ -328,7 +328,7 @@ Namespace CreditorClaims
                 Dim claimForm As New CreditorClaimForm2(Me.CurClaimId, Me._managerProcId, False, False, False, Me.TransactionId)
                 claimForm.ShowDialog(Me)
             Else
-                Dim formSettings = New CreditorClaimForm3.FormSettings2()
+                Dim formSettings = New CreditorClaimForm3.SettingFlagsHolder()
                 formSettings.AddSettingFlag(CreditorClaimForm3.FormSettingOptions.DontSaveInDB)
                 Dim dataSources As ClaimDataSources = ClaimLinkDialogs.OpenClaim(Me._managerProcId, Me._creditorRegistryData, Me.CurClaimId, Me.TransactionId, formSettings, Me)
                 If dataSources IsNot Nothing Then

@@ -2357,7 +2357,7 @@ Namespace CreditorClaims
         ''' Создание представителя кредитора
         ''' </summary>
         ''' <param name="representativeJson">json представителя</param>
-        Public Function CreateRepresentative2(ByVal representativeJson As String) As String
+        Public Function CreateRepresentative(ByVal representativeJson As String) As String
             CType(GARTAROBaseController.Instance, MainMenuController).SendDatamartStatistic(DMStatisticSections.CreditorRepresentative)
             Dim creditorRepresentativeController As CreditorRepresentativeController = New CreditorRepresentativeController(DB.g_Connection)
             Dim representative As CreditorRepresentativeRegister = JsonConvert.DeserializeObject(Of CreditorRepresentativeRegister)(representativeJson)

@@ -757,7 +757,7 @@ Public Class AssemblyContentView
     End Function
 
     Function CreateNewRepresentative(json As String) As String Implements IAssembly.CreateNewRepresentative
-        Return AssemblyController.CreateRepresentative2(json)
+        Return AssemblyController.CreateRepresentative(json)
     End Function
 
     Function DeleteRepresentative(json As String) As Boolean Implements IAssembly.DeleteRepresentative

@@ -2368,7 +2368,7 @@ Namespace CreditorClaims
         ''' Удаление представителя кредитора по id
         ''' </summary>
         ''' <param name="representativeId">id представителя</param>
-        Public Function DeleteRepresentativeById2(ByVal representativeId As Guid) As Boolean
+        Public Function DeleteRepresentativeById(ByVal representativeId As Guid) As Boolean
             Return CType(New CreditorRepresentativeController(DB.g_Connection), ICreditorRepresentativeController).DeleteRepresentativeById(representativeId)
         End Function
 #End Region

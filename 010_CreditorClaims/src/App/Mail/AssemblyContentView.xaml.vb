@@ -763,7 +763,7 @@ Public Class AssemblyContentView
     Function DeleteRepresentative(json As String) As Boolean Implements IAssembly.DeleteRepresentative
         Dim representativeId As Guid, deleted As Boolean
         If Guid.TryParse(json, representativeId) Then
-            deleted = AssemblyController.DeleteRepresentativeById2(representativeId)
+            deleted = AssemblyController.DeleteRepresentativeById(representativeId)
         Else
             deleted = False
         End If

@@ -1,6 +1,6 @@
 Namespace CreditorClaims
 ''' <summary>The message types (codes) and court decision types the type chooser offers for a procedure type: those the program prepares itself (implemented) and those that fit the procedure (actual).</summary>
-Public Class Choose_Efrsb_message_type_settings
+Public Class EfrsbMessageTypeSettings
     Public Property ShowOnlyActual As Boolean
     Public Property CurrentProcedureName As String
     Public Property implemented As String()

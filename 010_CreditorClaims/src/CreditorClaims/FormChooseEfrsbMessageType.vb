@@ -12,7 +12,7 @@ Public Class FormChooseEfrsbMessageType
     Private ReadOnly _types As New ListBox With {.Dock = DockStyle.Fill, .DisplayMember = "Readable"}
     Private ReadOnly _decisions As New ListBox With {.Dock = DockStyle.Bottom, .Height = 120, .DisplayMember = "text", .Visible = False}
 
-    Public Property Settings As Choose_Efrsb_message_type_settings
+    Public Property Settings As EfrsbMessageTypeSettings
     Public Property Choosed_Efrsb_message_type As Efrsb_message_type
     Public Property Choosed_Efrsb_decision_type As Efrsb_decision_type
 

@@ -394,8 +394,8 @@ Partial Public Class MainMenuController
     ''' type. Message type codes are single-character strings and decision type codes are numeric
     ''' strings.
     ''' </summary>
-    Private Shared Function BuildMessageTypeSettings(procedureid As Guid) As Choose_Efrsb_message_type_settings
-        Dim settings = New Choose_Efrsb_message_type_settings
+    Private Shared Function BuildMessageTypeSettings(procedureid As Guid) As EfrsbMessageTypeSettings
+        Dim settings = New EfrsbMessageTypeSettings
 
         ' This is set for every procedure type, including the fallback branch.
         settings.ShowOnlyActual = True

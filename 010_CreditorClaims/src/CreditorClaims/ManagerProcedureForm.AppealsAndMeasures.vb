@@ -340,7 +340,7 @@ Namespace CreditorClaims
 
             Dim dlg As New AppealDialog(IsViewMode, Nothing)
             If dlg.ShowDialog(Me) = DialogResult.OK Then
-                _appeals.Add(dlg.cri)
+                _appeals.Add(dlg.EditedAppeal)
                 dlg.Close()
                 RefreshAppealsList()
             End If
@@ -368,11 +368,11 @@ Namespace CreditorClaims
                     IsViewMode = True
                 End Try
 
-                ' dlg.cri is expected to carry the edited appeal, and it replaces the item at the
+                ' dlg.EditedAppeal is expected to carry the edited appeal, and it replaces the item at the
                 ' same index.
                 Dim dlg As New AppealDialog(IsViewMode, _appeals(appealIndex))
                 If dlg.ShowDialog(Me) = DialogResult.OK Then
-                    _appeals(appealIndex) = dlg.cri
+                    _appeals(appealIndex) = dlg.EditedAppeal
                     dlg.Close()
                     RefreshAppealsList()
                 End If

@@ -402,7 +402,7 @@ Namespace CreditorClaims
             If dlg.ShowDialog(Me) = DialogResult.OK Then
                 ' The new measure goes into the binding source. SortMeasures then rebuilds
                 ' _measures and the measure column from it.
-                _appealsBindingSource.Add(dlg.cxo)
+                _appealsBindingSource.Add(dlg.EditedMeasure)
                 SortMeasures()
                 dlg.Close()
                 RebuildMeasureList()

@@ -5,7 +5,7 @@ Namespace CreditorClaims
 ''' <summary>
 ''' A measure the manager took in the procedure (MeasureInfo): its kind (those of the procedure's
 ''' type are offered, any text may be typed), the measure, its date and result. A new measure is
-''' created, an existing one is changed in place; cxo holds it on OK. In view mode nothing changes.
+''' created, an existing one is changed in place; EditedMeasure holds it on OK. In view mode nothing changes.
 ''' </summary>
 Public Class MeasureDialog
     Inherits Form
@@ -17,22 +17,22 @@ Public Class MeasureDialog
         "Требования, предъявляемые в АС, о признании недействительности сделок", "Ходатайства перед АС о доп. мерах по обеспечению сохранности имущества",
         "Ходатайства в АС об отстранении руководителя должника от должности", "Иные меры"}
 
-    Public cxo As MeasureInfo
+    Public EditedMeasure As MeasureInfo
     Private ReadOnly _kind As New ComboBox() With {.DropDownStyle = ComboBoxStyle.DropDown, .Width = 400}
     Private ReadOnly _measure As New TextBox() With {.Width = 400, .Multiline = True, .Height = 60}
     Private ReadOnly _date As New DateTimePicker() With {.Format = DateTimePickerFormat.Short, .ShowCheckBox = True}
     Private ReadOnly _result As New TextBox() With {.Width = 400, .Multiline = True, .Height = 60}
 
     Public Sub New(procedureId As Guid, isViewMode As Boolean, measure As MeasureInfo)
-        cxo = If(measure, New MeasureInfo() With {.ВидМеры = "Иные меры"})
+        EditedMeasure = If(measure, New MeasureInfo() With {.ВидМеры = "Иные меры"})
         Dim isCitizen = procedureId = DBCommon.GetGuid(DBCommon.ManagerProcedureType.РеализацияИмущества) OrElse
                         procedureId = DBCommon.GetGuid(DBCommon.ManagerProcedureType.РеструктуризацияДолгов)
         _kind.Items.AddRange(If(isCitizen, CitizenKinds, CompanyKinds))
-        _kind.Text = cxo.ВидМеры
-        _measure.Text = cxo.ПринятаяМера
-        _date.Checked = cxo.ДатаПринятойМеры.HasValue
-        If cxo.ДатаПринятойМеры.HasValue Then _date.Value = cxo.ДатаПринятойМеры.Value
-        _result.Text = cxo.Результат
+        _kind.Text = EditedMeasure.ВидМеры
+        _measure.Text = EditedMeasure.ПринятаяМера
+        _date.Checked = EditedMeasure.ДатаПринятойМеры.HasValue
+        If EditedMeasure.ДатаПринятойМеры.HasValue Then _date.Value = EditedMeasure.ДатаПринятойМеры.Value
+        _result.Text = EditedMeasure.Результат
         Dim layout As New TableLayoutPanel() With {.Dock = DockStyle.Fill, .ColumnCount = 2, .Padding = New Padding(8), .Enabled = Not isViewMode}
         For Each pair In {New KeyValuePair(Of String, Control)("Вид меры:", _kind), New KeyValuePair(Of String, Control)("Принятая мера:", _measure),
                           New KeyValuePair(Of String, Control)("Дата:", _date), New KeyValuePair(Of String, Control)("Результат:", _result)}
@@ -48,10 +48,10 @@ Public Class MeasureDialog
 
     Protected Overrides Sub OnFormClosed(e As FormClosedEventArgs)
         If DialogResult = DialogResult.OK Then
-            cxo.ВидМеры = _kind.Text
-            cxo.ПринятаяМера = _measure.Text
-            cxo.ДатаПринятойМеры = If(_date.Checked, _date.Value.Date, CType(Nothing, Date?))
-            cxo.Результат = _result.Text
+            EditedMeasure.ВидМеры = _kind.Text
+            EditedMeasure.ПринятаяМера = _measure.Text
+            EditedMeasure.ДатаПринятойМеры = If(_date.Checked, _date.Value.Date, CType(Nothing, Date?))
+            EditedMeasure.Результат = _result.Text
         End If
         MyBase.OnFormClosed(e)
     End Sub

@@ -481,7 +481,7 @@ Partial Public Class CreditorClaimForm2
 
     ' Fields are updated only when the dialog returns OK. Cancel leaves them as they were.
     If forms.ShowDialog = Windows.Forms.DialogResult.OK Then
-      SplitAmount(forms.iok,
+      SplitAmount(forms.PercentSum,
                   txtClaimSumRub.Text,
                   txtClaimSumKop.Text)
 

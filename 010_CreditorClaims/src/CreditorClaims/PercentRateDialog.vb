@@ -5,13 +5,13 @@ Imports GALRIRIX.GARTARO.Data.BO
 Namespace CreditorClaims
 ''' <summary>
 ''' Works out the percents of a claim on the percents of another (claim_ref_id): the sum of the claim
-''' it refers to at the yearly rate for the days between two dates. Gives the sum (iok), the rate as a
+''' it refers to at the yearly rate for the days between two dates. Gives the sum (PercentSum), the rate as a
 ''' fraction (iol) and the number of days (iom).
 ''' </summary>
 Public Class PercentRateDialog
     Inherits Form
 
-    Public iok As Double
+    Public PercentSum As Double
     Public iol As Double
     Public iom As String
 
@@ -67,7 +67,7 @@ Public Class PercentRateDialog
         Dim days As Integer = (dateTo - dateFrom).Days
         iol = rate / 100
         iom = days.ToString()
-        iok = Math.Round(CDbl(_baseSum) * iol * days / 365, 2)
+        PercentSum = Math.Round(CDbl(_baseSum) * iol * days / 365, 2)
         DialogResult = DialogResult.OK
     End Sub
 End Class

@@ -485,7 +485,7 @@ Partial Public Class CreditorClaimForm2
                   txtClaimSumRub.Text,
                   txtClaimSumKop.Text)
 
-      txtPercRate.Text = String.Format("{0:P}", forms.iol)
+      txtPercRate.Text = String.Format("{0:P}", forms.RateFraction)
       txtPercPeriod.Text = forms.iom
     End If
 

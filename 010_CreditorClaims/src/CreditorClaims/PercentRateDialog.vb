@@ -6,13 +6,13 @@ Namespace CreditorClaims
 ''' <summary>
 ''' Works out the percents of a claim on the percents of another (claim_ref_id): the sum of the claim
 ''' it refers to at the yearly rate for the days between two dates. Gives the sum (PercentSum), the rate as a
-''' fraction (iol) and the number of days (iom).
+''' fraction (RateFraction) and the number of days (iom).
 ''' </summary>
 Public Class PercentRateDialog
     Inherits Form
 
     Public PercentSum As Double
-    Public iol As Double
+    Public RateFraction As Double
     Public iom As String
 
     Private ReadOnly _baseSum As Decimal
@@ -65,9 +65,9 @@ Public Class PercentRateDialog
             Return
         End If
         Dim days As Integer = (dateTo - dateFrom).Days
-        iol = rate / 100
+        RateFraction = rate / 100
         iom = days.ToString()
-        PercentSum = Math.Round(CDbl(_baseSum) * iol * days / 365, 2)
+        PercentSum = Math.Round(CDbl(_baseSum) * RateFraction * days / 365, 2)
         DialogResult = DialogResult.OK
     End Sub
 End Class

@@ -486,7 +486,7 @@ Partial Public Class CreditorClaimForm2
                   txtClaimSumKop.Text)
 
       txtPercRate.Text = String.Format("{0:P}", forms.RateFraction)
-      txtPercPeriod.Text = forms.iom
+      txtPercPeriod.Text = forms.PeriodDays
     End If
 
   End Sub

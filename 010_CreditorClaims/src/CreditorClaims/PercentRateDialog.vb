@@ -6,14 +6,14 @@ Namespace CreditorClaims
 ''' <summary>
 ''' Works out the percents of a claim on the percents of another (claim_ref_id): the sum of the claim
 ''' it refers to at the yearly rate for the days between two dates. Gives the sum (PercentSum), the rate as a
-''' fraction (RateFraction) and the number of days (iom).
+''' fraction (RateFraction) and the number of days (PeriodDays).
 ''' </summary>
 Public Class PercentRateDialog
     Inherits Form
 
     Public PercentSum As Double
     Public RateFraction As Double
-    Public iom As String
+    Public PeriodDays As String
 
     Private ReadOnly _baseSum As Decimal
     Private ReadOnly _rate As New TextBox With {.Width = 80}
@@ -66,7 +66,7 @@ Public Class PercentRateDialog
         End If
         Dim days As Integer = (dateTo - dateFrom).Days
         RateFraction = rate / 100
-        iom = days.ToString()
+        PeriodDays = days.ToString()
         PercentSum = Math.Round(CDbl(_baseSum) * RateFraction * days / 365, 2)
         DialogResult = DialogResult.OK
     End Sub

@@ -21,21 +21,21 @@ Partial Public Class CreditorClaimForm
     Private Sub EnsureRegistryAndAddClaim(ByVal contact_id As Guid, ByVal on_group As Boolean, Optional ByVal group_id As Guid = Nothing, Optional ByVal prev_group_id As Guid = Nothing)
         Dim buildingId As Guid = GetBuildingId()
         Dim registryDS As New CreditorRegistryDS()
-        CreditorRegistryBO.GetByCreditorForBuildings(_claimId, contact_id, buildingId, registryDS, False, Nothing)
+        CreditorRegistryBO.GetByCreditorForBuildings(_manProcId, contact_id, buildingId, registryDS, False, Nothing)
         ' One registry row per creditor, building and proceeding. It is created only when none
         ' exists, and the creditor number and date come from the form.
         If registryDS.CreditorRegistry.Count = 0 Then
             Dim currentRegistry As CreditorRegistryDS.CreditorRegistryRow = CreditorRegistryBO.NewCreditorRegistryRow(registryDS)
-            currentRegistry.creditor_no = CreditorRegistryBO.GetNextCreditorNumberForBuilding(_claimId, contact_id, buildingId, Nothing)
+            currentRegistry.creditor_no = CreditorRegistryBO.GetNextCreditorNumberForBuilding(_manProcId, contact_id, buildingId, Nothing)
             ' A line number is assigned only to claims included in the registry.
             If Me.cbInclude.Checked Then
-                currentRegistry.number_line = CreditorRegistryBO.GetNextNumberLine(_claimId, _claimKind, _claimSubKind, buildingId, Nothing)
+                currentRegistry.number_line = CreditorRegistryBO.GetNextNumberLine(_manProcId, _claimKind, _claimSubKind, buildingId, Nothing)
             End If
             DBCommon.SetDbValue(currentRegistry, "date_in", Me.txtDateIn.Text, DBCommon.DBTypeEnum.Date)
             currentRegistry.contact_id = contact_id
             currentRegistry.queue = _claimKind
             currentRegistry.part = _claimSubKind
-            currentRegistry.manproc_id = _claimId
+            currentRegistry.manproc_id = _manProcId
             currentRegistry.building_id = buildingId
             ' The registry row is added to registryDS before the claim, so the claim's registry_id
             ' refers to a row held in the same data set.
@@ -209,7 +209,7 @@ Partial Public Class CreditorClaimForm
     End Sub
 
     Private Sub LoadPrevGroupDates(ByVal group_id As Guid)
-        Dim prev_cloneDS As CreditorRegistryDS = CreditorClaimBO.GetByPrevGroupId(_claimId, group_id, Nothing)
+        Dim prev_cloneDS As CreditorRegistryDS = CreditorClaimBO.GetByPrevGroupId(_manProcId, group_id, Nothing)
         Dim ccloneRow = prev_cloneDS.CreditorClaim(0)
 
         If ccloneRow.Isdate_inNull Then

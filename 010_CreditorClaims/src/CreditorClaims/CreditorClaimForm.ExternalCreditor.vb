@@ -84,7 +84,7 @@ Partial Public Class CreditorClaimForm
 #Region "Функции"
 
     Private Sub FillReasonItems()
-        Dim procedure As ManagerProcedureDS = ManagerProcedureBO.GetByManProcId(_claimId)
+        Dim procedure As ManagerProcedureDS = ManagerProcedureBO.GetByManProcId(_manProcId)
         Dim debtorContacts As ContactDS = ContactBO.GetById(procedure.ManagerProcedure(0).contact_id, Nothing)
         Dim reasonEmpty As Boolean = String.IsNullOrEmpty(_claimDataSet.CreditorClaim(0).reason)
 
@@ -431,7 +431,7 @@ Partial Public Class CreditorClaimForm
 
             If flag Then
                 ContactBO.Update(contacts, contact, Guid.Empty, Nothing)
-                ContactLogger.LogContact(contacts, "", _claimId)
+                ContactLogger.LogContact(contacts, "", _manProcId)
             End If
 
             Return True
@@ -553,9 +553,9 @@ Partial Public Class CreditorClaimForm
         End Try
 
 
-        If _claimId = Guid.Empty Then Return
+        If _manProcId = Guid.Empty Then Return
 
-        Dim currentManagerProcedure = ManagerProcedureBO.GetByManProcId(_claimId).ManagerProcedure(0)
+        Dim currentManagerProcedure = ManagerProcedureBO.GetByManProcId(_manProcId).ManagerProcedure(0)
 
         Efir.PostDemandMessage(currentManagerProcedure.manager_id, currentManagerProcedure.procedure_id,
                 currentManagerProcedure.deptor_id, SenderId, _claimDataSet.CreditorClaim(0)._contact_id, Me, Nothing)

@@ -25,7 +25,7 @@ Partial Public Class CreditorClaimForm
         ' ChangeData both picks the log prefix and forces IsNew to True.
         _hasChanges = ChangeData
         SenderId = claim_id
-        _claimId = manproc_id
+        _manProcId = manproc_id
 
         ' The procedure must exist; an empty result fails on the (0) index.
         Dim manprocID = ManagerProcedureBO.GetByManProcId(manproc_id).ManagerProcedure(0)
@@ -36,7 +36,7 @@ Partial Public Class CreditorClaimForm
         ' _projectGroup is loaded only in enterprise mode, the only mode whose permission checks
         ' read it.
         If (Common.g_IsEnterprise) Then
-            Me._projectGroup = GARTARO.Data.CS.UserPermission.ProjectGroupController.Instance.GetByManProcId(Me._claimId)
+            Me._projectGroup = GARTARO.Data.CS.UserPermission.ProjectGroupController.Instance.GetByManProcId(Me._manProcId)
         End If
     End Sub
 
@@ -50,7 +50,7 @@ Partial Public Class CreditorClaimForm
         Me.AutoScaleMode = AutoScaleMode.Dpi
         ApplyDpiScaling()
         EfrsbMsgLink.Visible = False
-        _claimId = manproc_id
+        _manProcId = manproc_id
         _claimKind = 100
         _claimSubKind = 0
 
@@ -59,7 +59,7 @@ Partial Public Class CreditorClaimForm
 
         _buildingId = building_id
         If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then
-            Me._projectGroup = GARTARO.Data.CS.UserPermission.ProjectGroupController.Instance.GetByManProcId(Me._claimId)
+            Me._projectGroup = GARTARO.Data.CS.UserPermission.ProjectGroupController.Instance.GetByManProcId(Me._manProcId)
         End If
     End Sub
 #End Region
@@ -278,7 +278,7 @@ Partial Public Class CreditorClaimForm
         Dim creditorClaim = _claimDataSet.CreditorClaim(0)
         If chkCreateArch.Checked Then
             txtDateIn.Text = Date.Now.ToShortDateString()
-            txtNumberLineNext.Text = CreditorClaimBO.GetNextNumberLine(_claimId, _claimKind, _claimSubKind, GetBuildingId(), Nothing).ToString()
+            txtNumberLineNext.Text = CreditorClaimBO.GetNextNumberLine(_manProcId, _claimKind, _claimSubKind, GetBuildingId(), Nothing).ToString()
             txtNumberLine.Text = DBCommon.StringDBValue(creditorClaim, "number_line", DBCommon.DBTypeEnum.Number)
         Else
             ' Unchecking restores the stored inclusion date.
@@ -289,7 +289,7 @@ Partial Public Class CreditorClaimForm
 
     Private Sub FillNoteText(ByVal sender As Object, ByVal e As EventArgs) Handles txtNumberLineNext.TextChanged
         If sender IsNot txtDateIn OrElse chkCreateArch.Checked Then
-            Dim manager_name = ManagerBO.GetManagerName(ManagerProcedureBO.GetByManProcId(_claimId).ManagerProcedure(0).manager_id, True, Nothing, False)
+            Dim manager_name = ManagerBO.GetManagerName(ManagerProcedureBO.GetByManProcId(_manProcId).ManagerProcedure(0).manager_id, True, Nothing, False)
             Dim pattern = "№\d+\s*от\s*\d{2}\.\d{2}\.(\d{2}|\d{4});\s*\w*\s*\w\.\w\.$"
             ' An existing note is only replaced when it is empty or already ends in the generated
             ' form: number, "от", a dd.mm.yy or dd.mm.yyyy date, a semicolon, one word and two
@@ -327,7 +327,7 @@ Partial Public Class CreditorClaimForm
             If (buildingId = Guid.Empty) Then
                 res = -1
             Else
-                res = CreditorRegistryBO.GetCreditorNumberForBuilding(_claimId, creditorId, buildingId, Nothing)
+                res = CreditorRegistryBO.GetCreditorNumberForBuilding(_manProcId, creditorId, buildingId, Nothing)
             End If
         End If
         Return res
@@ -359,7 +359,7 @@ Partial Public Class CreditorClaimForm
     Private Sub FillNextLineNumber()
         Dim buildingId As Guid = GetBuildingId()
         If (buildingId <> Guid.Empty) Then
-            txtNumberLine.Text = CreditorClaimBO.GetNextNumberLine(_claimId, _claimKind, _
+            txtNumberLine.Text = CreditorClaimBO.GetNextNumberLine(_manProcId, _claimKind, _
                                             _claimSubKind, buildingId, Nothing)
         End If
     End Sub
@@ -367,7 +367,7 @@ Partial Public Class CreditorClaimForm
     Private Sub FillNextClaimNumber()
         Dim buildingId As Guid = GetBuildingId()
         If buildingId <> Guid.Empty Then
-            Me.txtClaimNo.Text = CStr(CreditorClaimBO.GetNextNumber(Me._claimId, buildingId, Me._claimKind, Nothing))
+            Me.txtClaimNo.Text = CStr(CreditorClaimBO.GetNextNumber(Me._manProcId, buildingId, Me._claimKind, Nothing))
         End If
     End Sub
     Private Sub FillCreditorNumber()
@@ -510,7 +510,7 @@ Partial Public Class CreditorClaimForm
 
         ' The line-number uniqueness check applies only to claims outside a group.
         If (creditorClaim.Isclaim_group_idNull() AndAlso Me.txtNumberLine.Text.Length > 0) Then
-            If CreditorClaimBO.IsNumberLineExist(Me._claimId, currentBuildingId,
+            If CreditorClaimBO.IsNumberLineExist(Me._manProcId, currentBuildingId,
                                                  Me._claimKind, Me._claimSubKind,
                                                  creditorClaim.claim_id, Me.txtNumberLine.Text) Then
                 If Not Alert.OkCancel(Me, "В реестре уже существует требование с таким номером записи" & vbNewLine & "Продолжить создание?") Then
@@ -671,7 +671,7 @@ Partial Public Class CreditorClaimForm
         End If
         If _isInitialized Then
             Dim obj As LogsController = New LogsController
-            obj.AddLogsToRow(claim_CreditorClaim, _claimNumber, _claimDescription, GartaroState.CurrentUser2.Id, _claimId, False, True)
+            obj.AddLogsToRow(claim_CreditorClaim, _claimNumber, _claimDescription, GartaroState.CurrentUser2.Id, _manProcId, False, True)
             obj.SaveLogsToDB(Nothing)
         End If
     End Sub

@@ -314,12 +314,12 @@ Partial Public Class CreditorClaimForm
                     ' добавление
                     ownerDS.Contact.AddContactRow(regContactDr)
                     ContactBO.Create(ownerDS, Nothing)
-                    ContactLogger.LogContact(regContactDr, "", _claimId)
+                    ContactLogger.LogContact(regContactDr, "", _manProcId)
                 End If
             Else
                 ' изменение
                 ContactBO.Update(foundDS, regContactDr, Guid.Empty, Nothing)
-                ContactLogger.LogContact(regContactDr, "", _claimId)
+                ContactLogger.LogContact(regContactDr, "", _manProcId)
             End If
 
             If Not alertShow Then
@@ -340,15 +340,15 @@ Partial Public Class CreditorClaimForm
                              ByVal contactId As Guid, ByVal buildId As Guid, _
                              ByRef registryDS As CreditorRegistryDS)
 
-        CreditorRegistryBO.GetByCreditorForBuildings(_claimId, contactId, buildId, registryDS, False, Nothing)
+        CreditorRegistryBO.GetByCreditorForBuildings(_manProcId, contactId, buildId, registryDS, False, Nothing)
 
         If registryDS.CreditorRegistry.Count = 0 Then
             Dim dr_reg As CreditorRegistryDS.CreditorRegistryRow = CreditorRegistryBO.NewCreditorRegistryRow(registryDS)
 
-            dr_reg.creditor_no = CreditorRegistryBO.GetNextCreditorNumberForBuilding(_claimId, contactId, buildId, Nothing)
+            dr_reg.creditor_no = CreditorRegistryBO.GetNextCreditorNumberForBuilding(_manProcId, contactId, buildId, Nothing)
 
             If cbInclude.Checked Then
-                dr_reg.number_line = CreditorRegistryBO.GetNextNumberLine(_claimId, _claimKind, _claimSubKind, buildId, Nothing)
+                dr_reg.number_line = CreditorRegistryBO.GetNextNumberLine(_manProcId, _claimKind, _claimSubKind, buildId, Nothing)
             End If
 
             DBCommon.SetDbValue(dr_reg, "date_in", txtDateIn.Text, DBCommon.DBTypeEnum.datetime)
@@ -356,7 +356,7 @@ Partial Public Class CreditorClaimForm
             dr_reg.contact_id = contactId
             dr_reg.queue = _claimKind
             dr_reg.part = _claimSubKind
-            dr_reg.manproc_id = _claimId
+            dr_reg.manproc_id = _manProcId
             dr_reg.building_id = buildId
 
             registryDS.CreditorRegistry.AddCreditorRegistryRow(dr_reg)
@@ -379,11 +379,11 @@ Partial Public Class CreditorClaimForm
                 End If
 
                 If dr_reg.Iscreditor_noNull OrElse String.IsNullOrEmpty(CType(dr_reg.creditor_no, String)) Then
-                    dr_reg.creditor_no = CreditorRegistryBO.GetNextCreditorNumberForBuilding(_claimId, contactId, buildId, Nothing)
+                    dr_reg.creditor_no = CreditorRegistryBO.GetNextCreditorNumberForBuilding(_manProcId, contactId, buildId, Nothing)
                 End If
 
                 If dr_reg.Isnumber_lineNull OrElse String.IsNullOrEmpty(CType(dr_reg.number_line, String)) Then
-                    dr_reg.number_line = CreditorRegistryBO.GetNextNumberLine(_claimId, _claimKind, _claimSubKind, Guid.Empty, Nothing)
+                    dr_reg.number_line = CreditorRegistryBO.GetNextNumberLine(_manProcId, _claimKind, _claimSubKind, Guid.Empty, Nothing)
                 End If
             End If
         End If
@@ -519,7 +519,7 @@ Partial Public Class CreditorClaimForm
         End If
 
         Dim ds As New AccountDS
-        Dim f As New ClaimHistoryDialog(hist_id, SenderId, Nothing, ds, _claimId, Guid.Empty)
+        Dim f As New ClaimHistoryDialog(hist_id, SenderId, Nothing, ds, _manProcId, Guid.Empty)
 
         If f.ShowDialog = DialogResult.OK Then
             LoadClaimHistory()

@@ -39,7 +39,7 @@ Partial Public Class CreditorClaimForm
     Private SenderId As Guid = Guid.Empty
     Private _claimKind As Byte = 0
     Private _claimSubKind As Byte = 1
-    Private _claimId As Guid = Guid.Empty
+    Private _manProcId As Guid = Guid.Empty
     Private _buildingId As Guid = Guid.Empty
     Private _allowEditing As Boolean = True
     Private _isDirty As Boolean

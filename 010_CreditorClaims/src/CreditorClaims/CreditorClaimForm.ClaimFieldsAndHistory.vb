@@ -119,7 +119,7 @@ Partial Public Class CreditorClaimForm
                 ' A new claim made after a base claim copies that claim's building fields, queue,
                 ' part, building and creditor.
                 Dim db_ds As New CreditorRegistryDS()
-                CreditorClaimBO.GetById(SenderId, db_ds, Nothing)
+                CreditorClaimBO.GetById(_claimId, db_ds, Nothing)
                 Dim cl = db_ds.CreditorClaim(0)
                 CreditorClaimBO.CloneBuildingClaimFieldValue(cl, claim)
                 Me._claimKind = claim._queue
@@ -151,9 +151,9 @@ Partial Public Class CreditorClaimForm
             Me.grpExclude.Visible = False
         Else
             ' Загрузить требование для истории
-            CreditorClaimBO.GetById(SenderId, _originalDataSet, Nothing)
+            CreditorClaimBO.GetById(_claimId, _originalDataSet, Nothing)
             ' Загрузить требование для режима редактирования
-            CreditorClaimBO.GetById(SenderId, _claimDataSet, Nothing)
+            CreditorClaimBO.GetById(_claimId, _claimDataSet, Nothing)
             claim = _claimDataSet.CreditorClaim(0)
             Me._claimKind = claim._queue
             Me._claimSubKind = claim._part
@@ -460,7 +460,7 @@ Partial Public Class CreditorClaimForm
 
         Dim cc As CreditorRegistryDS.CreditorClaimRow = _claimDataSet.CreditorClaim(0)
         If cc.Isclaim_group_idNull() Then
-            CreditorClaimHistoryBO.GetListByClaimID(SenderId, Date.MaxValue, _claimDataSet, Nothing)
+            CreditorClaimHistoryBO.GetListByClaimID(_claimId, Date.MaxValue, _claimDataSet, Nothing)
         Else
             ' Взять для всех требований с заданным claim_group_id снимки истории
             _groupRegistryData = CreditorClaimBO.GetByClaimGroupId(cc.claim_group_id, Nothing)
@@ -484,10 +484,10 @@ Partial Public Class CreditorClaimForm
         lstCoOwners.Items.Clear()
         _coOwnerIds.Clear()
 
-        If SenderId <> Guid.Empty Then
+        If _claimId <> Guid.Empty Then
             Dim claimDS As New CreditorRegistryDS()
             ' Восстановить данные по требованию
-            CreditorClaimBO.GetById(SenderId, claimDS, Nothing)
+            CreditorClaimBO.GetById(_claimId, claimDS, Nothing)
             Dim ccl As CreditorRegistryDS.CreditorClaimRow = claimDS.CreditorClaim(0)
             ' Показываем список только для требований в группе
             If Not ccl.Isclaim_group_idNull Then

@@ -558,7 +558,7 @@ Partial Public Class CreditorClaimForm
         Dim currentManagerProcedure = ManagerProcedureBO.GetByManProcId(_manProcId).ManagerProcedure(0)
 
         Efir.PostDemandMessage(currentManagerProcedure.manager_id, currentManagerProcedure.procedure_id,
-                currentManagerProcedure.deptor_id, SenderId, _claimDataSet.CreditorClaim(0)._contact_id, Me, Nothing)
+                currentManagerProcedure.deptor_id, _claimId, _claimDataSet.CreditorClaim(0)._contact_id, Me, Nothing)
     End Sub
 
     Private Sub OnSelectContactClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles linkEditContact.LinkClicked

@@ -24,7 +24,7 @@ Partial Public Class CreditorClaimForm
         End If
         ' ChangeData both picks the log prefix and forces IsNew to True.
         _hasChanges = ChangeData
-        SenderId = claim_id
+        _claimId = claim_id
         _manProcId = manproc_id
 
         ' The procedure must exist; an empty result fails on the (0) index.
@@ -92,7 +92,7 @@ Partial Public Class CreditorClaimForm
     ''' </summary>
     Private ReadOnly Property IsNew() As Boolean
         Get
-            Return ((SenderId = Guid.Empty) OrElse _hasChanges)
+            Return ((_claimId = Guid.Empty) OrElse _hasChanges)
         End Get
     End Property
 
@@ -613,10 +613,10 @@ Partial Public Class CreditorClaimForm
         If (IsNew) Then
             ' создание новой записи
             CreditorClaimBO.Create(Me._claimDataSet, "", Nothing)
-            ' Setting SenderId turns IsNew false unless the form was opened with ChangeData, so
+            ' Setting _claimId turns IsNew false unless the form was opened with ChangeData, so
             ' every IsNew test that has to see the record as new is taken before this point,
             ' coOwnersExecuteByDates included.
-            Me.SenderId = creditorClaim.claim_id
+            Me._claimId = creditorClaim.claim_id
             ' The registry entry is written only when the claim is included and an original
             ' registry row was loaded.
             If cbInclude.Checked AndAlso _originalDataSet.CreditorRegistry.Count > 0 Then

@@ -506,7 +506,7 @@ Partial Public Class CreditorClaimForm
                 Exit Sub
             End Try
 
-            If Not CreditorClaimHistoryBO.IsValidCreateHistory(SenderId, Nothing) Then
+            If Not CreditorClaimHistoryBO.IsValidCreateHistory(_claimId, Nothing) Then
                 Alert.Warning(Me, "Нельзя создавать больше одного погашения по требованию о передаче жилого помещения.")
                 Exit Sub
             End If
@@ -519,7 +519,7 @@ Partial Public Class CreditorClaimForm
         End If
 
         Dim ds As New AccountDS
-        Dim f As New ClaimHistoryDialog(hist_id, SenderId, Nothing, ds, _manProcId, Guid.Empty)
+        Dim f As New ClaimHistoryDialog(hist_id, _claimId, Nothing, ds, _manProcId, Guid.Empty)
 
         If f.ShowDialog = DialogResult.OK Then
             LoadClaimHistory()

@@ -36,7 +36,7 @@ Partial Public Class CreditorClaimForm
     'Заявитель
     'Коментарии
 
-    Private SenderId As Guid = Guid.Empty
+    Private _claimId As Guid = Guid.Empty
     Private _claimKind As Byte = 0
     Private _claimSubKind As Byte = 1
     Private _manProcId As Guid = Guid.Empty

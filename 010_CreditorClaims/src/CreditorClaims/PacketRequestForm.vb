@@ -1102,8 +1102,8 @@ Namespace CreditorClaims
 
 #End Region
 
-        Public Function Ajax(vel As String) As String Implements IExternalPacketRequest.Ajax
-            Return AjaxRequest(vel)
+        Public Function Ajax(url As String) As String Implements IExternalPacketRequest.Ajax
+            Return AjaxRequest(url)
         End Function
 
         Public Sub OpenTemplateInfoPage(url As String) Implements IExternalPacketRequest.OpenTemplateInfoPage

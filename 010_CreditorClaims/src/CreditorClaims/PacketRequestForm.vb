@@ -1872,8 +1872,8 @@ Namespace CreditorClaims
             Return JsonConvert.SerializeObject(passportForm.PassportInfo)
         End Function
 
-        Public Function GetKO(vel As String) As String Implements IRegulationContactExternal.GetKO
-            Return regulationContactBO.GetRegulationContactFromProbili(vel)
+        Public Function GetKO(contactCode As String) As String Implements IRegulationContactExternal.GetKO
+            Return regulationContactBO.GetRegulationContactFromProbili(contactCode)
         End Function
 
         Public Function GetKOByType(vel As String, contactType As String) As String Implements IRegulationContactExternal.GetKOByType

@@ -1876,8 +1876,8 @@ Namespace CreditorClaims
             Return regulationContactBO.GetRegulationContactFromProbili(contactCode)
         End Function
 
-        Public Function GetKOByType(vel As String, contactType As String) As String Implements IRegulationContactExternal.GetKOByType
-            Return regulationContactBO.GetRegulationContactByTypeFromProbili(vel, contactType)
+        Public Function GetKOByType(postIndex As String, contactType As String) As String Implements IRegulationContactExternal.GetKOByType
+            Return regulationContactBO.GetRegulationContactByTypeFromProbili(postIndex, contactType)
         End Function
 
         Public Function MorphSpouseName(spouseName As String) As String

@@ -5,7 +5,7 @@ namespace GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Assembly
     /// </summary>
     public interface IExternalDocuments
     {
-        void CommandNotImplemented(bool on_type, bool i);
+        void CommandNotImplemented(bool isWorkersAssembly, bool isBuildersAssembly);
 
         string GetFoldersForNotificationDocs();
 

@@ -5,12 +5,12 @@ namespace GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Assembly
     /// </summary>
     public interface IPdfForm
     {
-        string OpenFolderDialog(string on_type);
+        string OpenFolderDialog(string startPath);
 
-        bool ValidatePath(string on_type);
+        bool ValidatePath(string filesPath);
 
-        string OpenFolder(string on_type);
+        string OpenFolder(string initialDirectory);
 
-        string AskAndCreateDirectory(string on_type);
+        string AskAndCreateDirectory(string pathToFolder);
     }
 }

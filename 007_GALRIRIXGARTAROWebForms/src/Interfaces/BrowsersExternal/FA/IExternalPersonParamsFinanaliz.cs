@@ -7,9 +7,9 @@ namespace GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.FA
     {
         string GetFAPersonParamsExternal();
 
-        void SaveFAPersonParamsExternal(string m_actions);
+        void SaveFAPersonParamsExternal(string json);
 
-        string GetLivingWageAfterChangeWorkerCategory(string et_ArbitrMenu);
+        string GetLivingWageAfterChangeWorkerCategory(string workerCategory);
 
         void CloseFAPersonParamsExternal();
 

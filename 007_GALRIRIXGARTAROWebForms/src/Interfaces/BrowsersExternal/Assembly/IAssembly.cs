@@ -15,7 +15,7 @@ namespace GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Assembly
 
         string GetAssemblyJsonByIdAndSetAssemblyCacheInGARTARO(string json);
 
-        string GetListAgendaFromLastAssemblyJson(string et_ArbitrMenu);
+        string GetListAgendaFromLastAssemblyJson(string assemblyKind);
 
         string EditContact(string json);
 
@@ -33,19 +33,19 @@ namespace GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Assembly
 
         void SaveRosreestr(string json);
 
-        string GetCommCreditors(string et_ArbitrMenu);
+        string GetCommCreditors(string meetingJson);
 
-        string GetCreditorsForMembers(string on_type);
+        string GetCreditorsForMembers(string assemblyDate);
 
-        string GetGroupClaimsForMembers(string on_type);
+        string GetGroupClaimsForMembers(string assemblyDate);
 
-        string GetGroupClaimsBuildersCreditorsForMembers(string on_type, string json);
+        string GetGroupClaimsBuildersCreditorsForMembers(string assemblyDate, string json);
 
-        string GetCreditorsForNotification(string on_type);
+        string GetCreditorsForNotification(string assemblyDate);
 
-        string GetWorkersForNotification(string on_type);
+        string GetWorkersForNotification(string assemblyDate);
 
-        string GetWorkersForMembers(string on_type);
+        string GetWorkersForMembers(string assemblyDate);
 
         string GetRepresentativeListByMember(string json);
 
@@ -55,7 +55,7 @@ namespace GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Assembly
 
         void GenerateNotify(string json);
 
-        void GenerateNotifyPackage(string json, bool on_type);
+        void GenerateNotifyPackage(string json, bool someContactInPackage);
 
         void PrintEnvelope(string json);
 
@@ -69,11 +69,11 @@ namespace GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Assembly
 
         void EditRepresentative(string json);
 
-        string GetCountBuildersCreditors(string json, string on_type);
+        string GetCountBuildersCreditors(string json, string assemblyDate);
 
-        string GetBuildersCreditorsMembers(string json, string on_type);
+        string GetBuildersCreditorsMembers(string json, string assemblyDate);
 
-        string GetBuilderCreditorsForNotification(string json, string on_type);
+        string GetBuilderCreditorsForNotification(string json, string assemblyDate);
 
         string GetProcedureId();
 
@@ -87,9 +87,9 @@ namespace GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Assembly
 
         string GetActionId(string json);
 
-        string GetCustomAddress(string on_type, bool et_ArbitrMenu);
+        string GetCustomAddress(string useWorkedDebtorAddress, bool useManagementDebtorAddress);
 
-        void GenerateBulletinPackage(string json, bool et_ArbitrMenu);
+        void GenerateBulletinPackage(string json, bool openProcedureDocuments);
 
         string GetProceduresAgenda();
 

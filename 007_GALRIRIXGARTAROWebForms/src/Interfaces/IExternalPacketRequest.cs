@@ -35,13 +35,13 @@ namespace GALRIRIX.GARTARO.WebForms.Interfaces
 
         string GetDataFromLookup(string lookupType);
 
-        void PrintEnvelopes(string vel, int returnUserAction = -1);
+        void PrintEnvelopes(string jsonText, int returnUserAction = -1);
 
-        string Ajax(string vel);
+        string Ajax(string url);
 
         void OpenTemplateInfoPage(string url);
 
-        string UpdateManagerParametrs(string vel);
+        string UpdateManagerParametrs(string jsonText);
 
         string GetSroJson();
 

@@ -24,13 +24,13 @@ namespace GALRIRIX.GARTARO.WebForms.Interfaces
 
         void DoUpdateManagerTasks();
 
-        void AddBankToMailOut(string vel);
+        void AddBankToMailOut(string jsonText);
 
         string GetMaskMailOut();
 
-        void PrintBank(string vel);
+        void PrintBank(string html);
 
-        void PrintRequestArgs(string vel, string selectedNumbersJson);
+        void PrintRequestArgs(string jsonText, string selectedNumbersJson);
 
         void PrintRequest(string selectedNumbersJson);
 
@@ -38,7 +38,7 @@ namespace GALRIRIX.GARTARO.WebForms.Interfaces
 
         string GetLastMailOutNumber();
 
-        void AddToMailOut(string vel);
+        void AddToMailOut(string jsonText);
 
         string GetVersion();
 
@@ -62,12 +62,12 @@ namespace GALRIRIX.GARTARO.WebForms.Interfaces
 
         string GetBankContent();
 
-        string UpdateManagerParametrs(string vel);
+        string UpdateManagerParametrs(string jsonText);
 
         void StartEfirPublish(string taskIdAsString, string manprocIdAsString, string vel);
 
-        void OpenRequestWordArgs(string vel, string selectedNumbersJson);
+        void OpenRequestWordArgs(string jsonText, string selectedNumbersJson);
 
-        void PrintEnvelopes(string vel);
+        void PrintEnvelopes(string jsonText);
     }
 }

@@ -9,7 +9,7 @@ namespace GALRIRIX.GARTARO.WebForms.Interfaces
 
         string SearchContacts(string actions, bool gridSearch = false);
 
-        string UpdateDebtorParameters(string vel);
+        string UpdateDebtorParameters(string jsonText);
 
         string GetRegulationContactsByDebtor();
 
@@ -19,8 +19,8 @@ namespace GALRIRIX.GARTARO.WebForms.Interfaces
 
         string GetRegulationContactsByType(string contactType);
 
-        string GetKO(string vel);
+        string GetKO(string contactCode);
 
-        string GetKOByType(string vel, string contactType);
+        string GetKOByType(string postIndex, string contactType);
     }
 }

@@ -58,11 +58,11 @@ Public Class ClaimRegistrationForm
         InitializeComponent()
     End Sub
 
-    Public Sub New(ableProjectGroup As Boolean)
+    Public Sub New(builderDebtor As Boolean)
         ' The controls must exist before DisableProjectGroup hides them.
         Me.New()
 
-        Me._isBuilderDebtor = ableProjectGroup
+        Me._isBuilderDebtor = builderDebtor
 
         If Not IsBuilderDebtor Then
             DisableProjectGroup()

@@ -7,15 +7,15 @@ Namespace CreditorClaims
 
         ''' <summary>
         ''' Opens the stored claim claimId of the procedure manprocId. forceCreate saves the edits as
-        ''' a new claim cloned from it; ableProjectGroup
+        ''' a new claim cloned from it; creditorLocked
         ''' keeps the creditor; readOnlyView shows the claim locked; openedOutcomeId is the expense
         ''' whose window is already open (its repayment can't be deleted here).
         ''' </summary>
-        Public Sub New(ByVal claimId As Guid, ByVal manprocId As Guid, ByVal forceCreate As Boolean, ByVal ableProjectGroup As Boolean, ByVal readOnlyView As Boolean, ByVal openedOutcomeId As Guid)
+        Public Sub New(ByVal claimId As Guid, ByVal manprocId As Guid, ByVal forceCreate As Boolean, ByVal creditorLocked As Boolean, ByVal readOnlyView As Boolean, ByVal openedOutcomeId As Guid)
             Me.New(manprocId)
             Me.ClaimId = claimId
             _forceCreate = forceCreate
-            _isCreditorLocked = ableProjectGroup
+            _isCreditorLocked = creditorLocked
             _isHistoryLoaded = readOnlyView
             _collateralId = openedOutcomeId
             If Settings.Instance.ASaveLog Then _commentText = If(forceCreate, "Создана запись ", "Изменена запись ")

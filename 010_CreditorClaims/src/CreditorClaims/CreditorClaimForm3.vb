@@ -130,12 +130,12 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
     ''' <param name="prmManProcId">Id менеджерской процедуры</param>
     ''' <param name="isChanged">true - форма открыта на изменение по нажатию меню Редактировать информацию о требовании и последующей необходимостью изменения измененных данных</param>
     ''' <param name="prmNumberLine">Номер записи</param>
-    ''' <param name="ableProjectGroup">Открывается при обедениении ЗАО и Управление САУ (Открытие для проектов, относящихся
+    ''' <param name="isProjectGroup">Открывается при обедениении ЗАО и Управление САУ (Открытие для проектов, относящихся
     ''' к группе проектов передаем True)</param>
     ''' <param name="id">Значение имеет при открытии из списка неподтвержденных изменений</param>
     Public Sub New(ByVal optionClaimId As Guid, ByVal prmManProcId As Guid, _
                    Optional ByVal isChanged As Boolean = False, Optional ByVal prmNumberLine As String = "", _
-                   Optional ByVal ableProjectGroup As Boolean = False, Optional ByVal id As Guid = Nothing)
+                   Optional ByVal isProjectGroup As Boolean = False, Optional ByVal id As Guid = Nothing)
 
         Me.New()
 
@@ -154,7 +154,7 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
         _claimId = optionClaimId
 
         _manProcId = prmManProcId
-        _isProjectGroup = ableProjectGroup
+        _isProjectGroup = isProjectGroup
         _openedOutcomeId = id
         If Common.Common.g_IsEnterprise Then
             _projectGroup = ProjectGroupController.Instance.GetByManProcId(_manProcId)
@@ -229,7 +229,7 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
 
     Public Sub New(ByVal manProcId As Guid, ByVal newDS As Data.CreditorRegistryDS, _
                    Optional ByVal claimId As Guid = Nothing, Optional ByVal isChanged As Boolean = False, _
-                   Optional ByVal ableProjectGroup As Boolean = False, _
+                   Optional ByVal isProjectGroup As Boolean = False, _
                    Optional ByVal id As Guid = Nothing)
 
         Me.New()
@@ -241,7 +241,7 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
         _isChanged = isChanged
         _claimId = claimId
         _manProcId = manProcId
-        _isProjectGroup = ableProjectGroup
+        _isProjectGroup = isProjectGroup
 
         _openedOutcomeId = id
 

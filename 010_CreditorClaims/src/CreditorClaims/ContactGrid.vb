@@ -59,7 +59,7 @@ Namespace CreditorClaims
             Return New CreditorContactDialog(_contactType)
         End Function
 
-        Public Overrides Function CreateDialogNewObjectOfAnalytics(b_contact As ContactLite, isFromDistributionList As Boolean, Optional ableProjectGroup As Boolean = True) As DataRow
+        Public Overrides Function CreateDialogNewObjectOfAnalytics(b_contact As ContactLite, isFromDistributionList As Boolean, Optional forcedShowForms As Boolean = True) As DataRow
             Dim contactFull As ContactFull = GetContactJuridical(b_contact)
             If IsNothing(contactFull) Then
                 Return Nothing
@@ -107,7 +107,7 @@ Namespace CreditorClaims
             If isFromDistributionList Then
                 needEdit = isFromDistributionList
             End If
-            If ableProjectGroup AndAlso needEdit AndAlso New CreditorContactDialog(True, newRow.contact_id, ManProcId, False, False).ShowDialog() <> DialogResult.OK Then
+            If forcedShowForms AndAlso needEdit AndAlso New CreditorContactDialog(True, newRow.contact_id, ManProcId, False, False).ShowDialog() <> DialogResult.OK Then
                 ContactBO.Delete(newRow.contact_id)
                 ContactLogger.LogContact(ds, "", ManProcId)
                 Return Nothing

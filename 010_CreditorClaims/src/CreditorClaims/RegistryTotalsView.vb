@@ -92,48 +92,48 @@ Public Class RegistryTotalsView
 	Public Class QueueOrderComparer
 		Implements IComparer
 
-		Private ableProjectGroup As Boolean = False
+		Private _isBuilder As Boolean = False
 
-		Public Sub New(ableProjectGroup As Boolean)
-			Me.ableProjectGroup = ableProjectGroup
+		Public Sub New(isBuilder As Boolean)
+			Me._isBuilder = isBuilder
 		End Sub
 
 		Private _creditorQueueNames As ArrayList
 		''' <summary>
 		''' Builds the group names in legal queue order: 1, 2, 10.1–10.4, 3.1–3.4, 41, 42,
 		''' 43.1–43.4, 44.1–44.4, 50.1–50.4. The list index is the sort key. It is built once per
-		''' comparer, so ableProjectGroup is fixed by the constructor.
+		''' comparer, so isBuilder is fixed by the constructor.
 		''' </summary>
-		Private Function GetCreditorQueueNames(ableProjectGroup As Boolean) As ArrayList
+		Private Function GetCreditorQueueNames(isBuilder As Boolean) As ArrayList
 			If _creditorQueueNames Is Nothing Then
 
 				Dim queueNames As New ArrayList
-				queueNames.Add(StringUtils.CreditorQueueName2(1, 1, ableProjectGroup))
-				queueNames.Add(StringUtils.CreditorQueueName2(2, 1, ableProjectGroup))
-				queueNames.Add(StringUtils.CreditorQueueName2(10, 1, ableProjectGroup))
-				queueNames.Add(StringUtils.CreditorQueueName2(10, 2, ableProjectGroup))
-				queueNames.Add(StringUtils.CreditorQueueName2(10, 3, ableProjectGroup))
-				queueNames.Add(StringUtils.CreditorQueueName2(10, 4, ableProjectGroup))
-				queueNames.Add(StringUtils.CreditorQueueName2(3, 1, ableProjectGroup))
-				queueNames.Add(StringUtils.CreditorQueueName2(3, 2, ableProjectGroup))
-				queueNames.Add(StringUtils.CreditorQueueName2(3, 3, ableProjectGroup))
-				queueNames.Add(StringUtils.CreditorQueueName2(3, 4, ableProjectGroup))
-				queueNames.Add(StringUtils.CreditorQueueName2(41, 1, ableProjectGroup))
-				queueNames.Add(StringUtils.CreditorQueueName2(42, 1, ableProjectGroup))
-				queueNames.Add(StringUtils.CreditorQueueName2(43, 1, ableProjectGroup))
-				queueNames.Add(StringUtils.CreditorQueueName2(43, 2, ableProjectGroup))
-				queueNames.Add(StringUtils.CreditorQueueName2(43, 3, ableProjectGroup))
-				queueNames.Add(StringUtils.CreditorQueueName2(43, 4, ableProjectGroup))
-				queueNames.Add(StringUtils.CreditorQueueName2(44, 1, ableProjectGroup))
-				queueNames.Add(StringUtils.CreditorQueueName2(44, 2, ableProjectGroup))
-				queueNames.Add(StringUtils.CreditorQueueName2(44, 3, ableProjectGroup))
-				queueNames.Add(StringUtils.CreditorQueueName2(44, 4, ableProjectGroup))
+				queueNames.Add(StringUtils.CreditorQueueName2(1, 1, isBuilder))
+				queueNames.Add(StringUtils.CreditorQueueName2(2, 1, isBuilder))
+				queueNames.Add(StringUtils.CreditorQueueName2(10, 1, isBuilder))
+				queueNames.Add(StringUtils.CreditorQueueName2(10, 2, isBuilder))
+				queueNames.Add(StringUtils.CreditorQueueName2(10, 3, isBuilder))
+				queueNames.Add(StringUtils.CreditorQueueName2(10, 4, isBuilder))
+				queueNames.Add(StringUtils.CreditorQueueName2(3, 1, isBuilder))
+				queueNames.Add(StringUtils.CreditorQueueName2(3, 2, isBuilder))
+				queueNames.Add(StringUtils.CreditorQueueName2(3, 3, isBuilder))
+				queueNames.Add(StringUtils.CreditorQueueName2(3, 4, isBuilder))
+				queueNames.Add(StringUtils.CreditorQueueName2(41, 1, isBuilder))
+				queueNames.Add(StringUtils.CreditorQueueName2(42, 1, isBuilder))
+				queueNames.Add(StringUtils.CreditorQueueName2(43, 1, isBuilder))
+				queueNames.Add(StringUtils.CreditorQueueName2(43, 2, isBuilder))
+				queueNames.Add(StringUtils.CreditorQueueName2(43, 3, isBuilder))
+				queueNames.Add(StringUtils.CreditorQueueName2(43, 4, isBuilder))
+				queueNames.Add(StringUtils.CreditorQueueName2(44, 1, isBuilder))
+				queueNames.Add(StringUtils.CreditorQueueName2(44, 2, isBuilder))
+				queueNames.Add(StringUtils.CreditorQueueName2(44, 3, isBuilder))
+				queueNames.Add(StringUtils.CreditorQueueName2(44, 4, isBuilder))
 				Dim newOrder As Integer = 50
 				' 50 fits in a Byte, so CByte cannot overflow here.
-				queueNames.Add(StringUtils.CreditorQueueName2(CByte(newOrder), 1, ableProjectGroup))
-				queueNames.Add(StringUtils.CreditorQueueName2(CByte(newOrder), 2, ableProjectGroup))
-				queueNames.Add(StringUtils.CreditorQueueName2(CByte(newOrder), 3, ableProjectGroup))
-				queueNames.Add(StringUtils.CreditorQueueName2(CByte(newOrder), 4, ableProjectGroup))
+				queueNames.Add(StringUtils.CreditorQueueName2(CByte(newOrder), 1, isBuilder))
+				queueNames.Add(StringUtils.CreditorQueueName2(CByte(newOrder), 2, isBuilder))
+				queueNames.Add(StringUtils.CreditorQueueName2(CByte(newOrder), 3, isBuilder))
+				queueNames.Add(StringUtils.CreditorQueueName2(CByte(newOrder), 4, isBuilder))
 				_creditorQueueNames = queueNames
 
 			End If
@@ -143,7 +143,7 @@ Public Class RegistryTotalsView
 
 
 		Public Function Compare(x As Object, y As Object) As Integer Implements IComparer.Compare
-			Dim l As ArrayList = GetCreditorQueueNames(ableProjectGroup)
+			Dim l As ArrayList = GetCreditorQueueNames(_isBuilder)
 			' When both names are known, list position decides the order.
 			If l.Contains(x) AndAlso l.Contains(y) Then
 				Return l.IndexOf(x).CompareTo(l.IndexOf(y))

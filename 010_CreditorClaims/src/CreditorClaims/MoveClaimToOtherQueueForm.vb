@@ -7,18 +7,18 @@ Public Class MoveClaimToOtherQueueForm
     Public ReasonText As String
     Public IncludeDateText As String
 
-    Public Sub New(ByVal queue As Byte, ByVal part As Byte, ByVal ableProjectGroup As Boolean, Optional ByVal reason As String = "")
+    Public Sub New(ByVal queue As Byte, ByVal part As Byte, ByVal isBuilder As Boolean, Optional ByVal reason As String = "")
         InitializeComponent()
 
         txtReasonIncludeDate.Text = Date.Now.ToShortDateString
-        lblQueue.Text = GetQueue(queue, part, ableProjectGroup)
+        lblQueue.Text = GetQueue(queue, part, isBuilder)
         ' OK starts disabled. Setting the reason below raises TextChanged only if it differs from
         ' the empty text, so an empty reason leaves OK disabled.
         btnOk.Enabled = False
         txtReasonMove.Text = reason
     End Sub
 
-    Private Function GetQueue(ByVal queue As Byte, ByVal part As Byte, ByVal ableProjectGroup As Boolean) As String
+    Private Function GetQueue(ByVal queue As Byte, ByVal part As Byte, ByVal isBuilder As Boolean) As String
         Dim output As String = String.Empty
 
         ' Returns early, so the " за реестром" suffix is never added for 50.
@@ -44,7 +44,7 @@ Public Class MoveClaimToOtherQueueForm
             Case 3, 10, 43, 44
                 Select Case queue
                     Case 3
-                        output = String.Format("В {0} очередь, ", IIf(ableProjectGroup, "четвёртую", "третью"))
+                        output = String.Format("В {0} очередь, ", IIf(isBuilder, "четвёртую", "третью"))
                     Case 10, 43
                         output = "В третью очередь, "
                     Case 44

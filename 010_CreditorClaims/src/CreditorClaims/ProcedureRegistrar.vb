@@ -116,12 +116,12 @@ Namespace CreditorClaims
                         debtorShortName = newProcInfo.Debtor.ShortName
                         TraceRegister(debtorShortName, "Выбрана процедура ""{0}""", newProcInfo.Debtor.ShortName)
 
-                        Dim ableProjectGroup = New DataExchangeSettingsExtended()
+                        Dim exchangeSettings = New DataExchangeSettingsExtended()
                         ' In trial mode the exchange settings form is not shown, and the step is
                         ' handled like SkipExchange.
                         If Not StartupModule.PendingConfig.IsTrial Then
                             TraceRegister(debtorShortName, "Открывается форма настроек обмена данных по регистрируемой процедуре")
-                            dataExchangeResult = ShowDataExchangeSettings(newProcInfo, ableProjectGroup)
+                            dataExchangeResult = ShowDataExchangeSettings(newProcInfo, exchangeSettings)
                         Else
                             TraceRegister(debtorShortName, "Форма настроек обмена данных не будет открыта, т.к. обмен данных недоступен в триальной версии программы")
                             dataExchangeResult = ProcedureStep.SkipExchange
@@ -144,10 +144,10 @@ Namespace CreditorClaims
                                 ' still False, so the outer handler does not delete them again.
                                 CreateTempProcedure(newProcInfo)
                                 tempRecordsCreated = True
-                                SaveDataExchangeSettings(ableProjectGroup, newProcInfo)
+                                SaveDataExchangeSettings(exchangeSettings, newProcInfo)
 
                                 TraceRegister(debtorShortName, "Начало обмена данных.")
-                                Dim exchangeResult = DataTransfer(newProcInfo, ableProjectGroup)
+                                Dim exchangeResult = DataTransfer(newProcInfo, exchangeSettings)
                                 TraceRegister(debtorShortName, "Завершение обмена данных.")
 
                                 Dim docsCount As Integer = 0

@@ -139,11 +139,11 @@ Public Class RecipientsBuilder
         Return BO.DeptorBO.GetDebtorInfo(BO.ManagerProcedureBO.GetByManProcId(_manProcId).ManagerProcedure(0).deptor_id)
     End Function
 
-    Private Function GetCreditorAddress(row As DataRow, Optional ableProjectGroup As Boolean = False) As String
+    Private Function GetCreditorAddress(row As DataRow, Optional isRegistryRow As Boolean = False) As String
         Dim as_FullAddress As String = String.Empty
         Dim amp_FactAddress As String = String.Empty
         Try
-            If ableProjectGroup Then
+            If isRegistryRow Then
                 as_FullAddress = StringUtils.GetFullAddress(GetFieldValue(row, "_post_index2"), GetFieldValue(row, "_region2"), GetFieldValue(row, "_city2"), GetFieldValue(row, "_a_address2"))
                 amp_FactAddress = StringUtils.GetFullAddress(GetFieldValue(row, "_post_index"), GetFieldValue(row, "_region"), GetFieldValue(row, "_city"), GetFieldValue(row, "_a_address"))
             Else

@@ -3,11 +3,11 @@ Partial Class CurrentRegistryForm
   Inherits System.Windows.Forms.Form
 
   'Форма переопределяет dispose для очистки списка компонентов.
-  Protected Overrides Sub Dispose(ByVal on_type As Boolean)
-    If on_type AndAlso components IsNot Nothing Then
+  Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+    If disposing AndAlso components IsNot Nothing Then
       components.Dispose()
     End If
-    MyBase.Dispose(on_type)
+    MyBase.Dispose(disposing)
   End Sub
 
   'Является обязательной для конструктора форм Windows Forms

@@ -83,7 +83,7 @@ Public Partial Class ClubAuMessengerForm
 		End Get
 	End Property
 
-	Public Sub New(m_actions As Boolean, panelHeight As Integer)
+	Public Sub New(docked As Boolean, panelHeight As Integer)
 
 		' Этот вызов является обязательным для конструктора.
 		InitializeComponent()
@@ -94,7 +94,7 @@ Public Partial Class ClubAuMessengerForm
 		Me.AutoScaleDimensions = New SizeF(96.0F, 96.0F)
 		Me.AutoScaleMode = Windows.Forms.AutoScaleMode.Dpi
 
-		withActions = m_actions
+		withActions = docked
 
 		btnMinimize.BackgroundImage = iconMinimizeForm
 		btnClose.BackgroundImage = iconCloseForm

@@ -20,7 +20,7 @@ Partial Public Class CreditorClaimForm
     Public Sub New(claim_id As Guid, manproc_id As Guid, ChangeData As Boolean, isArchived As Boolean, Optional isArbitrMenu As Boolean = False)
         MyClass.New()
         If GALRIRIX.GARTARO.Common.Settings.Instance.ASaveLog Then
-            If ChangeData Then _claimNumber = "Создана запись " Else _claimNumber = "Изменена запись "
+            If ChangeData Then _logAction = "Создана запись " Else _logAction = "Изменена запись "
         End If
         ' ChangeData both picks the log prefix and forces IsNew to True.
         _hasChanges = ChangeData
@@ -43,7 +43,7 @@ Partial Public Class CreditorClaimForm
     Public Sub New(manproc_id As Guid, building_id As Guid)
         MyClass.New()
         If GALRIRIX.GARTARO.Common.Settings.Instance.ASaveLog Then
-            _claimNumber = "Создана запись "
+            _logAction = "Создана запись "
         End If
         ' This has to be set before ApplyDpiScaling, which reads these dimensions.
         Me.AutoScaleDimensions = Me.CurrentAutoScaleDimensions
@@ -656,12 +656,12 @@ Partial Public Class CreditorClaimForm
 
 #Region "Логирование"
     Private Sub WriteLog(ByVal claim_CreditorClaim As GALRIRIX.GARTARO.Data.CreditorRegistryDS.CreditorClaimRow)
-        ' _claimNumber is appended to on every call, so saving twice on one form repeats the
+        ' _logAction is appended to on every call, so saving twice on one form repeats the
         ' building text.
-        _claimNumber &= "Требование по """ & linkBuilding.ComboBox.Text & """"
+        _logAction &= "Требование по """ & linkBuilding.ComboBox.Text & """"
         ' A description is built only for created records. For edits, nothing is logged unless
         ' _isInitialized was already set.
-        If (_claimNumber.Contains("Создана запись ")) Then
+        If (_logAction.Contains("Создана запись ")) Then
             _claimDescription = String.Format("Требование кредитора {0}, объект строительства ""{1}"", дата включения: {2}, размер: {3}",
                     linkCreditor.txtText.Text,
                     linkBuilding.ComboBox.Text,
@@ -671,7 +671,7 @@ Partial Public Class CreditorClaimForm
         End If
         If _isInitialized Then
             Dim obj As LogsController = New LogsController
-            obj.AddLogsToRow(claim_CreditorClaim, _claimNumber, _claimDescription, GartaroState.CurrentUser2.Id, _manProcId, False, True)
+            obj.AddLogsToRow(claim_CreditorClaim, _logAction, _claimDescription, GartaroState.CurrentUser2.Id, _manProcId, False, True)
             obj.SaveLogsToDB(Nothing)
         End If
     End Sub

@@ -79,7 +79,7 @@ Partial Public Class CreditorClaimForm
     Private _buildingRestValue As Decimal
     Private _previousSum As Decimal
     Private _previousRest As Decimal
-    Private _claimNumber As String = String.Empty
+    Private _logAction As String = String.Empty
     Private _claimDescription As String = String.Empty
     Private _includeReason As String = String.Empty
     ''' <summary>

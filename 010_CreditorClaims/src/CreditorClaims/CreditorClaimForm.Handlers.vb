@@ -662,7 +662,7 @@ Partial Public Class CreditorClaimForm
         ' A description is built only for created records. For edits, nothing is logged unless
         ' _isInitialized was already set.
         If (_logAction.Contains("Создана запись ")) Then
-            _claimDescription = String.Format("Требование кредитора {0}, объект строительства ""{1}"", дата включения: {2}, размер: {3}",
+            _logDetails = String.Format("Требование кредитора {0}, объект строительства ""{1}"", дата включения: {2}, размер: {3}",
                     linkCreditor.txtText.Text,
                     linkBuilding.ComboBox.Text,
                     txtDateIncludeReason.Text,
@@ -671,7 +671,7 @@ Partial Public Class CreditorClaimForm
         End If
         If _isInitialized Then
             Dim obj As LogsController = New LogsController
-            obj.AddLogsToRow(claim_CreditorClaim, _logAction, _claimDescription, GartaroState.CurrentUser2.Id, _manProcId, False, True)
+            obj.AddLogsToRow(claim_CreditorClaim, _logAction, _logDetails, GartaroState.CurrentUser2.Id, _manProcId, False, True)
             obj.SaveLogsToDB(Nothing)
         End If
     End Sub

@@ -226,7 +226,7 @@ Partial Public Class CreditorClaimForm
         If Not IsNew AndAlso Not _hasChanges AndAlso _
             Settings.Instance.ASaveLog Then
 
-            _claimDescription = BuildChangeLog(claim, reason)
+            _logDetails = BuildChangeLog(claim, reason)
 
         End If
 

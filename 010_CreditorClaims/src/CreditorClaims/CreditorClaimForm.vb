@@ -80,7 +80,7 @@ Partial Public Class CreditorClaimForm
     Private _previousSum As Decimal
     Private _previousRest As Decimal
     Private _logAction As String = String.Empty
-    Private _claimDescription As String = String.Empty
+    Private _logDetails As String = String.Empty
     Private _includeReason As String = String.Empty
     ''' <summary>
     ''' A factor of 1.0 leaves sizes unchanged; at 150% display scaling it would be 1.5, so a 100

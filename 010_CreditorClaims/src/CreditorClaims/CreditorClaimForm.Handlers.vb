@@ -28,8 +28,8 @@ Partial Public Class CreditorClaimForm
         _manProcId = manproc_id
 
         ' The procedure must exist; an empty result fails on the (0) index.
-        Dim manprocID = ManagerProcedureBO.GetByManProcId(manproc_id).ManagerProcedure(0)
-        _allowEditing = UserProcedureBO.CheckUserProcedure(GartaroState.CurrentUser2.Id, manprocID.manproc_id)
+        Dim manProcRow = ManagerProcedureBO.GetByManProcId(manproc_id).ManagerProcedure(0)
+        _allowEditing = UserProcedureBO.CheckUserProcedure(GartaroState.CurrentUser2.Id, manProcRow.manproc_id)
 
         _isArchived = isArchived
         _isArbitrMenu = isArbitrMenu
@@ -54,8 +54,8 @@ Partial Public Class CreditorClaimForm
         _claimKind = 100
         _claimSubKind = 0
 
-        Dim manprocID = ManagerProcedureBO.GetByManProcId(manproc_id).ManagerProcedure(0)
-        _allowEditing = UserProcedureBO.CheckUserProcedure(GartaroState.CurrentUser2.Id, manprocID.manproc_id)
+        Dim manProcRow = ManagerProcedureBO.GetByManProcId(manproc_id).ManagerProcedure(0)
+        _allowEditing = UserProcedureBO.CheckUserProcedure(GartaroState.CurrentUser2.Id, manProcRow.manproc_id)
 
         _buildingId = building_id
         If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then

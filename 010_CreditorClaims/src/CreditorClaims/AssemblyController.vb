@@ -30,7 +30,7 @@ Imports GARTARO.Data.CS.AttachedFile
 
 Namespace CreditorClaims
     Public Class AssemblyController
-        Inherits ControllerBase2
+        Inherits SectionController
 
         Private Shared Log As ILog = OptimizationLog.Log
         Private Shared LogForm As ILog = LogManager.GetLogger(GetType(AssemblyController))
@@ -2357,7 +2357,7 @@ Namespace CreditorClaims
         ''' Создание представителя кредитора
         ''' </summary>
         ''' <param name="representativeJson">json представителя</param>
-        Public Function CreateRepresentative2(ByVal representativeJson As String) As String
+        Public Function CreateRepresentative(ByVal representativeJson As String) As String
             CType(GARTAROBaseController.Instance, MainMenuController).SendDatamartStatistic(DMStatisticSections.CreditorRepresentative)
             Dim creditorRepresentativeController As CreditorRepresentativeController = New CreditorRepresentativeController(DB.g_Connection)
             Dim representative As CreditorRepresentativeRegister = JsonConvert.DeserializeObject(Of CreditorRepresentativeRegister)(representativeJson)
@@ -2368,7 +2368,7 @@ Namespace CreditorClaims
         ''' Удаление представителя кредитора по id
         ''' </summary>
         ''' <param name="representativeId">id представителя</param>
-        Public Function DeleteRepresentativeById2(ByVal representativeId As Guid) As Boolean
+        Public Function DeleteRepresentativeById(ByVal representativeId As Guid) As Boolean
             Return CType(New CreditorRepresentativeController(DB.g_Connection), ICreditorRepresentativeController).DeleteRepresentativeById(representativeId)
         End Function
 #End Region

@@ -20,46 +20,46 @@ Partial Public Class CreditorClaimForm
     Public Sub New(claim_id As Guid, manproc_id As Guid, ChangeData As Boolean, isArchived As Boolean, Optional isArbitrMenu As Boolean = False)
         MyClass.New()
         If GALRIRIX.GARTARO.Common.Settings.Instance.ASaveLog Then
-            If ChangeData Then _claimNumber = "Создана запись " Else _claimNumber = "Изменена запись "
+            If ChangeData Then _logAction = "Создана запись " Else _logAction = "Изменена запись "
         End If
         ' ChangeData both picks the log prefix and forces IsNew to True.
         _hasChanges = ChangeData
-        SenderId = claim_id
-        _claimId = manproc_id
+        _claimId = claim_id
+        _manProcId = manproc_id
 
         ' The procedure must exist; an empty result fails on the (0) index.
-        Dim manprocID = ManagerProcedureBO.GetByManProcId(manproc_id).ManagerProcedure(0)
-        _allowEditing = UserProcedureBO.CheckUserProcedure(GartaroState.CurrentUser2.Id, manprocID.manproc_id)
+        Dim manProcRow = ManagerProcedureBO.GetByManProcId(manproc_id).ManagerProcedure(0)
+        _allowEditing = UserProcedureBO.CheckUserProcedure(GartaroState.CurrentUser2.Id, manProcRow.manproc_id)
 
         _isArchived = isArchived
         _isArbitrMenu = isArbitrMenu
         ' _projectGroup is loaded only in enterprise mode, the only mode whose permission checks
         ' read it.
         If (Common.g_IsEnterprise) Then
-            Me._projectGroup = GARTARO.Data.CS.UserPermission.ProjectGroupController.Instance.GetByManProcId(Me._claimId)
+            Me._projectGroup = GARTARO.Data.CS.UserPermission.ProjectGroupController.Instance.GetByManProcId(Me._manProcId)
         End If
     End Sub
 
     Public Sub New(manproc_id As Guid, building_id As Guid)
         MyClass.New()
         If GALRIRIX.GARTARO.Common.Settings.Instance.ASaveLog Then
-            _claimNumber = "Создана запись "
+            _logAction = "Создана запись "
         End If
         ' This has to be set before ApplyDpiScaling, which reads these dimensions.
         Me.AutoScaleDimensions = Me.CurrentAutoScaleDimensions
         Me.AutoScaleMode = AutoScaleMode.Dpi
         ApplyDpiScaling()
         EfrsbMsgLink.Visible = False
-        _claimId = manproc_id
+        _manProcId = manproc_id
         _claimKind = 100
         _claimSubKind = 0
 
-        Dim manprocID = ManagerProcedureBO.GetByManProcId(manproc_id).ManagerProcedure(0)
-        _allowEditing = UserProcedureBO.CheckUserProcedure(GartaroState.CurrentUser2.Id, manprocID.manproc_id)
+        Dim manProcRow = ManagerProcedureBO.GetByManProcId(manproc_id).ManagerProcedure(0)
+        _allowEditing = UserProcedureBO.CheckUserProcedure(GartaroState.CurrentUser2.Id, manProcRow.manproc_id)
 
         _buildingId = building_id
         If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then
-            Me._projectGroup = GARTARO.Data.CS.UserPermission.ProjectGroupController.Instance.GetByManProcId(Me._claimId)
+            Me._projectGroup = GARTARO.Data.CS.UserPermission.ProjectGroupController.Instance.GetByManProcId(Me._manProcId)
         End If
     End Sub
 #End Region
@@ -92,7 +92,7 @@ Partial Public Class CreditorClaimForm
     ''' </summary>
     Private ReadOnly Property IsNew() As Boolean
         Get
-            Return ((SenderId = Guid.Empty) OrElse _hasChanges)
+            Return ((_claimId = Guid.Empty) OrElse _hasChanges)
         End Get
     End Property
 
@@ -278,7 +278,7 @@ Partial Public Class CreditorClaimForm
         Dim creditorClaim = _claimDataSet.CreditorClaim(0)
         If chkCreateArch.Checked Then
             txtDateIn.Text = Date.Now.ToShortDateString()
-            txtNumberLineNext.Text = CreditorClaimBO.GetNextNumberLine(_claimId, _claimKind, _claimSubKind, GetBuildingId(), Nothing).ToString()
+            txtNumberLineNext.Text = CreditorClaimBO.GetNextNumberLine(_manProcId, _claimKind, _claimSubKind, GetBuildingId(), Nothing).ToString()
             txtNumberLine.Text = DBCommon.StringDBValue(creditorClaim, "number_line", DBCommon.DBTypeEnum.Number)
         Else
             ' Unchecking restores the stored inclusion date.
@@ -289,7 +289,7 @@ Partial Public Class CreditorClaimForm
 
     Private Sub FillNoteText(ByVal sender As Object, ByVal e As EventArgs) Handles txtNumberLineNext.TextChanged
         If sender IsNot txtDateIn OrElse chkCreateArch.Checked Then
-            Dim manager_name = ManagerBO.GetManagerName(ManagerProcedureBO.GetByManProcId(_claimId).ManagerProcedure(0).manager_id, True, Nothing, False)
+            Dim manager_name = ManagerBO.GetManagerName(ManagerProcedureBO.GetByManProcId(_manProcId).ManagerProcedure(0).manager_id, True, Nothing, False)
             Dim pattern = "№\d+\s*от\s*\d{2}\.\d{2}\.(\d{2}|\d{4});\s*\w*\s*\w\.\w\.$"
             ' An existing note is only replaced when it is empty or already ends in the generated
             ' form: number, "от", a dd.mm.yy or dd.mm.yyyy date, a semicolon, one word and two
@@ -327,7 +327,7 @@ Partial Public Class CreditorClaimForm
             If (buildingId = Guid.Empty) Then
                 res = -1
             Else
-                res = CreditorRegistryBO.GetCreditorNumberForBuilding(_claimId, creditorId, buildingId, Nothing)
+                res = CreditorRegistryBO.GetCreditorNumberForBuilding(_manProcId, creditorId, buildingId, Nothing)
             End If
         End If
         Return res
@@ -359,7 +359,7 @@ Partial Public Class CreditorClaimForm
     Private Sub FillNextLineNumber()
         Dim buildingId As Guid = GetBuildingId()
         If (buildingId <> Guid.Empty) Then
-            txtNumberLine.Text = CreditorClaimBO.GetNextNumberLine(_claimId, _claimKind, _
+            txtNumberLine.Text = CreditorClaimBO.GetNextNumberLine(_manProcId, _claimKind, _
                                             _claimSubKind, buildingId, Nothing)
         End If
     End Sub
@@ -367,7 +367,7 @@ Partial Public Class CreditorClaimForm
     Private Sub FillNextClaimNumber()
         Dim buildingId As Guid = GetBuildingId()
         If buildingId <> Guid.Empty Then
-            Me.txtClaimNo.Text = CStr(CreditorClaimBO.GetNextNumber(Me._claimId, buildingId, Me._claimKind, Nothing))
+            Me.txtClaimNo.Text = CStr(CreditorClaimBO.GetNextNumber(Me._manProcId, buildingId, Me._claimKind, Nothing))
         End If
     End Sub
     Private Sub FillCreditorNumber()
@@ -510,7 +510,7 @@ Partial Public Class CreditorClaimForm
 
         ' The line-number uniqueness check applies only to claims outside a group.
         If (creditorClaim.Isclaim_group_idNull() AndAlso Me.txtNumberLine.Text.Length > 0) Then
-            If CreditorClaimBO.IsNumberLineExist(Me._claimId, currentBuildingId,
+            If CreditorClaimBO.IsNumberLineExist(Me._manProcId, currentBuildingId,
                                                  Me._claimKind, Me._claimSubKind,
                                                  creditorClaim.claim_id, Me.txtNumberLine.Text) Then
                 If Not Alert.OkCancel(Me, "В реестре уже существует требование с таким номером записи" & vbNewLine & "Продолжить создание?") Then
@@ -613,10 +613,10 @@ Partial Public Class CreditorClaimForm
         If (IsNew) Then
             ' создание новой записи
             CreditorClaimBO.Create(Me._claimDataSet, "", Nothing)
-            ' Setting SenderId turns IsNew false unless the form was opened with ChangeData, so
+            ' Setting _claimId turns IsNew false unless the form was opened with ChangeData, so
             ' every IsNew test that has to see the record as new is taken before this point,
             ' coOwnersExecuteByDates included.
-            Me.SenderId = creditorClaim.claim_id
+            Me._claimId = creditorClaim.claim_id
             ' The registry entry is written only when the claim is included and an original
             ' registry row was loaded.
             If cbInclude.Checked AndAlso _originalDataSet.CreditorRegistry.Count > 0 Then
@@ -656,13 +656,13 @@ Partial Public Class CreditorClaimForm
 
 #Region "Логирование"
     Private Sub WriteLog(ByVal claim_CreditorClaim As GALRIRIX.GARTARO.Data.CreditorRegistryDS.CreditorClaimRow)
-        ' _claimNumber is appended to on every call, so saving twice on one form repeats the
+        ' _logAction is appended to on every call, so saving twice on one form repeats the
         ' building text.
-        _claimNumber &= "Требование по """ & linkBuilding.ComboBox.Text & """"
+        _logAction &= "Требование по """ & linkBuilding.ComboBox.Text & """"
         ' A description is built only for created records. For edits, nothing is logged unless
         ' _isInitialized was already set.
-        If (_claimNumber.Contains("Создана запись ")) Then
-            _claimDescription = String.Format("Требование кредитора {0}, объект строительства ""{1}"", дата включения: {2}, размер: {3}",
+        If (_logAction.Contains("Создана запись ")) Then
+            _logDetails = String.Format("Требование кредитора {0}, объект строительства ""{1}"", дата включения: {2}, размер: {3}",
                     linkCreditor.txtText.Text,
                     linkBuilding.ComboBox.Text,
                     txtDateIncludeReason.Text,
@@ -671,7 +671,7 @@ Partial Public Class CreditorClaimForm
         End If
         If _isInitialized Then
             Dim obj As LogsController = New LogsController
-            obj.AddLogsToRow(claim_CreditorClaim, _claimNumber, _claimDescription, GartaroState.CurrentUser2.Id, _claimId, False, True)
+            obj.AddLogsToRow(claim_CreditorClaim, _logAction, _logDetails, GartaroState.CurrentUser2.Id, _manProcId, False, True)
             obj.SaveLogsToDB(Nothing)
         End If
     End Sub

@@ -36,10 +36,10 @@ Partial Public Class CreditorClaimForm
     'Заявитель
     'Коментарии
 
-    Private SenderId As Guid = Guid.Empty
+    Private _claimId As Guid = Guid.Empty
     Private _claimKind As Byte = 0
     Private _claimSubKind As Byte = 1
-    Private _claimId As Guid = Guid.Empty
+    Private _manProcId As Guid = Guid.Empty
     Private _buildingId As Guid = Guid.Empty
     Private _allowEditing As Boolean = True
     Private _isDirty As Boolean
@@ -79,8 +79,8 @@ Partial Public Class CreditorClaimForm
     Private _buildingRestValue As Decimal
     Private _previousSum As Decimal
     Private _previousRest As Decimal
-    Private _claimNumber As String = String.Empty
-    Private _claimDescription As String = String.Empty
+    Private _logAction As String = String.Empty
+    Private _logDetails As String = String.Empty
     Private _includeReason As String = String.Empty
     ''' <summary>
     ''' A factor of 1.0 leaves sizes unchanged; at 150% display scaling it would be 1.5, so a 100

@@ -481,12 +481,12 @@ Partial Public Class CreditorClaimForm2
 
     ' Fields are updated only when the dialog returns OK. Cancel leaves them as they were.
     If forms.ShowDialog = Windows.Forms.DialogResult.OK Then
-      SplitAmount(forms.iok,
+      SplitAmount(forms.PercentSum,
                   txtClaimSumRub.Text,
                   txtClaimSumKop.Text)
 
-      txtPercRate.Text = String.Format("{0:P}", forms.iol)
-      txtPercPeriod.Text = forms.iom
+      txtPercRate.Text = String.Format("{0:P}", forms.RateFraction)
+      txtPercPeriod.Text = forms.PeriodDays
     End If
 
   End Sub

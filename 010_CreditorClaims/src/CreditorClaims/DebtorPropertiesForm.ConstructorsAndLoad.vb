@@ -304,9 +304,9 @@ Partial Public Class DebtorPropertiesForm
                 OrElse PhysicalId = DBCommon.GetGuid(DBCommon.ManagerProcedureType.Protection))
 
             If HasChanges Then
-                UcPhysicalProps1.afo.ObjectForScripting = Me
+                UcPhysicalProps1.webBrowser.ObjectForScripting = Me
                 UcPhysicalProps1.PathToIndex = PathHelper.DebtorIndex
-                UcPhysicalProps1.kth()
+                UcPhysicalProps1.LoadBrowser()
 
                 btnExtractFromEGRUL.Visible = False
 

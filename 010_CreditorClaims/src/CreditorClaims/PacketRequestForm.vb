@@ -1102,8 +1102,8 @@ Namespace CreditorClaims
 
 #End Region
 
-        Public Function Ajax(vel As String) As String Implements IExternalPacketRequest.Ajax
-            Return AjaxRequest(vel)
+        Public Function Ajax(url As String) As String Implements IExternalPacketRequest.Ajax
+            Return AjaxRequest(url)
         End Function
 
         Public Sub OpenTemplateInfoPage(url As String) Implements IExternalPacketRequest.OpenTemplateInfoPage
@@ -1872,12 +1872,12 @@ Namespace CreditorClaims
             Return JsonConvert.SerializeObject(passportForm.PassportInfo)
         End Function
 
-        Public Function GetKO(vel As String) As String Implements IRegulationContactExternal.GetKO
-            Return regulationContactBO.GetRegulationContactFromProbili(vel)
+        Public Function GetKO(contactCode As String) As String Implements IRegulationContactExternal.GetKO
+            Return regulationContactBO.GetRegulationContactFromProbili(contactCode)
         End Function
 
-        Public Function GetKOByType(vel As String, contactType As String) As String Implements IRegulationContactExternal.GetKOByType
-            Return regulationContactBO.GetRegulationContactByTypeFromProbili(vel, contactType)
+        Public Function GetKOByType(postIndex As String, contactType As String) As String Implements IRegulationContactExternal.GetKOByType
+            Return regulationContactBO.GetRegulationContactByTypeFromProbili(postIndex, contactType)
         End Function
 
         Public Function MorphSpouseName(spouseName As String) As String

@@ -5,15 +5,15 @@ Imports GALRIRIX.GARTARO.Data.BO
 Namespace CreditorClaims
 ''' <summary>
 ''' Works out the percents of a claim on the percents of another (claim_ref_id): the sum of the claim
-''' it refers to at the yearly rate for the days between two dates. Gives the sum (iok), the rate as a
-''' fraction (iol) and the number of days (iom).
+''' it refers to at the yearly rate for the days between two dates. Gives the sum (PercentSum), the rate as a
+''' fraction (RateFraction) and the number of days (PeriodDays).
 ''' </summary>
 Public Class PercentRateDialog
     Inherits Form
 
-    Public iok As Double
-    Public iol As Double
-    Public iom As String
+    Public PercentSum As Double
+    Public RateFraction As Double
+    Public PeriodDays As String
 
     Private ReadOnly _baseSum As Decimal
     Private ReadOnly _rate As New TextBox With {.Width = 80}
@@ -65,9 +65,9 @@ Public Class PercentRateDialog
             Return
         End If
         Dim days As Integer = (dateTo - dateFrom).Days
-        iol = rate / 100
-        iom = days.ToString()
-        iok = Math.Round(CDbl(_baseSum) * iol * days / 365, 2)
+        RateFraction = rate / 100
+        PeriodDays = days.ToString()
+        PercentSum = Math.Round(CDbl(_baseSum) * RateFraction * days / 365, 2)
         DialogResult = DialogResult.OK
     End Sub
 End Class

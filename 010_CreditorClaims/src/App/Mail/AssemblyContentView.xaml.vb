@@ -757,13 +757,13 @@ Public Class AssemblyContentView
     End Function
 
     Function CreateNewRepresentative(json As String) As String Implements IAssembly.CreateNewRepresentative
-        Return AssemblyController.CreateRepresentative2(json)
+        Return AssemblyController.CreateRepresentative(json)
     End Function
 
     Function DeleteRepresentative(json As String) As Boolean Implements IAssembly.DeleteRepresentative
         Dim representativeId As Guid, deleted As Boolean
         If Guid.TryParse(json, representativeId) Then
-            deleted = AssemblyController.DeleteRepresentativeById2(representativeId)
+            deleted = AssemblyController.DeleteRepresentativeById(representativeId)
         Else
             deleted = False
         End If

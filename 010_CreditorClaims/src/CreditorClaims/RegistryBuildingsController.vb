@@ -14,7 +14,7 @@ Namespace CreditorClaims
     ''' literals rather than using the constants. Renaming one therefore means changing both places,
     ''' or the action no longer reaches its handler.
     ''' </summary>
-    Public NotInheritable Class CommandNames2
+    Public NotInheritable Class RegistryBuildingCommands
         Public Const AddBuildingCommand As String = "NewRegistryBuilding"
         Public Const ShowBuildingPropsCommand As String = "ShowRegistryBuildingProps"
         Public Const DeleteBuildingCommand As String = "DeleteRegistryBuilding"
@@ -46,10 +46,10 @@ Namespace CreditorClaims
 
 	''' <summary>
 	''' Base controller for the construction-object registry views. It handles printing and the
-	''' archive toggle and passes every other command to ControllerBase2.
+	''' archive toggle and passes every other command to SectionController.
 	''' </summary>
 	Public Class RegistryBuildingsController
-        Inherits ControllerBase2
+        Inherits SectionController
         Private logger As ILog = LogManager.GetLogger("RegistryBuildingsController")
         Private Shared _registryBuildingsControllerInstance As RegistryBuildingsController = Nothing
 		Public Sub New(ByVal view As GALRIRIX.Common.UI.Base.IView)
@@ -81,14 +81,14 @@ Namespace CreditorClaims
             Dim isBuilderDeptor As Boolean = MyBase.GARTAROState.IsBuilderDeptor
 
             Select Case Command
-                Case CommandNames2.ShowArchiveCommand
+                Case RegistryBuildingCommands.ShowArchiveCommand
                     Return isBuilderDeptor AndAlso Not Settings.Instance.ARegistryBShowArch
-                Case CommandNames2.HideArchiveCommand
+                Case RegistryBuildingCommands.HideArchiveCommand
                     Return isBuilderDeptor AndAlso Settings.Instance.ARegistryBShowArch
-                Case CommandNames2.PrintBuildingsCommand, _
+                Case RegistryBuildingCommands.PrintBuildingsCommand, _
                     "GridSettingsMenu", _
-                    CommandNames2.ImportClipboardCommand, _
-                    CommandNames2.OpenTemplateCommand
+                    RegistryBuildingCommands.ImportClipboardCommand, _
+                    RegistryBuildingCommands.OpenTemplateCommand
                     Return isBuilderDeptor
 
             End Select
@@ -106,9 +106,9 @@ Namespace CreditorClaims
                     Return (GARTAROState.CurrentSection = "RegistryClaimBuildingsSection")
                 Case "RegistryCreditorBuildingsSection"
                     Return (GARTAROState.CurrentSection = "RegistryCreditorBuildingsSection")
-                Case CommandNames2.ShowArchiveCommand
+                Case RegistryBuildingCommands.ShowArchiveCommand
                     Return Settings.Instance.ARegistryBShowArch
-                Case CommandNames2.HideArchiveCommand
+                Case RegistryBuildingCommands.HideArchiveCommand
                     Return Not Settings.Instance.ARegistryBShowArch
                 Case Else
                     Return MyBase.CheckedCommand(Command)
@@ -121,7 +121,7 @@ Namespace CreditorClaims
             GAppContext.Instance.MainForm.Cursor = Cursors.WaitCursor
             Try
                 Select Case Command
-                    Case CommandNames2.PrintBuildingsCommand
+                    Case RegistryBuildingCommands.PrintBuildingsCommand
                         Me.PrintRegistryBuildings()
                     Case Else
                         MyBase.DoCommand(Command)
@@ -145,7 +145,7 @@ Namespace CreditorClaims
 
         Public Overrides ReadOnly Property PrintActions() As GALRIRIX.Common.UI.Base.Action()
             Get
-                Return New GALRIRIX.Common.UI.Base.Action() {ControllerBase2.PrintActionSet.Print}
+                Return New GALRIRIX.Common.UI.Base.Action() {SectionController.PrintActionSet.Print}
             End Get
         End Property
 

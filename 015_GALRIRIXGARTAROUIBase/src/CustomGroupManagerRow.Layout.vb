@@ -1,7 +1,7 @@
 Partial Public Class CustomGroupManagerRow
 
     ''' <summary>
-    ''' Lays out the header from left to right: the collapse icon, the group title, Title2 and Title3, then
+    ''' Lays out the header from left to right: the collapse icon, the group title, Subtitle and TitleNote, then
     ''' the info and done actions (icon and text) when shown, each rectangle kept for painting and
     ''' hit-testing; a light line closes the header at the bottom.
     ''' </summary>
@@ -15,9 +15,9 @@ Partial Public Class CustomGroupManagerRow
             x = rectIcon.Right + 5
         End If
         rectTitle = New Rectangle(x, rect.Y, GetTextWidth(gr, Me.ParentGroup.Title), rect.Height)
-        rectTitle2 = New Rectangle(rectTitle.Right, rect.Y, GetTextWidth(gr, Me.Title2), rect.Height)
-        rectTitle3 = New Rectangle(rectTitle2.Right, rect.Y, GetTextWidth(gr, Me.Title3), rect.Height)
-        x = rectTitle3.Right + 10
+        rectSubtitle = New Rectangle(rectTitle.Right, rect.Y, GetTextWidth(gr, Me.Subtitle), rect.Height)
+        rectTitleNote = New Rectangle(rectSubtitle.Right, rect.Y, GetTextWidth(gr, Me.TitleNote), rect.Height)
+        x = rectTitleNote.Right + 10
         LayoutAction(gr, IsInfoVisible, Me.TextInfo, x, iconTop, rect, rectIconInfo, rectTitleInfo)
         LayoutAction(gr, IsDoneVisible, Me.TextDone, x, iconTop, rect, rectIconDone, rectTitleDone)
         gr.DrawLine(Pens.LightGray, rect.Left, rect.Bottom - 1, rect.Right, rect.Bottom - 1)

@@ -14,13 +14,13 @@ Partial Public Class CustomGroupManagerRow
     ''' Layout rectangles in this row's client coordinates, used both to draw the parts and to
     ''' hit-test the mouse against them.
     ''' </summary>
-    Private rectIcon As Rectangle, rectTitle As Rectangle, rectTitle2 As Rectangle, rectIconInfo As Rectangle, rectTitleInfo As Rectangle, rectIconDone As Rectangle, rectTitleDone As Rectangle
+    Private rectIcon As Rectangle, rectTitle As Rectangle, rectSubtitle As Rectangle, rectIconInfo As Rectangle, rectTitleInfo As Rectangle, rectIconDone As Rectangle, rectTitleDone As Rectangle
     Private _ImgInfo As Image, _ImgInfoHover As Image, _ImgCollapse As Image, _ImgExpand As Image, _ImgDone As Image, _ImgDoneHover As Image
-    Public Property Title2 As String
-    ''' <summary>A third title after Title2, drawn in ForeColorTitle3.</summary>
-    Public Property Title3 As String
-    Public Property ForeColorTitle3 As Color = Color.Gray
-    Private rectTitle3 As Rectangle
+    Public Property Subtitle As String
+    ''' <summary>A note after the subtitle, drawn in TitleNoteForeColor.</summary>
+    Public Property TitleNote As String
+    Public Property TitleNoteForeColor As Color = Color.Gray
+    Private rectTitleNote As Rectangle
     Public Property TextInfo As String
     Public Property TextDone As String
     Public Property IsInfoVisible As Boolean
@@ -158,9 +158,9 @@ Partial Public Class CustomGroupManagerRow
         Me.PaintForeground(e.Graphics, e.ClientRectangle)
         If IsEnableGroupsCollapsed Then Me.PaintForegroundIcon(e, rectIcon)
         Me.PaintForegroundTitle(e, rectTitle, Me.ParentGroup.Title)
-        Me.PaintForegroundTitle(e, rectTitle2, Me.Title2)
-        Using brush As Brush = New SolidBrush(ForeColorTitle3)
-            Me.PaintForegroundTitle(e, rectTitle3, Me.Title3, brush, Me.Font)
+        Me.PaintForegroundTitle(e, rectSubtitle, Me.Subtitle)
+        Using brush As Brush = New SolidBrush(TitleNoteForeColor)
+            Me.PaintForegroundTitle(e, rectTitleNote, Me.TitleNote, brush, Me.Font)
         End Using
         If IsInfoVisible Then Me.PaintForegroundIconInfo(e)
         If IsDoneVisible Then Me.PaintForegroundIconDone(e)

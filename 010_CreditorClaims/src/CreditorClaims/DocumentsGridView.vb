@@ -146,7 +146,7 @@ Public Class DocumentsGridView
         End If
 
         If Not row.Isa_deadline_dateNull Then
-            groupheader.Title2 = row.a_deadline_date.ToShortDateString()
+            groupheader.Subtitle = row.a_deadline_date.ToShortDateString()
         End If
         AddHandler groupheader.ClickInfo, AddressOf OnClickInfo
         If Not CreditorClaims.GartaroState.IsGuest Then

@@ -227,8 +227,8 @@ Partial Public Class RegistryClaimCurView
             AddHandler groupHeader.ParentGroup.CollapsedChanged, AddressOf Me.SaveCurrentCollapsedState
             ' The scheduled amount appears in the header only when it is positive. Otherwise it is
             ' cleared.
-            groupHeader.Title3 = If(totalMoneyShedule > 0, String.Format("+ {0} руб. запланировано", totalMoneyShedule.ToString("n")), String.Empty)
-            groupHeader.ForeColorTitle3 = Color.Gray
+            groupHeader.TitleNote = If(totalMoneyShedule > 0, String.Format("+ {0} руб. запланировано", totalMoneyShedule.ToString("n")), String.Empty)
+            groupHeader.TitleNoteForeColor = Color.Gray
         End If
     End Sub
 

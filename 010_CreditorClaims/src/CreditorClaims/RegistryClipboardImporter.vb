@@ -43,7 +43,7 @@ Public Class RegistryClipboardImporter
         ' claim reason the user picks there.
         Dim caption As String = GetPodsudLiveBuildingCaption()
 
-        Dim clipboardtext As String = Client.MyComputer2.Computer.Clipboard.GetText()
+        Dim clipboardtext As String = My.Computer.Clipboard.GetText()
 
         If String.IsNullOrEmpty(clipboardtext) Then
             GALRIRIX.GARTARO.Common.Alert.Info(AppState.MainForm, "Не найдено данных для импорта в РЖП")

@@ -30,7 +30,7 @@ Public Class PropsBridge
             ' rethrown.
             If debtorForm.ShowDialog() = DialogResult.OK Then
                 Dim proc As String = DBCommon.GetShortCurrentProcedureName(DBCommon.GetProcedureType(ManagerProcedureBO.GetByManProcId(mp_id).ManagerProcedure(0).procedure_id))
-                Return JsonConvert.SerializeObject(New DebtorInfo2(Of GARTARO.Data.CS.FedresursMessages.Model.Debtor)(GetModelDebtor(debtorForm.DebtorRow, proc)))
+                Return JsonConvert.SerializeObject(New DebtorPropsResult(Of GARTARO.Data.CS.FedresursMessages.Model.Debtor)(GetModelDebtor(debtorForm.DebtorRow, proc)))
             End If
         Catch ex As Exception
             Logger.ErrorFormat("Ошибка при открытии формы свойств должника: {0}", ex)
@@ -45,7 +45,7 @@ Public Class PropsBridge
                 ' The isChanged argument only reaches the form. The model is built from the
                 ' procedure type stored for mp_id, read after the dialog closes.
                 Dim proc As String = DBCommon.GetShortCurrentProcedureName(DBCommon.GetProcedureType(ManagerProcedureBO.GetByManProcId(mp_id).ManagerProcedure(0).procedure_id))
-                Return JsonConvert.SerializeObject(New DebtorInfo2(Of GARTARO.Data.CS.FedresursMessages.Model.Debtor)(GetModelDebtor(debtorForm.DebtorRow, proc)))
+                Return JsonConvert.SerializeObject(New DebtorPropsResult(Of GARTARO.Data.CS.FedresursMessages.Model.Debtor)(GetModelDebtor(debtorForm.DebtorRow, proc)))
             End If
         Catch ex As Exception
             Logger.ErrorFormat("Ошибка при открытии формы свойств должника: {0}", ex)

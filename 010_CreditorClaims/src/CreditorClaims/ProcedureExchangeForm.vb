@@ -380,7 +380,7 @@ Partial Public Class ProcedureExchangeForm
         End If
 
         Dim s = New JavaScriptSerializer()
-        Return s.Serialize(New AccountRegistration2(Of Boolean, String, String, String)(isNeedRegister, String.Empty,
+        Return s.Serialize(New BankrotechAccountInfo(Of Boolean, String, String, String)(isNeedRegister, String.Empty,
                                                                               String.Empty, String.Empty))
     End Function
 

@@ -1,6 +1,6 @@
 Namespace GARTARO.Bankrotech.AccountRegistration
 ''' <summary>The Bankro.TECH account data the page receives: whether it must be registered, its email, domain and password.</summary>
-Public Class AccountRegistration2(Of TNeedRegister, TEmail, TDomain, TPassword)
+Public Class BankrotechAccountInfo(Of TNeedRegister, TEmail, TDomain, TPassword)
     Public Property NeedAccountRegister As TNeedRegister
     Public Property Email As TEmail
     Public Property Domain As TDomain

@@ -445,7 +445,7 @@ Public Class AccountSummaryView
 
     Public Overrides ReadOnly Property FilterSpec As GALRIRIX.Filters.Interface.FilterItemsSpecs
         Get
-            Return GALRIRIX.GARTARO.Data.FO.AccountingFO.F
+            Return GALRIRIX.GARTARO.Data.FO.AccountingFO.FieldSpecs
         End Get
     End Property
 

@@ -183,7 +183,7 @@ Public Class CreditorClaimsPage
 
     Public Overrides ReadOnly Property FilterSpec As FilterItemsSpecs
         Get
-            Return RegistryFO.F
+            Return RegistryFO.FieldSpecs
         End Get
     End Property
 

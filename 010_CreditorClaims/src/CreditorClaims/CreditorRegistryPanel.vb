@@ -155,7 +155,7 @@ Partial Public Class CreditorRegistryPanel
 
     Public Overrides ReadOnly Property FilterSpec() As GALRIRIX.Filters.Interface.FilterItemsSpecs
         Get
-            Return GALRIRIX.GARTARO.Data.FO.RegistryFO.F
+            Return GALRIRIX.GARTARO.Data.FO.RegistryFO.FieldSpecs
         End Get
     End Property
 

@@ -304,7 +304,7 @@ Public Class RegistryClaimCurViewState
 
     Public Overrides ReadOnly Property FilterSpec As GALRIRIX.Filters.Interface.FilterItemsSpecs
         Get
-            Return GALRIRIX.GARTARO.Data.FO.RegistryCurFO.F
+            Return GALRIRIX.GARTARO.Data.FO.RegistryCurFO.FieldSpecs
         End Get
     End Property
 

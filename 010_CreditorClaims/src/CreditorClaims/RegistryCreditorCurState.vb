@@ -117,7 +117,7 @@ Namespace CreditorClaims
 
         Public Overrides ReadOnly Property FilterSpec As FilterItemsSpecs
             Get
-                Return RegistryCurFO.F
+                Return RegistryCurFO.FieldSpecs
             End Get
         End Property
 

@@ -62,7 +62,7 @@ Namespace Hashing
 
         Public Overrides ReadOnly Property FilterSpec() As FilterItemsSpecs
             Get
-                Return MailAgreementFO.F
+                Return MailAgreementFO.FieldSpecs
             End Get
         End Property
 

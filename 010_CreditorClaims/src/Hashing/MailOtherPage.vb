@@ -54,7 +54,7 @@ Namespace Hashing
 
         Public Overrides ReadOnly Property FilterSpec() As FilterItemsSpecs
             Get
-                Return If(_documentType = MailOtherDS.document_enum.order, MailOrderFO.F, MailOtherFO.F)
+                Return If(_documentType = MailOtherDS.document_enum.order, MailOrderFO.FieldSpecs, MailOtherFO.FieldSpecs)
             End Get
         End Property
 

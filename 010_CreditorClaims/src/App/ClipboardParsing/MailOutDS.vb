@@ -67,7 +67,7 @@ Namespace App.ClipboardParsing
 
         Public Overrides ReadOnly Property FilterSpec() As FilterItemsSpecs
             Get
-                Return MailOutFO.F
+                Return MailOutFO.FieldSpecs
             End Get
         End Property
 
@@ -139,7 +139,7 @@ Namespace App.ClipboardParsing
 
         Public Overrides ReadOnly Property FilterSpec() As FilterItemsSpecs
             Get
-                Return MailRegistryFO.F
+                Return MailRegistryFO.FieldSpecs
             End Get
         End Property
 

@@ -61,7 +61,7 @@ Namespace App.Mail
 
         Public Overrides ReadOnly Property FilterSpec() As FilterItemsSpecs
             Get
-                Return MailInFO.F
+                Return MailInFO.FieldSpecs
             End Get
         End Property
 

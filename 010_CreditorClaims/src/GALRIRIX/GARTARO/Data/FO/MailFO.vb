@@ -5,14 +5,14 @@ Namespace GALRIRIX.GARTARO.Data.FO
 Public Class MailOutFO
     Inherits PresetFilters
 
-    Public Shared ReadOnly F As FilterItemsSpecs = CreateSpecs("MailOut", "Исходящая корреспонденция",
+    Public Shared ReadOnly FieldSpecs As FilterItemsSpecs = CreateSpecs("MailOut", "Исходящая корреспонденция",
         "mail_number", SqlDbType.NVarChar, "Номер", "document_name", SqlDbType.NVarChar, "Документ",
         "send_date", SqlDbType.DateTime, "Дата отправки", "notes", SqlDbType.NVarChar, "Примечание")
 
     Public Shared ReadOnly Instance As New MailOutFO()
 
     Private Sub New()
-        MyBase.New(F)
+        MyBase.New(FieldSpecs)
     End Sub
 End Class
 
@@ -20,14 +20,14 @@ End Class
 Public Class MailInFO
     Inherits PresetFilters
 
-    Public Shared ReadOnly F As FilterItemsSpecs = CreateSpecs("MailIn", "Входящая корреспонденция",
+    Public Shared ReadOnly FieldSpecs As FilterItemsSpecs = CreateSpecs("MailIn", "Входящая корреспонденция",
         "mail_number", SqlDbType.NVarChar, "Номер", "sender", SqlDbType.NVarChar, "Отправитель",
         "document_name", SqlDbType.NVarChar, "Документ", "receipt_date", SqlDbType.DateTime, "Дата получения")
 
     Public Shared ReadOnly Instance As New MailInFO()
 
     Private Sub New()
-        MyBase.New(F)
+        MyBase.New(FieldSpecs)
     End Sub
 End Class
 
@@ -35,14 +35,14 @@ End Class
 Public Class MailRegistryFO
     Inherits PresetFilters
 
-    Public Shared ReadOnly F As FilterItemsSpecs = CreateSpecs("MailRegistry", "Реестры почтовых отправлений",
+    Public Shared ReadOnly FieldSpecs As FilterItemsSpecs = CreateSpecs("MailRegistry", "Реестры почтовых отправлений",
         "registry_number", SqlDbType.NVarChar, "Номер", "registry_name", SqlDbType.NVarChar, "Наименование",
         "send_date", SqlDbType.DateTime, "Дата отправки")
 
     Public Shared ReadOnly Instance As New MailRegistryFO()
 
     Private Sub New()
-        MyBase.New(F)
+        MyBase.New(FieldSpecs)
     End Sub
 End Class
 
@@ -50,14 +50,14 @@ End Class
 Public Class MailAgreementFO
     Inherits PresetFilters
 
-    Public Shared ReadOnly F As FilterItemsSpecs = CreateSpecs("MailOther", "Соглашения",
+    Public Shared ReadOnly FieldSpecs As FilterItemsSpecs = CreateSpecs("MailOther", "Соглашения",
         "mail_number", SqlDbType.NVarChar, "Номер", "contact_name", SqlDbType.NVarChar, "Контрагент",
         "document_name", SqlDbType.NVarChar, "Документ", "send_date", SqlDbType.DateTime, "Дата")
 
     Public Shared ReadOnly Instance As New MailAgreementFO()
 
     Private Sub New()
-        MyBase.New(F)
+        MyBase.New(FieldSpecs)
     End Sub
 End Class
 
@@ -65,14 +65,14 @@ End Class
 Public Class MailOrderFO
     Inherits PresetFilters
 
-    Public Shared ReadOnly F As FilterItemsSpecs = CreateSpecs("MailOther", "Приказы",
+    Public Shared ReadOnly FieldSpecs As FilterItemsSpecs = CreateSpecs("MailOther", "Приказы",
         "mail_number", SqlDbType.NVarChar, "Номер", "document_name", SqlDbType.NVarChar, "Документ",
         "send_date", SqlDbType.DateTime, "Дата", "notes", SqlDbType.NVarChar, "Примечание")
 
     Public Shared ReadOnly Instance As New MailOrderFO()
 
     Private Sub New()
-        MyBase.New(F)
+        MyBase.New(FieldSpecs)
     End Sub
 End Class
 
@@ -80,14 +80,14 @@ End Class
 Public Class MailOtherFO
     Inherits PresetFilters
 
-    Public Shared ReadOnly F As FilterItemsSpecs = CreateSpecs("MailOther", "Прочие документы",
+    Public Shared ReadOnly FieldSpecs As FilterItemsSpecs = CreateSpecs("MailOther", "Прочие документы",
         "mail_number", SqlDbType.NVarChar, "Номер", "contact_name", SqlDbType.NVarChar, "Контрагент",
         "document_name", SqlDbType.NVarChar, "Документ", "send_date", SqlDbType.DateTime, "Дата")
 
     Public Shared ReadOnly Instance As New MailOtherFO()
 
     Private Sub New()
-        MyBase.New(F)
+        MyBase.New(FieldSpecs)
     End Sub
 End Class
 
@@ -95,10 +95,10 @@ End Class
 Public Class AccountingFO
     Inherits PresetFilters
 
-    Public Shared ReadOnly F As FilterItemsSpecs = CreateSpecs("Account", "Учет", "account_name", SqlDbType.NVarChar, "Счет", "notes", SqlDbType.NVarChar, "Примечание")
+    Public Shared ReadOnly FieldSpecs As FilterItemsSpecs = CreateSpecs("Account", "Учет", "account_name", SqlDbType.NVarChar, "Счет", "notes", SqlDbType.NVarChar, "Примечание")
 
     Private Sub New()
-        MyBase.New(F)
+        MyBase.New(FieldSpecs)
     End Sub
 End Class
 End Namespace

@@ -6,7 +6,7 @@ Namespace GALRIRIX.GARTARO.Data.FO
 ''' <summary>
 ''' The preset filters of a grid (030's BaseFilter of the generated filter classes): the filter of
 ''' all rows first, then the presets the filter panel offers. A preset is a NamedCustomDBFilter over
-''' the fields of the grid (F of its class); its number conditions compare with "=".
+''' the fields of the grid (FieldSpecs of its class); its number conditions compare with "=".
 ''' </summary>
 Public MustInherit Class PresetFilters
     Inherits GALRIRIX.Filters.Predefined.BaseFilter

@@ -10,14 +10,14 @@ Namespace GALRIRIX.GARTARO.Data.FO
 Public Class RegistryFO
     Inherits PresetFilters
 
-    Public Shared ReadOnly F As FilterItemsSpecs = CreateSpecs("Registry", "Реестр требований кредиторов",
+    Public Shared ReadOnly FieldSpecs As FilterItemsSpecs = CreateSpecs("Registry", "Реестр требований кредиторов",
         "_name", SqlDbType.NVarChar, "Кредитор", "filter_queue", SqlDbType.Int, "Очередь", "filter_part", SqlDbType.Int, "Часть")
 
     Private Shared ReadOnly Ordinals As String() = {"", "Первая", "Вторая", "Третья", "Четвертая"}
     Private Shared ReadOnly PartNames As String() = {"", ". Требования, обеспеченные залогом", ". Требования, не обеспеченные залогом", "", ". Штрафные санкции"}
 
     Protected Sub New()
-        MyBase.New(F)
+        MyBase.New(FieldSpecs)
     End Sub
 
     ''' <summary>
@@ -26,22 +26,22 @@ Public Class RegistryFO
     ''' and those before the liquidation quota.
     ''' </summary>
     Protected Sub AddQueues(ByVal isBuilder As Boolean)
-        PredefinedFilters.Add(Preset(F, Ordinals(1) & " очередь", "filter_queue", 1))
-        PredefinedFilters.Add(Preset(F, Ordinals(2) & " очередь", "filter_queue", 2))
+        PredefinedFilters.Add(Preset(FieldSpecs, Ordinals(1) & " очередь", "filter_queue", 1))
+        PredefinedFilters.Add(Preset(FieldSpecs, Ordinals(2) & " очередь", "filter_queue", 2))
         If isBuilder Then AddQueueParts(10, 3)
         AddQueueParts(3, If(isBuilder, 4, 3))
         For queue As Byte = 41 To 44
-            PredefinedFilters.Add(Preset(F, StringUtils.CreditorQueueName2(queue, 0, isBuilder), "filter_queue", queue))
+            PredefinedFilters.Add(Preset(FieldSpecs, StringUtils.CreditorQueueName2(queue, 0, isBuilder), "filter_queue", queue))
         Next
         For part As Byte = 1 To 2
-            PredefinedFilters.Add(Preset(F, StringUtils.CreditorQueueName2(50, part, isBuilder), "filter_queue", 50, "filter_part", part))
+            PredefinedFilters.Add(Preset(FieldSpecs, StringUtils.CreditorQueueName2(50, part, isBuilder), "filter_queue", 50, "filter_part", part))
         Next
     End Sub
 
     Private Sub AddQueueParts(ByVal queue As Integer, ByVal ordinal As Integer)
-        PredefinedFilters.Add(Preset(F, Ordinals(ordinal) & " очередь", "filter_queue", queue))
+        PredefinedFilters.Add(Preset(FieldSpecs, Ordinals(ordinal) & " очередь", "filter_queue", queue))
         For Each part In {1, 2, 4}
-            PredefinedFilters.Add(Preset(F, Ordinals(ordinal) & " очередь" & PartNames(part), "filter_queue", queue, "filter_part", part))
+            PredefinedFilters.Add(Preset(FieldSpecs, Ordinals(ordinal) & " очередь" & PartNames(part), "filter_queue", queue, "filter_part", part))
         Next
     End Sub
 
@@ -60,8 +60,8 @@ Public Class RegistryClaimFO
 
     Private Sub New(ByVal isBuilder As Boolean)
         AddQueues(isBuilder)
-        SecondPredefinedFilters.Add(New NamedCustomDBFilter(F, "Без архивных"))
-        SecondPredefinedFilters.Add(New NamedCustomDBFilter(F, NoArchiveName))
+        SecondPredefinedFilters.Add(New NamedCustomDBFilter(FieldSpecs, "Без архивных"))
+        SecondPredefinedFilters.Add(New NamedCustomDBFilter(FieldSpecs, NoArchiveName))
     End Sub
 
     ''' <summary>The presets for a building's debtor.</summary>
@@ -89,7 +89,7 @@ Public Class RegistryCreditorFO
 
     Private Sub New(ByVal isBuilder As Boolean)
         AddQueues(isBuilder)
-        SecondPredefinedFilters.Add(New NamedCustomDBFilter(F, "Все кредиторы"))
+        SecondPredefinedFilters.Add(New NamedCustomDBFilter(FieldSpecs, "Все кредиторы"))
     End Sub
 
     Public ReadOnly Property PredefinedFiltersBuilder As ArrayList
@@ -110,15 +110,15 @@ End Class
 Public Class RegistryCurFO
     Inherits PresetFilters
 
-    Public Shared ReadOnly F As FilterItemsSpecs = CreateSpecs("Registry", "Текущие платежи",
+    Public Shared ReadOnly FieldSpecs As FilterItemsSpecs = CreateSpecs("Registry", "Текущие платежи",
         "_name", SqlDbType.NVarChar, "Кредитор", "filter_queue", SqlDbType.Int, "Очередь")
 
     Public Shared ReadOnly Instance As New RegistryCurFO()
 
     Private Sub New()
-        MyBase.New(F)
+        MyBase.New(FieldSpecs)
         For queue As Byte = 1 To 5
-            PredefinedFilters.Add(Preset(F, StringUtils.CreditorQueueName(queue, 0, True), "filter_queue", queue))
+            PredefinedFilters.Add(Preset(FieldSpecs, StringUtils.CreditorQueueName(queue, 0, True), "filter_queue", queue))
         Next
     End Sub
 

@@ -27,7 +27,7 @@ Public Class DeclensionTests
 
     <Fact>
     Public Sub QueueNameAndNumberAgreement()
-        Assert.Equal("4-й очереди. Требования, обеспеченные залогом", StringUtils.CreditorQueueName2(3, 1, True, Padezh.Родительный))
+        Assert.Equal("4-й очереди. Требования, обеспеченные залогом", StringUtils.RegistryQueueName(3, 1, True, Padezh.Родительный))
         Assert.Equal("записей", StringUtils.GetNumEnding(12, "запись", "записи", "записей"))
         Assert.Equal("записи", StringUtils.GetNumEnding(22, {"запись", "записи", "записей"}))
     End Sub

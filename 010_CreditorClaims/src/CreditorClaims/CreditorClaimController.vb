@@ -454,7 +454,7 @@ Public Class CreditorClaimController
 
         If oType Is GetType(CreditorRegistryDS.CreditorClaimRow) Then
             'для требования кредитора
-            action &= "требования " & StringUtils.CreditorQueueName2(CByte(row("_queue")), CType(row("_part"), Byte), False, Padezh.Roditelny)
+            action &= "требования " & StringUtils.RegistryQueueName(CByte(row("_queue")), CType(row("_part"), Byte), False, Padezh.Roditelny)
 
             If Not row.IsNull("claim_date") Then
                 details = String.Format("Требование кредитора {0}, дата возникновения: {1}, размер: {2}", row("_name"), row("claim_date").ToShortDateString, row("claim_sum"))

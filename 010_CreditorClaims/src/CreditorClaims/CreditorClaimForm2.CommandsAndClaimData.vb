@@ -571,7 +571,7 @@ Partial Public Class CreditorClaimForm2
 
         ' Pawn mode covers queues 41 through 44 inclusive.
         _isPawnMode = Queue >= 41 AndAlso Queue <= 44
-        Dim creditor_queue_name As String = StringUtils.CreditorQueueName2(Queue, Part, _isAmountValid, Padezh.Родительный)
+        Dim creditor_queue_name As String = StringUtils.RegistryQueueName(Queue, Part, _isAmountValid, Padezh.Родительный)
         ' The queue 50 name is lowercased to fit mid-sentence after "Требование".
         If Queue = 50 Then
             creditor_queue_name = creditor_queue_name.ToLower()

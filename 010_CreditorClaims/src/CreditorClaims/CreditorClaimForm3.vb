@@ -318,7 +318,7 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
             _accCopy.Merge(AccDS)
         End If
 
-        Text = "Требование " & StringUtils.CreditorQueueName2(_queue, 0, False, Padezh.Rod)
+        Text = "Требование " & StringUtils.RegistryQueueName(_queue, 0, False, Padezh.Rod)
         If Common.Settings.Instance.ASaveLog Then
             _logAction &= Text
         End If

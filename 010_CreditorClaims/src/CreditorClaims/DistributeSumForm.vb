@@ -67,7 +67,7 @@ Public Class DistributeSumForm
 
     Private Sub DistributeSumForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
-            Me.Text &= " " & StringUtils.CreditorQueueName2(_queue, _subQueue, _isCurrent, Padezh.A)
+            Me.Text &= " " & StringUtils.RegistryQueueName(_queue, _subQueue, _isCurrent, Padezh.A)
 
             ' With no claims or a zero total, OK stays disabled and the date and sum are left
             ' empty.

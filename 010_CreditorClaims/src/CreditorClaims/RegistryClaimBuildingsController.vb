@@ -149,7 +149,7 @@ Namespace CreditorClaims
             target.CreditorClaim.AddCreditorClaimRow(moved)
             CreditorClaimBO.Create(target, "", Nothing)
             line.is_moved = True
-            line.move_note = "Требование перенесено в реестр требований кредиторов: " & StringUtils.CreditorQueueName2(queue, part, True)
+            line.move_note = "Требование перенесено в реестр требований кредиторов: " & StringUtils.RegistryQueueName(queue, part, True)
             CreditorRegistryBO.Update(line, line, False, source)
             DoCommand("Refresh")
         End Sub

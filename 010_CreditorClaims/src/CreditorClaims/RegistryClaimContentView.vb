@@ -151,7 +151,7 @@ Partial Public Class RegistryClaimContentView
         If RRows.Any Then
             ' Only the first matching row's queue and part decide the title for the whole group.
             Dim R = RRows.First
-            Dim StrQueue = StringUtils.CreditorQueueName2(R._queue, R._part, GetRegistryClaimViewState.IsBuilder, Padezh.Imenitelny)
+            Dim StrQueue = StringUtils.RegistryQueueName(R._queue, R._part, GetRegistryClaimViewState.IsBuilder, Padezh.Imenitelny)
             Dim P = GetPartByRegQueue(R)
             If P IsNot Nothing Then
                 Dim Sum = CDec(P.Sum)

@@ -202,7 +202,7 @@ Partial Public Class RegistryClaimCurView
             Dim r As GALRIRIX.GARTARO.Data.CreditorRegistryDS.CreditorClaimRow = creditorClaimRow.First()
             ' Every row in the group shares one _queueString, so the first row is enough to name
             ' the queue.
-            Dim queueString As String = GALRIRIX.GARTARO.Common.StringUtils.CreditorQueueName2(r._queue, r._part, False, GALRIRIX.GARTARO.Common.Padezh.Nominative)
+            Dim queueString As String = GALRIRIX.GARTARO.Common.StringUtils.RegistryQueueName(r._queue, r._part, False, GALRIRIX.GARTARO.Common.Padezh.Nominative)
             Dim currentDate As Date = Date.Today()
             Dim totalValue, totalMoneyAY, totalMoneyShedule, Percent, NotPercent, NotYetResultMoney As Decimal
             For Each claim As GALRIRIX.GARTARO.Data.CreditorRegistryDS.CreditorClaimRow In creditorClaimRow

@@ -196,7 +196,7 @@ Public Class RegistryCreditorContentView
         If rows.Any Then
             Dim cred = rows.First
 
-            Dim queueName = GALRIRIX.GARTARO.Common.StringUtils.CreditorQueueName2(cred.queue, cred.part, GetRegistryCreditorViewState.IsBuilder, GALRIRIX.GARTARO.Common.Padezh.Nomin)
+            Dim queueName = GALRIRIX.GARTARO.Common.StringUtils.RegistryQueueName(cred.queue, cred.part, GetRegistryCreditorViewState.IsBuilder, GALRIRIX.GARTARO.Common.Padezh.Nomin)
             Dim partItem = GetPartItem(cred)
 
 

@@ -235,7 +235,7 @@ Namespace CreditorClaims
                 ' Every row in the group shares _queueString, so the first row's queue and part
                 ' name the whole group.
                 Dim row = rows.First
-                Dim creditorQueueString As String = StringUtils.CreditorQueueName2(row.queue, row.part)
+                Dim creditorQueueString As String = StringUtils.RegistryQueueName(row.queue, row.part)
 
                 Dim claimSum As Decimal
                 Dim paidSum As Decimal

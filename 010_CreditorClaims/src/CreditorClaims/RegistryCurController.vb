@@ -399,34 +399,34 @@ Public Class RegistryCurController
         ''' Новое требование 1-й очереди
         ''' </summary>
         Public Shared NewClaimFirstQueueAction As _
-            New Action("NewClaim1", StringUtils.CreditorQueueName2(11, 0, False, Padezh.Именительный_падеж))
+            New Action("NewClaim1", StringUtils.RegistryQueueName(11, 0, False, Padezh.Именительный_падеж))
 
 
         ''' <summary>
         ''' Новое требование 2-й очереди
         ''' </summary>
         Public Shared NewClaimSecondQueueAction As _
-            New Action("NewClaim2", StringUtils.CreditorQueueName2(12, 0, False, Padezh.Именительный_падеж))
+            New Action("NewClaim2", StringUtils.RegistryQueueName(12, 0, False, Padezh.Именительный_падеж))
 
 
         ''' <summary>
         ''' Новое требование 3-й очереди
         ''' </summary>
         Public Shared NewClaimThirdQueueAction As _
-            New Action("NewClaim3", StringUtils.CreditorQueueName2(13, 0, False, Padezh.Именительный_падеж))
+            New Action("NewClaim3", StringUtils.RegistryQueueName(13, 0, False, Padezh.Именительный_падеж))
 
 
         ''' <summary>
         ''' Новое требование 4-й очереди
         ''' </summary>
         Public Shared NewClaimFourthQueueAction As _
-            New Action("NewClaim4", StringUtils.CreditorQueueName2(14, 0, False, Padezh.Именительный_падеж))
+            New Action("NewClaim4", StringUtils.RegistryQueueName(14, 0, False, Padezh.Именительный_падеж))
 
         ''' <summary>
         ''' Новое требование 5-й очереди
         ''' </summary>
         Public Shared NewClaimFifthQueueAction As _
-           New Action("NewClaim5", StringUtils.CreditorQueueName2(15, 0, False, Padezh.Именительный_падеж))
+           New Action("NewClaim5", StringUtils.RegistryQueueName(15, 0, False, Padezh.Именительный_падеж))
 
 
         ''' <summary>

@@ -239,7 +239,7 @@ Namespace CreditorClaims
                 End If
             End If
 
-            eventType &= "Требование " & StringUtils.CreditorQueueName2(claimRow._queue, claimRow._part, False, Padezh.Imen)
+            eventType &= "Требование " & StringUtils.RegistryQueueName(claimRow._queue, claimRow._part, False, Padezh.Imen)
 
             ' добавляем запись в журнал действий
             Dim lc As New LogsController

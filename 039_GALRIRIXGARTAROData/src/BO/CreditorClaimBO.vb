@@ -388,7 +388,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
 
         ''' <summary>
         ''' Gives each row its queue's name (_queueString) as the registry's column and groups show
-        ''' it: CreditorQueueName2 of its queue and part, for the builder debtor of its procedure
+        ''' it: RegistryQueueName of its queue and part, for the builder debtor of its procedure
         ''' with the third queue as the fourth. A row unchanged before stays unchanged.
         ''' </summary>
         Friend Shared Sub NameQueues(ByVal table As DataTable, ByVal trans As IDbTransaction)
@@ -401,7 +401,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
                         "WHERE MP.manproc_id = @p0 AND lower(trim(D.category)) = @p1)", trans, manprocId, DeptorBO.BuilderCategory))
                 End If
                 Dim unchanged = row.RowState = DataRowState.Unchanged
-                row("_queueString") = Common.StringUtils.CreditorQueueName2(CByte(row("_queue")), CByte(row("_part")), builders(manprocId))
+                row("_queueString") = Common.StringUtils.RegistryQueueName(CByte(row("_queue")), CByte(row("_part")), builders(manprocId))
                 If unchanged Then row.AcceptChanges()
             Next
         End Sub

@@ -133,7 +133,7 @@ Namespace GALRIRIX.GARTARO.Data
             Dim isBuilder = DeptorBO.IsBuilder(deptorId, Nothing)
             Dim queues As New List(Of QueueItem)
             For Each entry In QueueParts
-                Dim item As New QueueItem With {.Number = entry.Key, .Name = GALRIRIX.GARTARO.Common.StringUtils.CreditorQueueName2(entry.Key, 0, isBuilder)}
+                Dim item As New QueueItem With {.Number = entry.Key, .Name = GALRIRIX.GARTARO.Common.StringUtils.RegistryQueueName(entry.Key, 0, isBuilder)}
                 item.Parts.AddRange(entry.Value.Select(Function(p) New PartItem With {.Number = p}))
                 queues.Add(item)
             Next
@@ -161,7 +161,7 @@ Namespace GALRIRIX.GARTARO.Data
                 If asReport AndAlso (queue.Number = 3 OrElse queue.Number = 10) Then
                     For Each part In queue.Parts.Where(Function(p) p.Sum <> 0)
                         result.Add(New QueueItem With {.Number = queue.Number, .Include = part.Number, .Sum = part.Sum, .Cancel = part.Cancel,
-                                   .Name = GALRIRIX.GARTARO.Common.StringUtils.CreditorQueueName2(queue.Number, part.Number, isBuilder)})
+                                   .Name = GALRIRIX.GARTARO.Common.StringUtils.RegistryQueueName(queue.Number, part.Number, isBuilder)})
                     Next
                 End If
             Next

@@ -316,7 +316,7 @@ Namespace GALRIRIX.GARTARO.Common
         ''' after which 3 is the fourth), 4, 11-15 the current payments, 41-44 out of the registry, 50
         ''' before the liquidation quota; parts 1 secured by pledge, 2 not secured, 3 interest, 4 penalties.
         ''' </summary>
-        Public Shared Function CreditorQueueName2(ByVal queue As Byte, ByVal part As Byte, Optional ByVal isBuilder As Boolean = False,
+        Public Shared Function RegistryQueueName(ByVal queue As Byte, ByVal part As Byte, Optional ByVal isBuilder As Boolean = False,
                                                   Optional ByVal padezh As Padezh = Padezh.Именительный) As String
             Dim partName As String
             Select Case part
@@ -341,7 +341,7 @@ Namespace GALRIRIX.GARTARO.Common
         Public Shared Function CreditorQueueName(ByVal queue As Byte, ByVal part As Byte, ByVal isCurrent As Boolean,
                                                  Optional ByVal padezh As Padezh = Padezh.Именительный) As String
             If isCurrent Then Return QueueWord(queue, padezh) & " текущих платежей"
-            Return CreditorQueueName2(queue, part, False, padezh)
+            Return RegistryQueueName(queue, part, False, padezh)
         End Function
 
         ''' <summary>The names of the five queues of current payments in their order.</summary>

@@ -31,10 +31,10 @@ Public Class RegistryFO
         If isBuilder Then AddQueueParts(10, 3)
         AddQueueParts(3, If(isBuilder, 4, 3))
         For queue As Byte = 41 To 44
-            PredefinedFilters.Add(Preset(FieldSpecs, StringUtils.CreditorQueueName2(queue, 0, isBuilder), "filter_queue", queue))
+            PredefinedFilters.Add(Preset(FieldSpecs, StringUtils.RegistryQueueName(queue, 0, isBuilder), "filter_queue", queue))
         Next
         For part As Byte = 1 To 2
-            PredefinedFilters.Add(Preset(FieldSpecs, StringUtils.CreditorQueueName2(50, part, isBuilder), "filter_queue", 50, "filter_part", part))
+            PredefinedFilters.Add(Preset(FieldSpecs, StringUtils.RegistryQueueName(50, part, isBuilder), "filter_queue", 50, "filter_part", part))
         Next
     End Sub
 

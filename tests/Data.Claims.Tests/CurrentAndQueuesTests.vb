@@ -35,7 +35,7 @@ Public Class CurrentAndQueuesTests
 
         Dim current = CreditorClaimBO.GetListCurrent(_manProcId, New CreditorRegistryDS(), 2, True)
         Assert.Equal(2, current.CreditorClaim.Count)
-        Assert.Equal(1, CreditorClaimBO.GetList2(_manProcId, Nothing, 0, 0, False, False, True, Nothing).CreditorClaim.Count)
+        Assert.Equal(1, CreditorClaimBO.GetFilteredList(_manProcId, Nothing, 0, 0, False, False, True, Nothing).CreditorClaim.Count)
         Assert.Equal(2, CreditorRegistryBO.GetListCurrent(_manProcId, Nothing, Nothing, 0, True, True).CreditorRegistry.Count)
 
         Dim total As Decimal

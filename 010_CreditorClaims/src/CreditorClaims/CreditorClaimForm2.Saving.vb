@@ -38,7 +38,7 @@ Partial Public Class CreditorClaimForm2
 
         'insert
         If IsNew OrElse _forceCreate Then
-            CreditorClaimBO.GetList2(ManprocId, claimsData, 0, 0, False, False, False, Nothing)
+            CreditorClaimBO.GetFilteredList(ManprocId, claimsData, 0, 0, False, False, False, Nothing)
 
             ' Matches claims in the same queue and part with the same contact, amount and reason,
             ' excluding this row. Apostrophes are doubled because the text goes inside a quoted

@@ -56,7 +56,7 @@ Public Class CreditorClaimsPage
 
             Dim f As New CustomFilterParams(Me.CurrentFilter.First, Me.CurrentFilter.Second, " WHERE ")
             ' The queue and part conditions are cut out of the WHERE text because their values go
-            ' to GetList2 as separate arguments. Each is left as TRUE, so the parentheses and ANDs
+            ' to GetFilteredList as separate arguments. Each is left as TRUE, so the parentheses and ANDs
             ' around it stay valid SQL.
             f.FilterWhere = System.Text.RegularExpressions.Regex.Replace(f.FilterWhere, "Registry.filter_queue = @\w+", "TRUE")
             f.FilterWhere = System.Text.RegularExpressions.Regex.Replace(f.FilterWhere, "Registry.filter_part = @\w+", "TRUE")
@@ -94,7 +94,7 @@ Public Class CreditorClaimsPage
             If Me.CurrentFilter.Second Is Nothing OrElse Not GALRIRIX.GARTARO.Data.FO.RegistryClaimFO.IsNoArchiveFilter(Me.CurrentFilter.Second) Then bFilterNoArchiv = True
 
             ' Paid and remaining figures are requested only when one of their columns is visible.
-            GALRIRIX.GARTARO.Data.BO.CreditorClaimBO.GetList2(GARTAROState.ManProcId, ds, fQueue, fPart, IsVisibleColumnPaid, _
+            GALRIRIX.GARTARO.Data.BO.CreditorClaimBO.GetFilteredList(GARTAROState.ManProcId, ds, fQueue, fPart, IsVisibleColumnPaid, _
                                                      False, bFilterNoArchiv, f)
 
             ' The lookups use First, so a claim whose queue or part is missing from DataQueues

@@ -33,7 +33,7 @@ Partial Public Class CreditorRegistryPanel
             Dim filterStateRegistry As Byte = 0
             Dim filterPartRegistry As Byte = 0
             Dim factFilter As New CustomFilterParams(MyBase.CurrentFilter.First, " WHERE ")
-            ' Queue and part are passed to GetList2 as separate arguments, so their conditions are
+            ' Queue and part are passed to GetFilteredList as separate arguments, so their conditions are
             ' cut out of the WHERE text here and their parameters are dropped below. Otherwise
             ' they would be applied twice. Each is left as TRUE, so the parentheses and ANDs around
             ' it stay valid SQL.
@@ -69,7 +69,7 @@ Partial Public Class CreditorRegistryPanel
             ' loaded.
             LoadTotals()
 
-            GALRIRIX.GARTARO.Data.BO.CreditorRegistryBO.GetList2(GARTAROState.ManProcId, data, filterStateRegistry, filterPartRegistry, True, GALRIRIX.GARTARO.Data.FO.RegistryCreditorFO.GetFilter(MyBase.CurrentFilter.Second), Nothing, True, factFilter, True)
+            GALRIRIX.GARTARO.Data.BO.CreditorRegistryBO.GetFilteredList(GARTAROState.ManProcId, data, filterStateRegistry, filterPartRegistry, True, GALRIRIX.GARTARO.Data.FO.RegistryCreditorFO.GetFilter(MyBase.CurrentFilter.Second), Nothing, True, factFilter, True)
 
             GroupBySums(data.CreditorRegistry)
 

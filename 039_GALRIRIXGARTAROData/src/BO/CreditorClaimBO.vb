@@ -422,7 +422,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
         ''' withCurrent adds the claims of current payments, noArchive leaves out archived versions.
         ''' The paid sums are always read (withPaid only says whether the grid shows them).
         ''' </summary>
-        Public Shared Function GetList2(ByVal manProcId As Guid, ByVal ds As CreditorRegistryDS, ByVal queue As Byte, ByVal part As Byte, ByVal withPaid As Boolean,
+        Public Shared Function GetFilteredList(ByVal manProcId As Guid, ByVal ds As CreditorRegistryDS, ByVal queue As Byte, ByVal part As Byte, ByVal withPaid As Boolean,
                                         ByVal withCurrent As Boolean, ByVal noArchive As Boolean, ByVal filter As Object) As CreditorRegistryDS
             Try
                 If ds Is Nothing Then ds = New CreditorRegistryDS()

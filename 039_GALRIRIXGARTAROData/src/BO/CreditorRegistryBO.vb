@@ -292,7 +292,7 @@ Namespace GALRIRIX.GARTARO.Data.BO
         ''' the building participants (queue 100) never show.
         ''' The paid sums are always read (withPaid only says whether the grid shows them).
         ''' </summary>
-        Public Shared Function GetList2(ByVal manProcId As Guid, ByVal ds As CreditorRegistryDS, ByVal queue As Byte, ByVal part As Byte, ByVal withPaid As Boolean,
+        Public Shared Function GetFilteredList(ByVal manProcId As Guid, ByVal ds As CreditorRegistryDS, ByVal queue As Byte, ByVal part As Byte, ByVal withPaid As Boolean,
                                         ByVal registryState As Object, ByVal trans As IDbTransaction, ByVal noArchive As Boolean, ByVal filter As Object,
                                         ByVal registryOnly As Boolean) As CreditorRegistryDS
             Try

@@ -31,7 +31,7 @@ Public Class MassPaymentBO
 
     ''' <summary>The included claims of the registry (not current payments, not archived) with a sum still owed, by creditor.</summary>
     Public Function GetClaimsByCreditors(ByVal manProcId As Guid) As List(Of MassRepaymentClaim)
-        Dim ds = CreditorClaimBO.GetList2(manProcId, New CreditorRegistryDS(), 0, 0, False, False, True, Nothing)
+        Dim ds = CreditorClaimBO.GetFilteredList(manProcId, New CreditorRegistryDS(), 0, 0, False, False, True, Nothing)
         Dim result As New List(Of MassRepaymentClaim)
         For Each claim As CreditorRegistryDS.CreditorClaimRow In ds.CreditorClaim
             If claim.IsincludeNull() OrElse Not claim.include OrElse claim.is_archive OrElse Not claim.Isexclude_dateNull() Then Continue For

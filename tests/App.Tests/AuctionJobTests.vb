@@ -20,7 +20,7 @@ Public Class AuctionJobTests
     Public Sub New(ByVal fixture As DatabaseFixture)
         DataAccess.Execute("INSERT INTO Manager (manager_id, lastname, firstname, middlename, sex, inn) VALUES (@p0, 'Торгов', 'Иван', 'Петрович', TRUE, '772200112299')", Nothing, _managerId)
         DataAccess.Execute("INSERT INTO UserList (user_id, login, accesslevel, manager_id) VALUES (@p0, @p1, 1, @p2)", Nothing, _userId, "auction-" & _mark, _managerId)
-        GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = _userId}
+        GartaroState.CurrentUser = New GARTARO.Domain.User With {.Id = _userId}
     End Sub
 
     ' The typed-in procedure (ProcedureRegistrar's ProcedureCreateForm, then its SaveProcedure).

@@ -24,7 +24,7 @@ Public Class CardJobTests
         DataAccess.Execute("INSERT INTO UserList (user_id, login, accesslevel, manager_id) VALUES (@p0, @p1, 1, @p2)", Nothing, _userId, "card-" & _userId.ToString("N"), _managerId)
         DataAccess.Execute("INSERT INTO ProcedureList (procedure_id, name) VALUES (@p0, @p1)", Nothing, _procedureId, "Наблюдение " & _procedureId.ToString("N"))
         DataAccess.Execute("INSERT INTO ActionList (action_id, procedure_id, name, priority) VALUES (@p0, @p1, 'Опубликовать сообщение', 1)", Nothing, Guid.NewGuid(), _procedureId)
-        GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = _userId}
+        GartaroState.CurrentUser = New GARTARO.Domain.User With {.Id = _userId}
     End Sub
 
     ' The controller a test joined leaves the program's shared state as it found it.
@@ -106,7 +106,7 @@ Public Class CardJobTests
         Dim info = RegisterTyped("Гражданин " & actionId.ToString("N"), "", "", ri)
         Dim moved = ManagerProcedureBO.GetByManProcId(info.ManProcId)
         moved.ManagerProcedure(0).procedure_id = rd
-        ManagerProcedureBO.MoveRIToRD(moved, GartaroState.CurrentUser2, Sub(newPath, oldPath) Assert.Fail(oldPath))
+        ManagerProcedureBO.MoveRIToRD(moved, GartaroState.CurrentUser, Sub(newPath, oldPath) Assert.Fail(oldPath))
 
         Assert.Equal(CObj(rd), Row("SELECT procedure_id FROM ManagerProcedure WHERE manproc_id = @p0", info.ManProcId)(0))
         Assert.Equal(1L, CLng(DataAccess.ExecuteScalar("SELECT COUNT(*) FROM ActionStatus WHERE manproc_id = @p0 AND action_id = @p1", Nothing, info.ManProcId, actionId)))

@@ -17,7 +17,7 @@ Public Class DataLayerJobTests
     Public Sub New(ByVal fixture As DatabaseFixture)
         DataAccess.Execute("INSERT INTO Manager (manager_id, lastname, firstname, middlename, sex, inn) VALUES (@p0, 'Орлов', 'Иван', 'Ильич', TRUE, @p1)",
                            Nothing, _managerId, "77" & (DateTime.Now.Ticks Mod 10000000000L).ToString("0000000000"))
-        GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = Guid.NewGuid()}
+        GartaroState.CurrentUser = New GARTARO.Domain.User With {.Id = Guid.NewGuid()}
     End Sub
 
     ' Registered as ProcedureRegistrar does it, with a fee entered, then set up (ManagerProcedureSetup):
@@ -32,7 +32,7 @@ Public Class DataLayerJobTests
         Dim temp = bo.UpdateTempRecordsId(info, bo.CreateTempRecords(_managerId))
         info.Debtor.Id = temp.DebtorId
         info.ManProcId = temp.ManProcId
-        bo.UpdateDebtorAndSaveProcedure(info, False, GartaroState.CurrentUser2.Id)
+        bo.UpdateDebtorAndSaveProcedure(info, False, GartaroState.CurrentUser.Id)
         Dim procedures = ManagerProcedureBO.GetByManProcId(info.ManProcId)
         procedures.ManagerProcedure(0).managerfee = 30000D
         ManagerProcedureBO.Update(procedures)

@@ -116,7 +116,7 @@ Public Class EstateAccountingJobTests
         DataAccess.Execute("INSERT INTO Account (account_id, manproc_id, account_name, account_group) VALUES (@p0, @p1, 'Основной', 1)", Nothing, accountId, _manProcId)
         ImportStatement(_manProcId, own)
 
-        GartaroState.CurrentUser2 = New Global.GARTARO.Domain.User With {.Id = Guid.NewGuid()}
+        GartaroState.CurrentUser = New Global.GARTARO.Domain.User With {.Id = Guid.NewGuid()}
         Dim totals = New AccountSummaryView(New GALRIRIX.Common.UI.Base.BaseView()).DataSource.Rows.Cast(Of DataRow)()
         Assert.Equal({"1 Доход 900.00", "2 Расход -300.00"},
                      totals.Select(Function(r) String.Join(" ", r("transaction_type"), r("op"), CDec(r("amount")).ToString(Globalization.CultureInfo.InvariantCulture))))
@@ -142,7 +142,7 @@ Public Class EstateAccountingJobTests
         DataAccess.Execute("INSERT INTO Account (account_id, manproc_id, account_name, account_group) VALUES (@p0, @p1, 'Задатки', 4)", Nothing, accountId, _manProcId)
         DataAccess.Execute("INSERT INTO AccountTransaction (transaction_id, account_id, transaction_type, transaction_date, date_created, amount) VALUES (@p0, @p1, 1, @p2, @p2, 500)", Nothing, Guid.NewGuid(), accountId, #3/5/2024#)
 
-        GartaroState.CurrentUser2 = New Global.GARTARO.Domain.User With {.Id = Guid.NewGuid()}
+        GartaroState.CurrentUser = New Global.GARTARO.Domain.User With {.Id = Guid.NewGuid()}
         Dim totals = New AccountSummaryView(New GALRIRIX.Common.UI.Base.BaseView()).DataSource.Rows
         Assert.Equal(0, totals.Count)
     End Sub

@@ -91,7 +91,7 @@ Public Class ImportContactDealsJobTests
         DataAccess.Execute("INSERT INTO Manager (manager_id, lastname, firstname, middlename, sex) VALUES (@p0, 'Сделкин', 'Олег', 'Ильич', TRUE)", Nothing, managerId)
         DataAccess.Execute("INSERT INTO UserList (user_id, login, accesslevel, manager_id) VALUES (@p0, @p1, 1, @p2)", Nothing, userId, "deals-" & _mark, managerId)
         DataAccess.Execute("INSERT INTO ProcedureList (procedure_id, name) VALUES (@p0, @p1)", Nothing, procedureId, "Конкурсное производство " & _mark)
-        GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = userId}
+        GartaroState.CurrentUser = New GARTARO.Domain.User With {.Id = userId}
         Dim info = CardJobTests.RegisterTyped(managerId, userId, procedureId, "ООО Сделки " & _mark, "", "Арбитражный суд " & _mark)
         Dim view As New RegistryJobTests.MainView()
         Dim state As New GartaroState(view) With {.ProcedureID = procedureId, .DebtorID = info.Debtor.Id}

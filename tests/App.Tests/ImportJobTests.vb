@@ -126,7 +126,7 @@ Public Class ImportJobTests
         entries.Rows.Add("3", "2024-04-02", "Оплата за апрель", "51", "62.1", "999")
         infobase.WriteXml(Path.Combine(folder, "infobase.xml"))
         Environment.SetEnvironmentVariable("V1CENTERPRISE_INFOBASE", folder)
-        CreditorClaims.GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = Guid.NewGuid()}
+        CreditorClaims.GartaroState.CurrentUser = New GARTARO.Domain.User With {.Id = Guid.NewGuid()}
 
         Dim importer As New CreditorClaims.AccountTransactionImporter1C(manProcId, deptorId)
         importer.Import(Nothing, #3/1/2024#, #3/31/2024#, "51", accountId, deptorAccountId)

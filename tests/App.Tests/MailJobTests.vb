@@ -22,7 +22,7 @@ Public Class MailJobTests
         DataAccess.Execute("INSERT INTO Manager (manager_id, lastname, firstname, middlename, sex) VALUES (@p0, 'Сидоров', 'Олег', 'Ильич', TRUE)", Nothing, managerId)
         DataAccess.Execute("INSERT INTO Deptor (deptor_id, name, sex, post_index) VALUES (@p0, @p1, 0, '170000')", Nothing, deptorId, _debtor)
         DataAccess.Execute("INSERT INTO ManagerProcedure (manproc_id, manager_id, deptor_id, procedure_id, closed) VALUES (@p0, @p1, @p2, @p3, FALSE)", Nothing, _manProcId, managerId, deptorId, procedureId)
-        GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = Guid.NewGuid()}
+        GartaroState.CurrentUser = New GARTARO.Domain.User With {.Id = Guid.NewGuid()}
     End Sub
 
     ' An outgoing letter as its card (DictionaryMeasureDialog) stores it.

@@ -27,7 +27,7 @@ Public Class ManagerAddressJobTests
         DataAccess.Execute("INSERT INTO Manager (manager_id, lastname, firstname, middlename, sex, inn, a_index, a_city, memberof, member_no, efir_regnum, sro_address, sro_address_json) " &
                            "VALUES (@p0, 'Адресов', 'Павел', 'Ильич', TRUE, '772200112206', '170100', 'г. Тверь', 'СРО АУ', '77', '12345', @p1, @p2)", Nothing, _managerId, SroAddress, SroAddressJson)
         DataAccess.Execute("INSERT INTO UserList (user_id, login, accesslevel, manager_id) VALUES (@p0, @p1, 1, @p2)", Nothing, _userId, "address-" & _userId.ToString("N"), _managerId)
-        GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = _userId}
+        GartaroState.CurrentUser = New GARTARO.Domain.User With {.Id = _userId}
     End Sub
 
     ' A click on the card's SRO address link (it opens the address dialog).

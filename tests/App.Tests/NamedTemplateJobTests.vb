@@ -20,7 +20,7 @@ Public Class NamedTemplateJobTests
         DataAccess.Execute("INSERT INTO Manager (manager_id, lastname, firstname, middlename, sex) VALUES (@p0, 'Журавлёв', 'Пётр', 'Ильич', TRUE)", Nothing, _managerId)
         DataAccess.Execute("INSERT INTO UserList (user_id, login, accesslevel) VALUES (@p0, @p1, 1)", Nothing, _userId, "doc-" & _userId.ToString("N"))
         GartaroState.Manager_ID = _managerId
-        GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = _userId}
+        GartaroState.CurrentUser = New GARTARO.Domain.User With {.Id = _userId}
     End Sub
 
     ''' <summary>A procedure of the given kind for a new debtor; its manproc_id and the debtor's id.</summary>

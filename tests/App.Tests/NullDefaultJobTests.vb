@@ -27,7 +27,7 @@ Public Class NullDefaultJobTests
         DataAccess.Execute("INSERT INTO Manager (manager_id, lastname, firstname, middlename, sex) VALUES (@p0, 'Пустов', 'Павел', 'Ильич', TRUE)", Nothing, _managerId)
         DataAccess.Execute("INSERT INTO UserList (user_id, login, accesslevel, manager_id) VALUES (@p0, @p1, 1, @p2)", Nothing, _userId, "null-" & _userId.ToString("N"), _managerId)
         DataAccess.Execute("INSERT INTO ProcedureList (procedure_id, name) VALUES (@p0, @p1)", Nothing, _procedureId, "Конкурсное производство " & _mark)
-        GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = _userId}
+        GartaroState.CurrentUser = New GARTARO.Domain.User With {.Id = _userId}
         If GAppContext.Instance.MainForm Is Nothing Then GAppContext.Instance.MainForm = New Form()
     End Sub
 

@@ -23,7 +23,7 @@ Public Class ProcedureExchangeTests
     Public Sub New(ByVal fixture As DatabaseFixture)
         DataAccess.Execute("INSERT INTO Manager (manager_id, lastname, firstname, middlename, sex) VALUES (@p0, 'Передатов', 'Иван', 'Ильич', TRUE), (@p1, 'Принятов', 'Пётр', 'Ильич', TRUE)", Nothing, _managerId, _receiverId)
         DataAccess.Execute("INSERT INTO UserList (user_id, login, accesslevel, manager_id) VALUES (@p0, @p1, 1, @p2)", Nothing, _userId, "exchange-" & _mark, _managerId)
-        GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = _userId}
+        GartaroState.CurrentUser = New GARTARO.Domain.User With {.Id = _userId}
         If GAppContext.Instance.MainForm Is Nothing Then GAppContext.Instance.MainForm = New Form()
     End Sub
 

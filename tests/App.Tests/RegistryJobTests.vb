@@ -268,7 +268,7 @@ Public Class RegistryJobTests
     ' погашении» pressed, the repayment typed into its dialog and stored with OK: the tab lists it, and
     ' so does a new card on the claim, where a double-click on its row opens it for editing.
     Friend Shared Sub PayInTheCard(ByVal claimId As Guid, ByVal manProcId As Guid, ByVal note As String)
-        GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = Guid.NewGuid()}
+        GartaroState.CurrentUser = New GARTARO.Domain.User With {.Id = Guid.NewGuid()}
         LookupFiltersSetup.Init()
         CardJobTests.AsLoggedIn(Sub()
                                     For Each edit In {False, True}

@@ -102,7 +102,7 @@ Public Class RobotJobTests
         Dim email = "h27-" & Guid.NewGuid().ToString("N") & "@localhost"
         Dim code = "R-" & Guid.NewGuid().ToString("N")
         Dim userId = Guid.NewGuid()
-        GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = userId}
+        GartaroState.CurrentUser = New GARTARO.Domain.User With {.Id = userId}
         AtAnalyticsService(prefix, email,
             Sub() Serving(prefix, email, "{""code"": """ & code & """, ""type"": ""company"", ""inn"": ""7707083893"", ""ogrn"": ""1027700132195"", ""status"": ""1"", ""date_start"": ""2024-01-10"", ""access"": ""1"", ""name"": ""ПАО Банк"", ""email"": """ & email & """, ""message"": ""<p>Сведения о ПАО Банк</p>""}",
                 Sub()
@@ -135,7 +135,7 @@ Public Class RobotJobTests
         Const prefix = "http://127.0.0.1:18792/"
         Dim email = "h27-" & Guid.NewGuid().ToString("N") & "@localhost"
         Dim userId = Guid.NewGuid()
-        GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = userId}
+        GartaroState.CurrentUser = New GARTARO.Domain.User With {.Id = userId}
         Dim rows = Function() DataAccess.Fill(New DataTable(), "SELECT status, date_complete, (SELECT count(*) FROM Messages M WHERE M.object_id = Q.analytics_query_id AND M.user_id = @p1) AS posted FROM AnalyticsQuery Q WHERE user_email = @p0", Nothing, email, userId).Rows.Cast(Of DataRow)().
                               Select(Function(r) r("status").ToString() & " " & (Not IsDBNull(r("date_complete"))).ToString() & " " & r("posted").ToString()).ToList()
         AtAnalyticsService(prefix, email,

@@ -30,7 +30,7 @@ Public Class SectionPrintJobTests
         DataAccess.Execute("INSERT INTO UserList (user_id, login, accesslevel, manager_id) VALUES (@p0, @p1, 1, @p2)", Nothing, _userId, "print-" & _mark, _managerId)
         DataAccess.Execute("INSERT INTO ProcedureList (procedure_id, name) VALUES (@p0, @p1)", Nothing, _procedureId, "Конкурсное производство " & _mark)
         DataAccess.Execute("INSERT INTO ActionList (action_id, procedure_id, name, priority) VALUES (@p0, @p1, @p2, 1)", Nothing, Guid.NewGuid(), _procedureId, "Опубликовать сообщение " & _mark)
-        GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = _userId}
+        GartaroState.CurrentUser = New GARTARO.Domain.User With {.Id = _userId}
         If GAppContext.Instance.MainForm Is Nothing Then GAppContext.Instance.MainForm = New Form()
         Dim info = CardJobTests.RegisterTyped(_managerId, _userId, _procedureId, "ООО Печать " & _mark, "", "Арбитражный суд " & _mark)
         _manProcId = info.ManProcId

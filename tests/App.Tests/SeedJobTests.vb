@@ -16,7 +16,7 @@ Public Class SeedJobTests
     Public Sub New(ByVal fixture As DatabaseFixture)
         DataAccess.Execute("INSERT INTO Manager (manager_id, lastname, firstname, middlename, sex, inn) VALUES (@p0, 'Посевов', 'Пётр', 'Ильич', TRUE, '772200112277')", Nothing, _managerId)
         DataAccess.Execute("INSERT INTO UserList (user_id, login, accesslevel, manager_id) VALUES (@p0, @p1, 1, @p2)", Nothing, _userId, "seed-" & _userId.ToString("N"), _managerId)
-        GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = _userId}
+        GartaroState.CurrentUser = New GARTARO.Domain.User With {.Id = _userId}
     End Sub
 
     ' The menu's document templates, filtered to the system templates ("Системные шаблоны"): every

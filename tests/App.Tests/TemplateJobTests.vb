@@ -28,7 +28,7 @@ Public Class TemplateJobTests
         GartaroState.Manager_ID = _managerId
         Dim userId = Guid.NewGuid()
         DataAccess.Execute("INSERT INTO UserList (user_id, login, accesslevel) VALUES (@p0, @p1, 1)", Nothing, userId, "tpl-" & userId.ToString("N"))
-        GartaroState.CurrentUser2 = New GARTARO.Domain.User With {.Id = userId}
+        GartaroState.CurrentUser = New GARTARO.Domain.User With {.Id = userId}
     End Sub
 
     ' The controller a test joined leaves the program's shared state as it found it.

@@ -56,11 +56,11 @@ Public Class MailOutController
                 Try
                     Select Case command
                         Case "CopyMail"
-                            ShowDialogAndRefresh(New MailIn.DictionaryMeasureDialog(GARTAROState.ManProcId, CType(GARTAROState.CurrentRow("mail_id"), Guid), CreditorClaims.GartaroState.CurrentUser2.Id, Nothing, True, False))
+                            ShowDialogAndRefresh(New MailIn.DictionaryMeasureDialog(GARTAROState.ManProcId, CType(GARTAROState.CurrentRow("mail_id"), Guid), CreditorClaims.GartaroState.CurrentUser.Id, Nothing, True, False))
                         Case "CreateMailRegistry"
                             CreateMailRegistry()
                         Case "ResponseToMailOut"
-                            ShowDialogAndRefresh(New MailIn.MailInPropsForm(GARTAROState.ManProcId, Guid.Empty, CreditorClaims.GartaroState.CurrentUser2.Id, CType(GARTAROState.CurrentRow("mail_id"), Guid), False))
+                            ShowDialogAndRefresh(New MailIn.MailInPropsForm(GARTAROState.ManProcId, Guid.Empty, CreditorClaims.GartaroState.CurrentUser.Id, CType(GARTAROState.CurrentRow("mail_id"), Guid), False))
                         Case "IsReturn"
                             Dim mail As New MailOutDS()
                             For Each letter In GARTAROState.SelectedRows.OfType(Of MailOutDS.MailOutRow)()
@@ -92,7 +92,7 @@ Public Class MailOutController
     End Sub
 
     Protected Overrides Function CreatePropsDialog(ByVal mailId As Guid) As Form
-        Return New MailIn.DictionaryMeasureDialog(GARTAROState.ManProcId, mailId, CreditorClaims.GartaroState.CurrentUser2.Id, Nothing, False, False)
+        Return New MailIn.DictionaryMeasureDialog(GARTAROState.ManProcId, mailId, CreditorClaims.GartaroState.CurrentUser.Id, Nothing, False, False)
     End Function
 
     ''' <summary>Deletes the letter; the postal registry it was in keeps the count of the letters left in it.</summary>

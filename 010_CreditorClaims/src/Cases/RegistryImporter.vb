@@ -125,7 +125,7 @@ Namespace Cases
                 dstRow.manproc_id = _manProcId
                 dstRow.number = CLng(importInfo.BuildingNumberLine)
                 dstRow.name = importInfo.BuildingName
-                dstRow.author = CreditorClaims.GartaroState.CurrentUser2.Id
+                dstRow.author = CreditorClaims.GartaroState.CurrentUser.Id
                 dsBuilding.Building.AddBuildingRow(dstRow)
                 BuildingBO.Create(dsBuilding)
                 dsBuilding.AcceptChanges()
@@ -201,7 +201,7 @@ Namespace Cases
                 End If
 
                 cRow.description = "Контрагент создан для импорта требований из excel, номер в файле по порядку {" & importInfo.Number & "}"
-                cRow.author = CreditorClaims.GartaroState.CurrentUser2.Id
+                cRow.author = CreditorClaims.GartaroState.CurrentUser.Id
                 tblContact.Contact.AddContactRow(cRow)
                 ContactBO.Create(tblContact, Nothing)
                 CreditorClaims.ContactLogger.LogContact(tblContact, "", _manProcId)
@@ -348,7 +348,7 @@ Namespace Cases
                 rowRegistry.name = importInfo.CreditorName
                 rowRegistry.address = importInfo.Address
                 rowRegistry.requisites = importInfo.BankRequisites
-                rowRegistry.author = CreditorClaims.GartaroState.CurrentUser2.Id
+                rowRegistry.author = CreditorClaims.GartaroState.CurrentUser.Id
 
                 dsRegistry.CreditorRegistry.AddCreditorRegistryRow(rowRegistry)
 
@@ -491,7 +491,7 @@ Namespace Cases
 
                 rowClaim.comment = sbCommentClaim.ToString()
 
-                rowClaim.author = CreditorClaims.GartaroState.CurrentUser2.Id
+                rowClaim.author = CreditorClaims.GartaroState.CurrentUser.Id
 
                 dsRegistry.CreditorClaim.AddCreditorClaimRow(rowClaim)
 
@@ -659,7 +659,7 @@ Namespace Cases
                 sbCommentClaim.AppendFormat("Компенсация: {0}", IIf(importInfo.BuildingHasCompensation, "да", "нет"))
 
                 rowClaim.comment = sbCommentClaim.ToString()
-                rowClaim.author = CreditorClaims.GartaroState.CurrentUser2.Id
+                rowClaim.author = CreditorClaims.GartaroState.CurrentUser.Id
 
                 dsRegistry.CreditorClaim.AddCreditorClaimRow(rowClaim)
 

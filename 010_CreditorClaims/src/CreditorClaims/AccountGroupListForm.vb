@@ -150,7 +150,7 @@ Public Class AccountGroupListForm
             Try
                 ' The permission check runs before the dialog opens. If the check throws, the
                 ' error is shown and nothing is created.
-                If (Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, mProjectGroup, AppCommands.CommonEmployer.Create)) Then
+                If (Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, mProjectGroup, AppCommands.CommonEmployer.Create)) Then
                     Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                     Return
                 End If
@@ -205,7 +205,7 @@ Public Class AccountGroupListForm
                 Try
                     ' The permission check comes before the transaction check, so a user without
                     ' delete rights is never told about money operations.
-                    If (Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, mProjectGroup, AppCommands.CommonEmployer.Delete)) Then
+                    If (Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, mProjectGroup, AppCommands.CommonEmployer.Delete)) Then
                         Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                         Return
                     End If
@@ -290,7 +290,7 @@ Public Class AccountGroupListForm
 
         If (Common.g_IsEnterprise) Then
             Try
-                If (Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, mProjectGroup, AppCommands.CommonEmployer.Update)) Then
+                If (Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, mProjectGroup, AppCommands.CommonEmployer.Update)) Then
                     Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                     Return
                 End If

@@ -370,7 +370,7 @@ Public Class AccountSummaryView
 
     Friend Shared Function GetAccountSummarySettingColumns() As AccountSummarySettings
         Dim res As AccountSummarySettings = Nothing
-        Dim ds = UserBO.GetById(Global.CreditorClaims.GartaroState.CurrentUser2.Id)
+        Dim ds = UserBO.GetById(Global.CreditorClaims.GartaroState.CurrentUser.Id)
         If ds.User.Count > 0 Then
             Dim row = ds.User(0)
             If row.Isaccount_summary_settingsNull = False AndAlso String.IsNullOrEmpty(row.account_summary_settings) = False Then

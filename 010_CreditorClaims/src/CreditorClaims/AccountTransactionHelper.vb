@@ -228,7 +228,7 @@ Namespace CreditorClaims
             outcomeRow.is_outcome_on_procedure = claim.claim_date >= startDate
             outcomeRow.cur_claim_id = claim.claim_id
 
-            AccessInspector.SetRowAuthor(outcomeRow, Global.CreditorClaims.GartaroState.CurrentUser2, True, Global.CreditorClaims.GartaroState.CurrentUser2)
+            AccessInspector.SetRowAuthor(outcomeRow, Global.CreditorClaims.GartaroState.CurrentUser, True, Global.CreditorClaims.GartaroState.CurrentUser)
             result.AccountTransaction.AddAccountTransactionRow(outcomeRow)
 
             ' The payer must equal this name exactly, as a string, for the paired transfer to be
@@ -262,7 +262,7 @@ Namespace CreditorClaims
                         incomeRow.is_outcome_on_procedure = outcomeRow.is_outcome_on_procedure
                         incomeRow.cur_claim_id = outcomeRow.cur_claim_id
 
-                        AccessInspector.SetRowAuthor(incomeRow, Global.CreditorClaims.GartaroState.CurrentUser2, True, Global.CreditorClaims.GartaroState.CurrentUser2)
+                        AccessInspector.SetRowAuthor(incomeRow, Global.CreditorClaims.GartaroState.CurrentUser, True, Global.CreditorClaims.GartaroState.CurrentUser)
                         result.AccountTransaction.AddAccountTransactionRow(incomeRow)
                     End If
                 End If

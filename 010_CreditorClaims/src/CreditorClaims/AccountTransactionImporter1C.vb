@@ -31,7 +31,7 @@ Public Class AccountTransactionImporter1C
                 While operation.GetEntry()
                     Dim income = operation.Debit.Account.Code = account1CId
                     If Not income AndAlso operation.Credit.Account.Code <> account1CId Then Continue While
-                    AddTransaction(ds, accountGARTAROId, If(income, 1S, CShort(TransactionType.Outcome)), operation.OperDate, CDec(operation.Sum), String.Empty, "Операция 1С", String.Empty, operation.Description, accountBankId, GartaroState.CurrentUser2.Id)
+                    AddTransaction(ds, accountGARTAROId, If(income, 1S, CShort(TransactionType.Outcome)), operation.OperDate, CDec(operation.Sum), String.Empty, "Операция 1С", String.Empty, operation.Description, accountBankId, GartaroState.CurrentUser.Id)
                     log.AppendLine(String.Format("{0:dd.MM.yyyy} {1} {2:N2} {3}", operation.OperDate, If(income, "Поступление", "Списание"), operation.Sum, operation.Description))
                 End While
             End While

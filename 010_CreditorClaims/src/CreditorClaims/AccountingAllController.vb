@@ -132,7 +132,7 @@ Public Class AccountingAllController
     Private Function B_OpenFormAccountSummaryFiltersDialog() As Boolean
         ' Changing the summary filter needs Update rights, while creating records needs Create
         ' rights. The check applies only in enterprise builds.
-        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Update) Then
+        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Update) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
             Return False
         End If
@@ -149,7 +149,7 @@ Public Class AccountingAllController
         Dim formSettings As New AccountSummaryFilterForm(settings)
         If formSettings.ShowDialog(s_menuView) = DialogResult.OK Then
             settings = formSettings.FilterSettings
-            Dim ds As UserDS = UserBO.GetById(Global.CreditorClaims.GartaroState.CurrentUser2.Id)
+            Dim ds As UserDS = UserBO.GetById(Global.CreditorClaims.GartaroState.CurrentUser.Id)
             ' The filter is saved as JSON on the user's record so it survives a restart. The view
             ' state is updated before Refresh is issued.
             ds.User(0).account_summary_settings = JsonConvert.SerializeObject(settings)
@@ -306,7 +306,7 @@ Public Class AccountingAllController
 
         ' Creating any transaction needs Create rights. The check runs only in enterprise builds,
         ' and a refusal ends the command with a warning.
-        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
+        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
@@ -314,7 +314,7 @@ Public Class AccountingAllController
     End Sub
 
     Protected Sub CreateOutcome()
-        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
+        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
@@ -322,7 +322,7 @@ Public Class AccountingAllController
     End Sub
 
     Protected Sub CreateTransfer()
-        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
+        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
@@ -330,7 +330,7 @@ Public Class AccountingAllController
     End Sub
 
     Protected Sub CreateEfrsbOutcome()
-        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
+        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
@@ -368,7 +368,7 @@ Public Class AccountingAllController
                 ' Here the claim-form choice comes from the user's stored
                 ' open_create_form_claim_cur setting, read from the database on each OK. It does
                 ' not come from the dialog checkbox used in ShowExpensesDlg and AddTransaction.
-                If principal.CreditorClaim.Count > 0 AndAlso Not UserBO.GetById(Global.CreditorClaims.GartaroState.CurrentUser2.Id).User(0).open_create_form_claim_cur Then
+                If principal.CreditorClaim.Count > 0 AndAlso Not UserBO.GetById(Global.CreditorClaims.GartaroState.CurrentUser.Id).User(0).open_create_form_claim_cur Then
                     Dim propsDialog As New CreditorClaimForm3(principal.CreditorClaim(0), GARTAROState.ManProcId, False)
                     propsDialog.ShowDialog()
                 End If
@@ -377,7 +377,7 @@ Public Class AccountingAllController
     End Sub
 
     Protected Sub CreateNewspaperOutcome()
-        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
+        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
@@ -395,7 +395,7 @@ Public Class AccountingAllController
     End Sub
 
     Protected Sub CreatePostOutcome()
-        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
+        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
@@ -414,7 +414,7 @@ Public Class AccountingAllController
     End Sub
 
     Protected Sub CreateLivingWageOutcome()
-        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
+        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
@@ -436,7 +436,7 @@ Public Class AccountingAllController
 #End Region
 
     Private Sub CloneRecord()
-        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
+        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
@@ -475,7 +475,7 @@ Public Class AccountingAllController
                     GARTAROState.GridContentView.ContentViewGrid.Grid.SelectedRows.Add(row)
                     GARTAROState.GridContentView.ContentViewGrid.Grid.CurrentRow = row
                 End If
-                If principal.CreditorClaim.Count > 0 AndAlso Not UserBO.GetById(Global.CreditorClaims.GartaroState.CurrentUser2.Id).User(0).open_create_form_claim_cur Then
+                If principal.CreditorClaim.Count > 0 AndAlso Not UserBO.GetById(Global.CreditorClaims.GartaroState.CurrentUser.Id).User(0).open_create_form_claim_cur Then
                     Dim propsDialog As New CreditorClaimForm3(principal.CreditorClaim(0), GARTAROState.ManProcId, False)
                     propsDialog.ShowDialog()
                 End If
@@ -652,7 +652,7 @@ Public Class AccountingAllController
     Private Sub B_ExportExcel()
         ' If the permission check itself throws, the error is logged and nothing is exported.
         Try
-            If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
+            If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
                 Alert.Warning(GARTAROState.MainForm, PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If

@@ -245,7 +245,7 @@ Public Class ActionController
 
     Private Sub TransitionBetweenScreen()
         ' Permission checks apply only in enterprise mode; otherwise every operation proceeds.
-        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, CommonEmployer.Create) Then
             Alert.Warning(GARTAROState.MainForm, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
@@ -269,7 +269,7 @@ Public Class ActionController
 
     Private Sub NewAction(manProcID As Guid, dv As ViewDocumentsDS.ViewDocumentsRow)
         ' The Using block disposes the form; the grid is refreshed only on OK.
-        Using actionRedactor = New DocumentGenerationForm(manProcID, dv.action_id, dv.dd_document_id, GARTAROState.MainForm, True, CreditorClaims.GartaroState.CurrentUser2.Id, Nothing, "")
+        Using actionRedactor = New DocumentGenerationForm(manProcID, dv.action_id, dv.dd_document_id, GARTAROState.MainForm, True, CreditorClaims.GartaroState.CurrentUser.Id, Nothing, "")
             If actionRedactor.ShowDialog(GARTAROState.MainForm) = DialogResult.OK Then
                 Call DoCommand("Refresh")
             End If
@@ -310,7 +310,7 @@ Public Class ActionController
     End Sub
 
     Private Sub EditAction()
-        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, CommonEmployer.Create) Then
             Alert.Warning(GARTAROState.MainForm, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
@@ -321,7 +321,7 @@ Public Class ActionController
         ' The first manager-procedure row is used, so the lookup must return at least one row or
         ' the indexer throws.
         Dim mp_qid As Guid = ManagerProcedureBO.GetById(row.manager_id, row.procedure_id, row.deptor_id).ManagerProcedure(0).manproc_id
-        Using actionRedactor As DocumentGenerationForm = New DocumentGenerationForm(mp_qid, row.action_id, Guid.Empty, GARTAROState.MainForm, True, CreditorClaims.GartaroState.CurrentUser2.Id, Nothing, "")
+        Using actionRedactor As DocumentGenerationForm = New DocumentGenerationForm(mp_qid, row.action_id, Guid.Empty, GARTAROState.MainForm, True, CreditorClaims.GartaroState.CurrentUser.Id, Nothing, "")
             If actionRedactor.ShowDialog(GARTAROState.MainForm) = DialogResult.OK Then
                 Call DoCommand("Refresh")
             End If
@@ -329,7 +329,7 @@ Public Class ActionController
     End Sub
 
     Private Sub CreateAction()
-        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, CommonEmployer.Create) Then
             Alert.Warning(GARTAROState.MainForm, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
@@ -350,7 +350,7 @@ Public Class ActionController
     End Sub
 
     Private Sub DeleteAction()
-        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, CommonEmployer.Delete) Then
+        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, CommonEmployer.Delete) Then
             Alert.Warning(GARTAROState.MainForm, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
@@ -382,7 +382,7 @@ Public Class ActionController
     End Sub
 
     Private Sub DeleteDocument()
-        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, CommonEmployer.Delete) Then
+        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, CommonEmployer.Delete) Then
             Alert.Warning(GARTAROState.MainForm, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
@@ -416,7 +416,7 @@ Public Class ActionController
     End Property
 
     Private Sub StatusAction()
-        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, CommonEmployer.Update) Then
+        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, CommonEmployer.Update) Then
             Alert.Warning(GARTAROState.MainForm, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
@@ -440,7 +440,7 @@ Public Class ActionController
         Try
             If Common.g_IsEnterprise Then
                 Dim g As GARTARO.Domain.ProjectGroup = ProjectGroupController.Instance.GetByManProcId(manProcId)
-                If Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, g, CommonEmployer.Update) Then
+                If Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, g, CommonEmployer.Update) Then
                     Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
                     Return
                 End If
@@ -469,7 +469,7 @@ Public Class ActionController
     End Sub
 
     Private Sub CreateCustomDocument()
-        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, CommonEmployer.Create) Then
             Alert.Warning(GARTAROState.MainForm, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
@@ -505,7 +505,7 @@ Public Class ActionController
     End Sub
 
     Protected Overrides Sub DoPrint()
-        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, CommonEmployer.Create) Then
             Alert.Warning(GARTAROState.MainForm, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
@@ -515,7 +515,7 @@ Public Class ActionController
     End Sub
 
     Private Sub DoPrintPlan()
-        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, CommonEmployer.Create) Then
             Alert.Warning(GARTAROState.MainForm, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If

@@ -36,7 +36,7 @@ Public NotInheritable Class ActionRegistry
         generator.PrepareParameters(documentId)
         Dim parameters As New GALRIRIX.GARTARO.Data.InternalDS()
         parameters.Merge(generator.Params)
-        Dim author = If(GartaroState.CurrentUser2 Is Nothing, Guid.Empty, GartaroState.CurrentUser2.Id)
+        Dim author = If(GartaroState.CurrentUser Is Nothing, Guid.Empty, GartaroState.CurrentUser.Id)
         Dim archiveId = GALRIRIX.GARTARO.Reports.BO.GenerationBO.GenerateDocument(Guid.Empty, documentId, generator, Date.Today, parameters.Props, False, author, "", False, "")
         If archiveId <> Guid.Empty Then GALRIRIX.GARTARO.Reports.BO.GenerationBO.OpenDocument(archiveId)
         Return archiveId

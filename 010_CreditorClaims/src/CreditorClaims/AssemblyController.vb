@@ -388,7 +388,7 @@ Namespace CreditorClaims
             If newRowAssembly IsNot Nothing Then
                 'создаем собранию задачу
                 Log.WarnFormat("AssemblyController внутри CreateNewAssembly - начали создавать запись о задачах по собранию в БД")
-                AssemblyAppointmentBO.CreateAppointmentForAssembly(newRowAssembly, GartaroState.CurrentUser2)
+                AssemblyAppointmentBO.CreateAppointmentForAssembly(newRowAssembly, GartaroState.CurrentUser)
                 Log.WarnFormat("AssemblyController внутри CreateNewAssembly - закончили создавать запись о задачах по собранию в БД")
             End If
             'ставим созданное собрание в текущее
@@ -2408,7 +2408,7 @@ Namespace CreditorClaims
                 End If
 
                 Dim dialogform As Form = CType(View, Form)
-                Dim packegeDocumentForm As New DocumentGenerationForm(GARTAROState.ManProcId, New Guid(idProcedureTemplateDTO), New Guid(templateGroupId), dialogform, True, GartaroState.CurrentUser2.Id, Nothing, "")
+                Dim packegeDocumentForm As New DocumentGenerationForm(GARTAROState.ManProcId, New Guid(idProcedureTemplateDTO), New Guid(templateGroupId), dialogform, True, GartaroState.CurrentUser.Id, Nothing, "")
                 packegeDocumentForm.ShowDialog(CType(View, Form))
 
                 If (oldDate <> al.AssemblyDate) Then

@@ -143,7 +143,7 @@ Namespace CreditorClaims
         Public Function IsOperationAvailable(val As String) As Boolean Implements IUserPermissionChecker.IsOperationAvailable
             If Not Common.g_IsEnterprise Then Return True
             Return _
-                GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2,
+                GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser,
                                                                           GARTAROState.ProjectGroup,
                                                                           val)
         End Function

@@ -254,7 +254,7 @@ Namespace CreditorClaims
             End If
 
             Try
-                Dim procedureDS As UserDS = BO.UserBO.GetById(GartaroState.CurrentUser2.Id)
+                Dim procedureDS As UserDS = BO.UserBO.GetById(GartaroState.CurrentUser.Id)
                 ' A missing user row is thrown and handled by the catch below, which disables
                 ' automatic exchange.
                 If procedureDS.User.Count = 0 Then Throw New InvalidOperationException("Пользователь не был найден в базе данных")
@@ -391,7 +391,7 @@ Namespace CreditorClaims
         Private Function CreateDataTransferInfo(isIntervalExchange As Boolean) As DataTransferSettings
             Dim dti = New DataTransferSettings
 
-            dti.UserId = GartaroState.CurrentUser2.Id
+            dti.UserId = GartaroState.CurrentUser.Id
             dti.ManagerId = GartaroState.Manager_ID
 
             dti.GARTAROVersion = Settings.Instance.PRODUCT_VERSION_FULL
@@ -527,7 +527,7 @@ Namespace CreditorClaims
             Dim userDs As UserDS = Nothing
 
             Using conn = GetConnection()
-                userDs = BO.UserBO.GetById(GartaroState.CurrentUser2.Id, conn)
+                userDs = BO.UserBO.GetById(GartaroState.CurrentUser.Id, conn)
                 conn.Close()
             End Using
 
@@ -574,7 +574,7 @@ Namespace CreditorClaims
 
             Dim time_str As String = startTime.ToString("HH-mm")
 
-            Dim login_str = GartaroState.CurrentUser2.Login
+            Dim login_str = GartaroState.CurrentUser.Login
 
             ' Задаем имя файла логов
             Dim logFilePath As String = IO.Path.Combine(date_str, $"{date_str}_{time_str}_{login_str}.txt")
@@ -759,7 +759,7 @@ Namespace CreditorClaims
                 row.start_date = startDate
                 row.finish_date = startDate
                 row.filepath = GetLogFileName(startDate)
-                row.user_id = GartaroState.CurrentUser2.Id
+                row.user_id = GartaroState.CurrentUser.Id
                 row.is_started_by_timer = True
                 ds.DataExchangeLog.AddDataExchangeLogRow(row)
 
@@ -1054,7 +1054,7 @@ Namespace CreditorClaims
             Using conn = GetConnection()
                 Dim ds = New DataExchangeLogDS()
                 Dim row As DataExchangeLogDS.DataExchangeLogRow = ds.DataExchangeLog.NewDataExchangeLogRow()
-                row.user_id = GartaroState.CurrentUser2.Id
+                row.user_id = GartaroState.CurrentUser.Id
                 row.description = "Ошибка при обновлении данных."
 
                 Dim finishDate As DateTime = DateTime.Now

@@ -9,7 +9,7 @@ Partial Public Class AutoLivingWageSettingsForm
         ' Index 2, ask when creating the expense, is the default when the profile holds no value.
         cmbSettings.SelectedIndex = 2
 
-        userDs = GALRIRIX.GARTARO.Data.BO.UserBO.GetById(Global.CreditorClaims.GartaroState.CurrentUser2.Id)
+        userDs = GALRIRIX.GARTARO.Data.BO.UserBO.GetById(Global.CreditorClaims.GartaroState.CurrentUser.Id)
 
         If Not userDs.User(0).Issettings_auto_exclude_living_wageNull Then
             cmbSettings.SelectedIndex = userDs.User(0).settings_auto_exclude_living_wage

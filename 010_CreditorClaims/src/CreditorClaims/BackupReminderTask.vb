@@ -39,9 +39,9 @@ Public Class BackupReminderTask
         appointment.Type = AppointmentType.BackupDatabase
         appointment.IsUnread = True
         appointment.UpdatedDate = Date.Now
-        appointment.Histories = TaskHistoryHelper.CreateHistoryItem(GartaroState.CurrentUser2)
-        appointment.AuthorID = GartaroState.CurrentUser2.Id
-        appointment.AssigneeId = GartaroState.CurrentUser2.Id
+        appointment.Histories = TaskHistoryHelper.CreateHistoryItem(GartaroState.CurrentUser)
+        appointment.AuthorID = GartaroState.CurrentUser.Id
+        appointment.AssigneeId = GartaroState.CurrentUser.Id
         appointment.TaskStatus = TaskStatusType.Assigned
         AppointmentBO.CreateAppointment(appointment, Nothing)
     End Sub
@@ -52,8 +52,8 @@ Public Class BackupReminderTask
         appointment.IsUnread = True
         appointment.Done = False
         ' Author and assignee are filled only when unset; existing values are kept.
-        If appointment.AuthorID = Nothing Then appointment.AuthorID = GartaroState.CurrentUser2.Id
-        If appointment.AssigneeId = Nothing Then appointment.AssigneeId = GartaroState.CurrentUser2.Id
+        If appointment.AuthorID = Nothing Then appointment.AuthorID = GartaroState.CurrentUser.Id
+        If appointment.AssigneeId = Nothing Then appointment.AssigneeId = GartaroState.CurrentUser.Id
         appointment.UpdatedDate = Date.Now
         appointment.TaskStatus = TaskStatusType.Assigned
 

@@ -103,7 +103,7 @@ Public Class BiddingDatamartExporter
                 PassToPSM(state)
 
                 ' Включаем передачу конкурсной массы для торгов в настройках обмена пользователя
-                SendFinStateDebtor(GartaroState.CurrentUser2.Id)
+                SendFinStateDebtor(GartaroState.CurrentUser.Id)
                 ' обновление "контрольной точки" после отправки пользователем в PSM с помощью "передача данных в ПСМ для подготовки к торгам"
                 UpdatePSMCheckpoint(state.ManProcId)
                 ' This runs after the modal transfer form closes, so the list shows the updated
@@ -481,7 +481,7 @@ Public Class BiddingDatamartExporter
         Dim procList = CreateProcedureList(state.ManProcId)
         info.GARTAROVersion = Settings.Instance.PRODUCT_VERSION_FULL.ToString
         info.ManagerId = GartaroState.Manager_ID
-        info.UserId = GartaroState.CurrentUser2.Id
+        info.UserId = GartaroState.CurrentUser.Id
         ' Every other exchange option is switched off, so this run only sends the estate for
         ' bidding.
         info.SaveCourtDocs = False

@@ -131,7 +131,7 @@ Public Partial Class ClubAuMessengerForm
 				authOk = True
 
 				'Сохранение информации об авторизации в бд
-				Dim dataTable As UserDS = UserBO.GetById(GartaroState.CurrentUser2.Id)
+				Dim dataTable As UserDS = UserBO.GetById(GartaroState.CurrentUser.Id)
 				Dim changedUser As UserDS.UserRow = dataTable.User(0)
 				' Without remember, the stored login, password and auto-login flag are cleared in
 				' the user row.
@@ -218,7 +218,7 @@ Public Partial Class ClubAuMessengerForm
 
 	Private Sub LoadAuthData(ByRef eMailChanged As String, ByRef passChanged As String)
 
-		Dim Row As UserDS.UserRow = UserBO.GetById(GartaroState.CurrentUser2.Id).User(0)
+		Dim Row As UserDS.UserRow = UserBO.GetById(GartaroState.CurrentUser.Id).User(0)
 		eMailChanged = Row.club_au_login
 		passChanged = String.Empty
 		' A null or empty stored password becomes an empty string and is never decrypted.
@@ -238,7 +238,7 @@ Public Partial Class ClubAuMessengerForm
 	''' </summary>
 	Private Sub SetOpenState(openState As Boolean)
 
-		Dim row As UserDS.UserRow = UserBO.GetById(GartaroState.CurrentUser2.Id).User(0)
+		Dim row As UserDS.UserRow = UserBO.GetById(GartaroState.CurrentUser.Id).User(0)
 		Dim dataTable As UserDS = UserBO.GetById(row.user_id)
 
 		dataTable.User(0).club_au_is_opened = openState
@@ -330,7 +330,7 @@ Public Partial Class ClubAuMessengerForm
 
 			'Инициируем повторную авторизацию, это всё равно явно должно делаться постоянно
 			LoadUrl()
-			Dim user As UserDS.UserRow = UserBO.GetById(GartaroState.CurrentUser2.Id).User(0)
+			Dim user As UserDS.UserRow = UserBO.GetById(GartaroState.CurrentUser.Id).User(0)
 
 			If Not String.IsNullOrEmpty(eMailChanged) Then
 

@@ -11,7 +11,7 @@ Public Class ClubAuthForm
     Public AutoLoginEnabled As Boolean
 
     Private Sub FormAuthClubAU_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        mlvUser = UserBO.GetById(GartaroState.CurrentUser2.Id).User(0)
+        mlvUser = UserBO.GetById(GartaroState.CurrentUser.Id).User(0)
         SavedLogin = mlvUser.club_au_login
         txtClubAULogin.Text = SavedLogin
 

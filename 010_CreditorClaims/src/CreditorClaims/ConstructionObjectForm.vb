@@ -19,7 +19,7 @@ Public Class ConstructionObjectForm
             _row.building_id = Guid.NewGuid()
             _row.manproc_id = manProcId
             _row.number = BuildingBO.GetNextBuildingNumber(manProcId)
-            If GartaroState.CurrentUser2 IsNot Nothing Then _row.author = GartaroState.CurrentUser2.Id
+            If GartaroState.CurrentUser IsNot Nothing Then _row.author = GartaroState.CurrentUser.Id
             _data.Building.AddBuildingRow(_row)
         Else
             _data = BuildingBO.GetById(buildingId)

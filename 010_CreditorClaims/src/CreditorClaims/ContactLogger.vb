@@ -41,7 +41,7 @@ Public Class ContactLogger
         Dim logs As New LogsController()
         For Each row As ContactDS.ContactRow In ds.Contact.Rows
             Dim name = If(row.RowState = DataRowState.Deleted, String.Empty, row("ContactFullName").ToString())
-            logs.AddLogsToRow(row, action, name, GartaroState.CurrentUser2.Id, manProcId)
+            logs.AddLogsToRow(row, action, name, GartaroState.CurrentUser.Id, manProcId)
         Next
         logs.SaveLogsToDB(Nothing)
     End Sub
@@ -49,7 +49,7 @@ Public Class ContactLogger
     ''' <summary>One entry for the contact of the row.</summary>
     Public Shared Sub LogContact(ByVal row As ContactDS.ContactRow, ByVal action As String, ByVal manProcId As Guid)
         Dim logs As New LogsController()
-        logs.AddLogsToRow(row, action, row("ContactFullName").ToString(), GartaroState.CurrentUser2.Id, manProcId)
+        logs.AddLogsToRow(row, action, row("ContactFullName").ToString(), GartaroState.CurrentUser.Id, manProcId)
         logs.SaveLogsToDB(Nothing)
     End Sub
 

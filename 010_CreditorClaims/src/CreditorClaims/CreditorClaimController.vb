@@ -147,7 +147,7 @@ Public Class CreditorClaimController
     Public Sub CreateClaim(ByVal queue As Byte)
 
         'Проверка прав доступа
-        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, Me.GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
+        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, Me.GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
             Exit Sub
         End If
@@ -183,7 +183,7 @@ Public Class CreditorClaimController
     'Обработчик кнопки вставки из меню
     Private Sub ShowQueueSelect()
         'Проверка прав доступа
-        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, Me.GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
+        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, Me.GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
             Exit Sub
         End If
@@ -241,7 +241,7 @@ Public Class CreditorClaimController
 
     Private Sub AddNewClaim(ByVal queue As Byte)
         'Проверка прав доступа
-        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, Me.GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
+        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, Me.GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
             Exit Sub
         End If
@@ -256,7 +256,7 @@ Public Class CreditorClaimController
     Private Sub DeleteClaims()
 
         'Проверка прав доступа
-        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, Me.GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Delete) Then
+        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, Me.GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Delete) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
             Exit Sub
         End If
@@ -468,7 +468,7 @@ Public Class CreditorClaimController
                 details += ", основание возникновения: " & row("claim")
             End If
 
-            logs.AddLogsToRow(CType(row, CreditorRegistryDS.CreditorClaimRow), action, details, GartaroState.CurrentUser2.Id, Me.GARTAROState.ManProcId, True, False)
+            logs.AddLogsToRow(CType(row, CreditorRegistryDS.CreditorClaimRow), action, details, GartaroState.CurrentUser.Id, Me.GARTAROState.ManProcId, True, False)
         Else
             'для проводки, здесь ожидаются все таблицы которые содержат поля date_created, account_name, amount
             details = String.Format("запись от {0}", CType(row("date_created"), Date).ToShortDateString)
@@ -477,26 +477,26 @@ Public Class CreditorClaimController
             End If
             details = details & String.Format(", сумма: {0}", CType(row("amount"), Double))
             If oType Is GetType(AccountDS.AccountTransactionRow) Then
-                logs.AddLogsToRow(CType(row, AccountDS.AccountTransactionRow), action, details, GartaroState.CurrentUser2.Id, Me.GARTAROState.ManProcId)
+                logs.AddLogsToRow(CType(row, AccountDS.AccountTransactionRow), action, details, GartaroState.CurrentUser.Id, Me.GARTAROState.ManProcId)
             End If
             If oType Is GetType(InternalDS.AccountingSummaryRow) Then
-                logs.AddLogsToRow(CType(row, InternalDS.AccountingSummaryRow), action, details, GartaroState.CurrentUser2.Id, Me.GARTAROState.ManProcId)
+                logs.AddLogsToRow(CType(row, InternalDS.AccountingSummaryRow), action, details, GartaroState.CurrentUser.Id, Me.GARTAROState.ManProcId)
             End If
             If oType Is GetType(InternalDS.AccountingAllRow) Then
-                logs.AddLogsToRow(CType(row, InternalDS.AccountingAllRow), action, details, GartaroState.CurrentUser2.Id, Me.GARTAROState.ManProcId)
+                logs.AddLogsToRow(CType(row, InternalDS.AccountingAllRow), action, details, GartaroState.CurrentUser.Id, Me.GARTAROState.ManProcId)
             End If
             If oType Is GetType(InternalDS.AccountingOutcomeRow) Then
-                logs.AddLogsToRow(CType(row, InternalDS.AccountingOutcomeRow), action, details, GartaroState.CurrentUser2.Id, Me.GARTAROState.ManProcId)
+                logs.AddLogsToRow(CType(row, InternalDS.AccountingOutcomeRow), action, details, GartaroState.CurrentUser.Id, Me.GARTAROState.ManProcId)
             End If
             If oType Is GetType(InternalDS.AccountingIncomeRow) Then
-                logs.AddLogsToRow(CType(row, InternalDS.AccountingIncomeRow), action, details, GartaroState.CurrentUser2.Id, Me.GARTAROState.ManProcId)
+                logs.AddLogsToRow(CType(row, InternalDS.AccountingIncomeRow), action, details, GartaroState.CurrentUser.Id, Me.GARTAROState.ManProcId)
             End If
         End If
     End Sub
 
     Private Sub CloneClaim()
         'Проверка прав доступа
-        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, Me.GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
+        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, Me.GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
             Exit Sub
         End If
@@ -519,7 +519,7 @@ Public Class CreditorClaimController
 
     Private Sub MoveClaimToQueue(ByVal queue As Byte)
         'Проверка прав доступа
-        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, Me.GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
+        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, Me.GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
             Exit Sub
         End If

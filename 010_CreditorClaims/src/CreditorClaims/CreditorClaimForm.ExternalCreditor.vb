@@ -518,7 +518,7 @@ Partial Public Class CreditorClaimForm
     Public Function IsReadOnly() As Boolean Implements IExternalCreditor.IsReadOnly
         Try
             If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then
-                If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create) Then
+                If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Create) Then
                     Return True
                 End If
             Else
@@ -542,7 +542,7 @@ Partial Public Class CreditorClaimForm
     Private Sub OnSendDemandClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles EfrsbMsgLink.LinkClicked
         Try
             If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then
-                If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create) Then
+                If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Create) Then
                     Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                     Return
                 End If
@@ -564,7 +564,7 @@ Partial Public Class CreditorClaimForm
     Private Sub OnSelectContactClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles linkEditContact.LinkClicked
         Try
             If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then
-                If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Update) Then
+                If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Update) Then
                     Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                     Return
                 End If

@@ -29,7 +29,7 @@ Partial Public Class CreditorClaimForm
 
         ' The procedure must exist; an empty result fails on the (0) index.
         Dim manProcRow = ManagerProcedureBO.GetByManProcId(manproc_id).ManagerProcedure(0)
-        _allowEditing = UserProcedureBO.CheckUserProcedure(GartaroState.CurrentUser2.Id, manProcRow.manproc_id)
+        _allowEditing = UserProcedureBO.CheckUserProcedure(GartaroState.CurrentUser.Id, manProcRow.manproc_id)
 
         _isArchived = isArchived
         _isArbitrMenu = isArbitrMenu
@@ -55,7 +55,7 @@ Partial Public Class CreditorClaimForm
         _claimSubKind = 0
 
         Dim manProcRow = ManagerProcedureBO.GetByManProcId(manproc_id).ManagerProcedure(0)
-        _allowEditing = UserProcedureBO.CheckUserProcedure(GartaroState.CurrentUser2.Id, manProcRow.manproc_id)
+        _allowEditing = UserProcedureBO.CheckUserProcedure(GartaroState.CurrentUser.Id, manProcRow.manproc_id)
 
         _buildingId = building_id
         If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then
@@ -207,7 +207,7 @@ Partial Public Class CreditorClaimForm
         Try
             ' если есть доступ к сотруднику, то проверяем на уровень доступа
             If (Common.g_IsEnterprise) Then
-                If Not (GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, Me._projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update)) Then
+                If Not (GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, Me._projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update)) Then
                     Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
                     Return
                 End If
@@ -247,7 +247,7 @@ Partial Public Class CreditorClaimForm
         Try
             ' если есть доступ к сотруднику, то проверяем на уровень доступа
             If (Common.g_IsEnterprise) Then
-                If Not (GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, Me._projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update)) Then
+                If Not (GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, Me._projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update)) Then
                     Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
                     Return
                 End If
@@ -386,9 +386,9 @@ Partial Public Class CreditorClaimForm
                 If (Common.g_IsEnterprise) Then
                     Dim canSave As Boolean = False
                     If Me.IsNew Then
-                        canSave = GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, Me._projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create)
+                        canSave = GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, Me._projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create)
                     Else
-                        canSave = GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, Me._projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update)
+                        canSave = GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, Me._projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update)
                     End If
 
                     If Not canSave Then
@@ -671,7 +671,7 @@ Partial Public Class CreditorClaimForm
         End If
         If _isInitialized Then
             Dim obj As LogsController = New LogsController
-            obj.AddLogsToRow(claim_CreditorClaim, _logAction, _logDetails, GartaroState.CurrentUser2.Id, _manProcId, False, True)
+            obj.AddLogsToRow(claim_CreditorClaim, _logAction, _logDetails, GartaroState.CurrentUser.Id, _manProcId, False, True)
             obj.SaveLogsToDB(Nothing)
         End If
     End Sub

@@ -495,7 +495,7 @@ Partial Public Class CreditorClaimForm
             Try
                 If Common.g_IsEnterprise Then
                     If Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(
-                        GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
+                        GartaroState.CurrentUser, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
                         Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                         Exit Sub
                     End If
@@ -530,7 +530,7 @@ Partial Public Class CreditorClaimForm
         Try
             If Common.g_IsEnterprise Then
                 If Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(
-                    GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Delete) Then
+                    GartaroState.CurrentUser, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Delete) Then
                     Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                     Exit Sub
                 End If
@@ -559,7 +559,7 @@ Partial Public Class CreditorClaimForm
         Try
             If Common.g_IsEnterprise Then
                 If Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(
-                    GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Delete) Then
+                    GartaroState.CurrentUser, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Delete) Then
                     Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                     Exit Sub
                 End If
@@ -602,7 +602,7 @@ Partial Public Class CreditorClaimForm
         Try
             If Common.g_IsEnterprise Then
                 If Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(
-                    GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update) Then
+                    GartaroState.CurrentUser, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update) Then
                     Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                     Exit Sub
                 End If

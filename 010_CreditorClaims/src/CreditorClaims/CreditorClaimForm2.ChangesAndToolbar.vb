@@ -408,7 +408,7 @@ Partial Public Class CreditorClaimForm2
 
         If addRecord AndAlso g_IsEnterprise Then
             Try
-                If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create) Then
+                If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Create) Then
                     Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel)
                     Return
                 End If

@@ -165,7 +165,7 @@ Partial Public Class CreditorClaimForm2
             ' logged and the operation is abandoned, so a failed check never lets the action
             ' through.
             If Common.g_IsEnterprise Then
-                If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Delete) Then
+                If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Delete) Then
                     Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                     Exit Sub
                 End If
@@ -218,7 +218,7 @@ Partial Public Class CreditorClaimForm2
         '++ проверка уровня доступа
         Try
             If Common.g_IsEnterprise Then
-                If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Update) Then
+                If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Update) Then
                     Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                     Exit Sub
                 End If
@@ -251,7 +251,7 @@ Partial Public Class CreditorClaimForm2
         '++ проверка уровня доступа
         Try
             If Common.g_IsEnterprise Then
-                If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Delete) Then
+                If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Delete) Then
                     Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                     Exit Sub
                 End If
@@ -281,7 +281,7 @@ Partial Public Class CreditorClaimForm2
         '++ проверка уровня доступа
         Try
             If Common.g_IsEnterprise Then
-                If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Delete) Then
+                If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Delete) Then
                     Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                     Exit Sub
                 End If
@@ -332,7 +332,7 @@ Partial Public Class CreditorClaimForm2
         '++ проверка уровня доступа
         Try
             If Common.g_IsEnterprise Then
-                If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Update) Then
+                If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Update) Then
                     Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                     Exit Sub
                 End If

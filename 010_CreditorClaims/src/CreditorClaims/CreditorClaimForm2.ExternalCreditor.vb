@@ -346,7 +346,7 @@ EXIT_METHOD:
                 Return False
             End If
             If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then
-                Return Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, GARTARO.Common.CS.AppCommands.CommonEmployer.Create)
+                Return Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, GARTARO.Common.CS.AppCommands.CommonEmployer.Create)
             Else
                 Return False
             End If
@@ -360,7 +360,7 @@ EXIT_METHOD:
         Private Sub ConfirmSelection(sender As Object, e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles EfrsbMsgLink.LinkClicked
             Try
                 If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then
-                    If Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
+                    If Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
                         Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
                         Exit Sub
                     End If
@@ -381,7 +381,7 @@ EXIT_METHOD:
         Private Sub EditCreditorLink(sender As Object, e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles linkEditContact.LinkClicked
             Try
                 If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then
-                    If Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update) Then
+                    If Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update) Then
                         Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
                         Exit Sub
                     End If
@@ -419,7 +419,7 @@ EXIT_METHOD:
             Dim m_res As ValidationState
             Try
                 If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then
-                    If Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
+                    If Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
                         Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
                         btnAddCurrentCreditorClaim.DialogResult = Windows.Forms.DialogResult.Cancel
                         Exit Sub
@@ -541,7 +541,7 @@ EXIT_METHOD:
         Private Sub OpenNewClaimForm(sender As Object, e As EventArgs) Handles btnPenaltiesForm.Click
             Try
                 If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then
-                    If Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
+                    If Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
                         Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
                         Exit Sub
                     End If

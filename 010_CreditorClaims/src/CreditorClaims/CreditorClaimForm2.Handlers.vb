@@ -50,7 +50,7 @@ Namespace CreditorClaims
         Private Sub OpenNewContact(sender As Object, e As EventArgs) Handles btnOK.Click
             If _isHistoryLoaded Then Return
             Try
-                If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup,
+                If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup,
                         If(IsNew OrElse _forceCreate, GARTARO.Common.CS.AppCommands.CommonEmployer.Create, GARTARO.Common.CS.AppCommands.CommonEmployer.Update)) Then
                     Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
                     Me.DialogResult = DialogResult.None

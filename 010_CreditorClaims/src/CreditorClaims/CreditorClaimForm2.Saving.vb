@@ -410,7 +410,7 @@ Partial Public Class CreditorClaimForm2
         End If
         If Me._hasChanges2 Then
             Dim logs As New LogsController
-            logs.AddLogsToRow(claimRow, Me._commentText, Me._logDetails, GartaroState.CurrentUser2.Id, Me.ManprocId, False, False)
+            logs.AddLogsToRow(claimRow, Me._commentText, Me._logDetails, GartaroState.CurrentUser.Id, Me.ManprocId, False, False)
             logs.SaveLogsToDB(Nothing)
         End If
     End Sub

@@ -407,7 +407,7 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
 
         If _hasLogChanges Then
             Dim logCtrl As Data.LogsController = New Data.LogsController
-            logCtrl.AddLogsToRow(claim, _logAction, _logInfo, Global.CreditorClaims.GartaroState.CurrentUser2.Id, _manProcId, True, False)
+            logCtrl.AddLogsToRow(claim, _logAction, _logInfo, Global.CreditorClaims.GartaroState.CurrentUser.Id, _manProcId, True, False)
             logCtrl.SaveLogsToDB(Nothing)
 
         End If
@@ -855,9 +855,9 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
             If Common.Common.g_IsEnterprise Then
                 Dim canAccess = False
                 If IsNew Then
-                    canAccess = PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create)
+                    canAccess = PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Create)
                 Else
-                    canAccess = PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Update)
+                    canAccess = PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Update)
                 End If
 
                 If Not canAccess Then
@@ -1052,7 +1052,7 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
 
     Private Sub linkCreditor_Selected(ByVal sender As GALRIRIX.GARTARO.UIBase.UCObjectPicker, ByVal row As Data.ContactDS.ContactRow) Handles linkCreditor.Selected
         Try
-            If Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Update) Then
+            If Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Update) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                 Exit Sub
             End If
@@ -1068,7 +1068,7 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
 
     Private Sub linkEditContact_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles linkEditContact.LinkClicked
         Try
-            If Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Update) Then
+            If Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Update) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                 Exit Sub
             End If
@@ -1104,7 +1104,7 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
 
     Private Sub linkSetManagerData_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles linkSetManagerData.LinkClicked
         Try
-            If Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Update) Then
+            If Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Update) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                 Exit Sub
             End If
@@ -1281,15 +1281,15 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
 
         Select Case logRow.GetType()
             Case GetType(Data.AccountDS.AccountTransactionRow)
-                entryobj.AddLogsToRow(DirectCast(logRow, Data.AccountDS.AccountTransactionRow), action, info, Global.CreditorClaims.GartaroState.CurrentUser2.Id, _manProcId)
+                entryobj.AddLogsToRow(DirectCast(logRow, Data.AccountDS.AccountTransactionRow), action, info, Global.CreditorClaims.GartaroState.CurrentUser.Id, _manProcId)
             Case GetType(Data.InternalDS.AccountingSummaryRow)
-                entryobj.AddLogsToRow(DirectCast(logRow, Data.InternalDS.AccountingSummaryRow), action, info, Global.CreditorClaims.GartaroState.CurrentUser2.Id, _manProcId)
+                entryobj.AddLogsToRow(DirectCast(logRow, Data.InternalDS.AccountingSummaryRow), action, info, Global.CreditorClaims.GartaroState.CurrentUser.Id, _manProcId)
             Case GetType(Data.InternalDS.AccountingAllRow)
-                entryobj.AddLogsToRow(DirectCast(logRow, Data.InternalDS.AccountingAllRow), action, info, Global.CreditorClaims.GartaroState.CurrentUser2.Id, _manProcId)
+                entryobj.AddLogsToRow(DirectCast(logRow, Data.InternalDS.AccountingAllRow), action, info, Global.CreditorClaims.GartaroState.CurrentUser.Id, _manProcId)
             Case GetType(Data.InternalDS.AccountingOutcomeRow)
-                entryobj.AddLogsToRow(DirectCast(logRow, Data.InternalDS.AccountingOutcomeRow), action, info, Global.CreditorClaims.GartaroState.CurrentUser2.Id, _manProcId)
+                entryobj.AddLogsToRow(DirectCast(logRow, Data.InternalDS.AccountingOutcomeRow), action, info, Global.CreditorClaims.GartaroState.CurrentUser.Id, _manProcId)
             Case GetType(Data.InternalDS.AccountingIncomeRow)
-                entryobj.AddLogsToRow(DirectCast(logRow, Data.InternalDS.AccountingIncomeRow), action, info, Global.CreditorClaims.GartaroState.CurrentUser2.Id, _manProcId)
+                entryobj.AddLogsToRow(DirectCast(logRow, Data.InternalDS.AccountingIncomeRow), action, info, Global.CreditorClaims.GartaroState.CurrentUser.Id, _manProcId)
         End Select
     End Sub
 #End Region
@@ -1379,7 +1379,7 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
     Private Sub AddHistory()
         Try
             If Common.Common.g_IsEnterprise Then
-                If Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create) Then
+                If Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Create) Then
                     Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                     Exit Sub
                 End If
@@ -1429,7 +1429,7 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
     Private Sub EditHistory()
         Try
             If Common.Common.g_IsEnterprise Then
-                If Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create) Then
+                If Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Create) Then
                     Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                     Exit Sub
                 End If
@@ -1515,7 +1515,7 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
         Dim histRow As Data.CreditorRegistryDS.CreditorClaimHistoryRow
 
         Try
-            If Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Delete) Then
+            If Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Delete) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                 Exit Sub
             End If

@@ -690,7 +690,7 @@ Namespace CreditorClaims
             If Not Common.Common.g_IsEnterprise Then
                 Return True
             Else
-                Return GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, AppState.ProjectGroup, operation)
+                Return GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, AppState.ProjectGroup, operation)
             End If
         End Function
 

@@ -66,7 +66,7 @@ Namespace CreditorClaims
             Me.AutoScaleDimensions = New SizeF(120.0F, 120.0F)
             Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Dpi
             _manProcId = manProcId
-            _googleCalendarClient = New GoogleCalendarClient(GartaroState.CurrentUser2.Id)
+            _googleCalendarClient = New GoogleCalendarClient(GartaroState.CurrentUser.Id)
             _userSettings = LoadUserSettings()
             AddHandler Me.Load, AddressOf OnFormLoaded
             ' AutoDataTransferManager is a long-lived singleton, so its events keep a reference to
@@ -247,7 +247,7 @@ Namespace CreditorClaims
         ''' LoadUserSettings and StartTransferData force the same two values.
         ''' </summary>
         Public Sub SaveDataExchangeUserOptions(json As String) Implements IExternalDataExchange.SaveDataExchangeUserOptions
-            Dim userId As Guid = GartaroState.CurrentUser2.Id
+            Dim userId As Guid = GartaroState.CurrentUser.Id
             _userSettings = DataExchangeSettingsSerializer.DeserializeSettings(json)
             _userSettings.SaveCourtDocs = True
             _userSettings.GetCourtDates = True
@@ -278,7 +278,7 @@ Namespace CreditorClaims
         ''' </summary>
         Private Function LoadUserSettings() As UserDataExchangeSettings
             Dim result As UserDataExchangeSettings
-            Dim userDs As UserDS = UserBO.GetById(GartaroState.CurrentUser2.Id)
+            Dim userDs As UserDS = UserBO.GetById(GartaroState.CurrentUser.Id)
             If userDs.User.Count > 0 Then
                 Dim serializedSettings As String = ""
                 If Not userDs.User(0).Isdata_exchange_settingsNull() Then
@@ -621,7 +621,7 @@ Namespace CreditorClaims
             Dim transferSettings As New DataTransferSettings()
             transferSettings.GARTAROVersion = Settings.Instance.PRODUCT_VERSION_FULL.ToString()
             transferSettings.ManagerId = GartaroState.Manager_ID
-            transferSettings.UserId = GartaroState.CurrentUser2.Id
+            transferSettings.UserId = GartaroState.CurrentUser.Id
             transferSettings.SaveCourtDocs = True
             transferSettings.GetCourtDates = True
             transferSettings.AddEfirOutcomes = userSettings.AddEfirOutcomes
@@ -667,7 +667,7 @@ Namespace CreditorClaims
         ''' court-date and trade sync all on.
         ''' </summary>
         Public Function GetSchedullerOptions() As String Implements IExternalDataExchange.GetSchedullerOptions
-            Dim userDs As UserDS = UserBO.GetById(GartaroState.CurrentUser2.Id)
+            Dim userDs As UserDS = UserBO.GetById(GartaroState.CurrentUser.Id)
             If userDs.User.Count > 0 AndAlso Not userDs.User(0).Isscheduller_optionsNull() Then
                 Dim options As String = userDs.User(0).scheduller_options
                 If Not String.IsNullOrEmpty(options) Then
@@ -873,7 +873,7 @@ Namespace CreditorClaims
             If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then
                 Dim permissionLevel As Integer = 3
                 Dim permissionController As New UserPermissionController(DB.g_Connection)
-                Dim projectGroups As List(Of ProjectGroup) = permissionController.GetAvailableProjectGroup(GartaroState.CurrentUser2, permissionLevel)
+                Dim projectGroups As List(Of ProjectGroup) = permissionController.GetAvailableProjectGroup(GartaroState.CurrentUser, permissionLevel)
                 availableProcedureIds = permissionController.GetAvailableProceduresIdByProjectGroupList(projectGroups)
             End If
             If ds.DataExchange.Count > 0 Then

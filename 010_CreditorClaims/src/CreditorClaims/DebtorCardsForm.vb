@@ -175,7 +175,7 @@ Public Class DebtorCardsForm
             ' only when a project group was resolved; with no group the exception is ignored and
             ' the command still runs. Add and the certificate need Create, while edit, block and
             ' delete need Update.
-            If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
+            If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
                 Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
@@ -191,7 +191,7 @@ Public Class DebtorCardsForm
 
     Private Sub btnChangeCardData_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnChangeCardData.Click
         Try
-            If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update) Then
+            If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update) Then
                 Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
@@ -208,7 +208,7 @@ Public Class DebtorCardsForm
     Private Sub btnBlockCard_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnBlockCard.Click
         Dim s As String
         Try
-            If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update) Then
+            If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update) Then
                 Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
@@ -228,7 +228,7 @@ Public Class DebtorCardsForm
 
     Private Sub btnDeleteCard_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDeleteCard.Click
         Try
-            If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update) Then
+            If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update) Then
                 Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
@@ -245,7 +245,7 @@ Public Class DebtorCardsForm
     Private Sub btnBankTransferCertificate_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnBankTransferCertificate.Click
 
         Try
-            If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
+            If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
                 Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If

@@ -23,7 +23,7 @@ Public Class DebtorDebtBridge
 
 
     Public Function GetCurrentUser() As GARTARO.Domain.User Implements IDebtorDebtBridge.GetCurrentUser
-        Return GartaroState.CurrentUser2
+        Return GartaroState.CurrentUser
     End Function
 
     Public Function GetCurrentProjectGroup() As GARTARO.Domain.ProjectGroup Implements IDebtorDebtBridge.GetCurrentProjectGroup

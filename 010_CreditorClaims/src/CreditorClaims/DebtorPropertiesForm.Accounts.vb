@@ -196,7 +196,7 @@ Partial Public Class DebtorPropertiesForm
       ' In enterprise mode Create rights are required; any exception from the check is treated as
       ' insufficient access.
       If (Common.g_IsEnterprise AndAlso _
-          Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create)) Then
+          Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Create)) Then
         Alert.Warning(Me, PermissionChecker.NotEnoughAccessLevel())
         Exit Sub
       End If
@@ -238,7 +238,7 @@ Partial Public Class DebtorPropertiesForm
     Try
       ' Update rights are required in enterprise mode; a failing check counts as no access.
       If (Common.g_IsEnterprise AndAlso _
-          Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Update)) Then
+          Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Update)) Then
         Alert.Warning(Me, PermissionChecker.NotEnoughAccessLevel())
         Exit Sub
       End If
@@ -285,7 +285,7 @@ Partial Public Class DebtorPropertiesForm
     Try
       ' Delete rights are required in enterprise mode; a failing check counts as no access.
       If (Common.g_IsEnterprise AndAlso _
-          Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Delete)) Then
+          Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Delete)) Then
         Alert.Warning(Me, PermissionChecker.NotEnoughAccessLevel())
         Exit Sub
       End If

@@ -111,7 +111,7 @@ Partial Public Class DebtorPropertiesForm
     Private Function ValidateEnterpriseAccess() As Boolean
         Try
             If (Common.g_IsEnterprise) Then
-                If (Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Update)) Then
+                If (Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Update)) Then
                     Alert.Warning(Me, PermissionChecker.NotEnoughAccessLevel())
                     Return False
                 Else
@@ -559,7 +559,7 @@ Partial Public Class DebtorPropertiesForm
     Public Sub SetAccountType(ByVal accountType As Integer) Implements GALRIRIX.GARTARO.WebForms.Interfaces.BrowsersExternal.Debtors.IExternalDebtor.SetSelectedAccount
         'Дополнительная проверка прав на изменение счетов (изменение назначения)
         Try
-            If (Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Update)) Then
+            If (Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Update)) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughAccessLevel())
                 Exit Sub
             End If

@@ -369,7 +369,7 @@ Partial Public Class DebtorPropertiesForm
 
         ' The permission check runs only in enterprise mode. Resetting DialogResult to None keeps
         ' the dialog open, so the user is warned and nothing is saved.
-        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, Me.GARTAROState.ProjectGroup, AppCommands.Debtor.Update) Then
+        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, Me.GARTAROState.ProjectGroup, AppCommands.Debtor.Update) Then
             Alert.Warning(Me, PermissionChecker.NotEnoughAccessLevel())
             Me.DialogResult = Windows.Forms.DialogResult.None
             Exit Sub

@@ -336,7 +336,7 @@ Public Class DistributeSumForm
             row.transaction_id = System.Guid.NewGuid()
             row.cur_claim_id = claim.ClaimID
 
-            AccessInspector.SetRowAuthor(row, GartaroState.CurrentUser2, True, GartaroState.CurrentUser2)
+            AccessInspector.SetRowAuthor(row, GartaroState.CurrentUser, True, GartaroState.CurrentUser)
 
             _accountDS.AccountTransaction.AddAccountTransactionRow(row)
             ' проверяем надо ли делать перенос ДС
@@ -369,7 +369,7 @@ Public Class DistributeSumForm
 
                         transferRow.amount = row.amount
 
-                        AccessInspector.SetRowAuthor(transferRow, GartaroState.CurrentUser2, True, GartaroState.CurrentUser2)
+                        AccessInspector.SetRowAuthor(transferRow, GartaroState.CurrentUser, True, GartaroState.CurrentUser)
 
                         transferRow.payment_date = row.payment_date
 

@@ -215,7 +215,7 @@ Partial Public Class DocumentGenerationForm
         ' Outside enterprise mode editing is always allowed. In enterprise mode it depends on the
         ' update permission for the project group.
         If Common.g_IsEnterprise Then
-            isSphereChooseEnabled = GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update)
+            isSphereChooseEnabled = GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update)
         End If
 
         ' With larger fonts the description moves below the deadline box. The done-date box shifts

@@ -321,7 +321,7 @@ Namespace CreditorClaims
                     If status.Isplanned_dateNull() Then
                         AppointmentBO.DeleteByActionID(_procedureId, ActionId, Nothing)
                     Else
-                        AppointmentBO.UpdateAppointmentByAction(_procedureId, ActionId, status, GartaroState.CurrentUser2, Nothing)
+                        AppointmentBO.UpdateAppointmentByAction(_procedureId, ActionId, status, GartaroState.CurrentUser, Nothing)
                     End If
                 End If
                 ' This is set only when the done flag changed, not for other edits.

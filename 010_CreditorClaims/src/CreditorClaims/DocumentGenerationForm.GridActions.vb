@@ -220,7 +220,7 @@ Partial Public Class DocumentGenerationForm
         ' Permission is checked only in the enterprise edition; elsewhere the action is always
         ' allowed.
         If Common.g_IsEnterprise Then
-            ableAction = PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Delete)
+            ableAction = PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Delete)
         End If
 
         If Not ableAction Then
@@ -249,7 +249,7 @@ Partial Public Class DocumentGenerationForm
         ActionBO.GetById(ActionId).Action(0).manproc_id = _procedureId
         Dim ableAction As Boolean = True
         If Common.g_IsEnterprise Then
-            ableAction = PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update)
+            ableAction = PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update)
         End If
 
         If Not ableAction Then
@@ -278,7 +278,7 @@ Partial Public Class DocumentGenerationForm
 
         Dim ableAction As Boolean = True
         If Common.g_IsEnterprise Then
-            ableAction = PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create)
+            ableAction = PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create)
         End If
 
         If Not ableAction Then
@@ -423,7 +423,7 @@ Partial Public Class DocumentGenerationForm
         ActionBO.GetById(ActionId).Action(0).manproc_id = _procedureId
         Dim ableAction As Boolean = True
         If Common.g_IsEnterprise Then
-            ableAction = PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create)
+            ableAction = PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create)
         End If
 
         If Not ableAction Then
@@ -465,7 +465,7 @@ Partial Public Class DocumentGenerationForm
         Dim drResult As ContactRef = Nothing
         Dim ableAction As Boolean = True
         If Common.g_IsEnterprise Then
-            ableAction = PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create)
+            ableAction = PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create)
         End If
 
         If Not ableAction Then

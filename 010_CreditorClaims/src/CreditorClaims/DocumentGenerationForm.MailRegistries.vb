@@ -232,7 +232,7 @@ Partial Public Class DocumentGenerationForm
     Private Sub LogMailCreation(ByVal r_Row As MailOutDS.MailOutRow)
         Dim logs As New LogsController()
         ' The log is saved immediately, separately from the mail entry's own save.
-        logs.AddLogsToRow(r_Row, "Создана запись ", DescribeMailOut(r_Row), GartaroState.CurrentUser2.Id, _procedureId)
+        logs.AddLogsToRow(r_Row, "Создана запись ", DescribeMailOut(r_Row), GartaroState.CurrentUser.Id, _procedureId)
         logs.SaveLogsToDB(Nothing)
     End Sub
 

@@ -43,12 +43,12 @@ Public Class FinancialAnalysisHost
         Dim current = If(state Is Nothing, Guid.Empty, state.CurrentIndex)
         Select Case command
             Case NewCommand, "BInsert"
-                Using dialog As New MailIn.FinanalizDialog(Guid.Empty, GARTAROState.ManProcId, GartaroState.CurrentUser2.Id)
+                Using dialog As New MailIn.FinanalizDialog(Guid.Empty, GARTAROState.ManProcId, GartaroState.CurrentUser.Id)
                     If dialog.ShowDialog(GARTAROState.MainForm) = DialogResult.OK Then DoCommand("Refresh")
                 End Using
             Case PropsCommand, "DClick", "BEnter"
                 If current = Guid.Empty Then Return
-                Using dialog As New MailIn.FinanalizDialog(current, GARTAROState.ManProcId, GartaroState.CurrentUser2.Id)
+                Using dialog As New MailIn.FinanalizDialog(current, GARTAROState.ManProcId, GartaroState.CurrentUser.Id)
                     If dialog.ShowDialog(GARTAROState.MainForm) = DialogResult.OK Then DoCommand("Refresh")
                 End Using
             Case InterpolateCommand
@@ -58,7 +58,7 @@ Public Class FinancialAnalysisHost
                 If GARTAROState.IsPhysicalDeptor Then
                     Call New FinancialAnalysisReporter(procedure.manproc_id, procedure.manager_id, procedure.deptor_id, True, String.Empty).StartGeneration()
                 Else
-                    Dim archiveId = GenerateCompanyAnalysis(procedure.manproc_id, current, GartaroState.CurrentUser2.Id)
+                    Dim archiveId = GenerateCompanyAnalysis(procedure.manproc_id, current, GartaroState.CurrentUser.Id)
                     If archiveId <> Guid.Empty Then GALRIRIX.GARTARO.Reports.BO.GenerationBO.OpenDocument(archiveId, StartupModule.PendingConfig.IsTrial, False, False, "")
                 End If
             Case Else

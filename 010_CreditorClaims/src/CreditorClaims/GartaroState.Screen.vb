@@ -7,12 +7,12 @@ Namespace CreditorClaims
 ''' The state of the main window (one instance, made by MainForm2 with itself as the view): the
 ''' procedure chosen (debtor and procedure type), the section and content view shown, the last
 ''' sub-section of each group and the flags the menu reads. The user and the manager of the session
-''' are shared (GartaroState.CurrentUser2, GartaroState.Manager_ID).
+''' are shared (GartaroState.CurrentUser, GartaroState.Manager_ID).
 ''' </summary>
 Partial Public Class GartaroState
 
     ''' <summary>The user logged in (LoginForm2).</summary>
-    Public Shared CurrentUser2 As GARTARO.Domain.User
+    Public Shared CurrentUser As GARTARO.Domain.User
 
     Public Shared ClubAuLogin As String = String.Empty
     Public Shared ClubAuPassword As String = String.Empty
@@ -21,20 +21,20 @@ Partial Public Class GartaroState
     ''' <summary>The administrators: access levels 0 and 1 (as AccessInspector counts them).</summary>
     Public Shared ReadOnly Property IsAdmin As Boolean
         Get
-            Return CurrentUser2 IsNot Nothing AndAlso AccessLevel <= 1
+            Return CurrentUser IsNot Nothing AndAlso AccessLevel <= 1
         End Get
     End Property
 
     Public Shared ReadOnly Property IsSuperuser As Boolean
         Get
-            Return CurrentUser2 IsNot Nothing AndAlso AccessLevel = 0
+            Return CurrentUser IsNot Nothing AndAlso AccessLevel = 0
         End Get
     End Property
 
     ''' <summary>No user has logged in.</summary>
     Public Shared ReadOnly Property IsGuest As Boolean
         Get
-            Return CurrentUser2 Is Nothing
+            Return CurrentUser Is Nothing
         End Get
     End Property
 

@@ -389,8 +389,8 @@ Public Class LoginForm2
             End If
 
             'Если все данные проверили, то сохраняем данные об управляющем
-            GartaroState.CurrentUser2 = New UserPermissionController(DB.g_Connection).GetUserById(user_row.user_id)
-            AccessInspector.Initialise(GartaroState.CurrentUser2)
+            GartaroState.CurrentUser = New UserPermissionController(DB.g_Connection).GetUserById(user_row.user_id)
+            AccessInspector.Initialise(GartaroState.CurrentUser)
             If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then
                 GartaroState.Manager_ID = Guid.Empty
             Else

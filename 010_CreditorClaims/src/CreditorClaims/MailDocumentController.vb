@@ -30,7 +30,7 @@ Public Class MailDocumentController
 
     ''' <summary>The properties dialog of the record mailId, Guid.Empty for a new one.</summary>
     Protected Overridable Function CreatePropsDialog(ByVal mailId As Guid) As Form
-        Return New MailIn.MailOtherDialog(GARTAROState.ManProcId, mailId, m_documentType, Global.CreditorClaims.GartaroState.CurrentUser2.Id, False)
+        Return New MailIn.MailOtherDialog(GARTAROState.ManProcId, mailId, m_documentType, Global.CreditorClaims.GartaroState.CurrentUser.Id, False)
     End Function
 
     Protected Overridable Sub DeleteRecord(ByVal mailId As Guid)
@@ -60,7 +60,7 @@ Public Class MailDocumentController
     ''' <summary>In the enterprise edition a deletion needs the Delete right on the procedure's project group.</summary>
     Protected Function MayDelete() As Boolean
         Try
-            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, GARTAROState.ProjectGroup, CommonEmployer.Delete) Then
+            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, GARTAROState.ProjectGroup, CommonEmployer.Delete) Then
                 Alert.Warning(GARTAROState.MainForm, PermissionChecker.NotEnoughEmplAccessLevel())
                 Return False
             End If
@@ -81,7 +81,7 @@ Public Class MailDocumentController
             Dim text = "№ " & row("mail_number").ToString()
             If Not IsDBNull(row("document_name")) Then text &= " " & row("document_name").ToString()
             If Not IsDBNull(row("send_date")) Then text &= ", дата: " & CDate(row("send_date")).ToShortDateString()
-            logs.AddLogsToRow(row, "Удалена запись ", text, GartaroState.CurrentUser2.Id, manProcId)
+            logs.AddLogsToRow(row, "Удалена запись ", text, GartaroState.CurrentUser.Id, manProcId)
         Next
         logs.SaveLogsToDB(Nothing)
     End Sub

@@ -30,7 +30,7 @@ Public Class MailInControllerHolder
     End Sub
 
     Protected Overrides Function CreatePropsDialog(ByVal mailId As Guid) As Form
-        Return New MailIn.MailInPropsForm(GARTAROState.ManProcId, mailId, GartaroState.CurrentUser2.Id, Guid.Empty, False)
+        Return New MailIn.MailInPropsForm(GARTAROState.ManProcId, mailId, GartaroState.CurrentUser.Id, Guid.Empty, False)
     End Function
 
     Protected Overrides Sub DoDeleteMail()

@@ -326,7 +326,7 @@ Public Class MailOutGenerator
 
     Private Sub LogCreation(mailOut As GALRIRIX.GARTARO.Data.MailOutDS.MailOutRow)
         Dim logs As New GALRIRIX.GARTARO.Data.LogsController
-        logs.AddLogsToRow(mailOut, "Создана запись ", DescribeMailOut(mailOut), GartaroState.CurrentUser2.Id, _manProcId)
+        logs.AddLogsToRow(mailOut, "Создана запись ", DescribeMailOut(mailOut), GartaroState.CurrentUser.Id, _manProcId)
         logs.SaveLogsToDB(Nothing)
     End Sub
 

@@ -276,11 +276,11 @@ Partial Public Class MainForm2
         ' The result looks like "(login - group - role)". The group appears only when one is
         ' selected, the role only when the user has a role for that group, and the closing bracket
         ' is always added last.
-        Dim Text As String = String.Format("Помощник арбитражного управляющего ({0}", Global.CreditorClaims.GartaroState.CurrentUser2.Login)
+        Dim Text As String = String.Format("Помощник арбитражного управляющего ({0}", Global.CreditorClaims.GartaroState.CurrentUser.Login)
         If Not IsNothing(GARTAROState.ProjectGroup) Then
             Text = String.Format("{0} - {1}", Text, GARTAROState.ProjectGroup.Title)
-            If Not IsNothing(Global.CreditorClaims.GartaroState.CurrentUser2.UserRoles) AndAlso Global.CreditorClaims.GartaroState.CurrentUser2.UserRoles.Count > 0 Then
-                Dim userRole = Global.CreditorClaims.GartaroState.CurrentUser2.UserRoles.FirstOrDefault(
+            If Not IsNothing(Global.CreditorClaims.GartaroState.CurrentUser.UserRoles) AndAlso Global.CreditorClaims.GartaroState.CurrentUser.UserRoles.Count > 0 Then
+                Dim userRole = Global.CreditorClaims.GartaroState.CurrentUser.UserRoles.FirstOrDefault(
                     Function(role) role.ProjectGroup.Id = GARTAROState.ProjectGroup.Id)
                 If Not IsNothing(userRole) Then
                     Text = String.Format("{0} - {1}", Text, userRole.Role.Title)
@@ -449,7 +449,7 @@ Partial Public Class MainForm2
             End If
             Me.RefreshToolbar()
 
-            If BO.UserBO.GetById(Global.CreditorClaims.GartaroState.CurrentUser2.Id).User(0).club_au_is_opened Then
+            If BO.UserBO.GetById(Global.CreditorClaims.GartaroState.CurrentUser.Id).User(0).club_au_is_opened Then
                 'нужно открыть мессенджер
                 ShowMessenger(True)
             End If
@@ -575,7 +575,7 @@ Partial Public Class MainForm2
             ' A minimized window sits at negative coordinates. Top >= 0 skips snapping or
             ' refitting the messenger in that state. This reads the user row on every move or
             ' resize.
-            If BO.UserBO.GetById(Global.CreditorClaims.GartaroState.CurrentUser2.Id).User(0).club_au_is_opened AndAlso Me.Top >= 0 Then
+            If BO.UserBO.GetById(Global.CreditorClaims.GartaroState.CurrentUser.Id).User(0).club_au_is_opened AndAlso Me.Top >= 0 Then
                 If Not Settings.Instance.AMessengerClubAUOnRightPanel AndAlso Me._messengerForm IsNot Nothing Then
                     Me._messengerForm.SnapToMainForm()
                 End If

@@ -19,7 +19,7 @@ Partial Public Class MainMenuController
     Public Sub SendWorkerAssemblyMessage()
         ' Rights are checked only in the enterprise edition. In other editions every user can
         ' file. The same guard opens each filing action below.
-        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
             Common.Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel)
             Return
         End If
@@ -48,7 +48,7 @@ Partial Public Class MainMenuController
     End Sub
 
     Public Sub SendBuilderAssemblyMessage()
-        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
             Common.Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel)
             Return
         End If
@@ -70,7 +70,7 @@ Partial Public Class MainMenuController
     End Sub
 
     Public Sub SendBuilderAssemblyResultMessage()
-        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
             Common.Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel)
             Return
         End If
@@ -91,7 +91,7 @@ Partial Public Class MainMenuController
     End Sub
 
     Public Sub SendExtensionMessage()
-        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
             Common.Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel)
             Return
         End If
@@ -102,7 +102,7 @@ Partial Public Class MainMenuController
     End Sub
 
     Public Sub SendStatementAuMessage()
-        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
             Common.Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel)
             Return
         End If
@@ -116,7 +116,7 @@ Partial Public Class MainMenuController
 
     Public Sub SendAppraiserReportMessage()
 
-        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
             Common.Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel)
             Return
         End If
@@ -129,7 +129,7 @@ Partial Public Class MainMenuController
 
     Public Sub SendDeliberateBankruptcyMessage()
 
-        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
             Common.Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel)
             Return
         End If
@@ -142,7 +142,7 @@ Partial Public Class MainMenuController
 
     Public Sub SendExemptionRulesFailureMessage()
 
-        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
             Common.Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel)
             Return
         End If
@@ -155,7 +155,7 @@ Partial Public Class MainMenuController
 
     Public Sub SendDeclarationPersonSubsidiaryMessage()
 
-        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
             Common.Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel)
             Return
         End If
@@ -168,7 +168,7 @@ Partial Public Class MainMenuController
 
     Public Sub SendActPersonSubsidiaryMessage()
 
-        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
             Common.Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel)
             Return
         End If
@@ -181,7 +181,7 @@ Partial Public Class MainMenuController
 
     Public Sub SendSatisfactionApplicationsMessage()
 
-        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
             Common.Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel)
             Return
         End If
@@ -194,7 +194,7 @@ Partial Public Class MainMenuController
 
     Public Sub SendCreditorChoiceRightMessage()
 
-        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
             Common.Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel)
             Return
         End If
@@ -207,7 +207,7 @@ Partial Public Class MainMenuController
 
     Public Sub SendPropertyInventoryResultMessage()
 
-        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
             Common.Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel)
             Return
         End If
@@ -227,7 +227,7 @@ Partial Public Class MainMenuController
 
     Public Sub SendCompletionOfProceduresMessage()
 
-        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
             Common.Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel)
             Return
         End If
@@ -241,7 +241,7 @@ Partial Public Class MainMenuController
 
     Public Sub SendCompletionOfProceduresWithInvalidityMessage()
 
-        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
             Common.Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel)
             Return
         End If
@@ -254,7 +254,7 @@ Partial Public Class MainMenuController
 
     Public Sub SendArbitrationCollectionNotice()
 
-        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
             Common.Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel)
             Return
         End If
@@ -266,7 +266,7 @@ Partial Public Class MainMenuController
 
     Public Sub SendIllegalArbitrationManagerActionsMessage()
 
-        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
             Common.Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel)
             Return
         End If
@@ -277,7 +277,7 @@ Partial Public Class MainMenuController
 
     Public Sub SendReleaseOrRemovalMessage()
 
-        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then
             Common.Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel)
             Return
         End If

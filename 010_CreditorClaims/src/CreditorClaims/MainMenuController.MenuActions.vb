@@ -71,7 +71,7 @@ Partial Public Class MainMenuController
         ' Only the enterprise edition checks permissions before the user list opens. Other
         ' editions go straight to the form.
         If Common.g_IsEnterprise AndAlso
-            Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2,
+            Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser,
                                                                                   GARTARO.Common.CS.AppCommands.User.ShowAll) Then
             Alert.Warning(GARTAROState.MainForm,
                                   GARTARO.UserPermission.PermissionChecker.NotEnoughAccessLevel())
@@ -87,7 +87,7 @@ Partial Public Class MainMenuController
             End If
 
             Using formUserListEnterprise As New GARTARO.Data.CS.UserPermission.Forms.FormUserListEnterprise(DB.g_Connection,
-                                                                                GartaroState.CurrentUser2,
+                                                                                GartaroState.CurrentUser,
                                                                                 projectGroupId,
                                                                                 Common.g_IsEnterprise)
                 Try
@@ -404,9 +404,9 @@ Partial Public Class MainMenuController
         If Common.g_IsEnterprise Then
             Dim controller As New GARTARO.Data.CS.UserPermission.UserPermissionController(DB.g_Connection)
 
-            controller.ShowUserProfile(GartaroState.CurrentUser2)
+            controller.ShowUserProfile(GartaroState.CurrentUser)
         Else
-            Dim userProfile As New UserProfileForm(GartaroState.CurrentUser2.Id, True)
+            Dim userProfile As New UserProfileForm(GartaroState.CurrentUser.Id, True)
 
             userProfile.ShowDialog(GARTAROState.MainForm)
         End If
@@ -492,7 +492,7 @@ Partial Public Class MainMenuController
 
     Public Sub ExportProcedure()
         If Common.g_IsEnterprise AndAlso
-            Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2,
+            Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser,
                                                                                   GARTAROState.ProjectGroup,
                                                                                   GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
@@ -523,7 +523,7 @@ Partial Public Class MainMenuController
 
     Public Sub OpenEfirAccount()
         If Common.g_IsEnterprise Then
-            If Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2,
+            If Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser,
                                                                              GARTAROState.ProjectGroup,
                                                                              GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
                 Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
@@ -544,7 +544,7 @@ Partial Public Class MainMenuController
 
     Public Sub SendAssemblyMessage()
         If Common.g_IsEnterprise AndAlso
-        Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2,
+        Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser,
                                                                       GARTAROState.ProjectGroup,
                                                                       GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
@@ -573,7 +573,7 @@ Partial Public Class MainMenuController
 
     Public Sub SendFedresursMessage(ByVal analyticsLabel As String)
         If Common.g_IsEnterprise AndAlso
-        Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2,
+        Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser,
                                                                       GARTAROState.ProjectGroup,
                                                                       GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
@@ -608,7 +608,7 @@ Partial Public Class MainMenuController
 
     Public Sub SendEfirMessage()
         If Common.g_IsEnterprise AndAlso
-        Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2,
+        Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser,
                                                                       GARTAROState.ProjectGroup,
                                                                       GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
@@ -621,7 +621,7 @@ Partial Public Class MainMenuController
 
     Public Sub SendTradeMessage()
         If Common.g_IsEnterprise AndAlso
-        Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2,
+        Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser,
                                                                       GARTAROState.ProjectGroup,
                                                                       GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
@@ -635,7 +635,7 @@ Partial Public Class MainMenuController
 
     Public Sub CreateNewDebtor()
         If Common.g_IsEnterprise AndAlso
-        Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2,
+        Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser,
                                                                       GARTAROState.ProjectGroup,
                                                                       GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
@@ -647,7 +647,7 @@ Partial Public Class MainMenuController
 
     Public Sub ShowMessageHint()
         If Common.g_IsEnterprise AndAlso
-        Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2,
+        Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser,
                                                                       GARTAROState.ProjectGroup,
                                                                       GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
@@ -661,7 +661,7 @@ Partial Public Class MainMenuController
 
     Public Sub SendAssemblyResult()
         If Common.g_IsEnterprise AndAlso
-        Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2,
+        Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser,
                                                                       GARTAROState.ProjectGroup,
                                                                       GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
@@ -691,7 +691,7 @@ Partial Public Class MainMenuController
 
     Public Sub SendCommitteeResult()
         If Common.g_IsEnterprise AndAlso
-        Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2,
+        Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser,
                                                                       GARTAROState.ProjectGroup,
                                                                       GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
@@ -722,7 +722,7 @@ Partial Public Class MainMenuController
 
     Public Sub SendCommitteeMessage()
         If Common.g_IsEnterprise AndAlso
-        Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2,
+        Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser,
                                                                       GARTAROState.ProjectGroup,
                                                                       GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
@@ -749,7 +749,7 @@ Partial Public Class MainMenuController
 
     Public Sub SendWorkerAssemblyMessage2()
         If Common.g_IsEnterprise AndAlso
-        Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2,
+        Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser,
                                            GARTAROState.ProjectGroup,
                                            GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())

@@ -252,7 +252,7 @@ Partial Public Class MainMenuController
                 ' ProjectGroup must be assigned before the role lookup, since
                 ' IsInCurrentProjectGroup is evaluated against the current group.
                 GARTAROState.ProjectGroup = GARTARO.Data.CS.UserPermission.ProjectGroupController.Instance.GetByManProcId(manProcId)
-                Dim userRole As ProjectGroupUserRole = GARTAROState.CurrentUser2.UserRoles.FirstOrDefault(AddressOf IsInCurrentProjectGroup)
+                Dim userRole As ProjectGroupUserRole = GARTAROState.CurrentUser.UserRoles.FirstOrDefault(AddressOf IsInCurrentProjectGroup)
                 Dim nameRole As String = "Неизвестно"
                 If userRole IsNot Nothing Then
                     nameRole = userRole.Role.Title
@@ -459,7 +459,7 @@ Partial Public Class MainMenuController
     Public Sub ImportCashFrom1C()
         ' All three 1C imports in Enterprise require the employer-create permission in the current
         ' project group.
-        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GARTAROState.CurrentUser2, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GARTAROState.CurrentUser, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
@@ -491,7 +491,7 @@ Partial Public Class MainMenuController
     End Sub
 
     Public Sub ImportContactsFrom1C()
-        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GARTAROState.CurrentUser2, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GARTAROState.CurrentUser, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
@@ -510,7 +510,7 @@ Partial Public Class MainMenuController
     End Sub
 
     Public Sub ImportBankruptcyEstateFrom1C()
-        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GARTAROState.CurrentUser2, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GARTAROState.CurrentUser, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If

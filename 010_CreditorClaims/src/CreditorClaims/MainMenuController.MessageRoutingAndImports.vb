@@ -122,7 +122,7 @@ Partial Public Class MainMenuController
     Public Sub ValidateAndSendMessage(ByVal messageKey As gartaro.datamart.Efrsb_message_type, ByVal decisionKey As gartaro.datamart.Efrsb_decision_type)
         ' This check applies only in enterprise mode. Of the routes in RouteEfrsbMessage, only the
         ' ones that fall through to this method pass through it.
-        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
@@ -167,7 +167,7 @@ Partial Public Class MainMenuController
     End Sub
 
     Public Sub ImportInventoryData()
-        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
@@ -203,7 +203,7 @@ Partial Public Class MainMenuController
     End Sub
 
     Public Sub ImportCreditors()
-        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
@@ -232,7 +232,7 @@ Partial Public Class MainMenuController
     ''' Импорт оборотно-сальдовой ведомости и привязвка кодов лицевых счетов к очерёдности удовлетворения требований кредиторов в деле о банкротстве
     ''' </summary>
     Private Sub ImportAccountTransactions()
-        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
@@ -249,7 +249,7 @@ Partial Public Class MainMenuController
     ''' Импорт выписки из банка
     ''' </summary>
     Private Sub ImportBankStatement()
-        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
@@ -265,7 +265,7 @@ Partial Public Class MainMenuController
         ' The "open" statistic is sent before the dialog, and the "OK" statistic is sent only
         ' after a confirmed import.
         SendDatamartStatistic(Interop.Datamart.DMStatisticSections.ImportBankStatementOpen)
-        Dim dialog As New FormLoadingBankStatement(CreditorClaims.GartaroState.CurrentUser2.Id, GARTAROState.ManProcId, DB.g_Connection, Bridge)
+        Dim dialog As New FormLoadingBankStatement(CreditorClaims.GartaroState.CurrentUser.Id, GARTAROState.ManProcId, DB.g_Connection, Bridge)
         dialog.StartPosition = FormStartPosition.CenterParent
 
         Dim actionName = "Импорт банковской выписки"
@@ -282,7 +282,7 @@ Partial Public Class MainMenuController
     ''' импорт контрагентов из Excel
     ''' </summary>
     Private Sub ImportContacts()
-        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
@@ -298,7 +298,7 @@ Partial Public Class MainMenuController
     ''' импорт объектов конкурсной массы
     ''' </summary>
     Private Sub ImportObjectsFromKm()
-        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
@@ -316,7 +316,7 @@ Partial Public Class MainMenuController
     ''' импорт задолженностей налоговой инспекции
     ''' </summary>
     Private Sub ImportNds()
-        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
@@ -335,7 +335,7 @@ Partial Public Class MainMenuController
     ''' импорт задолженностей ФСС, ПФР, ФОМС
     ''' </summary>
     Private Sub ImportCash()
-        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
@@ -354,7 +354,7 @@ Partial Public Class MainMenuController
     ''' Импорт дебиторской задолженности должника
     ''' </summary>
     Private Sub ImportDeptorsDebt()
-        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If
@@ -380,7 +380,7 @@ Partial Public Class MainMenuController
     ''' Импорт процедуры
     ''' </summary>
     Public Sub OpenProcedureImport()
-        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
+        If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel())
             Return
         End If

@@ -38,7 +38,7 @@ Partial Public Class MainMenuController
     Public Sub OpenClubAuChat()
         ' The user row is read from the database on every call, so the opened flag reflects the
         ' stored state.
-        Dim ds = UserBO.GetById(GARTAROState.CurrentUser2.Id)
+        Dim ds = UserBO.GetById(GARTAROState.CurrentUser.Id)
         If ds.User(0).club_au_is_opened Then
             ' An open chat is re-expanded only when it lives on the right panel and is collapsed.
             ' Otherwise the user is just told it is already open.
@@ -78,7 +78,7 @@ Partial Public Class MainMenuController
             Exit Sub
         End If
 
-        Dim frm As New MailIn.MailInPropsForm(GARTAROState.ManProcId, Guid.Empty, GARTAROState.CurrentUser2.Id, Guid.Empty, False)
+        Dim frm As New MailIn.MailInPropsForm(GARTAROState.ManProcId, Guid.Empty, GARTAROState.CurrentUser.Id, Guid.Empty, False)
 
         ' Only OK refreshes the view and updates the mail state of the procedure.
         If frm.ShowDialog(GARTAROState.MainForm) = DialogResult.OK Then
@@ -116,7 +116,7 @@ Partial Public Class MainMenuController
 
             ' The claim form opens only when this pass created at least one claim and the user's
             ' open_create_form_claim_cur flag is off. Only the first created claim is shown.
-            If NewCreditorRegistryDS.CreditorClaim.Count > 0 AndAlso Not UserBO.GetById(GARTAROState.CurrentUser2.Id).User(0).open_create_form_claim_cur Then
+            If NewCreditorRegistryDS.CreditorClaim.Count > 0 AndAlso Not UserBO.GetById(GARTAROState.CurrentUser.Id).User(0).open_create_form_claim_cur Then
                 'Если было создано требование, то предлагаем вставить его в реестр
                 Dim frmClaim As New CreditorClaimForm3(NewCreditorRegistryDS.CreditorClaim(0), GARTAROState.ManProcId, False)
                 frmClaim.ShowDialog()
@@ -132,7 +132,7 @@ Partial Public Class MainMenuController
             ' The handler is attached only for the duration of the dialog. It is removed in
             ' Finally, so repeated calls never stack subscriptions.
             AddHandler permissionController.ProjectGroupAdded, AddressOf OnProjectGroupAdded
-            permissionController.ShowProjectGroupList(GARTAROState.CurrentUser2)
+            permissionController.ShowProjectGroupList(GARTAROState.CurrentUser)
         Catch ex As Exception
             ' The exception is logged, shown to the user and not rethrown, so the role reload below
             ' still runs.
@@ -143,7 +143,7 @@ Partial Public Class MainMenuController
         End Try
 
         ' Roles are reloaded even when showing the list failed.
-        GARTAROState.CurrentUser2.UserRoles = permissionController.GetProjectGroupRoles(GARTAROState.CurrentUser2)
+        GARTAROState.CurrentUser.UserRoles = permissionController.GetProjectGroupRoles(GARTAROState.CurrentUser)
     End Sub
 
     Private Sub OnProjectGroupAdded()

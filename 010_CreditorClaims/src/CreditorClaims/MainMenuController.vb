@@ -36,9 +36,9 @@ Partial Public Class MainMenuController
 #End Region
 
     Public Function IsOperationAvailable(ByVal commandName As String) As Boolean
-        ' Permissions are checked against CurrentUser2, the same user used for the ShowAll check
+        ' Permissions are checked against CurrentUser, the same user used for the ShowAll check
         ' below.
-        Return PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, commandName)
+        Return PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, commandName)
     End Function
 
     ''' <summary>
@@ -143,7 +143,7 @@ Partial Public Class MainMenuController
             ' also decides the licence manager command.
             Case AppCommands.User.ShowAll, "ServiceLicenceManager"
                 If isGuest Then
-                    lResult = PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, AppCommands.User.ShowAll)
+                    lResult = PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, AppCommands.User.ShowAll)
                 Else
                     lResult = GartaroState.IsAdmin
                 End If

@@ -128,7 +128,7 @@ Namespace CreditorClaims
                 If Common.g_IsEnterprise Then
 
                     Dim isOperationPermitted = PermissionChecker.IsOperationAvailable(
-                   GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create)
+                   GartaroState.CurrentUser, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create)
 
                     If Not isOperationPermitted Then
                         Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
@@ -302,7 +302,7 @@ Namespace CreditorClaims
                 If Common.g_IsEnterprise Then
 
                     Dim isOperationPermitted = PermissionChecker.IsOperationAvailable(
-                            GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Delete)
+                            GartaroState.CurrentUser, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Delete)
 
                     If Not isOperationPermitted Then
                         Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
@@ -326,7 +326,7 @@ Namespace CreditorClaims
                 If Common.g_IsEnterprise Then
 
                     Dim isOperationPermitted = PermissionChecker.IsOperationAvailable(
-                            GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create)
+                            GartaroState.CurrentUser, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create)
 
                     If Not isOperationPermitted Then
                         Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
@@ -357,7 +357,7 @@ Namespace CreditorClaims
                     If Common.g_IsEnterprise Then
 
                         Dim isOperationPermitted = PermissionChecker.IsOperationAvailable(
-                            GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update)
+                            GartaroState.CurrentUser, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update)
 
                         If Not isOperationPermitted Then
                             IsViewMode = True
@@ -385,7 +385,7 @@ Namespace CreditorClaims
                 If Common.g_IsEnterprise Then
 
                     Dim isOperationPermitted = PermissionChecker.IsOperationAvailable(
-                            GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create)
+                            GartaroState.CurrentUser, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create)
 
                     If Not isOperationPermitted Then
                         Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
@@ -420,7 +420,7 @@ Namespace CreditorClaims
                     If Common.g_IsEnterprise Then
 
                         Dim isOperationPermitted = PermissionChecker.IsOperationAvailable(
-                            GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update)
+                            GartaroState.CurrentUser, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update)
 
                         If Not isOperationPermitted Then
                             IsViewMode = True
@@ -449,7 +449,7 @@ Namespace CreditorClaims
                 If Common.g_IsEnterprise Then
 
                     Dim isOperationPermitted = PermissionChecker.IsOperationAvailable(
-                            GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Delete)
+                            GartaroState.CurrentUser, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Delete)
 
                     If Not isOperationPermitted Then
                         Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
@@ -490,7 +490,7 @@ Namespace CreditorClaims
         End Sub
 
         Private Sub AddLinkedMeasure(ByVal measureTypeId As System.Guid)
-            Dim dlg As New MailIn.DictionaryMeasureDialog(ManProcId, measureTypeId, GartaroState.CurrentUser2.Id, Nothing, False, False)
+            Dim dlg As New MailIn.DictionaryMeasureDialog(ManProcId, measureTypeId, GartaroState.CurrentUser.Id, Nothing, False, False)
             If dlg.ShowDialog(Me) = DialogResult.OK Then
                 RebuildMeasureList()
             End If
@@ -501,7 +501,7 @@ Namespace CreditorClaims
                 If Common.g_IsEnterprise Then
 
                     Dim isOperationPermitted = PermissionChecker.IsOperationAvailable(
-                            GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create)
+                            GartaroState.CurrentUser, _projectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create)
 
                     If Not isOperationPermitted Then
                         Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
@@ -513,7 +513,7 @@ Namespace CreditorClaims
                 Return
             End Try
 
-            Dim dlg As New MailIn.MailInPropsForm(ManProcId, Guid.Empty, GartaroState.CurrentUser2.Id, measureTypeId, False)
+            Dim dlg As New MailIn.MailInPropsForm(ManProcId, Guid.Empty, GartaroState.CurrentUser.Id, measureTypeId, False)
             If dlg.ShowDialog(Me) = DialogResult.OK Then
                 ' The measure column is reloaded first, so the list below is rebuilt from the
                 ' stored data.
@@ -523,7 +523,7 @@ Namespace CreditorClaims
         End Sub
 
         Private Sub EditMeasureOfType(ByVal measureTypeId As System.Guid)
-            Dim dlg As New MailIn.MailInPropsForm(ManProcId, measureTypeId, GartaroState.CurrentUser2.Id, Nothing, False)
+            Dim dlg As New MailIn.MailInPropsForm(ManProcId, measureTypeId, GartaroState.CurrentUser.Id, Nothing, False)
             If dlg.ShowDialog(Me) = DialogResult.OK Then
                 RebuildMeasureList()
             End If

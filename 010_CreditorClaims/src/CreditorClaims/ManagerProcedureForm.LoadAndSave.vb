@@ -505,7 +505,7 @@ Partial Public Class ManagerProcedureForm
         Try
             ' Rights are checked only in the enterprise edition. Any exception during the check is
             ' treated as a denial. DialogResult None keeps the dialog open.
-            If Common.g_IsEnterprise AndAlso Not IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, AppCommands.ManagerProcedure.Update) Then
+            If Common.g_IsEnterprise AndAlso Not IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, AppCommands.ManagerProcedure.Update) Then
                 Alert.Warning(Me, NotEnoughEmplAccessLevel())
                 Me.DialogResult = Windows.Forms.DialogResult.None
                 Return
@@ -556,7 +556,7 @@ Partial Public Class ManagerProcedureForm
 
                 ' File move errors are reported through ShowFileMoveError without stopping the
                 ' move.
-                ManagerProcedureBO.MoveRIToRD(Me._managerProcedureData, GartaroState.CurrentUser2,
+                ManagerProcedureBO.MoveRIToRD(Me._managerProcedureData, GartaroState.CurrentUser,
                                               AddressOf ShowFileMoveError)
 
                 Me.DialogResult = Windows.Forms.DialogResult.OK
@@ -590,7 +590,7 @@ Partial Public Class ManagerProcedureForm
             If Me._formMode = DialogType.Creating OrElse Me._formMode = DialogType.Merge Then
 
                 ' Сохраняем данные в БД.
-                _manProcId = ManagerProcedureBO.Create(Me._managerProcedureData, GartaroState.CurrentUser2, TRN)
+                _manProcId = ManagerProcedureBO.Create(Me._managerProcedureData, GartaroState.CurrentUser, TRN)
 
                 DataExchangeBO.CreateNew(_manProcId)
 

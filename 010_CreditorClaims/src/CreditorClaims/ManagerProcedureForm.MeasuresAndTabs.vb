@@ -407,7 +407,7 @@ Partial Public Class ManagerProcedureForm
             ' operation unavailable, a warning is shown and nothing changes.
             If Common.g_IsEnterprise AndAlso
                 Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(
-                    GartaroState.CurrentUser2, _projectGroup, GARTARO.Common.CS.AppCommands.CommonLeader.Update) Then
+                    GartaroState.CurrentUser, _projectGroup, GARTARO.Common.CS.AppCommands.CommonLeader.Update) Then
                 Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughLeaderAccessLevel())
                 Return
             End If
@@ -420,11 +420,11 @@ Partial Public Class ManagerProcedureForm
 
         Dim controller As New GARTARO.Data.CS.UserPermission.UserPermissionController(DB.g_Connection)
 
-        Dim available As List(Of GARTARO.Domain.ProjectGroup) = controller.GetAvailableProjectGroup(GartaroState.CurrentUser2, accessLevel)
+        Dim available As List(Of GARTARO.Domain.ProjectGroup) = controller.GetAvailableProjectGroup(GartaroState.CurrentUser, accessLevel)
 
         Dim comment = String.Format("{0}, {1}", _managerProcedureData.ManagerProcedure(0).d_name, _managerProcedureData.ManagerProcedure(0).p_shortname)
 
-        Using form As New GARTARO.Data.CS.UserPermission.Forms.FormChangeManagerProcedureProjectGroup(GartaroState.CurrentUser2, available, _projectGroup.Title, comment)
+        Using form As New GARTARO.Data.CS.UserPermission.Forms.FormChangeManagerProcedureProjectGroup(GartaroState.CurrentUser, available, _projectGroup.Title, comment)
             If form.ShowDialog = Windows.Forms.DialogResult.OK Then
                 Dim newProjectGroup As GARTARO.Domain.ProjectGroup = form.NewProjectGroup
 

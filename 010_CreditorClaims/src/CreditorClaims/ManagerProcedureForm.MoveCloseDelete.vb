@@ -277,7 +277,7 @@ Partial Public Class ManagerProcedureForm
     End If
     Try
       If Common.g_IsEnterprise Then
-        If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Update) Then
+        If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Update) Then
           Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
           Exit Sub
         End If
@@ -403,7 +403,7 @@ Partial Public Class ManagerProcedureForm
   Private Sub CloseProcedureClick(sender As Object, e As EventArgs) Handles btnClose.Click 'Закрыть / открыть процедуру
     Try
       If Common.g_IsEnterprise Then
-        If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonLeader.Update) Then
+        If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, AppCommands.CommonLeader.Update) Then
           Alert.Warning(Me, PermissionChecker.NotEnoughLeaderAccessLevel())
           Exit Sub
         End If
@@ -444,7 +444,7 @@ Partial Public Class ManagerProcedureForm
   Public Sub DeleteProcedure() Implements IManagerProcedureForm.DeleteProcedure
     Try
       If Common.g_IsEnterprise Then
-        If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, AppCommands.ManagerProcedure.Delete) Then
+        If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, AppCommands.ManagerProcedure.Delete) Then
           Alert.Warning(Me, "Доступ запрещен. Удалить процедуру может только суперпользователь или руководитель данной процедуры.")
           Me.DialogResult = DialogResult.None
           Exit Sub

@@ -230,7 +230,7 @@ Partial Public Class ManagerProcedureForm
                 m_Conn = GetConnectionByConfig()
                 Try
                     DB.OpenDbConnection(m_Conn)
-                    MessageBO.CheckFirstMeetingForRi(procedureRow, _deptorRow, GartaroState.CurrentUser2.Id, m_Conn)
+                    MessageBO.CheckFirstMeetingForRi(procedureRow, _deptorRow, GartaroState.CurrentUser.Id, m_Conn)
                 Finally
                     m_Conn.Close()
                 End Try

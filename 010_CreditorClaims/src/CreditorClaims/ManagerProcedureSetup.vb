@@ -227,7 +227,7 @@ Namespace CreditorClaims
 
                 ' Uses the same actions dataset that was read for the statuses, so appointments
                 ' match the inserted statuses.
-                AppointmentBO.CreateAppointmentsByManProc(manProcRow, actions, GartaroState.CurrentUser2, Nothing)
+                AppointmentBO.CreateAppointmentsByManProc(manProcRow, actions, GartaroState.CurrentUser, Nothing)
 
             Catch ex As Exception
                 transaction.Rollback()

@@ -737,7 +737,7 @@ Partial Public Class ManagerTaskPropsPanel
         ' A journal entry is written only after MailOutBO.Create succeeds. It records the current
         ' user and this panel's procedure.
         Dim logs As New LogsController()
-        logs.AddLogsToRow(newEl, "Создана запись ", DescribeMailOutRow(newEl), GartaroState.CurrentUser2.Id, mProcedureIDForEFRSB)
+        logs.AddLogsToRow(newEl, "Создана запись ", DescribeMailOutRow(newEl), GartaroState.CurrentUser.Id, mProcedureIDForEFRSB)
         logs.SaveLogsToDB(Nothing)
     End Sub
 
@@ -879,7 +879,7 @@ Partial Public Class ManagerTaskPropsPanel
         End Try
 
         ' Если заведено заявление
-        GARTAROState.MainForm.ManagerTaskController.ResolveAs(taskId, selectedNumbersJson, GartaroState.CurrentUser2.Id)
+        GARTAROState.MainForm.ManagerTaskController.ResolveAs(taskId, selectedNumbersJson, GartaroState.CurrentUser.Id)
 
         ' The task list is reloaded only when the page asks for it. Either way the call returns
         ' True.
@@ -926,7 +926,7 @@ Partial Public Class ManagerTaskPropsPanel
             log.ErrorFormat("Ошибка при отправке статистики на Google: {0}", ex)
         End Try
 
-        GARTAROState.MainForm.ManagerTaskController.ForcedIgnore(taskId, selectedNumbersJson, GartaroState.CurrentUser2.Id)
+        GARTAROState.MainForm.ManagerTaskController.ForcedIgnore(taskId, selectedNumbersJson, GartaroState.CurrentUser.Id)
 
         ' Same rule as in OnCompleteTask: the list is reloaded only on request, and the result is
         ' always True.

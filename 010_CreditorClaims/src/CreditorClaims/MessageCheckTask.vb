@@ -28,9 +28,9 @@ Public Class MessageCheckTask
    ''' Выполняет работу задачи
    ''' </summary>
    Protected Overrides Sub DoWork()
-      ' The worker reads CurrentUser2.Id throughout, so it is not started without a logged-in
+      ' The worker reads CurrentUser.Id throughout, so it is not started without a logged-in
       ' user.
-      If GartaroState.CurrentUser2 IsNot Nothing Then
+      If GartaroState.CurrentUser IsNot Nothing Then
          StartWorker()
       End If
 
@@ -56,42 +56,42 @@ Public Class MessageCheckTask
 
             'Проверка наличия уведомлений
             If Not CancellationPending Then
-                MessageBO.CheckNewAssembly(managers, debtors, GartaroState.CurrentUser2.Id, Settings.Instance.AMessageDays, Settings.Instance.ACheckMsgPerDay, conn, DateTime.MinValue)
+                MessageBO.CheckNewAssembly(managers, debtors, GartaroState.CurrentUser.Id, Settings.Instance.AMessageDays, Settings.Instance.ACheckMsgPerDay, conn, DateTime.MinValue)
             End If
             ' Cancellation is checked before each step, so a cancel takes effect at the next step.
             ' Steps already done are not undone.
             If Not CancellationPending Then
-                MessageBO.CheckNewReportFinManager(managers, debtors, GartaroState.CurrentUser2.Id, conn, DateTime.MinValue)
+                MessageBO.CheckNewReportFinManager(managers, debtors, GartaroState.CurrentUser.Id, conn, DateTime.MinValue)
             End If
             If Not CancellationPending Then
-                MessageBO.CheckNewReportKP(managers, debtors, GartaroState.CurrentUser2.Id, conn, DateTime.MinValue)
+                MessageBO.CheckNewReportKP(managers, debtors, GartaroState.CurrentUser.Id, conn, DateTime.MinValue)
             End If
 
             ' Action notices also depend on their own setting.
             If Settings.Instance.ACheckMessageAction Then
                 If Not CancellationPending Then
-                    MessageBO.CheckNewAction(managers, GartaroState.CurrentUser2.Id, Settings.Instance.AMessageDays, Settings.Instance.ACheckMsgPerDay, conn)
+                    MessageBO.CheckNewAction(managers, GartaroState.CurrentUser.Id, Settings.Instance.AMessageDays, Settings.Instance.ACheckMsgPerDay, conn)
                 End If
             End If
 
             If Not CancellationPending Then
-                MessageBO.CheckNewProcedureImplementationFedresurse(managers, debtors, GartaroState.CurrentUser2.Id, conn, DateTime.MinValue)
+                MessageBO.CheckNewProcedureImplementationFedresurse(managers, debtors, GartaroState.CurrentUser.Id, conn, DateTime.MinValue)
             End If
 
             If Not CancellationPending Then
-                MessageBO.CheckNewAssignedManager(managers, debtors, GartaroState.CurrentUser2.Id, MessageObjectType.Deptor, conn, DateTime.MinValue)
+                MessageBO.CheckNewAssignedManager(managers, debtors, GartaroState.CurrentUser.Id, MessageObjectType.Deptor, conn, DateTime.MinValue)
             End If
 
             If Not CancellationPending Then
-                MessageBO.CheckNewFinishProcedure(managers, debtors, GartaroState.CurrentUser2.Id, Settings.Instance.AMessageDays, conn, DateTime.MinValue)
+                MessageBO.CheckNewFinishProcedure(managers, debtors, GartaroState.CurrentUser.Id, Settings.Instance.AMessageDays, conn, DateTime.MinValue)
             End If
 
             If Not CancellationPending Then
-                MessageBO.CheckNewMessageInvalidDeal(managers, debtors, GartaroState.CurrentUser2.Id, conn, DateTime.MinValue)
+                MessageBO.CheckNewMessageInvalidDeal(managers, debtors, GartaroState.CurrentUser.Id, conn, DateTime.MinValue)
             End If
             
             If Not CancellationPending Then
-                MessageBO.CheckNewMessageStatementToTaxation(managers, debtors, GartaroState.CurrentUser2.Id, conn, DateTime.MinValue)
+                MessageBO.CheckNewMessageStatementToTaxation(managers, debtors, GartaroState.CurrentUser.Id, conn, DateTime.MinValue)
             End If
 
 
@@ -100,7 +100,7 @@ Public Class MessageCheckTask
                     ' Compares dates only. The day is recorded only after the call returns, so a
                     ' failed call is retried on the next run.
                     If Date.Now.Date > _dateMaintenanceMessages Then
-                        MessageBO.CheckMaintenanceMessages(GartaroState.CurrentUser2.Id, conn)
+                        MessageBO.CheckMaintenanceMessages(GartaroState.CurrentUser.Id, conn)
                         _dateMaintenanceMessages = Date.Now.Date
                     End If
                 End If
@@ -110,7 +110,7 @@ Public Class MessageCheckTask
             'Удаление старых уведомлений
             If Not CancellationPending Then
                 ' Old notifications are deleted after the new ones have been created.
-                MessageBO.DeleteOldMessages(GartaroState.CurrentUser2.Id, conn)
+                MessageBO.DeleteOldMessages(GartaroState.CurrentUser.Id, conn)
             End If
 
 

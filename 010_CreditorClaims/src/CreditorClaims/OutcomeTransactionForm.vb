@@ -119,9 +119,9 @@ Namespace CreditorClaims
                     Dim IsNew As Boolean = Me._transactionId = Guid.Empty
                     Dim oProjectGroup As ProjectGroup = ProjectGroupController.Instance.GetByManProcId(m_manProcId)
                     If IsNew Then
-                        isAvailOperation = GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, oProjectGroup, AppCommands.CommonEmployer.Create)
+                        isAvailOperation = GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, oProjectGroup, AppCommands.CommonEmployer.Create)
                     Else
-                        isAvailOperation = GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, oProjectGroup, AppCommands.CommonEmployer.Update)
+                        isAvailOperation = GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, oProjectGroup, AppCommands.CommonEmployer.Update)
                     End If
                     If Not isAvailOperation Then
                         Alert.Warning(Me, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
@@ -252,7 +252,7 @@ Namespace CreditorClaims
             End If
             AccountTransactionBO.Update(m_acts)
             Me._transactionId = oAccountTran.transaction_id
-            UserBO.SetOpenCreateFormClaimCur(GartaroState.CurrentUser2.Id, True)
+            UserBO.SetOpenCreateFormClaimCur(GartaroState.CurrentUser.Id, True)
 
             If contractorDS.Contact.Count > 0 Then
                 Me.m_defaultContractorId = contractorDS.Contact.Item(0).contact_id
@@ -426,7 +426,7 @@ Namespace CreditorClaims
                 If doc.ContainsKey("date") Then _claimdate = doc("date")
             End If
             AddCreditorRegistry(claimRow, m_defaultContractorId, CInt(queueNumber), _claimdate)
-            UserProcedureBO.CheckUserProcedure(GartaroState.CurrentUser2.Id, Me.m_manProcId)
+            UserProcedureBO.CheckUserProcedure(GartaroState.CurrentUser.Id, Me.m_manProcId)
             claimRow.include = True
             claimRow.number_line = CreditorClaimBO.GetNextNumberLine(Me.m_manProcId, CByte(queueNumber), 0, Guid.Empty, Nothing)
             DBCommon.SetDbValue(claimRow, "claim_date", _claimdate, DBCommon.DBTypeEnum.[Date])

@@ -1820,7 +1820,7 @@ Namespace CreditorClaims
             If Not GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then
                 Return True
             Else
-                Return PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, CurrentState.ProjectGroup, operation)
+                Return PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, CurrentState.ProjectGroup, operation)
             End If
         End Function
 

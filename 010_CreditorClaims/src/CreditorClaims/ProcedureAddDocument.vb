@@ -41,7 +41,7 @@ Public Class ProcedureAddDocument
         Dim manProcId As Guid = ManagerProcedureBO.GetManProcID(GartaroState.Manager_ID, _procedureId, _debtorId)
         Dim actionId = ActionBO.InsertCustom(_procedureId, manProcId, _name.Text.Trim(), If(_deadline.Checked, _deadline.Value.Date, CType(Nothing, Date?)))
         ' A deadline puts the action into the scheduler, as the action's card does when it sets one.
-        If _deadline.Checked Then AppointmentBO.UpdateAppointmentByAction(manProcId, actionId, ActionStatusBO.GetByID(manProcId, actionId).ActionStatus(0), GartaroState.CurrentUser2)
+        If _deadline.Checked Then AppointmentBO.UpdateAppointmentByAction(manProcId, actionId, ActionStatusBO.GetByID(manProcId, actionId).ActionStatus(0), GartaroState.CurrentUser)
         DialogResult = DialogResult.OK
     End Sub
 End Class

@@ -145,7 +145,7 @@ Partial Public Class ProcedureExchangeForm
     ''' </summary>
     Public Function GetUserDataExchangeSettings() As String Implements IExternalNewProcedureExchange.GetUserDataExchangeSettings
 
-        Dim user As UserDS = UserBO.GetById(GartaroState.CurrentUser2.Id)
+        Dim user As UserDS = UserBO.GetById(GartaroState.CurrentUser.Id)
 
         If user.User.Count > 0 Then
 

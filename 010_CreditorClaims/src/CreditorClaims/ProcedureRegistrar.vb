@@ -396,7 +396,7 @@ Namespace CreditorClaims
             tempRegisterInfo.DebtorId = info.Debtor.Id
             tempRegisterInfo.ManagerId = info.ManagerId
             tempRegisterInfo.ManProcId = info.ManProcId
-            procRegistorBO.UpdateDataExchangeSettings(settings, GARTAROState.CurrentUser2.Id, tempRegisterInfo)
+            procRegistorBO.UpdateDataExchangeSettings(settings, GARTAROState.CurrentUser.Id, tempRegisterInfo)
         End Sub
 
         ''' <summary>
@@ -410,7 +410,7 @@ Namespace CreditorClaims
             settingsDb.SkipClaimsWithoutContactData = settings.SkipClaimsWithoutContactData
             settingsDb.SaveCourtDocs = settings.SaveCourtDocs
             settingsDb.ManagerId = info.ManagerId
-            settingsDb.UserId = GARTAROState.CurrentUser2.Id
+            settingsDb.UserId = GARTAROState.CurrentUser.Id
             settingsDb.ProductEdition = GARTAROState.ProductEdition
             settingsDb.IsAutomatic = False
             settingsDb.IsSendDebtorsDebt = False
@@ -453,9 +453,9 @@ Namespace CreditorClaims
             ' path or after a dropped exchange, so a fresh procedure is registered. Otherwise the
             ' temporary one is updated in place.
             If info.ManProcId = Guid.Empty Then
-                procRegistorBO.RegisterNewProcedure(info, GARTAROState.CurrentUser2.Id, Common.g_IsEnterprise)
+                procRegistorBO.RegisterNewProcedure(info, GARTAROState.CurrentUser.Id, Common.g_IsEnterprise)
             Else
-                procRegistorBO.UpdateDebtorAndSaveProcedure(info, Common.g_IsEnterprise, GARTAROState.CurrentUser2.Id)
+                procRegistorBO.UpdateDebtorAndSaveProcedure(info, Common.g_IsEnterprise, GARTAROState.CurrentUser.Id)
             End If
 
             TraceRegister(info.Debtor.ShortName, "Процедура зарегистрирована и сохранена в базе данных.")

@@ -59,7 +59,7 @@ Public Class QueryCheckTask
                     DB.OpenDbConnection(conn)
 
                     TakeRequests(email, conn)
-                    MessageBO.CheckQuery(email, AddressOf OnQueryProgress, Me, GartaroState.CurrentUser2.Id, conn)
+                    MessageBO.CheckQuery(email, AddressOf OnQueryProgress, Me, GartaroState.CurrentUser.Id, conn)
 
                     conn.Close()
                 End Using

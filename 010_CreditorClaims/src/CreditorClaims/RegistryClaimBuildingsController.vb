@@ -96,7 +96,7 @@ Namespace CreditorClaims
         End Property
 
         Private Function IsAllowed(ByVal operation As String) As Boolean
-            If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, GARTAROState.ProjectGroup, operation) Then
+            If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, GARTAROState.ProjectGroup, operation) Then
                 Alert.Warning(GARTAROState.MainForm, PermissionChecker.NotEnoughEmplAccessLevel())
                 Return False
             End If

@@ -100,7 +100,7 @@ Public Class RegistryClaimController
     End Sub
 
     Private Function IsAllowed(ByVal operation As String) As Boolean
-        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, GARTAROState.ProjectGroup, operation) Then
+        If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, GARTAROState.ProjectGroup, operation) Then
             GALRIRIX.GARTARO.Common.Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
             Return False
         End If

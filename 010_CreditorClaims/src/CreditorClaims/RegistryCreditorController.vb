@@ -132,7 +132,7 @@ Public Class RegistryCreditorController
         Try
             ' Permissions are checked only in enterprise mode. If the check itself fails, it is
             ' logged and the delete is dropped without a message.
-            If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Delete) Then
+            If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Delete) Then
                 GALRIRIX.GARTARO.Common.Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
@@ -161,7 +161,7 @@ Public Class RegistryCreditorController
         Try
             ' Opening the contact card needs the Update permission, not Delete. A failed check is
             ' handled the same way.
-            If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update) Then
+            If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(Global.CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Update) Then
                 GALRIRIX.GARTARO.Common.Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If

@@ -149,7 +149,7 @@ Public Class RegistryCurController
         ' In the enterprise edition, mass repayment requires the Create right on CommonEmployer
         ' for the project group.
         If g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable( _
-            CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, _
+            CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, _
             AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
             Return
@@ -181,7 +181,7 @@ Public Class RegistryCurController
     Private Sub ПечатьТекущих()
         ' Printing is gated by the same Create right as mass repayment.
         If g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable( _
-            CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, _
+            CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, _
             AppCommands.CommonEmployer.Create) Then
             Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
             Return
@@ -605,7 +605,7 @@ Public Class CreditorRegistryController
             ' Opening the card requires the Update right. If the check itself throws, the error is
             ' logged and the dialog does not open.
             If g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable( _
-                CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, _
+                CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, _
                 AppCommands.CommonEmployer.Update) Then
                 Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
@@ -625,7 +625,7 @@ Public Class CreditorRegistryController
 
         ' Removing creditors requires the Delete right.
         If g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable( _
-            CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup, _
+            CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup, _
             AppCommands.CommonEmployer.Delete) Then
             Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
             Return

@@ -13,7 +13,7 @@ Public Class ScheduledSyncTask
     End Sub
 
     Protected Overrides Sub DoWork()
-        If GartaroState.CurrentUser2 Is Nothing OrElse Settings.Instance.IsLocalDB Then Return
+        If GartaroState.CurrentUser Is Nothing OrElse Settings.Instance.IsLocalDB Then Return
         Dim manager = AutoDataTransferManager.Instance
         If manager.IsExchangeAllowed() AndAlso Not manager.IsDataExchangeProcessing Then manager.ReloadSettings()
     End Sub

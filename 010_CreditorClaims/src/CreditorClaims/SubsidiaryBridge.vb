@@ -129,7 +129,7 @@ Public Class SubsidiaryBridge
                             Try
                                 Dim projGroup As GARTARO.Domain.ProjectGroup = GARTARO.Data.CS.UserPermission.ProjectGroupController.Instance.GetByManProcId(manProcId)
 
-                                If Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, projGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.[Update]) Then
+                                If Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, projGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.[Update]) Then
                                     GALRIRIX.GARTARO.Common.Alert.Warning(Nothing, GARTARO.UserPermission.PermissionChecker.NotEnoughAccessLevel())
                                     Return
                                 End If
@@ -190,7 +190,7 @@ Public Class SubsidiaryBridge
         ds.Procedures = procedures
         ds.GARTAROVersion = GALRIRIX.GARTARO.Common.Settings.Instance.PRODUCT_VERSION_FULL.ToString()
         ds.ManagerId = GartaroState.Manager_ID
-        ds.UserId = GartaroState.CurrentUser2.Id
+        ds.UserId = GartaroState.CurrentUser.Id
         ds.SaveCourtDocs = False
         ds.GetCourtDates = False
         ds.AddEfirOutcomes = False

@@ -19,14 +19,14 @@ Public Class SupportReminder
         Else
             appointment = New GARTARO.Domain.Appointment() With {.ShortDescription = "Продлите техническую поддержку",
                 .Description = "Срок технической поддержки истек: обновления программы и сервисы недоступны до ее продления.",
-                .Type = AppointmentType.ExpiredSupport, .Histories = TaskHistoryHelper.CreateHistoryItem(GartaroState.CurrentUser2)}
+                .Type = AppointmentType.ExpiredSupport, .Histories = TaskHistoryHelper.CreateHistoryItem(GartaroState.CurrentUser)}
         End If
         appointment.AppointmentDate = Date.Now.AddDays(7)
         appointment.AppointmentEndDate = appointment.AppointmentDate.AddHours(1)
         appointment.IsUnread = True
         appointment.Done = False
-        If appointment.AuthorID = Nothing Then appointment.AuthorID = GartaroState.CurrentUser2.Id
-        If appointment.AssigneeId = Nothing Then appointment.AssigneeId = GartaroState.CurrentUser2.Id
+        If appointment.AuthorID = Nothing Then appointment.AuthorID = GartaroState.CurrentUser.Id
+        If appointment.AssigneeId = Nothing Then appointment.AssigneeId = GartaroState.CurrentUser.Id
         appointment.UpdatedDate = Date.Now
         appointment.TaskStatus = TaskStatusType.Assigned
         If appointments IsNot Nothing AndAlso appointments.Count > 0 Then

@@ -13,7 +13,7 @@ Public Class TemplateEditor
     Public Shared Function IsTemplateAllreadyExists(ByVal documentNumber As Long, ByVal state As GartaroState) As Boolean
         Dim document = DocumentBO.GetById(Util.ConvertLongToGuid(documentNumber))
         If document.Document.Count = 0 OrElse document.Document(0).IstypeNull OrElse document.Document(0).type <> DBCommon.DocumentType.Registry Then Return False
-        Using form As New CreditorsRegistryForm(state.ManProcId, GartaroState.Manager_ID, state.ProcedureID, state.DebtorID, GartaroState.CurrentUser2.Id)
+        Using form As New CreditorsRegistryForm(state.ManProcId, GartaroState.Manager_ID, state.ProcedureID, state.DebtorID, GartaroState.CurrentUser.Id)
             form.ShowDialog(state.MainForm)
         End Using
         Return True

@@ -140,7 +140,7 @@ Partial Public Class TransactionEditForm
                             cmbCurClaimsQueue.Items.AddRange({NonPhysicalQueue1, NonPhysicalQueue2, NonPhysicalQueue3, NonPhysicalQueue4, NonPhysicalQueue5, "выбрать очередь", "не добавлять"})
                         End If
 
-                        cbOpenFormDialogCreateClaimCur.Checked = BO.UserBO.GetById(GartaroState.CurrentUser2.Id).User(0).open_create_form_claim_cur
+                        cbOpenFormDialogCreateClaimCur.Checked = BO.UserBO.GetById(GartaroState.CurrentUser.Id).User(0).open_create_form_claim_cur
 
                         If IsCurClaimLinked = True Then
 

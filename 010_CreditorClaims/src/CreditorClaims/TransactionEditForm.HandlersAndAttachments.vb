@@ -232,7 +232,7 @@ Partial Public Class TransactionEditForm
         End If
 
         Try
-            If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create) Then
+            If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Create) Then
 
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                 Exit Sub
@@ -260,7 +260,7 @@ Partial Public Class TransactionEditForm
                 isExistCurClaim = Not creditorForm.cbOpenFormDialogCreateClaimCur.Checked
             End If
             If isExistCurClaim AndAlso _creditorRegistryData.CreditorClaim.Count > 0 Then
-                If Not UserBO.GetById(GartaroState.CurrentUser2.Id).User(0).open_create_form_claim_cur Then
+                If Not UserBO.GetById(GartaroState.CurrentUser.Id).User(0).open_create_form_claim_cur Then
                     Dim mpr As New CreditorClaimForm3(_creditorRegistryData.CreditorClaim(0), _managerProcId, False)
                     mpr.ShowDialog()
                 End If
@@ -372,7 +372,7 @@ Partial Public Class TransactionEditForm
         Dim fileFilter As New FileNameFilter()
         'Проверка прав доступа
         Try
-            If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create) Then
+            If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Create) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                 Exit Sub
             End If
@@ -391,7 +391,7 @@ Partial Public Class TransactionEditForm
     Private Sub OnPrintAttachmentClicked(sender As Object, e As EventArgs) Handles lblPrintFile.Click
         'Проверка прав доступа
         Try
-            If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create) Then
+            If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Create) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                 Exit Sub
             End If
@@ -413,7 +413,7 @@ Partial Public Class TransactionEditForm
     Private Sub OnDeleteAttachmentClicked(sender As Object, e As EventArgs) Handles lblDelete.Click
         'Проверка прав доступа
         Try
-            If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Delete) Then
+            If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Delete) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                 Exit Sub
             End If

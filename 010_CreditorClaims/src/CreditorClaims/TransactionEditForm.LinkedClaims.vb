@@ -243,7 +243,7 @@ Namespace CreditorClaims
 
             ' добавляем запись в журнал действий
             Dim lc As New LogsController
-            lc.AddLogsToRow(claimRow, eventType, logText, GartaroState.CurrentUser2.Id, Me._managerProcId, True, False)
+            lc.AddLogsToRow(claimRow, eventType, logText, GartaroState.CurrentUser.Id, Me._managerProcId, True, False)
             lc.SaveLogsToDB(Nothing)
         End Sub
 
@@ -297,7 +297,7 @@ Namespace CreditorClaims
         Private Sub LogTransactionChange(transactionRow As AccountDS.AccountTransactionRow)
             If (Me._isChanged) Then
                 Dim writeLogsController As New LogsController
-                writeLogsController.AddLogsToRow(transactionRow, _createdLogText, _createdLogDetails, GartaroState.CurrentUser2.Id, Me._managerProcId)
+                writeLogsController.AddLogsToRow(transactionRow, _createdLogText, _createdLogDetails, GartaroState.CurrentUser.Id, Me._managerProcId)
                 writeLogsController.SaveLogsToDB(Nothing)
             End If
         End Sub

@@ -183,7 +183,7 @@ Partial Public Class TransactionEditForm
 	Private Sub OnSaveClicked(sender As Object, e As EventArgs) Handles btnOk.Click
 		Dim queueNumber As Integer
 		Try
-			If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create) Then
+			If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Create) Then
 				Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
 				DialogResult = DialogResult.Cancel
 				Return
@@ -343,7 +343,7 @@ Partial Public Class TransactionEditForm
 			If _accountingType = DBCommon.AccountingTypeEnum.Expense Then
 				' The checkbox choice is stored for the user before the contact check, so it
 				' persists even when the save stops below.
-				UserBO.SetOpenCreateFormClaimCur(GartaroState.CurrentUser2.Id, cbOpenFormDialogCreateClaimCur.Checked)
+				UserBO.SetOpenCreateFormClaimCur(GartaroState.CurrentUser.Id, cbOpenFormDialogCreateClaimCur.Checked)
 				If ContactId = Guid.Empty Then
 					Dim contacts As ContactDS = ContactBO.ExistsByName(tbPayer.Text, Nothing)
 					If contacts.Contact.Count > 0 Then

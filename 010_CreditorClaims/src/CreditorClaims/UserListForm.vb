@@ -4,7 +4,7 @@ Public Class UserListForm
     Inherits GARTARO.Data.CS.UserPermission.Forms.FormUserListEnterprise
 
     Public Sub New()
-        MyBase.New(GALRIRIX.GARTARO.Data.DB.g_Connection, GartaroState.CurrentUser2, GartaroState.Manager_ID, False)
+        MyBase.New(GALRIRIX.GARTARO.Data.DB.g_Connection, GartaroState.CurrentUser, GartaroState.Manager_ID, False)
     End Sub
 End Class
 End Namespace

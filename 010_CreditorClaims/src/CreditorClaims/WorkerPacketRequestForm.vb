@@ -799,7 +799,7 @@ Partial Public Class WorkerPacketRequestForm
     Private Sub LogCreateEvent(ByVal mailOutDS As MailOutDS, ByVal row As MailOutDS.MailOutRow)
         Dim logsCtrl As New LogsController()
 
-        logsCtrl.AddLogsToRow(row, "Создана запись ", MailOutRowToString(row), GartaroState.CurrentUser2.Id, Me._manProcId)
+        logsCtrl.AddLogsToRow(row, "Создана запись ", MailOutRowToString(row), GartaroState.CurrentUser.Id, Me._manProcId)
         logsCtrl.SaveLogsToDB(Nothing)
     End Sub
 

@@ -80,7 +80,7 @@ Namespace Hashing
             m_workCalendarManager = New WorkCalendarManager(Settings.Instance.AConnectedFMRoot)
 
             ' The client is bound to the user current at load time.
-            _googleCalendarClient = New GoogleCalendarClient(GartaroState.CurrentUser2.Id)
+            _googleCalendarClient = New GoogleCalendarClient(GartaroState.CurrentUser.Id)
 
             ' Set before Navigate so page scripts can call this object through window.external as
             ' soon as the page loads.
@@ -170,7 +170,7 @@ Namespace Hashing
             If Common.g_IsEnterprise Then
                 Dim permissionController As New UserPermissionController(DB.g_Connection)
 
-                Dim availableProjectGroup = permissionController.GetAvailableProjectGroup(GartaroState.CurrentUser2, OperationPermission.Read)
+                Dim availableProjectGroup = permissionController.GetAvailableProjectGroup(GartaroState.CurrentUser, OperationPermission.Read)
                 avalibleProceduresId = permissionController.GetAvailableProceduresIdByProjectGroupList(availableProjectGroup)
             End If
 
@@ -395,7 +395,7 @@ Namespace Hashing
             Dim syncId = resultArg.Id
             ' A new sync object per run, bound to the current user. It is kept in a field so
             ' Release can cancel it.
-            _googleCalendarSync = New GoogleCalendarSync(GartaroState.CurrentUser2.Id)
+            _googleCalendarSync = New GoogleCalendarSync(GartaroState.CurrentUser.Id)
             _googleCalendarSync.SyncSourceForGA = GA_ACTION_SYNC_SOURCE
 
             AddHandler _googleCalendarSync.DownloadEnded, AddressOf _googleCalendarSync_DownloadEnded
@@ -488,7 +488,7 @@ Namespace Hashing
         ''' <returns></returns>
         ''' <remarks></remarks>
         Public Function GetSchedullerOptions() As String Implements ISchedullerExternal.GetSchedullerOptions
-            Dim dClientSettings As UserDS = UserBO.GetById(GartaroState.CurrentUser2.Id)
+            Dim dClientSettings As UserDS = UserBO.GetById(GartaroState.CurrentUser.Id)
             ' Stored options are returned unchanged. A missing user, a null value or an empty
             ' string falls back to defaults with all three sync flags on.
             If (dClientSettings.User.Count > 0 AndAlso Not dClientSettings.User(0).Isscheduller_optionsNull) Then
@@ -624,7 +624,7 @@ Namespace Hashing
                     .IsUnread = True,
                     .TaskStatus = appointmentInfo.TaskStatus,
                     .AssigneeId = appointmentInfo.AssigneeId,
-                    .Histories = TaskHistoryHelper.CreateHistoryItem(GartaroState.CurrentUser2),
+                    .Histories = TaskHistoryHelper.CreateHistoryItem(GartaroState.CurrentUser),
                     .Address = appointmentInfo.Address
                 }
 
@@ -675,7 +675,7 @@ Namespace Hashing
                         Case Else
                             If Not appointmentRow.Ismanproc_idNull AndAlso appointmentRow.manproc_id <> Guid.Empty Then
                                 Dim logsController As LogsController = New LogsController()
-                                logsController.AddLogsToRow(appointmentRow, "Удалена запись", BuildDeletedMessage(appointmentRow, GartaroState.CurrentUser2), GartaroState.CurrentUser2.Id, appointmentDS.Appointments.Item(0).manproc_id)
+                                logsController.AddLogsToRow(appointmentRow, "Удалена запись", BuildDeletedMessage(appointmentRow, GartaroState.CurrentUser), GartaroState.CurrentUser.Id, appointmentDS.Appointments.Item(0).manproc_id)
                                 logsController.SaveLogsToDB(Nothing)
                             End If
                     End Select
@@ -1081,7 +1081,7 @@ Namespace Hashing
             If Not Common.g_IsEnterprise Then
                 Return True
             End If
-            Return GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, AppState.ProjectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create)
+            Return GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, AppState.ProjectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create)
         End Function
 
 #End Region
@@ -1123,7 +1123,7 @@ Namespace Hashing
         Public Function GetCurrentUserId() As String Implements ISchedullerExternal.GetCurrentUserId
             Try
                 ' On failure the page gets an empty string instead of an id.
-                Return GartaroState.CurrentUser2.Id.ToString()
+                Return GartaroState.CurrentUser.Id.ToString()
             Catch ex As Exception
                 _log.ErrorFormat("Ошибка при получении текущего пользователя: {0}", ex)
             End Try

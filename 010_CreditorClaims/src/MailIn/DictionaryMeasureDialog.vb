@@ -670,7 +670,7 @@ Public Class DictionaryMeasureDialog
         Try
             ' In enterprise mode, registering or opening a cheque needs the Create right, whether
             ' or not the letter is new.
-            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create) Then
+            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Create) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
@@ -703,9 +703,9 @@ Public Class DictionaryMeasureDialog
             If Common.g_IsEnterprise Then
                 Dim hasPermissionCreateOrUpdate As Boolean = False
                 If _isNew OrElse _isRegistry Then
-                    hasPermissionCreateOrUpdate = PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create)
+                    hasPermissionCreateOrUpdate = PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Create)
                 Else
-                    hasPermissionCreateOrUpdate = PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Update)
+                    hasPermissionCreateOrUpdate = PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Update)
                 End If
 
                 If Not hasPermissionCreateOrUpdate Then
@@ -1007,9 +1007,9 @@ Public Class DictionaryMeasureDialog
                 ' registry letter opened without an id. That case needs Create; all others need
                 ' Update.
                 If _mailId = System.Guid.Empty Then
-                    hasPermission = PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create)
+                    hasPermission = PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Create)
                 Else
-                    hasPermission = PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Update)
+                    hasPermission = PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Update)
                 End If
 
                 If Not hasPermission Then
@@ -1041,7 +1041,7 @@ Public Class DictionaryMeasureDialog
 
     Private Sub lblDelete_Click(sender As Object, e As EventArgs) Handles lblDelete.Click
         Try
-            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Delete) Then
+            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Delete) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
@@ -1485,7 +1485,7 @@ Public Class DictionaryMeasureDialog
     Private Sub SaveLog()
         If _isChanged Then
             Dim logs As New LogsController
-            logs.AddLogsToRow(_mailOutRow, _logAction, _logChanges, CreditorClaims.GartaroState.CurrentUser2.Id, _manProcId)
+            logs.AddLogsToRow(_mailOutRow, _logAction, _logChanges, CreditorClaims.GartaroState.CurrentUser.Id, _manProcId)
             logs.SaveLogsToDB(Nothing)
         End If
     End Sub

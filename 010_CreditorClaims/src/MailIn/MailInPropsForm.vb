@@ -322,7 +322,7 @@ Partial Public Class MailInPropsForm
         Try
             ' A failed permission check is logged, and the action stops.
             If Common.g_IsEnterprise AndAlso
-            Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _manProcProjectGroup,
+            Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _manProcProjectGroup,
             CommonEmployer.Create) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel)
                 Exit Sub
@@ -349,7 +349,7 @@ Partial Public Class MailInPropsForm
     Private Sub lblDelete_Click(ByVal sender As Object, ByVal e As EventArgs) Handles lblDelete.Click
         Try
             If Common.g_IsEnterprise AndAlso
-            Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _manProcProjectGroup,
+            Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _manProcProjectGroup,
             CommonEmployer.Delete) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel)
                 Exit Sub
@@ -757,7 +757,7 @@ Partial Public Class MailInPropsForm
         Dim isReply As Boolean
         Try
             If Common.g_IsEnterprise AndAlso
-            Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _manProcProjectGroup,
+            Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _manProcProjectGroup,
             CommonEmployer.Create) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel)
                 ' Cancel closes the dialog without saving.
@@ -935,7 +935,7 @@ Partial Public Class MailInPropsForm
         Dim idxTypeReply As Integer
         Try
             If Common.g_IsEnterprise AndAlso
-            Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _manProcProjectGroup,
+            Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _manProcProjectGroup,
             CommonEmployer.Create) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel)
                 Me.DialogResult = Windows.Forms.DialogResult.Cancel
@@ -1213,7 +1213,7 @@ Partial Public Class MailInPropsForm
     Private Sub Logs()
         If _nMsgValueChanged Then
             Dim cLogctrl As New LogsController
-            cLogctrl.AddLogsToRow(_mailInRow, _logHeader, _nMsgContent, GartaroState.CurrentUser2.Id, _manProcId)
+            cLogctrl.AddLogsToRow(_mailInRow, _logHeader, _nMsgContent, GartaroState.CurrentUser.Id, _manProcId)
             cLogctrl.SaveLogsToDB(Nothing)
         End If
     End Sub

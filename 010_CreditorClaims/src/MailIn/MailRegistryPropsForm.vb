@@ -832,7 +832,7 @@ Public Class MailRegistryPropsForm
         Dim extension As String
         Dim view As DataView
         Try
-            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create) Then
+            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Create) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
@@ -879,7 +879,7 @@ Public Class MailRegistryPropsForm
     Private Sub DeleteSelectedMail()
         Dim ex As Exception
         Try
-            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Delete) Then
+            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Delete) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
@@ -964,7 +964,7 @@ Public Class MailRegistryPropsForm
     ''' </summary>
     Private Sub btnOk_Click(sender As Object, e As EventArgs) Handles btnOk.Click
         Try
-            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create) Then
+            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Create) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                 DialogResult = DialogResult.Cancel
                 Return
@@ -1106,7 +1106,7 @@ Public Class MailRegistryPropsForm
             transactionId = _registryRow.transaction_id
         Else
             Try
-                If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Update) Then
+                If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Update) Then
                     Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                     Return
                 End If
@@ -1243,7 +1243,7 @@ Public Class MailRegistryPropsForm
     Private Sub SaveLog()
         If _logChanged Then
             Dim logs As New LogsController()
-            logs.AddLogsToRow(_registryRow, _logAction, _logText, CreditorClaims.GartaroState.CurrentUser2.Id, _manProcId)
+            logs.AddLogsToRow(_registryRow, _logAction, _logText, CreditorClaims.GartaroState.CurrentUser.Id, _manProcId)
             logs.SaveLogsToDB(Nothing)
         End If
     End Sub
@@ -1254,7 +1254,7 @@ Public Class MailRegistryPropsForm
     ''' </summary>
     Private Sub btnGeneratePrMail_Click(sender As Object, e As EventArgs) Handles btnGeneratePrMail.Click
         Try
-            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create) Then
+            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Create) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
@@ -1275,7 +1275,7 @@ Public Class MailRegistryPropsForm
     Private Sub btnGetPostalNumbers_Click(sender As Object, e As EventArgs) Handles btnGetPostalNumbers.Click
         Dim mails As List(Of MailOutRow)
         Try
-            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create) Then
+            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Create) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
@@ -1580,7 +1580,7 @@ Public Class MailRegistryPropsForm
     Private Sub btnNotifications_Click(sender As Object, e As EventArgs) Handles btnNotifications.Click
         Dim folder As String
         Try
-            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create) Then
+            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Create) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
@@ -1610,7 +1610,7 @@ Public Class MailRegistryPropsForm
     Private Sub btnEnvelopes_Click(sender As Object, e As EventArgs) Handles btnEnvelopes.Click
         Dim folder As String
         Try
-            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create) Then
+            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Create) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
@@ -1638,7 +1638,7 @@ Public Class MailRegistryPropsForm
     Private Sub btnF103_Click(sender As Object, e As EventArgs) Handles btnF103.Click
         Dim folder As String
         Try
-            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Create) Then
+            If Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Create) Then
                 Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If

@@ -979,7 +979,7 @@ Public Class AssemblyContentView
     ''' </summary>
     Public Function IsOperationAvailable(action_id As String) As Boolean Implements IUserPermissionChecker.IsOperationAvailable
         If Not GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then Return True
-        Return GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup,
+        Return GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup,
                                                                          CommonEmployer.Create)
     End Function
 

@@ -100,7 +100,7 @@ Namespace App.Mail
                 ' throws, the error is logged and the action is abandoned.
                 If Common.g_IsEnterprise Then
                     If Not PermissionChecker.IsOperationAvailable(
-                            CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup,
+                            CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup,
                             CommonEmployer.Create) Then
                         Alert.Warning(GARTAROState.MainForm, PermissionChecker.NotEnoughEmplAccessLevel())
                         Return
@@ -212,7 +212,7 @@ Namespace App.Mail
             Try
                 If Common.g_IsEnterprise Then
                     If Not PermissionChecker.IsOperationAvailable(
-                            CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup,
+                            CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup,
                             CommonEmployer.Create) Then
                         Alert.Warning(GARTAROState.MainForm, PermissionChecker.NotEnoughEmplAccessLevel())
                         Return
@@ -242,7 +242,7 @@ Namespace App.Mail
                 mailRegistryId = regRow.registry_id
             End If
 
-            Dim mailRegistryForm As New MailIn.MailRegistryPropsForm(GARTAROState.ManProcId, mailRegistryId, CreditorClaims.GartaroState.CurrentUser2.Id, False, isNew)
+            Dim mailRegistryForm As New MailIn.MailRegistryPropsForm(GARTAROState.ManProcId, mailRegistryId, CreditorClaims.GartaroState.CurrentUser.Id, False, isNew)
             ' The file is generated only when the dialog returned OK and a batch was submitted.
             ' The list is refreshed in every case.
             If mailRegistryForm.ShowDialog(GARTAROState.MainForm) = DialogResult.OK AndAlso mailRegistryForm._isBatchSubmitted Then
@@ -259,7 +259,7 @@ Namespace App.Mail
             Try
                 If Common.g_IsEnterprise Then
                     If Not PermissionChecker.IsOperationAvailable(
-                            CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup,
+                            CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup,
                             CommonEmployer.Delete) Then
                         Alert.Warning(GARTAROState.MainForm, PermissionChecker.NotEnoughEmplAccessLevel())
                         Return
@@ -461,7 +461,7 @@ Namespace App.Mail
             Try
                 If Common.g_IsEnterprise Then
                     If Not PermissionChecker.IsOperationAvailable(
-                            CreditorClaims.GartaroState.CurrentUser2, GARTAROState.ProjectGroup,
+                            CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup,
                             CommonEmployer.Create) Then
                         Alert.Warning(GARTAROState.MainForm, PermissionChecker.NotEnoughEmplAccessLevel())
                         Return
@@ -490,7 +490,7 @@ Namespace App.Mail
             End If
 
             Dim logctrl = New LogsController()
-            logctrl.AddLogsToRow(registryRow, "Удалена запись ", resultMsg, CreditorClaims.GartaroState.CurrentUser2.Id, GARTAROState.ManProcId)
+            logctrl.AddLogsToRow(registryRow, "Удалена запись ", resultMsg, CreditorClaims.GartaroState.CurrentUser.Id, GARTAROState.ManProcId)
             logctrl.SaveLogsToDB(Nothing)
         End Sub
     End Class

@@ -164,7 +164,7 @@ Partial Public Class UCManagerReportMenu
     End Sub
 
     Private Sub ShowFormActionProps(i As Integer, j As Integer)
-        Dim f As New DocumentGenerationForm(AppState.ManProcId, Util.ConvertLongToGuid(i), Util.ConvertLongToGuid(j), AppState.MainForm, True, GartaroState.CurrentUser2.Id, Nothing, "")
+        Dim f As New DocumentGenerationForm(AppState.ManProcId, Util.ConvertLongToGuid(i), Util.ConvertLongToGuid(j), AppState.MainForm, True, GartaroState.CurrentUser.Id, Nothing, "")
         f.ShowDialog(AppState.MainForm)
     End Sub
 
@@ -210,7 +210,7 @@ Partial Public Class UCManagerReportMenu
         CType(GARTAROBaseController.Instance, MainMenuController).SendDatamartStatistic(Global.Interop.Datamart.DMStatisticSections.form_UseOfCash)
 
         If Not CanContinueWithProcedureLicenseStatus() Then Return
-        Using ReportsForm As New ManagerFinReportForm(AppState.ManProcId, GartaroState.CurrentUser2.Id)
+        Using ReportsForm As New ManagerFinReportForm(AppState.ManProcId, GartaroState.CurrentUser.Id)
             If ReportsForm.ShowDialog(AppState.MainForm) = DialogResult.OK Then
                 ' The main view is refreshed only when the report added a mail-out. The Using
                 ' block disposes the form either way.
@@ -265,7 +265,7 @@ Partial Public Class UCManagerReportMenu
     Private Sub ShowRegisterCreditors()
         Try
             ' The permission check applies only in enterprise mode.
-            If Common.Common.g_IsEnterprise AndAlso Not Global.GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, AppState.ProjectGroup, Global.GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
+            If Common.Common.g_IsEnterprise AndAlso Not Global.GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, AppState.ProjectGroup, Global.GARTARO.Common.CS.AppCommands.CommonEmployer.Create) Then
                 Alert.Warning(AppState.MainForm, Global.GARTARO.UserPermission.PermissionChecker.NotEnoughEmplAccessLevel())
                 Return
             End If
@@ -275,7 +275,7 @@ Partial Public Class UCManagerReportMenu
             Return
         End Try
 
-        Dim f As New CreditorsRegistryForm(AppState.ManProcId, GartaroState.Manager_ID, AppState.ProcedureID, AppState.DebtorID, GartaroState.CurrentUser2.Id)
+        Dim f As New CreditorsRegistryForm(AppState.ManProcId, GartaroState.Manager_ID, AppState.ProcedureID, AppState.DebtorID, GartaroState.CurrentUser.Id)
 
         f.ShowDialog(AppState.MainForm)
     End Sub

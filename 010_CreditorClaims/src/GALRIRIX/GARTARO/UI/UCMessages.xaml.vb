@@ -21,7 +21,7 @@ Namespace GALRIRIX.GARTARO.UI
         End Sub
 
         Public Sub Refresh()
-            Dim rows = MessageBO.GetByUser(GartaroState.CurrentUser2.Id).Messages
+            Dim rows = MessageBO.GetByUser(GartaroState.CurrentUser.Id).Messages
             _state.Messages = rows.Select(Function(row) New MessageObject(row)).ToList()
             _state.Top.Count = _state.Messages.Where(Function(m) Not m.IsReaded).Count()
         End Sub

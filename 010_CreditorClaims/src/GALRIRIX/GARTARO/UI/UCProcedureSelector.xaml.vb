@@ -66,7 +66,7 @@ Namespace GALRIRIX.GARTARO.UI
             ' from the current procedure; the permission check must pass first.
             If Common.Common.g_IsEnterprise Then
                 managerId = Guid.Empty
-                If PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, Global.GARTARO.Common.CS.AppCommands.ManagerProcedure.Create) = False Then
+                If PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, Global.GARTARO.Common.CS.AppCommands.ManagerProcedure.Create) = False Then
                     Common.Alert.Warning(Nothing, PermissionChecker.NotEnoughEmplAccessLevel)
                     e.Handled = True
                     Return
@@ -97,9 +97,9 @@ Namespace GALRIRIX.GARTARO.UI
             Else
                 ' An empty manager id is replaced by the current procedure's manager when that one
                 ' is set.
-                If managerId = Guid.Empty AndAlso GartaroState.CurrentUser2.ManagerId <> Guid.Empty Then managerId = GartaroState.CurrentUser2.ManagerId
+                If managerId = Guid.Empty AndAlso GartaroState.CurrentUser.ManagerId <> Guid.Empty Then managerId = GartaroState.CurrentUser.ManagerId
 
-                Dim registrar As New ProcedureRegistrar(managerId, GartaroState.CurrentUser2.Id)
+                Dim registrar As New ProcedureRegistrar(managerId, GartaroState.CurrentUser.Id)
                 Dim tempRecords As TempRecordsContainer = registrar.RunRegistration()
                 ' Three outcomes: finished, fall back to the old form, or neither, in which case
                 ' only the list is refreshed.

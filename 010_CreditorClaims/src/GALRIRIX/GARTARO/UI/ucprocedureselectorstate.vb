@@ -73,7 +73,7 @@ Namespace GALRIRIX.GARTARO.UI
                 Dim garcon = True
                 Try
                     If Common.Common.g_IsEnterprise Then
-                        garcon = Global.GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, Global.GARTARO.Common.CS.AppCommands.ManagerProcedure.Create)
+                        garcon = Global.GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, Global.GARTARO.Common.CS.AppCommands.ManagerProcedure.Create)
                     End If
                 Catch ex As Exception
                     _log.ErrorFormat("Ошибка при проверке уровня доступа: {0}", ex)
@@ -182,7 +182,7 @@ Namespace GALRIRIX.GARTARO.UI
                 viewResult = ViewManagerProcedureListBO.GetManagerProcedureList(Settings.Instance.AManagerProcedureShowClosed)
 
                 Dim upController = New UserPermissionController(DB.g_Connection)
-                Dim availableProjectGroups As List(Of ProjectGroup) = upController.GetAvailableProjectGroup(GartaroState.CurrentUser2, 4)
+                Dim availableProjectGroups As List(Of ProjectGroup) = upController.GetAvailableProjectGroup(GartaroState.CurrentUser, 4)
                 availableProcedureGuidList = upController.GetAvailableProceduresIdByProjectGroupList(availableProjectGroups)
             Else
                 viewResult = ViewManagerProcedureListBO.GetManagerProcedureListByManager(Settings.Instance.AManagerProcedureShowClosed, GartaroState.Manager_ID)

@@ -39,11 +39,11 @@ Namespace GALRIRIX.GARTARO.UI
                 Alert.Info(Nothing, "Для регистрации процедуры необходимо указать данные арбитражного управляющего")
                 Return
             Else
-                If managerGuid = Guid.Empty AndAlso GartaroState.CurrentUser2.ManagerId <> Guid.Empty Then
-                    managerGuid = GartaroState.CurrentUser2.ManagerId
+                If managerGuid = Guid.Empty AndAlso GartaroState.CurrentUser.ManagerId <> Guid.Empty Then
+                    managerGuid = GartaroState.CurrentUser.ManagerId
                 End If
             End If
-            Dim controller = New ProcedureRegistrar(managerGuid, GartaroState.CurrentUser2.Id)
+            Dim controller = New ProcedureRegistrar(managerGuid, GartaroState.CurrentUser.Id)
             Dim container = controller.RunRegistration()
             ' The list refreshes before the new rows are read back. The finish form then picks a
             ' follow-up action.

@@ -165,7 +165,7 @@ Partial Public Class CreditorClaimForm2
             ' logged and the operation is abandoned, so a failed check never lets the action
             ' through.
             If Common.g_IsEnterprise Then
-                If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Delete) Then
+                If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Delete) Then
                     Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                     Exit Sub
                 End If
@@ -218,7 +218,7 @@ Partial Public Class CreditorClaimForm2
         '++ проверка уровня доступа
         Try
             If Common.g_IsEnterprise Then
-                If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Update) Then
+                If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Update) Then
                     Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                     Exit Sub
                 End If
@@ -251,7 +251,7 @@ Partial Public Class CreditorClaimForm2
         '++ проверка уровня доступа
         Try
             If Common.g_IsEnterprise Then
-                If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Delete) Then
+                If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Delete) Then
                     Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                     Exit Sub
                 End If
@@ -281,7 +281,7 @@ Partial Public Class CreditorClaimForm2
         '++ проверка уровня доступа
         Try
             If Common.g_IsEnterprise Then
-                If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Delete) Then
+                If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Delete) Then
                     Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                     Exit Sub
                 End If
@@ -332,7 +332,7 @@ Partial Public Class CreditorClaimForm2
         '++ проверка уровня доступа
         Try
             If Common.g_IsEnterprise Then
-                If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, _projectGroup, AppCommands.CommonEmployer.Update) Then
+                If Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, _projectGroup, AppCommands.CommonEmployer.Update) Then
                     Alert.Warning(Me, PermissionChecker.NotEnoughEmplAccessLevel())
                     Exit Sub
                 End If
@@ -571,7 +571,7 @@ Partial Public Class CreditorClaimForm2
 
         ' Pawn mode covers queues 41 through 44 inclusive.
         _isPawnMode = Queue >= 41 AndAlso Queue <= 44
-        Dim creditor_queue_name As String = StringUtils.CreditorQueueName2(Queue, Part, _isAmountValid, Padezh.Родительный)
+        Dim creditor_queue_name As String = StringUtils.RegistryQueueName(Queue, Part, _isAmountValid, Padezh.Родительный)
         ' The queue 50 name is lowercased to fit mid-sentence after "Требование".
         If Queue = 50 Then
             creditor_queue_name = creditor_queue_name.ToLower()

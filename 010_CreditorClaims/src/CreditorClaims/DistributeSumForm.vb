@@ -67,7 +67,7 @@ Public Class DistributeSumForm
 
     Private Sub DistributeSumForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
-            Me.Text &= " " & StringUtils.CreditorQueueName2(_queue, _subQueue, _isCurrent, Padezh.A)
+            Me.Text &= " " & StringUtils.RegistryQueueName(_queue, _subQueue, _isCurrent, Padezh.A)
 
             ' With no claims or a zero total, OK stays disabled and the date and sum are left
             ' empty.
@@ -336,7 +336,7 @@ Public Class DistributeSumForm
             row.transaction_id = System.Guid.NewGuid()
             row.cur_claim_id = claim.ClaimID
 
-            AccessInspector.SetRowAuthor(row, GartaroState.CurrentUser2, True, GartaroState.CurrentUser2)
+            AccessInspector.SetRowAuthor(row, GartaroState.CurrentUser, True, GartaroState.CurrentUser)
 
             _accountDS.AccountTransaction.AddAccountTransactionRow(row)
             ' проверяем надо ли делать перенос ДС
@@ -369,7 +369,7 @@ Public Class DistributeSumForm
 
                         transferRow.amount = row.amount
 
-                        AccessInspector.SetRowAuthor(transferRow, GartaroState.CurrentUser2, True, GartaroState.CurrentUser2)
+                        AccessInspector.SetRowAuthor(transferRow, GartaroState.CurrentUser, True, GartaroState.CurrentUser)
 
                         transferRow.payment_date = row.payment_date
 

@@ -96,7 +96,7 @@ Namespace CreditorClaims
         End Property
 
         Private Function IsAllowed(ByVal operation As String) As Boolean
-            If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser2, GARTAROState.ProjectGroup, operation) Then
+            If GALRIRIX.GARTARO.Common.Common.g_IsEnterprise AndAlso Not PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, GARTAROState.ProjectGroup, operation) Then
                 Alert.Warning(GARTAROState.MainForm, PermissionChecker.NotEnoughEmplAccessLevel())
                 Return False
             End If
@@ -149,7 +149,7 @@ Namespace CreditorClaims
             target.CreditorClaim.AddCreditorClaimRow(moved)
             CreditorClaimBO.Create(target, "", Nothing)
             line.is_moved = True
-            line.move_note = "Требование перенесено в реестр требований кредиторов: " & StringUtils.CreditorQueueName2(queue, part, True)
+            line.move_note = "Требование перенесено в реестр требований кредиторов: " & StringUtils.RegistryQueueName(queue, part, True)
             CreditorRegistryBO.Update(line, line, False, source)
             DoCommand("Refresh")
         End Sub

@@ -202,7 +202,7 @@ Partial Public Class RegistryClaimCurView
             Dim r As GALRIRIX.GARTARO.Data.CreditorRegistryDS.CreditorClaimRow = creditorClaimRow.First()
             ' Every row in the group shares one _queueString, so the first row is enough to name
             ' the queue.
-            Dim queueString As String = GALRIRIX.GARTARO.Common.StringUtils.CreditorQueueName2(r._queue, r._part, False, GALRIRIX.GARTARO.Common.Padezh.Nominative)
+            Dim queueString As String = GALRIRIX.GARTARO.Common.StringUtils.RegistryQueueName(r._queue, r._part, False, GALRIRIX.GARTARO.Common.Padezh.Nominative)
             Dim currentDate As Date = Date.Today()
             Dim totalValue, totalMoneyAY, totalMoneyShedule, Percent, NotPercent, NotYetResultMoney As Decimal
             For Each claim As GALRIRIX.GARTARO.Data.CreditorRegistryDS.CreditorClaimRow In creditorClaimRow
@@ -227,8 +227,8 @@ Partial Public Class RegistryClaimCurView
             AddHandler groupHeader.ParentGroup.CollapsedChanged, AddressOf Me.SaveCurrentCollapsedState
             ' The scheduled amount appears in the header only when it is positive. Otherwise it is
             ' cleared.
-            groupHeader.Title3 = If(totalMoneyShedule > 0, String.Format("+ {0} руб. запланировано", totalMoneyShedule.ToString("n")), String.Empty)
-            groupHeader.ForeColorTitle3 = Color.Gray
+            groupHeader.TitleNote = If(totalMoneyShedule > 0, String.Format("+ {0} руб. запланировано", totalMoneyShedule.ToString("n")), String.Empty)
+            groupHeader.TitleNoteForeColor = Color.Gray
         End If
     End Sub
 
@@ -304,7 +304,7 @@ Public Class RegistryClaimCurViewState
 
     Public Overrides ReadOnly Property FilterSpec As GALRIRIX.Filters.Interface.FilterItemsSpecs
         Get
-            Return GALRIRIX.GARTARO.Data.FO.RegistryCurFO.F
+            Return GALRIRIX.GARTARO.Data.FO.RegistryCurFO.FieldSpecs
         End Get
     End Property
 

@@ -12,7 +12,7 @@ Namespace CreditorClaims
 Partial Public Class MainMenuController
     Inherits GARTAROBaseController
 
-    Private Sub OpenUrl2(url As String)
+    Private Sub OpenUrlOrShowError(url As String)
 
         Try
             GALRIRIX.GARTARO.Common.WinAPIWrapper.ShellExecute(url)
@@ -24,15 +24,15 @@ Partial Public Class MainMenuController
     End Sub
 
     Public Sub OpenInstructionUrl25()
-        OpenUrl2(InstructionUrlHelper.GetUrl(InstructionUrlIds.ClubChatAuOpen))
+        OpenUrlOrShowError(InstructionUrlHelper.GetUrl(InstructionUrlIds.ClubChatAuOpen))
     End Sub
 
     Public Sub OpenClubAuSite()
-        OpenUrl2("https://community.example/ ")
+        OpenUrlOrShowError("https://community.example/ ")
     End Sub
 
     Public Sub OpenInstructionUrl26()
-        OpenUrl2(InstructionUrlHelper.GetUrl(InstructionUrlIds.ClubChatAuVideo))
+        OpenUrlOrShowError(InstructionUrlHelper.GetUrl(InstructionUrlIds.ClubChatAuVideo))
     End Sub
 
     Public Sub OpenClubAuChat()
@@ -54,15 +54,15 @@ Partial Public Class MainMenuController
     End Sub
 
     Public Sub OpenInstructionUrl24()
-        OpenUrl2(InstructionUrlHelper.GetUrl(InstructionUrlIds.SubOrdered))
+        OpenUrlOrShowError(InstructionUrlHelper.GetUrl(InstructionUrlIds.SubOrdered))
     End Sub
 
     Public Sub OpenInstructionUrl23()
-        OpenUrl2(InstructionUrlHelper.GetUrl(InstructionUrlIds.OrderMail))
+        OpenUrlOrShowError(InstructionUrlHelper.GetUrl(InstructionUrlIds.OrderMail))
     End Sub
 
     Public Sub OpenInstructionUrl21()
-        OpenUrl2(InstructionUrlHelper.GetUrl(InstructionUrlIds.UserGuide))
+        OpenUrlOrShowError(InstructionUrlHelper.GetUrl(InstructionUrlIds.UserGuide))
     End Sub
 
     Public Sub ShowUserDialog()

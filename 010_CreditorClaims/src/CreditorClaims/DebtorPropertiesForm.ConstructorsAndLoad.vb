@@ -273,7 +273,7 @@ Partial Public Class DebtorPropertiesForm
                 cmbCategory.Size = New Size(464, cmbCategory.Height)
             Else
                 DebtorAccountData = BO.DeptorAccountBO.GetByDeptorId(DebtorAccountId)
-                LoadDebtor2()
+                LoadDebtorFields()
                 ReloadAccounts()
                 RefreshAccountList()
                 'информация о дебиторе

@@ -29,7 +29,7 @@ Partial Public Class DebtorPropertiesForm
                     ' retyped. Builder assemblies become EmployeeWorking, and the Else branch does
                     ' the reverse.
                     DeptorBO.SetCategoryEmpty(DeptorRow.deptor_id)
-                    LoadDebtor2()
+                    LoadDebtorFields()
                     Dim builderAssemblies = AssemblyBO.GetByManProcIDByType(ProjectGroupId, AssemblyType.Builder)
 
                     For Each assemblyRow In builderAssemblies.Assembly
@@ -49,7 +49,7 @@ Partial Public Class DebtorPropertiesForm
                     "Вы уверены, что хотите изменить категорию должника?") Then
 
                 DeptorBO.SetCategoryBuilder(DeptorRow.deptor_id)
-                LoadDebtor2()
+                LoadDebtorFields()
 
                 Dim workingAssemblies = AssemblyBO.GetByManProcIDByType(ProjectGroupId, AssemblyType.EmployeeWorking)
 
@@ -192,7 +192,7 @@ Partial Public Class DebtorPropertiesForm
         Dim packageForm As New PacketRequestForm(ProjectGroupId, DebtorId, DebtorAccountId, PhysicalId, PartyRole.Spouse, Nothing)
         packageForm.ShowDialog(Me)
         ' The form is reloaded after the package dialog so data it changed is shown here.
-        LoadDebtor2()
+        LoadDebtorFields()
 
         If Not isbtnOkEnabled Then
             Me.Close()
@@ -338,7 +338,7 @@ Partial Public Class DebtorPropertiesForm
         If (formCards.ShowDialog(Me) = DialogResult.OK AndAlso formCards._isReady) Then
             ' Data is reloaded only when the dialog returns OK and reports _isReady.
             DebtorAccountData = DeptorAccountBO.GetByDeptorId(DebtorAccountId)
-            LoadDebtor2()
+            LoadDebtorFields()
             ReloadAccounts()
             RefreshAccountList()
         End If

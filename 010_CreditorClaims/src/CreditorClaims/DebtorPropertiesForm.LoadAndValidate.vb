@@ -55,7 +55,7 @@ Partial Public Class DebtorPropertiesForm
 
 #Region "Methods"
 
-    Private Sub LoadDebtor2()
+    Private Sub LoadDebtorFields()
 
         _deptorDataSet = BO.DeptorBO.GetById(DebtorAccountId)
         ' ElementAt(0) throws if no row exists for DebtorAccountId.

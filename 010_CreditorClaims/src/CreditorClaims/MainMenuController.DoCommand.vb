@@ -297,9 +297,9 @@ Partial Public Class MainMenuController
                 Case "ServiceEfirCommAssemblyResult"
                     SendCommitteeResult()
                 Case "ServiceEfirWorkerAssembly"
-                    SendWorkerAssemblyMessage2()
-                Case "ServiceEfirWorkerAssemblyResult"
                     SendWorkerAssemblyMessage()
+                Case "ServiceEfirWorkerAssemblyResult"
+                    SendWorkerAssemblyResultMessage()
                 Case "ServiceEfirBuilderAssembly"
                     SendBuilderAssemblyMessage()
                 Case "ServiceEfirBuilderAssemblyResult"

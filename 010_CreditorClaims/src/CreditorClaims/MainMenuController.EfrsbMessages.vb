@@ -16,7 +16,7 @@ Partial Public Class MainMenuController
 
 #Region "Тип отчета:  Реализация имущества"
 
-    Public Sub SendWorkerAssemblyMessage()
+    Public Sub SendWorkerAssemblyResultMessage()
         ' Rights are checked only in the enterprise edition. In other editions every user can
         ' file. The same guard opens each filing action below.
         If Common.g_IsEnterprise AndAlso Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, GARTAROState.ProjectGroup, CS.AppCommands.CommonEmployer.Create) Then

@@ -747,7 +747,7 @@ Partial Public Class MainMenuController
         End If
     End Sub
 
-    Public Sub SendWorkerAssemblyMessage2()
+    Public Sub SendWorkerAssemblyMessage()
         If Common.g_IsEnterprise AndAlso
         Not GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser,
                                            GARTAROState.ProjectGroup,

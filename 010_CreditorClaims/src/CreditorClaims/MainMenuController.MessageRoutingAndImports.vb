@@ -48,9 +48,9 @@ Partial Public Class MainMenuController
                 Case "r"
                     SendCommitteeResult()
                 Case "о"
-                    SendWorkerAssemblyMessage2()
-                Case "п"
                     SendWorkerAssemblyMessage()
+                Case "п"
+                    SendWorkerAssemblyResultMessage()
                 Case "6"
                     SendBuilderAssemblyMessage()
                 Case "7"

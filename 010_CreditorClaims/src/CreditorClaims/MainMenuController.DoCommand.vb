@@ -205,7 +205,7 @@ Partial Public Class MainMenuController
                     RunSync()
 
                 Case "ServiceUserPasswd"
-                    ShowUserProfile2()
+                    ShowUserProfile()
                 Case "ServiceParams"
                     OpenReportSelection()
                 Case "ServiceLookups"

@@ -398,7 +398,7 @@ Partial Public Class MainMenuController
         ReloadManagerSelection()
     End Sub
 
-    Public Sub ShowUserProfile2()
+    Public Sub ShowUserProfile()
         ' Enterprise shows the profile through the permission controller. Other editions open the
         ' local profile form for the current user's id.
         If Common.g_IsEnterprise Then

@@ -1,8 +1,8 @@
-Imports RT = Microsoft.Office.Interop.Word
-Imports RSD = GALRIRIX.GARTARO.Data
-Imports PT = GALRIRIX.GARTARO.Data.DataObjects.ParticipantType
-Imports SC = GALRIRIX.Commons.GalririxStringConstants
-Imports RC = GALRIRIX.GARTARO.Reports.ReportConstants
+Imports Word = Microsoft.Office.Interop.Word
+Imports Data = GALRIRIX.GARTARO.Data
+Imports ParticipantType = GALRIRIX.GARTARO.Data.DataObjects.ParticipantType
+Imports GalririxStringConstants = GALRIRIX.Commons.GalririxStringConstants
+Imports ReportConstants = GALRIRIX.GARTARO.Reports.ReportConstants
 
 Partial Public MustInherit Class BaseGenerator
 

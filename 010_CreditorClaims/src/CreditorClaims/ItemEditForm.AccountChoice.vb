@@ -62,19 +62,19 @@ Namespace CreditorClaims
         ''' <summary>
         ''' Enter and Click of both date boxes all go through OnDateMaskChanged.
         ''' </summary>
-        Private Sub OnMaskedInputChanged2(ByVal sender As Object, ByVal e As System.EventArgs) Handles mtbDateReg.Enter
+        Private Sub OnDateRegEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles mtbDateReg.Enter
             Me.OnDateMaskChanged(CType(sender, MaskedTextBox), e)
         End Sub
 
-        Private Sub OnMaskedInputEntered(ByVal sender As Object, ByVal e As System.EventArgs) Handles mtbDateReg.Click
+        Private Sub OnDateRegClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles mtbDateReg.Click
             Me.OnDateMaskChanged(CType(sender, MaskedTextBox), e)
         End Sub
 
-        Private Sub OnMaskedInputLeft(ByVal sender As Object, ByVal e As System.EventArgs) Handles mtbDateRegTerminationRight.Enter
+        Private Sub OnDateRegTerminationRightEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles mtbDateRegTerminationRight.Enter
             Me.OnDateMaskChanged(CType(sender, MaskedTextBox), e)
         End Sub
 
-        Private Sub OnMaskedInputValidated2(ByVal sender As Object, ByVal e As System.EventArgs) Handles mtbDateRegTerminationRight.Click
+        Private Sub OnDateRegTerminationRightClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles mtbDateRegTerminationRight.Click
             Me.OnDateMaskChanged(CType(sender, MaskedTextBox), e)
         End Sub
 

@@ -395,12 +395,12 @@ Namespace CreditorClaims
             End If
         End Sub
 
-        Private Sub OnMaskedInputChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mtbWriteOffDate.Enter
+        Private Sub OnWriteOffDateEnter(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mtbWriteOffDate.Enter
             ' Both entering and clicking the write-off date reapply the date mask.
             OnDateMaskChanged(DirectCast(sender, MaskedTextBox), e)
         End Sub
 
-        Private Sub OnMaskedInputValidated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mtbWriteOffDate.Click
+        Private Sub OnWriteOffDateClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mtbWriteOffDate.Click
             OnDateMaskChanged(DirectCast(sender, MaskedTextBox), e)
         End Sub
 

@@ -225,7 +225,7 @@ Partial Public Class TransactionEditForm
 
 #Region "Event Handlers"
     'Сохранение расходною операции с добавлением еще расхода
-    Private Sub OnSaveClicked2(sender As Object, e As EventArgs) Handles btnMoreAccountTransaction.Click
+    Private Sub OnSaveAndAddMoreClicked(sender As Object, e As EventArgs) Handles btnMoreAccountTransaction.Click
 
         If Not ValidateTransaction() Then
             Exit Sub

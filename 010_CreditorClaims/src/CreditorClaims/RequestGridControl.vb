@@ -75,8 +75,8 @@ Public MustInherit Class RequestGridControl
 
     Protected Overrides Sub OnBeforeDataLoad()
         ' These lookups are not checked for Nothing, so both date columns must exist in the grid.
-        Me.ContentViewGrid.Grid.Columns("date_complete").DataComparer = New DateStringComparer2
-        Me.ContentViewGrid.Grid.Columns("date_start").DataComparer = New DateStringComparer2
+        Me.ContentViewGrid.Grid.Columns("date_complete").DataComparer = New StrictDateStringComparer
+        Me.ContentViewGrid.Grid.Columns("date_start").DataComparer = New StrictDateStringComparer
     End Sub
 
     Private Sub m_grid_AddingDataRow(ByVal sender As Object, ByVal e As Xceed.Grid.AddingDataRowEventArgs)

@@ -1,5 +1,5 @@
 Namespace CreditorClaims
-Public Class DateStringComparer2
+Public Class StrictDateStringComparer
     Implements IComparer
 
     Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.IComparer.Compare

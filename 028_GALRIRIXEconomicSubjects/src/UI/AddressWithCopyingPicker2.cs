@@ -20,7 +20,7 @@ namespace GALRIRIX.Economic.Subjects.UI
         private System.Windows.Forms.Label lblCopy;
         private System.Windows.Forms.Label lblOr;
         /// <summary>
-        /// Remember which links No allowed, so that ReadOnly = false can bring back exactly that
+        /// Remember which links SetCopySources allowed, so that ReadOnly = false can bring back exactly that
         /// set rather than enabling all three.
         /// </summary>
         private bool fViewLegal = true;
@@ -201,7 +201,7 @@ namespace GALRIRIX.Economic.Subjects.UI
         /// <summary>
         /// Задаёт, из каких адресов (юридического, фактического, почтового) можно скопировать адрес
         /// </summary>
-        internal void No(bool isLegal, bool isFact, bool isPost)
+        internal void SetCopySources(bool isLegal, bool isFact, bool isPost)
         {
             fViewLegal = isLegal;
             fViewFact = isFact;
@@ -218,21 +218,21 @@ namespace GALRIRIX.Economic.Subjects.UI
         internal void justFact()
         {
             // For the actual-address picker, whose own link is disabled.
-            No(false, true, true);
+            SetCopySources(false, true, true);
         }
         /// <summary>
         /// Адрес можно скопировать из юридического или почтового
         /// </summary>
         internal void JustLegal()
         {
-            No(true, false, true);
+            SetCopySources(true, false, true);
         }
         /// <summary>
         /// Адрес можно скопировать из юридического или фактического
         /// </summary>
         internal void JustPost()
         {
-            No(true, true, false);
+            SetCopySources(true, true, false);
         }
 
         internal void justFactWithInit(EventHandler linkClick)
@@ -254,9 +254,9 @@ namespace GALRIRIX.Economic.Subjects.UI
         /// <summary>
         /// Для юридического, фактического и почтового адреса: копировать можно из двух других.
         /// </summary>
-        public void SetLinksDataUpdaterForLegal(EventHandler linkClick) { No(false, true, true); InitEvents(linkClick); }
-        public void SetLinksDataUpdaterForFact(EventHandler linkClick) { No(true, false, true); InitEvents(linkClick); }
-        public void SetLinksDataUpdaterForPost(EventHandler linkClick) { No(true, true, false); InitEvents(linkClick); }
+        public void SetLinksDataUpdaterForLegal(EventHandler linkClick) { SetCopySources(false, true, true); InitEvents(linkClick); }
+        public void SetLinksDataUpdaterForFact(EventHandler linkClick) { SetCopySources(true, false, true); InitEvents(linkClick); }
+        public void SetLinksDataUpdaterForPost(EventHandler linkClick) { SetCopySources(true, true, false); InitEvents(linkClick); }
 
         #endregion Visibility-режимы
 
@@ -284,7 +284,7 @@ namespace GALRIRIX.Economic.Subjects.UI
 
         /// <summary>
         /// Set-only. Read-only disables every link, and leaving read-only restores the link states
-        /// chosen by No.
+        /// chosen by SetCopySources.
         /// </summary>
         public bool ReadOnly
         {

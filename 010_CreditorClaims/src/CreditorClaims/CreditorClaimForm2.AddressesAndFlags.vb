@@ -111,7 +111,7 @@ Namespace CreditorClaims
                     ' The record is created before button states are refreshed. If creation
                     ' throws, the refresh is skipped.
                     CreateArchiveHistoryRecord()
-                    UpdateButtonStates2()
+                    UpdateButtonsByClaimValidity()
                 Catch excp As Exception
                     _classLogger.Error("Error", excp)
                 End Try

@@ -113,7 +113,7 @@ Namespace CreditorClaims
 CREATE_NEW_CONTACT:
                 _contactData = CreditorContactMapper.BuildContactFull(fields)
                 linkCreditor.SetValue(contactName, Guid.Empty)
-                UpdateButtonStates2()
+                UpdateButtonsByClaimValidity()
                 Return ""
             Else
                 'указан существующий
@@ -524,7 +524,7 @@ EXIT_METHOD:
             Return 0
         End Function
 
-        Private Sub UpdateButtonStates2()
+        Private Sub UpdateButtonsByClaimValidity()
             Dim isValid = ValidateClaimForm()
             btnOK.Enabled = isValid
             If Not FormSettings.FormSettingFlags.HasFlag(FormHideFlags.HideMultiplyAddButton) Then
@@ -579,17 +579,17 @@ EXIT_METHOD:
                     mtbDateIn.Text = Me.mtbDateIncludeReason.Text
                 End If
             End If
-            Me.UpdateButtonStates2()
+            Me.UpdateButtonsByClaimValidity()
         End Sub
 
         Private Sub OnClaimDateChanged(sender As Object, e As EventArgs) Handles mtbClaimDate.TextChanged
             If _isArchived AndAlso mtbClaimDate.Text <> mtbDateIncludeReason.Text Then _isIncluded = True
-            Me.UpdateButtonStates2()
+            Me.UpdateButtonsByClaimValidity()
         End Sub
 
         Private Sub OnDateInChanged(sender As Object, e As EventArgs) Handles mtbDateIn.TextChanged
             If _isArchived AndAlso mtbDateIn.Text <> Me.mtbDateIncludeReason.Text Then _isExcluded = True
-            Me.UpdateButtonStates2()
+            Me.UpdateButtonsByClaimValidity()
         End Sub
 
 #End Region

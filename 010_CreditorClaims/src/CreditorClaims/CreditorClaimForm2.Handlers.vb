@@ -37,7 +37,7 @@ Namespace CreditorClaims
                 UcCreditor1.webBrowser.ObjectForScripting = Me
                 UcCreditor1.PathToIndex = GALRIRIX.GARTARO.WebForms.Helpers.PathHelper.RegistryIndex
                 UcCreditor1.LoadBrowser()
-                UpdateButtonStates2()
+                UpdateButtonsByClaimValidity()
             Catch ex As Exception
                 Alert.ShowErrorBox(ex)
                 Me.Close()
@@ -81,7 +81,7 @@ Namespace CreditorClaims
             ElseIf Not ValidationContext.DateIsValid(mtbDateIn, False) Then
                 mtbDateIn.Text = Date.Now.ToShortDateString()
             End If
-            UpdateButtonStates2()
+            UpdateButtonsByClaimValidity()
         End Sub
 
         Private Sub cbExclude_CheckedChanged(sender As Object, e As EventArgs) Handles cbExclude.CheckedChanged
@@ -95,7 +95,7 @@ Namespace CreditorClaims
             Dim claimRow = _registryData.CreditorClaim(0)
             mtbExcludeDate.Enabled = cbExclude.Checked AndAlso (claimRow.Isroot_idNull() OrElse claimRow.root_id = claimRow.claim_id)
             txtExcludeReason.Enabled = mtbExcludeDate.Enabled
-            UpdateButtonStates2()
+            UpdateButtonsByClaimValidity()
         End Sub
 
         ''' <summary>An archive copy takes the next free line number; the current line keeps its stored one.</summary>
@@ -112,7 +112,7 @@ Namespace CreditorClaims
                 txtNumberLineNext.Clear()
                 mtbSaveChangedDate.Text = String.Empty
             End If
-            UpdateButtonStates2()
+            UpdateButtonsByClaimValidity()
         End Sub
 
         ''' <summary>
@@ -151,7 +151,7 @@ Namespace CreditorClaims
             ElseIf IsNew Then
                 txtCreditor_no.Clear()
             End If
-            UpdateButtonStates2()
+            UpdateButtonsByClaimValidity()
         End Sub
 
     End Class

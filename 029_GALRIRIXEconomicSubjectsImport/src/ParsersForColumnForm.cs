@@ -444,7 +444,7 @@ namespace GALRIRIX.Economic.Subjects.Import
                 // address or name rule, every "data for" tick is cleared.
                 if (!check2)
                 {
-                    bool enableSmart = (CheckArray(clboxUsualParsers) || CheckArray(clboxSmartParsers));
+                    bool enableSmart = (HasAddressOrNameRule(clboxUsualParsers) || HasAddressOrNameRule(clboxSmartParsers));
                     if (!enableSmart)
                     {
                         for (int i = 0; i < this.clboxDataFor.Items.Count; i++)
@@ -507,7 +507,7 @@ namespace GALRIRIX.Economic.Subjects.Import
             return "Имя" == name;
         }
 
-        private bool CheckArray(CheckedListBox clbox)
+        private bool HasAddressOrNameRule(CheckedListBox clbox)
         {
             for (int i = 0; i < clbox.CheckedItems.Count; i++)
             {
@@ -535,8 +535,8 @@ namespace GALRIRIX.Economic.Subjects.Import
         {
             // Only the address list is checked here. The warning leaves btnOk.DialogResult as it
             // is, so closing still follows that value.
-            bool item = CheckArray(clboxAdressParser);
-            if ((item) && (CountCheckBox(clboxDataFor) == 0))
+            bool hasAddressRule = HasAddressOrNameRule(clboxAdressParser);
+            if ((hasAddressRule) && (CountCheckBox(clboxDataFor) == 0))
             {
                 MessageBox.Show("Вы не указали тип адреса", "Не выбран тип адреса", MessageBoxButtons.OK, MessageBoxIcon.Warning);
             }
@@ -921,17 +921,17 @@ namespace GALRIRIX.Economic.Subjects.Import
 
         private void btnOk_Click2(object sender, EventArgs e)
         {
-            bool check2 = CheckArray(this.clboxUsualParsers) || CheckArray(this.clboxSmartParsers);
+            bool hasAddressOrNameRule = HasAddressOrNameRule(this.clboxUsualParsers) || HasAddressOrNameRule(this.clboxSmartParsers);
             // OK is blocked when the address and name rules in the usual or smart lists and the
             // "data for" ticks disagree. That means rules with no "data for" choice, or "data for"
             // choices with no such rule.
-            if (((CountCheckBox(this.clboxDataFor) == 0) && (check2)) || ((CountCheckBox(this.clboxDataFor) > 0) && (!check2)))
+            if (((CountCheckBox(this.clboxDataFor) == 0) && (hasAddressOrNameRule)) || ((CountCheckBox(this.clboxDataFor) > 0) && (!hasAddressOrNameRule)))
             {
                 btnOk.DialogResult = DialogResult.None;
                 return;
             }
             // After the block above, this condition always holds, so OK is restored.
-            if ((CountCheckBox(this.clboxDataFor) > 0) || ((CountCheckBox(this.clboxDataFor) == 0) && (!check2)))
+            if ((CountCheckBox(this.clboxDataFor) > 0) || ((CountCheckBox(this.clboxDataFor) == 0) && (!hasAddressOrNameRule)))
             {
                 btnOk.DialogResult = DialogResult.OK;
             }

@@ -919,7 +919,7 @@ namespace GALRIRIX.Economic.Subjects.Import
         }
         #endregion
 
-        private void btnOk_Click2(object sender, EventArgs e)
+        private void UpdateOkDialogResult(object sender, EventArgs e)
         {
             bool hasAddressOrNameRule = HasAddressOrNameRule(this.clboxUsualParsers) || HasAddressOrNameRule(this.clboxSmartParsers);
             // OK is blocked when the address and name rules in the usual or smart lists and the

@@ -102,7 +102,7 @@ End Class
 ''' </summary>
 Public Class CFinanaliz
     Private Start, Finish As Data.FinanalizDataDS.FinanalizDataRow
-    Private BO As Data.FinanalizDS.FinanalizRow
+    Private _finanalizRow As Data.FinanalizDS.FinanalizRow
     Const formatString As String = "#,###,###,###,##0.##"
     Public Sub New(ByVal rowStart As Data.FinanalizDataDS.FinanalizDataRow, _
                    ByVal rowFinish As Data.FinanalizDataDS.FinanalizDataRow, _
@@ -119,7 +119,7 @@ Public Class CFinanaliz
             dt = dt.AddDays(-1)
         End If
         Me.PeriodFinish = dt.ToLongDateString()
-        Me.BO = finanaliz
+        Me._finanalizRow = finanaliz
 
     End Sub
     Public PeriodStart, PeriodFinish As String
@@ -134,8 +134,8 @@ Public Class CFinanaliz
 
     Public Sub PrepareData()
         ' Any unit other than exactly "руб." (case and spaces count) gets code 384.
-        Unit = BO.unit
-        If BO.unit <> "руб." Then
+        Unit = _finanalizRow.unit
+        If _finanalizRow.unit <> "руб." Then
             UnitCode = "384"
         End If
         ' Sections is never cleared, so calling PrepareData twice lists every line twice.
@@ -143,7 +143,7 @@ Public Class CFinanaliz
         Dim ma As Data.ManagerProcedureDS.ManagerProcedureRow
         ' Throws if the procedure lookup returns no rows; the debtor is found through the
         ' procedure's deptor_id rather than stored on the analysis row.
-        ma = Data.BO.ManagerProcedureBO.GetByManProcId(BO.manproc_id, Nothing).ManagerProcedure(0)
+        ma = Data.BO.ManagerProcedureBO.GetByManProcId(_finanalizRow.manproc_id, Nothing).ManagerProcedure(0)
         Deptor = Data.BO.DeptorBO.GetById(ma.deptor_id, Nothing).Deptor(0)
     End Sub
     ''' <summary>

@@ -12,7 +12,7 @@ Public Class SummaryPanel
     ''' Kept per instance. Each constructor sets it to True, and the footnote height is
     ''' added only while it is True.
     ''' </summary>
-    Private wb As Boolean = False
+    Private _footnoteHeightPending As Boolean = False
 #Region "Инициализация"
 
     Public Sub New()
@@ -21,7 +21,7 @@ Public Class SummaryPanel
 
     Private Sub Init()
         pnlBodyBottom.Visible = True
-        wb = True
+        _footnoteHeightPending = True
     End Sub
 
     Public Overrides Sub LoadInterface(preserveFilters As Boolean)
@@ -172,11 +172,11 @@ Public Class SummaryPanel
         ' Subclasses override GetActualType; only RegistryClaimCurView gets the footnote.
         If Me.GetActualType() Is GetType(RegistryClaimCurView) Then
             datQuery_act = ViewUtils.GetNewLable("* Р - имеется связанный расход", DockStyle.Bottom, Nothing, ContentAlignment.MiddleLeft, False, 0, New Padding(0, 0, 0, 5))
-            If wb Then
+            If _footnoteHeightPending Then
                 ' Grows the panel once for the docked-bottom footnote. Later rebuilds skip this,
                 ' so the height does not keep growing.
                 PanelBottom.Height += datQuery_act.Size.Height
-                wb = False
+                _footnoteHeightPending = False
             End If
 
             PanelBottom.Controls.Add(datQuery_act)

@@ -71,7 +71,7 @@ namespace GALRIRIX.Economic.Import
 		/// загрузки пользователю показывается окно ожидания
 		/// </summary>
         private bool bloading = false;
-        private ISource ss;
+        private ISource fillSource;
         private System.Data.DataTable dt;
         private int nLineNo;
         private bool bFillBlockOnly;
@@ -87,7 +87,7 @@ namespace GALRIRIX.Economic.Import
 				StepAssembly.ShowWaiter();
 
             bloading = true;
-            this.ss = source;
+            this.fillSource = source;
             this.dt = table;
             this.nLineNo = LineNo;
             this.bFillBlockOnly = FillBlockOnly;
@@ -104,7 +104,7 @@ namespace GALRIRIX.Economic.Import
             }
             // Drops the shared source and table so no reference outlives the call; nLineNo and
             // bFillBlockOnly keep their last values.
-            this.ss = null;
+            this.fillSource = null;
             this.dt = null;
 			if (StepAssembly != null)
 				StepAssembly.HideWaiter();
@@ -119,7 +119,7 @@ namespace GALRIRIX.Economic.Import
 				// params in this.
 				int icount = 0;
 				// скопируем имена колонок в колонки таблицы
-				foreach (string src in ss.GetColumnNames())
+				foreach (string src in fillSource.GetColumnNames())
 				{
 					// Columns are added to the passed table, so it must have no columns yet; each
 					// caller passes a fresh DataTable.
@@ -131,7 +131,7 @@ namespace GALRIRIX.Economic.Import
 				int icol;
 				// Reading starts at nLineNo offset by first_line, so header lines before
 				// first_line are never copied.
-				foreach (ISourceRow orow in ss.GetExactRows(nLineNo + m_Settings.first_line))
+				foreach (ISourceRow orow in fillSource.GetExactRows(nLineNo + m_Settings.first_line))
 				{
 					newrow = dt.NewRow();
 					for (icol = 0; icol < icount; icol++)

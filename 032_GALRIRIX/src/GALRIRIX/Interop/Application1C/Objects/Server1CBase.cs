@@ -43,7 +43,7 @@ namespace GALRIRIX.Interop.Application1C.Objects
             get { return GetProperty("RMTrade"); }
         }
 
-        private SubcontoKinds m;
+        private SubcontoKinds _subcontoKinds;
 		
 		public ISubcontoKinds SubcontoKinds
 		{
@@ -51,8 +51,8 @@ namespace GALRIRIX.Interop.Application1C.Objects
             {
                 // The wrapper is created once and reused. Each get rebinds it to the current
                 // SubcontoKinds value, so all callers share one wrapper object.
-                if (m == null) m = new SubcontoKinds(this);
-				return (ISubcontoKinds)m.Update(GetProperty("SubcontoKinds"));
+                if (_subcontoKinds == null) _subcontoKinds = new SubcontoKinds(this);
+				return (ISubcontoKinds)_subcontoKinds.Update(GetProperty("SubcontoKinds"));
 			}
 		}
 		

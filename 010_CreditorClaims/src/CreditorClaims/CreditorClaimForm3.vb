@@ -1407,21 +1407,21 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
     ''' Функция добавления связанного требования (сразу будет создан расход)
     ''' </summary>
     ''' <param name="ds"></param>
-    ''' <param name="f"></param>
+    ''' <param name="historyState"></param>
     ''' <remarks></remarks>
-    Private Sub AddLinkedOutcome(ByVal ds As Data.CreditorRegistryDS, ByVal f As ClaimHistoryState)
+    Private Sub AddLinkedOutcome(ByVal ds As Data.CreditorRegistryDS, ByVal historyState As ClaimHistoryState)
         Dim editFlags As New TransactionEditForm.SettingFlagsHolder
         editFlags.AddFlag(TransactionEditForm.DebtorAccountFormFlags.ReadOnlyAmount)
         editFlags.AddFlag(TransactionEditForm.DebtorAccountFormFlags.ReadOnlyPaymentDate)
         editFlags.AddFlag(TransactionEditForm.DebtorAccountFormFlags.DontSaveInDB)
 
         'Создаем объект расхода связанного
-        Dim ds1 As Data.AccountDS = AccountTransactionHelper.BuildOutcomeTransactions(ManProcRow, ds, f.HistRow.sum_paid, f.HistRow.date_paid)
+        Dim ds1 As Data.AccountDS = AccountTransactionHelper.BuildOutcomeTransactions(ManProcRow, ds, historyState.HistRow.sum_paid, historyState.HistRow.date_paid)
 
         Dim newOut As Data.AccountDS = AccountTransactionHelper.EditAccountTransactions(_manProcId, ds1, Nothing, Me, _claimId, ds, editFlags)
 
         If Not newOut Is Nothing Then
-            f.HistRow.outcome_id = newOut.AccountTransaction.First.transaction_id
+            historyState.HistRow.outcome_id = newOut.AccountTransaction.First.transaction_id
             AccDS.Merge(newOut)
         End If
     End Sub

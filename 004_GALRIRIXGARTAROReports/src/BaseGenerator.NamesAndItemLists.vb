@@ -380,7 +380,7 @@ Partial Public MustInherit Class BaseGenerator
     ''' Writes one table row with the name in a left-aligned first cell. The data argument is
     ''' appended as ready-made cell markup.
     ''' </summary>
-    Private Shared Sub AppendRow(ByVal t As StringBuilder, ByVal name As String, ByVal data As String, Optional ByVal isHeader As Boolean = False, Optional ByVal offset As Integer = 0)
+    Private Shared Sub AppendRow(ByVal html As StringBuilder, ByVal name As String, ByVal data As String, Optional ByVal isHeader As Boolean = False, Optional ByVal offset As Integer = 0)
         Dim s As String = ""
         ' The loop runs from 0 to offset inclusive, so offset+1 spaces are written: 1 for top
         ' rows, 9 for offset 8 and 13 for offset 12.
@@ -391,10 +391,10 @@ Partial Public MustInherit Class BaseGenerator
         If isHeader Then
             s = "<b>" & s & "</b>"
         End If
-        t.Append("<tr align=""center"">")
-        t.Append("<td align=""left"">" + s + "</td>")
-        t.Append(data)
-        t.Append("</tr>")
+        html.Append("<tr align=""center"">")
+        html.Append("<td align=""left"">" + s + "</td>")
+        html.Append(data)
+        html.Append("</tr>")
     End Sub
 
     Protected Friend Function GetItemListTable(ByVal bydate As Date) As String

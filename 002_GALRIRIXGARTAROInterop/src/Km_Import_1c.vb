@@ -362,7 +362,7 @@ Public Class Km_Import_1c
     ''' Returns False on cancel or on an exception while starting or showing progress; callers then
     ''' skip AddItems.
     ''' </summary>
-    Private Function ImportingKM(ByVal st As String) As Boolean
+    Private Function ImportingKM(ByVal itemsName As String) As Boolean
 
         ' The BO writes its per-item messages into the same log as this class.
         ImporterBO.logReport = _logReport
@@ -378,7 +378,7 @@ Public Class Km_Import_1c
             Start()
 
 
-            Dim ff As New GALRIRIX.GARTARO.Common.FormProgress("Импорт " & st & " из 1С", Me)
+            Dim ff As New GALRIRIX.GARTARO.Common.FormProgress("Импорт " & itemsName & " из 1С", Me)
             ' Blocks until the progress form closes; ProcArgs.State is read only after that.
             ff.ShowDialog(CType(_ownner, System.Windows.Forms.Form))
 
@@ -387,14 +387,14 @@ Public Class Km_Import_1c
             End If
 
             If Me.ProcArgs.State = Sys.State.Canceled Then
-                _logReport.WriteLogText("Импорт " & st & " отменен пользователем.")
+                _logReport.WriteLogText("Импорт " & itemsName & " отменен пользователем.")
                 Return False
 
             End If
 
         Catch ex As Exception
 
-            _logReport.WriteLogText("При импорте " & st & " произошла ошибка.")
+            _logReport.WriteLogText("При импорте " & itemsName & " произошла ошибка.")
             _logReport.WriteLogText("")
             _logReport.WriteLogText(ex.Message)
             log.Error(ex.Message, ex)

@@ -107,9 +107,9 @@ namespace GALRIRIX.Economic.Subjects
 		{
 			private bool m_update;
 			
-			public AlreadyExistsMessageBuilder(ISubject em, int line_num, int line_pos, bool um) : base(em,line_num, line_pos)
+			public AlreadyExistsMessageBuilder(ISubject em, int line_num, int line_pos, bool willUpdate) : base(em,line_num, line_pos)
 			{
-				m_update = um;
+				m_update = willUpdate;
 			}
 			
 			public override

@@ -89,7 +89,7 @@ Partial Public Class DocumentGenerationForm
             Dim recipientNames As New ArrayList
             Dim propDS As New ArrayList
             For Each dd In _generationContext.arCCIds
-                Dim iddd As String = dd.FullName
+                Dim creditorName As String = dd.FullName
                 ' Each recipient starts from its own copy of the cache, so no value carries over
                 ' from another recipient.
                 Dim propsDataLocall As InternalDS = CType(_generationContext.paramCache.Copy, InternalDS)
@@ -112,7 +112,7 @@ Partial Public Class DocumentGenerationForm
                         End If
                     End If
                 Next
-                recipientNames.Add(iddd)
+                recipientNames.Add(creditorName)
 
                 ' The DataSet is copied again so each stored table is independent of the working
                 ' copy.
@@ -357,7 +357,7 @@ Partial Public Class DocumentGenerationForm
                 ' field whose source column is null for this debtor is not written, so it keeps
                 ' the cache value, not the previous debtor's.
                 Dim propsDataLocal As InternalDS = CType(_generationContext.paramCache.Copy, InternalDS)
-                Dim iddd As String = String.Empty
+                Dim debitorName As String = String.Empty
                 For Each r As DataRow In propsDataLocal.Props.Rows
                     Dim keyy As String = CStr(r(2)).ToLower
                     Dim parttt As String = keyy.Split(CChar("."))(0)
@@ -367,11 +367,11 @@ Partial Public Class DocumentGenerationForm
                         Dim RdeptorD As DeptorsDebtDS.DeptorsDebtRow = DeptorsDebt.DeptorsDebt(0)
                         If keyy.IndexOf("name" & deptorSuffix) > -1 Then
                             Try
-                                iddd = RdeptorD.DebitorName
+                                debitorName = RdeptorD.DebitorName
                                 ' A name the morpher recognises as a full personal name is
                                 ' declined with the gender it reports. Any other name goes through
                                 ' the general declension.
-                                Dim tt As IСклоняемое = New Склонятель().Проанализировать(iddd)
+                                Dim tt As IСклоняемое = New Склонятель().Проанализировать(debitorName)
                                 Dim isFIO As Boolean = False
                                 Dim isMez As Boolean = False
                                 If tt IsNot Nothing Then
@@ -380,22 +380,22 @@ Partial Public Class DocumentGenerationForm
                                 End If
                                 If keyy.IndexOf("name_tv_p" & deptorSuffix) > -1 Then
                                     r(5) = CStr(IIf(isFIO,
-                                            ExclusionWordsName.GetFIOToPadezh(iddd, Padezh.Предложный, isMez),
-                                            StringUtils.GetTextToPadezh(iddd, Padezh.Предложный)))
+                                            ExclusionWordsName.GetFIOToPadezh(debitorName, Padezh.Предложный, isMez),
+                                            StringUtils.GetTextToPadezh(debitorName, Padezh.Предложный)))
                                 ElseIf keyy.IndexOf("name_r_p" & deptorSuffix) > -1 Then
                                     r(5) = CStr(IIf(isFIO,
-                                            ExclusionWordsName.GetFIOToPadezh(iddd, Padezh.Родительный, isMez),
-                                            StringUtils.GetTextToPadezh(iddd, Padezh.Родительный)))
+                                            ExclusionWordsName.GetFIOToPadezh(debitorName, Padezh.Родительный, isMez),
+                                            StringUtils.GetTextToPadezh(debitorName, Padezh.Родительный)))
                                 ElseIf keyy.IndexOf("name_dat_p" & deptorSuffix) > -1 Then
                                     r(5) = CStr(IIf(isFIO,
-                                            ExclusionWordsName.GetFIOToPadezh(iddd, Padezh.Дательный, isMez),
-                                            StringUtils.GetTextToPadezh(iddd, Padezh.Дательный)))
+                                            ExclusionWordsName.GetFIOToPadezh(debitorName, Padezh.Дательный, isMez),
+                                            StringUtils.GetTextToPadezh(debitorName, Padezh.Дательный)))
                                 ElseIf keyy.IndexOf("name_v_p" & deptorSuffix) > -1 Then
                                     r(5) = CStr(IIf(isFIO,
-                                            ExclusionWordsName.GetFIOToPadezh(iddd, Padezh.Винительный, isMez),
-                                            StringUtils.GetTextToPadezh(iddd, Padezh.Винительный)))
+                                            ExclusionWordsName.GetFIOToPadezh(debitorName, Padezh.Винительный, isMez),
+                                            StringUtils.GetTextToPadezh(debitorName, Padezh.Винительный)))
                                 Else
-                                    r(5) = iddd
+                                    r(5) = debitorName
                                 End If
                             Catch ex As Exception
                                 Alert.ShowErrorBox(ex)
@@ -541,7 +541,7 @@ Partial Public Class DocumentGenerationForm
                         End If
                     End If
                 Next
-                nameList.Add(iddd)
+                nameList.Add(debitorName)
                 Dim propertiesForLO As DataSet = propsDataLocal.Props.DataSet.Copy()
                 Dim tableForLO As DataTable = propertiesForLO.Tables(propsDataLocal.Props.TableName)
                 propList.Add(tableForLO)

@@ -645,9 +645,9 @@ Partial Public Class DocumentGenerationForm
                 End If
             End If
         ElseIf _generationContext.arAIIds.Count > 0 Then
-            Dim fff As New ArrayList
-            fff.Add(Guid.Empty)
-            GenerateForAgendaSelection(fff, logOper, log)
+            Dim contacts As New ArrayList
+            contacts.Add(Guid.Empty)
+            GenerateForAgendaSelection(contacts, logOper, log)
         ElseIf _generationContext.arIGIds.Count > 0 Then
             Dim xdoccontr As New XmlDocument
             Dim itemgroupnode As XmlNode = xdoccontr.CreateElement("itemgroup")

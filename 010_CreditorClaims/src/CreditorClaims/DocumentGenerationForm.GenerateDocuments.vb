@@ -94,20 +94,20 @@ Partial Public Class DocumentGenerationForm
                 ' from another recipient.
                 Dim propsDataLocall As InternalDS = CType(_generationContext.paramCache.Copy, InternalDS)
                 For Each r As DataRow In propsDataLocall.Props.Rows
-                    Dim keyy As String = CStr(r(2)).ToLower
-                    Dim parttt As String = keyy.Split(CChar("."))(0)
-                    Dim isCreditor As Boolean = parttt = "creditor"
-                    Dim isAllCreditor As Boolean = parttt = "allcreditor"
-                    Dim isDeptorCreditor As Boolean = parttt = "deptorcreditor"
+                    Dim propKey As String = CStr(r(2)).ToLower
+                    Dim keyPrefix As String = propKey.Split(CChar("."))(0)
+                    Dim isCreditor As Boolean = keyPrefix = "creditor"
+                    Dim isAllCreditor As Boolean = keyPrefix = "allcreditor"
+                    Dim isDeptorCreditor As Boolean = keyPrefix = "deptorcreditor"
                     If isCreditor OrElse isAllCreditor OrElse isDeptorCreditor Then
                         ' Order matters: keys are lower-cased and matched by substring, and
                         ' "rpname" contains "name". The "rpname" test must stay first or the
                         ' genitive field would get the plain name.
-                        If keyy.IndexOf("rpname" & creditorSuffix) > -1 Then
+                        If propKey.IndexOf("rpname" & creditorSuffix) > -1 Then
                             r(5) = StringUtils.GetTextToPadezh(dd.FullName, Padezh.Родительный)
-                        ElseIf keyy.IndexOf("name" & creditorSuffix) > -1 Then
+                        ElseIf propKey.IndexOf("name" & creditorSuffix) > -1 Then
                             r(5) = dd.FullName
-                        ElseIf keyy.IndexOf("address" & creditorSuffix) > -1 Then
+                        ElseIf propKey.IndexOf("address" & creditorSuffix) > -1 Then
                             r(5) = dd.Address
                         End If
                     End If
@@ -151,12 +151,12 @@ Partial Public Class DocumentGenerationForm
                     ' В случае наличия представителей используем их как кредитора
                     Dim representativeRow As AssemblyRepresentativeDS.AssemblyRepresentativeRow = rep.AssemblyRepresentative(0)
                     For Each r As DataRow In propsDataLocal.Props.Rows
-                        Dim keyy As String = CStr(r(2)).ToLower
-                        Dim parttt As String = keyy.Split(CChar("."))(0)
+                        Dim propKey As String = CStr(r(2)).ToLower
+                        Dim keyPrefix As String = propKey.Split(CChar("."))(0)
                         ' Only "creditor" and "deptorcreditor" keys take the representative's name
                         ' and address; "allcreditor" keys keep the cache value.
-                        If parttt = "creditor" OrElse parttt = "deptorcreditor" Then
-                            If keyy.IndexOf("name" & creditorSuffix) > -1 Then
+                        If keyPrefix = "creditor" OrElse keyPrefix = "deptorcreditor" Then
+                            If propKey.IndexOf("name" & creditorSuffix) > -1 Then
                                 ' A missing name or address is shown as "—". recipientName stays empty, so
                                 ' this recipient's entry in recipientNames is empty.
                                 If representativeRow IsNot Nothing AndAlso Not representativeRow.IsnameNull Then
@@ -170,8 +170,8 @@ Partial Public Class DocumentGenerationForm
                                 Continue For
                             End If
                         End If
-                        If parttt = "creditor" OrElse parttt = "deptorcreditor" Then
-                            If keyy.IndexOf("address" & creditorSuffix) > -1 Then
+                        If keyPrefix = "creditor" OrElse keyPrefix = "deptorcreditor" Then
+                            If propKey.IndexOf("address" & creditorSuffix) > -1 Then
                                 If representativeRow IsNot Nothing AndAlso Not representativeRow.IsaddressNull Then
                                     r(5) = representativeRow.address
                                 Else
@@ -180,9 +180,9 @@ Partial Public Class DocumentGenerationForm
                                 Continue For
                             End If
                         End If
-                        If parttt = "creditor" AndAlso keyy.IndexOf("demandedsum" & creditorSuffix) > -1 Then
+                        If keyPrefix = "creditor" AndAlso propKey.IndexOf("demandedsum" & creditorSuffix) > -1 Then
                             r(5) = "0"
-                        ElseIf keyy.IndexOf("is_vote" & creditorSuffix) > -1 Then
+                        ElseIf propKey.IndexOf("is_vote" & creditorSuffix) > -1 Then
                             r(5) = False
                         End If
                     Next
@@ -192,18 +192,18 @@ Partial Public Class DocumentGenerationForm
                     Dim matcher As ContactMatcher = Nothing
                     For Each r As DataRow In propsDataLocal.Props.Rows
                         matcher = New ContactMatcher(matcher)
-                        Dim keyy As String = CStr(r(2)).ToLower
-                        Dim parttt As String = keyy.Split(CChar("."))(0)
-                        Dim isCreditor As Boolean = parttt = "creditor"
-                        Dim isAllCreditor As Boolean = parttt = "allcreditor"
-                        Dim isDeptorCreditor As Boolean = parttt = "deptorcreditor"
+                        Dim propKey As String = CStr(r(2)).ToLower
+                        Dim keyPrefix As String = propKey.Split(CChar("."))(0)
+                        Dim isCreditor As Boolean = keyPrefix = "creditor"
+                        Dim isAllCreditor As Boolean = keyPrefix = "allcreditor"
+                        Dim isDeptorCreditor As Boolean = keyPrefix = "deptorcreditor"
                         Dim deptorRow = DeptorBO.GetById(ContextId).Deptor(0)
                         matcher.Contact = contactData.Contact(0)
                         If isCreditor OrElse isAllCreditor OrElse isDeptorCreditor Then
                             ' The most specific key comes first. "name_or_director.dpname" also
                             ' contains "name", so moving the "name" test above it would fill this
                             ' field with the plain name.
-                            If keyy.IndexOf("name_or_director.dpname" & creditorSuffix) > -1 Then
+                            If propKey.IndexOf("name_or_director.dpname" & creditorSuffix) > -1 Then
                                 recipientName = ContactBO.GetFullName(matcher.Contact)
                                 ' Physical persons are put in the dative. Organisations get
                                 ' "Руководителю" followed by the name in the genitive.
@@ -212,10 +212,10 @@ Partial Public Class DocumentGenerationForm
                                 Else
                                     r(5) = "Руководителю " & StringUtils.GetTextToPadezh(recipientName, Padezh.Родительный)
                                 End If
-                            ElseIf keyy.IndexOf("rpname" & creditorSuffix) > -1 Then
+                            ElseIf propKey.IndexOf("rpname" & creditorSuffix) > -1 Then
                                 recipientName = ContactBO.GetFullName(matcher.Contact)
                                 r(5) = StringUtils.GetTextToPadezh(recipientName, Padezh.Родительный)
-                            ElseIf keyy.IndexOf("name" & creditorSuffix) > -1 Then
+                            ElseIf propKey.IndexOf("name" & creditorSuffix) > -1 Then
                                 If matcher.Contact.type_id = DBCommon.GetGuid(DBCommon.ContactType.ФизЛицо) Then
                                     recipientName = ContactBO.GetFullName(matcher.Contact)
                                 Else
@@ -224,7 +224,7 @@ Partial Public Class DocumentGenerationForm
                                     recipientName = If(String.IsNullOrEmpty(matcher.Contact.shortname), matcher.Contact.lastname, matcher.Contact.shortname)
                                 End If
                                 r(5) = recipientName
-                            ElseIf keyy.IndexOf("address" & creditorSuffix) > -1 Then
+                            ElseIf propKey.IndexOf("address" & creditorSuffix) > -1 Then
                                 ' When the creditor is the physical-person debtor (same full name
                                 ' with double spaces collapsed, same INN), the registered address
                                 ' is tried first and the postal one is the fallback. For every
@@ -240,7 +240,7 @@ Partial Public Class DocumentGenerationForm
                                         r(5) = ContactBO.GetContactAddress(aCId)
                                     End If
                                 End If
-                            ElseIf keyy.IndexOf("is_vote" & creditorSuffix) > -1 Then
+                            ElseIf propKey.IndexOf("is_vote" & creditorSuffix) > -1 Then
                                 If matcher.Contact.ContactTypeName = "Физическое лицо" AndAlso DeptorBO.IsPhysical(deptorRow) Then
                                     Dim a_name As String = DeptorBO.GetDeptorName(ContextId)
                                     Dim a_inn As String = deptorRow.inn
@@ -313,12 +313,12 @@ Partial Public Class DocumentGenerationForm
                                 ' The demanded sum goes only to "creditor" and "allcreditor" keys.
                                 ' Continue For skips the court and claims checks for this row.
                                 If isCreditor OrElse isAllCreditor Then
-                                    If keyy.IndexOf("demandedsum" & creditorSuffix) > -1 Then
+                                    If propKey.IndexOf("demandedsum" & creditorSuffix) > -1 Then
                                         r(5) = _generator.GetCreditorDemand(aCId)
                                         Continue For
                                     End If
                                 End If
-                                If keyy.IndexOf("is_court" & creditorSuffix) > -1 Then
+                                If propKey.IndexOf("is_court" & creditorSuffix) > -1 Then
                                     ' is_court is True only for the court whose full name equals
                                     ' that of the procedure's contact.
                                     If matcher.Contact.ContactTypeName = "Суд" Then
@@ -327,7 +327,7 @@ Partial Public Class DocumentGenerationForm
                                     Else
                                         r(5) = False
                                     End If
-                                ElseIf isCreditor AndAlso keyy.IndexOf("claims" & creditorSuffix) > -1 Then
+                                ElseIf isCreditor AndAlso propKey.IndexOf("claims" & creditorSuffix) > -1 Then
                                     r(5) = _generator.GetCreditorClaims(aCId)
                                 End If
                             End If
@@ -359,13 +359,13 @@ Partial Public Class DocumentGenerationForm
                 Dim propsDataLocal As InternalDS = CType(_generationContext.paramCache.Copy, InternalDS)
                 Dim debitorName As String = String.Empty
                 For Each r As DataRow In propsDataLocal.Props.Rows
-                    Dim keyy As String = CStr(r(2)).ToLower
-                    Dim parttt As String = keyy.Split(CChar("."))(0)
+                    Dim propKey As String = CStr(r(2)).ToLower
+                    Dim keyPrefix As String = propKey.Split(CChar("."))(0)
                     ' Only "debitor" keys are filled from the debt record.
-                    Dim isQ As Boolean = parttt = "debitor"
+                    Dim isQ As Boolean = keyPrefix = "debitor"
                     If isQ Then
                         Dim RdeptorD As DeptorsDebtDS.DeptorsDebtRow = DeptorsDebt.DeptorsDebt(0)
-                        If keyy.IndexOf("name" & deptorSuffix) > -1 Then
+                        If propKey.IndexOf("name" & deptorSuffix) > -1 Then
                             Try
                                 debitorName = RdeptorD.DebitorName
                                 ' A name the morpher recognises as a full personal name is
@@ -378,19 +378,19 @@ Partial Public Class DocumentGenerationForm
                                     isFIO = tt.ЯвляетсяФИО
                                     isMez = tt.РодЧисло <> 0
                                 End If
-                                If keyy.IndexOf("name_tv_p" & deptorSuffix) > -1 Then
+                                If propKey.IndexOf("name_tv_p" & deptorSuffix) > -1 Then
                                     r(5) = CStr(IIf(isFIO,
                                             ExclusionWordsName.GetFIOToPadezh(debitorName, Padezh.Предложный, isMez),
                                             StringUtils.GetTextToPadezh(debitorName, Padezh.Предложный)))
-                                ElseIf keyy.IndexOf("name_r_p" & deptorSuffix) > -1 Then
+                                ElseIf propKey.IndexOf("name_r_p" & deptorSuffix) > -1 Then
                                     r(5) = CStr(IIf(isFIO,
                                             ExclusionWordsName.GetFIOToPadezh(debitorName, Padezh.Родительный, isMez),
                                             StringUtils.GetTextToPadezh(debitorName, Padezh.Родительный)))
-                                ElseIf keyy.IndexOf("name_dat_p" & deptorSuffix) > -1 Then
+                                ElseIf propKey.IndexOf("name_dat_p" & deptorSuffix) > -1 Then
                                     r(5) = CStr(IIf(isFIO,
                                             ExclusionWordsName.GetFIOToPadezh(debitorName, Padezh.Дательный, isMez),
                                             StringUtils.GetTextToPadezh(debitorName, Padezh.Дательный)))
-                                ElseIf keyy.IndexOf("name_v_p" & deptorSuffix) > -1 Then
+                                ElseIf propKey.IndexOf("name_v_p" & deptorSuffix) > -1 Then
                                     r(5) = CStr(IIf(isFIO,
                                             ExclusionWordsName.GetFIOToPadezh(debitorName, Padezh.Винительный, isMez),
                                             StringUtils.GetTextToPadezh(debitorName, Padezh.Винительный)))
@@ -402,15 +402,15 @@ Partial Public Class DocumentGenerationForm
                                 Cursor = Cursors.Default
                                 Exit Sub
                             End Try
-                        ElseIf keyy.IndexOf("inn" & deptorSuffix) > -1 Then
+                        ElseIf propKey.IndexOf("inn" & deptorSuffix) > -1 Then
                             If Not RdeptorD.IsinnNull Then r(5) = CStr(RdeptorD.inn)
-                        ElseIf keyy.IndexOf("ogrn" & deptorSuffix) > -1 Then
+                        ElseIf propKey.IndexOf("ogrn" & deptorSuffix) > -1 Then
                             If Not RdeptorD.Isdebitor_ogrnNull Then r(5) = CStr(RdeptorD.debitor_ogrn)
-                        ElseIf keyy.IndexOf("address" & deptorSuffix) > -1 Then
+                        ElseIf propKey.IndexOf("address" & deptorSuffix) > -1 Then
                             r(5) = CStr(RdeptorD.DebitorAddress)
-                        ElseIf keyy.IndexOf("sum" & deptorSuffix) > -1 Then
+                        ElseIf propKey.IndexOf("sum" & deptorSuffix) > -1 Then
                             r(5) = RdeptorD.Summ
-                            If keyy.IndexOf("current_sum" & deptorSuffix) > -1 Then
+                            If propKey.IndexOf("current_sum" & deptorSuffix) > -1 Then
                                 ' Current sum is the total minus the exact, repaid and debited
                                 ' amounts, with a null column counted as 0. Example: 1000 − 200 −
                                 ' 300 − 100 = 400.
@@ -426,30 +426,30 @@ Partial Public Class DocumentGenerationForm
                                 End If
                                 r(5) = currentSum
                             End If
-                        ElseIf keyy.IndexOf("document_reason" & deptorSuffix) > -1 Then
+                        ElseIf propKey.IndexOf("document_reason" & deptorSuffix) > -1 Then
                             If Not RdeptorD.Isdebt_document_reasonNull Then
                                 r(5) = CStr(RdeptorD.debt_document_reason)
-                                If keyy.IndexOf("document_reason_r_p" & deptorSuffix) > -1 Then
+                                If propKey.IndexOf("document_reason_r_p" & deptorSuffix) > -1 Then
                                     r(5) = StringUtils.GetTextToPadezh(RdeptorD.debt_document_reason, Padezh.Родительный)
-                                ElseIf keyy.IndexOf("document_reason_dat_p" & deptorSuffix) > -1 Then
+                                ElseIf propKey.IndexOf("document_reason_dat_p" & deptorSuffix) > -1 Then
                                     r(5) = StringUtils.GetTextToPadezh(RdeptorD.debt_document_reason, Padezh.Дательный)
-                                ElseIf keyy.IndexOf("document_reason_tv_p" & deptorSuffix) > -1 Then
+                                ElseIf propKey.IndexOf("document_reason_tv_p" & deptorSuffix) > -1 Then
                                     r(5) = StringUtils.GetTextToPadezh(RdeptorD.debt_document_reason, Padezh.Предложный)
                                 End If
                             End If
-                        ElseIf keyy.IndexOf("number_reason" & deptorSuffix) > -1 Then
+                        ElseIf propKey.IndexOf("number_reason" & deptorSuffix) > -1 Then
                             If Not RdeptorD.Isdebt_number_reasonNull Then r(5) = CStr(RdeptorD.debt_number_reason)
-                        ElseIf keyy.IndexOf("date_reason" & deptorSuffix) > -1 Then
+                        ElseIf propKey.IndexOf("date_reason" & deptorSuffix) > -1 Then
                             ' The date uses the current culture's short format, followed by the
                             ' year abbreviation.
                             If Not RdeptorD.Isdebt_date_reasonNull Then r(5) = RdeptorD.debt_date_reason.ToShortDateString & " г."
-                        ElseIf keyy.IndexOf("pretenzion_date" & deptorSuffix) > -1 Then
+                        ElseIf propKey.IndexOf("pretenzion_date" & deptorSuffix) > -1 Then
                             If Not RdeptorD.Isdebt_pretenzionNull Then
                                 Dim jj2 As New System.Web.Script.Serialization.JavaScriptSerializer
                                 Dim ttt2 As GARTARO.Domain.DebtorDebt.DebtPretenzionInfoData = jj2.Deserialize(Of GARTARO.Domain.DebtorDebt.DebtPretenzionInfoData)(RdeptorD.debt_pretenzion)
                                 If Not ttt2.SendDate.Equals(String.Empty) Then r(5) = ttt2.SendDate & " г."
                             End If
-                        ElseIf keyy.IndexOf("series_and_number_executive_doc" & deptorSuffix) > -1 Then
+                        ElseIf propKey.IndexOf("series_and_number_executive_doc" & deptorSuffix) > -1 Then
                             If Not RdeptorD.Isdebt_executive_documentsNull Then
                                 Dim sn As String = String.Empty
                                 Dim jj2 As New System.Web.Script.Serialization.JavaScriptSerializer
@@ -458,18 +458,18 @@ Partial Public Class DocumentGenerationForm
                                 If Not ttt2.DocNumber.Equals(String.Empty) Then sn = sn & " " & ttt2.DocNumber
                                 r(5) = sn
                             End If
-                        ElseIf keyy.IndexOf("dateexecutive_doc" & deptorSuffix) > -1 Then
+                        ElseIf propKey.IndexOf("dateexecutive_doc" & deptorSuffix) > -1 Then
                             If Not RdeptorD.Isdebt_executive_documentsNull Then
                                 Dim ddd3 As String = String.Empty
                                 Dim jj2 As New System.Web.Script.Serialization.JavaScriptSerializer
                                 Dim ttt2 As GARTARO.Domain.DebtorDebt.DebtExecutiveDocumentsData = jj2.Deserialize(Of GARTARO.Domain.DebtorDebt.DebtExecutiveDocumentsData)(RdeptorD.debt_executive_documents)
                                 If Not ttt2.DocDate.Equals(String.Empty) Then r(5) = ttt2.DocDate & " г."
                             End If
-                        ElseIf keyy.IndexOf("case_number" & deptorSuffix) > -1 Then
+                        ElseIf propKey.IndexOf("case_number" & deptorSuffix) > -1 Then
                             ' "collection_case_number" contains "case_number", so it is tested
                             ' inside that branch. Any other case-number key takes the bankruptcy
                             ' case number.
-                            If keyy.IndexOf("collection_case_number" & deptorSuffix) > -1 Then
+                            If propKey.IndexOf("collection_case_number" & deptorSuffix) > -1 Then
                                 If Not RdeptorD.Isdebt_courtNull Then
                                     Dim jj2 As New System.Web.Script.Serialization.JavaScriptSerializer
                                     Dim ttt2 As GARTARO.Domain.DebtorDebt.DebtCourtData = jj2.Deserialize(Of GARTARO.Domain.DebtorDebt.DebtCourtData)(RdeptorD.debt_court)
@@ -480,35 +480,35 @@ Partial Public Class DocumentGenerationForm
                                 Dim ttt2 As GARTARO.Domain.DebtorDebt.DebitorBankruptcyData = jj2.Deserialize(Of GARTARO.Domain.DebtorDebt.DebitorBankruptcyData)(RdeptorD.debtor_bankruptcy)
                                 If Not ttt2.CaseNumber.Equals(String.Empty) Then r(5) = ttt2.CaseNumber
                             End If
-                        ElseIf keyy.IndexOf("collection_case_court" & deptorSuffix) > -1 Then
+                        ElseIf propKey.IndexOf("collection_case_court" & deptorSuffix) > -1 Then
                             If Not RdeptorD.Isdebt_courtNull Then
                                 Dim jj2 As New System.Web.Script.Serialization.JavaScriptSerializer
                                 Dim ttt2 As GARTARO.Domain.DebtorDebt.DebtCourtData = jj2.Deserialize(Of GARTARO.Domain.DebtorDebt.DebtCourtData)(RdeptorD.debt_court)
                                 If Not ttt2.CourtTitle.Equals(String.Empty) Then r(5) = ttt2.CourtTitle
                                 ' The declined court title replaces the plain title set just
                                 ' above, and only when the title is not empty.
-                                If keyy.IndexOf("collection_case_court_tvor" & deptorSuffix) > -1 Then
+                                If propKey.IndexOf("collection_case_court_tvor" & deptorSuffix) > -1 Then
                                     If Not ttt2.CourtTitle.Equals(String.Empty) Then
                                         r(5) = StringUtils.GetTextToPadezh(ttt2.CourtTitle, Padezh.Предложный)
                                     End If
-                                ElseIf keyy.IndexOf("collection_case_court_rod" & deptorSuffix) > -1 Then
+                                ElseIf propKey.IndexOf("collection_case_court_rod" & deptorSuffix) > -1 Then
                                     If Not ttt2.CourtTitle.Equals(String.Empty) Then
                                         r(5) = StringUtils.GetTextToPadezh(ttt2.CourtTitle, Padezh.Родительный)
                                     End If
                                 End If
                             End If
-                        ElseIf keyy.IndexOf("date_of_action" & deptorSuffix) > -1 Then
+                        ElseIf propKey.IndexOf("date_of_action" & deptorSuffix) > -1 Then
                             If Not RdeptorD.Isdebt_courtNull Then
                                 Dim jj2 As New System.Web.Script.Serialization.JavaScriptSerializer
                                 Dim ttt2 As GARTARO.Domain.DebtorDebt.DebtCourtData = jj2.Deserialize(Of GARTARO.Domain.DebtorDebt.DebtCourtData)(RdeptorD.debt_court)
                                 If Not ttt2.SendDate.Equals(String.Empty) Then r(5) = ttt2.SendDate & " г."
                             End If
-                        ElseIf keyy.IndexOf("fio_of_bailiff") > -1 Then
+                        ElseIf propKey.IndexOf("fio_of_bailiff") > -1 Then
                             If Not RdeptorD.Isdebt_executive_documentsNull Then
                                 Dim jj2 As New System.Web.Script.Serialization.JavaScriptSerializer
                                 Dim ttt2 As GARTARO.Domain.DebtorDebt.DebtExecutiveDocumentsData = jj2.Deserialize(Of GARTARO.Domain.DebtorDebt.DebtExecutiveDocumentsData)(RdeptorD.debt_executive_documents)
-                                Dim fromR_P As Boolean = keyy.IndexOf("fio_of_bailiff_r_p") > -1
-                                Dim fromD_P As Boolean = keyy.IndexOf("fio_of_bailiff_d_p") > -1
+                                Dim fromR_P As Boolean = propKey.IndexOf("fio_of_bailiff_r_p") > -1
+                                Dim fromD_P As Boolean = propKey.IndexOf("fio_of_bailiff_d_p") > -1
                                 If Not String.IsNullOrEmpty(ttt2.NameOfTheBailiff) Then r(5) = CStr(ttt2.NameOfTheBailiff)
                                 If fromR_P OrElse fromD_P Then
                                     Dim tt As IСклоняемое = New Склонятель().Проанализировать(ttt2.NameOfTheBailiff)
@@ -525,13 +525,13 @@ Partial Public Class DocumentGenerationForm
                                     End If
                                 End If
                             End If
-                        ElseIf keyy.IndexOf("enforcement_proceedings_number") > -1 Then
+                        ElseIf propKey.IndexOf("enforcement_proceedings_number") > -1 Then
                             If Not RdeptorD.Isdebt_executive_documentsNull Then
                                 Dim jj2 As New System.Web.Script.Serialization.JavaScriptSerializer
                                 Dim ttt2 As GARTARO.Domain.DebtorDebt.DebtExecutiveDocumentsData = jj2.Deserialize(Of GARTARO.Domain.DebtorDebt.DebtExecutiveDocumentsData)(RdeptorD.debt_executive_documents)
                                 If Not String.IsNullOrEmpty(ttt2.NumberOfEnforcementProceedings) Then r(5) = CStr(ttt2.NumberOfEnforcementProceedings)
                             End If
-                        ElseIf keyy.IndexOf("date_of_enforcement_proceedings") > -1 Then
+                        ElseIf propKey.IndexOf("date_of_enforcement_proceedings") > -1 Then
                             If Not RdeptorD.Isdebt_executive_documentsNull Then
                                 Dim jj2 As New System.Web.Script.Serialization.JavaScriptSerializer
                                 Dim ttt2 As GARTARO.Domain.DebtorDebt.DebtExecutiveDocumentsData = jj2.Deserialize(Of GARTARO.Domain.DebtorDebt.DebtExecutiveDocumentsData)(RdeptorD.debt_executive_documents)
@@ -565,17 +565,17 @@ Partial Public Class DocumentGenerationForm
                 If ndcontr IsNot Nothing Then nodasas.AppendChild(ndcontr)
             Next
             For Each r As DataRow In _generationContext.paramCache.Props.Rows
-                Dim keyy As String = CStr(r(2))
-                Dim parttt As String = keyy.Split(CChar("."))(0).ToLower
-                If parttt = "workers" Then
+                Dim propKey As String = CStr(r(2))
+                Dim keyPrefix As String = propKey.Split(CChar("."))(0).ToLower
+                If keyPrefix = "workers" Then
                     r(5) = CStr(xdoccontr.InnerXml)
                 End If
             Next
             Call GenerateDocument(logOper, log, "", "", False, Nothing, False, False)
             For Each r As DataRow In _generationContext.paramCache.Props.Rows
-                Dim keyy As String = CStr(r(2))
-                Dim parttt As String = keyy.Split(CChar("."))(0).ToLower
-                If parttt = "workers" Then
+                Dim propKey As String = CStr(r(2))
+                Dim keyPrefix As String = propKey.Split(CChar("."))(0).ToLower
+                If keyPrefix = "workers" Then
                     ' After generation the cache shows "список" for several workers, or the name
                     ' of the only one.
                     If _generationContext.arWIds.Count > 1 Then
@@ -754,9 +754,9 @@ Partial Public Class DocumentGenerationForm
             End If
             Dim itemGroupRow As DataRow = Nothing
             For Each r As DataRow In _generationContext.paramCache.Props.Rows
-                Dim keyy As String = CStr(r(2))
-                Dim parttt As String = keyy.Split(CChar("."))(0).ToLower
-                If parttt = "itemgroup" Then
+                Dim propKey As String = CStr(r(2))
+                Dim keyPrefix As String = propKey.Split(CChar("."))(0).ToLower
+                If keyPrefix = "itemgroup" Then
                     itemGroupRow = r
                     itemGroupRow(5) = xdoccontr.InnerXml
                 End If

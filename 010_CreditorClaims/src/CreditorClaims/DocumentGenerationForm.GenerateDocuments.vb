@@ -445,25 +445,25 @@ Partial Public Class DocumentGenerationForm
                             If Not RdeptorD.Isdebt_date_reasonNull Then r(5) = RdeptorD.debt_date_reason.ToShortDateString & " г."
                         ElseIf propKey.IndexOf("pretenzion_date" & deptorSuffix) > -1 Then
                             If Not RdeptorD.Isdebt_pretenzionNull Then
-                                Dim jj2 As New System.Web.Script.Serialization.JavaScriptSerializer
-                                Dim ttt2 As GARTARO.Domain.DebtorDebt.DebtPretenzionInfoData = jj2.Deserialize(Of GARTARO.Domain.DebtorDebt.DebtPretenzionInfoData)(RdeptorD.debt_pretenzion)
-                                If Not ttt2.SendDate.Equals(String.Empty) Then r(5) = ttt2.SendDate & " г."
+                                Dim serializer As New System.Web.Script.Serialization.JavaScriptSerializer
+                                Dim debtInfo As GARTARO.Domain.DebtorDebt.DebtPretenzionInfoData = serializer.Deserialize(Of GARTARO.Domain.DebtorDebt.DebtPretenzionInfoData)(RdeptorD.debt_pretenzion)
+                                If Not debtInfo.SendDate.Equals(String.Empty) Then r(5) = debtInfo.SendDate & " г."
                             End If
                         ElseIf propKey.IndexOf("series_and_number_executive_doc" & deptorSuffix) > -1 Then
                             If Not RdeptorD.Isdebt_executive_documentsNull Then
                                 Dim sn As String = String.Empty
-                                Dim jj2 As New System.Web.Script.Serialization.JavaScriptSerializer
-                                Dim ttt2 As GARTARO.Domain.DebtorDebt.DebtExecutiveDocumentsData = jj2.Deserialize(Of GARTARO.Domain.DebtorDebt.DebtExecutiveDocumentsData)(RdeptorD.debt_executive_documents)
-                                If Not ttt2.DocSeries.Equals(String.Empty) Then sn = sn & ttt2.DocSeries
-                                If Not ttt2.DocNumber.Equals(String.Empty) Then sn = sn & " " & ttt2.DocNumber
+                                Dim serializer As New System.Web.Script.Serialization.JavaScriptSerializer
+                                Dim debtInfo As GARTARO.Domain.DebtorDebt.DebtExecutiveDocumentsData = serializer.Deserialize(Of GARTARO.Domain.DebtorDebt.DebtExecutiveDocumentsData)(RdeptorD.debt_executive_documents)
+                                If Not debtInfo.DocSeries.Equals(String.Empty) Then sn = sn & debtInfo.DocSeries
+                                If Not debtInfo.DocNumber.Equals(String.Empty) Then sn = sn & " " & debtInfo.DocNumber
                                 r(5) = sn
                             End If
                         ElseIf propKey.IndexOf("dateexecutive_doc" & deptorSuffix) > -1 Then
                             If Not RdeptorD.Isdebt_executive_documentsNull Then
                                 Dim ddd3 As String = String.Empty
-                                Dim jj2 As New System.Web.Script.Serialization.JavaScriptSerializer
-                                Dim ttt2 As GARTARO.Domain.DebtorDebt.DebtExecutiveDocumentsData = jj2.Deserialize(Of GARTARO.Domain.DebtorDebt.DebtExecutiveDocumentsData)(RdeptorD.debt_executive_documents)
-                                If Not ttt2.DocDate.Equals(String.Empty) Then r(5) = ttt2.DocDate & " г."
+                                Dim serializer As New System.Web.Script.Serialization.JavaScriptSerializer
+                                Dim debtInfo As GARTARO.Domain.DebtorDebt.DebtExecutiveDocumentsData = serializer.Deserialize(Of GARTARO.Domain.DebtorDebt.DebtExecutiveDocumentsData)(RdeptorD.debt_executive_documents)
+                                If Not debtInfo.DocDate.Equals(String.Empty) Then r(5) = debtInfo.DocDate & " г."
                             End If
                         ElseIf propKey.IndexOf("case_number" & deptorSuffix) > -1 Then
                             ' "collection_case_number" contains "case_number", so it is tested
@@ -471,47 +471,47 @@ Partial Public Class DocumentGenerationForm
                             ' case number.
                             If propKey.IndexOf("collection_case_number" & deptorSuffix) > -1 Then
                                 If Not RdeptorD.Isdebt_courtNull Then
-                                    Dim jj2 As New System.Web.Script.Serialization.JavaScriptSerializer
-                                    Dim ttt2 As GARTARO.Domain.DebtorDebt.DebtCourtData = jj2.Deserialize(Of GARTARO.Domain.DebtorDebt.DebtCourtData)(RdeptorD.debt_court)
-                                    If Not ttt2.CaseNumber.Equals(String.Empty) Then r(5) = ttt2.CaseNumber
+                                    Dim serializer As New System.Web.Script.Serialization.JavaScriptSerializer
+                                    Dim debtInfo As GARTARO.Domain.DebtorDebt.DebtCourtData = serializer.Deserialize(Of GARTARO.Domain.DebtorDebt.DebtCourtData)(RdeptorD.debt_court)
+                                    If Not debtInfo.CaseNumber.Equals(String.Empty) Then r(5) = debtInfo.CaseNumber
                                 End If
                             ElseIf Not RdeptorD.Isdebtor_bankruptcyNull Then
-                                Dim jj2 As New System.Web.Script.Serialization.JavaScriptSerializer
-                                Dim ttt2 As GARTARO.Domain.DebtorDebt.DebitorBankruptcyData = jj2.Deserialize(Of GARTARO.Domain.DebtorDebt.DebitorBankruptcyData)(RdeptorD.debtor_bankruptcy)
-                                If Not ttt2.CaseNumber.Equals(String.Empty) Then r(5) = ttt2.CaseNumber
+                                Dim serializer As New System.Web.Script.Serialization.JavaScriptSerializer
+                                Dim debtInfo As GARTARO.Domain.DebtorDebt.DebitorBankruptcyData = serializer.Deserialize(Of GARTARO.Domain.DebtorDebt.DebitorBankruptcyData)(RdeptorD.debtor_bankruptcy)
+                                If Not debtInfo.CaseNumber.Equals(String.Empty) Then r(5) = debtInfo.CaseNumber
                             End If
                         ElseIf propKey.IndexOf("collection_case_court" & deptorSuffix) > -1 Then
                             If Not RdeptorD.Isdebt_courtNull Then
-                                Dim jj2 As New System.Web.Script.Serialization.JavaScriptSerializer
-                                Dim ttt2 As GARTARO.Domain.DebtorDebt.DebtCourtData = jj2.Deserialize(Of GARTARO.Domain.DebtorDebt.DebtCourtData)(RdeptorD.debt_court)
-                                If Not ttt2.CourtTitle.Equals(String.Empty) Then r(5) = ttt2.CourtTitle
+                                Dim serializer As New System.Web.Script.Serialization.JavaScriptSerializer
+                                Dim debtInfo As GARTARO.Domain.DebtorDebt.DebtCourtData = serializer.Deserialize(Of GARTARO.Domain.DebtorDebt.DebtCourtData)(RdeptorD.debt_court)
+                                If Not debtInfo.CourtTitle.Equals(String.Empty) Then r(5) = debtInfo.CourtTitle
                                 ' The declined court title replaces the plain title set just
                                 ' above, and only when the title is not empty.
                                 If propKey.IndexOf("collection_case_court_tvor" & deptorSuffix) > -1 Then
-                                    If Not ttt2.CourtTitle.Equals(String.Empty) Then
-                                        r(5) = StringUtils.GetTextToPadezh(ttt2.CourtTitle, Padezh.Предложный)
+                                    If Not debtInfo.CourtTitle.Equals(String.Empty) Then
+                                        r(5) = StringUtils.GetTextToPadezh(debtInfo.CourtTitle, Padezh.Предложный)
                                     End If
                                 ElseIf propKey.IndexOf("collection_case_court_rod" & deptorSuffix) > -1 Then
-                                    If Not ttt2.CourtTitle.Equals(String.Empty) Then
-                                        r(5) = StringUtils.GetTextToPadezh(ttt2.CourtTitle, Padezh.Родительный)
+                                    If Not debtInfo.CourtTitle.Equals(String.Empty) Then
+                                        r(5) = StringUtils.GetTextToPadezh(debtInfo.CourtTitle, Padezh.Родительный)
                                     End If
                                 End If
                             End If
                         ElseIf propKey.IndexOf("date_of_action" & deptorSuffix) > -1 Then
                             If Not RdeptorD.Isdebt_courtNull Then
-                                Dim jj2 As New System.Web.Script.Serialization.JavaScriptSerializer
-                                Dim ttt2 As GARTARO.Domain.DebtorDebt.DebtCourtData = jj2.Deserialize(Of GARTARO.Domain.DebtorDebt.DebtCourtData)(RdeptorD.debt_court)
-                                If Not ttt2.SendDate.Equals(String.Empty) Then r(5) = ttt2.SendDate & " г."
+                                Dim serializer As New System.Web.Script.Serialization.JavaScriptSerializer
+                                Dim debtInfo As GARTARO.Domain.DebtorDebt.DebtCourtData = serializer.Deserialize(Of GARTARO.Domain.DebtorDebt.DebtCourtData)(RdeptorD.debt_court)
+                                If Not debtInfo.SendDate.Equals(String.Empty) Then r(5) = debtInfo.SendDate & " г."
                             End If
                         ElseIf propKey.IndexOf("fio_of_bailiff") > -1 Then
                             If Not RdeptorD.Isdebt_executive_documentsNull Then
-                                Dim jj2 As New System.Web.Script.Serialization.JavaScriptSerializer
-                                Dim ttt2 As GARTARO.Domain.DebtorDebt.DebtExecutiveDocumentsData = jj2.Deserialize(Of GARTARO.Domain.DebtorDebt.DebtExecutiveDocumentsData)(RdeptorD.debt_executive_documents)
+                                Dim serializer As New System.Web.Script.Serialization.JavaScriptSerializer
+                                Dim debtInfo As GARTARO.Domain.DebtorDebt.DebtExecutiveDocumentsData = serializer.Deserialize(Of GARTARO.Domain.DebtorDebt.DebtExecutiveDocumentsData)(RdeptorD.debt_executive_documents)
                                 Dim fromR_P As Boolean = propKey.IndexOf("fio_of_bailiff_r_p") > -1
                                 Dim fromD_P As Boolean = propKey.IndexOf("fio_of_bailiff_d_p") > -1
-                                If Not String.IsNullOrEmpty(ttt2.NameOfTheBailiff) Then r(5) = CStr(ttt2.NameOfTheBailiff)
+                                If Not String.IsNullOrEmpty(debtInfo.NameOfTheBailiff) Then r(5) = CStr(debtInfo.NameOfTheBailiff)
                                 If fromR_P OrElse fromD_P Then
-                                    Dim tt As IСклоняемое = New Склонятель().Проанализировать(ttt2.NameOfTheBailiff)
+                                    Dim tt As IСклоняемое = New Склонятель().Проанализировать(debtInfo.NameOfTheBailiff)
                                     Dim isFIO As Boolean = False
                                     Dim isMez As Boolean = False
                                     If tt IsNot Nothing Then
@@ -519,24 +519,24 @@ Partial Public Class DocumentGenerationForm
                                         isMez = tt.РодЧисло <> 0
                                     End If
                                     If fromR_P Then
-                                        If Not String.IsNullOrEmpty(ttt2.NameOfTheBailiff) Then r(5) = ExclusionWordsName.GetFIOToPadezh(ttt2.NameOfTheBailiff, Padezh.Родительный, isMez)
+                                        If Not String.IsNullOrEmpty(debtInfo.NameOfTheBailiff) Then r(5) = ExclusionWordsName.GetFIOToPadezh(debtInfo.NameOfTheBailiff, Padezh.Родительный, isMez)
                                     ElseIf fromD_P Then
-                                        If Not String.IsNullOrEmpty(ttt2.NameOfTheBailiff) Then r(5) = ExclusionWordsName.GetFIOToPadezh(ttt2.NameOfTheBailiff, Padezh.Дательный, isMez)
+                                        If Not String.IsNullOrEmpty(debtInfo.NameOfTheBailiff) Then r(5) = ExclusionWordsName.GetFIOToPadezh(debtInfo.NameOfTheBailiff, Padezh.Дательный, isMez)
                                     End If
                                 End If
                             End If
                         ElseIf propKey.IndexOf("enforcement_proceedings_number") > -1 Then
                             If Not RdeptorD.Isdebt_executive_documentsNull Then
-                                Dim jj2 As New System.Web.Script.Serialization.JavaScriptSerializer
-                                Dim ttt2 As GARTARO.Domain.DebtorDebt.DebtExecutiveDocumentsData = jj2.Deserialize(Of GARTARO.Domain.DebtorDebt.DebtExecutiveDocumentsData)(RdeptorD.debt_executive_documents)
-                                If Not String.IsNullOrEmpty(ttt2.NumberOfEnforcementProceedings) Then r(5) = CStr(ttt2.NumberOfEnforcementProceedings)
+                                Dim serializer As New System.Web.Script.Serialization.JavaScriptSerializer
+                                Dim debtInfo As GARTARO.Domain.DebtorDebt.DebtExecutiveDocumentsData = serializer.Deserialize(Of GARTARO.Domain.DebtorDebt.DebtExecutiveDocumentsData)(RdeptorD.debt_executive_documents)
+                                If Not String.IsNullOrEmpty(debtInfo.NumberOfEnforcementProceedings) Then r(5) = CStr(debtInfo.NumberOfEnforcementProceedings)
                             End If
                         ElseIf propKey.IndexOf("date_of_enforcement_proceedings") > -1 Then
                             If Not RdeptorD.Isdebt_executive_documentsNull Then
-                                Dim jj2 As New System.Web.Script.Serialization.JavaScriptSerializer
-                                Dim ttt2 As GARTARO.Domain.DebtorDebt.DebtExecutiveDocumentsData = jj2.Deserialize(Of GARTARO.Domain.DebtorDebt.DebtExecutiveDocumentsData)(RdeptorD.debt_executive_documents)
-                                If Not String.IsNullOrEmpty(ttt2.DateOfInitiationOfEnforcementProceedings) Then _
-                                    r(5) = CStr(ttt2.DateOfInitiationOfEnforcementProceedings) & " г."
+                                Dim serializer As New System.Web.Script.Serialization.JavaScriptSerializer
+                                Dim debtInfo As GARTARO.Domain.DebtorDebt.DebtExecutiveDocumentsData = serializer.Deserialize(Of GARTARO.Domain.DebtorDebt.DebtExecutiveDocumentsData)(RdeptorD.debt_executive_documents)
+                                If Not String.IsNullOrEmpty(debtInfo.DateOfInitiationOfEnforcementProceedings) Then _
+                                    r(5) = CStr(debtInfo.DateOfInitiationOfEnforcementProceedings) & " г."
                             End If
                         End If
                     End If

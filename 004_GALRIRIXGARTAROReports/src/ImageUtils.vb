@@ -324,13 +324,13 @@ Public NotInheritable Class ImageUtils
 
     Public Shared Function XceedCrossGraph(ByVal ImageWidth As Integer, _
         ByVal ImageHeight As Integer, ByVal Data As CrossValue) As Bitmap
-        Dim asd As New Xceed.Chart.ChartControl()
-        asd.Width = ImageWidth
-        asd.Height = ImageHeight
-        asd.Background.FillEffect.SetSolidColor(Color.White)
-        asd.Background.StandardFrame.BevelWidth = 0
-        asd.Settings.EnableAntialiasing = False
-        Dim chart As Xceed.Chart.Core.Chart = asd.Charts(0)
+        Dim chartControl As New Xceed.Chart.ChartControl()
+        chartControl.Width = ImageWidth
+        chartControl.Height = ImageHeight
+        chartControl.Background.FillEffect.SetSolidColor(Color.White)
+        chartControl.Background.StandardFrame.BevelWidth = 0
+        chartControl.Settings.EnableAntialiasing = False
+        Dim chart As Xceed.Chart.Core.Chart = chartControl.Charts(0)
 
         'max values need for function
         If (Data.Receipts <= 0 OrElse Data.ConstantCost <= 0 OrElse Data.VariableCost <= 0) OrElse _
@@ -344,7 +344,7 @@ Public NotInheritable Class ImageUtils
             tmp.TextProps.HorzAlign = HorzAlign.Center
             tmp.TextProps.Font = New Font("Arial", 12)
             tmp.TextProps.Backplane.Visible = False
-            asd.Labels.Add(tmp)
+            chartControl.Labels.Add(tmp)
         Else
             Dim labelFont As New Font("Arial", 7.5F)
             chart.MarginMode = MarginMode.Percent
@@ -392,7 +392,7 @@ Public NotInheritable Class ImageUtils
             labelX.TextProps.VertAlign = VertAlign.Bottom
             labelX.TextProps.Font = New Font("Arial", 10)
             labelX.TextProps.Backplane.Visible = False
-            asd.Labels.Add(labelX)
+            chartControl.Labels.Add(labelX)
 
             Dim labelY As New ChartLabel
             labelY.Text = String.Format("Затраты, доходы, {0}", Data.Unit)
@@ -403,7 +403,7 @@ Public NotInheritable Class ImageUtils
             labelY.TextProps.Font = New Font("Arial", 10)
             labelY.TextProps.Backplane.Visible = False
             labelY.TextProps.Orientation = 90.0F
-            asd.Labels.Add(labelY)
+            chartControl.Labels.Add(labelY)
 
             DrawXceedNote(chart, maxAxisValue, pointKValue, Data)
 
@@ -427,8 +427,8 @@ Public NotInheritable Class ImageUtils
             series.DataLabels.Format = ""
         End If
 
-        Dim image As New Bitmap(asd.Width, asd.Height, Imaging.PixelFormat.Format24bppRgb)
-        asd.ImageExport.RenderToBitmap(image)
+        Dim image As New Bitmap(chartControl.Width, chartControl.Height, Imaging.PixelFormat.Format24bppRgb)
+        chartControl.ImageExport.RenderToBitmap(image)
 
         Return image
     End Function

@@ -134,10 +134,10 @@ Public Class FormChangeProps
         If ds = "DEPTOR" AndAlso dn = "ACCOUNT" Then
 
 
-            Dim dado As DeptorAccountDS = DeptorAccountBO.GetByDeptorId(Me._DeptorID)
+            Dim debtorAccounts As DeptorAccountDS = DeptorAccountBO.GetByDeptorId(Me._DeptorID)
 
             Me.lstCustom.BeginUpdate()
-            For Each da As DeptorAccountDS.DeptorAccountRow In dado.DeptorAccount
+            For Each da As DeptorAccountDS.DeptorAccountRow In debtorAccounts.DeptorAccount
                 _lstIds.Add(da.deptor_account_id)
                 ' The active account is labelled as the main one.
                 Me.lstCustom.Items.Add(IIf(da.is_active, "Основной счет №", "Счет №") & da.account & " в " & da.bank_fullname)
@@ -150,10 +150,10 @@ Public Class FormChangeProps
         If ds = "PRECONSTRUCTED" AndAlso dn.Split(SepChar)(0) = "DEPTORBANK" Then
 
 
-            Dim dado As DeptorAccountDS = DeptorAccountBO.GetByDeptorId(Me._DeptorID)
+            Dim debtorAccounts As DeptorAccountDS = DeptorAccountBO.GetByDeptorId(Me._DeptorID)
             Dim cl As New ArrayList()
             Me.lstCustom.BeginUpdate()
-            For Each da As DeptorAccountDS.DeptorAccountRow In dado.DeptorAccount
+            For Each da As DeptorAccountDS.DeptorAccountRow In debtorAccounts.DeptorAccount
                 ' One entry per bank: only the first account of each account_contact_id is kept,
                 ' and its account id stands for the bank.
                 If Not cl.Contains(da("account_contact_id")) Then

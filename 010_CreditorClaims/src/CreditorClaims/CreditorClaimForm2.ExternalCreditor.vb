@@ -626,13 +626,13 @@ EXIT_METHOD:
 
         Private Sub FormatClaimSum()
             If _isSavePending Then
-                Dim teg As New System.Text.RegularExpressions.Regex("^(\d{1,2}\s)?(\d{1,3}\s){0,3}\d{1,3}[\.\,]?")
-                Dim ms As String = teg.Replace(txtClaimSumRub.Text, String.Empty)
-                If ms.Length > 0 Then
-                    txtClaimSumKop.Text = PadKopecks(ms)
+                Dim rublesPattern As New System.Text.RegularExpressions.Regex("^(\d{1,2}\s)?(\d{1,3}\s){0,3}\d{1,3}[\.\,]?")
+                Dim kopecks As String = rublesPattern.Replace(txtClaimSumRub.Text, String.Empty)
+                If kopecks.Length > 0 Then
+                    txtClaimSumKop.Text = PadKopecks(kopecks)
                 End If
-                Dim teg2 = New System.Text.RegularExpressions.Regex("[\.\,]\d{1,2}")
-                txtClaimSumRub.Text = teg2.Replace(txtClaimSumRub.Text, String.Empty)
+                Dim kopecksPattern = New System.Text.RegularExpressions.Regex("[\.\,]\d{1,2}")
+                txtClaimSumRub.Text = kopecksPattern.Replace(txtClaimSumRub.Text, String.Empty)
             End If
         End Sub
 

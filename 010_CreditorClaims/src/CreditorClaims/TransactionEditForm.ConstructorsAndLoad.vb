@@ -431,8 +431,8 @@ Partial Public Class TransactionEditForm
                 If Not HasPostOfficeContact() Then
                     SaveContactFromPost()
                 End If
-                Dim kl1 As String = "АКЦИОНЕРНОЕ ОБЩЕСТВО ""ПОЧТА РОССИИ"""
-                tbPayer.Text = kl1
+                Dim postOfficeName As String = "АКЦИОНЕРНОЕ ОБЩЕСТВО ""ПОЧТА РОССИИ"""
+                tbPayer.Text = postOfficeName
 
                 If Not String.IsNullOrEmpty(_docNumberText) Then
                     tbNotes.Text = _docNumberText

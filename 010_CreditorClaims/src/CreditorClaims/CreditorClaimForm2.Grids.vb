@@ -527,12 +527,12 @@ Partial Public Class CreditorClaimForm2
   Private Function AbbreviateCourtName(verdict_SN As String) As String
     ' Needs whitespace after "суд..." to match. Example: "Арбитражного суда города" becomes "АС
     ' города".
-    Dim sim As String = "арбитражн[А-ЯЁа-яё]+\s+суд[А-ЯЁа-яё]?\s"
+    Dim courtPattern As String = "арбитражн[А-ЯЁа-яё]+\s+суд[А-ЯЁа-яё]?\s"
     ' Side effect: the matched court phrase is kept in _contactName. It is an empty string when
     ' nothing matches.
-    _contactName = Regex.Match(verdict_SN, sim, RegexOptions.IgnoreCase).Value.ToString
+    _contactName = Regex.Match(verdict_SN, courtPattern, RegexOptions.IgnoreCase).Value.ToString
     Return Regex.Replace(verdict_SN,
-                            sim,
+                            courtPattern,
                             "АС ",
                             RegexOptions.IgnoreCase)
   End Function

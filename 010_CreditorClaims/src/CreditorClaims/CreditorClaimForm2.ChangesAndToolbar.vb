@@ -237,20 +237,20 @@ Partial Public Class CreditorClaimForm2
 
         'если связка, то у текущей записи элемент должен быть тот же, а новый rowv не создаем
         If _isPayerFromClaim Then
-            Dim cac As CreditorClaimComboItem = CType(cmbCreditorPercent.SelectedItem, CreditorClaimComboItem)
-            If cac.RegistryID <> Guid.Empty Then
-                registryData.CreditorClaim(0).registry_id = cac.RegistryID
+            Dim payerClaim As CreditorClaimComboItem = CType(cmbCreditorPercent.SelectedItem, CreditorClaimComboItem)
+            If payerClaim.RegistryID <> Guid.Empty Then
+                registryData.CreditorClaim(0).registry_id = payerClaim.RegistryID
             End If
 
-            If registryData.CreditorClaim(0).Isclaim_ref_idNull OrElse cac.ClaimGroupId <> registryData.CreditorClaim(0).claim_ref_id Then
-                If cac.ClaimGroupId <> Guid.Empty Then
+            If registryData.CreditorClaim(0).Isclaim_ref_idNull OrElse payerClaim.ClaimGroupId <> registryData.CreditorClaim(0).claim_ref_id Then
+                If payerClaim.ClaimGroupId <> Guid.Empty Then
                     registryData.CreditorClaim(0).claim_group_id = Guid.NewGuid
                 End If
             End If
-            If cac.ClaimGroupId = Guid.Empty Then
-                registryData.CreditorClaim(0).claim_ref_id = cac.ClaimID
+            If payerClaim.ClaimGroupId = Guid.Empty Then
+                registryData.CreditorClaim(0).claim_ref_id = payerClaim.ClaimID
             Else
-                registryData.CreditorClaim(0).claim_ref_id = cac.ClaimGroupId
+                registryData.CreditorClaim(0).claim_ref_id = payerClaim.ClaimGroupId
             End If
         Else
             BO.CreditorRegistryBO.GetByCreditor(

@@ -248,11 +248,11 @@ Partial Public Class CreditorClaimForm
         If chkCreateArch.Visible Then AddHandler txtDateIn.TextChanged, AddressOf FillNoteText
 
         Dim creditorDT As CreditorRegistryDS.CreditorClaimDataTable = _claimDataSet.CreditorClaim
-        Me.linkCreditor.Init(New UIBase.Lookup.LookupSettings("Выбор кредитора", UIBase.Lookup.LSuiteFilters.CC, UIBase.Lookup.TypeLookup.Default), True)
+        Me.linkCreditor.Init(New UIBase.Lookup.LookupSettings("Выбор кредитора", UIBase.Lookup.LSuiteFilters.CreditorsAndContacts, UIBase.Lookup.TypeLookup.Default), True)
         Me.pvCreditor.Visible = False
 
         _creditorTagEnabled = True
-        Me.linkCreditor.Init(New UIBase.Lookup.LookupSettings("Выбор кредитора", UIBase.Lookup.LSuiteFilters.CC, UIBase.Lookup.TypeLookup.Default), True)
+        Me.linkCreditor.Init(New UIBase.Lookup.LookupSettings("Выбор кредитора", UIBase.Lookup.LSuiteFilters.CreditorsAndContacts, UIBase.Lookup.TypeLookup.Default), True)
         linkBuilding.Init(UIBase.Lookup.LFilters.Building, True, String.Empty, New String() {}, False, -1)
 
         If IsNew Then

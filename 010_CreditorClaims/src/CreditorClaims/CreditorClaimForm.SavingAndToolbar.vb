@@ -614,7 +614,7 @@ Partial Public Class CreditorClaimForm
         End Try
 
         Dim SEC As New StandartLookup.FormLookup(New LookupSettings("Выбор кредитора", _
-                        LSuiteFilters.CC, TypeLookup.Classic))
+                        LSuiteFilters.CreditorsAndContacts, TypeLookup.Classic))
         If SEC.ShowDialog() = DialogResult.OK AndAlso SEC.MyState.SelectItem IsNot Nothing Then
             Dim contact_id As Guid = New Guid(SEC.MyState.SelectItem(0).ToString)
 

@@ -343,7 +343,7 @@ Partial Public Class CreditorClaimForm2
         End Try
         '-- проверка уровня доступа
 
-        Dim lookup As New FormLookup(New LookupSettings("Выбор кредитора", LSuiteFilters.CC, TypeLookup.Default))
+        Dim lookup As New FormLookup(New LookupSettings("Выбор кредитора", LSuiteFilters.CreditorsAndContacts, TypeLookup.Default))
         If lookup.ShowDialog = Windows.Forms.DialogResult.OK AndAlso lookup.MyState.SelectItem IsNot Nothing Then
             Dim contact_id As New Guid(lookup.MyState.SelectItem(0).ToString)
             ' The main creditor of the claim and any existing co-owner are rejected, which keeps

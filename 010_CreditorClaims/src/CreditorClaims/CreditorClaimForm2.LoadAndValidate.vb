@@ -82,7 +82,7 @@ Namespace CreditorClaims
                                        ClaimId <> Guid.Empty AndAlso
                                        (IsNew OrElse _forceCreate OrElse claimRow.claim_id = claimRow.root_id AndAlso Not claimRow.is_archive)
 
-            linkCreditor.Init(New LookupSettings("Выбор кредитора", LSuiteFilters.CC, TypeLookup.Creditor), True)
+            linkCreditor.Init(New LookupSettings("Выбор кредитора", LSuiteFilters.CreditorsAndContacts, TypeLookup.Creditor), True)
             ' Cleared here and set back to True only where the creditor is picked through
             ' linkCreditor instead of the combo. It decides both the required check and
             ' linkCreditor visibility.
@@ -106,7 +106,7 @@ Namespace CreditorClaims
                 cmbCreditorPercent.Visible = False
                 pvCreditor.Visible = False
                 _isDocumentValid = True
-                linkCreditor.Init(New LookupSettings("Выбор кредитора", LSuiteFilters.CC, TypeLookup.Creditor), True)
+                linkCreditor.Init(New LookupSettings("Выбор кредитора", LSuiteFilters.CreditorsAndContacts, TypeLookup.Creditor), True)
             End If
 
             If IsNew Then

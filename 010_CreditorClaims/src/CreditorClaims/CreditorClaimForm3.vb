@@ -337,7 +337,7 @@ Public Class CreditorClaimForm3 'Форма Текущего требовани�
         End If
         pvCreditor.Visible = False
 
-        linkCreditor.Init(New GALRIRIX.GARTARO.UIBase.Lookup.LookupSettings("Выбор кредитора", GALRIRIX.GARTARO.UIBase.Lookup.LSuiteFilters.CC, GALRIRIX.GARTARO.UIBase.Lookup.TypeLookup.Contact), True)
+        linkCreditor.Init(New GALRIRIX.GARTARO.UIBase.Lookup.LookupSettings("Выбор кредитора", GALRIRIX.GARTARO.UIBase.Lookup.LSuiteFilters.CreditorsAndContacts, GALRIRIX.GARTARO.UIBase.Lookup.TypeLookup.Contact), True)
 
         If IsNew AndAlso Not _isChanged Then
             pvCreditor.Visible = WinVersion.GetWindowsVersion() = 9

@@ -43,8 +43,8 @@ Namespace CreditorClaims
             LSuiteFilters.ContactsAndChildren.Children = {LFilters.ContactsPerson, LFilters.ContactsCompany, LFilters.ContactsBank, LFilters.ContactsJudg,
                                                           LFilters.ContactsTax, LFilters.ContactsCommissioner, LFilters.ContactsSelfControl,
                                                           LFilters.ContactsPress, LFilters.ContactsOther}
-            LSuiteFilters.CC = {LFilters.Creditors, LSuiteFilters.ContactsAndChildren}
-            LSuiteFilters.CCD = {LFilters.Creditors, LSuiteFilters.ContactsAndChildren, LFilters.DebtorsEnterprise, LFilters.DebtorsPhysical}
+            LSuiteFilters.CreditorsAndContacts = {LFilters.Creditors, LSuiteFilters.ContactsAndChildren}
+            LSuiteFilters.CreditorsContactsAndDebtors = {LFilters.Creditors, LSuiteFilters.ContactsAndChildren, LFilters.DebtorsEnterprise, LFilters.DebtorsPhysical}
         End Sub
 
     End Module

@@ -127,7 +127,7 @@ Public Class DictionaryMeasureDialog
             End If
         End If
 
-        linkRecipient.Init(New Lookup.LookupSettings("Выбор адресата", Lookup.LSuiteFilters.CCD, Lookup.TypeLookup.Normal), False)
+        linkRecipient.Init(New Lookup.LookupSettings("Выбор адресата", Lookup.LSuiteFilters.CreditorsContactsAndDebtors, Lookup.TypeLookup.Normal), False)
 
         _descriptionBuilder = New Hashing.RequestDescriptionBuilder(_procedureId, _parentProcedureId)
 
@@ -1204,7 +1204,7 @@ Public Class DictionaryMeasureDialog
             Case DBCommon.RequestTypeEnum.Bank
                 recipientLookup = New Lookup.LookupSettings("Выбор адресата", {Lookup.LFilters.ContactsBank, Lookup.LFilters.Contacts}, Lookup.TypeLookup.Normal)
             Case Else
-                recipientLookup = New Lookup.LookupSettings("Выбор адресата", Lookup.LSuiteFilters.CCD, Lookup.TypeLookup.Normal)
+                recipientLookup = New Lookup.LookupSettings("Выбор адресата", Lookup.LSuiteFilters.CreditorsContactsAndDebtors, Lookup.TypeLookup.Normal)
 
         End Select
         linkRecipient.Init(recipientLookup, False)

@@ -135,7 +135,7 @@ Partial Public Class MailInPropsForm
         End If
         ' This is the default sender lookup. comboTypeRequest_SelectedIndexChanged replaces it
         ' when the type changes.
-        linkSender.Init(New LookupSettings("Выбор отправителя", LSuiteFilters.CCD, TypeLookup.Single), False)
+        linkSender.Init(New LookupSettings("Выбор отправителя", LSuiteFilters.CreditorsContactsAndDebtors, TypeLookup.Single), False)
         ' The project group is loaded only in enterprise mode, which is also the only mode where
         ' the permission checks that use it run.
         If Common.g_IsEnterprise Then
@@ -1022,7 +1022,7 @@ Partial Public Class MailInPropsForm
             Case 3
                 lookup = New LookupSettings("Выбор адресата", New LookupFilter() {LFilters.ContactsBank, LFilters.Contacts}, TypeLookup.Single)
             Case Else
-                lookup = New LookupSettings("Выбор адресата", LSuiteFilters.CCD, TypeLookup.Single)
+                lookup = New LookupSettings("Выбор адресата", LSuiteFilters.CreditorsContactsAndDebtors, TypeLookup.Single)
         End Select
         linkSender.Init(lookup, False)
         SetBtnSetEmptyReplyText()

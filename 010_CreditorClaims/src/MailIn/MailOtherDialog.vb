@@ -55,7 +55,7 @@ Partial Public Class MailOtherDialog
         dtpSendDate.Checked = Not _row.Issend_dateNull()
         If dtpSendDate.Checked Then dtpSendDate.Value = _row.send_date
         txtDocumentName.Text = _row("document_name").ToString()
-        linkContact.Init(New GALRIRIX.GARTARO.UIBase.Lookup.LookupSettings("Выбор контрагента", GALRIRIX.GARTARO.UIBase.Lookup.LSuiteFilters.CCD), False)
+        linkContact.Init(New GALRIRIX.GARTARO.UIBase.Lookup.LookupSettings("Выбор контрагента", GALRIRIX.GARTARO.UIBase.Lookup.LSuiteFilters.CreditorsContactsAndDebtors), False)
         linkContact.txtText.Text = _row("contact_name").ToString()
         txtNotes.Text = _row("notes").ToString()
         If _mailId <> Guid.Empty Then

@@ -12,8 +12,8 @@ Namespace Lookup
 	Public Class LSuiteFilters
 		Public Shared ContactTypes As LookupFilter()
 		Public Shared ContactsAndChildren As LookupFilter
-		Public Shared CC As LookupFilter()
-		Public Shared CCD As LookupFilter()
+		Public Shared CreditorsAndContacts As LookupFilter()
+		Public Shared CreditorsContactsAndDebtors As LookupFilter()
 
 
 	End Class

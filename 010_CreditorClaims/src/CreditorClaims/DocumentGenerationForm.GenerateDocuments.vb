@@ -371,12 +371,12 @@ Partial Public Class DocumentGenerationForm
                                 ' A name the morpher recognises as a full personal name is
                                 ' declined with the gender it reports. Any other name goes through
                                 ' the general declension.
-                                Dim tt As IСклоняемое = New Склонятель().Проанализировать(debitorName)
+                                Dim parsedName As IСклоняемое = New Склонятель().Проанализировать(debitorName)
                                 Dim isFIO As Boolean = False
                                 Dim isMez As Boolean = False
-                                If tt IsNot Nothing Then
-                                    isFIO = tt.ЯвляетсяФИО
-                                    isMez = tt.РодЧисло <> 0
+                                If parsedName IsNot Nothing Then
+                                    isFIO = parsedName.ЯвляетсяФИО
+                                    isMez = parsedName.РодЧисло <> 0
                                 End If
                                 If propKey.IndexOf("name_tv_p" & deptorSuffix) > -1 Then
                                     r(5) = CStr(IIf(isFIO,
@@ -511,12 +511,12 @@ Partial Public Class DocumentGenerationForm
                                 Dim fromD_P As Boolean = propKey.IndexOf("fio_of_bailiff_d_p") > -1
                                 If Not String.IsNullOrEmpty(debtInfo.NameOfTheBailiff) Then r(5) = CStr(debtInfo.NameOfTheBailiff)
                                 If fromR_P OrElse fromD_P Then
-                                    Dim tt As IСклоняемое = New Склонятель().Проанализировать(debtInfo.NameOfTheBailiff)
+                                    Dim parsedName As IСклоняемое = New Склонятель().Проанализировать(debtInfo.NameOfTheBailiff)
                                     Dim isFIO As Boolean = False
                                     Dim isMez As Boolean = False
-                                    If tt IsNot Nothing Then
-                                        isFIO = tt.ЯвляетсяФИО
-                                        isMez = tt.РодЧисло <> 0
+                                    If parsedName IsNot Nothing Then
+                                        isFIO = parsedName.ЯвляетсяФИО
+                                        isMez = parsedName.РодЧисло <> 0
                                     End If
                                     If fromR_P Then
                                         If Not String.IsNullOrEmpty(debtInfo.NameOfTheBailiff) Then r(5) = ExclusionWordsName.GetFIOToPadezh(debtInfo.NameOfTheBailiff, Padezh.Родительный, isMez)
@@ -786,12 +786,12 @@ Partial Public Class DocumentGenerationForm
                 tmpPropertiesStr.AppendFormat("<address>" & deal.Контрагент.Адрес & "</address>" & "\r\n")
                 Dim morph As Склонятель = New Склонятель()
                 Dim tmpStr As String = deal.Контрагент.Наименование
-                Dim tt As IСклоняемое = morph.Проанализировать(tmpStr)
+                Dim parsedName As IСклоняемое = morph.Проанализировать(tmpStr)
                 Dim isFIO As Boolean = False
                 Dim isMez As Boolean = False
-                If tt IsNot Nothing Then
-                    isFIO = tt.ЯвляетсяФИО
-                    isMez = tt.РодЧисло <> 0
+                If parsedName IsNot Nothing Then
+                    isFIO = parsedName.ЯвляетсяФИО
+                    isMez = parsedName.РодЧисло <> 0
                 End If
 
                 ' A name not recognised as a full personal name is used unchanged in all three

@@ -279,19 +279,19 @@ Partial Public Class DocumentGenerationForm
                                         End If
                                     End If
                                 Else
-                                    Dim isssRegistro As Boolean
+                                    Dim isRosreestr As Boolean
                                     ' The registry is found by its stored id when one is set.
                                     ' Otherwise it is any contact whose lower-cased full name
                                     ' contains "росреестр".
                                     If procedureRow.Isrosreestr_idNull Then
-                                        isssRegistro = matcher.Contact.ContactFullName.ToLower.IndexOf("росреестр") > -1
+                                        isRosreestr = matcher.Contact.ContactFullName.ToLower.IndexOf("росреестр") > -1
                                     Else
-                                        isssRegistro = matcher.Contact.contact_id.Equals(procedureRow.rosreestr_id)
+                                        isRosreestr = matcher.Contact.contact_id.Equals(procedureRow.rosreestr_id)
                                     End If
                                     ' Self-regulatory organisations, courts and the registry never
                                     ' vote.
                                     r(5) = IIf(matcher.Contact.ContactTypeName = "Саморегулируемая организация" OrElse matcher.Contact.ContactTypeName = "Суд" _
-                                               OrElse isssRegistro, False, True)
+                                               OrElse isRosreestr, False, True)
                                     If CType(r(5), Boolean) AndAlso unregisteredParticipants.Count > 0 Then
                                         Dim foundParticipant As AssemblyParticipant = unregisteredParticipants.FirstOrDefault(AddressOf matcher.MatchesParticipantCopy)
                                         If foundParticipant Is Nothing Then

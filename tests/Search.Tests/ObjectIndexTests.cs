@@ -61,7 +61,8 @@ namespace Search.Tests
                 contact.lastname = contact.ContactFullName = name;
                 contact.firstname = contact.middlename = contact.inn = contact.kpp = contact.ogrn = contact.city = "";
                 LuceneObserver.Instance.DataUpdated(SearchResultGroup.Contacts, new List<DataRow> { contact });
-                for (int i = 0; i < 100 && new ObjectSearcher(objectsIndex).Find(name, SearchResultGroup.Contacts).Count == 0; i++)
+                // The first run's writer makes the index: search it only once that run is over.
+                for (int i = 0; i < 100 && !(Directory.Exists(objectsIndex) && !listener.IsBusy && new ObjectSearcher(objectsIndex).Find(name, SearchResultGroup.Contacts).Count > 0); i++)
                     Thread.Sleep(200);
             }
             listener.CancelAsync();

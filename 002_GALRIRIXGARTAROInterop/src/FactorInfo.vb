@@ -114,7 +114,7 @@ Namespace GALRIRIX.GARTARO.Interop
     End Function
 
     ''' <summary>
-    ''' F and FA take no parent, so lines built with them get ParentCode 0.
+    ''' NewFinResultItemSectionI and NewFinResultItemSectionII take no parent, so lines built with them get ParentCode 0.
     ''' </summary>
     Private Shared Function NewFinResultItemSectionI(ByVal code As FCode, ByVal name As String) As CFactorInfo
         Return New CFactorInfo(code, name, FHierarchy.FinResults, FHierarchy.fSectionI)

@@ -604,7 +604,7 @@ namespace GALRIRIX.Common
 				return ;
 			}
 
-            // These values are handed back to ProcessStopPau on the worker thread through the
+            // These values are handed back to LongProcess.HandleStopAndPause on the worker thread through the
             // shared argument object.
             e.m_Pause = this.m_Pause;
             e.m_Stop = this.m_Stop;

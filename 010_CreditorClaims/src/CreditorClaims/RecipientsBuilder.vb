@@ -290,7 +290,7 @@ Public Class RecipientsBuilder
                 ' "excludeCreditors".
                 If ((Not as_CreditorRowname.Contains(CreditorRegistryRow._name))) AndAlso (CreditorRegistryRow._registry_state <> 2 AndAlso CreditorRegistryRow._registry_state <> 3) Then
                     ' Creditor rows carry their address in the underscore-prefixed columns, so the
-                    ' project-group flag is passed as True here.
+                    ' isRegistryRow flag is passed as True here.
                     recipients.Add(New DefaultRecipientsModel() With {.Title = CreditorRegistryRow._name, .Address = GetCreditorAddress(CreditorRegistryRow, True), .RecipientType = "category", .Value = If(CreditorRegistryRow._registry_state = 0, "includeCreditors", "excludeCreditors"), .ContactId = CreditorRegistryRow.contact_id.ToString()})
                     as_CreditorRowname.Add(CreditorRegistryRow._name)
                 End If

@@ -298,10 +298,7 @@ Public Class AssemblyContentView
     ''' </summary>
     ''' <param name="assemblyDate">
     ''' <param json-type="string">
-    ''' Тип собрания:
-    ''' 1 - комитет кредиторов,
-    ''' 2 - собрание работников,
-    ''' 3 - собрание дольщиков
+    ''' Дата собрания (JSON-строка даты)
     ''' </param>
     ''' </param>
     ''' <returns></returns>

@@ -30,7 +30,7 @@ Partial Public Class ProcedureExchangeForm
 
     Private ReadOnly m_managerId As Guid '< Текущий арбитр
     Private ReadOnly m_managerProcId As Guid '< Текущая процедур
-    Private ReadOnly m_newProcedureData As String '< данные о новой процедуре
+    Private ReadOnly m_caseNumber As String '< данные о новой процедуре
 
     Public _action As ProcedureStep
 
@@ -67,13 +67,13 @@ Partial Public Class ProcedureExchangeForm
     End Class
 
 
-    Public Sub New(managerId As Guid, newProcedureData As String)
+    Public Sub New(managerId As Guid, caseNumber As String)
 
         InitializeComponent()
 
         m_managerId = managerId
 
-        m_newProcedureData = newProcedureData
+        m_caseNumber = caseNumber
 
         Text = "Сбор данных по процедуре"
 
@@ -189,7 +189,7 @@ Partial Public Class ProcedureExchangeForm
 
         ' The database is queried only when no case number was passed in. On failure the error is
         ' logged and the empty value passed in is returned.
-        If String.IsNullOrEmpty(m_newProcedureData) Then
+        If String.IsNullOrEmpty(m_caseNumber) Then
             Try
                 Return ManagerProcedureBO.GetByManProcId(m_managerProcId).ManagerProcedure(0).verdict_def_id
             Catch ex As Exception
@@ -199,7 +199,7 @@ Partial Public Class ProcedureExchangeForm
             End Try
         End If
 
-        Return m_newProcedureData
+        Return m_caseNumber
 
     End Function
 

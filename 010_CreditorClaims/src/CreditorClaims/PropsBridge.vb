@@ -38,11 +38,11 @@ Public Class PropsBridge
         Return String.Empty
     End Function
 
-    Public Function OpenDebtorProps(mp_id As Guid, isChanged As String) As String Implements IFedresursMessagePrepareBridge.OpenDebtorProps
+    Public Function OpenDebtorProps(mp_id As Guid, sectionName As String) As String Implements IFedresursMessagePrepareBridge.OpenDebtorProps
         Try
-            Dim debtorForm As New DebtorPropertiesForm(mp_id, isChanged)
+            Dim debtorForm As New DebtorPropertiesForm(mp_id, sectionName)
             If debtorForm.ShowDialog() = DialogResult.OK Then
-                ' The isChanged argument only reaches the form. The model is built from the
+                ' The sectionName argument only reaches the form. The model is built from the
                 ' procedure type stored for mp_id, read after the dialog closes.
                 Dim proc As String = DBCommon.GetShortCurrentProcedureName(DBCommon.GetProcedureType(ManagerProcedureBO.GetByManProcId(mp_id).ManagerProcedure(0).procedure_id))
                 Return JsonConvert.SerializeObject(New DebtorPropsResult(Of GARTARO.Data.CS.FedresursMessages.Model.Debtor)(GetModelDebtor(debtorForm.DebtorRow, proc)))
@@ -225,12 +225,12 @@ Public Class PropsBridge
         End Try
         Return String.Empty
     End Function
-    Public Function OpenManagerProps(mp_id As Guid, isChanged As String) As String Implements IFedresursMessagePrepareBridge.OpenManagerProps
+    Public Function OpenManagerProps(mp_id As Guid, sectionName As String) As String Implements IFedresursMessagePrepareBridge.OpenManagerProps
         Try
             Dim ManagerPropsRow As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow = ManagerProcedureBO.GetByManProcId(mp_id).ManagerProcedure(0)
             Dim man_id As Guid = ManagerPropsRow.manager_id
 
-            Dim managerForm As New ManagerEditForm(man_id, isChanged)
+            Dim managerForm As New ManagerEditForm(man_id, sectionName)
             If managerForm.ShowDialog() = DialogResult.OK Then
                 Dim proc As String = DBCommon.GetShortCurrentProcedureName(DBCommon.GetProcedureType(ManagerPropsRow.procedure_id))
 
@@ -352,9 +352,9 @@ Public Class PropsBridge
     ''' Every part of the message is built from the form's procedure row after OK, so it reflects
     ''' the edits made in the dialog.
     ''' </summary>
-    Public Function OpenManagerProcedureProps(mp_id As Guid, isChanged As String) As String Implements IFedresursMessagePrepareBridge.OpenManagerProcedureProps
+    Public Function OpenManagerProcedureProps(mp_id As Guid, sectionName As String) As String Implements IFedresursMessagePrepareBridge.OpenManagerProcedureProps
         Try
-            Dim newWE As New ManagerProcedureForm(mp_id, isChanged)
+            Dim newWE As New ManagerProcedureForm(mp_id, sectionName)
             If newWE.ShowDialog() = DialogResult.OK Then
                 Dim procedureRow As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow = newWE.ManagerProcedurePropsRow
                 Dim mod_MessageCommon As GARTARO.Data.CS.FedresursMessages.Model.Message = GetModelMessageCommon(procedureRow)
@@ -383,7 +383,7 @@ Public Class PropsBridge
         Return String.Empty
     End Function
 
-    Public Function OpenCourtContactProps(mp_id As Guid, isChanged As String) As String Implements IFedresursMessagePrepareBridge.OpenCourtContactProps
+    Public Function OpenCourtContactProps(mp_id As Guid, sectionName As String) As String Implements IFedresursMessagePrepareBridge.OpenCourtContactProps
         Try
             Dim mpdr As GALRIRIX.GARTARO.Data.ManagerProcedureDS.ManagerProcedureRow = ManagerProcedureBO.GetByManProcId(mp_id).ManagerProcedure(0)
             ' Without a court contact there is nothing to edit. The dialog is not shown, and the
@@ -392,7 +392,7 @@ Public Class PropsBridge
                 Logger.ErrorFormat("Не указан идентификатор контрагента суда в процедуре, идентификатор: {0}", mp_id)
                 Return String.Empty
             End If
-            Dim frm As New CreditorContactDialog(mpdr.contact_id, isChanged)
+            Dim frm As New CreditorContactDialog(mpdr.contact_id, sectionName)
 
             If frm.ShowDialog() = DialogResult.OK Then
                 ' GetModelCourt loads the contact by id when it is called, so it sees what is

@@ -6,11 +6,11 @@ Namespace GARTARO.Data.CS.FedresursMessages.Interfaces
     ''' </summary>
     Public Interface IFedresursMessagePrepareBridge
         Function OpenDebtorProps(ByVal mp_id As Guid) As String
-        Function OpenDebtorProps(ByVal mp_id As Guid, ByVal procedureType As String) As String
+        Function OpenDebtorProps(ByVal mp_id As Guid, ByVal sectionName As String) As String
         Function OpenManagerProps(ByVal mp_id As Guid) As String
-        Function OpenManagerProps(ByVal mp_id As Guid, ByVal procedureType As String) As String
-        Function OpenManagerProcedureProps(ByVal mp_id As Guid, ByVal procedureType As String) As String
-        Function OpenCourtContactProps(ByVal mp_id As Guid, ByVal procedureType As String) As String
+        Function OpenManagerProps(ByVal mp_id As Guid, ByVal sectionName As String) As String
+        Function OpenManagerProcedureProps(ByVal mp_id As Guid, ByVal sectionName As String) As String
+        Function OpenCourtContactProps(ByVal mp_id As Guid, ByVal sectionName As String) As String
         Sub SendDatamartStatistic(ByVal sec As Global.Interop.Datamart.DMStatisticSections)
     End Interface
 End Namespace

@@ -998,25 +998,25 @@ Public Class MailRegistryPropsForm
             Else
                 _logText = BuildChangeLog()
             End If
-            DBCommon.SetDbValue(_registryRow, "registry_number", txtRegistryNumber.Text, CType(5, DBCommon.DBTypeEnum))
-            DBCommon.SetDbValue(_registryRow, "registry_name", txtDocumentName.Text, CType(5, DBCommon.DBTypeEnum))
+            DBCommon.SetDbValue(_registryRow, "registry_number", txtRegistryNumber.Text, DBCommon.DBTypeEnum.DB_STRING)
+            DBCommon.SetDbValue(_registryRow, "registry_name", txtDocumentName.Text, DBCommon.DBTypeEnum.DB_STRING)
             ' An invalid date text is stored as an empty string.
             If ValidationContext.DateIsValid(mtbSendDate, False) Then
-                DBCommon.SetDbValue(_registryRow, "send_date", mtbSendDate.Text, CType(5, DBCommon.DBTypeEnum))
+                DBCommon.SetDbValue(_registryRow, "send_date", mtbSendDate.Text, DBCommon.DBTypeEnum.DB_STRING)
             Else
-                DBCommon.SetDbValue(_registryRow, "send_date", String.Empty, CType(5, DBCommon.DBTypeEnum))
+                DBCommon.SetDbValue(_registryRow, "send_date", String.Empty, DBCommon.DBTypeEnum.DB_STRING)
             End If
-            DBCommon.SetDbValue(_registryRow, "notes", txtNotes.Text, CType(5, DBCommon.DBTypeEnum))
+            DBCommon.SetDbValue(_registryRow, "notes", txtNotes.Text, DBCommon.DBTypeEnum.DB_STRING)
             Dim activeRows As List(Of MailOutRow) = _mailOutDS.MailOut.Where(Function(row) Not row.RowState = DataRowState.Deleted).ToList()
             DBCommon.SetDbValue(_registryRow, "mail_count", CStr(activeRows.Count), CType(0, DBCommon.DBTypeEnum))
-            DBCommon.SetDbValue(_registryRow, "type_notification", cmbTypeNotice.SelectedValue.ToString(), CType(5, DBCommon.DBTypeEnum))
-            DBCommon.SetDbValue(_registryRow, "type_payment", cmbTypePayment.SelectedValue.ToString(), CType(5, DBCommon.DBTypeEnum))
+            DBCommon.SetDbValue(_registryRow, "type_notification", cmbTypeNotice.SelectedValue.ToString(), DBCommon.DBTypeEnum.DB_STRING)
+            DBCommon.SetDbValue(_registryRow, "type_payment", cmbTypePayment.SelectedValue.ToString(), DBCommon.DBTypeEnum.DB_STRING)
             DBCommon.SetDbValue(_registryRow, "no_return", CStr(cmbNoReturn.SelectedValue), CType(11, DBCommon.DBTypeEnum))
             Settings.Instance.AMailRegistryTypePayment = _registryRow.type_payment
             ' With "Разные" selected, the registry stores no envelope type and settings are left
             ' alone.
             If cmbTypeEnvelope.SelectedValue <> MultipleEnvelopeKey Then
-                DBCommon.SetDbValue(_registryRow, "type_envelope", cmbTypeEnvelope.SelectedValue.ToString(), CType(5, DBCommon.DBTypeEnum))
+                DBCommon.SetDbValue(_registryRow, "type_envelope", cmbTypeEnvelope.SelectedValue.ToString(), DBCommon.DBTypeEnum.DB_STRING)
                 Settings.Instance.AMailRegistryTypeEnvelope = _registryRow.type_envelope
             Else
                 _registryRow.Settype_envelopeNull()

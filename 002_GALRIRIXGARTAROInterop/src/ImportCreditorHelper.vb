@@ -148,7 +148,7 @@ Namespace GALRIRIX.GARTARO.Interop
                 AppendFieldValueLine("Номер", If(row.Ispassport_numberNull, String.Empty, row.passport_number), log, 2)
                 AppendFieldValueLine("Выдан", If(row.Ispassport_givenNull, String.Empty, row.passport_given), log, 2)
             End If
-            AppendFieldValueLine("Банк", If(row.Isbank_is_structuredNull, String.Empty, row.bank_requisites), log, 1)
+            AppendFieldValueLine("Банк", If(row.Isbank_requisitesNull, String.Empty, row.bank_requisites), log, 1)
             AppendFieldLine("", log, 1)
             AppendFieldValueLine("Индекс", If(row.Ispost_indexNull, String.Empty, row.post_index), log, 2)
             AppendFieldValueLine("Регион", If(row.Isregion1Null, String.Empty, row.region1), log, 2)

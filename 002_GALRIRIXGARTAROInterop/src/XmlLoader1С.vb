@@ -222,7 +222,7 @@ Public Class XmlLoader1С
                             ' Rescales from the document's units to the analysis units. For
                             ' example, 1500 × 1000 / 1000000 = 1.5. A MultiplierFa of 0 throws and
                             ' is logged below. CStr formats the number with the current culture.
-                            DBCommon.SetDbValue(row, code.ToString(), CStr((value * doc.Multiplier1C / MultiplierFa)), DBCommon.DBTypeEnum.ncfactorvalue)
+                            DBCommon.SetDbValue(row, ColumnName(code), CStr((value * doc.Multiplier1C / MultiplierFa)), DBCommon.DBTypeEnum.ncfactorvalue)
                         End If
                         ' Only the first row for this period and analysis is touched, even when
                         ' IsCorrectValue declined the value.
@@ -234,6 +234,20 @@ Public Class XmlLoader1С
             End Try
         End If
     End Sub
+
+    ''' <summary>
+    ''' The FinanalizData column of a code: "b" and the code for a balance line, "r" and the code for a
+    ''' line of ResultValues. Pre-tax profit and current tax carry codes of their own and sit in r140
+    ''' and r150. A code without a column throws in SetValue, which logs it.
+    ''' </summary>
+    Private Shared Function ColumnName(ByVal code As FCode) As String
+        Select Case code
+            Case FCode.ProfitBeforeTax : Return "r140"
+            Case FCode.CurrentIncomeTax : Return "r150"
+            Case FCode.TotalNonCurrentAssets : Return "b190"
+        End Select
+        Return If(CFactorInfo.ResultValues.ContainsKey(code), "r", "b") & CInt(code).ToString("000")
+    End Function
 
     ''' <summary>
     ''' code and value are ByRef. A changed code or value here is what SetValue then writes.

@@ -79,4 +79,35 @@ Public Class Import1CTests
         Assert.Equal(400000.0, row.price_balance)
     End Sub
 
+    ''' <summary>
+    ''' A financial report saved from 1C (XmlLoader1С) fills the analysis' row of its year: the balance
+    ''' lines and the non-current total in the b columns, the profit-and-loss lines and the net profit
+    ''' in the r columns. The row is made as the analysis dialog makes it, every figure 0.
+    ''' </summary>
+    <Fact>
+    Public Sub FinancialReportFrom1CFillsTheBalanceAndTheProfitLines()
+        Dim file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".xml")
+        System.IO.File.WriteAllText(file, "<Файл><Документ ОтчетГод=""2023"" ОКЕИ=""384""><Баланс><Актив>" &
+            "<ВнеОбА СумОтч=""500""><ОснСр СумОтч=""400""/><ПрочВнеОбА СумОтч=""100""/></ВнеОбА></Актив></Баланс>" &
+            "<ПрибУб><ПрибУбДоНал СумОтч=""90""/><ИзмНалАктив СумОтч=""5""/><ТекНалПриб СумОтч=""-25""/><ЧистПрибУб СумОтч=""70""/></ПрибУб></Документ></Файл>")
+        Dim analysisId = Guid.NewGuid()
+        Dim figures As New FinanalizDataDS()
+        Dim data = figures.FinanalizData.NewFinanalizDataRow()
+        For Each column As DataColumn In figures.FinanalizData.Columns
+            If column.DataType Is GetType(Double) Then data(column) = 0.0
+        Next
+        data.data_id = Guid.NewGuid()
+        data.finanaliz_id = analysisId
+        data.date_pick = #12/31/2023#
+        figures.FinanalizData.AddFinanalizDataRow(data)
+
+        Dim loader As New XmlLoader1С(figures, analysisId, file)
+        Assert.True(loader.TryToLoad(1000, New ArrayList From {#12/31/2023#}))
+        loader.MergeDataSets()
+
+        Dim row = figures.FinanalizData(0)
+        Assert.Equal({400.0, 100.0, 500.0}, {row.b120, row.b150, row.b190})
+        Assert.Equal({90.0, 5.0, -25.0, 70.0}, {row.r140, row.r141, row.r150, row.r190})
+    End Sub
+
 End Class

@@ -412,7 +412,8 @@ Namespace BO
                         workbook = mexcel.Workbooks.Open(file_name)
                         ' e.g. "C:\r\list.html" gives "C:\r\list.xls".
                         Dim xls_file_name = Path.Combine(Path.GetDirectoryName(file_name), Path.GetFileNameWithoutExtension(file_name) + ".xls")
-                        If fileFormat Is Nothing Then workbook.SaveAs(xls_file_name) Else workbook.SaveAs(xls_file_name, fileFormat)
+                        ' Without a format Excel keeps the opened HTML: 56 (xlExcel8) writes a real .xls workbook.
+                        If fileFormat Is Nothing Then workbook.SaveAs(xls_file_name, 56) Else workbook.SaveAs(xls_file_name, fileFormat)
                         Return xls_file_name
 
                     Catch ex As Exception

@@ -124,4 +124,27 @@ Partial Public Class NullDefaultJobTests
         Assert.Equal({"г. Тверь, ул. Мира, 0", "г. Тверь, ул. Мира, 1"}, ids.Select(Function(id) stored(id)))
     End Sub
 
+    ' A meeting created while another is open on the meetings page: the open one keeps what it
+    ' holds, the new one is stored with its own date and as the absentee meeting its kind makes it.
+    <Fact>
+    Public Sub MeetingCreatedOverAnOpenOneLeavesIt()
+        Dim info = Register("ООО Открытое собрание " & _mark)
+        Dim controller = MeetingsSection(info)
+        controller.GetCurrentAssemblyJson()
+        Dim ids = {Guid.NewGuid(), Guid.NewGuid()}
+        Dim page = Function(i As Integer) "{""idСобрания"":""" & ids(i).ToString() & """,""видСобрания"":""электронное"",""датаСобрания"":""2025-0" & (3 + i) & "-10T10:00:00""," &
+                   """началоОзнакомленияСМатериалами"":""2025-03-01T09:00:00"",""окончаниеОзнакомленияСМатериалами"":""2025-03-09T18:00:00""," &
+                   """началоРегистрации"":""2025-03-10T09:00:00"",""окончаниеРегистрации"":""2025-03-10T09:55:00""," &
+                   """статусСобрания"":{""собраниеПроведено"":false,""собраниеНеСостоялось"":false},""адресСобрания"":{""полныйАдрес"":""г. Тверь, " & i & """}}"
+        controller.CreateNewAssembly(page(0))
+        controller.SetCurrentAssemblyById(ids(0).ToString())
+        controller.CreateNewAssembly(page(1))
+        For i = 0 To 1
+            Dim stored As New GALRIRIX.GARTARO.Model.Assembly.AssemblyAdapter(ids(i))
+            Assert.Equal("г. Тверь, " & i, JObject.Parse(stored.Json)("адресСобрания")("полныйАдрес").ToString())
+            Assert.Equal(New Date(2025, 3 + i, 10, 10, 0, 0), stored.AssemblyDate)
+            Assert.True(stored.IsAbsentee)
+        Next
+    End Sub
+
 End Class

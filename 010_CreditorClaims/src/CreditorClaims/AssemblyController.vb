@@ -398,6 +398,7 @@ Namespace CreditorClaims
 
             'сохраняем json
             Log.WarnFormat("AssemblyController внутри CreateNewAssembly - начали сохранение текущего собрания в БД")
+            CurrentState.SetCachedAdapter(adapter)
             SaveAssemblyJson(adapter.Json)
             Log.WarnFormat("AssemblyController внутри CreateNewAssembly - закончили сохранение текущего собрания в БД")
 

@@ -47,7 +47,8 @@ Partial Public Class SectionPrintJobTests
     ' the registry into the procedure's documents, without an error, for a procedure registered
     ' without an end date (the other sections print the rows selected in their grid, which Mono can't
     ' load: the tests above follow them, and the current payments' print the test below); the current
-    ' payments' "Ещё" holds the distribution of a sum and the move to another queue, each with its queues.
+    ' payments' "Ещё" holds the distribution of a sum and the move to another queue, each with its queues,
+    ' and their "Зарегистрировать требование" a new claim of each of the five queues.
     <Fact>
     Public Sub SectionsShowTheirPrintButtons()
         OnScreen(Open(Of Cases.MailOutController)("MailOutSection", Function(host) New Global.App.ClipboardParsing.MailOutPage(host)), "mail", "Print")
@@ -64,6 +65,7 @@ Partial Public Class SectionPrintJobTests
         Dim more = payments.Bar.Items("OtherMenu")
         Assert.Equal({"Распределить сумму", "Перенести в другую очередь"}, more.Items.Cast(Of Xceed.SmartUI.SmartItem)().Select(Function(i) i.Text))
         Assert.All(more.Items.Cast(Of Xceed.SmartUI.SmartItem)(), Sub(menu) Assert.Equal("1-я очередь", menu.Items(0).Text))
+        Assert.Equal({"NewClaim1", "NewClaim2", "NewClaim3", "NewClaim4", "NewClaim5"}, payments.Bar.Items("NewClaimMenu").Items.Cast(Of Xceed.SmartUI.SmartItem)().Select(Function(i) CType(i.Tag, GALRIRIX.Common.UI.Base.Action).Command))
         OnScreen(payments, "payments", "PrintRegistryCurrent")
     End Sub
 

@@ -440,7 +440,7 @@ Public Class RegistryCurController
             Else
                 newClaimActions = New Action() {NewClaimFirstQueueAction, NewClaimSecondQueueAction, NewClaimThirdQueueAction, NewClaimFourthQueueAction, NewClaimFifthQueueAction}
             End If
-            Return New ActionToolbar("NewClaimMenu", "Зарегистрировать требование", "new_claim.png") With {.IsAdd = True, .IsVisibleText = True}
+            Return New ActionToolbar("NewClaimMenu", "Зарегистрировать требование", "new_claim.png", ActionTypes.MixButton, newClaimActions) With {.IsAdd = True, .IsVisibleText = True}
         End Function
 
         ''' <summary>

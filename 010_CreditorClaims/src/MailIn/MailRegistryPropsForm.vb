@@ -1102,7 +1102,7 @@ Public Class MailRegistryPropsForm
     Private Sub linkPostTransaction_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles linkPostTransaction.LinkClicked
         Dim transactionId As Guid = Guid.Empty
         Dim isNew As Boolean
-        If Not _registryRow.Istransaction_idNull() Then
+        If Not _registryRow.Istransaction_idNull() AndAlso _registryRow.transaction_id <> Guid.Empty Then
             transactionId = _registryRow.transaction_id
         Else
             Try

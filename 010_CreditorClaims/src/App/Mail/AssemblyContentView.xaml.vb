@@ -977,7 +977,7 @@ Public Class AssemblyContentView
     Public Function IsOperationAvailable(action_id As String) As Boolean Implements IUserPermissionChecker.IsOperationAvailable
         If Not GALRIRIX.GARTARO.Common.Common.g_IsEnterprise Then Return True
         Return GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(CreditorClaims.GartaroState.CurrentUser, GARTAROState.ProjectGroup,
-                                                                         CommonEmployer.Create)
+                                                                         action_id)
     End Function
 
     Public Function GetSupportIsActive() As Boolean

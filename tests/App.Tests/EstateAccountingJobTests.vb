@@ -134,6 +134,21 @@ Public Class EstateAccountingJobTests
         End Using
     End Sub
 
+    ' An outcome stored with no bank account of the debtor opened again in its form
+    ' (OutcomeTransactionForm's model, which the page reads): its account is named and no bank
+    ' account is given.
+    <Fact>
+    Public Sub OutcomeWithNoBankAccountOpensInItsForm()
+        Dim accountId = Guid.NewGuid(), transactionId = Guid.NewGuid()
+        DataAccess.Execute("INSERT INTO Account (account_id, manproc_id, account_name, account_group) VALUES (@p0, @p1, 'Основной', 1)", Nothing, accountId, _manProcId)
+        DataAccess.Execute("INSERT INTO AccountTransaction (transaction_id, account_id, transaction_type, transaction_date, date_created, amount) VALUES (@p0, @p1, 2, @p2, @p2, -300)", Nothing, transactionId, accountId, #3/7/2024#)
+        Using form As New OutcomeTransactionForm(_manProcId, transactionId, Nothing)
+            Dim payment = Newtonsoft.Json.Linq.JObject.Parse(form.GetOutcomeModel())("payment")
+            Assert.Equal("Основной", payment("Item2")("Item1").ToString())
+            Assert.Equal(Newtonsoft.Json.Linq.JTokenType.Null, payment("Item3")("Item3").Type)
+        End Using
+    End Sub
+
     ' A movement on a deposit account (group 4) of a debtor with neither a deposit nor a pledge
     ' account is left out of the accounting's "Итоги" (AccountSummaryView), which still load.
     <Fact>

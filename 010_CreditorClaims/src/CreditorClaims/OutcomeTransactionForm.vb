@@ -376,7 +376,7 @@ Namespace CreditorClaims
                                 Tuple.Create(
                                     bankAccProv,
                                     bankAcc,
-                                    row.deptor_account_id),
+                                    IIf(IsDBNull(row("deptor_account_id")), Nothing, row("deptor_account_id"))),
                                     IIf(IsDBNull(row("category")), "", row("category")), IIf(IsDBNull(row("subcategory")), "", row("subcategory")),
                                     IIf(IsDBNull(row("notes")), "", row("notes"))
                                                                                        )       }

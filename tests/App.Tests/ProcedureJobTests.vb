@@ -322,4 +322,28 @@ Public Class ProcedureJobTests
         File.Delete(chosen)
     End Sub
 
+    ' The procedure card's «Пакет запросов» (a RedFormButton, made as ManagerProcedureForm's designer
+    ' makes it; the card itself holds WPF, which Mono lacks) repainted in part only, as when a window
+    ' moved off uncovers its lower right quarter: that quarter is drawn as the whole button's paint
+    ' has it.
+    <Fact>
+    Public Sub PackageRequestsButtonRepaintsAQuarterAsTheWholeButtonHasIt()
+        Using button As New RedFormButton() With {.Font = New Drawing.Font("Segoe UI", 10.5!, Drawing.FontStyle.Regular, Drawing.GraphicsUnit.Point, CType(204, Byte)),
+                                                 .ForeColor = Drawing.SystemColors.ControlLightLight, .Size = New Drawing.Size(110, 26), .Text = " Пакет запросов"}
+            Dim paint = Function(clip As Drawing.Rectangle)
+                            Dim image As New Drawing.Bitmap(button.Width, button.Height)
+                            Using g = Drawing.Graphics.FromImage(image)
+                                g.SetClip(clip)
+                                GetType(RedFormButton).GetMethod("OnPaint", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(button, {New PaintEventArgs(g, clip)})
+                            End Using
+                            Return image
+                        End Function
+            Dim quarter As New Drawing.Rectangle(button.Width \ 2, button.Height \ 2, button.Width - button.Width \ 2, button.Height - button.Height \ 2)
+            Dim whole = paint(button.ClientRectangle), part = paint(quarter)
+            Dim differing = (From x In Enumerable.Range(quarter.Left, quarter.Width) From y In Enumerable.Range(quarter.Top, quarter.Height)
+                             Where whole.GetPixel(x, y) <> part.GetPixel(x, y)).Count()
+            Assert.Equal(0, differing)
+        End Using
+    End Sub
+
 End Class

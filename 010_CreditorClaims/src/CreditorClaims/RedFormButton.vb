@@ -73,21 +73,21 @@ Public Class RedFormButton
             actionImageToDraw = ActionImageHover
         End If
 
-        If _showBackground Then pevent.Graphics.DrawImage(imgToDraw, pevent.ClipRectangle)
+        If _showBackground Then pevent.Graphics.DrawImage(imgToDraw, Me.ClientRectangle)
 
         Dim sizeText As SizeF = pevent.Graphics.MeasureString(Me.Text, Me.Font)
-        Dim xStartText As Single = (pevent.ClipRectangle.Width - sizeText.Width) / 2
+        Dim xStartText As Single = (Me.ClientRectangle.Width - sizeText.Width) / 2
         Dim brushText As Brush = New SolidBrush(Me.ForeColor)
         If actionImageToDraw Is Nothing Then
-            pevent.Graphics.DrawString(Me.Text, Me.Font, brushText, xStartText, (pevent.ClipRectangle.Height - sizeText.Height) / 2)
+            pevent.Graphics.DrawString(Me.Text, Me.Font, brushText, xStartText, (Me.ClientRectangle.Height - sizeText.Height) / 2)
         Else
             'текст и картинка на кнопочки 
             If xStartText < actionImageToDraw.Width Then
-                pevent.Graphics.DrawImage(actionImageToDraw, 7, (pevent.ClipRectangle.Height - actionImageToDraw.Height) \ 2)
-                If Not String.IsNullOrEmpty(Me.Text) Then pevent.Graphics.DrawString(Me.Text, Me.Font, brushText, CSng(actionImageToDraw.Width + 7), (pevent.ClipRectangle.Height - sizeText.Height) / 2)
+                pevent.Graphics.DrawImage(actionImageToDraw, 7, (Me.ClientRectangle.Height - actionImageToDraw.Height) \ 2)
+                If Not String.IsNullOrEmpty(Me.Text) Then pevent.Graphics.DrawString(Me.Text, Me.Font, brushText, CSng(actionImageToDraw.Width + 7), (Me.ClientRectangle.Height - sizeText.Height) / 2)
             Else
-                pevent.Graphics.DrawImage(actionImageToDraw, 2 * (sizeText.Height - Me.Font.Height) + (xStartText - actionImageToDraw.Width) / 2, CSng((pevent.ClipRectangle.Height - actionImageToDraw.Height) \ 2))
-                pevent.Graphics.DrawString(Me.Text, Me.Font, brushText, xStartText, (pevent.ClipRectangle.Height - sizeText.Height) / 2)
+                pevent.Graphics.DrawImage(actionImageToDraw, 2 * (sizeText.Height - Me.Font.Height) + (xStartText - actionImageToDraw.Width) / 2, CSng((Me.ClientRectangle.Height - actionImageToDraw.Height) \ 2))
+                pevent.Graphics.DrawString(Me.Text, Me.Font, brushText, xStartText, (Me.ClientRectangle.Height - sizeText.Height) / 2)
             End If
         End If
 

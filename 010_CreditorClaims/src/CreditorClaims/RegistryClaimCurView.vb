@@ -166,7 +166,7 @@ Partial Public Class RegistryClaimCurView
     Private Sub SetRowStyleRegistryClaimCur(ByVal grdrowClaim As Xceed.Grid.DataRow)
         ' Future-dated claims are italic, everything else is regular. Both branches set the font,
         ' so a reused row never keeps a stale style.
-        If (CDate(CType(grdrowClaim, Xceed.Grid.CellRow).Cells("claim_date").Value) > Date.Today()) Then
+        If (Not IsDBNull(CType(grdrowClaim, Xceed.Grid.CellRow).Cells("claim_date").Value) AndAlso CDate(CType(grdrowClaim, Xceed.Grid.CellRow).Cells("claim_date").Value) > Date.Today()) Then
             grdrowClaim.Font = New Font("Segoe UI", 12, FontStyle.Italic)
         Else
             grdrowClaim.Font = New Font("Segoe UI", 12, FontStyle.Regular)

@@ -1081,7 +1081,7 @@ Namespace Hashing
             If Not Common.g_IsEnterprise Then
                 Return True
             End If
-            Return GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, AppState.ProjectGroup, GARTARO.Common.CS.AppCommands.CommonEmployer.Create)
+            Return GARTARO.UserPermission.PermissionChecker.IsOperationAvailable(GartaroState.CurrentUser, AppState.ProjectGroup, permissionName)
         End Function
 
 #End Region

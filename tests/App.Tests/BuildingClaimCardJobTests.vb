@@ -74,6 +74,44 @@ Partial Public Class NullDefaultJobTests
         Assert.Equal({"Решение арбитражного управляющего от 01.03.2024", "05.03.2024"}, {claim.reason, claim.date_in.ToString("dd.MM.yyyy")})
     End Sub
 
+    ' A claim for a flat of the second house saved in the card as not included (its registry line
+    ' gets no line number), then included in the card: the line takes the first number of that
+    ' house's list, though the first house's list already has line 1.
+    <Fact>
+    Public Sub IncludedBuildingClaimIsNumberedInItsHousesList()
+        Dim info As CourtProcedureInfo = Nothing
+        Dim state = Chosen("ООО Два дома", info)
+        RegistryJobTests.Joined(Of MainMenuController)(CType(state.View, RegistryJobTests.MainView))
+        LookupFiltersSetup.Init()
+        Dim houses = {Guid.NewGuid(), Guid.NewGuid()}
+        For i = 0 To 1
+            DataAccess.Execute("INSERT INTO Building (building_id, manproc_id, name) VALUES (@p0, @p1, @p2)", Nothing, houses(i), info.ManProcId, "Дом " & (i + 1) & " " & _mark)
+        Next
+        RegistryJobTests.RegisterClaim(info.ManProcId, "Первов П. П.", 100, 0, 1500D, houses(0))
+        Assert.Empty(SaveBuildingClaimCard(Function() New CreditorClaimForm(info.ManProcId, houses(1)),
+                                           Sub(card)
+                                               card.UcCreditor1.Content = "{""Тип"":""natural"",""Фамилия"":""Второв"",""Имя"":""Виктор"",""Отчество"":""" & _mark & """," &
+                                                                       """Адрес"":{""Фактический"":{},""Почтовый"":{}}}"
+                                               card.tabMain.SelectedTab = card.tbpGeneral
+                                               card.linkBuilding.ComboBox.SelectedIndex = card.linkBuilding.ComboBox.FindStringExact("Дом 2 " & _mark)
+                                               GetType(ComboBox).GetMethod("OnSelectionChangeCommitted", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(card.linkBuilding.ComboBox, {EventArgs.Empty})
+                                               card.cbReason.SelectedIndex = 0
+                                               card.txtDateIncludeReason.Text = "15.02.2024"
+                                               card.cbInclude.Checked = False
+                                               card.txtDateIn.Text = "20.02.2024"
+                                               card.txtBuildingSum.Text = "2500000"
+                                               card.txtBuildingRest.Text = "0"
+                                           End Sub))
+        Dim claim = New RegistryClaimBuildingsState(New RegistryJobTests.MainView()).DataSource.Rows.Cast(Of CreditorRegistryDS.CreditorClaimRow)().Single(Function(c) c._name.StartsWith("Второв"))
+        Assert.Empty(SaveBuildingClaimCard(Function() New CreditorClaimForm(claim.claim_id, info.ManProcId, False, False),
+                                           Sub(card)
+                                               card.UcCreditor1.Content = card.LoadCreditor()
+                                               card.cbInclude.Checked = True
+                                               card.txtDateIn.Text = "05.03.2024"
+                                           End Sub))
+        Assert.Equal(1L, CLng(DataAccess.ExecuteScalar("SELECT number_line FROM CreditorRegistry WHERE registry_id = @p0", Nothing, claim.registry_id)))
+    End Sub
+
     ' A claim for premises changed with its stored version kept as an archive: that archived version
     ' (the change mark), opened in the card, shows the claim as included and doesn't let it be changed.
     <Fact>

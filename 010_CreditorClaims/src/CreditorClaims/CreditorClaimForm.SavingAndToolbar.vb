@@ -383,7 +383,7 @@ Partial Public Class CreditorClaimForm
                 End If
 
                 If dr_reg.Isnumber_lineNull OrElse String.IsNullOrEmpty(CType(dr_reg.number_line, String)) Then
-                    dr_reg.number_line = CreditorRegistryBO.GetNextNumberLine(_manProcId, _claimKind, _claimSubKind, Guid.Empty, Nothing)
+                    dr_reg.number_line = CreditorRegistryBO.GetNextNumberLine(_manProcId, _claimKind, _claimSubKind, buildId, Nothing)
                 End If
             End If
         End If

@@ -56,6 +56,23 @@ Public Class DataLayerJobTests
         Assert.True(IsDBNull(DataAccess.ExecuteScalar("SELECT close_date FROM ManagerProcedure WHERE manproc_id = @p0", Nothing, info.ManProcId)))
     End Sub
 
+    ' The same, with no fee entered: each of its four months still gets its current claim, of 0.
+    <Fact>
+    Public Sub RegisteredProcedureWithoutFeeGetsZeroClaims()
+        Dim bo As New ProcedureRegisterBO(DBCommon.g_Connection, _managerId)
+        Dim info As New CourtProcedureInfo With {.ManagerId = _managerId, .ProcedureType = DBCommon.GetGuid(DBCommon.ManagerProcedureType.Konkurs),
+            .OrderNumber = "А40-6/2024", .OrderDate = "21.01.2024", .FinishDate = "16.04.2024", .Debtor = New CourtDebtorInfo With {.ShortName = "ООО Рассвет", .Inn = "7701000006"}}
+        Dim temp = bo.UpdateTempRecordsId(info, bo.CreateTempRecords(_managerId))
+        info.Debtor.Id = temp.DebtorId
+        info.ManProcId = temp.ManProcId
+        bo.UpdateDebtorAndSaveProcedure(info, False, GartaroState.CurrentUser.Id)
+
+        ProcedureJobTests.ClosingWindows(Sub() Call New ManagerProcedureSetup(temp).Execute())
+
+        Dim claims = CreditorClaimBO.GetAllByManProcId(info.ManProcId, False).CreditorClaim
+        Assert.Equal({0D, 0D, 0D, 0D}, claims.Select(Function(c) c.claim_sum))
+    End Sub
+
     ' The action log (MainMenuController's ShowUserDialog) opens on an entry whose user was deleted:
     ' its operator is empty.
     <Fact>

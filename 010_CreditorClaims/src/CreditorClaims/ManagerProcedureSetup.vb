@@ -93,7 +93,7 @@ Namespace CreditorClaims
 
                                 ' Full monthly fee. A null managerfee gives 0, and a zero claim is
                                 ' still created.
-                                CreateManagerFeeClaim(contact, 0, 11, manProcRow, claimMonth, CDbl(CDec(IIf(Not manProcRow.IsmanagerfeeNull(), manProcRow.managerfee, 0))), finishDate)
+                                CreateManagerFeeClaim(contact, 0, 11, manProcRow, claimMonth, CDbl(CDec(If(Not manProcRow.IsmanagerfeeNull(), manProcRow.managerfee, 0))), finishDate)
 
                                 Continue For
                             End If
@@ -103,11 +103,11 @@ Namespace CreditorClaims
                         If claimMonth.Year = startDate.Year AndAlso claimMonth.Month = startDate.Month Then
                             ' Fee 30000, start on day 21 of a 30-day month: 30000 / 30 × (30 − 21
                             ' + 1) = 10000.
-                            claimSum = ((CDec(IIf(Not manProcRow.IsmanagerfeeNull(), manProcRow.managerfee, 0)) / (New [Decimal](DateTime.DaysInMonth(claimMonth.Year, claimMonth.Month)))) * (New [Decimal](DateTime.DaysInMonth(startDate.Year, startDate.Month) - startDate.Day + 1)))
+                            claimSum = ((CDec(If(Not manProcRow.IsmanagerfeeNull(), manProcRow.managerfee, 0)) / (New [Decimal](DateTime.DaysInMonth(claimMonth.Year, claimMonth.Month)))) * (New [Decimal](DateTime.DaysInMonth(startDate.Year, startDate.Month) - startDate.Day + 1)))
                         Else
                             ' Fee 30000, finish on day 16 of a 30-day month: 30000 / 30 × 15 =
                             ' 15000. The finish day itself is not charged.
-                            claimSum = ((CDec(IIf(Not manProcRow.IsmanagerfeeNull(), manProcRow.managerfee, 0)) / (New [Decimal](DateTime.DaysInMonth(claimMonth.Year, claimMonth.Month)))) * (New [Decimal](finishDate.Day - 1)))
+                            claimSum = ((CDec(If(Not manProcRow.IsmanagerfeeNull(), manProcRow.managerfee, 0)) / (New [Decimal](DateTime.DaysInMonth(claimMonth.Year, claimMonth.Month)))) * (New [Decimal](finishDate.Day - 1)))
 
                         End If
 

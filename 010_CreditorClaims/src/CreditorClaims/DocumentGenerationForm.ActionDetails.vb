@@ -109,7 +109,7 @@ Partial Public Class DocumentGenerationForm
                                 ' The point is swapped for a comma before parsing, and TryParse
                                 ' uses the current culture. "1500.50" becomes "1500,50", which
                                 ' parses as 1500.5 only where the comma is the decimal separator.
-                                deal.Договор.Сумма = deal.Договор.Сумма.Replace(".", ",")
+                                deal.Договор.Сумма = deal.Договор.Сумма?.Replace(".", ",")
                                 If Not String.IsNullOrEmpty(deal.Договор.Сумма) Then
                                     Dim sumText As String = deal.Договор.Сумма
                                     Dim parsedSum As Double = 0

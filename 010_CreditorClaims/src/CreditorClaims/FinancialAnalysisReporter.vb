@@ -28,6 +28,8 @@ Namespace CreditorClaims
         Private debtorFullName As String
         Private ManProcDate As String
         Private browser As New WebBrowser
+        ' The thread that made the browser: the browser is used only there.
+        Private browserContext As System.Threading.SynchronizationContext = If(System.Threading.SynchronizationContext.Current, New WindowsFormsSynchronizationContext())
         Private logger As log4net.ILog = log4net.LogManager.GetLogger(GetType(FinancialAnalysisReporter))
         Private manProcId As System.Guid
         Private debtorId As System.Guid
@@ -62,13 +64,20 @@ Namespace CreditorClaims
         End Sub
 
         Public Sub BuildReport()
-            Dim reportData As Dictionary(Of String, Object) = CollectReportData()
-            ReportContent = WebFormHtml(reportData)
-            reportFolder = FileStorageBO.GetFolderByManProcId(manProcId, Nothing)
-            ManProcDate = DateTime.UtcNow.ToString("yyyyMMdd")
-            State("Открываю документ", 100)
-            browser.ObjectForScripting = Me
-            browser.Navigate(PathHelper.FaPhysBancrDocIndexPath)
+            Try
+                Dim reportData As Dictionary(Of String, Object) = CollectReportData()
+                ReportContent = WebFormHtml(reportData)
+                reportFolder = FileStorageBO.GetFolderByManProcId(manProcId, Nothing)
+                ManProcDate = DateTime.UtcNow.ToString("yyyyMMdd")
+                State("Открываю документ", 100)
+                browserContext.Post(Sub(s)
+                                        browser.ObjectForScripting = Me
+                                        browser.Navigate(PathHelper.FaPhysBancrDocIndexPath)
+                                    End Sub, Nothing)
+            Catch ex As Exception
+                logger.ErrorFormat("Ошибка при подготовке отчета {0}", ex)
+                ErrorThread(ex)
+            End Try
         End Sub
 
         Public Function CollectReportData() As Dictionary(Of String, Object)
@@ -575,6 +584,7 @@ Namespace CreditorClaims
                 End If
             Catch ex As Exception
                 logger.ErrorFormat("Ошибка при создании документа {0}", ex.Message)
+                ErrorThread(ex)
             End Try
             Dispose()
         End Sub

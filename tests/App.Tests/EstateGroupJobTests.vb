@@ -154,6 +154,22 @@ Public Class EstateGroupJobTests
         End Try
     End Sub
 
+    ' The citizen's financial analysis report (FinancialAnalysisReporter, as the report menu starts
+    ' it behind its progress form) for a procedure with no court recorded: its data are gathered on
+    ' the report's own thread, and it goes on to open the report's page.
+    <Fact>
+    Public Sub AnalysisReportOfAProcedureWithoutCourtGathersItsData()
+        Dim reporter As New FinancialAnalysisReporter(_manProcId, _managerId, _deptorId, True, String.Empty)
+        reporter.StartGeneration()
+        Dim until = Date.Now.AddSeconds(60)
+        While reporter.ProcArgs.State = GALRIRIX.Common.Sys.State.Running AndAlso reporter.ProcArgs.Message <> "Открываю документ" AndAlso Date.Now < until
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        End While
+        Assert.Null(reporter.ThreadException)
+        Assert.Equal({CObj(GALRIRIX.Common.Sys.State.Running), "Открываю документ"}, {CObj(reporter.ProcArgs.State), reporter.ProcArgs.Message})
+    End Sub
+
     ' The financial analysis exported for Word (HtmlReportExporter, as FinancialAnalysisReporter
     ' calls it): the file list in the report's folder leads back to the report's page, which the
     ' reporter writes next to that folder.

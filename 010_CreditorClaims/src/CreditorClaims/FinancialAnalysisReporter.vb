@@ -248,6 +248,8 @@ Namespace CreditorClaims
         Private Function MapContact(ByVal manProcData As ManagerProcedureDS) As ContactModel
             Dim contact As ContactModel = New ContactModel()
             If manProcData.ManagerProcedure.Count > 0 Then
+                ' A procedure registered without a court has no contact: the court's fields stay empty.
+                If manProcData.ManagerProcedure(0).Iscontact_idNull() Then Return New ContactModel With {.Lastname = "", .AAddress = "", .AAddress2 = ""}
                 Dim contactData As ContactDS = ContactBO.GetById(manProcData.ManagerProcedure(0).contact_id, Nothing)
                 Dim contactRow As ContactDS.ContactRow = contactData.Contact(0)
                 contact.Lastname = If(contactRow.IslastnameNull(), "", contactRow.ContactFullName)

@@ -159,16 +159,38 @@ Public Class EstateGroupJobTests
     ' the report's own thread, and it goes on to open the report's page.
     <Fact>
     Public Sub AnalysisReportOfAProcedureWithoutCourtGathersItsData()
-        Dim reporter As New FinancialAnalysisReporter(_manProcId, _managerId, _deptorId, True, String.Empty)
-        reporter.StartGeneration()
-        Dim until = Date.Now.AddSeconds(60)
-        While reporter.ProcArgs.State = GALRIRIX.Common.Sys.State.Running AndAlso reporter.ProcArgs.Message <> "Открываю документ" AndAlso Date.Now < until
-            Application.DoEvents()
-            Threading.Thread.Sleep(50)
-        End While
-        Assert.Null(reporter.ThreadException)
-        Assert.Equal({CObj(GALRIRIX.Common.Sys.State.Running), "Открываю документ"}, {CObj(reporter.ProcArgs.State), reporter.ProcArgs.Message})
+        Dim context = Threading.SynchronizationContext.Current
+        Dim window As New WindowSteps()
+        Threading.SynchronizationContext.SetSynchronizationContext(window)
+        ' Else Mono puts its own context in place of this one as the reporter makes its browser.
+        WindowsFormsSynchronizationContext.AutoInstall = False
+        Try
+            Dim reporter As New FinancialAnalysisReporter(_manProcId, _managerId, _deptorId, True, String.Empty)
+            reporter.StartGeneration()
+            Dim until = Date.Now.AddSeconds(60)
+            While reporter.ProcArgs.State = GALRIRIX.Common.Sys.State.Running AndAlso window.Steps.IsEmpty AndAlso Date.Now < until
+                Threading.Thread.Sleep(50)
+            End While
+            Assert.Null(reporter.ThreadException)
+            Assert.Equal({CObj(GALRIRIX.Common.Sys.State.Running), "Открываю документ", 1}, {CObj(reporter.ProcArgs.State), reporter.ProcArgs.Message, window.Steps.Count})
+        Finally
+            WindowsFormsSynchronizationContext.AutoInstall = True
+            Threading.SynchronizationContext.SetSynchronizationContext(context)
+        End Try
     End Sub
+
+    ' The window thread the report menu starts the reporter on: the steps the reporter hands back to
+    ' it (the browser's) are kept, not run (the test runner's own context would run them on a pool
+    ' thread, beside the next tests' windows).
+    Private Class WindowSteps
+        Inherits Threading.SynchronizationContext
+
+        Public ReadOnly Steps As New Concurrent.ConcurrentQueue(Of Threading.SendOrPostCallback)
+
+        Public Overrides Sub Post(ByVal d As Threading.SendOrPostCallback, ByVal state As Object)
+            Steps.Enqueue(d)
+        End Sub
+    End Class
 
     ' The financial analysis exported for Word (HtmlReportExporter, as FinancialAnalysisReporter
     ' calls it): the file list in the report's folder leads back to the report's page, which the

@@ -38,8 +38,9 @@ Namespace GALRIRIX.Common.Sys
 
     ''' <summary>
     ''' The progress of a background process, shared with the form that shows it: each change of a
-    ''' value raises Change. With UseAutoInc each new Message moves Position one step; with
-    ''' UseReversInc the steps turn back at Count and at 0 (a process of unknown length).
+    ''' value raises Change (a form's handler runs on the form's thread). With UseAutoInc each new
+    ''' Message moves Position one step; with UseReversInc the steps turn back at Count and at 0 (a
+    ''' process of unknown length).
     ''' </summary>
     Public Class ThreadProcEventArgs
         Inherits EventArgs
@@ -58,7 +59,18 @@ Namespace GALRIRIX.Common.Sys
         Public Property UseReversInc As Boolean
 
         Private Sub OnChange()
-            RaiseEvent Change(Me, Me)
+            If ChangeEvent Is Nothing Then Return
+            For Each handler As ChangeEventHandler In ChangeEvent.GetInvocationList()
+                ' A form's handler draws on the form's thread: a change made on the worker reaches it
+                ' there, in order, with the values as they are now.
+                Dim owner = TryCast(handler.Target, Control)
+                If owner IsNot Nothing AndAlso owner.InvokeRequired Then
+                    Dim values = DirectCast(MemberwiseClone(), ThreadProcEventArgs)
+                    owner.BeginInvoke(handler, values, values)
+                Else
+                    handler(Me, Me)
+                End If
+            Next
         End Sub
 
         Public Property State As State

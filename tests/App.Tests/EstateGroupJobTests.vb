@@ -180,8 +180,8 @@ Public Class EstateGroupJobTests
     End Sub
 
     ' The window thread the report menu starts the reporter on: the steps the reporter hands back to
-    ' it (the browser's) are kept, not run (the test runner's own context would run them on a pool
-    ' thread, beside the next tests' windows).
+    ' it (the browser's) are kept, not run (Mono's own context would run them whenever the thread that
+    ' made that context next handles its messages, in a later test).
     Private Class WindowSteps
         Inherits Threading.SynchronizationContext
 

@@ -149,6 +149,25 @@ Public Class EstateAccountingJobTests
         End Using
     End Sub
 
+    ' A new outcome saved in its form (OutcomeTransactionForm's CreateOutcome, with the model its page
+    ' hands over) with no bank account, paid to a contact and put into the 1st queue: the current
+    ' claim is made for the outcome, with its sum.
+    <Fact>
+    Public Sub OutcomeWithNoBankAccountMakesItsCurrentClaim()
+        Dim accountId = Guid.NewGuid(), recipient = "ООО Охрана " & accountId.ToString("N").Substring(0, 8)
+        DataAccess.Execute("INSERT INTO Account (account_id, manproc_id, account_name, account_group) VALUES (@p0, @p1, 'Основной', 1)", Nothing, accountId, _manProcId)
+        LookupImportJobTests.NewContact(recipient, DBCommon.ContactType.Organization)
+        GartaroState.CurrentUser = New Global.GARTARO.Domain.User With {.Id = Guid.NewGuid()}
+        Using form As New OutcomeTransactionForm(_manProcId, Guid.Empty, Nothing)
+            Assert.True(form.CreateOutcome("{""outcome"":{""accountGroup"":{""id"":""" & accountId.ToString() & """,""name"":""Основной""},""reason"":""Охрана склада""," &
+                                           """recipient"":{""Наименование"":""" & recipient & """}},""payment"":{""sum"":""300"",""claimQueue"":{""name"":""в 1-ю очередь""}," &
+                                           """doc"":{""num"":""7"",""name"":""Платежное поручение"",""date"":""07.03.2024""}},""commission"":{""thereIs"":false}}"))
+            Dim claims = New CreditorRegistryDS()
+            CreditorClaimBO.GetById(AccountTransactionBO.GetById(form._transactionId, Nothing).AccountTransaction.Single().cur_claim_id, claims, Nothing)
+            Assert.Equal({"Охрана склада", "300"}, {claims.CreditorClaim.Single().claim, CDec(claims.CreditorClaim.Single().claim_sum).ToString("0")})
+        End Using
+    End Sub
+
     ' A movement on a deposit account (group 4) of a debtor with neither a deposit nor a pledge
     ' account is left out of the accounting's "Итоги" (AccountSummaryView), which still load.
     <Fact>

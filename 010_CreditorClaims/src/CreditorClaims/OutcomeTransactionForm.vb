@@ -394,7 +394,7 @@ Namespace CreditorClaims
             Dim reason As String = String.Empty
             Dim outcome As IDictionary(Of String, Object) = model("outcome")
             Dim accountGroup As IDictionary(Of String, Object) = outcome("accountGroup")
-            Dim bankAccount As IDictionary(Of String, Object) = outcome("bankAccount")
+            Dim bankAccount As IDictionary(Of String, Object) = If(outcome.ContainsKey("bankAccount"), outcome("bankAccount"), Nothing)
             Dim payment As IDictionary(Of String, Object) = model("payment")
             If outcome.ContainsKey("reason") Then
                 reason = outcome("reason")

@@ -1372,9 +1372,10 @@ namespace GALRIRIX.GARTARO.Search
         #endregion
 
         /// <summary>
-        /// The id is passed through QueryParser with the analyzer, so it is matched as analyzed
-        /// text on the id field. The type is not part of the query, so documents of other types
-        /// that share this id are deleted as well.
+        /// The id field is analyzed, so a key of several ids joined by ';' is indexed as one token
+        /// per id, in order. The id is matched as that phrase, among the documents of its type (a
+        /// field kept verbatim), so a document that shares only some of these ids (another action
+        /// of the same procedure, the manager's own) stays.
         /// </summary>
         protected void DeleteDocument(string id, string type)
         {
@@ -1382,7 +1383,10 @@ namespace GALRIRIX.GARTARO.Search
             // that method, or deleted documents will still be treated as present.
             if (DocumentCache.ContainsKey(string.Format("{0}:{1}", type, id)))
                 DocumentCache.Remove(string.Format("{0}:{1}", type, id));
-            _writer.DeleteDocuments(new QueryParser(Lucene.Net.Util.Version.LUCENE_29, LuceneBaseWorker.IdField, LuceneBaseWorker.Analyzer).Parse(id));
+            BooleanQuery query = new BooleanQuery();
+            query.Add(new QueryParser(Lucene.Net.Util.Version.LUCENE_29, LuceneBaseWorker.IdField, LuceneBaseWorker.Analyzer).Parse("\"" + id + "\""), BooleanClause.Occur.MUST);
+            query.Add(new TermQuery(new Term(LuceneBaseWorker.TypeField, type)), BooleanClause.Occur.MUST);
+            _writer.DeleteDocuments(query);
         }
 
         /// <summary>

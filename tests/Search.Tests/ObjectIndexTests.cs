@@ -69,5 +69,40 @@ namespace Search.Tests
 
             Assert.Single(new ObjectSearcher(objectsIndex).Find("Петров", SearchResultGroup.Contacts));
         }
+            // Two actions of one procedure share its manager, procedure and debtor ids in their keys; indexing
+        // the first again (its delete before the add) leaves the second found and the first once.
+        [Fact]
+        public void ActionIndexedAgainLeavesTheOtherActionOfItsProcedure()
+        {
+            string objectsIndex = Path.Combine(root, "Objects");
+            SynchronizationContext.SetSynchronizationContext(null);
+            var listener = new LuceneChangeListener(objectsIndex);
+            var actions = new ViewMngProcActionDS().ViewMngProcAction;
+            Guid manager = Guid.NewGuid(), procedure = Guid.NewGuid(), deptor = Guid.NewGuid();
+            foreach (var name in new[] { "Инвентаризация", "Собрание" })
+            {
+                var action = actions.NewViewMngProcActionRow();
+                action.action_id = Guid.NewGuid();
+                action.manager_id = manager;
+                action.procedure_id = procedure;
+                action.deptor_id = deptor;
+                action.a_name = name;
+                action.p_shortname = "КП";
+                action.d_name = "Должник";
+                actions.AddViewMngProcActionRow(action);
+            }
+            foreach (var rows in new[] { actions.Rows.Cast<DataRow>().ToList(), new List<DataRow> { actions.Rows[0] } })
+            {
+                LuceneObserver.Instance.DataUpdated(SearchResultGroup.Action, rows);
+                // The queue worker starts a run within a second of its request.
+                Thread.Sleep(1500);
+                for (int i = 0; i < 100 && !(Directory.Exists(objectsIndex) && !listener.IsBusy); i++)
+                    Thread.Sleep(200);
+            }
+            listener.CancelAsync();
+
+            Assert.Single(new ObjectSearcher(objectsIndex).Find("Собрание", SearchResultGroup.Action));
+            Assert.Single(new ObjectSearcher(objectsIndex).Find("Инвентаризация", SearchResultGroup.Action));
+        }
     }
 }

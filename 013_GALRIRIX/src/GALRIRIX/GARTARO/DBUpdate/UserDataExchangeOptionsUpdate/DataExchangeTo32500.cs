@@ -47,9 +47,10 @@ namespace GALRIRIX.GARTARO.DBUpdate.UserDataExchangeOptionsUpdate
             // пользовательских настроек обмена данными для версии 3.250
             if (versionDb.Major == 3 && versionDb.Minor == 250 && versionDb.Build < 0)
             {
-                // Runs only when the stored version is exactly 3.250 with no build part;
-                // System.Version reports Build as -1 when it was not given, so "3.250.0" or any
-                // later build skips this step.
+                // versionDb is the release this pass brings the database to (DBUpdate passes each
+                // pending release of its list, not the stored version), so this runs once on the
+                // way from 3.240 or older to 3.250; that release has no build part (Build is -1),
+                // and the 3.250.1 pass skips this step.
                 DataExchangeTo32500 updater = new DataExchangeTo32500(conn, updateTrans);
                 // The updater reuses the caller's connection and transaction, so its reads and
                 // writes commit or roll back together with the rest of the upgrade.

@@ -2089,12 +2089,12 @@ Namespace CreditorClaims
                 Dim templateId As Guid = Util.ConvertLongToGuid(209L)
                 Dim fillRecipients As System.Action(Of DocumentGenerationForm) =
                     Sub(generationForm As DocumentGenerationForm)
-                        Dim recipientIds As List(Of Guid) = GetArrayByMemberStatus(membersJson, "")
-                        Dim secondIds As List(Of Guid) = GetArrayByMemberStatus(membersJson, "")
+                        Dim recipientIds As List(Of Guid) = GetArrayByMemberStatus(membersJson, "кредитор")
+                        Dim secondIds As List(Of Guid) = GetArrayByMemberStatus(membersJson, "СРО")
                         recipientIds.AddRange(secondIds)
-                        Dim thirdIds As List(Of Guid) = GetArrayByMemberStatus(membersJson, "")
+                        Dim thirdIds As List(Of Guid) = GetArrayByMemberStatus(membersJson, "представитель")
                         recipientIds.AddRange(thirdIds)
-                        Dim fourthIds As List(Of Guid) = GetArrayByMemberStatus(membersJson, "")
+                        Dim fourthIds As List(Of Guid) = GetArrayByMemberStatus(membersJson, "иной")
                         recipientIds.AddRange(fourthIds)
                         generationForm.EditParamWithGuids("uchsobr", recipientIds, 0)
                     End Sub

@@ -106,17 +106,17 @@ Partial Public Class DocumentGenerationForm
                             Dim dealSumProp = GALRIRIX.GARTARO.Reports.BO.PropsBO.FindPropsRow(_generationContext.paramCache.Props, "deal_sum")
                             If dealSumProp IsNot Nothing Then
                                 Dim deal = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Сделки)(DealJson)
-                                ' The point is swapped for a comma before parsing, and TryParse
-                                ' uses the current culture. "1500.50" becomes "1500,50", which
-                                ' parses as 1500.5 only where the comma is the decimal separator.
+                                ' The point is swapped for a comma before parsing, and the sum is
+                                ' read with the comma as its decimal separator: "1500.50" becomes
+                                ' "1500,50", which parses as 1500.5 whatever the current culture.
                                 deal.Договор.Сумма = deal.Договор.Сумма?.Replace(".", ",")
                                 If Not String.IsNullOrEmpty(deal.Договор.Сумма) Then
                                     Dim sumText As String = deal.Договор.Сумма
                                     Dim parsedSum As Double = 0
                                     ' If the text does not parse, deal_sum keeps the value the
                                     ' generator gave it.
-                                    If Double.TryParse(sumText, parsedSum) Then
-                                        dealSumProp.value = StringUtils.FormatCurrency(Double.Parse(deal.Договор.Сумма))
+                                    If Double.TryParse(sumText, Globalization.NumberStyles.Float Or Globalization.NumberStyles.AllowThousands, Globalization.CultureInfo.GetCultureInfo("ru-RU"), parsedSum) Then
+                                        dealSumProp.value = StringUtils.FormatCurrency(parsedSum)
                                     End If
                                 End If
                             End If

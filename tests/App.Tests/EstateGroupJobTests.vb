@@ -155,10 +155,21 @@ Public Class EstateGroupJobTests
     End Sub
 
     ' The citizen's financial analysis report (FinancialAnalysisReporter, as the report menu starts
-    ' it behind its progress form) for a procedure with no court recorded: its data are gathered on
-    ' the report's own thread, and it goes on to open the report's page.
+    ' it behind its progress form) for a procedure with no court recorded, and a claim whose history
+    ' line came from a creditors' table with its entry date and no repayment date (ImportCreditor):
+    ' its data are gathered on the report's own thread, and it goes on to open the report's page.
     <Fact>
     Public Sub AnalysisReportOfAProcedureWithoutCourtGathersItsData()
+        Dim claimId = RegistryJobTests.RegisterClaim(_manProcId, "ООО Поставщик", 3, 0, 900D)
+        Dim history As New CreditorRegistryDS()
+        Dim line = CreditorClaimHistoryBO.NewCreditorClaimHistoryRow(history)
+        line.claim_id = claimId
+        line.number_line = 1
+        DBCommon.SetDbValue(line, "sum_paid", "100", DBCommon.DBTypeEnum.DecimalType)
+        DBCommon.SetDbValue(line, "date_paid", "", DBCommon.DBTypeEnum.DateType)
+        DBCommon.SetDbValue(line, "date_in", "10.01.2024", DBCommon.DBTypeEnum.DateType)
+        history.CreditorClaimHistory.AddCreditorClaimHistoryRow(line)
+        CreditorClaimHistoryBO.Create(history)
         Dim context = Threading.SynchronizationContext.Current
         Dim window As New WindowSteps()
         Threading.SynchronizationContext.SetSynchronizationContext(window)

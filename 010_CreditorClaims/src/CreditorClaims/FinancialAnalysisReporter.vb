@@ -204,11 +204,11 @@ Namespace CreditorClaims
                         Dim owner As CreditorRegistryDS.CreditorClaimRow = claims.Find(Function(row) row.claim_id = historyRow.claim_id)
                         If Not owner Is Nothing AndAlso Not owner.Isclaim_group_idNull AndAlso Not claim.Isclaim_group_idNull AndAlso owner.claim_group_id = claim.claim_group_id Then
                             historyItem.SumPaid = If(historyRow.Issum_paidNull(), Decimal.Zero, historyRow.sum_paid)
-                            historyItem.DateIn = If(historyRow.Isdate_inNull(), "", historyRow.date_paid.ToString())
+                            historyItem.DateIn = If(historyRow.Isdate_paidNull(), "", historyRow.date_paid.ToString())
                             historyItems.Add(historyItem)
                         Else
                             historyItem.SumPaid = If(historyRow.Issum_paidNull(), Decimal.Zero, historyRow.sum_paid)
-                            historyItem.DateIn = If(historyRow.Isdate_inNull(), "", historyRow.date_paid.ToString())
+                            historyItem.DateIn = If(historyRow.Isdate_paidNull(), "", historyRow.date_paid.ToString())
                             If claim.claim_id = historyRow.claim_id Then
                                 historyItems.Add(historyItem)
                             End If

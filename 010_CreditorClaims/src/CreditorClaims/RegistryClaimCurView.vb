@@ -52,7 +52,7 @@ Partial Public Class RegistryClaimCurView
             ' Claims dated after today count only toward the scheduled sum, so any amount paid on
             ' them is left out of the paid total. For example, 120,000 due with 30,000 paid plus a
             ' 50,000 claim dated tomorrow gives total 120,000, paid 30,000, scheduled 50,000.
-            If (creditorClaimRow.claim_date <= currentDate) Then
+            If (creditorClaimRow.Isclaim_dateNull() OrElse creditorClaimRow.claim_date <= currentDate) Then
                 totalValue += creditorClaimRow.claim_sum
                 totalMoneyAY = totalMoneyAY + creditorClaimRow._sum_paid
             Else
@@ -208,7 +208,7 @@ Partial Public Class RegistryClaimCurView
             For Each claim As GALRIRIX.GARTARO.Data.CreditorRegistryDS.CreditorClaimRow In creditorClaimRow
                 ' This is the same split as in UpdateTotals, applied to one queue's rows.
                 ' Future-dated claims go only to the scheduled sum.
-                If (claim.claim_date <= currentDate) Then
+                If (claim.Isclaim_dateNull() OrElse claim.claim_date <= currentDate) Then
                     totalValue += claim.claim_sum
                     totalMoneyAY = totalMoneyAY + claim._sum_paid
                 Else

@@ -4,8 +4,8 @@ using System.Windows.Forms;
 namespace GALRIRIX.Common
 {
 	/// <summary>
-	/// Hosts one UCProgress bound to a process; closing the form stops the process and detaches the
-	/// control from its progress events.
+	/// Hosts one UCProgress bound to a process; closing the form stops the process at its next
+	/// progress poll.
 	/// </summary>
 	public class FormProgress: Form
 	{

@@ -569,12 +569,12 @@ namespace GALRIRIX.Common
 			if (this.m_mutex != null)
 			{
 				// Stop is raised first; taking the mutex then waits for any log write in progress
-				// before m_Closed is set.
+				// before m_Closed is set. The progress handler stays attached: it is what hands the
+				// stop flag to the worker at its next poll.
 				this.m_Stop = true ;
 				this.m_mutex.WaitOne() ;
 				m_Closed = true ;
 				this.m_mutex.ReleaseMutex() ;
-				this.m_LongProcess.ProgressEvent -= this.m_ProgressHandler;
 			}
 		}
 
@@ -596,6 +596,8 @@ namespace GALRIRIX.Common
 		/// </param>
 		public void OnProgress(ProgressStopPauseEventArgs e)
 		{
+			// Once the window is closed, the stop flag reaches the worker without it.
+			if (m_Closed) { e.m_Stop = true; return; }
 			if (this.InvokeRequired)
 			{
 				OnProgress_ @delegate = 

@@ -1,0 +1,61 @@
+using System;
+using System.Threading;
+using System.Windows.Forms;
+using GALRIRIX.Common;
+using Xunit;
+
+namespace Common.Tests
+{
+	/// <summary>The progress window of a long process (FormProgress with its UCProgress).</summary>
+	public class ProgressTests
+	{
+		private class StepsProcess : LongProcess
+		{
+			public const int Count = 100;
+			public volatile int Steps;
+			public volatile bool Ended;
+			public Exception Error;
+			public override void Do()
+			{
+				try
+				{
+					for (Steps = 0; Steps < Count; Steps++)
+					{
+						Thread.Sleep(50);
+						if (ProcessProgress_DoStop(Count, Steps, null)) break;
+					}
+				}
+				catch (Exception e) { Error = e; }
+				finally { Ended = true; }
+			}
+		}
+
+		private static void PumpUntil(Func<bool> done)
+		{
+			DateTime end = DateTime.Now.AddSeconds(20);
+			while (!done() && DateTime.Now < end)
+			{
+				Application.DoEvents();
+				Thread.Sleep(10);
+			}
+		}
+
+		[Fact]
+		public void ClosingTheProgressWindowStopsTheProcess()
+		{
+			StepsProcess process = new StepsProcess();
+			FormProgress form = new FormProgress(process);
+			form.Show();
+			PumpUntil(() => process.Steps > 5);
+			form.Close();
+			PumpUntil(() => process.Ended);
+			// The worker's last step after Do has returned.
+			Thread.Sleep(200);
+			Application.DoEvents();
+
+			Assert.True(process.Ended);
+			Assert.Null(process.Error);
+			Assert.True(process.Steps < StepsProcess.Count, "the process ran all its steps after its window was closed");
+		}
+	}
+}

@@ -524,6 +524,8 @@ namespace GALRIRIX.Common
 		}
 		void Done()
 		{
+			// A closed window is left alone: Invoke on it throws on the worker and ends the program.
+			if (m_Closed) return;
 			if (this.InvokeRequired)
 			{
 				Done_ @delegate = 

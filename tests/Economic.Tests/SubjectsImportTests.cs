@@ -67,6 +67,31 @@ namespace Economic.Tests
 		}
 
 		[Fact]
+		public void DatesLeftEmptyInThePersonEditorStayEmpty()
+		{
+			GALRIRIX.Economic.Subjects.Mock.Home home = new GALRIRIX.Economic.Subjects.Mock.Home();
+			INaturalPerson person = home.AddNaturalPerson(null);
+			using (GALRIRIX.Economic.Subjects.UI.MinimumEditorPePro editor = new GALRIRIX.Economic.Subjects.UI.MinimumEditorPePro())
+			{
+				editor.DataLoad(person, home);
+				Wizard.Find<System.Windows.Forms.TextBox>(editor, "txtPspNo").Text = "123456";
+				Wizard.Find<System.Windows.Forms.TextBox>(editor, "txtBrDate").Text = "";
+				editor.DataSave(person);
+			}
+			IAdditionalDataNaturalPerson saved = (IAdditionalDataNaturalPerson)person;
+			Assert.Equal("123456", saved.Passport.Number);
+			Assert.Null(saved.Passport.DateOfIssuance);
+			Assert.Null(((IBorn)person).BirthDate);
+
+			using (GALRIRIX.Economic.Subjects.UI.MinimumEditorPePro editor = new GALRIRIX.Economic.Subjects.UI.MinimumEditorPePro())
+			{
+				editor.DataLoad(person, home);
+				Assert.Equal("", Wizard.Find<System.Windows.Forms.TextBox>(editor, "txtPspDate").Text);
+				Assert.Equal("", Wizard.Find<System.Windows.Forms.TextBox>(editor, "txtBrDate").Text);
+			}
+		}
+
+		[Fact]
 		public void PassportSeriesWrittenAsTwoPairsIsRead()
 		{
 			GALRIRIX.Economic.Subjects.Mock.NaturalPerson person = new GALRIRIX.Economic.Subjects.Mock.NaturalPerson();

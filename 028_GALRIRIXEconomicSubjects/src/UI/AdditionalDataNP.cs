@@ -117,12 +117,11 @@ namespace GALRIRIX.Economic.Subjects.UI
                 ((IEmployee)d).Position = txtOfficialCapacity.Text;
             }
 
-            // An empty box is stored as DateTime.MinValue, not null, so a later DataLoad formats
-            // that value instead of showing an empty box.
+            // An empty box is stored as null, which a later DataLoad shows as an empty box.
             if (txtPspDate.Text.Length > 0)
                 d.Passport.DateOfIssuance = DateTime.Parse(txtPspDate.Text);
             else
-                d.Passport.DateOfIssuance = DateTime.MinValue;
+                d.Passport.DateOfIssuance = null;
 
             d.Passport.Number = txtPspNo.Text;
             d.Passport.Series = txtPspSeria.Text;
@@ -133,7 +132,7 @@ namespace GALRIRIX.Economic.Subjects.UI
                 if (txtBrDate.Text.Length > 0)
                     ((IBorn)d).BirthDate = DateTime.Parse(txtBrDate.Text);
                 else
-                    ((IBorn)d).BirthDate = DateTime.MinValue;
+                    ((IBorn)d).BirthDate = null;
                 ((IBorn)d).BirthPlace = txtBrPlace.Text;
             }
 

@@ -22,13 +22,15 @@ namespace GALRIRIX.Economic.Subjects.Import
             if (!File.Exists(XLS_FileName_input) || !File.Exists(XML_SettingsFilename_input))
                 return;
             this.InputFile = new TableConnection(XLS_FileName_input);
+            Settings settings = DeserializeSettings(XML_SettingsFilename_input);
+            ISource source = this.InputFile.GetSource(settings.start_page);
             Step_ParseRows stepParseRows = new Step_ParseRows();
             // The time provider is static, so setting it here affects every parse-rows step.
             Step_ParseRowsBase.m_TimeProvider = m_TimeProvider;
+            // All rows of the chosen sheet are parsed as one block, and the accepted ones exported.
+            stepParseRows.DataLoad(settings, source, source.Count);
             stepParseRows.ApproveAll();
-            ArrayList outPutList = new ArrayList();
-            // The exporter is given a new, empty list, so the output XML holds no parsed rows.
-            new ExporterToXMLFile(outPutList, XML_ResultFilename_output).Do();
+            new ExporterToXMLFile(stepParseRows.ParsedSubjects, stepParseRows.ParsedSubjects_Count, XML_ResultFilename_output).Do();
             this.InputFile.Dispose();
         }
         private DataTable CreatePreviewTable(int number)

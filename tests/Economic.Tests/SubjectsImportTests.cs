@@ -47,6 +47,30 @@ namespace Economic.Tests
 		}
 
 		[Fact]
+		public void XlsTestHarnessWritesTheParsedPersons()
+		{
+			string dir = Wizard.NewFolder();
+			string csv = Path.Combine(dir, "контрагенты.csv");
+			File.WriteAllLines(csv, new[] {
+				"Иванов Иван Иванович;771234567890",
+				"Петрова Анна Сергеевна;500100732259" }, Encoding.UTF8);
+			string xls = Wizard.XlsFromCsv(csv);
+			Subjects.Settings saved = new Subjects.Settings { file_name = xls, type = SourceType.XLS };
+			saved.columns.Add(new Subjects.ColumnFormat { Name = "1", ParsersAsString = "T" });
+			saved.columns.Add(new Subjects.ColumnFormat { Name = "2", ParsersAsString = "i" });
+			string settings = Path.Combine(dir, "settings.xml");
+			saved.Save(settings);
+			string result = Path.Combine(dir, "result.xml");
+
+			new Subjects.TestImportXLS(xls, settings, result, new GALRIRIX.Common.SimpleTimeProvider());
+
+			string xml = File.ReadAllText(result, Encoding.Default);
+			Assert.Contains("Иванов", xml);
+			Assert.Contains("Сергеевна", xml);
+			Assert.Contains("500100732259", xml);
+		}
+
+		[Fact]
 		public void MergeKeepsTheFieldsChosenForTheMergedSubject()
 		{
 			GALRIRIX.Economic.Subjects.Mock.Home home = new GALRIRIX.Economic.Subjects.Mock.Home();

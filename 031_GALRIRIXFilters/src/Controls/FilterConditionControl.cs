@@ -110,16 +110,16 @@ namespace GALRIRIX.Filters.Controls
 
 		private int ReInitFilterEditorControl(Point location, int width)
 		{
-			// A SubFilterItem is edited through its Original item, while the editor still gets the
-			// outer item's specification.
 			m_ValueControl = FilterItem.Specification.CreateEditor(m_Home);
-			m_ValueControl.FilterItemSpec = FilterItem.Specification;
-			m_ValueControl.FilterItem = ((FilterItem as SubFilterItem) == null) ? FilterItem : (FilterItem as SubFilterItem).Original;
 
 			// 10 is the height returned when no editor is created.
 			int controlHeight = 10;
 			if(m_ValueControl != null)
 			{
+				// A SubFilterItem is edited through its Original item, while the editor still gets
+				// the outer item's specification.
+				m_ValueControl.FilterItemSpec = FilterItem.Specification;
+				m_ValueControl.FilterItem = ((FilterItem as SubFilterItem) == null) ? FilterItem : (FilterItem as SubFilterItem).Original;
 				UserControl currentControl = m_ValueControl as UserControl;
 
 				// Dock Fill lets the group box size the editor; the location and width set next

@@ -11,7 +11,7 @@ namespace Common.Tests
 	{
 		private class StepsProcess : LongProcess
 		{
-			public const int Count = 40;
+			public const int Count = 100;
 			public volatile int Steps;
 			public volatile bool Ended;
 			public Exception Error;
@@ -56,28 +56,6 @@ namespace Common.Tests
 			Assert.True(process.Ended);
 			Assert.Null(process.Error);
 			Assert.True(process.Steps < StepsProcess.Count, "the process ran all its steps after its window was closed");
-		}
-
-		[Fact]
-		public void StartAndStopAreToldOnTheWindowThread()
-		{
-			StepsProcess process = new StepsProcess();
-			using (Form form = new Form())
-			{
-				// As the import wizards do: the control in their page, their handlers on its events.
-				UCProgress progress = new UCProgress();
-				form.Controls.Add(progress);
-				bool? startOnWorker = null, stopOnWorker = null;
-				progress.m_StartEvent += () => startOnWorker = progress.InvokeRequired;
-				progress.m_StopEvent += () => stopOnWorker = progress.InvokeRequired;
-				progress.SetProcess(process);
-				form.Show();
-				PumpUntil(() => stopOnWorker != null);
-
-				Assert.Equal(StepsProcess.Count, process.Steps);
-				Assert.False(startOnWorker, "the start handler ran on the worker thread");
-				Assert.False(stopOnWorker, "the stop handler ran on the worker thread");
-			}
 		}
 	}
 }

@@ -69,7 +69,8 @@ namespace Search.Tests
 
             Assert.Single(new ObjectSearcher(objectsIndex).Find("Петров", SearchResultGroup.Contacts));
         }
-            // Two actions of one procedure share its manager, procedure and debtor ids in their keys; indexing
+
+        // Two actions of one procedure share its manager, procedure and debtor ids in their keys; indexing
         // the first again (its delete before the add) leaves the second found and the first once.
         [Fact]
         public void ActionIndexedAgainLeavesTheOtherActionOfItsProcedure()

@@ -423,7 +423,16 @@ namespace GALRIRIX.Common
 			                           bool force_refresh)
 		{
 			// The mutex serialises log writes with closing, so m_Closed cannot change halfway
-			// through appending a line.
+			// through appending a line. A write from the worker is handed to the window's thread
+			// first, so the worker never waits for that thread while holding the mutex.
+			if (this.InvokeRequired)
+			{
+				AppendLog_ @delegate = 
+					new AppendLog_(this.AppendLog);
+				this.Invoke (@delegate, 
+					new Object [] {txtLog, message, prefix, force_refresh});
+				return ;
+			}
 			if (this.m_mutex == null) return ;
 			this.m_mutex.WaitOne() ;
 			AppendLogInternal(txtLog,  message,  prefix,  force_refresh);

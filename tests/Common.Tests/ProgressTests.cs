@@ -57,5 +57,39 @@ namespace Common.Tests
 			Assert.Null(process.Error);
 			Assert.True(process.Steps < StepsProcess.Count, "the process ran all its steps after its window was closed");
 		}
+
+		[Fact]
+		public void PausingWhileTheWorkerWritesToTheLogDoesNotHang()
+		{
+			StepsProcess process = new StepsProcess();
+			bool paused = false;
+			// The window lives on a thread of its own, so a hang fails the test instead of stopping it.
+			Thread windowThread = new Thread(() =>
+			{
+				// As the import wizard does, the process is started once its page is shown.
+				Form form = new Form();
+				UCProgress progress = new UCProgress(true);
+				form.Controls.Add(progress);
+				form.Closing += progress.FormProgress_Closing;
+				// The window's next step, a click on Pause, comes while the worker writes its first log line.
+				progress.m_StartEvent += () => progress.BeginInvoke(new MethodInvoker(() =>
+				{
+					Thread.Sleep(500);
+					((Button)progress.Controls.Find("btnPause", true)[0]).PerformClick();
+					paused = true;
+					form.Close();
+				}));
+				form.Show();
+				progress.SetProcess(process);
+				progress.StartProcess();
+				PumpUntil(() => process.Ended);
+			});
+			windowThread.SetApartmentState(ApartmentState.STA);
+			windowThread.IsBackground = true;
+			windowThread.Start();
+
+			Assert.True(windowThread.Join(30000) && paused, "pausing the process hung");
+			Assert.True(process.Ended);
+		}
 	}
 }

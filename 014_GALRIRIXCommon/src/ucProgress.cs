@@ -507,6 +507,13 @@ namespace GALRIRIX.Common
 		}
         private void ProcessStart()
 		{
+			if (this.InvokeRequired)
+			{
+				StartHandler @delegate = 
+					new StartHandler(this.ProcessStart);
+				this.Invoke (@delegate);
+				return ;
+			}
 			btnClose.Enabled = false ;
 			if (this.m_StartEvent != null)
 				this.m_StartEvent() ;

@@ -168,6 +168,29 @@ Public Class EstateAccountingJobTests
         End Using
     End Sub
 
+    ' The same outcome reopened in its form and saved again: it keeps its one current claim.
+    <Fact>
+    Public Sub OutcomeSavedAgainKeepsItsOneCurrentClaim()
+        Dim accountId = Guid.NewGuid(), recipient = "ООО Уборка " & accountId.ToString("N").Substring(0, 8)
+        DataAccess.Execute("INSERT INTO Account (account_id, manproc_id, account_name, account_group) VALUES (@p0, @p1, 'Основной', 1)", Nothing, accountId, _manProcId)
+        LookupImportJobTests.NewContact(recipient, DBCommon.ContactType.Organization)
+        GartaroState.CurrentUser = New Global.GARTARO.Domain.User With {.Id = Guid.NewGuid()}
+        Dim model = "{""outcome"":{""accountGroup"":{""id"":""" & accountId.ToString() & """,""name"":""Основной""},""reason"":""Уборка склада""," &
+                    """recipient"":{""Наименование"":""" & recipient & """}},""payment"":{""sum"":""200"",""claimQueue"":{""name"":""в 1-ю очередь""}," &
+                    """doc"":{""num"":""8"",""name"":""Платежное поручение"",""date"":""11.03.2024""}},""commission"":{""thereIs"":false}}"
+        Dim transactionId As Guid
+        Using form As New OutcomeTransactionForm(_manProcId, Guid.Empty, Nothing)
+            Assert.True(form.CreateOutcome(model))
+            transactionId = form._transactionId
+        End Using
+        Dim claimId = AccountTransactionBO.GetById(transactionId, Nothing).AccountTransaction.Single().cur_claim_id
+        Using form As New OutcomeTransactionForm(_manProcId, transactionId, Nothing)
+            Assert.True(form.CreateOutcome(model))
+        End Using
+        Assert.Equal(claimId, AccountTransactionBO.GetById(transactionId, Nothing).AccountTransaction.Single().cur_claim_id)
+        Assert.Equal(1L, CLng(DataAccess.ExecuteScalar("SELECT COUNT(*) FROM CreditorClaim WHERE transaction_id = @p0", Nothing, transactionId)))
+    End Sub
+
     ' A movement on a deposit account (group 4) of a debtor with neither a deposit nor a pledge
     ' account is left out of the accounting's "Итоги" (AccountSummaryView), which still load.
     <Fact>

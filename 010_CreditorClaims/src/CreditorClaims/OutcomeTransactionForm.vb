@@ -157,7 +157,7 @@ Namespace CreditorClaims
             End If
             oAccountTran.transaction_type = TransactionType.Outcome
             If Not claimCur("name").Equals("не добавлять") Then
-                If Me.m_contractorId.Equals(Guid.Empty) Then
+                If Me.m_contractorId.Equals(Guid.Empty) AndAlso oAccountTran.Iscur_claim_idNull() Then
                     id_cur_claimcurrent = Guid.NewGuid
                     DBCommon.SetDbValue(oAccountTran, "cur_claim_id", id_cur_claimcurrent.ToString, DBCommon.DBTypeEnum.[Guid])
                 End If
@@ -264,7 +264,7 @@ Namespace CreditorClaims
                 End If
             End If
 
-            If Not claimCur("name").Equals("не добавлять") Then
+            If Not claimCur("name").Equals("не добавлять") AndAlso oAccountTran.cur_claim_id.Equals(id_cur_claimcurrent) Then
                 Dim queueNum As Integer
                 Select Case claimCur("name").ToString
                     Case "в 1-ю очередь"

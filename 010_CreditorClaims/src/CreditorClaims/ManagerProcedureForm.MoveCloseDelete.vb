@@ -146,74 +146,79 @@ Partial Public Class ManagerProcedureForm
 
   Private Sub AddCreditorClaim(contactRow As ContactDS.ContactRow, part As Byte, queue As Byte, procedureRow As ManagerProcedureDS.ManagerProcedureRow, claimMonth As Date, claimSum As Double, lastDate As Date)
     Dim trans As IDbTransaction = DB.g_Connection.BeginTransaction(IsolationLevel.ReadCommitted)
-    Dim rs As New CreditorRegistryDS
+    Try
+      Dim rs As New CreditorRegistryDS
 
-    Dim newCreditorRow As CreditorRegistryDS.CreditorClaimRow = CreditorClaimBO.NewCreditorClaimRow(rs)
+      Dim newCreditorRow As CreditorRegistryDS.CreditorClaimRow = CreditorClaimBO.NewCreditorClaimRow(rs)
 
-    newCreditorRow._contact_id = contactRow.contact_id
-    If lastDate.Year = claimMonth.Year AndAlso lastDate.Month = claimMonth.Month Then
+      newCreditorRow._contact_id = contactRow.contact_id
+      If lastDate.Year = claimMonth.Year AndAlso lastDate.Month = claimMonth.Month Then
 
-      newCreditorRow.claim_date = lastDate
-    Else
-      newCreditorRow.claim_date = New DateTime(claimMonth.Year, claimMonth.Month, Date.DaysInMonth(claimMonth.Year, claimMonth.Month))
-    End If
-
-    newCreditorRow.include = True
-
-    newCreditorRow.manproc_id = Me._manProcId
-    newCreditorRow.claim_sum = Math.Round(claimSum, 2)
-    newCreditorRow._part = part
-    newCreditorRow._name = contactRow.ContactFullName
-    newCreditorRow.number_line = CreditorClaimBO.GetNextNumberLine(Me._manProcId, queue, part, Guid.Empty, trans)
-    newCreditorRow.claim_no = CreditorClaimBO.GetNextNumber(Me._manProcId, Guid.Empty, queue, trans)
-
-    Dim prd As ProcedureDS = ProcedureBO.GetById(_procedureId, trans)
-    Dim drProcedure As ProcedureDS.ProcedureRow = prd.Procedure(0)
-    If Not drProcedure.Isparent_idNull Then
-      If drProcedure.parent_id = DBCommon.GetGuid(DBCommon.ManagerProcedureType.КонкурсноеПроизводство) _
-        OrElse drProcedure.parent_id = DBCommon.GetGuid(DBCommon.ManagerProcedureType.ОтсутствующийДолжник) Then
-        newCreditorRow.commitment = "Вознаграждение конкурсного управляющего"
-      ElseIf drProcedure.parent_id = DBCommon.GetGuid(DBCommon.ManagerProcedureType.Наблюдение) Then
-        newCreditorRow.commitment = "Вознаграждение временного управляющего"
-      ElseIf drProcedure.parent_id = DBCommon.GetGuid(DBCommon.ManagerProcedureType.РеструктуризацияДолгов) _
-        OrElse drProcedure.parent_id = DBCommon.GetGuid(DBCommon.ManagerProcedureType.РеализацияИмущества) Then
-        newCreditorRow.commitment = "Вознаграждение финансового управляющего"
-      ElseIf drProcedure.parent_id = DBCommon.GetGuid(DBCommon.ManagerProcedureType.ВнешнееУправление) Then
-        newCreditorRow.commitment = "Вознаграждение внешнего управляющего"
+        newCreditorRow.claim_date = lastDate
+      Else
+        newCreditorRow.claim_date = New DateTime(claimMonth.Year, claimMonth.Month, Date.DaysInMonth(claimMonth.Year, claimMonth.Month))
       End If
-    End If
-    Dim courtDs As ContactDS = ContactBO.GetById(procedureRow.contact_id, trans)
-      Dim courtName As String = String.Empty
-      courtName = StringUtils.GetTextToPadezh(courtDs.Contact.Item(0).lastname, Padezh.Родительный)
-    If courtName = String.Empty Then _
-      courtName = courtDs.Contact.Item(0).ContactFullName
 
-    If Not _generalTab.BeginFoundation.IsDefinition OrElse _generalTab.ManagerAssingFoundation.AsBeginFoundation Then
-      newCreditorRow.reason = "Определение " & courtName & " по делу № " & procedureRow.verdict_id & " от " & newCreditorRow.claim_date
-    ElseIf _generalTab.ManagerAssingFoundation.AsBeginFoundation = False Then
-      newCreditorRow.reason = "Решение " & courtName & " по делу № " & procedureRow.verdict_id & " от " & newCreditorRow.claim_date
-    End If
+      newCreditorRow.include = True
 
-    CreditorRegistryBO.GetByCreditor(Me._manProcId, queue, part, newCreditorRow._contact_id, rs, False, trans)
-    If rs.CreditorRegistry.Count = 0 Then
-      Dim rowRegistry As CreditorRegistryDS.CreditorRegistryRow = CreditorRegistryBO.NewCreditorRegistryRow(rs)
-      newCreditorRow.registry_id = rowRegistry.registry_id
-      rowRegistry.manproc_id = Me._manProcId
-      rowRegistry.queue = queue
-      rowRegistry.part = part
-      rowRegistry.creditor_no = CreditorRegistryBO.GetNextCreditorNumber(Me._manProcId, contactRow.contact_id, trans)
-      rowRegistry.number_line = CreditorRegistryBO.GetNextNumberLine(Me._manProcId, queue, part, Guid.Empty, trans)
-      rowRegistry.contact_id = contactRow.contact_id
-      rowRegistry.date_in = newCreditorRow.claim_date
-      rs.CreditorRegistry.AddCreditorRegistryRow(rowRegistry)
-    Else
-      newCreditorRow.registry_id = rs.CreditorRegistry(0).registry_id
-    End If
-    newCreditorRow.Setclaim_ref_idNull()
-    newCreditorRow._queue = rs.CreditorRegistry(0).queue
-    rs.CreditorClaim.AddCreditorClaimRow(newCreditorRow)
-    CreditorClaimBO.Create(rs, String.Empty, trans)
-    trans.Commit()
+      newCreditorRow.manproc_id = Me._manProcId
+      newCreditorRow.claim_sum = Math.Round(claimSum, 2)
+      newCreditorRow._part = part
+      newCreditorRow._name = contactRow.ContactFullName
+      newCreditorRow.number_line = CreditorClaimBO.GetNextNumberLine(Me._manProcId, queue, part, Guid.Empty, trans)
+      newCreditorRow.claim_no = CreditorClaimBO.GetNextNumber(Me._manProcId, Guid.Empty, queue, trans)
+
+      Dim prd As ProcedureDS = ProcedureBO.GetById(_procedureId, trans)
+      Dim drProcedure As ProcedureDS.ProcedureRow = prd.Procedure(0)
+      If Not drProcedure.Isparent_idNull Then
+        If drProcedure.parent_id = DBCommon.GetGuid(DBCommon.ManagerProcedureType.КонкурсноеПроизводство) _
+          OrElse drProcedure.parent_id = DBCommon.GetGuid(DBCommon.ManagerProcedureType.ОтсутствующийДолжник) Then
+          newCreditorRow.commitment = "Вознаграждение конкурсного управляющего"
+        ElseIf drProcedure.parent_id = DBCommon.GetGuid(DBCommon.ManagerProcedureType.Наблюдение) Then
+          newCreditorRow.commitment = "Вознаграждение временного управляющего"
+        ElseIf drProcedure.parent_id = DBCommon.GetGuid(DBCommon.ManagerProcedureType.РеструктуризацияДолгов) _
+          OrElse drProcedure.parent_id = DBCommon.GetGuid(DBCommon.ManagerProcedureType.РеализацияИмущества) Then
+          newCreditorRow.commitment = "Вознаграждение финансового управляющего"
+        ElseIf drProcedure.parent_id = DBCommon.GetGuid(DBCommon.ManagerProcedureType.ВнешнееУправление) Then
+          newCreditorRow.commitment = "Вознаграждение внешнего управляющего"
+        End If
+      End If
+      Dim courtDs As ContactDS = ContactBO.GetById(procedureRow.contact_id, trans)
+        Dim courtName As String = String.Empty
+        courtName = StringUtils.GetTextToPadezh(courtDs.Contact.Item(0).lastname, Padezh.Родительный)
+      If courtName = String.Empty Then _
+        courtName = courtDs.Contact.Item(0).ContactFullName
+
+      If Not _generalTab.BeginFoundation.IsDefinition OrElse _generalTab.ManagerAssingFoundation.AsBeginFoundation Then
+        newCreditorRow.reason = "Определение " & courtName & " по делу № " & procedureRow.verdict_id & " от " & newCreditorRow.claim_date
+      ElseIf _generalTab.ManagerAssingFoundation.AsBeginFoundation = False Then
+        newCreditorRow.reason = "Решение " & courtName & " по делу № " & procedureRow.verdict_id & " от " & newCreditorRow.claim_date
+      End If
+
+      CreditorRegistryBO.GetByCreditor(Me._manProcId, queue, part, newCreditorRow._contact_id, rs, False, trans)
+      If rs.CreditorRegistry.Count = 0 Then
+        Dim rowRegistry As CreditorRegistryDS.CreditorRegistryRow = CreditorRegistryBO.NewCreditorRegistryRow(rs)
+        newCreditorRow.registry_id = rowRegistry.registry_id
+        rowRegistry.manproc_id = Me._manProcId
+        rowRegistry.queue = queue
+        rowRegistry.part = part
+        rowRegistry.creditor_no = CreditorRegistryBO.GetNextCreditorNumber(Me._manProcId, contactRow.contact_id, trans)
+        rowRegistry.number_line = CreditorRegistryBO.GetNextNumberLine(Me._manProcId, queue, part, Guid.Empty, trans)
+        rowRegistry.contact_id = contactRow.contact_id
+        rowRegistry.date_in = newCreditorRow.claim_date
+        rs.CreditorRegistry.AddCreditorRegistryRow(rowRegistry)
+      Else
+        newCreditorRow.registry_id = rs.CreditorRegistry(0).registry_id
+      End If
+      newCreditorRow.Setclaim_ref_idNull()
+      newCreditorRow._queue = rs.CreditorRegistry(0).queue
+      rs.CreditorClaim.AddCreditorClaimRow(newCreditorRow)
+      CreditorClaimBO.Create(rs, String.Empty, trans)
+      trans.Commit()
+    Catch
+      trans.Rollback()
+      Throw
+    End Try
   End Sub
 
   Private Sub EnsureProcedureFolders(procedureRow As ManagerProcedureDS.ManagerProcedureRow, isManagerChanged As Boolean, oldManagerId As Guid)

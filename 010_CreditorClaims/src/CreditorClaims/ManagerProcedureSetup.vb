@@ -133,75 +133,80 @@ Namespace CreditorClaims
         Private Sub CreateManagerFeeClaim(ByVal contact As ContactDS.ContactRow, ByVal part As Byte, ByVal queue As Byte, ByVal manProcRow As ManagerProcedureDS.ManagerProcedureRow, ByVal claimMonth As Date, ByVal claimSum As Double, ByVal finishDate As Date)
             Dim transaction As IDbTransaction = DB.g_Connection.BeginTransaction(IsolationLevel.ReadCommitted)
 
-            Dim registryDs = New CreditorRegistryDS()
-            Dim cc_row As CreditorRegistryDS.CreditorClaimRow = CreditorClaimBO.NewCreditorClaimRow(registryDs)
-            cc_row._contact_id = contact.contact_id
+            Try
+                Dim registryDs = New CreditorRegistryDS()
+                Dim cc_row As CreditorRegistryDS.CreditorClaimRow = CreditorClaimBO.NewCreditorClaimRow(registryDs)
+                cc_row._contact_id = contact.contact_id
 
-            If finishDate.Year = claimMonth.Year AndAlso finishDate.Month = claimMonth.Month Then
-                cc_row.claim_date = finishDate
-            Else
-                cc_row.claim_date = New Date(claimMonth.Year, claimMonth.Month, DateTime.DaysInMonth(claimMonth.Year, claimMonth.Month))
-            End If
-            cc_row.include = True
-            cc_row.manproc_id = manProcRow.manproc_id
-            cc_row.claim_sum = CDec(claimSum)
-            cc_row._part = part
-            cc_row._name = contact.ContactFullName
-            cc_row.number_line = CreditorClaimBO.GetNextNumberLine(manProcRow.manproc_id, queue, part, Guid.Empty, transaction)
-            cc_row.claim_no = CreditorClaimBO.GetNextNumber(manProcRow.manproc_id, Guid.Empty, queue, transaction)
+                If finishDate.Year = claimMonth.Year AndAlso finishDate.Month = claimMonth.Month Then
+                    cc_row.claim_date = finishDate
+                Else
+                    cc_row.claim_date = New Date(claimMonth.Year, claimMonth.Month, DateTime.DaysInMonth(claimMonth.Year, claimMonth.Month))
+                End If
+                cc_row.include = True
+                cc_row.manproc_id = manProcRow.manproc_id
+                cc_row.claim_sum = CDec(claimSum)
+                cc_row._part = part
+                cc_row._name = contact.ContactFullName
+                cc_row.number_line = CreditorClaimBO.GetNextNumberLine(manProcRow.manproc_id, queue, part, Guid.Empty, transaction)
+                cc_row.claim_no = CreditorClaimBO.GetNextNumber(manProcRow.manproc_id, Guid.Empty, queue, transaction)
 
-            Dim p_row As ProcedureDS.ProcedureRow = ProcedureBO.GetById(manProcRow.procedure_id, transaction).Procedure(0)
-            If Not p_row.Isparent_idNull() Then
-                Dim commitment As String = String.Empty
-                ' The wording depends on the parent procedure type, and unknown types get the
-                ' bankruptcy wording. A null parent_id leaves commitment unset.
-                Select Case p_row.parent_id
-                    Case DBCommon.GetGuid(DBCommon.ManagerProcedureType.Preliminary) ' Наблюдение
-                        commitment = "Вознаграждение временного управляющего"
-                    Case DBCommon.GetGuid(DBCommon.ManagerProcedureType.Bankrotstvo),
-                         DBCommon.GetGuid(DBCommon.ManagerProcedureType.Extrajudicial) ' Банкротство
-                        commitment = "Вознаграждение конкурсного управляющего"
-                    Case DBCommon.GetGuid(DBCommon.ManagerProcedureType.SAFizface),
-                         DBCommon.GetGuid(DBCommon.ManagerProcedureType.SAFizul)
-                        commitment = "Вознаграждение финансового управляющего"
-                    Case DBCommon.GetGuid(DBCommon.ManagerProcedureType.SimpleAdministration)
-                        commitment = "Вознаграждение внешнего управляющего"
-                    Case Else
-                        commitment = "Вознаграждение конкурсного управляющего"
-                End Select
-                cc_row.commitment = commitment
-            End If
+                Dim p_row As ProcedureDS.ProcedureRow = ProcedureBO.GetById(manProcRow.procedure_id, transaction).Procedure(0)
+                If Not p_row.Isparent_idNull() Then
+                    Dim commitment As String = String.Empty
+                    ' The wording depends on the parent procedure type, and unknown types get the
+                    ' bankruptcy wording. A null parent_id leaves commitment unset.
+                    Select Case p_row.parent_id
+                        Case DBCommon.GetGuid(DBCommon.ManagerProcedureType.Preliminary) ' Наблюдение
+                            commitment = "Вознаграждение временного управляющего"
+                        Case DBCommon.GetGuid(DBCommon.ManagerProcedureType.Bankrotstvo),
+                             DBCommon.GetGuid(DBCommon.ManagerProcedureType.Extrajudicial) ' Банкротство
+                            commitment = "Вознаграждение конкурсного управляющего"
+                        Case DBCommon.GetGuid(DBCommon.ManagerProcedureType.SAFizface),
+                             DBCommon.GetGuid(DBCommon.ManagerProcedureType.SAFizul)
+                            commitment = "Вознаграждение финансового управляющего"
+                        Case DBCommon.GetGuid(DBCommon.ManagerProcedureType.SimpleAdministration)
+                            commitment = "Вознаграждение внешнего управляющего"
+                        Case Else
+                            commitment = "Вознаграждение конкурсного управляющего"
+                    End Select
+                    cc_row.commitment = commitment
+                End If
 
-            ' Fills registryDs with any existing registry row for this contact, queue and part.
-            ' That row is reused, so the creditor gets one registry row and one creditor number no
-            ' matter how many monthly claims are added.
-            CreditorRegistryBO.GetByCreditor(manProcRow.manproc_id, queue, part, cc_row._contact_id, registryDs, False, transaction)
-            If registryDs.CreditorRegistry.Count = 0 Then
-                Dim cr_row As CreditorRegistryDS.CreditorRegistryRow = CreditorRegistryBO.NewCreditorRegistryRow(registryDs)
-                cc_row.registry_id = cr_row.registry_id
-                cr_row.manproc_id = manProcRow.manproc_id
-                cr_row.queue = queue
-                cr_row.part = part
-                cr_row.creditor_no = CreditorRegistryBO.GetNextCreditorNumber(manProcRow.manproc_id, contact.contact_id, transaction)
-                cr_row.number_line = CreditorRegistryBO.GetNextNumberLine(manProcRow.manproc_id, queue, part, Guid.Empty, transaction)
-                cr_row.contact_id = contact.contact_id
-                cr_row.date_in = cc_row.claim_date
-                registryDs.CreditorRegistry.AddCreditorRegistryRow(cr_row)
-
-
-            Else
-                cc_row.registry_id = registryDs.CreditorRegistry(0).registry_id
-            End If
+                ' Fills registryDs with any existing registry row for this contact, queue and part.
+                ' That row is reused, so the creditor gets one registry row and one creditor number no
+                ' matter how many monthly claims are added.
+                CreditorRegistryBO.GetByCreditor(manProcRow.manproc_id, queue, part, cc_row._contact_id, registryDs, False, transaction)
+                If registryDs.CreditorRegistry.Count = 0 Then
+                    Dim cr_row As CreditorRegistryDS.CreditorRegistryRow = CreditorRegistryBO.NewCreditorRegistryRow(registryDs)
+                    cc_row.registry_id = cr_row.registry_id
+                    cr_row.manproc_id = manProcRow.manproc_id
+                    cr_row.queue = queue
+                    cr_row.part = part
+                    cr_row.creditor_no = CreditorRegistryBO.GetNextCreditorNumber(manProcRow.manproc_id, contact.contact_id, transaction)
+                    cr_row.number_line = CreditorRegistryBO.GetNextNumberLine(manProcRow.manproc_id, queue, part, Guid.Empty, transaction)
+                    cr_row.contact_id = contact.contact_id
+                    cr_row.date_in = cc_row.claim_date
+                    registryDs.CreditorRegistry.AddCreditorRegistryRow(cr_row)
 
 
-            cc_row.Setclaim_ref_idNull()
-            ' CreditorRegistry(0) is either the existing row or the one added above. That add must
-            ' happen first, or this index fails.
-            cc_row._queue = registryDs.CreditorRegistry(0).queue
-            registryDs.CreditorClaim.AddCreditorClaimRow(cc_row)
+                Else
+                    cc_row.registry_id = registryDs.CreditorRegistry(0).registry_id
+                End If
 
-            CreditorClaimBO.Create(registryDs, "", transaction)
-            transaction.Commit()
+
+                cc_row.Setclaim_ref_idNull()
+                ' CreditorRegistry(0) is either the existing row or the one added above. That add must
+                ' happen first, or this index fails.
+                cc_row._queue = registryDs.CreditorRegistry(0).queue
+                registryDs.CreditorClaim.AddCreditorClaimRow(cc_row)
+
+                CreditorClaimBO.Create(registryDs, "", transaction)
+                transaction.Commit()
+            Catch
+                transaction.Rollback()
+                Throw
+            End Try
 
         End Sub
 

@@ -222,6 +222,7 @@ Namespace CreditorClaims
                 Dim actions As ActionDS = ActionBO.GetByProcedureId(manProcRow.procedure_id, transaction)
                 ActionStatusBO.InsertActionStatuses(transaction, actions, manProcRow.manproc_id)
                 transaction.Commit()
+                transaction = Nothing
 
                 'В случае с предприятиями необходимо проверить:
                 '    Является ли текущий веденный должник банкомта (В этом случае создается справочник)
@@ -235,7 +236,7 @@ Namespace CreditorClaims
                 AppointmentBO.CreateAppointmentsByManProc(manProcRow, actions, GartaroState.CurrentUser, Nothing)
 
             Catch ex As Exception
-                transaction.Rollback()
+                If transaction IsNot Nothing Then transaction.Rollback()
             End Try
         End Sub
 

@@ -655,13 +655,13 @@ Partial Public Class TransactionEditForm
             inn = "7707120552"
         End If
 
-        Dim l_ContactDS As ContactDS = BO.ContactBO.ExistsByINNOGRN(inn, ogrn)
+        Dim l_ContactDS As ContactDS = If(isNewspaper, BO.ContactBO.ExistsByINN(inn), BO.ContactBO.ExistsByINNOGRN(inn, ogrn))
 
         If l_ContactDS.Contact.Count > 0 Then
             Me.ContactId = l_ContactDS.Contact(0).contact_id
             s = l_ContactDS.Contact(0).ContactFullName
         Else
-            For Each contragent As ContactLite In ContactAPI.Instance.SearchContragents(ogrn, New ContactAPI.SearchOptions)
+            For Each contragent As ContactLite In ContactAPI.Instance.SearchContragents(If(isNewspaper, inn, ogrn), New ContactAPI.SearchOptions)
                 Dim contactRow As ContactDS.ContactRow = BO.ContactBO.NewContactRow(l_ContactDS)
                 contactRow.inn = contragent.inn
                 contactRow.ogrn = contragent.ogrn

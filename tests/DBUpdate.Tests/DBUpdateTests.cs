@@ -4,6 +4,7 @@ using System.Linq;
 using GALRIRIX.GARTARO.DBUpdate.Controllers;
 using GALRIRIX.GARTARO.DBUpdate.DebtorDebt;
 using GALRIRIX.GARTARO.DBUpdate.DebtorDebtUpdate;
+using GALRIRIX.GARTARO.DBUpdate.DebtorFamily;
 using GALRIRIX.GARTARO.DBUpdate.DebtorUpdate;
 using GALRIRIX.GARTARO.DBUpdate.MailUpdate;
 using Npgsql;
@@ -107,6 +108,24 @@ namespace DBUpdate.Tests
 
             Assert.Equal("[{\"$type\":\"Mail.MarriageCertificateModel, Mail\"},{\"$type\":\"Mail.MarriageCertificateModel, Mail\"}]",
                          Execute(conn, "SELECT personList_json FROM MailOut WHERE mail_id = @p0", id));
+        }
+
+        [Fact]
+        public void DebtorFamily6300_KeepsTheBirthOfASpouseWithoutAPassport()
+        {
+            Guid id = Guid.NewGuid();
+            // The table the 6.300 script creates before this step runs.
+            Execute(conn, "CREATE TABLE DebtorFamily (id uuid PRIMARY KEY, debtor_id uuid, contact_id uuid, lastname text, firstname text, middlename text, sex boolean, inn text, snils text, "
+                    + "post_index text, region text, region_id smallint, city text, a_address text, birth_date timestamp, birth_place text, passport_serial text, passport_number text, "
+                    + "passport_given_by text, passport_given_code text, passport_given_date timestamp, certificates_json text, previous_data_json text, relationship smallint, is_dependent boolean, "
+                    + "is_heir boolean, living_wage_type smallint, no_pay_reason text, reach_age_notify smallint, request_foundation_type smallint, request_foundation_date timestamp, marriage_contracts_json text)");
+            Execute(conn, "INSERT INTO Deptor (deptor_id, name, json) VALUES (@p0, @p1, @p2)", id, "Иванов И.И.",
+                    "{\"spouses\":[{\"lastName\":\"Иванова\",\"firstName\":\"Мария\",\"birthDate\":\"1980-03-15\",\"birthPlace\":\"г. Тула\"}]}");
+
+            MoveDebtorJsonToDebtorFamilyTo6300.RunUpdate(new Version(6, 300), conn, null);
+
+            Assert.Equal(new DateTime(1980, 3, 15), Execute(conn, "SELECT birth_date FROM DebtorFamily WHERE debtor_id = @p0", id));
+            Assert.Equal("г. Тула", Execute(conn, "SELECT birth_place FROM DebtorFamily WHERE debtor_id = @p0", id));
         }
 
         private void AddDebt(string debtor, double summ, double exactSumm)

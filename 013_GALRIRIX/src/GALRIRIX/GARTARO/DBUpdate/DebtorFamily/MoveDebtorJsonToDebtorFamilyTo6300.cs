@@ -418,11 +418,11 @@ namespace GALRIRIX.GARTARO.DBUpdate.DebtorFamily
                 // Passport dates that are empty or fail to parse become null instead of failing
                 // the migration.
                 model.Passport.GivenDate = ConvertToDateTime(spouse.Passport.Date);
-                // Birth date and place are read only when a passport block exists. Without one
-                // they remain unset.
-                model.Passport.BirthDate = ConvertToDateTime(spouse.BirthDate);
-                model.Passport.BirthPlace = spouse.BirthPlace;
             }
+            // Birth date and place sit beside the passport block in the json, so they are read
+            // whether or not a passport block exists.
+            model.Passport.BirthDate = ConvertToDateTime(spouse.BirthDate);
+            model.Passport.BirthPlace = spouse.BirthPlace;
 
             DateTime? dateOfMarriage = null;
             DateTime? dateOfDivorce = null;

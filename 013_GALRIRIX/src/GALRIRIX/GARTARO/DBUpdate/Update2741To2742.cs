@@ -13,7 +13,8 @@ namespace GALRIRIX.GARTARO.DBUpdate
 {
     /// <summary>
     /// Upgrade step from 2.74.1 to 2.74.2. It rewrites the voting results stored in the json column
-    /// of every Assembly row, then adds any missing action-document links from an embedded file.
+    /// of every Assembly row that has a meeting id, then adds any missing action-document links
+    /// from an embedded file.
     /// </summary>
     public class Update2741To2742
     {
@@ -35,8 +36,8 @@ namespace GALRIRIX.GARTARO.DBUpdate
         {
             using (System.Data.IDbCommand cmd = conn.CreateCommand())
             {
-                // Every row is read, so the JSON of each meeting is parsed and serialized again
-                // even when it has no questions to convert.
+                // Every row is read, so the JSON of each meeting with an id is parsed and
+                // serialized again even when it has no questions to convert.
                 cmd.CommandText = string.Format("SELECT json FROM Assembly");
                 using (System.Data.IDataReader reader = cmd.ExecuteReader())
                 {
@@ -75,11 +76,11 @@ namespace GALRIRIX.GARTARO.DBUpdate
                                 questions["заявки"] = claims;
                                 
                                 jsonObj["вопросы"] = questions;
-                            }                    
 
-                            // This line parses the meeting id again outside the check above, so a
-                            // row with an empty id throws a FormatException here.
-                            UpdateRecord(new Guid(jsonObj["idСобрания"].ToString()), serializer.Serialize(jsonObj), conn);
+                                // A row with an empty id has nothing converted and no id to be
+                                // written back by, so only rows converted above are saved.
+                                UpdateRecord(creditorMeetingId, serializer.Serialize(jsonObj), conn);
+                            }                    
                         }
                     }
                 }

@@ -240,14 +240,14 @@ namespace GALRIRIX.GARTARO.DBUpdate
             try
             {
                 var options = new List<object>();
-                var yescc = 0f;
-                var yesptv = 0f;
-                var noacc = 0f;
-                var noptv = 0f;
-                var abscc = 0f;
-                var absptv = 0f;
-                var discicc = 0f;
-                var discitv = 0f;
+                var yescc = 0m;
+                var yesptv = 0m;
+                var noacc = 0m;
+                var noptv = 0m;
+                var abscc = 0m;
+                var absptv = 0m;
+                var discicc = 0m;
+                var discitv = 0m;
 
                 if (votes is object[] arrvotes)
                 {
@@ -270,20 +270,20 @@ namespace GALRIRIX.GARTARO.DBUpdate
                         switch (voteData["голосПоВопросу"].ToString())
                         {
                             case "yes":
-                                yescc = yescc + (float)claimsum;
-                                yesptv = yesptv + (float)sumperc * 100;
+                                yescc = yescc + claimsum;
+                                yesptv = yesptv + sumperc * 100;
                                 break;
                             case "no":
-                                noacc = noacc + (float)claimsum;
-                                noptv = noptv + (float)sumperc * 100;
+                                noacc = noacc + claimsum;
+                                noptv = noptv + sumperc * 100;
                                 break;
                             case "absent":
-                                abscc = abscc + (float)claimsum;
-                                absptv = absptv + (float)sumperc * 100;
+                                abscc = abscc + claimsum;
+                                absptv = absptv + sumperc * 100;
                                 break;
                             case "discard":
-                                discicc = discicc + (float)claimsum;
-                                discitv = discitv + (float)sumperc * 100;
+                                discicc = discicc + claimsum;
+                                discitv = discitv + sumperc * 100;
                                 break;
                         }
                     }
@@ -311,8 +311,8 @@ namespace GALRIRIX.GARTARO.DBUpdate
             try
             {
                 var options = new List<object>();
-                Dictionary<string, float> yescc = new Dictionary<string, float>();
-                Dictionary<string, float> yesptv = new Dictionary<string, float>();
+                Dictionary<string, decimal> yescc = new Dictionary<string, decimal>();
+                Dictionary<string, decimal> yesptv = new Dictionary<string, decimal>();
 
                 if (votingOptions is object[] arropt)
                 {
@@ -348,8 +348,8 @@ namespace GALRIRIX.GARTARO.DBUpdate
 
                                 // An answer that is not one of the declared option names throws
                                 // KeyNotFoundException, which aborts the whole update.
-                                yescc[answer] = yescc[answer] + (float)claimsum;
-                                yesptv[answer] = yesptv[answer] + (float)sumperc * 100;
+                                yescc[answer] = yescc[answer] + claimsum;
+                                yesptv[answer] = yesptv[answer] + sumperc * 100;
                             }
                         }
 
@@ -383,7 +383,7 @@ namespace GALRIRIX.GARTARO.DBUpdate
         /// Numbers are written as strings with a dot decimal separator whatever the current culture
         /// is. The percentage has 3 decimals and the sum has 2. Example: 1234.5 becomes "1234.50".
         /// </summary>
-        private object GetOptionRegistry(string name, string value, float percent, float claimSum)
+        private object GetOptionRegistry(string name, string value, decimal percent, decimal claimSum)
         {
             return new
             {

@@ -7,7 +7,7 @@ namespace GALRIRIX.Register
 	{
 		[GALRIRIX.Common.DataMap.CodeAndDescription("С", "Создано")]
 		Created,
-		[GALRIRIX.Common.DataMap.CodeAndDescription("С", "Опубликовано")]
+		[GALRIRIX.Common.DataMap.CodeAndDescription("U", "Опубликовано")]
 		Publicated,
 		[GALRIRIX.Common.DataMap.CodeAndDescription("P", "Упаковано")]
 		Packed,

@@ -255,11 +255,13 @@ Namespace AccountTransactionCommit
         CheckTransaction()
         DoCommit()
         _transaction.Commit()
-        ' Cleared only after the commit. On an exception the error box is shown and
-        ' _transaction is kept.
+        ' Cleared after the commit. On an exception the error box is shown and _transaction is
+        ' rolled back and cleared, so the connection is left without an open transaction.
         _transaction = Nothing
       Catch ex As Exception
         GALRIRIX.GARTARO.Common.Alert.ShowErrorBox(ex)
+        If _transaction IsNot Nothing Then _transaction.Rollback()
+        _transaction = Nothing
       End Try
     End Sub
 

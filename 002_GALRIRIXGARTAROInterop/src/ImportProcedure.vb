@@ -400,10 +400,10 @@ Namespace GALRIRIX.GARTARO.Interop
                             newRow.SetnotesNull()
                         End If
                         newRow.account_id = current.account_id
-                        If Not rowTransact.Isdeptor_account_idNull Then
-                            ' Any transaction that had a deptor account gets the single id
-                            ' returned by DeptorAccountBO.Create. This replaces the value mapped
-                            ' in GetAccountTransaction.
+                        If Not rowTransact.Isdeptor_account_idNull AndAlso Not Me.listIdDANew.Contains(rowTransact.deptor_account_id) Then
+                            ' A transaction keeps the deptor account mapped in
+                            ' GetAccountTransaction. Only one whose deptor account is not in the
+                            ' file gets the id returned by DeptorAccountBO.Create.
                             newRow.deptor_account_id = Me.deptoraccountId
                         End If
                         Me.importAccount.AccountTransaction.AddAccountTransactionRow(newRow)
@@ -545,8 +545,8 @@ Namespace GALRIRIX.GARTARO.Interop
                 importDeptorAccount.DeptorAccount(i).deptor_id = Me.m_deptorId
             Next
             If importDeptorAccount.DeptorAccount.Count > 0 Then
-                ' One id is kept for all deptor accounts. ImportIncomeOutcome uses it for every
-                ' transaction that refers to a deptor account.
+                ' The first account's id is kept. ImportIncomeOutcome uses it for a transaction
+                ' whose deptor account is not in the file.
                 Me.deptoraccountId = DeptorAccountBO.Create(importDeptorAccount)
             End If
 

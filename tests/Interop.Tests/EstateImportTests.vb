@@ -92,3 +92,75 @@ Public Class EstateImportTests
         Assert.Contains("Количество добавленых объектов основных средств: 0", log)
     End Sub
 End Class
+
+''' <summary>
+''' A procedure passed to another manager: written by ProcedureExport and read in by ImportProcedure,
+''' each as its form («Экспорт процедуры», «Импорт процедуры») runs it, with «Доходы и расходы» chosen.
+''' </summary>
+Public Class ProcedureImportTests
+    Implements IClassFixture(Of DatabaseFixture)
+
+    Public Sub New(ByVal fixture As DatabaseFixture)
+    End Sub
+
+    ' The incomes and the debtor's account each came to, one string a row.
+    Private Shared Function Movements(ByVal manprocId As Guid) As String()
+        Dim table = DataAccess.Fill(New DataTable(), "SELECT t.amount, d.account FROM AccountTransaction t JOIN Account a ON a.account_id = t.account_id " &
+                                    "LEFT JOIN DeptorAccount d ON d.deptor_account_id = t.deptor_account_id WHERE a.manproc_id = @p0 AND t.transaction_type = 1 ORDER BY 1", Nothing, manprocId)
+        Return table.Rows.Cast(Of DataRow)().Select(Function(r) String.Join("|", r.ItemArray)).ToArray()
+    End Function
+
+    ' A debtor with two accounts and an income into each: the received incomes keep their own accounts.
+    <Fact>
+    Public Sub EachIncomeKeepsTheDebtorsAccountItCameTo()
+        Dim mark = Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim debtors As New DeptorDS()
+        Dim debtor = DeptorBO.NewDeptorRow(debtors)
+        debtor.name = "ООО Два счёта " & mark
+        debtors.Deptor.AddDeptorRow(debtor)
+        DeptorBO.Create(debtors)
+        Dim procedures As New ManagerProcedureDS()
+        Dim procedure = ManagerProcedureBO.NewManagerProcedureRow(procedures)
+        procedure.procedure_id = New Guid("00000006-0000-0000-0000-000000000000")
+        procedure.deptor_id = debtor.deptor_id
+        procedure.manager_id = Guid.NewGuid()
+        procedures.ManagerProcedure.AddManagerProcedureRow(procedure)
+        ManagerProcedureBO.Create(procedures)
+        Dim debtorAccounts As New DeptorAccountDS()
+        For Each number In {"40702810" & mark & "0000", "40702810" & mark & "0001"}
+            Dim account = DeptorAccountBO.NewDeptorAccountRow(debtorAccounts)
+            account.deptor_id = debtor.deptor_id
+            account.account = number
+            debtorAccounts.DeptorAccount.AddDeptorAccountRow(account)
+        Next
+        DeptorAccountBO.Create(debtorAccounts)
+        Dim accounts As New AccountDS()
+        Dim group = AccountBO.NewAccountRow(accounts)
+        group.manproc_id = procedure.manproc_id
+        group.account_name = "Основной"
+        group.account_group = 1
+        accounts.Account.AddAccountRow(group)
+        AccountBO.Create(accounts, 0)
+        For i As Integer = 0 To 1
+            Dim income = AccountTransactionBO.NewAccountTransactionRow(accounts)
+            income.account_id = group.account_id
+            income.transaction_type = 1
+            income.transaction_date = #3/5/2024#
+            income.amount = 900 + i
+            income.deptor_account_id = debtorAccounts.DeptorAccount(i).deptor_account_id
+            accounts.AccountTransaction.AddAccountTransactionRow(income)
+        Next
+        AccountTransactionBO.Update(accounts)
+
+        Dim file = Path.Combine(Path.GetTempPath(), "procedure-" & mark & ".xml")
+        Dim export As New ProcedureExport(procedure.manproc_id, debtor.deptor_id, procedure.procedure_id, file, False, False, "1", False, False, False, True)
+        export.StartExport(New Threading.ManualResetEvent(False))
+        Dim receiverId = Guid.NewGuid()
+        Dim import As New ImportProcedure(receiverId, file, False, False, False, False, False, False, True)
+        import.StartImport(New Threading.ManualResetEvent(False))
+
+        Dim received = ManagerProcedureBO.GetByManagerId(receiverId).ManagerProcedure.Single()
+        Assert.Equal({"900|40702810" & mark & "0000", "901|40702810" & mark & "0001"}, Movements(procedure.manproc_id))
+        Assert.Equal(Movements(procedure.manproc_id), Movements(received.manproc_id))
+    End Sub
+End Class

@@ -644,9 +644,10 @@ namespace GALRIRIX.Economic.Import
 		}
 
 		/// <summary>
-		/// Saves progress after each block without conflicts. On the last block, settings are saved
-		/// with saved_line set to 0 so the file does not offer a resume, and then the value in
-		/// memory is put back.
+		/// Saves progress after each block without conflicts: the file gets the start of the next
+		/// block, so a session closed here and resumed does not import this block again. On the
+		/// last block, settings are saved with saved_line set to 0 so the file does not offer a
+		/// resume. Either way the value in memory is put back.
 		/// </summary>
 		protected virtual void ucImportProcess_m_StopEvent()
 		{
@@ -655,7 +656,9 @@ namespace GALRIRIX.Economic.Import
 			{
 				if (!ParsingFinished)
 				{
+					Settings.saved_line += RowsPerBlock;
 					FinalSaveSettings();
+					Settings.saved_line -= RowsPerBlock;
 				}
 				else
 				{
@@ -678,8 +681,8 @@ namespace GALRIRIX.Economic.Import
 		}
 
 		/// <summary>
-		/// Moves forward one block, or ends the session. Settings are saved before saved_line is
-		/// advanced, so the file keeps the start of the block that was just finished.
+		/// Moves forward one block, or ends the session. Settings are saved after saved_line is
+		/// advanced, so the file keeps the start of the next block, not of the one just finished.
 		/// </summary>
 		protected bool CheckForFinishedImportSession()
 		{
@@ -692,8 +695,8 @@ namespace GALRIRIX.Economic.Import
 			}
 			else
 			{
-				FinalSaveSettings();
 				Settings.saved_line += RowsPerBlock;
+				FinalSaveSettings();
 				return false;
 			}
 		}

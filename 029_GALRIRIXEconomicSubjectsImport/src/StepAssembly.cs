@@ -128,7 +128,11 @@ namespace GALRIRIX.Economic.Subjects.Import
 				{
 					if (!ParsingFinished)
 					{
+						// The file gets the start of the next block, so a session closed here and
+						// resumed does not import this block again.
+						Settings.saved_line += RowsPerBlock;
 						FinalSaveSettings();
+						Settings.saved_line -= RowsPerBlock;
 						return;
 					}
 					m_ButtonNext.Text = FinishButtonText;

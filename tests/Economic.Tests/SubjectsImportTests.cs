@@ -46,6 +46,57 @@ namespace Economic.Tests
 			Assert.Equal("771234567890", ((IRussianTaxInfo)persons[0]).INN);
 		}
 
+		// The wizard closed after the import of its first block of rows, then reopened and the
+		// session resumed: it goes on with the rows after that block, none is imported twice
+		// (StepAssemblyBase.ucImportProcess_m_StopEvent).
+		[Fact]
+		public void SessionClosedBetweenBlocksResumesAfterTheImportedBlock()
+		{
+			string dir = Wizard.NewFolder();
+			string csv = Path.Combine(dir, "контрагенты.csv");
+			File.WriteAllLines(csv, Enumerable.Range(0, StepAssemblyBase.RowsPerBlock + 1).Select(
+				i => string.Format("Иванов{0} Иван Иванович;7712345678{1:00}", (char)('а' + i), i)), Encoding.UTF8);
+			SaveCsvSettings(dir, csv, 0);
+
+			GALRIRIX.Economic.Subjects.Mock.Home home = new GALRIRIX.Economic.Subjects.Mock.Home();
+			using (Wizard wizard = new Wizard(new Subjects.WizardForm(new ImportSettings { Home = home, PathToDirectoryWithRecentSettings = dir, SourceFile = csv })))
+			{
+				Assert.Equal(StepAssemblyBase.Step.ChooseSource, wizard.Next());
+				Assert.Equal(StepAssemblyBase.Step.ChooseFormatForColumns, wizard.Next());
+				Assert.Equal(StepAssemblyBase.Step.ParseRows, wizard.Next());
+				// "Импорт" imports the block's rows, accepted as they were recognised.
+				wizard.Steps.m_ButtonNext.PerformClick();
+				for (int i = 0; i < 1000 && !(home.EconomicItems.Count == StepAssemblyBase.RowsPerBlock && wizard.Steps.m_ButtonNext.Enabled); i++) Wizard.Pump();
+				Assert.Equal(StepAssemblyBase.Step.ImportProces, (StepAssemblyBase.Step)wizard.Steps.CurrentStep);
+			}
+
+			using (Wizard wizard = new Wizard(new Subjects.WizardForm(new ImportSettings { Home = home, PathToDirectoryWithRecentSettings = dir, SourceFile = csv })))
+			{
+				StepAssemblyBase.Step step = StepAssemblyBase.Step.Start;
+				Wizard.Answering(Wizard.SayYes, () => step = wizard.Next());
+				Assert.Equal(StepAssemblyBase.Step.ParseRows, step);
+				Assert.Equal(StepAssemblyBase.Step.ImportProces, wizard.ImportAll());
+				Assert.Equal(StepAssemblyBase.Step.Close, wizard.Next());
+			}
+
+			INaturalPerson[] persons = home.EconomicItems.Cast<INaturalPerson>().ToArray();
+			Assert.Equal(StepAssemblyBase.RowsPerBlock + 1, persons.Length);
+			Assert.Equal("Ивановю", persons[StepAssemblyBase.RowsPerBlock].LastName);
+		}
+
+		/// <summary>
+		/// The settings an earlier run of the wizard left for the file: ';'-separated UTF-8, the
+		/// first column a full name, the second an INN, and the row the session stopped at.
+		/// </summary>
+		private static void SaveCsvSettings(string dir, string csv, int savedLine)
+		{
+			Subjects.Settings saved = new Subjects.Settings { file_name = csv, type = SourceType.CSV_AO, saved_line = savedLine };
+			saved.CsvProperty = new CSVProperties { Delimiter = ';', Encoding = "utf-8", WithDelimiter = true };
+			saved.columns.Add(new Subjects.ColumnFormat { Name = "1", ParsersAsString = "T" });
+			saved.columns.Add(new Subjects.ColumnFormat { Name = "2", ParsersAsString = "i" });
+			saved.Save(Path.Combine(dir, Path.GetFileNameWithoutExtension(csv) + ".import.settings.xml"));
+		}
+
 		[Fact]
 		public void XlsTestHarnessWritesTheParsedPersons()
 		{

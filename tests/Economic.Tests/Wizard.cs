@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Linq;
 using System.Threading;
 using System.Windows.Forms;
 using GALRIRIX.Common.UI.Dialogs;
@@ -64,6 +65,27 @@ namespace Economic.Tests
 		public void Dispose()
 		{
 			Form.Dispose();
+		}
+
+		/// <summary>
+		/// Runs the work while a timer hands each window that opens over the wizard (a question,
+		/// an error) to answer.
+		/// </summary>
+		public static void Answering(Action<Form> answer, Action work)
+		{
+			using (System.Windows.Forms.Timer timer = new System.Windows.Forms.Timer { Interval = 200 })
+			{
+				timer.Tick += delegate { foreach (Form f in Application.OpenForms.Cast<Form>().ToList()) answer(f); };
+				timer.Start();
+				work();
+			}
+		}
+
+		/// <summary>Says yes to a question box (Mono's MessageBoxForm).</summary>
+		public static void SayYes(Form f)
+		{
+			if (f.GetType().Name == "MessageBoxForm")
+				f.Controls.OfType<Button>().First(b => b.Text == "Yes" || b.Text == "&Yes" || b.Text == "Да").PerformClick();
 		}
 
 		/// <summary>A new empty folder for the file and the wizard's saved settings.</summary>

@@ -528,14 +528,22 @@ namespace GALRIRIX.Economic.Import
 
                 // create dataset for grid
                 grid.BeginInit();
-                ReloadGrid();
-                grid.DataSource = PreviewData;
-                DataRows_BindColumns(grid.Columns);
-                foreach (Xceed.Grid.Cell c in ((Xceed.Grid.CellRow)grid.DataRowTemplate).Cells)
+                try
                 {
-					c.KeyDown += new KeyEventHandler(this.dgrid_KeyDown);
-				}
-				grid.EndInit();
+                    ReloadGrid();
+                    grid.DataSource = PreviewData;
+                    DataRows_BindColumns(grid.Columns);
+                    foreach (Xceed.Grid.Cell c in ((Xceed.Grid.CellRow)grid.DataRowTemplate).Cells)
+                    {
+                        c.KeyDown += new KeyEventHandler(this.dgrid_KeyDown);
+                    }
+                }
+                finally
+                {
+                    // Ended even when the binding fails, else the grid stays in its init state and
+                    // shows no rows on the next load.
+                    grid.EndInit();
+                }
 				LoadData();
 				// Spinner values are source line numbers: with saved_line 200, first_line 2 and 50
 				// preview rows the range is 203..252, so Value minus Minimum is the grid row
@@ -553,6 +561,7 @@ namespace GALRIRIX.Economic.Import
 			catch (Exception e)
 			{
 				Console.WriteLine(e.ToString());
+				throw;
 			}
 		}
         /// <summary>

@@ -84,6 +84,48 @@ namespace Economic.Tests
 			Assert.Equal("Ивановю", persons[StepAssemblyBase.RowsPerBlock].LastName);
 		}
 
+		// An unfinished session resumed after its file was replaced by a shorter one: the rows to
+		// go on with can't be loaded, and the wizard says so and goes back to the choice of source
+		// instead of showing an empty parse step; started over, it shows the file's rows
+		// (Step_ParseRowsBase.DataLoad).
+		[Fact]
+		public void ResumedSessionWhoseRowsCantBeLoadedIsReported()
+		{
+			string dir = Wizard.NewFolder();
+			string csv = Path.Combine(dir, "контрагенты.csv");
+			File.WriteAllLines(csv, new[] {
+				"Иванов Иван Иванович;771234567890",
+				"Петрова Анна Сергеевна;500100732259" }, Encoding.UTF8);
+			SaveCsvSettings(dir, csv, StepAssemblyBase.RowsPerBlock);
+
+			ImportSettings settings = new ImportSettings { Home = new GALRIRIX.Economic.Subjects.Mock.Home(), PathToDirectoryWithRecentSettings = dir, SourceFile = csv };
+			using (Wizard wizard = new Wizard(new Subjects.WizardForm(settings)))
+			{
+				bool told = false;
+				StepAssemblyBase.Step step = StepAssemblyBase.Step.Start;
+				Wizard.Answering(f =>
+				{
+					Wizard.SayYes(f);
+					if (f.GetType().Name == "FormError") { told = true; f.Close(); }
+				}, () => step = wizard.Next());
+				Assert.True(told);
+				Assert.Equal(StepAssemblyBase.Step.ChooseType, step);
+
+				// The user starts over from the first row: the file's rows are shown.
+				Wizard.Answering(f =>
+				{
+					Wizard.SayNo(f);
+					if (f.GetType().Name == "FormError") f.Close();
+				}, () =>
+				{
+					Assert.Equal(StepAssemblyBase.Step.ChooseSource, wizard.Next());
+					Assert.Equal(StepAssemblyBase.Step.ChooseFormatForColumns, wizard.Next());
+					Assert.Equal(StepAssemblyBase.Step.ParseRows, wizard.Next());
+				});
+				Assert.Equal(2, Wizard.Find<Xceed.Grid.GridControl>(Wizard.Find<System.Windows.Forms.Panel>(wizard.Steps, "pnlGrid")).DataRows.Count);
+			}
+		}
+
 		/// <summary>
 		/// The settings an earlier run of the wizard left for the file: ';'-separated UTF-8, the
 		/// first column a full name, the second an INN, and the row the session stopped at.

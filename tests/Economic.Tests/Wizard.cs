@@ -88,6 +88,13 @@ namespace Economic.Tests
 				f.Controls.OfType<Button>().First(b => b.Text == "Yes" || b.Text == "&Yes" || b.Text == "Да").PerformClick();
 		}
 
+		/// <summary>Says no to a question box (Mono's MessageBoxForm).</summary>
+		public static void SayNo(Form f)
+		{
+			if (f.GetType().Name == "MessageBoxForm")
+				f.Controls.OfType<Button>().First(b => b.Text == "No" || b.Text == "&No" || b.Text == "Нет").PerformClick();
+		}
+
 		/// <summary>A new empty folder for the file and the wizard's saved settings.</summary>
 		public static string NewFolder()
 		{

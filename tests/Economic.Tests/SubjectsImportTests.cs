@@ -46,6 +46,25 @@ namespace Economic.Tests
 			Assert.Equal("771234567890", ((IRussianTaxInfo)persons[0]).INN);
 		}
 
+		// A file saved with a byte-order mark (as Notepad saves UTF-8): the source step's preview
+		// shows the first value as written, without the mark (CSVReader).
+		[Fact]
+		public void PreviewOfAFileWithAByteOrderMarkShowsTheFirstValueAsWritten()
+		{
+			string dir = Wizard.NewFolder();
+			string csv = Path.Combine(dir, "контрагенты.csv");
+			File.WriteAllLines(csv, new[] { "Иванов Иван Иванович;771234567890" }, Encoding.UTF8);
+			SaveCsvSettings(dir, csv, 0);
+
+			ImportSettings settings = new ImportSettings { Home = new GALRIRIX.Economic.Subjects.Mock.Home(), PathToDirectoryWithRecentSettings = dir, SourceFile = csv };
+			using (Wizard wizard = new Wizard(new Subjects.WizardForm(settings)))
+			{
+				Assert.Equal(StepAssemblyBase.Step.ChooseSource, wizard.Next());
+				Xceed.Grid.GridControl preview = Wizard.Find<Xceed.Grid.GridControl>(wizard.Steps, "gridData");
+				Assert.Equal("Иванов Иван Иванович", (string)preview.DataRows[0].Cells[0].Value);
+			}
+		}
+
 		// The wizard closed after the import of its first block of rows, then reopened and the
 		// session resumed: it goes on with the rows after that block, none is imported twice
 		// (StepAssemblyBase.ucImportProcess_m_StopEvent).

@@ -163,7 +163,7 @@ namespace GALRIRIX.Economic.Import.CSV_AO
 		/// <summary>
 		/// Resolves the encoding, skips any byte-order mark, counts the lines and parses the first
 		/// line only to learn the column count; the stream is rewound so that reading starts at the
-		/// file's beginning.
+		/// first data byte, after the mark.
 		/// </summary>
 		public CSVReader(string file, CSVProperties properties)
 		{
@@ -220,7 +220,7 @@ namespace GALRIRIX.Economic.Import.CSV_AO
 			_columnHeader = GetStringCsv(_reader.ReadLine());
 			// DiscardBufferedData is required after moving Position, otherwise the next ReadLine
 			// would return text buffered from the header read.
-			_reader.BaseStream.Position = 0;
+			_reader.BaseStream.Position = _dataStart;
 			_reader.DiscardBufferedData();
 		}
 		#region CSVReader Methods
@@ -236,13 +236,13 @@ namespace GALRIRIX.Economic.Import.CSV_AO
 		private int GetCountCsvLine()
 		{
 			int count = 0;
-			_reader.BaseStream.Position = 0;
+			_reader.BaseStream.Position = _dataStart;
 			while (!_reader.EndOfStream)
 			{
 				string str = _reader.ReadLine();
 				if (str != null) count++;
 			}
-			_reader.BaseStream.Position = 0;
+			_reader.BaseStream.Position = _dataStart;
 			return count;
 		}
 		public IEnumerable<string> ReadHeader()

@@ -263,13 +263,15 @@ namespace GALRIRIX.Economic.Import.CSV_AO
 			{
 				column.Append(str[i]);
 				// Cuts a column every WidthColumn characters; with width 3, "abcdefgh" gives "abc"
-				// and "def", and the trailing partial "gh" is never added.
+				// and "def", and the trailing partial "gh" is added after the loop.
 				if ((i + 1) % WidthColumn == 0 && i != 0)
 				{
 					columns.Add(column.ToString().Trim());
                     column.Length = 0;
 				}
 			}
+			if (column.Length > 0)
+				columns.Add(column.ToString().Trim());
 		}
 		/// <summary>
 		/// Парсинг данных из понятного строкового формата

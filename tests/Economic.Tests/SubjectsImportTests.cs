@@ -65,6 +65,35 @@ namespace Economic.Tests
 			}
 		}
 
+		// A file whose first line ends in an empty value (a person without an INN, as Excel saves
+		// it): the INN column of the lines below is shown and imported (CSVReader).
+		[Fact]
+		public void FileWhoseFirstLineEndsEmptyKeepsTheColumnsOfTheLinesBelow()
+		{
+			string dir = Wizard.NewFolder();
+			string csv = Path.Combine(dir, "контрагенты.csv");
+			File.WriteAllLines(csv, new[] {
+				"Иванов Иван Иванович;",
+				"Петрова Анна Сергеевна;500100732259" }, Encoding.UTF8);
+			SaveCsvSettings(dir, csv, 0);
+
+			GALRIRIX.Economic.Subjects.Mock.Home home = new GALRIRIX.Economic.Subjects.Mock.Home();
+			using (Wizard wizard = new Wizard(new Subjects.WizardForm(new ImportSettings { Home = home, PathToDirectoryWithRecentSettings = dir, SourceFile = csv })))
+			{
+				Assert.Equal(StepAssemblyBase.Step.ChooseSource, wizard.Next());
+				Xceed.Grid.GridControl preview = Wizard.Find<Xceed.Grid.GridControl>(wizard.Steps, "gridData");
+				Assert.Equal("500100732259", (string)preview.DataRows[1].Cells[1].Value);
+				Assert.Equal(StepAssemblyBase.Step.ChooseFormatForColumns, wizard.Next());
+				Assert.Equal(StepAssemblyBase.Step.ParseRows, wizard.Next());
+				Assert.Equal(StepAssemblyBase.Step.ImportProces, wizard.ImportAll());
+				Assert.Equal(StepAssemblyBase.Step.Close, wizard.Next());
+			}
+
+			INaturalPerson[] persons = home.EconomicItems.Cast<INaturalPerson>().ToArray();
+			Assert.Equal(2, persons.Length);
+			Assert.Equal("500100732259", ((IRussianTaxInfo)persons[1]).INN);
+		}
+
 		// The wizard closed after the import of its first block of rows, then reopened and the
 		// session resumed: it goes on with the rows after that block, none is imported twice
 		// (StepAssemblyBase.ucImportProcess_m_StopEvent).

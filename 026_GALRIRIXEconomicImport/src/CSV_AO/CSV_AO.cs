@@ -161,9 +161,9 @@ namespace GALRIRIX.Economic.Import.CSV_AO
         }
 
 		/// <summary>
-		/// Resolves the encoding, skips any byte-order mark, counts the lines and parses the first
-		/// line only to learn the column count; the stream is rewound so that reading starts at the
-		/// first data byte, after the mark.
+		/// Resolves the encoding, skips any byte-order mark, counts the lines and parses them to
+		/// learn the column count; the stream is rewound so that reading starts at the first data
+		/// byte, after the mark.
 		/// </summary>
 		public CSVReader(string file, CSVProperties properties)
 		{
@@ -218,8 +218,13 @@ namespace GALRIRIX.Economic.Import.CSV_AO
 			StartWithLineNumber = 1;
 			//чтение первой строки что б получить информацию о количестве колонок
 			_columnHeader = GetStringCsv(_reader.ReadLine());
+			// A line ending in empty values ("Иванов;") gives fewer columns than the lines below
+			// it, so the header is padded with empty values up to the longest line.
+			foreach (List<string> line in ReadLine())
+				while (_columnHeader.Count < line.Count)
+					_columnHeader.Add(string.Empty);
 			// DiscardBufferedData is required after moving Position, otherwise the next ReadLine
-			// would return text buffered from the header read.
+			// would return text buffered from the reads above.
 			_reader.BaseStream.Position = _dataStart;
 			_reader.DiscardBufferedData();
 		}

@@ -161,9 +161,9 @@ namespace GALRIRIX.Economic.Import.CSV_AO
         }
 
 		/// <summary>
-		/// Resolves the encoding, skips any byte-order mark, counts the lines and parses the first
-		/// line only to learn the column count; the stream is rewound so that reading starts at the
-		/// file's beginning.
+		/// Resolves the encoding, skips any byte-order mark, counts the lines and parses them to
+		/// learn the column count; the stream is rewound so that reading starts at the first data
+		/// byte, after the mark.
 		/// </summary>
 		public CSVReader(string file, CSVProperties properties)
 		{
@@ -218,9 +218,14 @@ namespace GALRIRIX.Economic.Import.CSV_AO
 			StartWithLineNumber = 1;
 			//чтение первой строки что б получить информацию о количестве колонок
 			_columnHeader = GetStringCsv(_reader.ReadLine());
+			// A line ending in empty values ("Иванов;") gives fewer columns than the lines below
+			// it, so the header is padded with empty values up to the longest line.
+			foreach (List<string> line in ReadLine())
+				while (_columnHeader.Count < line.Count)
+					_columnHeader.Add(string.Empty);
 			// DiscardBufferedData is required after moving Position, otherwise the next ReadLine
-			// would return text buffered from the header read.
-			_reader.BaseStream.Position = 0;
+			// would return text buffered from the reads above.
+			_reader.BaseStream.Position = _dataStart;
 			_reader.DiscardBufferedData();
 		}
 		#region CSVReader Methods
@@ -236,13 +241,13 @@ namespace GALRIRIX.Economic.Import.CSV_AO
 		private int GetCountCsvLine()
 		{
 			int count = 0;
-			_reader.BaseStream.Position = 0;
+			_reader.BaseStream.Position = _dataStart;
 			while (!_reader.EndOfStream)
 			{
 				string str = _reader.ReadLine();
 				if (str != null) count++;
 			}
-			_reader.BaseStream.Position = 0;
+			_reader.BaseStream.Position = _dataStart;
 			return count;
 		}
 		public IEnumerable<string> ReadHeader()
@@ -263,13 +268,15 @@ namespace GALRIRIX.Economic.Import.CSV_AO
 			{
 				column.Append(str[i]);
 				// Cuts a column every WidthColumn characters; with width 3, "abcdefgh" gives "abc"
-				// and "def", and the trailing partial "gh" is never added.
+				// and "def", and the trailing partial "gh" is added after the loop.
 				if ((i + 1) % WidthColumn == 0 && i != 0)
 				{
 					columns.Add(column.ToString().Trim());
                     column.Length = 0;
 				}
 			}
+			if (column.Length > 0)
+				columns.Add(column.ToString().Trim());
 		}
 		/// <summary>
 		/// Парсинг данных из понятного строкового формата

@@ -513,6 +513,7 @@ namespace GALRIRIX.Economic.Import
 		#region methods for importing and filling the table
 		public void DataLoad(SettingsBase settings, ISource source, int RowsPerBlock)
 		{
+			bool binding = false;
 			try
 			{
 				m_Source = source;
@@ -530,6 +531,7 @@ namespace GALRIRIX.Economic.Import
                 grid.BeginInit();
                 try
                 {
+                    binding = true;
                     ReloadGrid();
                     grid.DataSource = PreviewData;
                     DataRows_BindColumns(grid.Columns);
@@ -537,6 +539,7 @@ namespace GALRIRIX.Economic.Import
                     {
                         c.KeyDown += new KeyEventHandler(this.dgrid_KeyDown);
                     }
+                    binding = false;
                 }
                 finally
                 {
@@ -561,7 +564,11 @@ namespace GALRIRIX.Economic.Import
 			catch (Exception e)
 			{
 				Console.WriteLine(e.ToString());
-				throw;
+				// Rows that were loaded but whose grid can't bind its columns (more parsed columns
+				// than the preview row holds) stay for the import, as before; any other failure,
+				// a block with no rows among them, is passed on.
+				if (!binding || PreviewData.Count == 0)
+					throw;
 			}
 		}
         /// <summary>

@@ -88,6 +88,21 @@ Public Class MailJobTests
         Assert.Null(Cases.MailOutController.MakeMailRegistry(_manProcId, Letters()))
     End Sub
 
+    ' "Создать файл для загрузки на сайт Почты России" in a registry's card whose name was cleared:
+    ' the save fails, so the card stays open and no file is asked for.
+    <Fact>
+    Public Sub PostFileIsNotAskedForWhenTheRegistryFailsToSave()
+        NewLetter("3", "ФНС России")
+        Dim registry = Cases.MailOutController.MakeMailRegistry(_manProcId, Letters())
+        Using card As New MailIn.MailRegistryPropsForm(_manProcId, registry.registry_id, GartaroState.CurrentUser.Id, False, False)
+            ProcedureJobTests.ClosingWindows(Sub() card.Show())
+            card.Controls.Find("txtDocumentName", True).Single().Text = String.Empty
+            ProcedureJobTests.ClosingWindows(Sub() CType(card.Controls.Find("btnGeneratePrMail", True).Single(), Button).PerformClick())
+            Assert.Equal(DialogResult.None, card.DialogResult)
+            Assert.False(card._isBatchSubmitted)
+        End Using
+    End Sub
+
     ' "Печать" in each mail section prints its journal of the selected records.
     <Fact>
     Public Sub EachJournalIsPrinted()

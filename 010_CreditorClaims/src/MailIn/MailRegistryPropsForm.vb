@@ -983,15 +983,15 @@ Public Class MailRegistryPropsForm
     ''' moving it below the SetDbValue calls would make every field read as unchanged. After that
     ''' the registry row is saved, then modified letters, then deleted letters. Portal shipments are
     ''' synced only after the deletions are written. Any exception is shown and sets DialogResult to
-    ''' None, so the dialog stays open.
+    ''' None, so the dialog stays open. Returns whether the registry was saved.
     ''' </summary>
-    Private Sub SaveRegistry(Optional skipLog As Boolean = False)
+    Private Function SaveRegistry(Optional skipLog As Boolean = False) As Boolean
         Me.Cursor = Cursors.WaitCursor
         Try
             If Not ValidateForm() Then
                 ' None keeps the modal dialog open when the save was started by OK.
                 DialogResult = DialogResult.None
-                Return
+                Return False
             End If
             If _isCreating Then
                 _logText = BuildCreateLog()
@@ -1038,15 +1038,15 @@ Public Class MailRegistryPropsForm
             If Settings.Instance.ASaveLog And Not skipLog AndAlso CreditorClaims.StartupModule.PendingConfig.MaxDeptors = 0 Then
                 SaveLog()
             End If
-            Return
+            Return True
         Catch ex As Exception
             Alert.ShowErrorBox(ex)
             DialogResult = DialogResult.None
-            Return
+            Return False
         Finally
             Me.Cursor = Cursors.Default
         End Try
-    End Sub
+    End Function
 
     ''' <summary>
     ''' Portal removal runs only when there are ids to remove and a licence. The batch is then
@@ -1249,8 +1249,8 @@ Public Class MailRegistryPropsForm
     End Sub
 
     ''' <summary>
-    ''' Requires uniform declared values. The submitted flag is set before saving, and the dialog
-    ''' closes with OK.
+    ''' Requires uniform declared values. The submitted flag is set by a successful save, and only
+    ''' then does the dialog close with OK.
     ''' </summary>
     Private Sub btnGeneratePrMail_Click(sender As Object, e As EventArgs) Handles btnGeneratePrMail.Click
         Try
@@ -1266,8 +1266,8 @@ Public Class MailRegistryPropsForm
             Alert.Warning(Me, "Невозможно создать файл для почты россии." & vbCrLf & "В одном реестре не могут находиться Исходящие c указанной и неуказанной объявленной ценностью")
             Return
         End If
-        _isBatchSubmitted = True
-        SaveRegistry(False)
+        _isBatchSubmitted = SaveRegistry(False)
+        If Not _isBatchSubmitted Then Return
         TrackAction("Создать файл для загрузки на сайт Почты России")
         DialogResult = DialogResult.OK
     End Sub
@@ -1464,7 +1464,7 @@ Public Class MailRegistryPropsForm
                 Me.Cursor = Cursors.Default
                 Return
             End If
-            SaveRegistry(True)
+            If Not SaveRegistry(True) Then Return
             senderErrors = CreditorClaims.RussianPostService.GetSenderNameErrors(mails)
             If senderErrors <> String.Empty Then
                 Alert.Warning(Me, "Невозможно создать партию отправлений." & vbCrLf & vbCrLf & senderErrors)

@@ -1128,11 +1128,14 @@ err:
 
     Private Sub GenerateNotifyAsWordDoWork(sender As Object, e As DoWorkEventArgs)
         Try
-            Enabled = False
+            ' The view and its browser belong to the window's thread; the worker hands them to it.
+            Invoke(Sub()
+                       Enabled = False
 
-            NotificationWebBrowser.ObjectForScripting = Me
+                       NotificationWebBrowser.ObjectForScripting = Me
 
-            NotificationWebBrowser.Navigate(PathHelper.CreditorMeetingNotification)
+                       NotificationWebBrowser.Navigate(PathHelper.CreditorMeetingNotification)
+                   End Sub)
         Catch exception As Exception
             Progress.ShowError(Me, exception.Message, exception)
         End Try
@@ -1146,11 +1149,14 @@ err:
 
     Private Sub SaveNotificationAsPDFDoWork(sender As Object, e As DoWorkEventArgs)
         Try
-            Enabled = False
+            ' The view and its browser belong to the window's thread; the worker hands them to it.
+            Invoke(Sub()
+                       Enabled = False
 
-            NotificationWebBrowser.ObjectForScripting = Me
+                       NotificationWebBrowser.ObjectForScripting = Me
 
-            NotificationWebBrowser.Navigate(PathHelper.CreditorMeetingNotification)
+                       NotificationWebBrowser.Navigate(PathHelper.CreditorMeetingNotification)
+                   End Sub)
         Catch exception As Exception
             Progress.ShowError(Me, exception.Message, exception)
         End Try

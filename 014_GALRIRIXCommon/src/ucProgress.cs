@@ -367,18 +367,11 @@ namespace GALRIRIX.Common
 		}
 
 		/// <summary>
-		/// The builder keeps the full log, and the Save button writes out the box's text.
+		/// The builder keeps the full log, and the Save button writes out the box's text. Runs on
+		/// the window's thread, where AppendLog hands each line.
 		/// </summary>
 		void AppendLogInternal (System.Windows.Forms.TextBox txtLog, string message,  string prefix,  bool force_refresh)
 		{
-			if (this.InvokeRequired)
-			{
-				AppendLog_ @delegate = 
-					new AppendLog_(this.AppendLogInternal);
-				this.Invoke (@delegate, 
-					new Object [] {txtLog, message, prefix, force_refresh});
-				return ;
-			}
             // After the closing handler sets m_Closed, lines are dropped instead of being written
             // to a control that may already be disposed.
             if (!m_Closed)

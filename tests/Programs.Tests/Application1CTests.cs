@@ -81,5 +81,27 @@ namespace Programs.Tests
             Assert.True(cp.SetConnectionSettings(GALRIRIX.Interop.Application1C.Version.r1С80, "Usr=\"Ivan\";Pwd=\"a;b\";File=\"C:\\Base\";"));
             Assert.Equal("C:\\Base", cp.LocalFile1C);
         }
+
+        public class PlatformOperation
+        {
+            private int entry;
+            public double GetEntryByNumber(object number) { entry = Convert.ToInt32(number); return entry <= 2 ? 1.0 : 0.0; }
+            public double Sum { get { return entry * 100.0; } }
+        }
+
+        public class PlatformDocument
+        {
+            public object Operation { get; } = new PlatformOperation();
+        }
+
+        [Fact]
+        public void Entry_by_number_reads_that_entry_of_the_operation()
+        {
+            var document = new GALRIRIX.Interop.Application1C.Objects.Document(null);
+            document.Update(new PlatformDocument());
+
+            Assert.Equal(200.0, document.Operation.Entry(2).Sum);
+            Assert.Null(document.Operation.Entry(3));
+        }
     }
 }

@@ -344,10 +344,11 @@ namespace Accounting {
 		/// <returns></returns>
 		public GALRIRIX.Interop.Application1C.Interfaces.IOperation Entry(params object[] args)
 		{
-			// Each call makes a new wrapper bound to the GetEntryByNumber result. It is not
-			// cached, unlike Debit and Credit.
+			// GetEntryByNumber answers only a flag: it makes that entry the operation's current one,
+			// so this operation, whose Sum, Debit and Credit then read it, is returned; null when
+			// there is no such entry.
 			return 
-				(GALRIRIX.Interop.Application1C.Interfaces.IOperation)new AccountingOperation(this).Update(InvokeMethod("GetEntryByNumber", args));
+				GetEntryByNumber(args) ? this : null;
 		}
 
 		/// <summary>

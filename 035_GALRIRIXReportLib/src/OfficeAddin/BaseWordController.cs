@@ -125,6 +125,9 @@ namespace GALRIRIX.ReportLib.OfficeAddin {
 		}
 		
 		public void ValidateFields(){ 
+			// The marks made here are taken off again before the document is saved.
+			_word.DocumentBeforeSave -= Application_DocumentBeforeSave;
+			_word.DocumentBeforeSave += Application_DocumentBeforeSave;
 			foreach(Word.Field fld in _word.ActiveDocument.Fields){
 				MarkValid(fld.Result.Font, CheckField(MSWordEditor.GetFieldName(fld)));
 			}
@@ -137,8 +140,10 @@ namespace GALRIRIX.ReportLib.OfficeAddin {
 		}
 
 		/// <summary>
-		/// Validity borders are removed before close and save so the colour marking never ends up
-		/// in the saved document.
+		/// Validity borders are removed before save (ValidateFields attaches the handler) so the
+		/// colour marking never ends up in the saved document; the close handler is attached by
+		/// nothing, as the Word referenced here raises no DocumentBeforeClose, and a changed
+		/// document that is kept on close is saved first.
 		/// </summary>
 		private void Application_DocumentBeforeClose(Microsoft.Office.Interop.Word.Document Doc, ref bool Cancel){
 			ClearMarkFields (Doc);

@@ -148,7 +148,7 @@ namespace GALRIRIX.Common
 		public static UCProgress CreateWithCloseButton ()
 		{
 			UCProgress ucp = new UCProgress ();
-			ucp.btnClose.Visible = true;
+			ucp.ShowCloseButton();
 			return ucp ;
 
 		}

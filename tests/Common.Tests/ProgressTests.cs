@@ -91,5 +91,14 @@ namespace Common.Tests
 			Assert.True(windowThread.Join(30000) && paused, "pausing the process hung");
 			Assert.True(process.Ended);
 		}
+
+		[Fact]
+		public void TheFactorysCloseButtonIsNotCoveredByStop()
+		{
+			UCProgress progress = UCProgress.CreateWithCloseButton();
+			Control stop = progress.Controls.Find("btnFinish", true)[0];
+			Control close = progress.Controls.Find("btnClose", true)[0];
+			Assert.False(stop.Bounds.IntersectsWith(close.Bounds), "Stop lies over Close");
+		}
 	}
 }

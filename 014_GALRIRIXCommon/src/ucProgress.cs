@@ -523,11 +523,11 @@ namespace GALRIRIX.Common
 			{
 
                 this.AppendLog ("Остановлено", true);
-				// The worker reads this flag at its next progress call and Do then returns.
+				// The worker reads this flag at its next progress call and Do then returns; Done
+				// then raises Stop, once the worker has ended.
 				m_Stop = true ;
 				btnPause.Enabled = false ;
 				btnFinish.Enabled = false ;
-                this.ProcessStop ();
 			}
 
 		}
@@ -547,8 +547,12 @@ namespace GALRIRIX.Common
 			btnFinish.Enabled = false ;
             this.ProcessStop () ;
 			this.AppendLog ("Конец", true, " }}");
-			this.progressBar.Value=100;
-            this.lblPercents.Text="100%";
+			// A process stopped early keeps the percent it reached.
+			if (!m_Stop)
+			{
+				this.progressBar.Value=100;
+				this.lblPercents.Text="100%";
+			}
 		}
 
 		/// <summary>

@@ -1,4 +1,5 @@
 using System;
+using System.Linq;
 using System.Threading;
 using System.Windows.Forms;
 using GALRIRIX.Common;
@@ -90,6 +91,44 @@ namespace Common.Tests
 
 			Assert.True(windowThread.Join(30000) && paused, "pausing the process hung");
 			Assert.True(process.Ended);
+		}
+
+		[Fact]
+		public void StoppingEarlyTellsStopOnceAndKeepsThePercentReached()
+		{
+			StepsProcess process = new StepsProcess();
+			Form form = new Form();
+			UCProgress progress = new UCProgress(true);
+			form.Controls.Add(progress);
+			form.Closing += progress.FormProgress_Closing;
+			int stops = 0;
+			progress.m_StopEvent += () => stops++;
+			form.Show();
+			progress.SetProcess(process);
+			PumpUntil(() => process.Steps > 5);
+			((Button)progress.Controls.Find("btnPause", true)[0]).PerformClick();
+			// The user confirms the early stop in the question box.
+			using (System.Windows.Forms.Timer yes = new System.Windows.Forms.Timer { Interval = 200 })
+			{
+				yes.Tick += delegate
+				{
+					foreach (Form f in Application.OpenForms.Cast<Form>().ToList())
+						if (f.GetType().Name == "MessageBoxForm")
+							f.Controls.OfType<Button>().First(b => b.Text == "Yes" || b.Text == "&Yes" || b.Text == "Да").PerformClick();
+				};
+				yes.Start();
+				((Button)progress.Controls.Find("btnFinish", true)[0]).PerformClick();
+			}
+			PumpUntil(() => process.Ended && stops > 0);
+			// The worker's Done after Do has returned.
+			Thread.Sleep(200);
+			Application.DoEvents();
+			int percent = ((ProgressBar)progress.Controls.Find("progressBar", true)[0]).Value;
+			form.Close();
+
+			Assert.True(process.Steps < StepsProcess.Count);
+			Assert.Equal(1, stops);
+			Assert.True(percent < 100, "a stopped process is shown as done");
 		}
 
 		[Fact]

@@ -115,7 +115,7 @@ Partial Public Class ManagerProcedureForm
       dateEnd = Util.ParseDate(finishDate, Util.DateFormat.Default)
     End If
 
-    If dateBegin.Year <> dateEnd.Year OrElse dateBegin.Month <> dateEnd.Month Then
+    If dateBegin <> Date.MinValue AndAlso (dateBegin.Year <> dateEnd.Year OrElse dateBegin.Month <> dateEnd.Month) Then
       Try
         'Получем сумму вознаграждения по процедуре
         Dim managerFee As Decimal = CDec(IIf(Not String.IsNullOrEmpty(_additionalTab.ManagerFee), _additionalTab.ManagerFee, 0))

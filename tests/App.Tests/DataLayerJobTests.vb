@@ -73,6 +73,22 @@ Public Class DataLayerJobTests
         Assert.Equal({0D, 0D, 0D, 0D}, claims.Select(Function(c) c.claim_sum))
     End Sub
 
+    ' The same with a finish date and no order date: with no start, no fee claims are made.
+    <Fact>
+    Public Sub RegisteredProcedureWithoutStartGetsNoClaims()
+        Dim bo As New ProcedureRegisterBO(DBCommon.g_Connection, _managerId)
+        Dim info As New CourtProcedureInfo With {.ManagerId = _managerId, .ProcedureType = DBCommon.GetGuid(DBCommon.ManagerProcedureType.Konkurs),
+            .OrderNumber = "А40-7/2024", .OrderDate = "", .FinishDate = "16.04.2024", .Debtor = New CourtDebtorInfo With {.ShortName = "ООО Восход", .Inn = "7701000007"}}
+        Dim temp = bo.UpdateTempRecordsId(info, bo.CreateTempRecords(_managerId))
+        info.Debtor.Id = temp.DebtorId
+        info.ManProcId = temp.ManProcId
+        bo.UpdateDebtorAndSaveProcedure(info, False, GartaroState.CurrentUser.Id)
+
+        ProcedureJobTests.ClosingWindows(Sub() Call New ManagerProcedureSetup(temp).Execute())
+
+        Assert.Empty(CreditorClaimBO.GetAllByManProcId(info.ManProcId, False).CreditorClaim)
+    End Sub
+
     ' The action log (MainMenuController's ShowUserDialog) opens on an entry whose user was deleted:
     ' its operator is empty.
     <Fact>

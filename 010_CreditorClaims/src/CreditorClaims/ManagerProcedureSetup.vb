@@ -50,8 +50,8 @@ Namespace CreditorClaims
 
         Private Sub CreateManagerFeeClaims(ByVal manProcRow As ManagerProcedureDS.ManagerProcedureRow)
             ' Both dates stay Date.MinValue when their columns are null. The manager appointment
-            ' date takes priority over the procedure start. If all the columns are null, both
-            ' dates are equal and no claims are made.
+            ' date takes priority over the procedure start. Without a start date no claims are
+            ' made, as the months would be counted from year one.
             Dim finishDate As Date
             Dim startDate As Date
             If Not manProcRow.Isassigned_manager_resoluteNull() Then
@@ -61,8 +61,9 @@ Namespace CreditorClaims
             End If
             If Not manProcRow.Isprocedure_finishNull() Then finishDate = manProcRow.procedure_finish
 
-            ' Claims are made only when start and finish fall in different months.
-            If startDate.Year <> finishDate.Year OrElse startDate.Month <> finishDate.Month Then
+            ' Claims are made only when there is a start, and start and finish fall in different
+            ' months.
+            If startDate <> Date.MinValue AndAlso (startDate.Year <> finishDate.Year OrElse startDate.Month <> finishDate.Month) Then
                 Dim managerDs As ManagerDS = ManagerBO.GetById(manProcRow.manager_id)
 
                 ' The manager's contact is found by INN, with quotes doubled to keep the filter

@@ -1501,7 +1501,7 @@ Namespace CreditorClaims
             typeDocument = ActionDocumentBO.GetByDocumentAndProcedure(GARTAROState.ProcedureID, templateId)
             If typeDocument.ActionDocument.Count = 0 Then
                 Dim message As String = String.Empty
-                Select Case manProcData.ManagerProcedure(0).p_parent_id
+                Select Case If(manProcData.ManagerProcedure(0).Isp_parent_idNull, Guid.Empty, manProcData.ManagerProcedure(0).p_parent_id)
                     Case DBCommon.GetGuid(DBCommon.ManagerProcedureType.ReturnDeptorProty)
                         message = "ОДс - старая редакция"
                     Case DBCommon.GetGuid(DBCommon.ManagerProcedureType.AbsenceControl)

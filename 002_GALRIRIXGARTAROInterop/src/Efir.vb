@@ -28,14 +28,13 @@ Namespace GALRIRIX.GARTARO.Interop
         End Sub
 
         Private Sub InitializeActionController(ByVal inn As String)
-            ' Only 10-digit and 12-digit INNs create a controller. Any other length leaves
-            ' actionCntrl as it was, so the calls that follow use the controller from an earlier
-            ' call, or Nothing on the first call.
+            ' A 12-digit INN takes the person's configuration. Any other INN, an empty one among
+            ' them, takes the legal-person configuration, as EfirAuth does without a debtor.
             Select Case inn.Length
-                Case 10
-                    actionCntrl = New ActionController("ActionConfig.xml")
                 Case 12
                     actionCntrl = New ActionController("ActionConfigPhysical.xml")
+                Case Else
+                    actionCntrl = New ActionController("ActionConfig.xml")
             End Select
         End Sub
 
@@ -310,7 +309,7 @@ Namespace GALRIRIX.GARTARO.Interop
                                                 IIf(deptorRow.IscityNull, "", deptorRow.city), _
                                                 IIf(deptorRow.Isa_addressNull, "", deptorRow.a_address))
             ' Any INN longer than nine characters takes the parsed-name branch, and that includes
-            ' both lengths accepted by InitializeActionController. The separate last_name,
+            ' the 10-digit and the 12-digit INN. The separate last_name,
             ' first_name and middle_name columns are read only for shorter INNs.
             If deptorRow.inn.Length > 9 Then
                 Dim arrFio As String() = StringUtils.GetFioAndType(deptorRow.name)

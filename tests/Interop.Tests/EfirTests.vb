@@ -1,8 +1,12 @@
 Imports System.Collections.Generic
 Imports GALRIRIX.GARTARO.Interop
 
-''' <summary>The lot text of the trade message (Efir.GetLotInfo, as PostTradeMessage builds it).</summary>
+''' <summary>The lot text of the trade message (Efir.GetLotInfo, as PostTradeMessage builds it), and the robot that a message opens.</summary>
 Public Class EfirTests
+    Implements IClassFixture(Of DatabaseFixture)
+
+    Public Sub New(ByVal fixture As DatabaseFixture)
+    End Sub
 
     ''' <summary>A bidding whose trade start, application dates and platform are not set yet gets blanks in their place.</summary>
     <Fact>
@@ -17,6 +21,29 @@ Public Class EfirTests
         Assert.Contains("лот № 1: Станок, начальная цена продажи: 1000 руб.", text)
         Assert.Contains("Дата и время начала представления предложений о цене: __.__._____ в __:__", text)
         Assert.Contains("начало __.__._____ в __:__, окончание __.__._____ в __:__", text)
+    End Sub
+
+    ''' <summary>
+    ''' «Добавить должника» for a debtor whose INN is not filled in yet opens the robot with the
+    ''' legal-person configuration, not with the one of the debtor posted before.
+    ''' </summary>
+    <Fact>
+    Public Sub DebtorWithoutInnGetsTheLegalPersonRobot()
+        Dim managerId = Guid.NewGuid(), personId = Guid.NewGuid(), firmId = Guid.NewGuid()
+        DataAccess.Execute("INSERT INTO Manager (manager_id, lastname, firstname, middlename, efir_login, efir_pswd) VALUES (@p0, 'Робов', 'Иван', 'Петрович', 'robov', 'secret')", Nothing, managerId)
+        DataAccess.Execute("INSERT INTO Deptor (deptor_id, name, inn) VALUES (@p0, 'Иванов Иван Иванович', '771234567890'), (@p1, 'ООО Новая', NULL)", Nothing, personId, firmId)
+
+        Dim configs As New List(Of String)
+        For Each deptorId In {personId, firmId}
+            Efir.CreateNewDeptor(managerId, deptorId, Guid.Empty)
+            ' Application.OpenForms, reached through the form's base type: this project has no reference to Windows Forms.
+            Dim windows As IEnumerable = GetType(GALRIRIX.EfirLib.BrowserForm).BaseType.Assembly.GetType("System.Windows.Forms.Application").GetProperty("OpenForms").GetValue(Nothing)
+            Dim form = windows.OfType(Of GALRIRIX.EfirLib.BrowserForm)().Single()
+            configs.Add(form.Controller.ConfigName)
+            CObj(form).Close()
+        Next
+
+        Assert.Equal({"ActionConfigPhysical.xml", "ActionConfig.xml"}, configs)
     End Sub
 
 End Class

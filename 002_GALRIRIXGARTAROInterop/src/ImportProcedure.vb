@@ -555,8 +555,9 @@ Namespace GALRIRIX.GARTARO.Interop
                 ' linked to the deptor below.
                 Me.currentContact = GetNewContact(importContact, Me.currentContact)
                 If isCheck Then
-                    ' With isCheck set, existing contacts that match by name or id are overwritten
-                    ' from the file after their old values are saved into description.
+                    ' With isCheck set, existing contacts that match by id, or by name without
+                    ' another INN, are overwritten from the file after their old values are saved
+                    ' into description.
                     GetOldPropertyToContact(importContact)
                 End If
 
@@ -1480,7 +1481,7 @@ Namespace GALRIRIX.GARTARO.Interop
 
         ''' <summary>
         ''' An imported contact is new only if no contact in the database matches it by id, by inn,
-        ''' by ogrn, or by full name when it has neither inn nor ogrn. Example: an imported contact
+        ''' by ogrn, or by a full name that is not empty when it has neither inn nor ogrn. Example: an imported contact
         ''' with inn 123 and a stored contact with inn 123 is not new. An imported contact with a
         ''' different inn is new even if its name is already stored, because the name counts only
         ''' when both inn and ogrn are empty.
@@ -1489,7 +1490,7 @@ Namespace GALRIRIX.GARTARO.Interop
             Dim oldContacts As List(Of ContactDS.ContactRow) = ContactBO.GetAll("").Contact.ToList()
             Dim newList As List(Of ContactDS.ContactRow) = _
               importContact.Contact.Where(Function(newRow) oldContacts.Any(Function(oldRow) oldRow.contact_id = newRow.contact_id _
-              OrElse (oldRow.ContactFullName = newRow.ContactFullName AndAlso newRow.IsinnNull AndAlso _
+              OrElse (oldRow.ContactFullName = newRow.ContactFullName AndAlso newRow.ContactFullName <> String.Empty AndAlso newRow.IsinnNull AndAlso _
               newRow.IsogrnNull) OrElse (Not newRow.IsinnNull AndAlso oldRow.inn = newRow.inn) OrElse (Not newRow.IsogrnNull AndAlso oldRow.ogrn = newRow.ogrn)) = False).ToList()
             For Each item As ContactDS.ContactRow In newList
                 Dim currentRow As ContactDS.ContactRow = newContacts.Contact.NewContactRow
@@ -1517,7 +1518,10 @@ Namespace GALRIRIX.GARTARO.Interop
 
             For i As Integer = 0 To newContact.Count - 1
                 For j As Integer = 0 To newContacts.Contact.Count - 1
-                    If newContacts.Contact(j).ContactFullName = newContact(i).ContactFullName OrElse _
+                    ' A name matches only when it is not empty and the two INNs, where both are
+                    ' set, are the same: a namesake with another INN is another contact.
+                    If (newContacts.Contact(j).ContactFullName = newContact(i).ContactFullName AndAlso newContact(i).ContactFullName <> String.Empty AndAlso _
+                    (newContact(i).IsinnNull OrElse newContacts.Contact(j).IsinnNull OrElse newContacts.Contact(j).inn = newContact(i).inn)) OrElse _
                     newContacts.Contact(j).contact_id = newContact(i).contact_id Then
                         ' Before it is overwritten, the existing contact's description is replaced
                         ' with a text snapshot of its current values.

@@ -163,4 +163,32 @@ Public Class ProcedureImportTests
         Assert.Equal({"900|40702810" & mark & "0000", "901|40702810" & mark & "0001"}, Movements(procedure.manproc_id))
         Assert.Equal(Movements(procedure.manproc_id), Movements(received.manproc_id))
     End Sub
+
+    ' The contacts of the file: a firm whose namesake is stored with another INN, and a contact
+    ' without a name while one without a name is stored, are both new; and, the stored contacts
+    ' overwritten from the file (CheckBoxProperties ticked), neither overwrites the stored one.
+    <Fact>
+    Public Sub ImportedContactLeavesANamesakeWithAnotherInnAndTheNamelessAlone()
+        Dim mark = Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim digits = New Random().Next(100000, 999999).ToString()
+        Dim stored As New ContactDS(), imported As New ContactDS()
+        For Each ds In {stored, imported}
+            Dim firm = ContactBO.NewContactRow(ds)
+            firm.lastname = "ООО Тёзка " & mark
+            firm.inn = If(ds Is stored, "7701", "7702") & digits
+            ds.Contact.AddContactRow(firm)
+            Dim nameless = ContactBO.NewContactRow(ds)
+            nameless.shortname = If(ds Is stored, "Старый ", "Новый ") & mark
+            ds.Contact.AddContactRow(nameless)
+            ContactBO.FillContactFullName(ds)
+        Next
+        ContactBO.Create(stored)
+
+        Dim import As New ImportProcedure(Guid.NewGuid(), Nothing, True, False, False, False, False, False, False)
+        Assert.Equal(2, import.GetNewContact(imported, New ContactDS()).Contact.Count)
+        import.GetOldPropertyToContact(imported)
+
+        Assert.Equal("7701" & digits, ContactBO.GetById(stored.Contact(0).contact_id).Contact(0).inn)
+        Assert.Equal("Старый " & mark, ContactBO.GetById(stored.Contact(1).contact_id).Contact(0).shortname)
+    End Sub
 End Class

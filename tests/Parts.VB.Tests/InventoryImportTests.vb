@@ -13,10 +13,10 @@ Public Class InventoryImportTests
     End Sub
 
     ''' <summary>An inventory of fixed assets (OKUD 0317001) with its column-number row and two assets.</summary>
-    Private Shared Function WriteInventory(secondName As String) As String
+    Private Shared Function WriteInventory(secondName As String, Optional withTitle As Boolean = True) As String
         Dim book As New HSSFWorkbook()
         Dim sheet = book.CreateSheet("ИНВ-1")
-        SetCell(sheet, 1, 1, "Унифицированная форма № ИНВ-1")
+        If withTitle Then SetCell(sheet, 1, 1, "Унифицированная форма № ИНВ-1")
         SetCell(sheet, 5, 119, "0317001")
         SetCell(sheet, 10, 1, "1") : SetCell(sheet, 10, 7, "2") : SetCell(sheet, 10, 32, "3") : SetCell(sheet, 10, 137, "14")
         SetCell(sheet, 11, 1, "1") : SetCell(sheet, 11, 7, "Станок токарный") : SetCell(sheet, 11, 72, "000123")
@@ -43,6 +43,18 @@ Public Class InventoryImportTests
             Assert.Contains("Фактическая стоимость не указана.", first.Comment)
             Assert.Equal("Кран мостовой", lines.Parse().Name)
             Assert.Null(lines.Parse())
+        End Using
+    End Sub
+
+    ' A sheet whose first filled row is the form code (row 5), without the form's title line:
+    ' the column-number row below is still found.
+    <Fact>
+    Public Sub An_inventory_without_its_title_line_is_read()
+        Using reader As New ExcelReader(WriteInventory("Кран мостовой", False))
+            reader.Open()
+            Dim lines As ILineParser = New OSDocParser(reader).GetLineParser()
+
+            Assert.Equal("Станок токарный", lines.Parse().Name)
         End Using
     End Sub
 
@@ -81,6 +93,24 @@ Public Class InventoryImportTests
             Assert.NotNull(first)
             Assert.Equal("Бумага офисная", first.Name)
             Assert.Null(lines.Parse())
+        End Using
+    End Sub
+
+    ' A row read to the last used column, as the creditors' registry import reads each row: a
+    ' table that starts in column B keeps its last cell.
+    <Fact>
+    Public Sub A_row_read_to_the_last_column_keeps_its_last_cell_when_column_A_is_empty()
+        Dim book As New HSSFWorkbook()
+        Dim sheet = book.CreateSheet("Реестр")
+        SetCell(sheet, 1, 2, "1") : SetCell(sheet, 1, 3, "ООО Кредитор") : SetCell(sheet, 1, 4, "15000")
+        Dim file As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".xls")
+        Using stream As New FileStream(file, FileMode.Create)
+            book.Write(stream)
+        End Using
+        Using reader As New ExcelReader(file)
+            reader.Open()
+
+            Assert.Equal({"", "1", "ООО Кредитор", "15000"}, reader.ReadLine(1, reader.LastColumnIndex).Cast(Of String)())
         End Using
     End Sub
 End Class

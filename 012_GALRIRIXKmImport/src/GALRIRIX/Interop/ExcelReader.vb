@@ -445,10 +445,10 @@ Namespace Global.GALRIRIX.Interop
         ''' <remarks></remarks>
         Public ReadOnly Property LastRowIndex() As Integer
             Get
-                ' This is the number of rows in UsedRange, not the last row number: a used range
-                ' of rows 3 to 10 gives 8. It is always measured on the reading sheet.
+                ' The first row of UsedRange plus its row count, less one: a used range of rows 3
+                ' to 10 gives 10. It is always measured on the reading sheet.
                 Dim rows As Excel.Range = UsedRange.Rows
-                Return CType(rows.GetType().InvokeMember("Count", Reflection.BindingFlags.GetProperty, Nothing, rows, Nothing, cultureInfo), Integer)
+                Return rows.Row + CType(rows.GetType().InvokeMember("Count", Reflection.BindingFlags.GetProperty, Nothing, rows, Nothing, cultureInfo), Integer) - 1
             End Get
         End Property
 
@@ -460,10 +460,10 @@ Namespace Global.GALRIRIX.Interop
         ''' <remarks></remarks>
         Public ReadOnly Property LastColumnIndex() As Integer
             Get
-                ' Same rule as LastRowIndex: it counts columns of UsedRange, so empty leading
-                ' columns reduce the result.
+                ' Same rule as LastRowIndex, for the columns: empty leading columns do not reduce
+                ' the result.
                 Dim columns As Excel.Range = UsedRange.Columns
-                Return CType(columns.GetType().InvokeMember("Count", Reflection.BindingFlags.GetProperty, Nothing, columns, Nothing, cultureInfo), Integer)
+                Return columns.Column + CType(columns.GetType().InvokeMember("Count", Reflection.BindingFlags.GetProperty, Nothing, columns, Nothing, cultureInfo), Integer) - 1
             End Get
         End Property
 

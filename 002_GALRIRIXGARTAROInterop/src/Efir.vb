@@ -118,7 +118,7 @@ Namespace GALRIRIX.GARTARO.Interop
             End If
 
             If claimRow.IsreasonNull = False Then
-                actionCntrl.ParamsVault.AddData("DemandReson", claimRow.claim)
+                actionCntrl.ParamsVault.AddData("DemandReson", claimRow.reason)
             End If
 
             If contactRow.IsogrnNull = False Then

@@ -103,6 +103,32 @@ Public Class MailJobTests
         End Using
     End Sub
 
+    ' A registry's card for a manager who has entered his postal portal's logins while the portal
+    ' can't be reached: the post offices aren't loaded, and "OK" still saves the registry and closes
+    ' the card.
+    <Fact>
+    Public Sub RegistryIsSavedWhenThePostOfficesFailToLoad()
+        NewLetter("4", "ФНС России")
+        Dim registry = Cases.MailOutController.MakeMailRegistry(_manProcId, Letters())
+        Dim managerId = Guid.NewGuid(), manager = GartaroState.Manager_ID, saveLog = Settings.Instance.ASaveLog, culture = Threading.Thread.CurrentThread.CurrentCulture
+        DataAccess.Execute("INSERT INTO Manager (manager_id, lastname, firstname, middlename, sex, russian_post_login, russian_post_password, russian_post_token) VALUES (@p0, 'Сидоров', 'Олег', 'Ильич', TRUE, 'sidorov', 'пароль', 'токен')", Nothing, managerId)
+        GartaroState.Manager_ID = managerId
+        Settings.Instance.ASaveLog = False
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("ru-RU")
+        Try
+            Using card As New MailIn.MailRegistryPropsForm(_manProcId, registry.registry_id, GartaroState.CurrentUser.Id, False, False)
+                ProcedureJobTests.ClosingWindows(Sub() card.Show())
+                card.Controls.Find("txtDocumentName", True).Single().Text = "Заказные в налоговую"
+                ProcedureJobTests.ClosingWindows(Sub() CType(card.Controls.Find("btnOk", True).Single(), Button).PerformClick())
+                Assert.Equal(DialogResult.OK, card.DialogResult)
+            End Using
+        Finally
+            GartaroState.Manager_ID = manager
+            Settings.Instance.ASaveLog = saveLog
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
     ' "Печать" in each mail section prints its journal of the selected records.
     <Fact>
     Public Sub EachJournalIsPrinted()

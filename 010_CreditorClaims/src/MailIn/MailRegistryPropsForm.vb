@@ -743,6 +743,11 @@ Public Class MailRegistryPropsForm
                 End If
             Catch ex As Exception
                 Log.ErrorFormat("Ошибка при получении списка приёма отправлений: {0}", ex)
+                ' An empty point, as the save and the batch read the selected one; its empty address
+                ' keeps the office remembered for the next registry.
+                shippingPoint.OperatorPostCode = ""
+                shippingPoint.OperatorPostAddress = ""
+                _shippingPoints.Add(shippingPoint)
                 cbOps.Enabled = False
             End Try
         Else

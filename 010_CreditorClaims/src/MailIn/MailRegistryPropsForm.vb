@@ -1307,6 +1307,10 @@ Public Class MailRegistryPropsForm
             ShowMissingSenderWarning()
             Return
         End If
+        If Not ValidationContext.DateIsValid(mtbSendDate, False) Then
+            Alert.Info(Me, "Для создания партии на сайте Почты России укажите дату отправления.")
+            Return
+        End If
         ' Only the date part is compared, so today is allowed and yesterday is rejected.
         If CDate(mtbSendDate.Text) < CDate(FormatDateTime(Now, DateFormat.ShortDate)) Then
             Alert.Info(Me, "Для создания партии на сайте Почты России дата отправления не должна быть в прошлом.")

@@ -534,7 +534,7 @@ Public Class MailRegistryPropsForm
         If allFilledOrAllZero AndAlso NotDeletedIncludedMail.Any() Then
             Dim row As MailOutDS.MailOutRow
             row = NotDeletedIncludedMail.First()
-            If Not row.Isdeclared_amountNull And row.declared_amount > 0 Then
+            If Not row.Isdeclared_amountNull AndAlso row.declared_amount > 0 Then
                 MailOut.Remove("stamp")
                 MailOut.Remove("franking")
             Else

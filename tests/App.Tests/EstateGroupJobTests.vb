@@ -190,6 +190,16 @@ Public Class EstateGroupJobTests
         End Try
     End Sub
 
+    ' The citizen's analysis report gathers a man's name (sex 1, as the debtor's card stores a man) in
+    ' the genitive as a man's.
+    <Fact>
+    Public Sub AnalysisReportDeclinesAMansName()
+        Dim deptorId = Guid.NewGuid()
+        DataAccess.Execute("INSERT INTO Deptor (deptor_id, name, last_name, first_name, middle_name, sex) VALUES (@p0, 'Иванов Иван Сергеевич', 'Иванов', 'Иван', 'Сергеевич', 1)", Nothing, deptorId)
+        Dim debtor = CType(New FinancialAnalysisReporter(_manProcId, _managerId, deptorId, False, String.Empty).CollectReportData()("debtorObj"), GALRIRIX.GARTARO.Domain.FA.PhysBanruptcyDoc.DebtorModel)
+        Assert.Equal({"Иванова", "Ивана", "Сергеевича"}, {debtor.PadezhLastName, debtor.PadezhFirstName, debtor.PadezhMiddleName})
+    End Sub
+
     ' The window thread the report menu starts the reporter on: the steps the reporter hands back to
     ' it (the browser's) are kept, not run (Mono's own context would run them whenever the thread that
     ' made that context next handles its messages, in a later test).

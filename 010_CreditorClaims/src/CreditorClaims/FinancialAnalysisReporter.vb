@@ -290,9 +290,9 @@ Namespace CreditorClaims
                 model.FirstName = If(debtorRow.Isfirst_nameNull(), "", debtorRow.first_name)
                 model.MiddleName = If(debtorRow.Ismiddle_nameNull(), "", debtorRow.middle_name)
                 model.LastName = If(debtorRow.Islast_nameNull(), "", debtorRow.last_name)
-                model.PadezhFirstName = If(debtorRow.Isfirst_nameNull(), "", ExclusionWordsName.GetFirstNameToPadezh(debtorRow.first_name, Padezh.Genitive, Not debtorRow.sex))
-                model.PadezhMiddleName = If(debtorRow.Ismiddle_nameNull(), "", ExclusionWordsName.GetMiddleNameToPadezh(debtorRow.middle_name, Padezh.Genitive, Not debtorRow.sex))
-                model.PadezhLastName = If(debtorRow.Islast_nameNull(), "", ExclusionWordsName.GetLastNameToPadezh(debtorRow.last_name, Padezh.Genitive, Not debtorRow.sex))
+                model.PadezhFirstName = If(debtorRow.Isfirst_nameNull(), "", ExclusionWordsName.GetFirstNameToPadezh(debtorRow.first_name, Padezh.Genitive, Not CBool(debtorRow.sex)))
+                model.PadezhMiddleName = If(debtorRow.Ismiddle_nameNull(), "", ExclusionWordsName.GetMiddleNameToPadezh(debtorRow.middle_name, Padezh.Genitive, Not CBool(debtorRow.sex)))
+                model.PadezhLastName = If(debtorRow.Islast_nameNull(), "", ExclusionWordsName.GetLastNameToPadezh(debtorRow.last_name, Padezh.Genitive, Not CBool(debtorRow.sex)))
                 model.PadezhLastName = model.PadezhLastName.Trim()
                 If model.PadezhLastName.Length > 3 Then
                     If model.PadezhLastName.Split(" "c).Count > 1 Then

@@ -331,6 +331,8 @@ Namespace CreditorClaims
                 Return model
             Catch ex As Exception
                 logger.DebugFormat("Ошибка при получении данных из таблицы Debtor {0}", ex.Message)
+                ' A report without its debtor is no report: the failure goes to BuildReport, which reports it.
+                Throw
             End Try
             Return New DebtorModel()
         End Function

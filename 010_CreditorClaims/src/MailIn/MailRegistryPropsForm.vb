@@ -534,7 +534,7 @@ Public Class MailRegistryPropsForm
         If allFilledOrAllZero AndAlso NotDeletedIncludedMail.Any() Then
             Dim row As MailOutDS.MailOutRow
             row = NotDeletedIncludedMail.First()
-            If Not row.Isdeclared_amountNull And row.declared_amount > 0 Then
+            If Not row.Isdeclared_amountNull AndAlso row.declared_amount > 0 Then
                 MailOut.Remove("stamp")
                 MailOut.Remove("franking")
             Else
@@ -743,6 +743,11 @@ Public Class MailRegistryPropsForm
                 End If
             Catch ex As Exception
                 Log.ErrorFormat("Ошибка при получении списка приёма отправлений: {0}", ex)
+                ' An empty point, as the save and the batch read the selected one; its empty address
+                ' keeps the office remembered for the next registry.
+                shippingPoint.OperatorPostCode = ""
+                shippingPoint.OperatorPostAddress = ""
+                _shippingPoints.Add(shippingPoint)
                 cbOps.Enabled = False
             End Try
         Else
@@ -1300,6 +1305,10 @@ Public Class MailRegistryPropsForm
         End If
         If NotDeletedIncludedMail.Any(Function(row) row.IssenderNull() OrElse String.IsNullOrEmpty(row.sender)) Then
             ShowMissingSenderWarning()
+            Return
+        End If
+        If Not ValidationContext.DateIsValid(mtbSendDate, False) Then
+            Alert.Info(Me, "Для создания партии на сайте Почты России укажите дату отправления.")
             Return
         End If
         ' Only the date part is compared, so today is allowed and yesterday is rejected.

@@ -390,7 +390,7 @@ Namespace CreditorClaims
                                 ' row. Names starting with ИП, ООО or ПАО are declined as plain
                                 ' text rather than as a full name.
                                 If AppState.DebtorName = name Then
-                                    genderFlag = Not debtor.sex
+                                    genderFlag = Not CBool(debtor.sex)
                                     If name.StartsWith("ИП ") OrElse name.StartsWith("ООО ") OrElse name.StartsWith("ПАО ") Then
                                         envelope.ToName = Common.StringUtils.GetTextToPadezh(name, Common.Padezh.Dative)
                                     Else

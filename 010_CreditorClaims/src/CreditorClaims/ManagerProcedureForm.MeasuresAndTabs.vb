@@ -105,7 +105,7 @@ Partial Public Class ManagerProcedureForm
                                 ' taken from the negated sex flag.
                                 strCompany = ExclusionWordsName.GetFIOToPadezh(deptorRow.fullname,
                                                                                Padezh.Родительный,
-                                                                               Not deptorRow.sex)
+                                                                               Not CBool(deptorRow.sex))
                             ElseIf CInt(outRow.type_request) = 11 Then
                                 Dim deptorRow = DeptorBO.GetById(procedureRow.deptor_id).Deptor(0)
                                 Dim соп_лицоДолжника As String = DeptorBO.GetDebtorManagerFullName(deptorRow)

@@ -133,7 +133,7 @@ Public Class ManagerTaskListPanel
                             Dim foundation As String = GALRIRIX.GARTARO.Interop.Efir.CreateFoundation(manager, procedure, deptor, is_physical, procedure_type)
                             sb.Append(foundation)
                             sb.Append(vbCrLf).Append(vbCrLf)
-                            Dim debtor_name As String = ExclusionWordsName.GetFIOToPadezh(StringUtils.FullName(deptor.first_name, deptor.middle_name, deptor.last_name), Padezh.Р, Not deptor.sex)
+                            Dim debtor_name As String = ExclusionWordsName.GetFIOToPadezh(StringUtils.FullName(deptor.first_name, deptor.middle_name, deptor.last_name), Padezh.Р, Not CBool(deptor.sex))
                             sb.AppendFormat("Настоящим сообщаю, что на основании проведенной проверки наличия признаков фиктивного и преднамеренного банкротства должника – {0} были сделаны следующие выводы:", debtor_name)
                             sb.Append(vbCrLf).AppendFormat("- об отсутствии признаков преднамеренного банкротства {0};", debtor_name)
                             ' When both declarant id and declarant name are null, the no-signs

@@ -1030,7 +1030,7 @@ Namespace CreditorClaims
                                 ' morpher. Names starting with "ИП ", "ООО " or "ПАО " are
                                 ' declined as text, and all others as a personal name.
                                 If CurrentState.DebtorName = nameKO Then
-                                    IsMan = Not deptor.sex
+                                    IsMan = Not CBool(deptor.sex)
                                     If nameKO.StartsWith("ИП ") OrElse nameKO.StartsWith("ООО ") OrElse nameKO.StartsWith("ПАО ") Then
                                         envelopData.ToName = StringUtils.GetTextToPadezh(nameKO, Padezh.Dative)
                                     Else

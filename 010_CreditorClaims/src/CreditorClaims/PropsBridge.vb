@@ -145,14 +145,14 @@ Public Class PropsBridge
                 Else
                     ' The name is declined using the inverse of the row's sex flag. Compare
                     ' GetModelManager, where a False flag gives the feminine ending.
-                    mod_Debtor.TitleRodPadezh = ExclusionWordsName.GetFIOToPadezh(mod_Debtor.Title, Padezh.Rod, Not debtorRow.sex)
+                    mod_Debtor.TitleRodPadezh = ExclusionWordsName.GetFIOToPadezh(mod_Debtor.Title, Padezh.Rod, Not CBool(debtorRow.sex))
                 End If
             Case "РИ"
                 If String.IsNullOrEmpty(mod_Debtor.Title) Then
                     mod_Debtor.TitleRodPadezh = String.Empty
                 Else
                     ' For РИ the nominative form, not the genitive, is stored in TitleRodPadezh.
-                    mod_Debtor.TitleRodPadezh = ExclusionWordsName.GetFIOToPadezh(mod_Debtor.Title, Padezh.Immenitelniy, Not debtorRow.sex)
+                    mod_Debtor.TitleRodPadezh = ExclusionWordsName.GetFIOToPadezh(mod_Debtor.Title, Padezh.Immenitelniy, Not CBool(debtorRow.sex))
                 End If
             ' Other procedure codes use the name column instead of the split name. Title and
             ' TitleRodPadezh both get the same genitive form.

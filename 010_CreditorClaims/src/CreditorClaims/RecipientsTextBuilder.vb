@@ -318,7 +318,7 @@ Public Class RecipientsTextBuilder
 		Dim fio = StringUtils.FullName(Me._debtorRow.first_name, Me._debtorRow.middle_name, Me._debtorRow.last_name)
 		Dim resultFio As String
 		If (isPeriod = True) Then
-			resultFio = ExclusionWordsName.GetFIOToPadezh(fio, Padezh.Родительный, (Not Me._debtorRow.sex))
+			resultFio = ExclusionWordsName.GetFIOToPadezh(fio, Padezh.Родительный, (Not CBool(Me._debtorRow.sex)))
 		Else
 			resultFio = fio
 		End If

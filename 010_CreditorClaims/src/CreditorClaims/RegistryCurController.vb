@@ -216,7 +216,7 @@ Public Class RegistryCurController
             Dim deptorRow = DeptorBO.GetById(proc.deptor_id).Deptor(0)
             ' For a physical debtor the name is put into the genitive case. The gender flag passed
             ' is the negation of the sex column.
-            regContext.DeptorName = ExclusionWordsName.GetFIOToPadezh(deptor_name, Padezh.Родительный_падеж, Not deptorRow.sex)
+            regContext.DeptorName = ExclusionWordsName.GetFIOToPadezh(deptor_name, Padezh.Родительный_падеж, Not CBool(deptorRow.sex))
         Else
             regContext.DeptorName = DeptorBO.GetDeptorName(proc.deptor_id, Nothing, Nothing)
         End If

@@ -334,7 +334,6 @@ Namespace CreditorClaims
                 ' A report without its debtor is no report: the failure goes to BuildReport, which reports it.
                 Throw
             End Try
-            Return New DebtorModel()
         End Function
 
         Private Function MapManager(ByVal managerData As ManagerDS) As ManagerModel
